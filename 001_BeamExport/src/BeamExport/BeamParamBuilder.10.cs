@@ -1,0 +1,270 @@
+using System.Collections.Generic;
+using System.Linq;
+using DiffCommon;
+using NativeDataList = System.Collections.Generic.List<System.Collections.Generic.List<dynamic>>;
+
+namespace BeamExport { 
+    internal partial class BeamParamBuilder {
+        /// <summary>
+        /// Builds the ordered parameter list for one wall. Entries are appended in a fixed order,
+        /// and the branch taken after the int entry decides which reinforcement entries follow, so
+        /// two walls can give lists of different length and layout.
+        /// </summary>
+        internal static List<ParamEntry> BuildColumns(DiffTool.DataWall f) {
+            var ml = new List<ParamEntry>();
+            // mk sets the parameter group for every entry added until it is reassigned. The groups
+            // are set in this order: 部材の符号, 部材のXY座標, 部材その他, 配筋情報, then 部材その他 again.
+            var mk = EnumParamType.部材の符号;
+            // The symbol entry uses the flag pattern false,false,true, unlike the ID and floor
+            // entries that follow it, which use true,false,false.
+            ml.Add(new ParamEntry(StringTable.LoadText_18506_6(), f.TypeName,
+                EnumIfcKind.stringKind, mk,DiffTool.EnumKind.no,false,false,true));
+            ml.Add(new ParamEntry(StringTable.Ί(), f.ID,
+               EnumIfcKind.stringKind, mk, DiffTool.EnumKind.no, true, false, false));
+            ml.Add(new ParamEntry(StringTable.Ό(), f.FloorName,
+               EnumIfcKind.stringKind, mk, DiffTool.EnumKind.no, true, false, false));
+            mk = EnumParamType.部材のXY座標;
+            // The four corners are passed in the order startLow, endLow, endHigh, startHigh, which
+            // walks once around the wall face. The xyz comparison takes the list in this order, so
+            // reordering the corners changes what is compared.
+            ml.Add(new ParamEntry(StringTable.byn(), new List<Vector3> { f.startLow, f.endLow, f.endHigh, f.startHigh },
+               EnumIfcKind.xyzKind, mk, DiffTool.EnumKind.no, false, false, true));
+            // The separate X and Y entries repeat only the two low corners from the xyz list
+            // above. The high corners appear only in that list.
+            ml.Add(new ParamEntry(StringTable.byo(), f.startLow.X,
+               EnumIfcKind.doubleKind, mk, DiffTool.EnumKind.no, true, false, false));
+            ml.Add(new ParamEntry(StringTable.byp(), f.startLow.Y,
+               EnumIfcKind.doubleKind, mk, DiffTool.EnumKind.no, true, false, false));
+            ml.Add(new ParamEntry(StringTable.byq(), f.endLow.X,
+               EnumIfcKind.doubleKind, mk, DiffTool.EnumKind.no, true, false, false));
+            ml.Add(new ParamEntry(StringTable.byr(), f.endLow.Y,
+               EnumIfcKind.doubleKind, mk, DiffTool.EnumKind.no, true, false, false));
+            // Height and start offset share the 部材のXY座標 group with the coordinates, so they are
+            // grouped and shown beside them.
+            ml.Add(new ParamEntry(StringTable.bys(), f.wallHeight,
+               EnumIfcKind.doubleKind, mk, DiffTool.EnumKind.no, true, false, false));
+            ml.Add(new ParamEntry(StringTable.byt(), f.startOffsetValue,
+               EnumIfcKind.doubleKind, mk, DiffTool.EnumKind.no, true, false, false));
+            mk = EnumParamType.部材その他;
+            // This int entry must stay the last one added before the check below, because
+            // ml.Last() is what decides the reinforcement layout. Inserting any entry between the
+            // two would make the check read that entry instead.
+            ml.Add(new ParamEntry(StringTable.byu(), f.IFCProperties,
+              EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, true, false, false));
+            // Reads back the Value of the entry just added rather than f directly, so this relies
+            // on ParamEntry holding that value as an int. A value of 0 selects layout 11 and any
+            // other value selects 12. The cast throws if the stored Value is not a boxed int.
+            var mm = (int)ml.Last().Value == 0 ? 11 : 12;
+            // Every entry from here until the next reset of mk is grouped under 配筋情報. Moving this
+            // line below the following Add would put that string entry in the 部材その他 group instead.
+            mk = EnumParamType.配筋情報;
+            // The string entry added here is the one the layout 11 branch tests through ml.Last().
+            // This call must directly follow the mm computation and come before the if.
+            ml.Add(new ParamEntry(StringTable.bwz(), f.IFCProperties,
+             EnumIfcKind.stringKind, mk, DiffTool.EnumKind.no,false,false,true));
+            // Only layout 11 branches again on the string entry added just above. Layout 12 always
+            // takes the fixed list further down.
+            if (mm == 11) {
+                // Compares the Value of the string entry just added against StringTable.byv(). The
+                // cast returns null when Value is null, and a null never equals a non-null text,
+                // so a missing string falls to the shorter else list.
+                if ((string)ml.Last().Value == StringTable.byv()) {
+                    // This list is the same sequence as the layout 12 branch below, from byw
+                    // through caf, in the same order and with the same kinds. The two must stay
+                    // identical, or a wall in one branch will not line up with a wall in the other
+                    // when they are compared.
+                    ml.Add(new ParamEntry(StringTable.byw(), f.IFCProperties,
+                             EnumIfcKind.stringKind, mk, DiffTool.EnumKind.no, false, false, true));
+                    ml.Add(new ParamEntry(StringTable.byx(), f.IFCProperties,
+                    EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                    ml.Add(new ParamEntry(StringTable.byy(), f.IFCProperties,
+                   EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                    ml.Add(new ParamEntry(StringTable.byz(), f.IFCProperties,
+                   EnumIfcKind.doubleKind, mk, DiffTool.EnumKind.no, false, false, true));
+                    ml.Add(new ParamEntry(StringTable.bza(), f.IFCProperties,
+                   EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                    ml.Add(new ParamEntry(StringTable.bzb(), f.IFCProperties,
+                 EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                    ml.Add(new ParamEntry(StringTable.bzc(), f.IFCProperties,
+                   EnumIfcKind.doubleKind, mk, DiffTool.EnumKind.no, false, false, true));
+                    ml.Add(new ParamEntry(StringTable.bzd(), f.IFCProperties,
+                   EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                    ml.Add(new ParamEntry(StringTable.bze(), f.IFCProperties,
+                   EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                    ml.Add(new ParamEntry(StringTable.cxy(), f.IFCProperties,
+                   EnumIfcKind.doubleKind, mk, DiffTool.EnumKind.no, false, false, true));
+                    ml.Add(new ParamEntry(StringTable.bzf(), f.IFCProperties,
+                    EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                    ml.Add(new ParamEntry(StringTable.bzg(), f.IFCProperties,
+                   EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                    ml.Add(new ParamEntry(StringTable.bzh(), f.IFCProperties,
+                   EnumIfcKind.doubleKind, mk, DiffTool.EnumKind.no, false, false, true));
+                    ml.Add(new ParamEntry(StringTable.bzi(), f.IFCProperties,
+                   EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                    ml.Add(new ParamEntry(StringTable.bzj(), f.IFCProperties,
+                 EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                    ml.Add(new ParamEntry(StringTable.bzk(), f.IFCProperties,
+                   EnumIfcKind.doubleKind, mk, DiffTool.EnumKind.no, false, false, true));
+                    ml.Add(new ParamEntry(StringTable.bzl(), f.IFCProperties,
+                   EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                    ml.Add(new ParamEntry(StringTable.bzm(), f.IFCProperties,
+                   EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                    ml.Add(new ParamEntry(StringTable.bzn(), f.IFCProperties,
+                   EnumIfcKind.doubleKind, mk, DiffTool.EnumKind.no, false, false, true));
+                    ml.Add(new ParamEntry(StringTable.bzo(), f.IFCProperties,
+                   EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                    ml.Add(new ParamEntry(StringTable.bzp(), f.IFCProperties,
+                    EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                    ml.Add(new ParamEntry(StringTable.bzq(), f.IFCProperties,
+                   EnumIfcKind.doubleKind, mk, DiffTool.EnumKind.no, false, false, true));
+                    ml.Add(new ParamEntry(StringTable.bzr(), f.IFCProperties,
+                   EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                    ml.Add(new ParamEntry(StringTable.bzs(), f.IFCProperties,
+                 EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                    ml.Add(new ParamEntry(StringTable.bzt(), f.IFCProperties,
+                   EnumIfcKind.doubleKind, mk, DiffTool.EnumKind.no, false, false, true));
+                    ml.Add(new ParamEntry(StringTable.bzu(), f.IFCProperties,
+                   EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                    ml.Add(new ParamEntry(StringTable.bzv(), f.IFCProperties,
+                   EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                    ml.Add(new ParamEntry(StringTable.bzw(), f.IFCProperties,
+                   EnumIfcKind.doubleKind, mk, DiffTool.EnumKind.no, false, false, true));
+                    ml.Add(new ParamEntry(StringTable.bzx(), f.IFCProperties,
+                   EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                    ml.Add(new ParamEntry(StringTable.bzy(), f.IFCProperties,
+                    EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                    ml.Add(new ParamEntry(StringTable.bzz(), f.IFCProperties,
+                   EnumIfcKind.doubleKind, mk, DiffTool.EnumKind.no, false, false, true));
+                    ml.Add(new ParamEntry(StringTable.caa(), f.IFCProperties,
+                   EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                    ml.Add(new ParamEntry(StringTable.cab(), f.IFCProperties,
+                   EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                    ml.Add(new ParamEntry(StringTable.cac(), f.IFCProperties,
+                   EnumIfcKind.doubleKind, mk, DiffTool.EnumKind.no, false, false, true));
+                    ml.Add(new ParamEntry(StringTable.cad(), f.IFCProperties,
+                   EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                    ml.Add(new ParamEntry(StringTable.cae(), f.IFCProperties,
+                   EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                    ml.Add(new ParamEntry(StringTable.caf(), f.IFCProperties,
+                   EnumIfcKind.doubleKind, mk, DiffTool.EnumKind.no, false, false, true));
+                } else {
+                    ml.Add(new ParamEntry(StringTable.bwx(), f.IFCProperties,
+                 EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                    ml.Add(new ParamEntry(StringTable.cag(), f.IFCProperties,
+                  EnumIfcKind.stringKind, mk, DiffTool.EnumKind.no, false, false, true));
+                    ml.Add(new ParamEntry(StringTable.cah(), f.IFCProperties,
+                EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                    ml.Add(new ParamEntry(StringTable.cai(), f.IFCProperties,
+                   EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                    ml.Add(new ParamEntry(StringTable.caj(), f.IFCProperties,
+                   EnumIfcKind.doubleKind, mk, DiffTool.EnumKind.no, false, false, true));
+                    ml.Add(new ParamEntry(StringTable.cxz(), f.IFCProperties,
+               EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                    ml.Add(new ParamEntry(StringTable.cak(), f.IFCProperties,
+                 EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                    ml.Add(new ParamEntry(StringTable.cal(), f.IFCProperties,
+                   EnumIfcKind.doubleKind, mk, DiffTool.EnumKind.no, false, false, true));
+                    ml.Add(new ParamEntry(StringTable.cam(), f.IFCProperties,
+                   EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                    ml.Add(new ParamEntry(StringTable.can(), f.IFCProperties,
+                   EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                    ml.Add(new ParamEntry(StringTable.cao(), f.IFCProperties,
+                   EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                    ml.Add(new ParamEntry(StringTable.cap(), f.IFCProperties,
+                   EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                    ml.Add(new ParamEntry(StringTable.caq(), f.IFCProperties,
+                 EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                    ml.Add(new ParamEntry(StringTable.car(), f.IFCProperties,
+                EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                }
+            } else {
+                ml.Add(new ParamEntry(StringTable.byw(), f.IFCProperties,
+                    EnumIfcKind.stringKind, mk, DiffTool.EnumKind.no, false, false, true));
+                ml.Add(new ParamEntry(StringTable.byx(), f.IFCProperties,
+                EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                ml.Add(new ParamEntry(StringTable.byy(), f.IFCProperties,
+               EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                ml.Add(new ParamEntry(StringTable.byz(), f.IFCProperties,
+               EnumIfcKind.doubleKind, mk, DiffTool.EnumKind.no, false, false, true));
+                ml.Add(new ParamEntry(StringTable.bza(), f.IFCProperties,
+               EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                ml.Add(new ParamEntry(StringTable.bzb(), f.IFCProperties,
+             EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                ml.Add(new ParamEntry(StringTable.bzc(), f.IFCProperties,
+               EnumIfcKind.doubleKind, mk, DiffTool.EnumKind.no, false, false, true));
+                ml.Add(new ParamEntry(StringTable.bzd(), f.IFCProperties,
+               EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                ml.Add(new ParamEntry(StringTable.bze(), f.IFCProperties,
+               EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                ml.Add(new ParamEntry(StringTable.cxy(), f.IFCProperties,
+                EnumIfcKind.doubleKind, mk, DiffTool.EnumKind.no, false, false, true));
+                ml.Add(new ParamEntry(StringTable.bzf(), f.IFCProperties,
+                    EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                ml.Add(new ParamEntry(StringTable.bzg(), f.IFCProperties,
+               EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                ml.Add(new ParamEntry(StringTable.bzh(), f.IFCProperties,
+               EnumIfcKind.doubleKind, mk, DiffTool.EnumKind.no, false, false, true));
+                ml.Add(new ParamEntry(StringTable.bzi(), f.IFCProperties,
+               EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                ml.Add(new ParamEntry(StringTable.bzj(), f.IFCProperties,
+             EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                ml.Add(new ParamEntry(StringTable.bzk(), f.IFCProperties,
+               EnumIfcKind.doubleKind, mk, DiffTool.EnumKind.no, false, false, true));
+                ml.Add(new ParamEntry(StringTable.bzl(), f.IFCProperties,
+               EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                ml.Add(new ParamEntry(StringTable.bzm(), f.IFCProperties,
+               EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                ml.Add(new ParamEntry(StringTable.bzn(), f.IFCProperties,
+               EnumIfcKind.doubleKind, mk, DiffTool.EnumKind.no, false, false, true));
+                ml.Add(new ParamEntry(StringTable.bzo(), f.IFCProperties,
+               EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                ml.Add(new ParamEntry(StringTable.bzp(), f.IFCProperties,
+                    EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                ml.Add(new ParamEntry(StringTable.bzq(), f.IFCProperties,
+               EnumIfcKind.doubleKind, mk, DiffTool.EnumKind.no, false, false, true));
+                ml.Add(new ParamEntry(StringTable.bzr(), f.IFCProperties,
+               EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                ml.Add(new ParamEntry(StringTable.bzs(), f.IFCProperties,
+             EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                ml.Add(new ParamEntry(StringTable.bzt(), f.IFCProperties,
+               EnumIfcKind.doubleKind, mk, DiffTool.EnumKind.no, false, false, true));
+                ml.Add(new ParamEntry(StringTable.bzu(), f.IFCProperties,
+               EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                ml.Add(new ParamEntry(StringTable.bzv(), f.IFCProperties,
+               EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                ml.Add(new ParamEntry(StringTable.bzw(), f.IFCProperties,
+               EnumIfcKind.doubleKind, mk, DiffTool.EnumKind.no, false, false, true));
+                ml.Add(new ParamEntry(StringTable.bzx(), f.IFCProperties,
+               EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                ml.Add(new ParamEntry(StringTable.bzy(), f.IFCProperties,
+                    EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                ml.Add(new ParamEntry(StringTable.bzz(), f.IFCProperties,
+               EnumIfcKind.doubleKind, mk, DiffTool.EnumKind.no, false, false, true));
+                ml.Add(new ParamEntry(StringTable.caa(), f.IFCProperties,
+               EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                ml.Add(new ParamEntry(StringTable.cab(), f.IFCProperties,
+               EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                ml.Add(new ParamEntry(StringTable.cac(), f.IFCProperties,
+               EnumIfcKind.doubleKind, mk, DiffTool.EnumKind.no, false, false, true));
+                ml.Add(new ParamEntry(StringTable.cad(), f.IFCProperties,
+               EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                ml.Add(new ParamEntry(StringTable.cae(), f.IFCProperties,
+               EnumIfcKind.intKind, mk, DiffTool.EnumKind.no, false, false, true));
+                ml.Add(new ParamEntry(StringTable.caf(), f.IFCProperties,
+               EnumIfcKind.doubleKind, mk, DiffTool.EnumKind.no, false, false, true));
+            }
+            // mk is reset so the two closing string entries go back into the 部材その他 group after the
+            // reinforcement entries.
+            mk = EnumParamType.部材その他;
+            ml.Add(new ParamEntry(StringTable.bwn(), f.IFCProperties,
+                EnumIfcKind.stringKind, mk, DiffTool.EnumKind.no, true, false, false));
+            // The final two entries use true,false,false, the same flag pattern as the ID and
+            // coordinate entries, not the false,false,true used by the reinforcement entries.
+            ml.Add(new ParamEntry(StringTable.Ή(), f.IFCProperties,
+              EnumIfcKind.stringKind, mk, DiffTool.EnumKind.no, true, false, false));
+            // The caller receives a new list on every call. Nothing here is cached or shared
+            // between walls.
+            return ml;
+        }
+    }
+}

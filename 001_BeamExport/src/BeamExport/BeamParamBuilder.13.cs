@@ -1,0 +1,746 @@
+using System;
+using System.Collections.Generic;
+using System.Linq;
+using System.Runtime.InteropServices;
+using System.Windows.Forms;
+
+using DiffCommon;
+using GarroLor;
+using GarroLor.FileFormat;
+using DiffTool;
+
+namespace BeamExport {
+	internal partial class BeamParamBuilder {
+		internal partial class ElementSnapshot {
+			/// <summary>
+			/// Two snapshots count as equal only when all ten dimensions, extent, depth, element
+			/// type, joint shape and the mirror flag match exactly; the doubles are compared with
+			/// ==, so no tolerance is applied.
+			/// </summary>
+			internal bool IsEqualTo(BeamParamBuilder.ElementSnapshot f) {
+				return f.Dim1 == this.Dim1 && f.Dim2 == this.Dim2 && f.Dim3 == this.Dim3 && f.Dim4 == this.Dim4 && f.Dim5 == this.Dim5 && f.Dim6 == this.Dim6 && f.Dim7 == this.Dim7 && f.Dim8 == this.Dim8 && f.Dim9 == this.Dim9 && f.Dim10 == this.Dim10 && f.Extent == this.Extent && f.Depth == this.Depth && f.ElementType == this.ElementType && f.JointShape == this.JointShape && f.IsMirrored == this.IsMirrored;
+			}
+			/// <summary>
+			/// Builds a one-line text of the snapshot by filling a format string from StringTable
+			/// with fifteen values in a fixed order.
+			/// </summary>
+			internal string Describe() {
+				// The order here must match the placeholders {0}..{14} in the format string; enums
+				// go in as their integer values and the mirror flag as 1 or 0, so a snapshot with
+				// IsMirrored true prints 1 in slot 14.
+				object[] values = ( new object[]{
+					this.Dim1,
+					this.Dim2,
+					this.Dim3,
+					this.Dim4,
+					this.Dim5,
+					this.Dim6,
+					this.Dim7,
+					this.Dim8,
+					this.Dim9,
+					this.Dim10,
+					this.Extent,
+					this.Depth,
+					(int)this.ElementType,
+					(int)this.JointShape,
+					this.IsMirrored ? 1 : 0
+				} );
+				// string.Format throws FormatException if the format string refers to an index
+				// past 14.
+				return string.Format(StringTable.Γ(), values);
+			}
+		}
+		/// <summary>
+		/// Holds one shared instance plus static delegate fields that are filled on first use and
+		/// then reused, so a lambda is not allocated again on every call.
+		/// </summary>
+		[Serializable]
+		private sealed class DelegateCache {
+			/// <summary>
+			/// Every cached delegate is bound to this single instance; its methods read nothing but
+			/// their argument.
+			/// </summary>
+			public static readonly BeamParamBuilder.DelegateCache Instance = new BeamParamBuilder.DelegateCache();
+			public static Func<BeamParamBuilder.ElementData2, bool> ElementBoolCache01;
+			public static Func<BeamParamBuilder.ElementData2, bool> ElementBoolCache02;
+			public static Func<BeamParamBuilder.ElementData2, bool> ElementBoolCache03;
+			public static Func<BeamParamBuilder.ElementData2, bool> ElementBoolCache04;
+			public static Func<BeamParamBuilder.ElementData2, bool> ElementBoolCache05;
+			public static Func<BeamParamBuilder.ElementData2, bool> ElementBoolCache06;
+			public static Func<BeamParamBuilder.ElementData2, bool> ElementBoolCache07;
+			public static Func<SlabPoint, Vector3> SlabPointToXyzCache01;
+			public static Func<BeamParamBuilder.ElementData2, string> ElementStringCache01;
+			public static Func<BeamParamBuilder.ElementData2, bool> ElementBoolCache08;
+			public static Func<BeamParamBuilder.ElementData2, bool> ElementBoolCache09;
+			/// <summary>
+			/// Predicate fields serve List.Find and similar calls, while the Func fields serve LINQ
+			/// queries.
+			/// </summary>
+			public static Predicate<BeamParamBuilder.ParamEntry> ParamPredicateCache01;
+			public static Predicate<BeamParamBuilder.ParamEntry> ParamPredicateCache02;
+			public static Predicate<BeamParamBuilder.ParamEntry> ParamPredicateCache03;
+			public static Predicate<BeamParamBuilder.ParamEntry> ParamPredicateCache04;
+			public static Func<BeamParamBuilder.ElementData2, string> ElementStringCache02;
+			public static Func<BeamParamBuilder.ElementData2, bool> ElementBoolCache10;
+			public static Func<BeamParamBuilder.ElementData2, bool> ElementBoolCache11;
+			public static Func<BeamParamBuilder.ElementData2, ValueTuple<BeamParamBuilder.ElementData2, List<BeamParamBuilder.ElementData2>>> ElementGroupCache;
+			public static Predicate<BeamParamBuilder.ParamEntry> ParamPredicateCache05;
+			public static Func<ValueTuple<string, double>, string> NameDistanceStringCache01;
+			public static Func<ValueTuple<string, double>, string> NameDistanceStringCache02;
+			public static Func<ValueTuple<string, double>, double> NameDistanceValueCache;
+			public static Func<ValueTuple<string, double>, string> NameDistanceStringCache03;
+			public static Func<DiffBuilder.MemberEnd, Vector3> PolyPointToXyzCache01;
+			public static Func<Vector3, Vector3> XyzCache01;
+			public static Func<DiffReport.DiffRecords.BuzaiChange, bool> ChangeBoolCache01;
+			public static Func<DiffReport.DiffRecords.BuzaiChange, string> ChangeStringCache;
+			public static Func<DiffReport.DiffRecords.BuzaiChange, bool> ChangeBoolCache02;
+			public static Predicate<DiffReport.DiffRecords.BuzaiChange> ChangePredicateCache;
+			public static Predicate<DiffReport.DiffRecords.ParamEntry> ChangeParamPredicateCache01;
+			public static Predicate<DiffReport.DiffRecords.ParamEntry> ChangeParamPredicateCache02;
+			public static Func<DiffReport.DiffRecords.ParamEntry, bool> ChangeParamBoolCache01;
+			public static Func<DiffReport.DiffRecords.ParamEntry, bool> ChangeParamBoolCache02;
+			public static Func<DiffReport.DiffRecords.ParamEntry, bool> ChangeParamBoolCache03;
+			public static Func<DiffReport.DiffRecords.ParamEntry, bool> ChangeParamBoolCache04;
+			public static Func<BeamParamBuilder.ElementData2[], BeamParamBuilder.ElementData2[]> ElementArrayCache01;
+			public static Func<BeamParamBuilder.ElementData2[], BeamParamBuilder.ElementData2[]> ElementArrayCache02;
+			public static Func<BeamParamBuilder.ElementData2[], BeamParamBuilder.ElementData2[]> ElementArrayCache03;
+			public static Predicate<BeamParamBuilder.ParamEntry> ParamPredicateCache06;
+			public static Func<Vector3, Vector3> XyzCache02;
+			public static Func<DiffBuilder.DiffMember, List<BeamParamBuilder.ParamEntry>> PolygonParamsCache;
+			public static Func<DiffBuilder.DiffMember, int> PolygonIndexCache01;
+			public static Func<BeamParamBuilder.ElementData2[], BeamParamBuilder.ElementData2> ElementArrayFirstCache01;
+			public static Func<BeamParamBuilder.ElementData2[], int, ValueTuple<BeamParamBuilder.ElementData2[], int>> ElementArrayIndexCache01;
+			public static Func<Vector3, Vector3> XyzCache03;
+			public static Func<BeamParamBuilder.ElementData2, List<BeamParamBuilder.ParamEntry>> ElementParamsCache01;
+			public static Func<BeamParamBuilder.ElementData2, string> ElementStringCache03;
+			public static Func<DiffBuilder.DiffMember, int> PolygonIndexCache02;
+			public static Func<Vector3, Vector3> XyzCache04;
+			public static Func<BeamParamBuilder.ElementData2, List<BeamParamBuilder.ParamEntry>> ElementParamsCache02;
+			public static Func<BeamParamBuilder.ElementData2, string> ElementStringCache04;
+			public static Func<DiffBuilder.DiffMember, bool> PolygonBoolCache01;
+			public static Func<DiffBuilder.DiffMember, bool> PolygonBoolCache02;
+			public static Func<DiffBuilder.DiffMember, bool> PolygonBoolCache03;
+			public static Func<BeamParamBuilder.ElementData2, BeamParamBuilder.ElementData2> ElementIdentityCache01;
+			public static Func<BeamParamBuilder.ElementData2, BeamParamBuilder.ElementData2> ElementIdentityCache02;
+			public static Func<BeamParamBuilder.ElementData2, BeamParamBuilder.ElementData2> ElementIdentityCache03;
+			public static Func<Vector3, Vector3> XyzCache05;
+			public static Predicate<BeamParamBuilder.ParamEntry> ParamPredicateCache07;
+			public static Func<BeamParamBuilder.ElementData2, int, ValueTuple<BeamParamBuilder.ElementData2, int>> ElementIndexTupleCache;
+			public static Func<Vector3, Vector3> XyzCache06;
+			public static Func<DiffBuilder.MemberEnd, Vector3> PolyPointToXyzCache02;
+			public static Func<Vector3, Vector3> XyzCache07;
+			public static Func<DiffBuilder.DiffMember, bool> PolygonBoolCache04;
+			public static Func<BeamParamBuilder.ElementData2[], BeamParamBuilder.ElementData2[]> ElementArrayCache04;
+			public static Func<Vector3, Vector3> XyzCache08;
+			public static Func<BeamParamBuilder.ElementData2[], BeamParamBuilder.ElementData2> ElementArrayFirstCache02;
+			public static Func<BeamParamBuilder.ElementData2[], int, ValueTuple<BeamParamBuilder.ElementData2[], int>> ElementArrayIndexCache02;
+			public static Func<Vector3, Vector3> XyzCache09;
+			public static Func<BeamParamBuilder.ElementData2, List<BeamParamBuilder.ParamEntry>> ElementParamsCache03;
+			public static Func<BeamParamBuilder.ElementData2, string> ElementStringCache05;
+			public static Func<Vector3, Vector3> XyzCache10;
+			public static Func<BeamParamBuilder.ElementData2, List<BeamParamBuilder.ParamEntry>> ElementParamsCache04;
+			public static Func<BeamParamBuilder.ElementData2, string> ElementStringCache06;
+			public static Func<BeamParamBuilder.ParamEntry, int, ValueTuple<BeamParamBuilder.ParamEntry, int>> ParamIndexTupleCache;
+			public static Func<ValueTuple<BeamParamBuilder.ParamEntry, int>, bool> ParamIndexTupleBoolCache;
+			public static Predicate<BeamParamBuilder.ParamEntry> ParamPredicateCache08;
+			public static Predicate<BeamParamBuilder.ParamEntry> ParamPredicateCache09;
+			public static Func<BeamParamBuilder.ParamEntry, bool> ParamBoolCache01;
+			public static Func<BeamParamBuilder.ParamEntry, bool> ParamBoolCache02;
+			public static Func<BeamParamBuilder.ParamEntry, bool> ParamBoolCache03;
+			public static Func<BeamParamBuilder.ParamEntry, bool> ParamBoolCache04;
+			public static Func<BeamParamBuilder.ParamEntry, ValueTuple<EnumParamType, string, EnumKind>> ParamKindTupleCache;
+			public static Func<DiffBuilder.MemberEnd, int> PolyIndexIntCache01;
+			public static Func<DiffBuilder.MemberEnd, int> PolyIndexIntCache02;
+			public static Func<DiffBuilder.MemberEnd, int> PolyIndexIntCache03;
+			public static Func<DiffBuilder.MemberEnd, int> PolyIndexIntCache04;
+			public static Func<DiffBuilder.MemberEnd, int> PolyIndexIntCache05;
+			public static Func<DiffBuilder.MemberEnd, int> PolyIndexIntCache06;
+			public static Func<DiffBuilder.MemberEnd, int> PolyIndexIntCache07;
+			public static Func<DiffBuilder.MemberEnd, int> PolyIndexIntCache08;
+			public static Func<DiffBuilder.MemberEnd, int> PolyIndexIntCache09;
+			public static Func<DiffBuilder.MemberEnd, int> PolyIndexIntCache10;
+			public static Func<BeamParamBuilder.ElementData2, string> ElementStringCache07;
+			public static Func<DiffReport.DiffRecords.BuzaiChange, bool> ChangeBoolCache03;
+			public static Func<DiffBuilder.MemberEnd, int> PolyIndexIntCache11;
+			public static Func<DiffBuilder.MemberEnd, int> PolyIndexIntCache12;
+			public static Func<DiffBuilder.MemberEnd, int> PolyIndexIntCache13;
+			public static Func<DiffBuilder.MemberEnd, int> PolyIndexIntCache14;
+			public static Func<DiffBuilder.MemberEnd, int> PolyIndexIntCache15;
+			public static Func<Polygon3DArrayxStructure.Polygon3DPoint, double> Polygon3DZCache01;
+			public static Func<Polygon3DArrayxStructure.Polygon3DPoint, double> Polygon3DZCache02;
+			public static Func<Polygon3DArrayxStructure.Polygon3DPoint, Vector3> Polygon3DPointToXyzCache01;
+			public static Func<Vector3, int, bool> XyzIndexBoolCache01;
+			public static Func<Vector3, double> XyzDoubleCache01;
+			public static Func<Vector3, int, bool> XyzIndexBoolCache02;
+			public static Func<Vector3, double> XyzDoubleCache02;
+			public static Func<Vector3, int, bool> XyzIndexBoolCache03;
+			public static Func<Vector3, double> XyzDoubleCache03;
+			public static Func<Vector3, int, bool> XyzIndexBoolCache04;
+			public static Func<Vector3, double> XyzDoubleCache04;
+			public static Func<DiffBuilder.MemberEnd, bool> PolyPointBoolCache;
+			public static Func<DiffBuilder.MemberEnd, int> PolyIndexIntCache16;
+			public static Func<Vector3, Vector3> XyzCache11;
+			public static Func<DiffBuilder.MemberEnd, int> PolyIndexIntCache17;
+			public static Func<Vector3, Vector3> XyzCache12;
+			public static Func<Vector3, Vector3> XyzCache13;
+			public static Func<SlabPoint, Vector3> SlabPointToXyzCache02;
+			public static Func<Polygon3DArrayxStructure.Polygon3DPoint, Vector3> Polygon3DPointToXyzCache02;
+			/// <summary>
+			/// The methods below are tiny selectors and filters handed to LINQ or List calls
+			/// through the cached fields above.
+			/// </summary>
+			internal bool IsColumn(BeamParamBuilder.ElementData2 g) {
+				return g.BuzaiType == EnumBuzaiType.柱;
+			}
+			internal bool IsBeam(BeamParamBuilder.ElementData2 g) {
+				return g.BuzaiType == EnumBuzaiType.梁;
+			}
+			internal bool IsSmallBeam(BeamParamBuilder.ElementData2 g) {
+				return g.BuzaiType == EnumBuzaiType.小梁;
+			}
+			internal bool IsBrace(BeamParamBuilder.ElementData2 g) {
+				return g.BuzaiType == EnumBuzaiType.ブレース;
+			}
+			internal bool IsWall(BeamParamBuilder.ElementData2 g) {
+				return g.BuzaiType == EnumBuzaiType.壁;
+			}
+			internal bool IsSlab(BeamParamBuilder.ElementData2 g) {
+				return g.BuzaiType == EnumBuzaiType.スラブ;
+			}
+			internal bool IsFoundation(BeamParamBuilder.ElementData2 g) {
+				return g.BuzaiType == EnumBuzaiType.基礎;
+			}
+			/// <summary>
+			/// Adds the offset to the stored point, so a point at (1,2,0) with offset (0,0,3) ends
+			/// up at (1,2,3).
+			/// </summary>
+			internal Vector3 SlabPointWorldPosition(SlabPoint g) {
+				return g.Point + g.Offset;
+			}
+			internal string GetGuid(BeamParamBuilder.ElementData2 g) {
+				return g.Sign;
+			}
+			internal bool IsReinforcedConcrete(BeamParamBuilder.ElementData2 g) {
+				return g.Kind == EnumKind.RC;
+			}
+			internal bool IsSteel(BeamParamBuilder.ElementData2 g) {
+				return g.Kind == EnumKind.S;
+			}
+			/// <summary>
+			/// Parameter-name tests compare with ordinal ==, so case and spacing must match the
+			/// StringTable text exactly.
+			/// </summary>
+			internal bool MatchesParamKindBeta(BeamParamBuilder.ParamEntry g) {
+				return g.ParamName == StringTable.Β();
+			}
+			internal bool MatchesParamKindAlpha(BeamParamBuilder.ParamEntry g) {
+				return g.ParamName == StringTable.Α();
+			}
+			internal bool MatchesParamKindGamma(BeamParamBuilder.ParamEntry g) {
+				return g.ParamName == StringTable.ΐ();
+			}
+			internal bool MatchesParamKindDelta(BeamParamBuilder.ParamEntry g) {
+				return g.ParamName == StringTable.Ώ();
+			}
+			internal string GetElementId(BeamParamBuilder.ElementData2 g) {
+				return g.Sign;
+			}
+			internal bool IsFoundationKind(BeamParamBuilder.ElementData2 g) {
+				return g.Kind == EnumKind.基礎;
+			}
+			internal bool IsPileKind(BeamParamBuilder.ElementData2 g) {
+				return g.Kind == EnumKind.杭;
+			}
+			/// <summary>
+			/// Each call starts a new empty list, so groups built from these pairs never share
+			/// their member list.
+			/// </summary>
+			internal ValueTuple<BeamParamBuilder.ElementData2, List<BeamParamBuilder.ElementData2>> WrapWithEmptyList(BeamParamBuilder.ElementData2 g) {
+				return new ValueTuple<BeamParamBuilder.ElementData2, List<BeamParamBuilder.ElementData2>>(g, new List<BeamParamBuilder.ElementData2>());
+			}
+			internal bool MatchesParamKindEpsilon(BeamParamBuilder.ParamEntry g) {
+				return g.ParamName == StringTable.Ύ();
+			}
+			internal string NameOfDistance(ValueTuple<string, double> g) {
+				return g.Item1;
+			}
+			internal string NameOfDistanceAlt(ValueTuple<string, double> g) {
+				return g.Item1;
+			}
+			internal double DistanceOfName(ValueTuple<string, double> g) {
+				return g.Item2;
+			}
+			internal string NameOfEntry(ValueTuple<string, double> g) {
+				return g.Item1;
+			}
+			internal Vector3 PolyPointWorldPosition(DiffBuilder.MemberEnd g) {
+				return g.EndPoint;
+			}
+			internal Vector3 IdentityXyz(Vector3 g) {
+				return g;
+			}
+			internal bool IsChanged(DiffReport.DiffRecords.BuzaiChange g) {
+				return g.State == EnumState.変更;
+			}
+			internal string GetChangeOldValue(DiffReport.DiffRecords.BuzaiChange g) {
+				return g.Name;
+			}
+			internal bool IsUnchanged(DiffReport.DiffRecords.BuzaiChange g) {
+				// Holds when the name text equals the code text; it does not look at State.
+				return g.Name == g.Code;
+			}
+			internal bool IsChangedFlag(DiffReport.DiffRecords.BuzaiChange g) {
+				return g.State == EnumState.変更;
+			}
+			internal bool HasParamKindOne(DiffReport.DiffRecords.ParamEntry g) {
+				return g.Name == StringTable.Ό();
+			}
+			internal bool HasParamKindTwo(DiffReport.DiffRecords.ParamEntry g) {
+				return g.Name == StringTable.Ί();
+			}
+			internal bool IsSecondaryParam(DiffReport.DiffRecords.ParamEntry g) {
+				return g.IsSecParam;
+			}
+			internal bool HasParamValue(DiffReport.DiffRecords.ParamEntry g) {
+				// Only tests that Values is non-null; an empty collection still passes.
+				return g.Values != null;
+			}
+			internal bool IsNotEqual(DiffReport.DiffRecords.ParamEntry g) {
+				return !g.IsEqual;
+			}
+			internal bool IsNotEqualAlt(DiffReport.DiffRecords.ParamEntry g) {
+				return !g.IsEqual;
+			}
+			internal BeamParamBuilder.ElementData2[] ArrayIdentity(BeamParamBuilder.ElementData2[] g) {
+				return g;
+			}
+			internal BeamParamBuilder.ElementData2[] ArrayIdentityAlt(BeamParamBuilder.ElementData2[] g) {
+				return g;
+			}
+			internal BeamParamBuilder.ElementData2[] ArrayIdentityAlt2(BeamParamBuilder.ElementData2[] g) {
+				return g;
+			}
+			internal bool IsParamKindZeta(BeamParamBuilder.ParamEntry g) {
+				return g.ParamName == StringTable.Ή();
+			}
+			internal Vector3 IdentityXyzAlt(Vector3 g) {
+				return g;
+			}
+			internal List<BeamParamBuilder.ParamEntry> GetPolyParams(DiffBuilder.DiffMember g) {
+				return g.ParameterList;
+			}
+			internal int GetPolyIndex(DiffBuilder.DiffMember g) {
+				return g.PolyIndex;
+			}
+			/// <summary>
+			/// Throws IndexOutOfRangeException on an empty array, so callers must pass groups with
+			/// at least one element.
+			/// </summary>
+			internal BeamParamBuilder.ElementData2 FirstElement(BeamParamBuilder.ElementData2[] g) {
+				return g[0];
+			}
+			internal ValueTuple<BeamParamBuilder.ElementData2[], int> PairWithIndex(BeamParamBuilder.ElementData2[] g, int h) {
+				return new ValueTuple<BeamParamBuilder.ElementData2[], int>(g, h);
+			}
+			internal Vector3 IdentityXyzAlt2(Vector3 g) {
+				return g;
+			}
+			internal List<BeamParamBuilder.ParamEntry> GetParams(BeamParamBuilder.ElementData2 g) {
+				return g.Params;
+			}
+			internal string GetElementName(BeamParamBuilder.ElementData2 g) {
+				return g.Note;
+			}
+			internal int GetPolyIndexAlt(DiffBuilder.DiffMember g) {
+				return g.PolyIndex;
+			}
+			internal Vector3 IdentityXyzAlt3(Vector3 g) {
+				return g;
+			}
+			internal List<BeamParamBuilder.ParamEntry> GetParamsAlt(BeamParamBuilder.ElementData2 g) {
+				return g.Params;
+			}
+			internal string GetNameAlt(BeamParamBuilder.ElementData2 g) {
+				return g.Note;
+			}
+			internal bool IsBraPolygon(DiffBuilder.DiffMember g) {
+				return g.IsBrace;
+			}
+			internal bool IsSlabPolygon(DiffBuilder.DiffMember g) {
+				return g.IsSlab;
+			}
+			internal bool IsWallPolygon(DiffBuilder.DiffMember g) {
+				return g.IsWall;
+			}
+			internal BeamParamBuilder.ElementData2 IdentityElement(BeamParamBuilder.ElementData2 g) {
+				return g;
+			}
+			internal BeamParamBuilder.ElementData2 IdentityElementAlt(BeamParamBuilder.ElementData2 g) {
+				return g;
+			}
+			internal BeamParamBuilder.ElementData2 IdentityElementAlt2(BeamParamBuilder.ElementData2 g) {
+				return g;
+			}
+			internal Vector3 IdentityXyzAlt4(Vector3 g) {
+				return g;
+			}
+			internal bool IsParamKindEta(BeamParamBuilder.ParamEntry g) {
+				return g.ParamName == StringTable.Έ();
+			}
+			internal ValueTuple<BeamParamBuilder.ElementData2, int> PairElementWithIndex(BeamParamBuilder.ElementData2 g, int h) {
+				return new ValueTuple<BeamParamBuilder.ElementData2, int>(g, h);
+			}
+			internal Vector3 IdentityXyzAlt5(Vector3 g) {
+				return g;
+			}
+			internal Vector3 GetPointXyz(DiffBuilder.MemberEnd g) {
+				return g.EndPoint;
+			}
+			internal Vector3 IdentityXyzAlt6(Vector3 g) {
+				return g;
+			}
+			internal bool IsKisPolygon(DiffBuilder.DiffMember g) {
+				return g.IsFoundation;
+			}
+			internal BeamParamBuilder.ElementData2[] ArrayIdentityAlt3(BeamParamBuilder.ElementData2[] g) {
+				return g;
+			}
+			internal Vector3 IdentityXyzAlt7(Vector3 g) {
+				return g;
+			}
+			internal BeamParamBuilder.ElementData2 FirstElementAlt(BeamParamBuilder.ElementData2[] g) {
+				return g[0];
+			}
+			internal ValueTuple<BeamParamBuilder.ElementData2[], int> PairArrayWithIndex(BeamParamBuilder.ElementData2[] g, int h) {
+				return new ValueTuple<BeamParamBuilder.ElementData2[], int>(g, h);
+			}
+			internal Vector3 IdentityXyzAlt8(Vector3 g) {
+				return g;
+			}
+			internal List<BeamParamBuilder.ParamEntry> GetParamsAlt2(BeamParamBuilder.ElementData2 g) {
+				return g.Params;
+			}
+			internal string GetNameAlt2(BeamParamBuilder.ElementData2 g) {
+				return g.Note;
+			}
+			internal Vector3 IdentityXyzAlt9(Vector3 g) {
+				return g;
+			}
+			internal List<BeamParamBuilder.ParamEntry> GetParamsAlt3(BeamParamBuilder.ElementData2 g) {
+				return g.Params;
+			}
+			internal string GetNameAlt3(BeamParamBuilder.ElementData2 g) {
+				return g.Note;
+			}
+			internal ValueTuple<BeamParamBuilder.ParamEntry, int> PairParamWithIndex(BeamParamBuilder.ParamEntry g, int h) {
+				return new ValueTuple<BeamParamBuilder.ParamEntry, int>(g, h);
+			}
+			internal bool IsIndexedParamMatch(ValueTuple<BeamParamBuilder.ParamEntry, int> g) {
+				return g.Item1.ParamName == StringTable.LoadText_9130_8();
+			}
+			internal bool MatchesParamKindIota(BeamParamBuilder.ParamEntry g) {
+				return g.ParamName == StringTable.LoadText_14272_8();
+			}
+			internal bool MatchesParamKindKappa(BeamParamBuilder.ParamEntry g) {
+				return g.ParamName == StringTable.LoadText_14114_8();
+			}
+			internal bool IsFoundationParam(BeamParamBuilder.ParamEntry g) {
+				return g.Kind == EnumKind.基礎;
+			}
+			internal bool IsFoundationParamAlt(BeamParamBuilder.ParamEntry g) {
+				return g.Kind == EnumKind.基礎;
+			}
+			internal bool IsPileParam(BeamParamBuilder.ParamEntry g) {
+				return g.Kind == EnumKind.杭;
+			}
+			internal bool IsPileParamAlt(BeamParamBuilder.ParamEntry g) {
+				return g.Kind == EnumKind.杭;
+			}
+			internal ValueTuple<EnumParamType, string, EnumKind> ParamKindTuple(BeamParamBuilder.ParamEntry g) {
+				return new ValueTuple<EnumParamType, string, EnumKind>(g.ParamType, g.ParamName, g.Kind);
+			}
+			/// <summary>
+			/// AxisIndices is a triple; several accessors read the same item so that each query has
+			/// its own cached delegate.
+			/// </summary>
+			internal int GetPolyIdA(DiffBuilder.MemberEnd g) {
+				return g.AxisIndices.Item1;
+			}
+			internal int GetPolyIdB(DiffBuilder.MemberEnd g) {
+				return g.AxisIndices.Item1;
+			}
+			internal int GetPolyIdC(DiffBuilder.MemberEnd g) {
+				return g.AxisIndices.Item2;
+			}
+			internal int GetPolyIdD(DiffBuilder.MemberEnd g) {
+				return g.AxisIndices.Item2;
+			}
+			internal int GetPolyItem3A(DiffBuilder.MemberEnd g) {
+				return g.AxisIndices.Item3;
+			}
+			internal int GetPolyIdE(DiffBuilder.MemberEnd g) {
+				return g.AxisIndices.Item1;
+			}
+			internal int GetPolyIdF(DiffBuilder.MemberEnd g) {
+				return g.AxisIndices.Item1;
+			}
+			internal int GetPolyIdG(DiffBuilder.MemberEnd g) {
+				return g.AxisIndices.Item2;
+			}
+			internal int GetPolyIdH(DiffBuilder.MemberEnd g) {
+				return g.AxisIndices.Item2;
+			}
+			internal int GetPolyIdI(DiffBuilder.MemberEnd g) {
+				return g.AxisIndices.Item3;
+			}
+			internal string GetHandle(BeamParamBuilder.ElementData2 g) {
+				return g.Id;
+			}
+			internal bool IsNotChanged(DiffReport.DiffRecords.BuzaiChange g) {
+				// True when the change has at least one active parameter, which is the negation of
+				// HasNoActiveParams.
+				return !g.HasNoActiveParams();
+			}
+			internal int GetPolyItem3B(DiffBuilder.MemberEnd g) {
+				return g.AxisIndices.Item3;
+			}
+			internal int GetPolyItem3C(DiffBuilder.MemberEnd g) {
+				return g.AxisIndices.Item3;
+			}
+			internal int GetPolyItem3D(DiffBuilder.MemberEnd g) {
+				return g.AxisIndices.Item3;
+			}
+			internal int GetPolyItem3E(DiffBuilder.MemberEnd g) {
+				return g.AxisIndices.Item3;
+			}
+			internal int GetPolyItem3F(DiffBuilder.MemberEnd g) {
+				return g.AxisIndices.Item3;
+			}
+			internal double GetZ(Polygon3DArrayxStructure.Polygon3DPoint g) {
+				return g.z;
+			}
+			internal double GetZAlt(Polygon3DArrayxStructure.Polygon3DPoint g) {
+				return g.z;
+			}
+			/// <summary>
+			/// A null point, or a point whose conversion gives null, becomes the origin instead of
+			/// null, so callers never see a null vector.
+			/// </summary>
+			internal Vector3 ToXyzOrZero(Polygon3DArrayxStructure.Polygon3DPoint g) {
+				Vector3 result = (g != null) ? g.ToXYZ() : null;
+				if (result == null) {
+					result = new Vector3(0.0, 0.0, 0.0);
+				}
+				return result;
+			}
+			/// <summary>
+			/// Used as a Where predicate with an element index: keeps only positions 5 to 8
+			/// inclusive, that is the second block of four in the sequence; the vector itself is
+			/// ignored.
+			/// </summary>
+			internal bool IsWithinRangeFive(Vector3 g, int h) {
+				return 5 <= h && h <= 8;
+			}
+			internal double GetHo(Vector3 g) {
+				return g.X;
+			}
+			internal bool IsWithinRangeFiveAlt(Vector3 g, int h) {
+				return 5 <= h && h <= 8;
+			}
+			internal double GetHp(Vector3 g) {
+				return g.Y;
+			}
+			/// <summary>
+			/// Keeps positions 1 to 4 inclusive, that is the first block of four after index 0.
+			/// </summary>
+			internal bool IsWithinRangeOne(Vector3 g, int h) {
+				return 1 <= h && h <= 4;
+			}
+			internal double GetHoAlt(Vector3 g) {
+				return g.X;
+			}
+			internal bool IsWithinRangeOneAlt(Vector3 g, int h) {
+				return 1 <= h && h <= 4;
+			}
+			internal double GetHpAlt(Vector3 g) {
+				return g.Y;
+			}
+			/// <summary>
+			/// -1 in Item3 marks that index as unset.
+			/// </summary>
+			internal bool HasValidItem3(DiffBuilder.MemberEnd g) {
+				return g.AxisIndices.Item3 != -1;
+			}
+			internal int GetItem3(DiffBuilder.MemberEnd g) {
+				return g.AxisIndices.Item3;
+			}
+			/// <summary>
+			/// Multiplies every component by 1000; the value 1.25 becomes 1250.
+			/// </summary>
+			internal Vector3 ScaleXyzThousand(Vector3 g) {
+				g = g * 1000.0;
+				return g;
+			}
+			internal int GetItem3Alt(DiffBuilder.MemberEnd g) {
+				return g.AxisIndices.Item3;
+			}
+			internal Vector3 RoundedXyz(Vector3 g) {
+				return g.ToPlanar();
+			}
+			internal Vector3 RoundedXyzAlt(Vector3 g) {
+				return g.ToPlanar();
+			}
+			internal Vector3 RoundedSlabPoint(SlabPoint g) {
+				return g.Point.ToPlanar();
+			}
+			internal Vector3 ToXyzOfPoint(Polygon3DArrayxStructure.Polygon3DPoint g) {
+				return g.ToXYZ();
+			}
+		}
+		private sealed class ElementGuidMatcher {
+			public string Guid;
+			internal bool MatchesGuid(BeamParamBuilder.ElementData2 f) {
+				return f.Sign == this.Guid;
+			}
+		}
+		private sealed class ElementGuidFinder {
+			public string Guid;
+			internal bool MatchesGuidAlt(BeamParamBuilder.ElementData2 f) {
+				return f.Sign == this.Guid;
+			}
+		}
+		[StructLayout(LayoutKind.Auto)]
+		private struct ClosestPairBuilder {
+			public List<BeamParamBuilder.ElementData2[]> GroupResults;
+		}
+		[StructLayout(LayoutKind.Auto)]
+		private struct GroupCollectionAlt {
+			public List<BeamParamBuilder.ElementData2[]> GroupResults;
+		}
+		private sealed class CandidateItem {
+			public BeamParamBuilder.ElementData2 KuiElement;
+			internal double DistanceToKui(ValueTuple<BeamParamBuilder.ElementData2, List<BeamParamBuilder.ElementData2>> f) {
+				// Distance between the first points of the two elements; both Points lists must be
+				// non-empty.
+				return f.Item1.Points[0].DistanceTo(this.KuiElement.Points[0]);
+			}
+		}
+		private sealed class ClosestMatch {
+			public double minDist;
+			internal bool EqualsMinDistance(double f) {
+				// Exact double equality; this works only because minDist is taken from the same
+				// list of distances it is compared against.
+				return f == this.minDist;
+			}
+		}
+		private sealed class ElementNameMatcher {
+			public string TargetName;
+			internal bool MatchesName(DiffReport.DiffRecords.BuzaiChange f) {
+				return f.Name == this.TargetName;
+			}
+		}
+		private sealed class BuzaiTextMatcher {
+			public string buzaiText;
+			internal bool MatchesBuzaiText(BeamParamBuilder.ElementData2[] f) {
+				// Compares with the Value of the first matching parameter of the group's first
+				// element; Find returns null when none matches, and reading .Value then throws.
+				return this.buzaiText == (string)f[0].Params.Find(((BeamParamBuilder.DelegateCache.ParamPredicateCache06 == null) ? (BeamParamBuilder.DelegateCache.ParamPredicateCache06 = new Predicate<BeamParamBuilder.ParamEntry>(BeamParamBuilder.DelegateCache.Instance.IsParamKindZeta)) : BeamParamBuilder.DelegateCache.ParamPredicateCache06)).Value;
+			}
+		}
+		private sealed class PolygonArrayMatcher {
+			public DiffBuilder.DiffMember[] SbArray;
+			internal bool MatchesSourceId(DiffReport.ModelViewer.Element f) {
+				// Only the first record of SbArray is used, so the array must not be empty.
+				return f.ReferenceId == this.SbArray[0].Guid;
+			}
+			internal bool MatchesFirstSource(BeamParamBuilder.ElementData2[] f) {
+				return f[0].Sign == this.SbArray[0].Guid;
+			}
+		}
+		private sealed class SinglePolygonMatcher {
+			public DiffBuilder.DiffMember SbRecord;
+			internal bool MatchesSourceIdOnly(DiffReport.ModelViewer.Element f) {
+				return f.ReferenceId == this.SbRecord.Guid;
+			}
+			internal bool MatchesSourceElement(BeamParamBuilder.ElementData2 f) {
+				return f.Sign == this.SbRecord.Guid;
+			}
+		}
+		private sealed class ItemContext {
+			public DiffBuilder.DiffMember SbRecord;
+			public Predicate<Polygon3DArrayxStructure> PolygonPredicate;
+			internal bool MatchesSourceRecord(DiffReport.ModelViewer.Element f) {
+				return f.ReferenceId == this.SbRecord.Guid;
+			}
+			internal bool MatchesFoundationSource(BeamParamBuilder.ElementData2[] f) {
+				return f[0].Sign == this.SbRecord.Guid && f[0].Kind == EnumKind.基礎;
+			}
+			internal bool MatchesPolygonGuid(Polygon3DArrayxStructure f) {
+				// Accepts only polygons with the same GUID as the record's polygon entry and
+				// LineID 2052; PolyIndex must be a valid index into JobData.PolygonArray.
+				return f != null && f.GUID == JobData.PolygonArray[this.SbRecord.PolyIndex].GUID && f.LineID == 2052;
+			}
+			internal bool MatchesPolygonGuidAlt(Polygon3DArrayxStructure f) {
+				return f != null && f.GUID == JobData.PolygonArray[this.SbRecord.PolyIndex].GUID && f.LineID == 2052;
+			}
+		}
+		private sealed class SegmentContext {
+			public ValueTuple<List<BeamParamBuilder.ParamEntry>, Vector3> SirKuiPoint;
+			internal double DistanceToSirKui(ValueTuple<List<BeamParamBuilder.ParamEntry>, Vector3> f) {
+				return f.Item2.DistanceTo(this.SirKuiPoint.Item2);
+			}
+		}
+		private sealed class DistanceMinMatcher {
+			public double distMin;
+			internal bool EqualsDistMin(double f) {
+				return f == this.distMin;
+			}
+		}
+		private sealed class ParamKindMatcher {
+			public ValueTuple<EnumParamType, string, EnumKind> paramKind;
+			internal bool MatchesParamKind(BeamParamBuilder.ParamEntry f) {
+				return f.ParamType == this.paramKind.Item1 && f.ParamName == this.paramKind.Item2 && f.Kind == this.paramKind.Item3;
+			}
+			internal bool MatchesParamKindAlt(BeamParamBuilder.ParamEntry f) {
+				return f.ParamType == this.paramKind.Item1 && f.ParamName == this.paramKind.Item2 && f.Kind == this.paramKind.Item3;
+			}
+		}
+		private sealed class DistanceSearch {
+			public Vector3 SbCoord;
+			public List<double> distList;
+			internal double DistanceToSbCoord(BeamParamBuilder.ElementData2 f) {
+				return f.Centroid.DistanceTo(this.SbCoord);
+			}
+			internal bool EqualsNearestDistance(double f) {
+				// Recomputes the minimum of distList on every call, so filtering n items costs
+				// O(n²), and an empty list throws InvalidOperationException.
+				return f == this.distList.Min<double>();
+			}
+		}
+		private sealed class GridDistanceSearch {
+			public double ReferenceValue;
+			public List<double> diffList;
+			internal double AbsDiffFromReference(ValueTuple<string, double> f) {
+				// Absolute gap to the reference; 12.5 against a reference of 10 gives 2.5.
+				return Math.Abs(f.Item2 - this.ReferenceValue);
+			}
+			internal bool EqualsMinDiff(double f) {
+				// Recomputes the minimum on each call; ties all match, so more than one entry can
+				// be returned.
+				return f == this.diffList.Min<double>();
+			}
+		}
+		private sealed class CjtstFugoMatcher {
+			public CCCSTAxStructure CccstRecord;
+			internal bool MatchesCjtstFugo(CJTSTAxStructure f) {
+				return f.Fugo == this.CccstRecord.JCFugo;
+			}
+		}
+		private sealed class GjtstFugoMatcher {
+			public GGGSTAxStructure GggstRecord;
+			internal bool MatchesGjtstFugo(GJTSTAxStructure f) {
+				return f.Fugo == this.GggstRecord.JGFugo;
+			}
+		}
+	}
+}

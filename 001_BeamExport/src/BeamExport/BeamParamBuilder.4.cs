@@ -1,0 +1,488 @@
+using DiffCommon;
+using DiffReport;
+using DiffTool;
+using GarroLor;
+using GarroLor.FileFormat;
+using System;
+using System.Collections.Generic;
+using System.Linq;
+
+namespace BeamExport
+{
+	internal partial class BeamParamBuilder
+	{
+		private static void BuildDiffEntries()
+		{
+			EnumBuzaiType eBuzaiType = EnumBuzaiType.基礎;
+			List<DiffBuilder.DiffMember> list = DiffBuilder.MemberList.Where(new Func<DiffBuilder.DiffMember, bool>(DelegateCache.Instance.IsKisPolygon)).ToList<DiffBuilder.DiffMember>();
+			List<ElementData2[]> list2 = BeamParamBuilder.CachedSets.ExtraGroups.Select(new Func<ElementData2[], ElementData2[]>(DelegateCache.Instance.ArrayIdentityAlt3)).ToList<ElementData2[]>();
+			// When foundation comparison is off, the old groups are only added to the viewer and
+			// no change records are produced.
+			if (!(DiffContext.CurrentParams.UseOptions && DiffContext.CurrentParams.Options.CompareFoundation))
+			{
+				foreach (ElementData2[] array in list2)
+				{
+					string text = BeamParamBuilder.JoinDistinctNames(array);
+					ModelViewer.SecondaryMembers.Add(new ModelViewer.Element(array[0].Points.Select(new Func<Vector3, Vector3>(DelegateCache.Instance.IdentityXyzAlt7)).ToList<Vector3>(), eBuzaiType, array[0].Sign, text, "", null, null));
+				}
+				return;
+			}
+			foreach (DiffBuilder.DiffMember member in list)
+			{
+				ItemContext context = new ItemContext();
+				context.SbRecord = member;
+				string fgo = context.SbRecord.DisplayFugo;
+				int item = ModelViewer.Members.FindIndex(new Predicate<ModelViewer.Element>(context.MatchesSourceRecord));
+				List<ElementData2[]> list3 = list2.Where(new Func<ElementData2[], bool>(context.MatchesFoundationSource)).ToList<ElementData2[]>();
+				List<ParamEntry> list4 = context.SbRecord.ParameterList.ToList<ParamEntry>();
+				// No old group matches, so the member is new and its parameters are recorded as
+				// current-only values.
+				if (!list3.Any<ElementData2[]>())
+				{
+					if (BeamParamBuilder.IsWithinMember(eBuzaiType, context.SbRecord.Ends, true))
+					{
+						List<DiffRecords.ParamEntry> parameterList = BeamParamBuilder.GroupPairsByTolerance(list4, true);
+						int rowNumber = JobData.PolygonArray.ToList<Polygon3DArrayxStructure>().FindIndex(new Predicate<Polygon3DArrayxStructure>(context.MatchesPolygonGuid));
+						List<int> rowNumberList = new List<int>
+						{
+							context.SbRecord.PolyIndex
+						};
+						// The polygon row is appended only when a matching polygon is found.
+						// Otherwise the list holds just the member's own PolyIndex.
+						if (rowNumber != -1)
+						{
+							rowNumberList.Add(rowNumber);
+						}
+						BeamParamBuilder.AddAddedEntry(item, eBuzaiType, fgo, parameterList, null, rowNumberList);
+					}
+				}
+				else
+				{
+					// When several old groups share this member's position, the one whose first
+					// element lies nearest the member's end-point centroid becomes the changed
+					// entry. The other groups in list3 go to the else branch below and are
+					// reported as deleted.
+					int num = (list3.Count > 1) ? BeamParamBuilder.FindNearestPolygon(list3.Select(new Func<ElementData2[], ElementData2>(DelegateCache.Instance.FirstElementAlt)).ToList<ElementData2>(), context.SbRecord) : 0;
+					foreach (ValueTuple<ElementData2[], int> pair in list3.Select(new Func<ElementData2[], int, ValueTuple<ElementData2[], int>>(DelegateCache.Instance.PairArrayWithIndex)))
+					{
+						ElementData2[] array = pair.Item1;
+						int index = pair.Item2;
+						string levelName = array[0].Id;
+						ModelViewer.SecondaryMembers.Add(new ModelViewer.Element(array[0].Points.Select(new Func<Vector3, Vector3>(DelegateCache.Instance.IdentityXyzAlt8)).ToList<Vector3>(), eBuzaiType, array[0].Sign, levelName, context.SbRecord.LevelName, context.SbRecord.XAxisNames, context.SbRecord.YAxisNames));
+						// This must be read straight after the Add, so that it holds the index of
+						// the element just appended.
+						int polyIndex = ModelViewer.SecondaryMembers.Count - 1;
+						List<ParamEntry> uclList = BeamParamBuilder.ConcatLists(array.Select(new Func<ElementData2, List<ParamEntry>>(DelegateCache.Instance.GetParamsAlt2)).ToArray<List<ParamEntry>>());
+						List<string> axisNameList = array.Select(new Func<ElementData2, string>(DelegateCache.Instance.GetNameAlt2)).ToList<string>();
+						if (BeamParamBuilder.IsWithinMember(eBuzaiType, context.SbRecord.Ends, true))
+						{
+							if (index == num)
+							{
+								List<DiffRecords.ParamEntry> parameterList2 = BeamParamBuilder.MatchItemPairs(list4, uclList);
+								int rowNumber2 = JobData.PolygonArray.ToList<Polygon3DArrayxStructure>().FindIndex(new Predicate<Polygon3DArrayxStructure>(context.MatchesPolygonGuidAlt));
+								List<int> rowNumberList2 = new List<int>
+								{
+									context.SbRecord.PolyIndex
+								};
+								if (rowNumber2 != -1)
+								{
+									rowNumberList2.Add(rowNumber2);
+								}
+								BeamParamBuilder.AddChangedEntry(item, polyIndex, eBuzaiType, fgo, levelName, parameterList2, axisNameList, rowNumberList2);
+							}
+							else
+							{
+								List<DiffRecords.ParamEntry> parameterList3 = BeamParamBuilder.GroupPairsByTolerance(uclList, false);
+								BeamParamBuilder.AddDeletedEntry(polyIndex, eBuzaiType, fgo, parameterList3, axisNameList);
+							}
+						}
+						// Each old group that is paired with a member is removed here. It cannot
+						// be paired again, and it does not reach the final loop, which reports
+						// leftovers as deleted.
+						list2.Remove(array);
+					}
+				}
+			}
+			// Groups left here matched no new member. They are reported as deleted, but only when
+			// all their points lie inside the selected range.
+			foreach (ElementData2[] array2 in list2)
+			{
+				string text = BeamParamBuilder.JoinDistinctNames(array2);
+				ModelViewer.SecondaryMembers.Add(new ModelViewer.Element(array2[0].Points.Select(new Func<Vector3, Vector3>(DelegateCache.Instance.IdentityXyzAlt9)).ToList<Vector3>(), eBuzaiType, array2[0].Sign, text, "", null, null));
+				int polyIndex2 = ModelViewer.SecondaryMembers.Count - 1;
+				if (BeamParamBuilder.AllPointsInBounds(array2[0].Points))
+				{
+					List<ParamEntry> ucl = BeamParamBuilder.ConcatLists(array2.Select(new Func<ElementData2, List<ParamEntry>>(DelegateCache.Instance.GetParamsAlt3)).ToArray<List<ParamEntry>>());
+					List<string> axisNameList2 = array2.Select(new Func<ElementData2, string>(DelegateCache.Instance.GetNameAlt3)).ToList<string>();
+					List<DiffRecords.ParamEntry> parameterList4 = BeamParamBuilder.GroupPairsByTolerance(ucl, false);
+					BeamParamBuilder.AddDeletedEntry(polyIndex2, eBuzaiType, text, parameterList4, axisNameList2);
+				}
+			}
+		}
+
+		internal static List<ValueTuple<List<ParamEntry>, Vector3>> AllPointsInBounds(List<ParamEntry> uclList)
+		{
+			List<ValueTuple<List<ParamEntry>, Vector3>> list = new List<ValueTuple<List<ParamEntry>, Vector3>>();
+			List<ValueTuple<ParamEntry, int>> list2 = uclList.Select(new Func<ParamEntry, int, ValueTuple<ParamEntry, int>>(DelegateCache.Instance.PairParamWithIndex)).Where(new Func<ValueTuple<ParamEntry, int>, bool>(DelegateCache.Instance.NameOfDistance)).ToList<ValueTuple<ParamEntry, int>>();
+			for (int i = 0; i < list2.Count; i++)
+			{
+				int begin = list2[i].Item2;
+				// Each group runs from one entry that passes the NameOfDistance filter up to the
+				// next such entry, or to the end of the list for the last group. With filtered
+				// positions 0 and 4 in a list of 9 entries, the groups are entries 0..3 and 4..8.
+				// Entries before the first filtered position belong to no group.
+				int end = (i == list2.Count - 1) ? uclList.Count : list2[i + 1].Item2;
+				List<ParamEntry> valueUclList = uclList.Skip(begin).Take(end - begin).ToList<ParamEntry>();
+				// The group's plan position is built from the values of two specific parameter
+				// kinds, with Z fixed at 0. Pile groups are therefore paired only by their plan
+				// distance.
+				Vector3 airXyz = new Vector3((double)valueUclList.Find(new Predicate<ParamEntry>(DelegateCache.Instance.MatchesParamKindIota)).Value, (double)valueUclList.Find(new Predicate<ParamEntry>(DelegateCache.Instance.MatchesParamKindKappa)).Value, 0.0);
+				list.Add(new ValueTuple<List<ParamEntry>, Vector3>(valueUclList, airXyz));
+			}
+			return list;
+		}
+
+		private static List<DiffRecords.ParamEntry> MatchItemPairs(List<ParamEntry> current, List<ParamEntry> coming)
+		{
+			List<ParamEntry> x = current.Where(new Func<ParamEntry, bool>(DelegateCache.Instance.IsFoundationParam)).ToList<ParamEntry>();
+			List<ParamEntry> y = coming.Where(new Func<ParamEntry, bool>(DelegateCache.Instance.IsFoundationParamAlt)).ToList<ParamEntry>();
+			List<DiffRecords.ParamEntry> list2 = BeamParamBuilder.BuildParamDiffs(x, y);
+			List<ParamEntry> x2 = current.Where(new Func<ParamEntry, bool>(DelegateCache.Instance.IsPileParam)).ToList<ParamEntry>();
+			List<ParamEntry> y2 = coming.Where(new Func<ParamEntry, bool>(DelegateCache.Instance.IsPileParamAlt)).ToList<ParamEntry>();
+			List<ValueTuple<List<ParamEntry>, Vector3>> list3 = BeamParamBuilder.AllPointsInBounds(x2);
+			List<ValueTuple<List<ParamEntry>, Vector3>> comingXMatrix = BeamParamBuilder.AllPointsInBounds(y2);
+			// This is the number of coming groups before any of them are removed by pairing below.
+			int num = comingXMatrix.Count<ValueTuple<List<ParamEntry>, Vector3>>();
+			foreach (ValueTuple<List<ParamEntry>, Vector3> sirKui in list3)
+			{
+				SegmentContext segment = new SegmentContext();
+				segment.SirKuiPoint = sirKui;
+				DistanceMinMatcher matcher = new DistanceMinMatcher();
+				if (comingXMatrix.Any<ValueTuple<List<ParamEntry>, Vector3>>())
+				{
+					List<double> list5 = comingXMatrix.Select(new Func<ValueTuple<List<ParamEntry>, Vector3>, double>(segment.DistanceToSirKui)).ToList<double>();
+					matcher.distMin = list5.Min();
+					int index = list5.FindIndex(new Predicate<double>(matcher.EqualsDistMin));
+					index = 0;
+					ValueTuple<List<ParamEntry>, Vector3> valueTuple = comingXMatrix[index];
+					list2.AddRange(BeamParamBuilder.BuildParamDiffs(segment.SirKuiPoint.Item1, valueTuple.Item1));
+					comingXMatrix.RemoveAt(index);
+				}
+			}
+			// Coming groups that were not paired with a current group are recorded as values-only
+			// entries.
+			foreach (ValueTuple<List<ParamEntry>, Vector3> valueTuple2 in comingXMatrix)
+			{
+				list2.AddRange(BeamParamBuilder.GroupPairsByTolerance(valueTuple2.Item1, false));
+			}
+			for (int i = num; i < list3.Count; i++)
+			{
+				list2.AddRange(BeamParamBuilder.GroupPairsByTolerance(list3[i].Item1, true));
+			}
+			return list2;
+		}
+
+		private static List<DiffRecords.ParamEntry> BuildParamDiffs(List<ParamEntry> current, List<ParamEntry> coming)
+		{
+			List<DiffRecords.ParamEntry> list = new List<DiffRecords.ParamEntry>();
+			// The keys are the union of parameter kinds from both sides, so a kind that exists on
+			// only one side still yields an entry.
+			List<ValueTuple<EnumParamType, string, EnumKind>> list2 = current.Concat(coming).ToList<ParamEntry>().Select(new Func<ParamEntry, ValueTuple<EnumParamType, string, EnumKind>>(DelegateCache.Instance.ParamKindTuple)).Distinct<ValueTuple<EnumParamType, string, EnumKind>>().ToList<ValueTuple<EnumParamType, string, EnumKind>>();
+			foreach (ValueTuple<EnumParamType, string, EnumKind> paramKind in list2)
+			{
+				ParamKindMatcher matcher = new ParamKindMatcher();
+				matcher.paramKind = paramKind;
+				ParamEntry cl = current.Find(new Predicate<ParamEntry>(matcher.MatchesParamKind));
+				ParamEntry cl2 = coming.Find(new Predicate<ParamEntry>(matcher.MatchesParamKindAlt));
+				if (cl != null && cl2 != null)
+				{
+					// The coming side supplies the value array and the current side supplies the
+					// single value. The disabled flag is taken from the current entry.
+					list.Add(new DiffRecords.ParamEntry(matcher.paramKind.Item2, cl2.Values, cl.Value, matcher.paramKind.Item1, !cl.IsEnabled, ExtEnumText.ToDiffEnum(matcher.paramKind.Item3), cl2.ValueType));
+				}
+				else if (cl2 != null)
+				{
+					object deleteValue = null;
+					list.Add(new DiffRecords.ParamEntry(matcher.paramKind.Item2, cl2.Values, deleteValue, matcher.paramKind.Item1, !cl2.IsEnabled, ExtEnumText.ToDiffEnum(matcher.paramKind.Item3), cl2.ValueType));
+				}
+				else if (cl != null)
+				{
+					object[] currentValue = null;
+					list.Add(new DiffRecords.ParamEntry(matcher.paramKind.Item2, currentValue, cl.Value, matcher.paramKind.Item1, !cl.IsEnabled, ExtEnumText.ToDiffEnum(matcher.paramKind.Item3), cl.ValueType));
+				}
+			}
+			return list;
+		}
+
+		/// <summary>
+		/// When b is true, each entry goes into the current-value slot with no values array, which
+		/// is how added members are recorded. When b is false, each entry goes into the
+		/// values-array slot with no current value, which is how deleted members are recorded.
+		/// </summary>
+		private static List<DiffRecords.ParamEntry> GroupPairsByTolerance(List<ParamEntry> uclList, bool b)
+		{
+			List<DiffRecords.ParamEntry> list = new List<DiffRecords.ParamEntry>();
+			if (b)
+			{
+				foreach (ParamEntry item in uclList)
+				{
+					list.Add(new DiffRecords.ParamEntry(item.ParamName, null, item.Value, item.ParamType, !item.IsEnabled, ExtEnumText.ToDiffEnum(item.Kind), item.ValueType));
+				}
+			}
+			else
+			{
+				foreach (ParamEntry cl in uclList)
+				{
+					list.Add(new DiffRecords.ParamEntry(cl.ParamName, cl.Values, null, cl.ParamType, !cl.IsEnabled, ExtEnumText.ToDiffEnum(cl.Kind), cl.ValueType));
+				}
+			}
+			return list;
+		}
+
+		internal static bool IsWithinMember(EnumBuzaiType eBuzaiType, List<DiffBuilder.MemberEnd> celList, bool isKasakai = true)
+		{
+			bool result;
+			switch (eBuzaiType)
+			{
+			case EnumBuzaiType.柱:
+			case EnumBuzaiType.基礎:
+				result = BeamParamBuilder.IsTupleInSelection(celList[0].AxisIndices, false);
+				break;
+			case EnumBuzaiType.梁:
+				result = BeamParamBuilder.SpansIntersect(celList[0], celList[1], false);
+				break;
+			case EnumBuzaiType.小梁:
+				result = BeamParamBuilder.SpansIntersect(celList[0], celList[1], true);
+				break;
+			case EnumBuzaiType.ブレース:
+				result = BeamParamBuilder.SpansIntersect(celList[0], celList[1], !isKasakai);
+				break;
+			case EnumBuzaiType.壁:
+				// A wall is tested over the bounding range of all its ends, at the lowest level
+				// among them.
+				result = BeamParamBuilder.AnyCellInRange(celList.Min(new Func<DiffBuilder.MemberEnd, int>(DelegateCache.Instance.GetPolyIdA)), celList.Max(new Func<DiffBuilder.MemberEnd, int>(DelegateCache.Instance.GetPolyIdB)), celList.Min(new Func<DiffBuilder.MemberEnd, int>(DelegateCache.Instance.GetPolyIdC)), celList.Max(new Func<DiffBuilder.MemberEnd, int>(DelegateCache.Instance.GetPolyIdD)), celList.Min(new Func<DiffBuilder.MemberEnd, int>(DelegateCache.Instance.GetPolyItem3A)), false);
+				break;
+			case EnumBuzaiType.スラブ:
+				result = BeamParamBuilder.AnyCellInRange(celList.Min(new Func<DiffBuilder.MemberEnd, int>(DelegateCache.Instance.GetPolyIdE)), celList.Max(new Func<DiffBuilder.MemberEnd, int>(DelegateCache.Instance.GetPolyIdF)), celList.Min(new Func<DiffBuilder.MemberEnd, int>(DelegateCache.Instance.GetPolyIdG)), celList.Max(new Func<DiffBuilder.MemberEnd, int>(DelegateCache.Instance.GetPolyIdH)), celList.Min(new Func<DiffBuilder.MemberEnd, int>(DelegateCache.Instance.GetPolyIdI)), true);
+				break;
+			default:
+				result = false;
+				break;
+			}
+			return result;
+		}
+
+		internal static bool AllPointsInBounds(List<Vector3> airXyzList)
+		{
+			bool result;
+			if (DiffContext.CurrentParams.IsAllRange)
+			{
+				result = true;
+			}
+			else
+			{
+				// The X, Y and Z ranges are 1-based grid numbers, so 1 is subtracted to index the
+				// grid lists. Item1 gives the lower corner of the box and Item2 the upper corner.
+				Vector3 xyz = new Vector3((double)DiffBuilder.CurrentGrid.XGrids[DiffContext.CurrentParams.XRange.Item1 - 1].Item2, (double)DiffBuilder.CurrentGrid.YGrids[DiffContext.CurrentParams.YRange.Item1 - 1].Item2, (double)DiffBuilder.CurrentGrid.ZGrids[DiffContext.CurrentParams.ZRange.Item1 - 1].Item2);
+				Vector3 xyz2 = new Vector3((double)DiffBuilder.CurrentGrid.XGrids[DiffContext.CurrentParams.XRange.Item2 - 1].Item2, (double)DiffBuilder.CurrentGrid.YGrids[DiffContext.CurrentParams.YRange.Item2 - 1].Item2, (double)DiffBuilder.CurrentGrid.ZGrids[DiffContext.CurrentParams.ZRange.Item2 - 1].Item2);
+				foreach (Vector3 xyz3 in airXyzList)
+				{
+					// A point counts as outside only when it lies 100 or more beyond the selected
+					// grid box on any axis, and the test is strict. With X grids from 0 to 6000, X
+					// = -99.9 and X = 6099.9 pass, while X = -100 and X = 6100 fail. Any one
+					// failing point rejects the whole member.
+					if (xyz.X - 100.0 >= xyz3.X || xyz3.X >= xyz2.X + 100.0 || xyz.Y - 100.0 >= xyz3.Y || xyz3.Y >= xyz2.Y + 100.0 || xyz.Z - 100.0 >= xyz3.Z || xyz3.Z >= xyz2.Z + 100.0)
+					{
+						return false;
+					}
+				}
+				result = true;
+			}
+			return result;
+		}
+
+		private static int FindNearestPolygon(List<ElementData2> celJList, DiffBuilder.DiffMember clmSB)
+		{
+			DistanceSearch search = new DistanceSearch();
+			// A single candidate is index 0 without any distance work.
+			if (celJList.Count == 1)
+			{
+				return 0;
+			}
+			search.SbCoord = clmSB.EndPointCentroid;
+			search.distList = celJList.Select(new Func<ElementData2, double>(search.DistanceToSbCoord)).ToList<double>();
+			return search.distList.FindIndex(new Predicate<double>(search.EqualsNearestDistance));
+		}
+
+		private static List<ParamEntry> ConcatLists(List<ParamEntry>[] uclLists)
+		{
+			List<ParamEntry> list = new List<ParamEntry>();
+			foreach (List<ParamEntry> second in uclLists)
+			{
+				// The order of the lists is kept, so the entries of the first list come first.
+				list = list.Concat(second).ToList<ParamEntry>();
+			}
+			return list;
+		}
+
+		private static string JoinDistinctNames(ElementData2[] celJList)
+		{
+			List<string> list = celJList.Select(new Func<ElementData2, string>(DelegateCache.Instance.GetHandle)).Distinct<string>().ToList<string>();
+			string result2;
+			if (list.Count == 1)
+			{
+				result2 = list[0];
+			}
+			else
+			{
+				// Several distinct handles are joined into one display name.
+				result2 = list.ConcatWith(StringTable.Fragment188());
+			}
+			return result2;
+		}
+
+		/// <summary>
+		/// A level or grid change alone is enough to report a change, before any member records are
+		/// checked.
+		/// </summary>
+		internal static bool HasAnyChange()
+		{
+			bool result;
+			if (DiffContext.CurrentParams.Options.IsLevelChanged)
+			{
+				result = true;
+			}
+			else if (DiffContext.CurrentParams.Options.IsGridChanged)
+			{
+				result = true;
+			}
+			else if (DiffRecords.BuzaiRecords.Any<DiffRecords.BuzaiRecord>())
+			{
+				result = true;
+			}
+			else
+			{
+				result = DiffRecords.ChangeRecords.Any(new Func<DiffRecords.BuzaiChange, bool>(DelegateCache.Instance.IsNotChanged));
+			}
+			return result;
+		}
+
+		internal static void AddAddedEntry(int newLoopNo, EnumBuzaiType eBuzaiType, string valueName, List<DiffRecords.ParamEntry> parameterList, List<string> axisNameList, List<int> rowNumberList)
+		{
+			// -1 in the old-side index marks that the record has no old counterpart.
+			DiffRecords.ChangeRecords.Add(new DiffRecords.BuzaiChange(newLoopNo, -1, eBuzaiType, valueName, "", EnumState.追加, false, false, false, false, false, false, false, false, false, parameterList, axisNameList, rowNumberList, null));
+		}
+
+		internal static void AddDeletedEntry(int maeLoopNo, EnumBuzaiType eBuzaiType, string valueName, List<DiffRecords.ParamEntry> parameterList, List<string> axisNameList)
+		{
+			// -1 in the new-side index marks that there is no new counterpart, and only deleted
+			// records set the last flag.
+			DiffRecords.ChangeRecords.Add(new DiffRecords.BuzaiChange(-1, maeLoopNo, eBuzaiType, "", valueName, EnumState.削除, false, false, false, false, false, false, false, false, true, parameterList, axisNameList, null, null));
+		}
+
+		internal static void AddChangedEntry(int newLoopNo, int maeLoopNo, EnumBuzaiType eBuzaiType, string nValueName, string mValueName, List<DiffRecords.ParamEntry> parameterList, List<string> axisNameList, List<int> rowNumberList = null)
+		{
+			DiffRecords.ChangeRecords.Add(new DiffRecords.BuzaiChange(newLoopNo, maeLoopNo, eBuzaiType, nValueName, mValueName, EnumState.変更, false, false, false, false, false, false, false, false, false, parameterList, axisNameList, rowNumberList, null));
+		}
+
+		internal static int FindGridIndex(double z)
+		{
+			GridDistanceSearch search = new GridDistanceSearch();
+			search.ReferenceValue = z;
+			search.diffList = DiffBuilder.CurrentGrid.ZGrids.Select(new Func<ValueTuple<string, double>, double>(search.AbsDiffFromReference)).ToList<double>();
+			// The grid index is 1-based, matching the Z range numbering, hence the + 1 added to
+			// the list index.
+			return search.diffList.FindIndex(new Predicate<double>(search.EqualsMinDiff)) + 1;
+		}
+
+		internal static bool SpansIntersect(DiffBuilder.MemberEnd min, DiffBuilder.MemberEnd max, bool isKasakai)
+		{
+			bool result;
+			if (isKasakai)
+			{
+				// In this mode the level is the Z grid nearest the lower end of the member, not
+				// the end's own axis index.
+				int levelNo = BeamParamBuilder.FindGridIndex(Math.Min(min.EndPoint.Z, max.EndPoint.Z));
+				result = BeamParamBuilder.AnyCellInRange(Math.Min(min.AxisIndices.Item1, max.AxisIndices.Item1), Math.Max(min.AxisIndices.Item1, max.AxisIndices.Item1), Math.Min(min.AxisIndices.Item2, max.AxisIndices.Item2), Math.Max(min.AxisIndices.Item2, max.AxisIndices.Item2), levelNo, false);
+			}
+			else
+			{
+				result = BeamParamBuilder.AnyCellInRange(Math.Min(min.AxisIndices.Item1, max.AxisIndices.Item1), Math.Max(min.AxisIndices.Item1, max.AxisIndices.Item1), Math.Min(min.AxisIndices.Item2, max.AxisIndices.Item2), Math.Max(min.AxisIndices.Item2, max.AxisIndices.Item2), Math.Min(min.AxisIndices.Item3, max.AxisIndices.Item3), true);
+			}
+			return result;
+		}
+
+		internal static bool AnyCellInRange(int minX, int maxX, int minY, int maxY, int z, bool kijunMm)
+		{
+			// Both bounds are inclusive. If min is greater than max, no cell is tested and the
+			// result is false.
+			for (int i = minX; i <= maxX; i++)
+			{
+				for (int j = minY; j <= maxY; j++)
+				{
+					if (BeamParamBuilder.IsCellInSelection(i, j, z, kijunMm))
+					{
+						return true;
+					}
+				}
+			}
+			return false;
+		}
+
+		internal static bool IsXInSelection(int x, bool kijunMm = false)
+		{
+			int item = DiffContext.CurrentParams.XRange.Item1;
+			int item2 = DiffContext.CurrentParams.YRange.Item1;
+			return BeamParamBuilder.IsCellInSelection(item, item2, x, kijunMm);
+		}
+
+		internal static bool IsTupleInSelection(ValueTuple<int, int, int> zi, bool kijunMm = false)
+		{
+			return BeamParamBuilder.IsCellInSelection(zi.Item1, zi.Item2, zi.Item3, kijunMm);
+		}
+
+		private static bool IsCellInSelection(int buzaiXYzi, int buzaiYi, int buzaiZi, bool kijunMm = false)
+		{
+			bool result;
+			if (DiffContext.CurrentParams.IsAllRange)
+			{
+				result = true;
+			}
+			else if (!kijunMm)
+			{
+				result = (DiffContext.CurrentParams.XRange.Item1 <= buzaiXYzi && buzaiXYzi <= DiffContext.CurrentParams.XRange.Item2 && DiffContext.CurrentParams.YRange.Item1 <= buzaiYi && buzaiYi <= DiffContext.CurrentParams.YRange.Item2 && DiffContext.CurrentParams.ZRange.Item1 <= buzaiZi && buzaiZi <= DiffContext.CurrentParams.ZRange.Item2);
+			}
+			else
+			{
+				// In this mode, a member at level z also passes when level z - 1 is inside the Z
+				// range. With ZRange 2..3, z = 4 passes through 4 - 1 = 3. The member's own level
+				// only counts when IncludeSameLevel is set.
+				result = (DiffContext.CurrentParams.XRange.Item1 <= buzaiXYzi && buzaiXYzi <= DiffContext.CurrentParams.XRange.Item2 && DiffContext.CurrentParams.YRange.Item1 <= buzaiYi && buzaiYi <= DiffContext.CurrentParams.YRange.Item2 && ((DiffContext.CurrentParams.IncludeSameLevel && DiffContext.CurrentParams.ZRange.Item1 <= buzaiZi && buzaiZi <= DiffContext.CurrentParams.ZRange.Item2) || (1 <= buzaiZi && DiffContext.CurrentParams.ZRange.Item1 <= buzaiZi - 1 && buzaiZi - 1 <= DiffContext.CurrentParams.ZRange.Item2)));
+			}
+			return result;
+		}
+
+		private static string BuildLabel(string valueName, int maxZ, bool isAfter = false, EnumOCI ext = EnumOCI.no)
+		{
+			string result = "";
+			if (!isAfter)
+			{
+				// The label part is the text after the level separator. When there is no
+				// separator, IndexOf returns -1, so the whole name is used. An empty result falls
+				// back to a numbered format.
+				string str = JobData.JikuName.Zname[maxZ].Substring(JobData.JikuName.Zname[maxZ].IndexOf(StringTable.LevelSeparator()) + 1);
+				if (str == "")
+				{
+					str = string.Format(StringTable.LevelNumberFormat(), maxZ);
+				}
+				result += str;
+			}
+			result += valueName;
+			if (ext != EnumOCI.no)
+			{
+				result += ExtEnumText.ToText(ext);
+			}
+			return result;
+		}
+	}
+}

@@ -1,0 +1,498 @@
+using DiffCommon;
+using DiffTool;
+using GarroLor.FileFormat;
+using System;
+using System.Collections.Generic;
+using System.Linq;
+
+namespace BeamExport
+{
+    internal partial class BeamParamBuilder
+    {
+        /// <summary>
+        /// Builds the comparison parameters for one steel beam member and appends them to
+        /// h.ParameterList. It returns false without adding anything when the section shape stays
+        /// NoType, which happens whenever TypeS differs from StringTable.TypeSText(). Otherwise it
+        /// returns true.
+        /// </summary>
+        internal static bool AddMemberParameters(Polygon3DArrayxStructure f, GGGSTAxStructure g, ref DiffBuilder.DiffMember h, EnumBuzai i, string j, string k, int l, string m, bool n, int o, int p, double q, double r, double s, double t, double u)
+        {
+            GjtstFugoMatcher v = new GjtstFugoMatcher();
+            v.GggstRecord = g;
+            // This is true for the foundation girder and foundation beam kinds, including
+            // cantilevered ones. Together with x, it suppresses the level text and changes the key
+            // built by BuildLabel.
+            bool flag = h.Buzai == EnumBuzai.基礎大梁 || h.Buzai == EnumBuzai.片持基礎大梁 || h.Buzai == EnumBuzai.基礎小梁 || h.Buzai == EnumBuzai.片持基礎小梁;
+            bool x = h.Buzai.IsBeam();
+            i.IsCanti();
+            // Non-positive section sizes are replaced with large placeholders: 9999 for height and
+            // width, 99 for web and flange thickness. This applies to the left, right and centre
+            // shapes, so later code never sees a zero or negative size.
+            if (v.GggstRecord.LShape.HH <= 0.0)
+            {
+                v.GggstRecord.LShape.HH = 9999.0;
+            }
+            if (v.GggstRecord.LShape.BB <= 0.0)
+            {
+                v.GggstRecord.LShape.BB = 9999.0;
+            }
+            if (v.GggstRecord.LShape.TW <= 0.0)
+            {
+                v.GggstRecord.LShape.TW = 99.0;
+            }
+            if (v.GggstRecord.LShape.TF <= 0.0)
+            {
+                v.GggstRecord.LShape.TF = 99.0;
+            }
+            if (v.GggstRecord.RShape.HH <= 0.0)
+            {
+                v.GggstRecord.RShape.HH = 9999.0;
+            }
+            if (v.GggstRecord.RShape.BB <= 0.0)
+            {
+                v.GggstRecord.RShape.BB = 9999.0;
+            }
+            if (v.GggstRecord.RShape.TW <= 0.0)
+            {
+                v.GggstRecord.RShape.TW = 99.0;
+            }
+            if (v.GggstRecord.RShape.TF <= 0.0)
+            {
+                v.GggstRecord.RShape.TF = 99.0;
+            }
+            if (v.GggstRecord.CShape.HH <= 0.0)
+            {
+                v.GggstRecord.CShape.HH = 9999.0;
+            }
+            if (v.GggstRecord.CShape.BB <= 0.0)
+            {
+                v.GggstRecord.CShape.BB = 9999.0;
+            }
+            if (v.GggstRecord.CShape.TW <= 0.0)
+            {
+                v.GggstRecord.CShape.TW = 99.0;
+            }
+            if (v.GggstRecord.CShape.TF <= 0.0)
+            {
+                v.GggstRecord.CShape.TF = 99.0;
+            }
+            // OCI swapping and haunch filling apply only to records whose TypeS is not the S-type
+            // text.
+            if (v.GggstRecord.TypeS != StringTable.TypeSText())
+            {
+                // ResolveOci must run before ApplyEdgeLengths, because it may swap the left and
+                // right shapes and lengths that the fill step then tests.
+                ResolveOci(ref v.GggstRecord, j, k);
+                ApplyEdgeLengths(f, ref v.GggstRecord);
+                if (v.GggstRecord.LLLS <= 0.0 && v.GggstRecord.RLLS <= 0.0)
+                {
+                    v.GggstRecord.LShape = v.GggstRecord.CShape.Clone();
+                    v.GggstRecord.RShape = v.GggstRecord.RShape.Clone();
+                }
+                // When only one haunch length is set, the other side takes the same length and the
+                // centre shape. For example, LLLS = 300 and RLLS = 0 give RLLS = 300 and RShape =
+                // a copy of CShape.
+                if (v.GggstRecord.LLLS > 0.0 && v.GggstRecord.RLLS <= 0.0)
+                {
+                    v.GggstRecord.RShape = v.GggstRecord.CShape.Clone();
+                    v.GggstRecord.RLLS = v.GggstRecord.LLLS;
+                }
+                else if (v.GggstRecord.LLLS <= 0.0 && v.GggstRecord.RLLS > 0.0)
+                {
+                    v.GggstRecord.LShape = v.GggstRecord.CShape.Clone();
+                    v.GggstRecord.LLLS = v.GggstRecord.RLLS;
+                }
+            }
+            // A KEI of "ー" is resolved to "上" or "下" from l and m. With l == 1, "右上" gives "下" and
+            // anything else gives "上". With any other l the mapping is reversed. Every other KEI
+            // passes through unchanged.
+            string y = v.GggstRecord.CShape.KEI;
+            if (l == 1)
+            {
+                if (m == "右上")
+                {
+                    if (v.GggstRecord.CShape.KEI == "ー")
+                    {
+                        y = "下";
+                    }
+                }
+                else
+                {
+                    if (v.GggstRecord.CShape.KEI == "ー")
+                    {
+                        y = "上";
+                    }
+                }
+            }
+            else if (m == "右上")
+            {
+                if (v.GggstRecord.CShape.KEI == "ー")
+                {
+                    y = "上";
+                }
+            }
+            else
+            {
+                if (v.GggstRecord.CShape.KEI == "ー")
+                {
+                    y = "下";
+                }
+            }
+            EnumTekkotsuShape enumTekkotsuShape = EnumTekkotsuShape.NoType;
+            // The shape kind is chosen from the resolved KEI, not from the raw one, so "ー" ends up
+            // as one of the two channel kinds.
+            if (v.GggstRecord.TypeS == StringTable.TypeSText())
+            {
+                switch (y)
+                {
+                    case "上":
+                        enumTekkotsuShape = EnumTekkotsuShape.Channel_R;
+                        break;
+                    case "下":
+                        enumTekkotsuShape = EnumTekkotsuShape.Channel_L;
+                        break;
+                    case "○":
+                    case "パイプ":
+                        enumTekkotsuShape = EnumTekkotsuShape.Box_x;
+                        break;
+                    case "C":
+                    case "C型":
+                        enumTekkotsuShape = EnumTekkotsuShape.Pipe;
+                        break;
+                    default:
+                        enumTekkotsuShape = EnumTekkotsuShape.H;
+                        break;
+                }
+            }
+            Vector3 a = h.Ends[0].EndPoint;
+            Vector3 xYZ = h.Ends[1].EndPoint;
+            // End points are snapped to solid face centroids only for members that are not IsBeam
+            // and not "C"/"C型". Other members keep the end points from h.Ends.
+            if (!x && y != "C" && y != "C型")
+            {
+                FindEndPoints(f, a, xYZ, out a, out xYZ);
+            }
+            // This gives the 0-based level index of the lower of the two ends (axis indices are
+            // 1-based). It is read only when neither x nor flag is set.
+            int num = Math.Min(h.Ends[0].AxisIndices.Item3, h.Ends[1].AxisIndices.Item3) - 1;
+            EnumKind da = EnumKind.S;
+            switch (enumTekkotsuShape)
+            {
+                case EnumTekkotsuShape.H:
+                case EnumTekkotsuShape.Pipe:
+                case EnumTekkotsuShape.Box_x:
+                case EnumTekkotsuShape.Channel_R:
+                case EnumTekkotsuShape.Channel_L:
+                    {
+                        double hh = v.GggstRecord.CShape.HH;
+                        double bb = v.GggstRecord.CShape.BB;
+                        double ma = v.GggstRecord.CShape.TW;
+                        double tf = v.GggstRecord.CShape.TF;
+                        BeamParamBuilder.ElementSnapshot z;
+                        string p2 = BuildShapeText(hh, bb, ma, tf, enumTekkotsuShape, false, out z);
+                        // The pin clearance comes from the current comparison parameters. For
+                        // IsBeam members, the building-standard PinAki is subtracted from it.
+                        double pinAki = DiffContext.CurrentParams.PinAki;
+                        if (x)
+                        {
+                            pinAki -= GarroLor.JobData.BLDSTD.Kutai.PinAki;
+                        }
+                        // o and p choose which ends are pulled inward along the member by pinAki.
+                        // For example, start (0,0,0), end (6000,0,0) and pinAki 50 move the start
+                        // to (50,0,0). The end step runs afterwards, toward the already-moved
+                        // start, which is still the same direction along the line.
+                        if (o == 1)
+                        {
+                            a += pinAki * (xYZ - a).Normalized();
+                        }
+                        if (p == 1)
+                        {
+                            xYZ += pinAki * (a - xYZ).Normalized();
+                        }
+                        EnumParamType k2 = EnumParamType.部材の符号;
+                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_BuzaiSign", z.Describe(), EnumIfcKind.stringKind, k2, da, notOut: false, notWrite: false, isBasedOnSanten: false));
+                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_BuzaiTypeText", p2, EnumIfcKind.stringKind, k2, da, notOut: false, notWrite: false, isBasedOnSanten: true));
+                        // The key uses the smallest third axis index over all ends, which is
+                        // 1-based and not reduced by one.
+                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_BuzaiKey", BuildLabel(v.GggstRecord.Fugo, System.Linq.Enumerable.Min(h.Ends, (DiffBuilder.MemberEnd aa) => aa.AxisIndices.Item3), x | flag, EnumOCI.no), EnumIfcKind.stringKind, k2, da, notOut: false, notWrite: false, isBasedOnSanten: true));
+                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_BuzaiTypeKey", "鍛", EnumIfcKind.stringKind, k2, da, notOut: false, notWrite: false, isBasedOnSanten: true));
+                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_BuzaiNumber", v.GggstRecord.Fugo, EnumIfcKind.stringKind, k2, da, notOut: true, notWrite: false, isBasedOnSanten: false));
+                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_BuzaiNumberText", x | flag ? "" : DiffBuilder.CurrentGrid.Levels[num].Item1, EnumIfcKind.stringKind, k2, da, notOut: true, notWrite: false, isBasedOnSanten: false));
+                        k2 = EnumParamType.部材のXY座標;
+                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_XYList", new List<Vector3>
+        {
+            a.ToPlanar(),
+            xYZ.ToPlanar()
+        }, EnumIfcKind.xyzKind, k2, da, notOut: false, notWrite: false, isBasedOnSanten: true));
+                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_XStart", a.X, EnumIfcKind.doubleKind, k2, da, notOut: false, notWrite: false, isBasedOnSanten: false));
+                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_YStart", a.Y, EnumIfcKind.doubleKind, k2, da, notOut: false, notWrite: false, isBasedOnSanten: false));
+                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_XEnd", xYZ.X, EnumIfcKind.doubleKind, k2, da, notOut: false, notWrite: false, isBasedOnSanten: false));
+                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_YEnd", xYZ.Y, EnumIfcKind.doubleKind, k2, da, notOut: false, notWrite: false, isBasedOnSanten: false));
+                        // A member is flagged as rotated only when its end heights differ by more
+                        // than Tolerance. The angle is measured between the plan projection of the
+                        // member and the member itself. It is made negative when the member
+                        // descends from start to end.
+                        if (Math.Abs(a.Z - xYZ.Z) > Tolerance)
+                        {
+                            Vector3 xYZ2 = xYZ - a;
+                            double v2 = xYZ2.ToPlanar().SignedAngleTo(xYZ2, true);
+                            if (xYZ2.Z < 0.0)
+                            {
+                                v2 = -v2;
+                            }
+                            h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_IsRotate", 1, EnumIfcKind.intKind, k2, da, notOut: false, notWrite: false, isBasedOnSanten: true));
+                            h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_Rotate", v2, EnumIfcKind.doubleKind, k2, da, notOut: false, notWrite: false, isBasedOnSanten: true));
+                        }
+                        else
+                        {
+                            h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_IsRotate", 0, EnumIfcKind.intKind, k2, da, notOut: false, notWrite: false, isBasedOnSanten: true));
+                            h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_Rotate", 0.0, EnumIfcKind.doubleKind, k2, da, notOut: false, notWrite: false, isBasedOnSanten: true));
+                        }
+                        k2 = EnumParamType.部材のレベル;
+                        // A level index equal to Levels.Count + 2 is written out as -1. Any other
+                        // value is passed through as computed.
+                        int num2 = h.Ends[0].AxisIndices.Item3 - 1;
+                        if (num2 == DiffBuilder.CurrentGrid.Levels.Count + 2)
+                        {
+                            num2 = -1;
+                        }
+                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_LevelNumber", num2, EnumIfcKind.intKind, k2, da, notOut: false, notWrite: false, isBasedOnSanten: true));
+                        // This is the start height relative to the elevation of end 0's level. It
+                        // uses the start point after any snapping and pin shift.
+                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_Top", a.Z - DiffBuilder.CurrentGrid.Levels[h.Ends[0].AxisIndices.Item3 - 1].Item2, EnumIfcKind.doubleKind, k2, da, notOut: false, notWrite: false, isBasedOnSanten: true));
+                        k2 = EnumParamType.断面寸法;
+                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("B_KEI", v.GggstRecord.CShape.KEI, EnumIfcKind.stringKind, k2, da, notOut: false, notWrite: false, isBasedOnSanten: true));
+                        // Width and flange thickness are reported as 0 only when KEI is exactly
+                        // "C", not "C型".
+                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("BW", v.GggstRecord.CShape.KEI == "C" ? 0.0 : v.GggstRecord.CShape.BB, EnumIfcKind.doubleKind, k2, da, notOut: false, notWrite: false, isBasedOnSanten: true));
+                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("BSW", v.GggstRecord.CShape.KEI == "C" ? 0.0 : v.GggstRecord.CShape.TF, EnumIfcKind.doubleKind, k2, da, notOut: false, notWrite: false, isBasedOnSanten: true));
+                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("H", v.GggstRecord.CShape.HH, EnumIfcKind.doubleKind, k2, da, notOut: false, notWrite: false, isBasedOnSanten: true));
+                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("TW", v.GggstRecord.CShape.TW, EnumIfcKind.doubleKind, k2, da, notOut: false, notWrite: false, isBasedOnSanten: true));
+                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("RR", v.GggstRecord.CShape.RR, EnumIfcKind.doubleKind, k2, da, notOut: false, notWrite: false, isBasedOnSanten: true));
+                        break;
+                    }
+                default:
+                    return false;
+            }
+            // The splice-joint record is the first one, after Remove0, that the matcher accepts
+            // for this beam's record. When none matches, no joint parameters are added at all.
+            GJTSTAxStructure gJTSTAxStructure = GarroLor.JobData.GJTSTA.Remove0().ToList().Find(v.MatchesGjtstFugo);
+            EnumParamType k3;
+            if (gJTSTAxStructure != null)
+            {
+                k3 = EnumParamType.部材の継手;
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_TakabugawaKey", gJTSTAxStructure.Fugo, EnumIfcKind.stringKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointBoltKei", gJTSTAxStructure.BoltKEI, EnumIfcKind.stringKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointBoltMate", gJTSTAxStructure.BoltMate, EnumIfcKind.stringKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_KutiSuuryou", gJTSTAxStructure.ShapeClearance, EnumIfcKind.doubleKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeIsZig", gJTSTAxStructure.Flange.isZigzag, EnumIfcKind.intKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeN_L", gJTSTAxStructure.Flange.nf, EnumIfcKind.intKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeN_C", gJTSTAxStructure.Flange.mf, EnumIfcKind.intKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeKubiLength", gJTSTAxStructure.Flange.KubiL, EnumIfcKind.doubleKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeG1", gJTSTAxStructure.Flange.g1, EnumIfcKind.doubleKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeG2", gJTSTAxStructure.Flange.g2, EnumIfcKind.doubleKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePitch", gJTSTAxStructure.Flange.pitch, EnumIfcKind.doubleKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeE", gJTSTAxStructure.Flange.e1, EnumIfcKind.doubleKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_L_BTK", gJTSTAxStructure.Flange.OutsideThickness, EnumIfcKind.doubleKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_L_BW", gJTSTAxStructure.Flange.OutsideWidth, EnumIfcKind.doubleKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_L_BL", gJTSTAxStructure.Flange.OutsideLength, EnumIfcKind.doubleKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_C_BTK", gJTSTAxStructure.Flange.InsideThickness, EnumIfcKind.doubleKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_C_BW", gJTSTAxStructure.Flange.InsideWidth, EnumIfcKind.doubleKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_C_BL", gJTSTAxStructure.Flange.InsideLength, EnumIfcKind.doubleKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebN_L", gJTSTAxStructure.Web.mw, EnumIfcKind.intKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebN_C", gJTSTAxStructure.Web.nw, EnumIfcKind.intKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebKubiLength", gJTSTAxStructure.Web.KubiL, EnumIfcKind.doubleKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebPC", gJTSTAxStructure.Web.pC, EnumIfcKind.doubleKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebPL", gJTSTAxStructure.Web.pL, EnumIfcKind.doubleKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebE", gJTSTAxStructure.Web.e1, EnumIfcKind.doubleKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebPlateBTK", gJTSTAxStructure.Web.PlateThickness, EnumIfcKind.doubleKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebPlateBW", gJTSTAxStructure.Web.PlateWidth, EnumIfcKind.doubleKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebPlateBL", gJTSTAxStructure.Web.PlateLength, EnumIfcKind.doubleKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
+            }
+            // The display and layer parameters below are added for every member that reaches this
+            // point, whether or not a joint record was found.
+            k3 = EnumParamType.部材その他;
+            h.ParameterList.Add(new BeamParamBuilder.ParamEntry("B_ShapeLayer", StringTable.LoadText_26_2(), EnumIfcKind.stringKind, k3, da, notOut: true, notWrite: false, isBasedOnSanten: false));
+            h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_黒丸", x ? "大梁" : StringTable.LoadText_4692_4(), EnumIfcKind.stringKind, k3, da, notOut: true, notWrite: false, isBasedOnSanten: false));
+            h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_KEY", h.Guid, EnumIfcKind.stringKind, k3, da, notOut: true, notWrite: false, isBasedOnSanten: false));
+            // Both display flags depend only on o, the start-side pin setting. They use
+            // EnumKind.no rather than da.
+            h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_DiagZaiDisp", o == 0 ? StringTable.DispOffText() : StringTable.DispOnText(), EnumIfcKind.stringKind, k3, EnumKind.no, notOut: true, notWrite: false, isBasedOnSanten: false));
+            h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_DiagZaiDisp2", o == 0 ? StringTable.DispOffText() : StringTable.DispOnText(), EnumIfcKind.stringKind, k3, EnumKind.no, notOut: true, notWrite: false, isBasedOnSanten: false));
+            return true;
+        }
+
+        /// <summary>
+        /// This picks an OCI mode from the two end codes g and h, then swaps the right/left shapes,
+        /// bracket offsets and haunch lengths according to that mode. Only records with TypeS "SRC"
+        /// use the g/h pair. All others, and any unmatched pair, get EnumOCI.OCI.
+        /// </summary>
+        internal static EnumOCI ResolveOci(ref GGGSTAxStructure f, string g, string h)
+        {
+            EnumOCI enumOCI = EnumOCI.OCI;
+            if (f.TypeS == "SRC")
+            {
+                enumOCI = ((g == "OCI" && h == "OS2") ? EnumOCI.OCI : ((g == "OS2" && h == "OCI") ? EnumOCI.OS2 : ((g == "OS2" && h == "OS2") ? EnumOCI.OS3 : ((g == "OCI" && h == "OCI") ? EnumOCI.OS : EnumOCI.OCI))));
+            }
+            SwapShape(enumOCI, ref f.RShape, ref f.LShape);
+            SwapByOci(enumOCI, ref f.RKbr.e1, ref f.LKbr.e1);
+            SwapByOci(enumOCI, ref f.RKbr.e2, ref f.LKbr.e2);
+            SwapByOci(enumOCI, ref f.RLLS, ref f.LLLS);
+            return enumOCI;
+        }
+
+        /// <summary>
+        /// This fills in missing haunch lengths from solid geometry. A length is filled only when
+        /// it is not positive, a solid flagged for that side exists, and that side's KEI is in the
+        /// list. Models with three or fewer solids, or a count other than 6 or 9, are left
+        /// unchanged.
+        /// </summary>
+        internal static void ApplyEdgeLengths(Polygon3DArrayxStructure f, ref GGGSTAxStructure g)
+        {
+            bool flag = false;
+            bool flag2 = false;
+            int num = 0;
+            int num2 = 0;
+            List<string> list = new List<string>
+    {
+        "H",
+        "デッキ",
+        "円鋼管",
+        "角鋼管",
+        "○"
+    };
+            if (f.SolidNum <= 3)
+            {
+                return;
+            }
+            // Only solids 2, 5 and 8 are scanned. If several are flagged for the same side, the
+            // last one scanned sets that side's index.
+            switch (f.SolidNum)
+            {
+                case 6:
+                    ScanSolidFlags(f, 2, ref flag, ref flag2, ref num, ref num2);
+                    ScanSolidFlags(f, 5, ref flag, ref flag2, ref num, ref num2);
+                    break;
+                case 9:
+                    ScanSolidFlags(f, 2, ref flag, ref flag2, ref num, ref num2);
+                    ScanSolidFlags(f, 5, ref flag, ref flag2, ref num, ref num2);
+                    ScanSolidFlags(f, 8, ref flag, ref flag2, ref num, ref num2);
+                    break;
+            }
+            if (g.LLLS <= 0.0 & flag && list.Contains(g.LShape.KEI))
+            {
+                g.LLLS = MeasureSolidSpan(f, num);
+            }
+            if (g.RLLS <= 0.0 & flag2 && list.Contains(g.RShape.KEI))
+            {
+                g.RLLS = MeasureSolidSpan(f, num2);
+            }
+        }
+
+        /// <summary>
+        /// This reads the last character of the solid's point flag. "左" marks the solid as the left
+        /// one, and a trailing "右" marks it as the right one. Any other ending leaves the flags and
+        /// indices untouched.
+        /// </summary>
+        internal static void ScanSolidFlags(Polygon3DArrayxStructure f, int i, ref bool isLeft, ref bool isRight, ref int leftIndex, ref int rightIndex)
+        {
+            string obje = f.Solids[i].PointFlag.ToString();
+            int num = obje.Length - 1;
+            if (num == obje.LastIndexOf("左"))
+            {
+                isLeft = true;
+                leftIndex = i;
+            }
+            else if (num != obje.LastIndexOf("中") && num == obje.LastIndexOf("右"))
+            {
+                isRight = true;
+                rightIndex = i;
+            }
+        }
+
+        /// <summary>
+        /// This returns the distance between the midpoint of points 3 and 4 and the midpoint of
+        /// points 7 and 8 of solid i. Point indices are 1-based, so the solid needs at least eight
+        /// points.
+        /// </summary>
+        internal static double MeasureSolidSpan(Polygon3DArrayxStructure f, int i)
+        {
+            Vector3 a = (f.Solids[i].Points[3].ToXYZ() + f.Solids[i].Points[4].ToXYZ()) / 2.0;
+            Vector3 xYZ = (f.Solids[i].Points[7].ToXYZ() + f.Solids[i].Points[8].ToXYZ()) / 2.0;
+            return a.DistanceTo(xYZ);
+        }
+
+        /// <summary>
+        /// This moves each input end to the nearest plan-view face centroid among all solids
+        /// (1-based). Each solid contributes two candidates: the mean of its first four points, and
+        /// the mean of points 5 onward. All comparisons are in plan, and each output keeps the Z of
+        /// its input point.
+        /// </summary>
+        internal static void FindEndPoints(Polygon3DArrayxStructure f, Vector3 a, Vector3 b, out Vector3 outa, out Vector3 outb)
+        {
+            // The best distances are shared by both loops, so a centroid from the second pass
+            // replaces one from the first pass only when it is strictly nearer.
+            double num = double.MaxValue;
+            double num2 = double.MaxValue;
+            Vector3 xYZ = a.Clone();
+            Vector3 xYZ2 = b.Clone();
+            for (int i = 1; i <= f.SolidNum; i++)
+            {
+                Vector3 xYZ3 = new Vector3(0.0, 0.0, 0.0);
+                int num3 = 0;
+                for (int j = 1; j <= f.Solids[i].PointNum; j++)
+                {
+                    xYZ3 += f.Solids[i].Points[j].ToXYZ().ToPlanar();
+                    num3++;
+                    // Only the first four points form the first face, even if the solid has more
+                    // points.
+                    if (j == 4)
+                    {
+                        break;
+                    }
+                }
+                xYZ3 /= (double)num3;
+                double num4 = a.ToPlanar().DistanceTo(xYZ3);
+                if (num4 < num)
+                {
+                    xYZ = xYZ3.Clone();
+                    num = num4;
+                }
+                num4 = b.ToPlanar().DistanceTo(xYZ3);
+                if (num4 < num2)
+                {
+                    xYZ2 = xYZ3.Clone();
+                    num2 = num4;
+                }
+            }
+            // outa is fixed from the first pass only. outb takes the result of both passes.
+            outa = xYZ.Clone();
+            outa.Z = a.Z;
+            for (int k = 1; k <= f.SolidNum; k++)
+            {
+                Vector3 xYZ4 = new Vector3(0.0, 0.0, 0.0);
+                int num5 = 0;
+                for (int l = 5; l <= f.Solids[k].PointNum; l++)
+                {
+                    xYZ4 += f.Solids[k].Points[l].ToXYZ().ToPlanar();
+                    num5++;
+                }
+                xYZ4 /= (double)num5;
+                double num4 = a.ToPlanar().DistanceTo(xYZ4);
+                if (num4 < num)
+                {
+                    xYZ = xYZ4.Clone();
+                    num = num4;
+                }
+                num4 = b.ToPlanar().DistanceTo(xYZ4);
+                if (num4 < num2)
+                {
+                    xYZ2 = xYZ4.Clone();
+                    num2 = num4;
+                }
+            }
+            outb = xYZ2.Clone();
+            outb.Z = b.Z;
+        }
+    }
+}

@@ -1,0 +1,9 @@
+namespace BeamExport
+{
+    /// <summary>
+    /// Holds no members yet.
+    /// </summary>
+    class ReservedGeometry
+    {
+    }
+}

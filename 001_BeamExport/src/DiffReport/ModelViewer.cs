@@ -1,0 +1,1970 @@
+using System;
+using System.Collections.Generic;
+using System.Linq;
+using System.Drawing;
+using System.Drawing.Drawing2D;
+using System.Windows.Forms;
+using DiffCommon;
+using BeamExport;
+
+namespace DiffReport
+{
+    internal class ModelViewer
+    {
+        internal enum DrawEnum
+        {
+            全体 = -1,
+            X = 1,
+            Y = 2,
+            Z = 3
+        }
+        internal class ViewState
+        {
+            internal ModelViewer.DrawEnum ViewAxis;
+            internal string SelectedName;
+            internal bool NeedsRedraw;
+            internal double RotationDegrees;
+            internal int ElevationDegrees;
+            internal double LastRotation;
+            internal int LastElevation;
+            internal Graphics Canvas;
+            internal double[,] ViewMatrix;
+            internal double ViewWidth;
+            internal double ViewHeight;
+            internal double CenterX;
+            internal double CenterY;
+
+            internal ViewState()
+            {
+                this.ViewAxis = ModelViewer.DrawEnum.全体;
+                this.SelectedName = "";
+                this.NeedsRedraw = true;
+            }
+        }
+
+        internal class ViewBounds
+        {
+            internal double MinX;
+
+            internal double MaxX;
+
+            internal double MinY;
+
+            internal double MaxY;
+
+            internal double Scale;
+
+            internal ViewBounds()
+            {
+                this.MinX = 0.0;
+                this.MaxX = 0.0;
+                this.MinY = 0.0;
+                this.MaxY = 0.0;
+                this.Scale = 0.0;
+            }
+        }
+
+        internal class DragState
+        {
+            internal double DragStartX;
+            internal double DragStartY;
+            internal double CursorX;
+            internal double CursorY;
+        }
+
+
+
+        internal class Workspace2
+        {
+            internal ModelViewer.ViewBounds Bounds;
+
+            internal ModelViewer.ViewState View;
+
+            internal ModelViewer.DragState Drag;
+
+            internal Workspace2()
+            {
+                this.View = new ModelViewer.ViewState();
+                this.Drag = new ModelViewer.DragState();
+                this.View.NeedsRedraw = true;
+                this.Bounds = new ModelViewer.ViewBounds
+                {
+                    Scale = 0.0,
+                    MaxX = 0.0,
+                    MinX = 0.0,
+                    MaxY = 0.0,
+                    MinY = 0.0
+                };
+            }
+        }
+
+        internal class Element
+        {
+            internal List<Vector3> Points;
+
+            internal string FloorName2;
+
+            internal List<string> FramesX;
+
+            internal List<string> FramesY;
+
+            internal EnumBuzaiType Type;
+
+            internal Color Color;
+
+            internal bool IsHighlighted;
+
+            internal bool IsChecked;
+
+            internal string ReferenceId;
+
+            internal string ReferenceCode;
+
+            internal EnumState ConnectionState;
+
+            internal Element(List<Vector3> c, EnumBuzaiType d, string e, string f, string g = "", List<string> h = null, List<string> i = null)
+            {
+                this.Points = c;
+                this.FloorName2 = g;
+                this.FramesX = ((h == null) ? new List<string>() : h);
+                this.FramesY = ((i == null) ? new List<string>() : i);
+                this.Type = d;
+                this.UpdateColor();
+                this.IsHighlighted = false;
+                this.IsChecked = true;
+                this.ReferenceId = e;
+                this.ReferenceCode = f;
+                this.ConnectionState = EnumState.no;
+            }
+
+            internal List<Vector3> GetScreenPoints(double[,] c, ModelViewer.ViewBounds d)
+            {
+                ElementTransform transform = new ElementTransform();
+                transform.Qmat = c;
+                transform.selectBas = d;
+                return (from p in this.Points
+                        select transform.ToViewPoint(p)).ToList<Vector3>();
+            }
+
+            /// <summary>
+            /// Two members count as the same when their point counts match and each pair of
+            /// corresponding points lies less than 0.1 apart, in order; reversed point order counts
+            /// as different.
+            /// </summary>
+            internal bool IsSameGeometry(Element c)
+            {
+                checked
+                {
+                    bool result;
+                    if (this.Points.Count != c.Points.Count)
+                    {
+                        result = false;
+                    }
+                    else
+                    {
+                        int num = this.Points.Count - 1;
+                        int num2 = 0;
+                        for (; ; )
+                        {
+                            int num3 = num2;
+                            int num4 = num;
+                            if (num3 > num4)
+                            {
+                                break;
+                            }
+                            if (this.Points[num2].DistanceTo(c.Points[num2]) >= 0.1)
+                            {
+                                return false;
+                            }
+                            num2++;
+                        }
+                        result = true;
+                    }
+                    return result;
+                }
+            }
+
+            internal void UpdateColor()
+            {
+                // Walls are green, slabs orange and everything else black; highlight red is
+                // applied at draw time, not stored here.
+                this.Color = ((this.Type == EnumBuzaiType.壁) ? Color.FromArgb(0, 128, 0) : ((this.Type == EnumBuzaiType.スラブ) ? Color.FromArgb(255, 128, 0) : Color.Black));
+            }
+
+            /// <summary>
+            /// Point members are foundations only; lines are columns, beams, sub-beams and braces;
+            /// planes are walls and slabs. Other types appear in no draw or hit-test pass.
+            /// </summary>
+            internal bool IsTen
+            {
+                get
+                {
+                    return this.Type == EnumBuzaiType.基礎;
+                }
+            }
+
+            internal bool IsSen
+            {
+                get
+                {
+                    return this.Type == EnumBuzaiType.柱 || this.Type == EnumBuzaiType.梁 || this.Type == EnumBuzaiType.小梁 || this.Type == EnumBuzaiType.ブレース;
+                }
+            }
+
+            internal bool IsMen
+            {
+                get
+                {
+                    return this.Type == EnumBuzaiType.壁 || this.Type == EnumBuzaiType.スラブ;
+                }
+            }
+
+            internal sealed class ElementTransform
+            {
+                public double[,] Qmat;
+
+                public ModelViewer.ViewBounds selectBas;
+
+                internal Vector3 ToViewPoint(Vector3 c)
+                {
+                    return ModelViewer.TransformToScreen(c, this.Qmat, this.selectBas);
+                }
+            }
+        }
+
+        internal static string WindowTitle = StringTable.Fragment319();
+        internal static Icon AppIcon = AppConfig.AppIcon;
+        internal static readonly Color CornflowerColor = Color.CornflowerBlue;
+        internal static readonly Color MediumGrayColor = Color.FromArgb(128, 128, 128);
+        internal static readonly Color AlertRed = Color.Red;
+        internal static readonly Color OutlineColor = Color.Black;
+        internal static readonly Color CustomTintColor = ColorTranslator.FromWin32(3123935);
+        internal static readonly Color GrayColor = Color.Gray;
+        internal static readonly Color MarkerRed = Color.Red;
+        internal static readonly Color WoodColor = Color.BurlyWood;
+        internal static readonly Color BackgroundColor = Color.White;
+        internal static readonly Color TextColor = Color.Black;
+        internal static readonly Font LabelFont = new Font(StringTable.Fragment247(), 12f, GraphicsUnit.Pixel);
+        internal static readonly SolidBrush LabelBrush = new SolidBrush(Color.Black);
+        internal static readonly Pen FramePen = new Pen(Color.Black);
+        internal const string DashLabelSpaced = "- - - - - ";
+        internal const string DashLabelTrailing = " - - - - -";
+        internal const string XFrameLabel = "Xフレーム";
+        internal const string YFrameLabel = "Yフレーム";
+        internal const string LayerLabel = "層";
+        internal const string WholeModelLabel = "モデル全体";
+        internal const int SpacingA = 2;
+        internal const int SpacingB = 2;
+        internal static readonly Color GreenColor = Color.Green;
+        internal static readonly Color YellowColor = Color.Yellow;
+        internal static readonly Color BrownColor = Color.Brown;
+        internal static ModelViewer.Workspace2 Workspace;
+        internal static System.Collections.Generic.List<Element> Members;
+        internal static System.Collections.Generic.List<Element> SecondaryMembers;
+        internal static System.Collections.Generic.List<string> FrameXNames;
+        internal static System.Collections.Generic.List<string> FrameYNames;
+        internal static System.Collections.Generic.List<string> SourceNames;
+        internal const double PointHitRadius = 3.0;
+        internal const double SegmentHitRadius = 8.0;
+
+        /// <summary>
+        /// Moves the point (c, d) by distance i along the unit direction from (e, f) to (g, h).
+        /// Axis-aligned cases avoid the square root; if both deltas are zero the direction becomes
+        /// (0, -1).
+        /// </summary>
+        internal static void OffsetPointAlongSegment(double c, double d, double e, double f, double g, double h, double i, ref double j, ref double k)
+        {
+            double num = g - e;
+            double num2 = h - f;
+            double num5;
+            double num4;
+            double num3;
+            if (num == 0.0)
+            {
+                if (num2 > 0.0)
+                {
+                    num3 = 0.0;
+                    num4 = 1.0;
+                }
+                else
+                {
+                    num3 = 0.0;
+                    num4 = -1.0;
+                }
+            }
+            else if (num2 == 0.0)
+            {
+                if (num > 0.0)
+                {
+                    num3 = 1.0;
+                    num4 = 0.0;
+                }
+                else
+                {
+                    num3 = -1.0;
+                    num4 = 0.0;
+                }
+            }
+            else
+            {
+                num5 = Math.Sqrt(num * num + num2 * num2);
+
+                num3 = num / num5;
+                num4 = num2 / num5;
+            }
+            j = c + i * num3;
+            k = d + i * num4;
+        }
+        /// <summary>
+        /// Inverts a rigid transform by transposing the 3x3 rotation and rotating the negated
+        /// translation back. This is only correct for orthonormal rotations such as those from
+        /// BuildViewMatrix.
+        /// </summary>
+        internal static double[,] InvertTransform(double[,] c)
+        {
+            double[,] array = new double[5, 5];
+            array[1, 1] = c[1, 1];
+            array[1, 2] = c[2, 1];
+            array[1, 3] = c[3, 1];
+            array[2, 1] = c[1, 2];
+            array[2, 2] = c[2, 2];
+            array[2, 3] = c[3, 2];
+            array[3, 1] = c[1, 3];
+            array[3, 2] = c[2, 3];
+            array[3, 3] = c[3, 3];
+            array[1, 4] = -(c[1, 4] * array[1, 1] + c[2, 4] * array[1, 2] + c[3, 4] * array[1, 3]);
+            array[2, 4] = -(c[1, 4] * array[2, 1] + c[2, 4] * array[2, 2] + c[3, 4] * array[2, 3]);
+            array[3, 4] = -(c[1, 4] * array[3, 1] + c[2, 4] * array[3, 2] + c[3, 4] * array[3, 3]);
+            return array;
+        }
+        /// <summary>
+        /// Builds a 1-based 4x4 rigid view transform (index 0 unused). Row 3 is the first vector
+        /// crossed with the second, row 2 is row 3 crossed with the first, and row 1 is row 2
+        /// crossed with row 3. Each row is then normalised, so it fails with NaN if the inputs are
+        /// parallel or zero. The translation sends the point (i, j, k) to the origin.
+        /// </summary>
+        internal static double[,] BuildViewMatrix(double c, double d, double e, double f, double g, double h, double i, double j, double k)
+        {
+            double num = Convert.ToDouble(c);
+            double num2 = Convert.ToDouble(d);
+            double num3 = Convert.ToDouble(e);
+            double num4 = Convert.ToDouble(f);
+            double num5 = Convert.ToDouble(g);
+            double num6 = Convert.ToDouble(h);
+            double[,] array = new double[5, 5];
+            array[3, 1] = num2 * num6 - num3 * num5;
+            array[3, 2] = num3 * num4 - num * num6;
+            array[3, 3] = num * num5 - num2 * num4;
+            array[2, 1] = array[3, 2] * num3 - array[3, 3] * num2;
+            array[2, 2] = array[3, 3] * num - array[3, 1] * num3;
+            array[2, 3] = array[3, 1] * num2 - array[3, 2] * num;
+            array[1, 1] = array[2, 2] * array[3, 3] - array[2, 3] * array[3, 2];
+            array[1, 2] = array[2, 3] * array[3, 1] - array[2, 1] * array[3, 3];
+            array[1, 3] = array[2, 1] * array[3, 2] - array[2, 2] * array[3, 1];
+            int num7 = 3;
+            for (int num8 = 1; num8 <= num7; num8++)
+            {
+                // Divides by the row length; a zero length (parallel inputs) gives NaN and nothing
+                // visible is drawn.
+                double num9 = Math.Sqrt(array[num8, 1] * array[num8, 1] + array[num8, 2] * array[num8, 2] + array[num8, 3] * array[num8, 3]);
+                array[num8, 1] /= num9;
+                array[num8, 2] /= num9;
+                array[num8, 3] /= num9;
+            }
+            array[1, 4] = -(i * array[1, 1] + j * array[1, 2] + k * array[1, 3]);
+            array[2, 4] = -(i * array[2, 1] + j * array[2, 2] + k * array[2, 3]);
+            array[3, 4] = -(i * array[3, 1] + j * array[3, 2] + k * array[3, 3]);
+            return array;
+        }
+        internal static Vector3 TransformPoint(Vector3 c, double[,] d)
+        {
+            return new Vector3(c.X * d[1, 1] + c.Y * d[1, 2] + c.Z * d[1, 3] + d[1, 4], c.X * d[2, 1] + c.Y * d[2, 2] + c.Z * d[2, 3] + d[2, 4], c.X * d[3, 1] + c.Y * d[3, 2] + c.Z * d[3, 3] + d[3, 4]);
+        }
+        internal static Vector3 TransformToScreen(Vector3 c, double[,] d, ModelViewer.ViewBounds e)
+        {
+            Vector3 xyz = ModelViewer.TransformPoint(c, d);
+            return new Vector3(ModelViewer.ToScreenX(xyz.X, e), ModelViewer.ToScreenY(xyz.Y, e), 0.0);
+        }
+        /// <summary>
+        /// Screen Y grows downward, so Y maps from MaxY while X maps from MinX; ToWorldX and
+        /// ToWorldY are the exact inverses.
+        /// </summary>
+        internal static double ToScreenX(double c, ModelViewer.ViewBounds d)
+        {
+            return (c - d.MinX) / d.Scale;
+        }
+        internal static double ToScreenY(double c, ModelViewer.ViewBounds d)
+        {
+            return (d.MaxY - c) / d.Scale;
+        }
+        internal static Vector3 ToScreenPoint(Vector3 c, ModelViewer.ViewBounds d)
+        {
+            return new Vector3(ModelViewer.ToScreenX(c.X, d), ModelViewer.ToScreenY(c.Y, d), 0.0);
+        }
+        internal static double ToWorldX(double c, ModelViewer.ViewBounds d)
+        {
+            return d.MinX + c * d.Scale;
+        }
+        internal static double ToWorldY(double c, ModelViewer.ViewBounds d)
+        {
+            return d.MaxY - c * d.Scale;
+        }
+        /// <summary>
+        /// Winding test: sums the sign of the cross product of each edge with the vector to the
+        /// point. The point counts as inside only when every edge has the same non-zero sign, so it
+        /// works only for convex polygons, and a point on an edge line counts as outside.
+        /// </summary>
+        internal static bool IsPointInPolygon(Vector3[] c, double d, double e)
+        {
+            bool result = false;
+            int num = 0;
+            int num2 = c.Length;
+            Vector3 xyz = new Vector3(d, e, 0.0);
+            int num3 = num2 - 1;
+            for (int i = 0; i <= num3; i++)
+            {
+                Vector3 zyx = new Vector3(0.0, 0.0, 0.0);
+                Vector3 zyx2 = new Vector3(0.0, 0.0, 0.0);
+                if (i == num2 - 1)
+                {
+                    zyx = c[0] - c[i];
+                    zyx2 = xyz - c[0];
+                }
+                else
+                {
+                    zyx = c[i + 1] - c[i];
+                    zyx2 = xyz - c[i + 1];
+                }
+                double num4 = zyx.X * zyx2.Y - zyx.Y * zyx2.X;
+                int num5;
+                if (num4 == 0.0)
+                {
+                    num5 = 0;
+                }
+                else
+                {
+                    num5 = ((Math.Sign(num4) > 0) ? 1 : -1);
+                }
+                num += num5;
+            }
+            // A point counts as inside only when all num2 signs agree; for example, a square gives
+            // ±4.
+            if (num2 == Math.Abs(num))
+            {
+                result = true;
+            }
+            return result;
+        }
+        /// <summary>
+        /// Returns the centre of the axis-aligned 3D box around the members that pass the view
+        /// filter. Max and Min throw on an empty list, so the filter must match at least one
+        /// member; RenderView swallows that exception.
+        /// </summary>
+        internal static Vector3 GetCenterOfElements(System.Collections.Generic.List<ModelViewer.Element> c, ModelViewer.DrawEnum d, string e)
+        {
+            ModelViewer.ElementFilter filter = new ModelViewer.ElementFilter();
+            filter.SelFrmXYZ = d;
+            filter.Name2 = e;
+            List<ModelViewer.Element> list = (from v in c
+                                              where filter.MatchesFilter(v)
+                                              select v).ToList<ModelViewer.Element>();
+            double num = list.Max((ModelViewer.Element v) => Accessors.Instance.GetMaxXOfElement(v));
+
+            double num2 = list.Max((ModelViewer.Element v) => Accessors.Instance.GetMaxYOfElement(v));
+
+            double num3 = list.Max((ModelViewer.Element v) => Accessors.Instance.GetMaxZOfElement(v));
+
+            Vector3 xyz = new Vector3(num, num2, num3);
+            double num4 = list.Min((ModelViewer.Element v) => Accessors.Instance.GetMinXOfElement(v));
+
+            double num5 = list.Min((ModelViewer.Element v) => Accessors.Instance.GetMinYOfElement(v));
+
+            double num6 = list.Min((ModelViewer.Element v) => Accessors.Instance.GetMinZOfElement(v));
+
+            Vector3 right = new Vector3(num4, num5, num6);
+            return (xyz + right) / 2.0;
+        }
+        internal static bool MatchesViewFilter(ModelViewer.Element c, ModelViewer.DrawEnum d, string e)
+        {
+            switch (d)
+            {
+                case ModelViewer.DrawEnum.全体:
+                    return true;
+                case ModelViewer.DrawEnum.Z:
+                    return c.FloorName2 == e;
+                case ModelViewer.DrawEnum.X:
+                    return c.FramesX.Contains(e);
+                case ModelViewer.DrawEnum.Y:
+                    return c.FramesY.Contains(e);
+                default:
+                    return true;
+            }
+        }
+
+
+        /// <summary>
+        /// The output d is the min and e the max corner of the view-space XY box over every member,
+        /// checked or not, padded by 5000 model units each side. Z is padded too but plays no part
+        /// afterwards.
+        /// </summary>
+        internal static void ComputeBounds(System.Collections.Generic.List<ModelViewer.Element> c, out Vector3 d, out Vector3 e, double[,] f)
+        {
+            ModelViewer.PointTransform transform = new ModelViewer.PointTransform();
+            transform.Qmat = f;
+            List<Vector3> list = new List<Vector3>();
+            foreach (ModelViewer.Element ctrl in c)
+            {
+                // This rebuilds the list for each member, so the cost is quadratic in the point
+                // count.
+                list = list.Concat((from k in ctrl.Points
+                                    select transform.TransformPoint(k)).ToList<Vector3>()).ToList<Vector3>();
+            }
+
+            double max = list.Max((Vector3 k) => Accessors.Instance.GetXCoordinate(k));
+            double max2 = list.Max((Vector3 k) => Accessors.Instance.GetYCoordinate(k));
+            e = new Vector3(max, max2, 0.0);
+            double min = list.Min((Vector3 k) => Accessors.Instance.GetXPosition(k));
+            double min2 = list.Min((Vector3 k) => Accessors.Instance.GetYPosition(k));
+            d = new Vector3(min, min2, 0.0);
+            e += new Vector3(5000.0, 5000.0, 5000.0);
+            d -= new Vector3(5000.0, 5000.0, 5000.0);
+        }
+        internal static void ComputeViewMatrices(double c, int d, out double[,] e, out double[,] f, System.Collections.Generic.List<ModelViewer.Element> g, ModelViewer.DrawEnum h, string i)
+        {
+            Vector3 xyz = ModelViewer.GetCenterOfElements(g, h, i);
+            Vector3 xyz2 = new Vector3(0.0, 0.0, 0.0);
+            // Atan(1) is pi/4, so Atan(1)/45*c converts degrees to radians. The branch compares
+            // |tan(c)| with pi/4 (about 0.785), not with 1, so the switch between the two
+            // parametrisations happens near 38 degrees rather than 45; both branches still give a
+            // direction in the same line as the requested angle.
+            if (Math.Abs(Math.Tan(Math.Atan(1.0) / 45.0 * c)) <= Math.Atan(1.0))
+            {
+                int num = 100;
+                // The horizontal eye direction is built with a fixed X of 100 and Y = 100*tan(c);
+                // e.g. c = 30 gives (100, 57.7, 0).
+                double num2 = (double)num * Math.Tan(c * Math.Atan(1.0) / 45.0);
+                xyz2 = new Vector3((double)num, num2, 0.0);
+                // Tan repeats every 180 degrees, so the vector is flipped for angles between 90
+                // and 270 to face the right half-plane. The single & evaluates both comparisons,
+                // which is harmless here.
+                if (90.0 < c % 360.0 & c % 360.0 < 270.0)
+                {
+                    xyz2 = -xyz2;
+                }
+            }
+            else
+            {
+                int num3 = 100;
+                // Near 90 and 270 degrees tan grows without bound, so this branch fixes Y at 100
+                // and divides by tan instead; e.g. c = 90 gives X about 0 and Y = 100.
+                xyz2 = new Vector3((double)num3 / Math.Tan(c * Math.Atan(1.0) / 45.0), (double)num3, 0.0);
+                if (180.0 < c % 360.0)
+                {
+                    xyz2 = -xyz2;
+                }
+            }
+            // Elevation is folded into -90..90: 100 becomes 80 and -100 becomes -80, so going over
+            // the top mirrors the tilt instead of wrapping.
+            int num4 = d;
+            if (num4 < -90)
+            {
+                num4 = -(90 + (num4 + 90));
+            }
+            if (num4 > 90)
+            {
+                num4 = 90 - (num4 - 90);
+            }
+            Vector3 xyz3 = new Vector3(0.0, 0.0, 0.0);
+            // The branches test the unfolded d, while the tilt itself uses the folded num4.
+            if (Math.Abs(d) <= 45)
+            {
+                // Up to 45 degrees the eye is raised by horizontal length times tan(elevation) and
+                // world Z is kept as the up hint; e.g. 30 degrees over a horizontal length of
+                // 115.5 gives Z of about 66.7.
+                xyz2.Z = Math.Sqrt(xyz2.X * xyz2.X + xyz2.Y * xyz2.Y) * Math.Tan((double)num4 * Math.Atan(1.0) / 45.0);
+                xyz3 = new Vector3(0.0, 0.0, 1000.0);
+            }
+            else if (Math.Abs(d) > 45 & Math.Abs(d) <= 90)
+            {
+                // Above 45 degrees world Z would come close to the view direction, so the up hint
+                // becomes the horizontal direction (reversed when looking down) and the eye's
+                // horizontal part is rebuilt from a fixed Z of ±100 to keep the cross products
+                // well conditioned.
+                if (num4 > 0)
+                {
+                    xyz2.Z = 100.0;
+                    xyz3 = new Vector3(-xyz2.X, -xyz2.Y, 0.0);
+                }
+                else
+                {
+                    xyz2.Z = -100.0;
+                    xyz3 = new Vector3(xyz2.X, xyz2.Y, 0.0);
+                }
+                // The horizontal length is Z*tan(90 - |elevation|); e.g. elevation 60 and Z 100
+                // gives about 57.7, and at exactly 90 it is about 0, leaving the eye straight up.
+                double num5 = xyz2.Z * Math.Tan((90.0 - Math.Abs((double)num4)) * Math.Atan(1.0) / 45.0);
+                double num6 = 0.0;
+                double num7 = 0.0;
+                ModelViewer.OffsetPointAlongSegment(0.0, 0.0, 0.0, 0.0, xyz3.X, xyz3.Y, -num5, ref num6, ref num7);
+                xyz2 = new Vector3(num6, num7, xyz2.Z);
+            }
+            else if (Math.Abs(d) > 90)
+            {
+                if (num4 > 0)
+                {
+                    xyz2.Z = 100.0;
+                    xyz3 = new Vector3(-xyz2.X, -xyz2.Y, 0.0);
+                }
+                else
+                {
+                    xyz2.Z = -100.0;
+                    xyz3 = new Vector3(xyz2.X, xyz2.Y, 0.0);
+                }
+                double num8 = xyz2.Z * Math.Tan((90.0 - Math.Abs((double)num4)) * Math.Atan(1.0) / 45.0);
+                double num9 = 0.0;
+                double num10 = 0.0;
+                ModelViewer.OffsetPointAlongSegment(0.0, 0.0, 0.0, 0.0, xyz3.X, xyz3.Y, num8, ref num9, ref num10);
+                xyz2 = new Vector3(num9, num10, xyz2.Z);
+            }
+            // The two cross products re-orthogonalise: xyz4 is the screen X axis, and xyz3 becomes
+            // a true up vector at right angles to the eye direction xyz2.
+            Vector3 xyz4 = xyz3.Cross(xyz2);
+            xyz3 = xyz2.Cross(xyz4);
+            // Rows of the matrix are X axis, up, and view direction; the model centre becomes the
+            // origin of view space.
+            e = ModelViewer.BuildViewMatrix(xyz4.X, xyz4.Y, xyz4.Z, xyz3.X, xyz3.Y, xyz3.Z, xyz.X, xyz.Y, xyz.Z);
+            f = ModelViewer.InvertTransform(e);
+        }
+        /// <summary>
+        /// Fits the model box into the picture box when k is set. Scale is model units per pixel,
+        /// taken from the tighter axis with 20% margin and then 10% more. Example: a span of 10000
+        /// x 5000 over 1000 x 500 px gives max(12, 12) = 12, then 13.2 units per pixel.
+        /// </summary>
+        internal static void FitBoundsToView(Vector3 c, Vector3 d, ref double e, ref double f, ref double g, ref double h, int i, int j, bool k, ref ModelViewer.ViewBounds l)
+        {
+            if (!k)
+            {
+                return;
+            }
+            e = (d.X + c.X) / 2.0;
+            f = (d.Y + c.Y) / 2.0;
+
+            double num = c.X - d.X;
+            double num2 = c.Y - d.Y;
+            num *= 1.2;
+            num2 *= 1.2;
+            // A degenerate box (a single point or a line) would give a zero scale and divide by
+            // zero in ToScreenX, so a missing span is copied from the other axis or set to 100.
+            if (num == 0.0 & num2 == 0.0)
+            {
+                num = 100.0;
+                num2 = 100.0;
+            }
+            else if (num == 0.0)
+            {
+                num = num2;
+            }
+            else if (num2 == 0.0)
+            {
+                num2 = num;
+            }
+            g = num / (double)i;
+            h = num2 / (double)j;
+            l.Scale = Math.Max(g, h);
+            l.Scale += l.Scale / 10.0;
+            g = l.Scale * (double)i;
+            h = l.Scale * (double)j;
+            l.MinX = e - g / 2.0;
+            l.MaxX = e + g / 2.0;
+            l.MinY = f - h / 2.0;
+            l.MaxY = f + h / 2.0;
+        }
+        /// <summary>
+        /// Planes are drawn first, then lines, then points, so the translucent fills never cover
+        /// the line and point members.
+        /// </summary>
+        internal static void DrawElements(Graphics c, ModelViewer.ViewState d, double[,] e, ModelViewer.ViewBounds f, System.Collections.Generic.List<ModelViewer.Element> g)
+        {
+            foreach (ModelViewer.Element ctrl in from v in g
+                                                 where ModelViewer.Accessors.Instance.IsPlaneElement(v)
+                                                 select v)
+            {
+                ModelViewer.DrawPolygonElement(ctrl, c, f, d.ViewAxis, d.SelectedName, e);
+            }
+
+            foreach (ModelViewer.Element ctrl2 in from v in g
+                                                  where ModelViewer.Accessors.Instance.IsLineElement(v)
+                                                  select v)
+            {
+                ModelViewer.DrawLineMember(ctrl2, c, f, d.ViewAxis, d.SelectedName, e);
+            }
+            foreach (ModelViewer.Element ctrl3 in from v in g
+                                                  where ModelViewer.Accessors.Instance.IsPointElement(v)
+                                                  select v)
+            {
+                ModelViewer.DrawPointElement(ctrl3, c, f, d.ViewAxis, d.SelectedName, e);
+            }
+        }
+        /// <summary>
+        /// Draws only the first two screen points, so a line member needs at least two points or
+        /// indexing throws.
+        /// </summary>
+        internal static void DrawLineMember(ModelViewer.Element c, Graphics d, ModelViewer.ViewBounds e, ModelViewer.DrawEnum f, string g, double[,] h)
+        {
+            if (!ModelViewer.IsVisibleInView(c, f, g))
+            {
+                return;
+            }
+            // The constructor width of 2 is overwritten by the Width = 1 initialiser; the base is
+            // 1, plus 1 when ConnectionState is set and plus 2 when highlighted.
+            Pen pen = new Pen(c.IsHighlighted ? Color.Red : c.Color, 2f)
+            {
+                DashStyle = DashStyle.Solid,
+                Width = 1f
+            };
+            if (c.ConnectionState != EnumState.no)
+            {
+                pen.Width += 1f;
+            }
+            if (c.IsHighlighted)
+            {
+                pen.Width += 2f;
+            }
+            System.Collections.Generic.List<PointF> list = (from p in c.GetScreenPoints(h, e)
+                                                            select ModelViewer.Accessors.Instance.ToPointFOne(p)).ToList<PointF>();
+            checked
+            {
+                d.DrawLine(pen, list[0], list[1]);
+            }
+        }
+        internal static void DrawPolygonElement(ModelViewer.Element c, Graphics d, ModelViewer.ViewBounds e, ModelViewer.DrawEnum f, string g, double[,] h)
+        {
+            if (!ModelViewer.IsVisibleInView(c, f, g))
+            {
+                return;
+            }
+            // Alpha 51 is about 20% opacity; the outline reuses the fill colour darkened to 75%.
+            SolidBrush solidBrush = new SolidBrush(Color.FromArgb(51, c.Color));
+            PointF[] array = (from v in c.GetScreenPoints(h, e)
+                              select ModelViewer.Accessors.Instance.ToPointFTwo(v)).ToArray<PointF>();
+            d.FillPolygon(solidBrush, array, FillMode.Alternate);
+            double num = 0.75;
+            Color color = Color.FromArgb((int)solidBrush.Color.A, (int)((double)solidBrush.Color.R * num), (int)((double)solidBrush.Color.G * num), (int)((double)solidBrush.Color.B * num));
+            Pen pen = c.IsHighlighted ? new Pen(Color.Red, 10f) : new Pen(color, 1f);
+            int num2 = array.Count<PointF>() - 1;
+            for (int i = 0; i <= num2; i++)
+            {
+                PointF p = array[i];
+                PointF p2;
+                if (i < array.Count<PointF>() - 1)
+                {
+                    p2 = array[i + 1];
+                }
+                else
+                {
+                    p2 = array[0];
+                }
+                d.DrawLine(pen, p, p2);
+            }
+        }
+        internal static void DrawPointElement(ModelViewer.Element c, Graphics d, ModelViewer.ViewBounds e, ModelViewer.DrawEnum f, string g, double[,] h)
+        {
+            if (!ModelViewer.IsVisibleInView(c, f, g))
+            {
+                return;
+            }
+            SolidBrush solidBrush = new SolidBrush(c.IsHighlighted ? Color.Red : c.Color);
+            PointF p = (from v in c.GetScreenPoints(h, e)
+                        select ModelViewer.Accessors.Instance.ToPointFThree(v)).First<PointF>();
+            // The dot is 8 px, or 16 px when highlighted, centred on the first point.
+            int num = c.IsHighlighted ? 16 : 8;
+            d.FillEllipse(solidBrush, (int)(p.X - num / 2), (int)(p.Y - num / 2), num, num);
+        }
+
+        /// <summary>
+        /// Hit priority is points first, then lines, then planes. The first two pick the closest
+        /// candidate within their radius (3 px and 8 px), while planes return the first containing
+        /// polygon in list order. Only checked members in the current filter are eligible.
+        /// </summary>
+        internal static bool HitTestElement(Vector3 c, System.Collections.Generic.List<ModelViewer.Element> d, out ModelViewer.Element e, ModelViewer.DrawEnum f, string g, double[,] h, ModelViewer.ViewBounds i)
+        {
+            ModelViewer.SelectionFilters filters = new ModelViewer.SelectionFilters();
+            filters.SelFrmXYZ = f;
+            filters.Name2 = g;
+            e = null;
+            List<ModelViewer.Element> list = (from v in d
+                                              where filters.IsPointInSelection(v)
+                                              select v).ToList<ModelViewer.Element>();
+            double num = double.MaxValue;
+            foreach (ModelViewer.Element ctrl in list)
+            {
+                double num2;
+                if (ModelViewer.IsNearPoint(ctrl.GetScreenPoints(h, i)[0], c, out num2) && num2 < num)
+                {
+                    num = num2;
+                    e = ctrl;
+                }
+            }
+            bool result;
+            if (e != null)
+            {
+                result = true;
+            }
+            else
+            {
+                List<ModelViewer.Element> list2 = (from v in d
+                                                   where filters.IsLineInSelection(v)
+                                                   select v).ToList<ModelViewer.Element>();
+                num = double.MaxValue;
+                foreach (ModelViewer.Element ctrl2 in list2)
+                {
+                    List<Vector3> list3 = ctrl2.GetScreenPoints(h, i);
+                    double num3;
+                    if (ModelViewer.IsNearSegment(list3[0], list3[1], c, out num3) && num3 < num)
+                    {
+                        num = num3;
+                        e = ctrl2;
+                    }
+                }
+                if (e != null)
+                {
+                    result = true;
+                }
+                else
+                {
+                    foreach (ModelViewer.Element ctrl3 in (from v in d
+                                                           where filters.IsPlaneInSelection(v)
+                                                           select v).ToList<ModelViewer.Element>())
+                    {
+                        if (ModelViewer.IsInsidePolygon(ctrl3.GetScreenPoints(h, i).ToArray(), c))
+                        {
+                            e = ctrl3;
+                            return true;
+                        }
+                    }
+                    result = false;
+                }
+            }
+            return result;
+        }
+        private static bool IsNearPoint(Vector3 c, Vector3 d, out double e)
+        {
+            e = (c - d).Length();
+            return e < 3.0;
+        }
+        private static bool IsNearSegment(Vector3 c, Vector3 d, Vector3 e, out double f)
+        {
+            Vector3 xyz;
+            double num;
+            // The trailing false is passed through to TryProjectOnLine. The hit also requires the
+            // projection distance f to be under 8 px.
+            return Vector3.TryProjectOnLine(e, c, d, out f, out xyz, out num, false) && f < 8.0;
+        }
+        private static bool IsInsidePolygon(Vector3[] c, Vector3 d)
+        {
+            return ModelViewer.IsPointInPolygon(c, d.X, d.Y);
+        }
+        /// <summary>
+        /// Draws the orientation glyph near the lower-left of the view: a grey square on the XY
+        /// plane and three labelled arrows. Sizes scale with picture width g (square = g/60 px,
+        /// arrows = g/30 px, arrowheads = g/200 px). The anchor point is 40 px in from MinX and
+        /// MinY, pulled back into model space with the inverse matrix f.
+        /// </summary>
+        internal static void DrawOrientationAxes(Graphics c, ModelViewer.ViewBounds d, double[,] e, double[,] f, int g)
+        {
+            double num = 0.0;
+            double num2 = 0.0;
+            double num3 = 0.0;
+            Color black = Color.Black;
+            Color lightSlateGray = Color.LightSlateGray;
+            Pen pen = new Pen(black, 1f);
+            Font font = new Font(StringTable.Fragment247(), 10f, GraphicsUnit.Pixel);
+            SolidBrush solidBrush = new SolidBrush(black);
+            int num4 = g / 60;
+            int num5 = g / 200;
+            Vector3 xyz = ModelViewer.TransformPoint(new Vector3(d.MinX + 40.0 * d.Scale, d.MinY + 40.0 * d.Scale, 0.0), f);
+            double ho = xyz.X;
+            double hp = xyz.Y;
+            double hq = xyz.Z;
+            Point[] array = new Point[4];
+            Vector3 xyz2 = xyz;
+            Vector3 xyz3 = xyz2 + d.Scale * (double)num4 * new Vector3(1.0, 0.0, 0.0);
+            Vector3 right = ModelViewer.TransformPoint(xyz2, e);
+            double num6 = ModelViewer.ToScreenX(right.X, d);
+            double num7 = ModelViewer.ToScreenY(right.Y, d);
+            Vector3 right2 = ModelViewer.TransformPoint(xyz3, e);
+            double num8 = ModelViewer.ToScreenX(right2.X, d);
+            double num9 = ModelViewer.ToScreenY(right2.Y, d);
+            array[0].X = (int)num6;
+            array[0].Y = (int)num7;
+            array[1].X = (int)num8;
+            array[1].Y = (int)num9;
+            double num10 = ho + d.Scale * (double)num4;
+            double num11 = hp + d.Scale * (double)num4;
+            double num12 = hq;
+            num = ho;
+            num2 = hp + d.Scale * (double)num4;
+            num3 = hq;
+            Vector3 right3 = ModelViewer.TransformPoint(new Vector3(num10, num11, num12), e);
+            double num13 = ModelViewer.ToScreenX(right3.X, d);
+            double num14 = ModelViewer.ToScreenY(right3.Y, d);
+            Vector3 right4 = ModelViewer.TransformPoint(new Vector3(num, num2, num3), e);
+            double num15 = ModelViewer.ToScreenX(right4.X, d);
+            double num16 = ModelViewer.ToScreenY(right4.Y, d);
+            array[2].X = (int)num13;
+            array[2].Y = (int)num14;
+            array[3].X = (int)num15;
+            array[3].Y = (int)num16;
+            SolidBrush brush = new SolidBrush(lightSlateGray);
+            c.FillPolygon(brush, array, FillMode.Alternate);
+            num4 = g / 30;
+            xyz2 = new Vector3(ho + d.Scale * (double)num4, hp, hq);
+            xyz3 = new Vector3(ho, hp, hq);
+            Vector3 xyz4 = ModelViewer.TransformToScreen(xyz2, e, d);
+            Vector3 xyz5 = ModelViewer.TransformToScreen(xyz3, e, d);
+            Vector3 right6;
+            // An axis seen end-on collapses to a point, so its arrow and label are skipped.
+            if ((xyz5 - xyz4).Length() > 0.01)
+            {
+                c.DrawLine(pen, xyz4.ToPointF(), xyz5.ToPointF());
+                c.DrawString(StringTable.Ш(), font, solidBrush, xyz4.ToPointF());
+                right6 = ModelViewer.TransformToScreen(xyz2 + new Vector3(-d.Scale * (double)num5, -d.Scale * (double)num5, 0.0), e, d);
+                c.DrawLine(pen, xyz4.ToPointF(), right6.ToPointF());
+                right6 = ModelViewer.TransformToScreen(xyz2 + new Vector3(-d.Scale * (double)num5, d.Scale * (double)num5, 0.0), e, d);
+                c.DrawLine(pen, xyz4.ToPointF(), right6.ToPointF());
+            }
+            xyz2 = new Vector3(ho, hp + d.Scale * (double)num4, hq);
+            xyz3 = new Vector3(ho, hp, hq);
+            xyz4 = ModelViewer.TransformToScreen(xyz2, e, d);
+            xyz5 = ModelViewer.TransformToScreen(xyz3, e, d);
+            if ((xyz5 - xyz4).Length() > 0.01)
+            {
+                c.DrawLine(pen, xyz4.ToPointF(), xyz5.ToPointF());
+                c.DrawString(StringTable.Ч(), font, solidBrush, xyz4.ToPointF());
+                right6 = ModelViewer.TransformToScreen(xyz2 + new Vector3(-d.Scale * (double)num5, -d.Scale * (double)num5, 0.0), e, d);
+                c.DrawLine(pen, xyz4.ToPointF(), right6.ToPointF());
+                right6 = ModelViewer.TransformToScreen(xyz2 + new Vector3(d.Scale * (double)num5, -d.Scale * (double)num5, 0.0), e, d);
+                c.DrawLine(pen, xyz4.ToPointF(), right6.ToPointF());
+            }
+            xyz3 = new Vector3(ho, hp, hq);
+            xyz2 = xyz3 + new Vector3(0.0, 0.0, d.Scale * (double)num4);
+            xyz4 = ModelViewer.TransformToScreen(xyz2, e, d);
+            xyz5 = ModelViewer.TransformToScreen(xyz3, e, d);
+            if ((xyz5 - xyz4).Length() > 0.01)
+            {
+                c.DrawLine(pen, xyz4.ToPointF(), xyz5.ToPointF());
+                c.DrawString(StringTable.Fragment330(), font, solidBrush, xyz4.ToPointF());
+                right6 = ModelViewer.TransformToScreen(xyz2 + new Vector3(-d.Scale * (double)num5, 0.0, -d.Scale * (double)num5), e, d);
+                c.DrawLine(pen, xyz4.ToPointF(), right6.ToPointF());
+                right6 = ModelViewer.TransformToScreen(xyz2 + new Vector3(d.Scale * (double)num5, 0.0, -d.Scale * (double)num5), e, d);
+                c.DrawLine(pen, xyz4.ToPointF(), right6.ToPointF());
+            }
+        }
+        internal static void DrawViewLabel(Graphics c, ModelViewer.DrawEnum d, string e, EnumDrawType f)
+        {
+            string text = "";
+            switch (d)
+            {
+                case ModelViewer.DrawEnum.全体:
+                    text = StringTable.Fragment324();
+                    break;
+                case ModelViewer.DrawEnum.X:
+                    // X and Y frames share the same prefix and suffix; only the tree tells them
+                    // apart.
+                    text = StringTable.Fragment325() + e + StringTable.Fragment326();
+                    break;
+                case ModelViewer.DrawEnum.Y:
+                    text = StringTable.Fragment325() + e + StringTable.Fragment326();
+                    break;
+                case ModelViewer.DrawEnum.Z:
+                    text = StringTable.Fragment327() + e + StringTable.Fragment328();
+                    break;
+            }
+            text += StringTable.Fragment329();
+            text += ExtEnumText.ToText(f);
+            c.DrawString(text, ModelViewer.LabelFont, ModelViewer.LabelBrush, new PointF(30f, 20f));
+        }
+
+        /// <summary>
+        /// CenterX and CenterY are in pixels here, while the wheel and pan handlers store model
+        /// coordinates in them.
+        /// </summary>
+        internal static void OnPictureResize(object c, EventArgs d, PictureBox e, ModelViewer.ViewState f)
+        {
+            f.CenterX = e.ClientSize.Width / 2;
+            f.CenterY = e.ClientSize.Height / 2;
+            f.NeedsRedraw = true;
+            e.Invalidate();
+        }
+
+
+        /// <summary>
+        /// Resets the angles and redraws once with a fresh fit, then grows Scale by 1% and repaints
+        /// without refitting. A larger scale means more model units per pixel, so the picture
+        /// shrinks.
+        /// </summary>
+        internal static void OnZoomIn(object c, EventArgs d, PictureBox e, ModelViewer.ViewState f, ref ModelViewer.ViewBounds g)
+        {
+            ModelViewer.ResetViewAngles(f.ViewAxis, ref f.RotationDegrees, out f.ElevationDegrees, out f.NeedsRedraw, out f.CenterX, out f.CenterY, e);
+            e.Refresh();
+            g.Scale += g.Scale / 100.0;
+            f.NeedsRedraw = false;
+            e.Refresh();
+        }
+
+        /// <summary>
+        /// A left click without Ctrl selects a member (Ctrl with the left button is rotation). k
+        /// chooses between list i and list j. The member index is found by geometry, so the first
+        /// geometrically equal member is used. l decides whether to jump to the summary row,
+        /// matched by code and floor, or to the detail change row, which must be visible.
+        /// </summary>
+        internal static void OnMouseClickSelect(object c, MouseEventArgs d, PictureBox e, PictureBox f, ModelViewer.ViewState g, ModelViewer.ViewBounds h, System.Collections.Generic.List<ModelViewer.Element> i, System.Collections.Generic.List<ModelViewer.Element> j, bool k, bool l, FrmDiffConfirm m)
+        {
+            ModelViewer.ClickContext context = new ModelViewer.ClickContext();
+            context.clickSirFlg = k;
+            if (d.Button != MouseButtons.Left || Control.ModifierKeys == Keys.Control)
+            {
+                return;
+            }
+            Vector3 ctrl = new Vector3((double)d.X, (double)d.Y, 0.0);
+            System.Collections.Generic.List<ModelViewer.Element> list = context.clickSirFlg ? i : j;
+            if (ModelViewer.HitTestElement(ctrl, list, out context.ClickedElement, g.ViewAxis, g.SelectedName, g.ViewMatrix, h))
+            {
+                context.ClickPtIndex = list.FindIndex(context.MatchesClickedElement);
+                if (l)
+                {
+                    int richRow_Pre = DiffRecords.BuzaiRecords.FindIndex(context.MatchesSelectedPoint);
+                    if (richRow_Pre != -1)
+                    {
+                        SpreadHelpers.fv(richRow_Pre, m.summarySheet, m.headerSheet);
+                        m.headerSpread.ActiveSheet.SetActiveCell(richRow_Pre, 0);
+                    }
+                }
+                else
+                {
+                    int richRow_Fin = DiffRecords.ChangeRecords.FindIndex(context.MatchesSelectedRow);
+                    if (richRow_Fin > -1 && m.detailSheet.Rows[richRow_Fin].Visible)
+                    {
+                        SpreadHelpers.fw(richRow_Fin, m.summarySheet, m.detailSheet);
+                        m.detailSheet.SetActiveCell(richRow_Fin, 0);
+                    }
+                }
+                e.Refresh();
+                f.Refresh();
+            }
+        }
+        /// <summary>
+        /// The wheel changes Scale by 10% about the bounds centre, then shifts the window by the
+        /// cursor's pixel offset times the old scale / 10, so the zoom leans toward the cursor.
+        /// Scrolling down enlarges Scale, which zooms out.
+        /// </summary>
+        internal static void OnMouseWheelZoom(object c, MouseEventArgs d, ModelViewer.ViewState e, ModelViewer.DragState f, PictureBox g, ref ModelViewer.ViewBounds h)
+        {
+            double acx = h.Scale;
+            // num and num2 are the pixel position of CenterX/CenterY, which holds the model-space
+            // centre after a previous zoom or pan.
+            double num = (e.CenterX - h.MinX) / h.Scale;
+            double num2 = -(e.CenterY - h.MaxY) / h.Scale;
+            double num3 = f.CursorX - num;
+            double num4 = f.CursorY - num2;
+
+            if (d.Delta < 0)
+            {
+                h.Scale += h.Scale / 10.0;
+            }
+            else if (d.Delta >= 0)
+            {
+                h.Scale -= h.Scale / 10.0;
+            }
+            e.ViewWidth = h.Scale * (double)g.ClientSize.Width;
+            e.ViewHeight = h.Scale * (double)g.ClientSize.Height;
+            double num6 = (h.MinX + h.MaxX) / 2.0;
+            double num7 = (h.MinY + h.MaxY) / 2.0;
+            h.MinX = num6 - e.ViewWidth / 2.0;
+            h.MaxX = num6 + e.ViewWidth / 2.0;
+            h.MinY = num7 - e.ViewHeight / 2.0;
+            h.MaxY = num7 + e.ViewHeight / 2.0;
+            if (d.Delta >= 0)
+            {
+                h.MinX += num3 * acx / 10.0;
+                h.MinY -= num4 * acx / 10.0;
+                h.MaxX += num3 * acx / 10.0;
+                h.MaxY -= num4 * acx / 10.0;
+            }
+            else if (d.Delta < 0)
+            {
+                h.MinX -= num3 * acx / 10.0;
+                h.MinY += num4 * acx / 10.0;
+                h.MaxX -= num3 * acx / 10.0;
+                h.MaxY += num4 * acx / 10.0;
+            }
+            e.CenterX = (h.MinX + h.MaxX) / 2.0;
+            e.CenterY = (h.MinY + h.MaxY) / 2.0;
+            e.NeedsRedraw = false;
+            g.Invalidate();
+        }
+        internal static void OnMouseDownStart(object c, MouseEventArgs d, ModelViewer.ViewState e, ModelViewer.DragState f, PictureBox g)
+        {
+            if (d.Button == MouseButtons.Middle)
+            {
+                f.DragStartX = (double)d.X;
+                f.DragStartY = (double)d.Y;
+            }
+            else if (d.Button == MouseButtons.Right)
+            {
+                f.DragStartX = (double)d.X;
+                f.DragStartY = (double)d.Y;
+                e.LastRotation = (double)e.RotationDegrees;
+                e.LastElevation = e.ElevationDegrees;
+            }
+            e.NeedsRedraw = false;
+            g.Invalidate();
+        }
+        internal static void OnMouseMovePan(object c, MouseEventArgs d, ModelViewer.ViewState e, ModelViewer.DragState f, PictureBox g, ref ModelViewer.ViewBounds h)
+        {
+            f.CursorX = (double)d.X;
+            f.CursorY = (double)d.Y;
+            if (d.Button == MouseButtons.Middle)
+            {
+                // The threshold is far below one pixel, so any integer move passes; the offset in
+                // pixels is turned into model units by Scale, and the sign of X is negated so the
+                // model follows the mouse.
+                if (Math.Abs(f.DragStartX - (double)d.X) >= 0.003937007874015748 || Math.Abs(f.DragStartY - (double)d.Y) >= 0.003937007874015748)
+                {
+                    double num = -((double)d.X - f.DragStartX);
+                    double num2 = (double)d.Y - f.DragStartY;
+                    double num3 = num * h.Scale;
+                    double num4 = num2 * h.Scale;
+                    h.MinX += num3;
+                    h.MinY += num4;
+                    h.MaxX += num3;
+                    h.MaxY += num4;
+                    e.CenterX = (h.MinX + h.MaxX) / 2.0;
+                    e.CenterY = (h.MinY + h.MaxY) / 2.0;
+                    e.NeedsRedraw = false;
+                    g.Invalidate();
+                    // The drag start is reset after each step so the deltas stay incremental.
+                    f.DragStartX = (double)d.X;
+                    f.DragStartY = (double)d.Y;
+                }
+            }
+
+            else
+            {
+                if (d.Button == MouseButtons.Left && Control.ModifierKeys == Keys.Control)
+                {
+                    // One pixel of drag equals one degree. Rotation is wrapped into 0..360, and
+                    // elevation is wrapped only into -360..360 because ComputeViewMatrices folds
+                    // it further.
+                    e.RotationDegrees -= d.X - (int)f.DragStartX;
+                    e.ElevationDegrees += d.Y - (int)f.DragStartY;
+                    while (e.RotationDegrees < 0.0)
+                    {
+                        e.RotationDegrees += 360.0;
+                    }
+                    while (e.RotationDegrees > 360.0)
+                    {
+                        e.RotationDegrees -= 360.0;
+                    }
+                    while (e.ElevationDegrees < -360)
+                    {
+                        e.ElevationDegrees += 360;
+                    }
+                    while (e.ElevationDegrees > 360)
+                    {
+                        e.ElevationDegrees -= 360;
+                    }
+                    // The repaint happens only after at least one degree of change, and the drag
+                    // origin moves only then, so small moves build up.
+                    if (Math.Abs(e.LastRotation - (double)e.RotationDegrees) >= 1.0 | Math.Abs((double)((double)e.LastElevation - e.ElevationDegrees)) >= 1.0)
+                    {
+                        e.NeedsRedraw = false;
+                        g.Invalidate();
+                        e.LastRotation = (double)e.RotationDegrees;
+                        e.LastElevation = e.ElevationDegrees;
+                        f.DragStartX = (double)d.X;
+                        f.DragStartY = (double)d.Y;
+                    }
+                }
+            }
+
+        }
+
+        /// <summary>
+        /// PageUnit is forced to pixels because every screen formula assumes pixels. All exceptions
+        /// during drawing are swallowed, including an empty filter result, and the paint then ends
+        /// partly drawn.
+        /// </summary>
+        internal static void RenderView(Graphics c, ModelViewer.ViewState d, System.Collections.Generic.List<ModelViewer.Element> e, PictureBox f, ref ModelViewer.ViewBounds g, EnumDrawType h)
+        {
+            c.PageUnit = GraphicsUnit.Pixel;
+            d.Canvas = c;
+            try
+            {
+                ModelViewer.RenderViewCore(f, d, e, ref g, h, null, 0, 0);
+            }
+            catch (Exception)
+            {
+            }
+        }
+        /// <summary>
+        /// Core render pass: builds the view matrix from the current rotation and elevation, fits
+        /// bounds only when NeedsRedraw is true, then draws axes, label, members and frame border
+        /// in that order so members paint over the axis glyph. A zero width or height means "use
+        /// the picture box client size"; a null Graphics means draw on the cached Canvas.
+        /// </summary>
+        internal static void RenderViewCore(PictureBox c, ModelViewer.ViewState d, System.Collections.Generic.List<ModelViewer.Element> e, ref ModelViewer.ViewBounds f, EnumDrawType g, Graphics h = null, int i = 0, int j = 0)
+        {
+            bool flag = h == null;
+            if (i == 0)
+            {
+                i = c.ClientSize.Width;
+            }
+            if (j == 0)
+            {
+                j = c.ClientSize.Height;
+            }
+            if (flag)
+            {
+                h = d.Canvas;
+            }
+            double[,] array;
+            double[,] f2;
+            ModelViewer.ComputeViewMatrices(d.RotationDegrees, d.ElevationDegrees, out array, out f2, e, d.ViewAxis, d.SelectedName);
+            d.ViewMatrix = array;
+            Vector3 d2;
+            Vector3 i2;
+            ModelViewer.ComputeBounds(e, out d2, out i2, array);
+            // When NeedsRedraw is false the existing bounds are kept as they are, which is how
+            // zoom and pan survive the next paint; handlers that change bounds set NeedsRedraw to
+            // false before invalidating so this fit does not undo them.
+            ModelViewer.FitBoundsToView(i2, d2, ref d.CenterX, ref d.CenterY, ref d.ViewWidth, ref d.ViewHeight, i, j, d.NeedsRedraw, ref f);
+            ModelViewer.DrawOrientationAxes(h, f, array, f2, i);
+            ModelViewer.DrawViewLabel(h, d.ViewAxis, d.SelectedName, g);
+            ModelViewer.DrawElements(h, d, array, f, e);
+            h.DrawRectangle(ModelViewer.FramePen, new Rectangle(0, 0, i - 1, j - 1));
+            if (flag)
+            {
+                d.Canvas = h;
+            }
+        }
+        /// <summary>
+        /// Unchecked members are hidden in every view, and the same rule also controls hit testing;
+        /// otherwise it matches MatchesViewFilter.
+        /// </summary>
+        internal static bool IsVisibleInView(ModelViewer.Element c, ModelViewer.DrawEnum d, string e)
+        {
+            if (!c.IsChecked)
+            {
+                return false;
+            }
+            switch (d)
+            {
+                case ModelViewer.DrawEnum.全体:
+                    return true;
+                case ModelViewer.DrawEnum.Z:
+                    return c.FloorName2 == e;
+                case ModelViewer.DrawEnum.X:
+                    return c.FramesX.Contains(e);
+                case ModelViewer.DrawEnum.Y:
+                    return c.FramesY.Contains(e);
+                default:
+                    return true;
+            }
+        }
+
+        internal static void ResetViewAngles(ModelViewer.DrawEnum c, ref double d, out int e, out bool f, out double g, out double h, PictureBox i)
+        {
+            d = ModelViewer.GetViewAngle(c);
+            e = ModelViewer.GetViewTilt(c);
+            g = i.ClientSize.Width / 2;
+            h = i.ClientSize.Height / 2;
+            f = true;
+        }
+        /// <summary>
+        /// The default views are: the whole model at 240 degrees with 30 degrees of tilt; X frames
+        /// at 0 and Y frames at 90, both level; floors at 270 looking straight down with 90 degrees
+        /// of tilt.
+        /// </summary>
+        internal static double GetViewAngle(ModelViewer.DrawEnum c)
+        {
+            switch (c)
+            {
+                case ModelViewer.DrawEnum.全体:
+                    return 240.0;
+                case ModelViewer.DrawEnum.X:
+                    return 0.0;
+                case ModelViewer.DrawEnum.Y:
+                    return 90.0;
+                case ModelViewer.DrawEnum.Z:
+                    return 270.0;
+                default:
+                    return 240.0;
+            }
+        }
+        internal static int GetViewTilt(ModelViewer.DrawEnum ctrl)
+        {
+            switch (ctrl)
+            {
+                case ModelViewer.DrawEnum.全体:
+                    return 30;
+                case ModelViewer.DrawEnum.X:
+                case ModelViewer.DrawEnum.Y:
+                    return 0;
+                case ModelViewer.DrawEnum.Z:
+                    return 90;
+                default:
+                    return 30;
+            }
+        }
+
+        internal static void ResetView(PictureBox c, ModelViewer.ViewState d)
+        {
+            ModelViewer.ResetViewAngles(d.ViewAxis, ref d.RotationDegrees, out d.ElevationDegrees, out d.NeedsRedraw, out d.CenterX, out d.CenterY, c);
+            c.Refresh();
+        }
+        internal static void BuildFrameTree(TreeView c, System.Collections.Generic.List<string> d, System.Collections.Generic.List<string> e, System.Collections.Generic.List<string> f)
+        {
+            ModelViewer.NodeBuilder cb = new ModelViewer.NodeBuilder();
+
+            c.Nodes.Clear();
+
+            TreeNode tnode = new TreeNode(StringTable.Fragment196());
+
+            c.Nodes.Add(tnode);
+
+            ModelViewer.BoldNode(c, tnode);
+
+            cb.nodeSou = new TreeNode(StringTable.Fragment199());
+            f.ForEach(new Action<string>(cb.AddSourceNode));
+
+            c.Nodes.Add(cb.nodeSou);
+
+            cb.nodeFrameX = new TreeNode(StringTable.Fragment322());
+
+            d.ForEach(new Action<string>(cb.AddFrameXNode));
+            c.Nodes.Add(cb.nodeFrameX);
+
+            cb.nodeFrameY = new TreeNode(StringTable.Fragment323());
+            e.ForEach(new Action<string>(cb.AddFrameYNode));
+
+            c.Nodes.Add(cb.nodeFrameY);
+
+            c.SelectedNode = c.Nodes[0];
+            c.ExpandAll();
+
+            c.Nodes[0].EnsureVisible();
+        }
+        internal static void BoldNode(TreeView c, TreeNode d)
+        {
+            d.NodeFont = new Font(c.Font, FontStyle.Bold);
+
+            // Setting Text again makes the node re-measure its label for the bold font, so the
+            // text is not clipped.
+            d.Text = d.Text;
+        }
+
+        /// <summary>
+        /// Clicking a group header does nothing. The root node selects the whole model; a child
+        /// selects floor, X frame or Y frame according to its parent's text, and its own text
+        /// becomes the filter name. Both picture boxes are reset so the two views stay in step.
+        /// </summary>
+        internal static void OnTreeNodeClick(TreeNodeMouseClickEventArgs c, ref ModelViewer.ViewState d, TreeView e, PictureBox f, PictureBox g)
+        {
+            if (c.Node.Text == null)
+            {
+                return;
+            }
+            if (c.Node.Text == StringTable.Fragment199() || c.Node.Text == StringTable.Fragment322() || c.Node.Text == StringTable.Fragment323())
+            {
+                return;
+            }
+
+            // Bold is cleared four levels deep, which covers this tree's depth.
+            foreach (TreeNode treeNode in e.Nodes)
+            {
+                treeNode.NodeFont = new Font(e.Font, FontStyle.Regular);
+                foreach (TreeNode treeNode2 in treeNode.Nodes)
+                {
+                    treeNode2.NodeFont = new Font(e.Font, FontStyle.Regular);
+                    foreach (TreeNode treeNode3 in treeNode2.Nodes)
+                    {
+                        treeNode3.NodeFont = new Font(e.Font, FontStyle.Regular);
+                        foreach (object obj in treeNode3.Nodes)
+                        {
+                            TreeNode treeNode4 = (TreeNode)obj;
+                            treeNode4.NodeFont = new Font(e.Font, FontStyle.Regular);
+                        }
+                    }
+                }
+            }
+            ModelViewer.BoldNode(e, c.Node);
+            if (c.Node.Text == StringTable.Fragment196())
+            {
+                d.ViewAxis = ModelViewer.DrawEnum.全体;
+            }
+            else
+            {
+                string text = c.Node.Parent.Text;
+                if (text == StringTable.Fragment199())
+                {
+                    d.ViewAxis = ModelViewer.DrawEnum.Z;
+                }
+                else if (text == StringTable.Fragment322())
+                {
+                    d.ViewAxis = ModelViewer.DrawEnum.X;
+                }
+                else if (text == StringTable.Fragment323())
+                {
+                    d.ViewAxis = ModelViewer.DrawEnum.Y;
+                }
+                d.SelectedName = c.Node.Text;
+            }
+            ModelViewer.ResetView(f, d);
+            ModelViewer.ResetView(g, d);
+        }
+        internal static void BuildElementTree(TreeView c, System.Collections.Generic.List<ModelViewer.Element> d, System.Collections.Generic.List<string> e)
+        {
+            c.Nodes.Clear();
+            TreeNode treeNode = new TreeNode(StringTable.Fragment206())
+            {
+                Checked = true
+            };
+            // The root's type nodes use an empty floor name, which FloorFilter treats as "any
+            // floor"; each floor node lists only the types present on that floor.
+            ModelViewer.AddBuzaiTypeNodes(treeNode, d, "");
+            c.Nodes.Add(treeNode);
+            foreach (string text in e)
+            {
+                TreeNode treeNode2 = new TreeNode(StringTable.Fragment320() + text + StringTable.Fragment321())
+                {
+                    Checked = true
+                };
+                ModelViewer.AddBuzaiTypeNodes(treeNode2, d, text);
+                c.Nodes.Add(treeNode2);
+            }
+            c.SelectedNode = c.Nodes[0];
+            c.ExpandAll();
+            TreeNode nodes = c.Nodes[0];
+            nodes.EnsureVisible();
+        }
+        private static void AddBuzaiTypeNodes(TreeNode c, System.Collections.Generic.List<ModelViewer.Element> d, string e = "")
+        {
+            ModelViewer.FloorFilter cc = new ModelViewer.FloorFilter();
+
+            cc.floor_name = e;
+
+            if (d.Any(cc.IsColumnOnFloor))
+            {
+                TreeNode treeNode = new TreeNode(ExtEnumText.ToText(EnumBuzaiType.柱))
+                {
+                    Checked = true
+                };
+                c.Nodes.Add(treeNode);
+            }
+
+            if (d.Any(cc.IsBeamOnFloor))
+            {
+                TreeNode treeNode = new TreeNode(ExtEnumText.ToText(EnumBuzaiType.梁))
+                {
+                    Checked = true
+                };
+                c.Nodes.Add(treeNode);
+            }
+            if (d.Any(cc.IsSubBeamOnFloor))
+            {
+                TreeNode treeNode2 = new TreeNode(ExtEnumText.ToText(EnumBuzaiType.小梁))
+                {
+                    Checked = true
+                };
+                c.Nodes.Add(treeNode2);
+            }
+            if (d.Any(cc.IsBraceOnFloor))
+            {
+                TreeNode treeNode3 = new TreeNode(ExtEnumText.ToText(EnumBuzaiType.ブレース))
+                {
+                    Checked = true
+                };
+                c.Nodes.Add(treeNode3);
+            }
+            if (d.Any(cc.IsWallOnFloor))
+            {
+                TreeNode treeNode4 = new TreeNode(ExtEnumText.ToText(EnumBuzaiType.壁))
+                {
+                    Checked = true
+                };
+                c.Nodes.Add(treeNode4);
+            }
+            if (d.Any(cc.IsSlabOnFloor))
+            {
+                TreeNode treeNode5 = new TreeNode(ExtEnumText.ToText(EnumBuzaiType.スラブ))
+                {
+                    Checked = true
+                };
+                c.Nodes.Add(treeNode5);
+            }
+
+            if (d.Any(cc.IsFoundationOnFloor))
+            {
+                TreeNode treeNode6 = new TreeNode(ExtEnumText.ToText(EnumBuzaiType.基礎))
+                {
+                    Checked = true
+                };
+                c.Nodes.Add(treeNode6);
+            }
+        }
+        internal static void SyncCheckedMembers(bool c, System.Collections.Generic.List<ModelViewer.Element> d, System.Collections.Generic.List<ModelViewer.Element> e)
+        {
+        }
+        internal static void ApplyElementCheck(string c, string d, bool e, System.Collections.Generic.List<ModelViewer.Element> f, System.Collections.Generic.List<ModelViewer.Element> g)
+        {
+            ModelViewer.CheckFilter cd = new ModelViewer.CheckFilter();
+            cd.buzai = d;
+            cd.FloorName = c;
+            cd.CheckFlg = e;
+            f.Where(new Func<ModelViewer.Element, bool>(cd.MatchesTypeAndFloor)).ToList<ModelViewer.Element>().ForEach(new Action<ModelViewer.Element>(cd.ApplyCheck));
+            g.Where(new Func<ModelViewer.Element, bool>(cd.MatchesTypeAndFloorAlt)).ToList<ModelViewer.Element>().ForEach(new Action<ModelViewer.Element>(cd.ApplyCheckAlt));
+        }
+        /// <summary>
+        /// Floor node labels wrap the floor name in a prefix and suffix; these are stripped so the
+        /// name matches FloorName2. Text without both is passed through unchanged, which means a
+        /// root label matches no floor.
+        /// </summary>
+        internal static void ApplyCheckForNodeText(string c, string d, bool e, System.Collections.Generic.List<ModelViewer.Element> f, System.Collections.Generic.List<ModelViewer.Element> g)
+        {
+            if (c.StartsWith(StringTable.Fragment320()) && c.EndsWith(StringTable.Fragment321()))
+            {
+                c = c.Remove(0, StringTable.Fragment320().Length);
+                c = c.Remove(c.Length - StringTable.Fragment321().Length);
+            }
+            ModelViewer.ApplyElementCheck(c, d, e, f, g);
+        }
+        internal static void SetChildrenChecked(TreeNode c)
+        {
+            if (c.Nodes == null || c.Nodes.Count == 0)
+            {
+                return;
+            }
+            checked
+            {
+                int num = c.Nodes.Count - 1;
+
+                int num2 = 0;
+
+                while (true)
+                {
+                    int num3 = num2;
+                    int num4 = num;
+                    if (num3 > num4)
+                    {
+                        break;
+                    }
+                    c.Nodes[num2].Checked = c.Checked;
+                    ModelViewer.SetChildrenChecked(c.Nodes[num2]);
+                    num2++;
+                }
+            }
+        }
+        /// <summary>
+        /// Walks up to the root. A parent with all or some children checked counts as checked, and
+        /// a partial state is shown by a grey background rather than a tri-state box.
+        /// </summary>
+        internal static void UpdateParentCheck(TreeNode c)
+        {
+            if (c.Parent != null)
+            {
+                c.Parent.BackColor = Color.White;
+                int num = ModelViewer.CountCheckedChildren(c.Parent);
+                if (num == 0)
+                {
+                    c.Parent.Checked = false;
+                }
+                else if (num == c.Parent.Nodes.Count)
+                {
+                    c.Parent.Checked = true;
+                }
+                else
+                {
+                    c.Parent.Checked = true;
+                    c.Parent.BackColor = ModelViewer.PartialCheckColor;
+                }
+                ModelViewer.UpdateParentCheck(c.Parent);
+            }
+        }
+        internal static int CountCheckedChildren(TreeNode c)
+        {
+            int num = 0;
+            int num2 = c.Nodes.Count - 1;
+            checked
+            {
+                for (int i = 0; i <= num2; i++)
+                {
+                    if (c.Nodes[i].Checked)
+                    {
+                        num++;
+                    }
+                }
+                return num;
+            }
+        }
+        /// <summary>
+        /// Returns the top-level ancestor's text, or the node's own text when it has no parent.
+        /// </summary>
+        internal static string GetRootNodeText(TreeNode c)
+        {
+            if (c.Parent != null)
+            {
+                string result = ModelViewer.GetRootNodeText(c.Parent);
+                return result;
+            }
+            return c.Text;
+        }
+        private static System.Drawing.Color PartialCheckColor = System.Drawing.Color.LightGray;
+        internal static void RefreshElementColors()
+        {
+            Members.ForEach(new System.Action<ModelViewer.Element>(ModelViewer.Accessors.Instance.ResetColorOfElement));
+
+            SecondaryMembers.ForEach(new System.Action<ModelViewer.Element>(ModelViewer.Accessors.Instance.RefreshColorOfElement));
+        }
+
+
+        internal static void ClearHighlights()
+        {
+            Members.ForEach(new System.Action<ModelViewer.Element>(ModelViewer.Accessors.Instance.ClearHighlight));
+
+
+            SecondaryMembers.ForEach(new System.Action<ModelViewer.Element>(ModelViewer.Accessors.Instance.ClearHighlightAlt));
+
+
+        }
+        private sealed class ElementFilter
+        {
+            public ModelViewer.DrawEnum SelFrmXYZ;
+
+            public string Name2;
+
+            internal bool MatchesFilter(ModelViewer.Element c)
+            {
+                return ModelViewer.MatchesViewFilter(c, this.SelFrmXYZ, this.Name2);
+            }
+        }
+        private sealed class Accessors
+        {
+            public static readonly ModelViewer.Accessors Instance = new ModelViewer.Accessors();
+
+
+            internal double GetMaxXOfElement(ModelViewer.Element e)
+            {
+                return e.Points.Max((Vector3 p) => Instance.GetX(p));
+            }
+
+            internal double GetX(Vector3 e)
+            {
+                return e.X;
+            }
+
+            internal double GetMaxYOfElement(ModelViewer.Element e)
+            {
+                return e.Points.Max((Vector3 p) => Instance.GetY(p));
+            }
+
+            internal double GetY(Vector3 e)
+            {
+                return e.Y;
+            }
+
+            internal double GetMaxZOfElement(ModelViewer.Element e)
+            {
+                return e.Points.Max((Vector3 p) => Instance.GetZ(p));
+            }
+
+            internal double GetZ(Vector3 e)
+            {
+                return e.Z;
+            }
+
+            internal double GetMinXOfElement(ModelViewer.Element e)
+            {
+                return e.Points.Min((Vector3 p) => Instance.GetXValue(p));
+            }
+
+            internal double GetXValue(Vector3 e)
+            {
+                return e.X;
+            }
+
+            internal double GetMinYOfElement(ModelViewer.Element e)
+            {
+                return e.Points.Min((Vector3 p) => Instance.GetYValue(p));
+            }
+
+            internal double GetYValue(Vector3 e)
+            {
+                return e.Y;
+            }
+
+            internal double GetMinZOfElement(ModelViewer.Element e)
+            {
+                return e.Points.Min((Vector3 p) => Instance.GetZValue(p));
+            }
+
+            internal double GetZValue(Vector3 e)
+            {
+                return e.Z;
+            }
+
+            internal double GetXCoordinate(Vector3 e)
+            {
+                return e.X;
+            }
+
+            internal double GetYCoordinate(Vector3 e)
+            {
+                return e.Y;
+            }
+
+            internal double GetXPosition(Vector3 e)
+            {
+                return e.X;
+            }
+
+            internal double GetYPosition(Vector3 e)
+            {
+                return e.Y;
+            }
+
+            internal bool IsPlaneElement(ModelViewer.Element e)
+            {
+                return e.IsMen;
+            }
+
+            internal bool IsLineElement(ModelViewer.Element e)
+            {
+                return e.IsSen;
+            }
+
+            internal bool IsPointElement(ModelViewer.Element e)
+            {
+                return e.IsTen;
+            }
+
+            internal PointF ToPointFOne(Vector3 e)
+            {
+                return e.ToPointF();
+            }
+
+            internal PointF ToPointFTwo(Vector3 e)
+            {
+                return e.ToPointF();
+            }
+
+            internal PointF ToPointFThree(Vector3 e)
+            {
+                return e.ToPointF();
+            }
+
+            internal void ResetColorOfElement(ModelViewer.Element e)
+            {
+                e.UpdateColor();
+            }
+
+            internal void RefreshColorOfElement(ModelViewer.Element e)
+            {
+                e.UpdateColor();
+            }
+
+            internal void ClearHighlight(ModelViewer.Element e)
+            {
+                e.IsHighlighted = false;
+            }
+
+            internal void ClearHighlightAlt(ModelViewer.Element e)
+            {
+                e.IsHighlighted = false;
+            }
+        }
+
+        private sealed class PointTransform
+        {
+            public double[,] Qmat;
+
+            internal Vector3 TransformPoint(Vector3 c)
+            {
+                return ModelViewer.TransformPoint(c, this.Qmat);
+            }
+        }
+
+        private sealed class SelectionFilters
+        {
+
+            public ModelViewer.DrawEnum SelFrmXYZ;
+
+
+            public string Name2;
+
+
+            internal bool IsPointInSelection(ModelViewer.Element c)
+            {
+                return c.IsTen && ModelViewer.IsVisibleInView(c, this.SelFrmXYZ, this.Name2);
+            }
+
+
+            internal bool IsLineInSelection(ModelViewer.Element c)
+            {
+                return c.IsSen && ModelViewer.IsVisibleInView(c, this.SelFrmXYZ, this.Name2);
+            }
+
+
+            internal bool IsPlaneInSelection(ModelViewer.Element c)
+            {
+                return c.IsMen && ModelViewer.IsVisibleInView(c, this.SelFrmXYZ, this.Name2);
+            }
+        }
+        private sealed class ClickContext
+        {
+
+            public ModelViewer.Element ClickedElement;
+
+
+            public int ClickPtIndex;
+
+
+            public bool clickSirFlg;
+
+
+            internal bool MatchesClickedElement(ModelViewer.Element c)
+            {
+                return c.IsSameGeometry(this.ClickedElement);
+            }
+
+
+            internal bool MatchesSelectedPoint(DiffRecords.BuzaiRecord c)
+            {
+                return c.TypeSuffix == this.ClickedElement.ReferenceCode && c.TypePrefix == this.ClickedElement.FloorName2;
+            }
+
+
+            internal bool MatchesSelectedRow(DiffRecords.BuzaiChange c)
+            {
+                return c.MatchesIndex(this.ClickPtIndex, this.clickSirFlg);
+            }
+        }
+        private sealed class NodeBuilder
+        {
+
+            public TreeNode nodeSou;
+
+
+            public TreeNode nodeFrameX;
+
+
+            public TreeNode nodeFrameY;
+
+
+            internal void AddSourceNode(string c)
+            {
+                this.nodeSou.Nodes.Add(c);
+            }
+
+
+            internal void AddFrameXNode(string c)
+            {
+                this.nodeFrameX.Nodes.Add(c);
+            }
+
+
+            internal void AddFrameYNode(string c)
+            {
+                this.nodeFrameY.Nodes.Add(c);
+            }
+        }
+        private sealed class FloorFilter
+        {
+
+            public string floor_name;
+
+
+            internal bool MatchesFloor(string f)
+            {
+                return this.floor_name == "" || this.floor_name == f;
+            }
+
+
+            internal bool IsColumnOnFloor(ModelViewer.Element f)
+            {
+                return f.Type == EnumBuzaiType.柱 && this.MatchesFloor(f.FloorName2);
+            }
+
+
+            internal bool IsBeamOnFloor(ModelViewer.Element f)
+            {
+                return f.Type == EnumBuzaiType.梁 && this.MatchesFloor(f.FloorName2);
+            }
+
+
+            internal bool IsSubBeamOnFloor(ModelViewer.Element f)
+            {
+                return f.Type == EnumBuzaiType.小梁 && this.MatchesFloor(f.FloorName2);
+            }
+
+
+            internal bool IsBraceOnFloor(ModelViewer.Element f)
+            {
+                return f.Type == EnumBuzaiType.ブレース && this.MatchesFloor(f.FloorName2);
+            }
+
+
+            internal bool IsWallOnFloor(ModelViewer.Element f)
+            {
+                return f.Type == EnumBuzaiType.壁 && this.MatchesFloor(f.FloorName2);
+            }
+
+
+            internal bool IsSlabOnFloor(ModelViewer.Element f)
+            {
+                return f.Type == EnumBuzaiType.スラブ && this.MatchesFloor(f.FloorName2);
+            }
+
+
+            internal bool IsFoundationOnFloor(ModelViewer.Element f)
+            {
+                return f.Type == EnumBuzaiType.基礎 && this.MatchesFloor(f.FloorName2);
+            }
+        }
+        private sealed class CheckFilter
+        {
+
+            public string buzai;
+
+
+            public string FloorName;
+
+
+            public bool CheckFlg;
+
+
+            internal bool MatchesTypeAndFloor(ModelViewer.Element c)
+            {
+                return this.buzai == ExtEnumText.ToText(c.Type) && c.FloorName2 == this.FloorName;
+            }
+
+
+            internal void ApplyCheck(ModelViewer.Element c)
+            {
+                c.IsChecked = this.CheckFlg;
+            }
+
+
+            internal bool MatchesTypeAndFloorAlt(ModelViewer.Element c)
+            {
+                return this.buzai == ExtEnumText.ToText(c.Type) && c.FloorName2 == this.FloorName;
+            }
+
+
+            internal void ApplyCheckAlt(ModelViewer.Element c)
+            {
+                c.IsChecked = this.CheckFlg;
+            }
+        }
+    }
+}

@@ -1,0 +1,155 @@
+Option Strict Off
+Option Explicit On
+
+Imports System.Data.SQLite
+
+Namespace GarroLor
+Partial Public Class Database
+
+    '共通 ---------------------
+
+    '図面要素 -----------------
+    Private Function LoadEstZumenCommon(ByVal TblID As Integer, ByRef u As FileFormat.EstZumenCommonxStructure, fSTD As Boolean) As Integer
+        Dim buf As String, where As String
+        Dim dr As SQLiteDataReader
+        Dim fn As String
+        Dim fFind As Boolean = False
+
+        LoadEstZumenCommon = 0
+        ' u is reset first, so on any failure the caller gets default values, not data from an
+        ' earlier call.
+        u = New FileFormat.EstZumenCommonxStructure
+
+        If fSTD = True Then fn = "TblEstZumenCommon" Else fn = "EstZumenCommon"
+
+        ' TblID is an Integer, so the query reads, for example, "Select * FROM EstZumenCommon
+        ' WHERE TblID=3".
+        where = " WHERE TblID=" & TblID
+        buf = "Select * FROM " & fn & where
+
+        Try
+            '実行
+            _command.CommandText = buf
+            dr = _command.ExecuteReader
+            ' Only the first matching row is used, and HasRows decides whether any row matched.
+            dr.Read()
+            If dr.HasRows = True Then
+                Dim i As Integer
+                For i = 0 To dr.FieldCount - 1
+                    ' Null columns are skipped and keep the structure's default.
+                    If dr.IsDBNull(i) = False Then
+                        ' Columns are matched by name, so their order does not matter and unlisted
+                        ' columns are ignored.
+                        Select Case dr.GetName(i)
+
+                            ' With Option Strict Off each value is converted at run time. A value
+                            ' that cannot convert throws and ends in the general Catch with 10000.
+                            Case "TitleOnOff" : u.TitleOnOff = dr("TitleOnOff")
+                            Case "TitleHeight" : u.TitleHeight = dr("TitleHeight")
+                            Case "TitleAki" : u.TitleAki = dr("TitleAki")
+                            Case "TitleScaleAki" : u.TitleScaleAki = dr("TitleScaleAki")
+                            Case "SunpoAki" : u.SunpoAki = dr("SunpoAki")
+                            Case "SunpoLength" : u.SunpoLength = dr("SunpoLength")
+                            Case "SunpoSpace" : u.SunpoSpace = dr("SunpoSpace")
+                            Case "TumeOnOff" : u.TumeOnOff = dr("TumeOnOff")
+                            Case "ListFormHOOP" : u.ListFormHOOP = dr("ListFormHOOP")
+                            Case "ListFormSTP" : u.ListFormSTP = dr("ListFormSTP")
+                            Case "BDsepOnOff" : u.BDsepOnOff = dr("BDsepOnOff")
+                            Case "KozaiMark1" : u.KozaiMark1 = dr("KozaiMark1")
+                            Case "KozaiMark2" : u.KozaiMark2 = dr("KozaiMark2")
+                            Case "KozaiMark3" : u.KozaiMark3 = dr("KozaiMark3")
+                            Case "KozaiMark4" : u.KozaiMark4 = dr("KozaiMark4")
+                            Case "KozaiMark5" : u.KozaiMark5 = dr("KozaiMark5")
+                            Case "KozaiMark6" : u.KozaiMark6 = dr("KozaiMark6")
+
+                            End Select
+                        End If
+                Next i
+                fFind = True
+            End If
+
+            dr.Close()
+            If fFind = False Then
+                LoadEstZumenCommon = 10000
+            End If
+
+        Catch ex As SQLiteException
+            ' Only the SQLite error code is returned, and _lastErrorMessage keeps whatever it held
+            ' before.
+            LoadEstZumenCommon = ex.ErrorCode
+
+        Catch ex As Exception
+            _lastErrorMessage = ex.Message
+            LoadEstZumenCommon = 10000
+        End Try
+
+    End Function
+
+    ''' <summary>
+    ''' Uses the same lookup and return codes as LoadEstZumenCommon, for the beam-position label
+    ''' texts.
+    ''' </summary>
+    Private Function LoadEstZumenHariPosName(ByVal TblID As Integer, ByRef u As FileFormat.EstZumenHariPosNamexStructure, fSTD As Boolean) As Integer
+        Dim buf As String, where As String
+        Dim dr As SQLiteDataReader
+        Dim fn As String
+        Dim fFind As Boolean = False
+
+        LoadEstZumenHariPosName = 0
+        u = New FileFormat.EstZumenHariPosNamexStructure
+
+        If fSTD = True Then fn = "TblEstZumenHariPosName" Else fn = "EstZumenHariPosName"
+
+        Try
+
+            where = " WHERE TblID=" & TblID
+            buf = "Select * FROM " & fn & where
+
+            '実行
+            _command.CommandText = buf
+            dr = _command.ExecuteReader
+            dr.Read()
+            If dr.HasRows = True Then
+                Dim i As Integer
+                For i = 0 To dr.FieldCount - 1
+                    If dr.IsDBNull(i) = False Then
+                        Select Case dr.GetName(i)
+                            Case "A" : u.FullSectionLabel = dr("A")
+                            Case "E2" : u.EndLabel = dr("E2")
+                            Case "C2" : u.CenterLabel = dr("C2")
+                            Case "LL" : u.LeftEndLabel = dr("LL")
+                            Case "CR" : u.CenterRightLabel = dr("CR")
+                            Case "LC" : u.LeftCenterLabel = dr("LC")
+                            Case "RR" : u.RightEndLabel = dr("RR")
+                            Case "CantiBase" : u.CantiBase = dr("CantiBase")
+                            Case "CantiTip" : u.CantiTip = dr("CantiTip")
+
+                            Case "L3" : u.Span3LeftLabel = dr("L3")
+                            Case "C3" : u.Span3CenterLabel = dr("C3")
+                            Case "R3" : u.Span3RightLabel = dr("R3")
+                            Case "OciO" : u.OuterEndLabel = dr("OciO")
+                            Case "OciC" : u.MiddleLabel = dr("OciC")
+                            Case "OciI" : u.InnerEndLabel = dr("OciI")
+                            Case "Dan3TanbuType" : u.Dan3TanbuType = dr("Dan3TanbuType")
+
+                        End Select
+                    End If
+                Next i
+                fFind = True
+            End If
+            dr.Close()
+            If fFind = False Then
+                LoadEstZumenHariPosName = 10000
+            End If
+        Catch ex As SQLiteException
+            LoadEstZumenHariPosName = ex.ErrorCode
+
+        Catch ex As Exception
+            _lastErrorMessage = ex.Message
+            LoadEstZumenHariPosName = 10000
+        End Try
+
+    End Function
+
+End Class
+End Namespace
