@@ -5,26 +5,6 @@ Imports System.Data.SQLite
 Namespace GarroLor
 Partial Public Class Database
 	
-    Private Function CreateSccSigPTable() As Boolean
-        CreateSccSigPTable = True
-        Dim MySQL_Command As String
-        MySQL_Command = "CREATE TABLE  IF NOT EXISTS " & "TblSccSigP( "
-        MySQL_Command = MySQL_Command & "Pat TEXT(2) Primary Key ,"
-        MySQL_Command = MySQL_Command & "TOSI INTEGER(1) ,"
-        MySQL_Command = MySQL_Command & "Ghou INTEGER(1) ,"
-        MySQL_Command = MySQL_Command & "SJIN INTEGER(1) ,"
-        MySQL_Command = MySQL_Command & "SFE INTEGER(1) ,"
-        MySQL_Command = MySQL_Command & "SFTp INTEGER(1) ,"
-        MySQL_Command = MySQL_Command & "TPTp INTEGER(1) )"
-        Try
-            Me._command.CommandText = MySQL_Command
-            If Me._command.ExecuteNonQuery < 0 Then
-                Me.ClearTable("")
-            End If
-        Catch ex As Exception
-            Return False
-        End Try
-    End Function
 
     Public Function WriteTblBarLa(ByVal TblBarLadata() As FileFormat.BarLAxStructure) As Integer
         Dim MySQL_Command As String

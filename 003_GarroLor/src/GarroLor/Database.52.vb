@@ -557,37 +557,6 @@ Partial Public Class Database
         Return (rc)
     End Function
 
-    '***************************************************************************************************
-    'SPTHAI(仮想小梁配置)の作成
-    'CREATE
-    '   概要  : SPTHAI(仮想小梁配置)テーブルの テーブル作成
-    '   書式  :  CreateSptHaiTable() As Boolean
-    '   戻り値:   True = 正常終了
-    '***************************************************************************************************
-    Private Function CreateSptHaiTable() As Boolean
-        Dim SQL As String
-        Dim rc As Boolean = True
-
-        SQL = "CREATE TABLE  If Not EXISTS SPTHAI( "
-        SQL += "HojoNo Integer(8) Primary Key,"
-        SQL += "FrameKind Integer(1) ,"
-        SQL += "FrameID Integer(8) ,"
-        SQL += "STX REAL ,"
-        SQL += "STY REAL ,"
-        SQL += "ENX REAL ,"
-        SQL += "ENY REAL ,"
-        SQL += "DRW Integer(4) )"
-
-        Try
-            _command.CommandText = SQL
-            If _command.ExecuteNonQuery() < 0 Then
-                Call ClearTable("SPTHAI")
-            End If
-        Catch ex As Exception
-            rc = False
-        End Try
-        Return rc
-    End Function
 
 #End Region
 

@@ -639,7 +639,7 @@ Partial Public Class Database
     ''' </summary>
     ''' <returns>True:作成可 False:作成失敗</returns>
     ''' <remarks></remarks>
-    Private Function CreateSccsigpTable() As Boolean
+    Private Function CreateTableSCCSIGP() As Boolean
         Dim strSQL As String
         Dim flag As Boolean
         Dim er As Integer
@@ -687,7 +687,7 @@ Partial Public Class Database
             Open()
         End If
         'テーブルがない場合、作成
-        CreateSccsigpTable()
+        CreateTableSCCSIGP()
 
         If SCCSIGPdata Is Nothing OrElse UBound(SCCSIGPdata) < 1 Then
             '　オートアクセスモードON(True)の時 DBクローズ

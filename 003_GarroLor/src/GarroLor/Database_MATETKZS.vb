@@ -503,7 +503,7 @@ Partial Public Class Database
         Dim ErrorCode As Integer = 0
 
         If AutoAccess Then Call Open()
-        Call CreateHighbarTable()
+        Call CreateTableHIGHBAR()
 
         ' Nothing is written when the array is Nothing or holds only index 0. The table is created
         ' before this check, so it exists even then.
@@ -671,7 +671,7 @@ Partial Public Class Database
         Return (ErrorCode)
     End Function
     'Table:HIGHBAR　作成
-    Private Function CreateHighbarTable() As Boolean
+    Private Function CreateTableHIGHBAR() As Boolean
         ' Creates HIGHBAR if absent. Its key on (KeiM, KeiS) is what makes a repeated pair fail in
         ' WriteHIGHBAR.
         Dim cmdstr As String

@@ -33,7 +33,6 @@ Partial Public Module DefaultDataSet
     Friend Const AltCodeValueB As Integer = 355
     Friend Const CodeValueC As Integer = 135
     Friend Const AltCodeValueC As Integer = 292
-    Friend Const BaseIndex As Integer = 1
     Friend Const AltCodeValueD As Integer = 1
     Friend Const CodeValueE As Integer = 1
     Friend Const AltCodeValueE As Integer = 1

@@ -3,7 +3,6 @@ Imports System.Math
 Namespace GarroLor
 Partial Public Class DetailColumn
 
-  Const MinRatio = 0.75
   '柱の中芯を求める処理
   Private Shared Sub AddColumnSegments(pos As String,
                     shukiRec As Integer, topUnder As Boolean, topLength As Double, underLength As Double,

@@ -6,10 +6,6 @@ Imports SCLib4
 Namespace GarroLor
 Partial Public Class DetailColumn
 
-    ''' <summary>
-    ''' CountSegments returns 0 for lengths at or below this value.
-    ''' </summary>
-    Private Const DefaultColumnHeight As Double = 50 '局所座標でみて継手とはいえないマージン
 
     '######################################################################################
     '   クラス内関数

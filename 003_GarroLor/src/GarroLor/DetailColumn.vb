@@ -21,11 +21,9 @@ Partial Public Class DetailColumn
     Private Shared _offsetY As Double
     Private Const InnerMargin As Integer = 30
     Private Const CutLength As Integer = 50
-    Private Const DefaultColumnHeight As Double = 50
     Private Const MinLength As Integer = 50
     Private Const MaxLength As Integer = 150
     Private Const HoleCount As Integer = 12
-    Private Const MinRatio As Double = 0.75
     Private Const OuterMargin As Integer = 20
     Private Const DefaultWidth As Double = 40
     Private Shared _cornerPlate As RCCKABRxHAITI 'ﾊﾞｰ配置の構造体の宣言

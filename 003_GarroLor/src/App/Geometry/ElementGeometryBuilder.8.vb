@@ -9,7 +9,7 @@ Imports GarroLor.CalcSub
 Imports GarroLor.SetDataClass
 
 Namespace App.Geometry
-Partial Module ElementGeometryBuilder
+Partial Friend Class ElementGeometryBuilder
     ''' <summary>
     ''' For an outline point flagged for automatic fitting, finds the member face nearest the edge's
     ''' foot point. It appends the member record and point id to hitRecs and hitPointIds, and pulls
@@ -17,7 +17,7 @@ Partial Module ElementGeometryBuilder
     ''' midpoint to the chosen face, or 0 when the point is not flagged, nothing is connected or no
     ''' face qualifies.
     ''' </summary>
-    Private Function FindNearestPolygonHit(sourceIndex As Integer, sourceSubIndex As Integer, points() As GarroLor.CoordTool.Point3D, normal As Vector3D, pointId As Integer, startPoint As Point3D _
+    Private Shared Function FindNearestPolygonHit(sourceIndex As Integer, sourceSubIndex As Integer, points() As GarroLor.CoordTool.Point3D, normal As Vector3D, pointId As Integer, startPoint As Point3D _
                         , endPoint As Point3D, connects() As GarroLor.FileFormat.Polygon3DArrayxStructure.Polygon3DConnect _
                         , ByRef outlinePoints() As Point3D, ByRef hitRecs() As Integer, ByRef hitPointIds() As Integer) As Double
         Dim hitDistance As Double
@@ -474,5 +474,5 @@ Partial Module ElementGeometryBuilder
         Return hitDistance
     End Function
 
-End Module
+End Class
 End Namespace

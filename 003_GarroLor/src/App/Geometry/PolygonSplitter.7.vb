@@ -6,7 +6,7 @@ Partial Friend Class PolygonSplitter
     ''' <summary>
     ''' ２次元部材の端部を接続梁の面に合わせて調整する
     ''' </summary>
-    Private Shared Function SplitPolygons(ByVal memberIndex As Integer, ByRef polygon As FileFormat.Polygon3DArrayxStructure,
+    Private Shared Function AdjustPolygonEnds(ByVal memberIndex As Integer, ByRef polygon As FileFormat.Polygon3DArrayxStructure,
                         targetList() As Integer, startPartner() As Integer, endPartner() As Integer) As FileFormat.Polygon3DArrayxStructure()
 
         ' Overview: for each end of the member, connected non-parallel beams are searched for the
@@ -714,7 +714,7 @@ NextSide:
 
         End If
 
-        SplitPolygons = result
+        AdjustPolygonEnds = result
 
     End Function
 

@@ -174,7 +174,7 @@ Namespace App.Geometry
                         End If
                         If Poly3D.AllData.PolygonArray(targets(index)).HaiFile = "GGGHAI" Then
                             If Poly3D.AllData.PolygonArray(targets(index)).LineID = 2402 Then
-                                result = SplitPolygons(targets(index), Poly3D.AllData.PolygonArray(targets(index)), targets, pairA1, pairA2)
+                                result = AdjustPolygonEnds(targets(index), Poly3D.AllData.PolygonArray(targets(index)), targets, pairA1, pairA2)
                             End If
                             If Poly3D.AllData.PolygonArray(targets(index)).LineID = 3102 Then
                                 result = TrimPolygonsAgainstShapes(targets(index), Poly3D.AllData.PolygonArray(targets(index)), targets, pairB1, pairB2)

@@ -16,7 +16,7 @@ Partial Friend Class SolidBuilder2
     ''' per segment, and Detail holds every solid. The section shape is read from shared settings
     ''' that this call selects first.
     ''' </summary>
-    Friend Shared Function CreatePolyDataDrawing(ByVal td As Polygon3DArrayxStructure, ByVal drawName As String, ByVal cutPlane As Plane3D) As Poly3D.PolyDataArrangeDraw
+    Friend Shared Function CreateLineDrawing(ByVal td As Polygon3DArrayxStructure, ByVal drawName As String, ByVal cutPlane As Plane3D) As Poly3D.PolyDataArrangeDraw
         Dim tc As Poly3D.PolyDataArrangeDraw
 
         tc = New Poly3D.PolyDataArrangeDraw
