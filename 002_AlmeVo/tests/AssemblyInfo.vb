@@ -1,0 +1,1 @@
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
