@@ -40,6 +40,10 @@ Public Class BasicTool
     Friend Const DefaultTextWidth As Integer = 40
     Friend Const IconSize As Integer = 32
     Friend Const GridSpacing As Integer = 8
+    ''' <summary>
+    ''' Result of the Database Read*/Write* functions when they succeed (Database.GetErrorMsg: 0 = 正常).
+    ''' </summary>
+    Public Const C_ERR_NO_ERROR As Integer = 0
 
     ''' <summary>
     ''' Evaluated once, when the class is first used. The folder part must match DataFolderName and

@@ -120,7 +120,7 @@ Partial Public Class CalcSub
 
                 Select Case Poly3D.AllData.PolygonArray(cx).LineID
 
-                    Case FileFormat.LineKIND.LK_SunauchiKai, FileFormat.LineKIND.LK_RSunauchiKai 'Rsunauchi
+                    Case CadLineID.SharID, CadLineID.RharID 'Rsunauchi
                         ' The checks are inclusive. For example, if this polygon spans floors 2 to
                         ' 4 and the source spans 3 to 5, st is True and ed is False.
                         If Poly3D.AllData.PolygonArray(cx).FloorFrom <= source.FloorFrom And source.FloorFrom <= Poly3D.AllData.PolygonArray(cx).FloorTo Then st = True
@@ -403,7 +403,7 @@ Partial Public Class CalcSub
                                 Exit For
                             End If
                         Next j
-                    Case FileFormat.LineKIND.LK_Joint, FileFormat.LineKIND.LK_RJoint
+                    Case CadLineID.ShasID, CadLineID.RhasID
                         '開始と終点ともに範囲外の場合は除去する
                         If (Poly3D.AllData.PolygonArray(cx).FloorFrom <= source.FloorFrom And source.FloorFrom <= Poly3D.AllData.PolygonArray(cx).FloorTo) Or (Poly3D.AllData.PolygonArray(cx).FloorFrom <= source.FloorTo And source.FloorTo <= Poly3D.AllData.PolygonArray(cx).FloorTo) Then
 

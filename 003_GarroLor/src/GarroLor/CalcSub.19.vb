@@ -69,29 +69,30 @@ Partial Public Class CalcSub
             If polyIdx <> selfIndex Then
                 Dim hit As Boolean = False
                 Select Case Poly3D.AllData.PolygonArray(polyIdx).LineID
-                    Case LINEID.I2402, LINEID.I2502, LINEID.I3102, LINEID.I3202
+                    Case CadLineID.RharID, CadLineID.RkobID, CadLineID.SharID, CadLineID.SkobID
                     Case Else : Continue For
                 End Select
                 ' For these two LineIDs the shared FileFormat.GirderGroupSettings is overwritten
                 ' with the member's STA record before the state check. Anything that reads it
-                ' after this call sees the last member loaded.
+                ' after this call sees the last member loaded. An SRC member (ST 3) is skipped here,
+                ' as its RC polygon (2402, 2502) stands for it.
                 Select Case Poly3D.AllData.PolygonArray(polyIdx).LineID
-                    Case LINEID.I3102
+                    Case CadLineID.SharID
                         Select Case Poly3D.AllData.PolygonArray(polyIdx).StaFile
                             Case "GGGSTA"
                                 FileFormat.GirderGroupSettings = SetDataClass.SetGGGsta(JobData.GGGSTA(Poly3D.AllData.PolygonArray(polyIdx).StaRec))
                             Case "CGGSTA"
                                 FileFormat.GirderGroupSettings = SetDataClass.SetGGGsta(JobData.CGGSTA(Poly3D.AllData.PolygonArray(polyIdx).StaRec))
                         End Select
-                        If FileFormat.GirderGroupSettings.ST = FileFormat.ConstructionState.Construction Then Continue For
-                    Case LINEID.I3202
+                        If FileFormat.GirderGroupSettings.ST = 3 Then Continue For
+                    Case CadLineID.SkobID
                         Select Case Poly3D.AllData.PolygonArray(polyIdx).StaFile
                             Case "BBBSTA"
                                 FileFormat.GirderGroupSettings = SetDataClass.SetBBBsta(JobData.BBBSTA(Poly3D.AllData.PolygonArray(polyIdx).StaRec))
                             Case "CBBSTA"
                                 FileFormat.GirderGroupSettings = SetDataClass.SetBBBsta(JobData.CBBSTA(Poly3D.AllData.PolygonArray(polyIdx).StaRec))
                         End Select
-                        If FileFormat.GirderGroupSettings.ST = FileFormat.ConstructionState.Construction Then Continue For
+                        If FileFormat.GirderGroupSettings.ST = 3 Then Continue For
                 End Select
                 ' The member's floor range must include the solid's FloorFrom, inclusive at both
                 ' ends.

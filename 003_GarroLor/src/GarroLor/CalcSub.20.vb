@@ -18,15 +18,15 @@ Partial Public Class CalcSub
 
         Select Case nam
             Case "FFFHAI"
-                For i = 1 To UBound(Poly3D.AllData.FootingHais)
-                    If Poly3D.AllData.FootingHais(i).GID = GID Then
+                For i = 1 To UBound(Poly3D.AllData.FFhai)
+                    If Poly3D.AllData.FFhai(i).GID = GID Then
                         ii = i
                         Exit For
                     End If
                 Next
             Case "NNNHAI"
-                For i = 1 To UBound(Poly3D.AllData.WallHais)
-                    If Poly3D.AllData.WallHais(i).GID = GID Then
+                For i = 1 To UBound(Poly3D.AllData.NNhai)
+                    If Poly3D.AllData.NNhai(i).GID = GID Then
                         ii = i
                         Exit For
                     End If
@@ -82,8 +82,8 @@ Partial Public Class CalcSub
                     End If
                 Next
             Case "KOBAHAI"
-                For i = 1 To UBound(Poly3D.AllData.KobHais)
-                    If Poly3D.AllData.KobHais(i).GID = GID Then
+                For i = 1 To UBound(Poly3D.AllData.KOBAhai)
+                    If Poly3D.AllData.KOBAhai(i).GID = GID Then
                         ii = i
                         Exit For
                     End If

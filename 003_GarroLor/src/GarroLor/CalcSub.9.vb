@@ -121,7 +121,7 @@ Partial Public Class CalcSub
                         Continue For
                     End If
 
-                    Dim FCCSTAx As FileFormat.FCCSTAxStructure = JobData.FCCSTA(KGR).Clone
+                    Dim FCCSTAx As FileFormat.CCCSTAxStructure = JobData.FCCSTA(KGR).Clone
                     ' gkoord2 uses the T offsets and gkoord1 the B offsets. They are stored as end
                     ' and start.
                     gkoord2 = New Point3D(ENDK.PosiX + EX2.OffsetRC.TX,

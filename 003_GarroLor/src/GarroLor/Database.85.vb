@@ -291,8 +291,8 @@ Partial Public Class Database
 
                 _command.Parameters.Clear()
                 ' The stored TblID is the array index, not the element's own TblID field; for
-                ' example, element 3 is saved as TblID 3, and its slab rows are saved under 3 as
-                ' well.
+                ' example, element 3 is saved as TblID 3, and its TblConvComn rows are saved under
+                ' 3 as well.
                 _command.Parameters.Add("@TblID", DbType.Int16).Value = i
                 _command.Parameters.Add("@TableName", DbType.String).Value = TblConvComnCtrlData(i).TableName
                 _command.Parameters.Add("@UseFlag", DbType.String).Value = TblConvComnCtrlData(i).UseFlag
@@ -306,7 +306,7 @@ Partial Public Class Database
                     Ret = 0
                 End If
 
-                Ret = Me.InsertSlabHaikin(i, TblConvComnCtrlData(i).TblConvComn)
+                Ret = Me.SaveTblConvComn(i, TblConvComnCtrlData(i).TblConvComn)
 
             Next
 
@@ -423,7 +423,7 @@ Partial Public Class Database
 
             Loop
 
-            ' ReadSlabHaikinRecords reuses _command, so this reader is closed before the slab
+            ' LoadTblConvComn reuses _command, so this reader is closed before the TblConvComn
             ' reads start.
             cmdDBReader.Close()
 
@@ -434,11 +434,11 @@ Partial Public Class Database
             Else
 
                 Ret = 0
-                ' RecCnt - 1 is the number of control rows read. Each row's slab records are
+                ' RecCnt - 1 is the number of control rows read. Each row's TblConvComn records are
                 ' looked up by its stored TblID, which matches the index used when writing.
                 For i = 1 To RecCnt - 1
 
-                    Ret = Me.ReadSlabHaikinRecords(TblConvComnCtrlData(i).TblID, TblConvComnCtrlData(i).TblConvComn)
+                    Ret = Me.LoadTblConvComn(TblConvComnCtrlData(i).TblID, TblConvComnCtrlData(i).TblConvComn)
 
                 Next i
             End If

@@ -28,7 +28,7 @@ Partial Public Class Database
     ''' <param name="MateTKdata">取得したい構造体を指定</param>
     ''' <returns>成功したら0</returns>
     ''' <remarks>常時オープンしている場合はパブリック関数内で処理しているのでここでは処理しない</remarks>
-    Private Function ReadTblMateFcToMateFc(ByVal TblId As Integer, ByRef MateTKdata As MATESTDxStructure) As Integer
+    Private Function ReadTblMateFc(ByVal TblId As Integer, ByRef MateTKdata As MATESTDxStructure) As Integer
         Dim sCommand As String
         Dim sWhere As String
         Dim iRet As Integer = 0
@@ -95,7 +95,7 @@ Partial Public Class Database
     ''' <param name="MateTKdata">取得したい構造体を指定</param>
     ''' <returns>成功したら0</returns>
     ''' <remarks>常時オープンしている場合はパブリック関数内で処理しているのでここでは処理しない</remarks>
-    Private Function ReadMateFcToMateFc(ByVal TblId As Integer, ByRef MateTKdata As MATESTDxStructure) As Integer
+    Private Function ReadMateFc(ByVal TblId As Integer, ByRef MateTKdata As MATESTDxStructure) As Integer
         Dim sCommand As String
         Dim sWhere As String
         Dim iRet As Integer = 0

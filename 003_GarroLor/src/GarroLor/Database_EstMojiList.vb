@@ -180,7 +180,7 @@ Partial Public Class Database
         'テーブル存在チェックはしない
 
         If SystemFlag = True AndAlso (DBname = "" Or DBname.Contains(".sirSys") = False) Then
-            DBname = SCLib.BasicTool.TableFile
+            DBname = BasicTool.TableFile
         End If
 
         'Open
@@ -311,7 +311,7 @@ Partial Public Class Database
         'テーブル存在チェックはしない
 
         If SystemFlag = True AndAlso (DBname = "" Or DBname.Contains(".sirSys") = False) Then
-            DBname = SCLib.BasicTool.TableFile
+            DBname = BasicTool.TableFile
         End If
         'Open
         If AutoAccess Then Open()
@@ -407,7 +407,7 @@ Partial Public Class Database
             TableName = "EstMojiListCtrl"
         End If
         If SystemFlag = True AndAlso (DBname = "" Or DBname.Contains(".sirSys") = False) Then
-            DBname = SCLib.BasicTool.TableFile
+            DBname = BasicTool.TableFile
         End If
 
         'Open

@@ -1,5 +1,5 @@
 Imports System.Data.SQLite
-Imports FileFormat = SCL.FileFormat
+Imports FileFormat = GarroLor.FileFormat
 
 Namespace GarroLor
 Partial Public Class Database

@@ -470,6 +470,81 @@ Partial Public Class Database
         Return (ErrorCode)
     End Function
 
+    'Table:MATETKZS Read
+    Public Function ReadMATETKZS(ByVal DiaNumber As Integer, ByVal SouCount As Integer, ByRef rdata(,) As FileFormat.MATETKSTDxStructure, ByRef Basedata() As FileFormat.MATETKSTDxStructure) As Integer
+        ' Reads what WriteMATETKZS stores: floors 0 to SouCount into rdata(floor, size) and the
+        ' Sou = -1 rows into Basedata(size), sizes 1 to DiaNumber. Every cell starts as a copy of
+        ' the MATETKSTD settings of its size, so a floor or size with no stored row keeps them. A
+        ' row's size slot is the position of its BarKei in the bar size list; rows of another size
+        ' or of a floor past SouCount are skipped. Returns 0, an SQLite error code, or 10000.
+        Dim ErrorCode As Integer = 0
+        Dim std() As FileFormat.MATETKSTDxStructure = Nothing
+        Dim dbR As SQLiteDataReader
+        Dim Sou, Buzai, size As Integer
+        Dim BarIti, BarDirc, BarKei, BarMate As String
+
+        ReadMATETKSTD(DiaNumber, std)
+        ReDim rdata(SouCount, DiaNumber)
+        ReDim Basedata(DiaNumber)
+        For size = 1 To DiaNumber
+            Basedata(size) = std(size).Clone()
+            For Sou = 0 To SouCount
+                rdata(Sou, size) = std(size).Clone()
+            Next
+        Next
+
+        If AutoAccess Then Call Open()
+        If GetRecordNumber("MATETKZS", "") < 1 Then
+            If AutoAccess Then Call Close()
+            Return (ErrorCode)
+        End If
+
+        Try
+            _command.CommandText = "SELECT * FROM MATETKZS"
+            dbR = _command.ExecuteReader()
+            Do While dbR.Read()
+                Sou = -2 : Buzai = 0 : BarIti = "" : BarDirc = "" : BarKei = "" : BarMate = ""
+                For col As Integer = 0 To dbR.FieldCount - 1
+                    If dbR.IsDBNull(col) = False Then
+                        Select Case (dbR.GetName(col))
+                            Case "Sou"
+                                Sou = CInt(dbR("Sou"))
+                            Case "Buzai"
+                                Buzai = CInt(dbR("Buzai"))
+                            Case "BarIti"
+                                BarIti = CStr(dbR("BarIti"))
+                            Case "BarDirc"
+                                BarDirc = CStr(dbR("BarDirc"))
+                            Case "BarKei"
+                                BarKei = CStr(dbR("BarKei"))
+                            Case "BarMate"
+                                BarMate = CStr(dbR("BarMate"))
+                        End Select
+                    End If
+                Next
+                size = Array.IndexOf(TableNames, BarKei) + 1
+                If size < 1 OrElse size > DiaNumber OrElse Sou < -1 OrElse Sou > SouCount Then Continue Do
+                If Sou = -1 Then
+                    SetBarValues(Basedata(size), Buzai, BarIti, BarDirc, BarKei, BarMate)
+                Else
+                    SetBarValues(rdata(Sou, size), Buzai, BarIti, BarDirc, BarKei, BarMate)
+                End If
+            Loop
+            dbR.Close()
+
+        Catch er As SQLiteException
+            ErrorCode = er.ErrorCode
+        Catch ex As Exception
+            _lastErrorMessage = ex.Message
+            ErrorCode = 10000
+        End Try
+
+        If ErrorCode <> 0 Then _succeeded = False
+
+        If AutoAccess Then Call Close()
+        Return (ErrorCode)
+    End Function
+
     'Table:MATETKZS　作成
     Private Function CreateMatetTable() As Boolean
         ' Creates MATETKZS if absent and reports a failure as False rather than throwing. SQLite

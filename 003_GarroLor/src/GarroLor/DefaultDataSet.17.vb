@@ -13,9 +13,9 @@ Partial Module DefaultDataSet
     Friend Const BaseIndex As Int32 = 1
 
     ''' <summary>
-    ''' Builds one default print table, "標準テーブル", on the A3Yoko paper type. It returns an array
-    ''' whose upper bound is 1. Each call builds a fresh array, so a caller that edits the result
-    ''' does not change later defaults.
+    ''' Builds one default print table, "標準テーブル", at table version EstDraCtrlxTableVersion. It
+    ''' returns an array whose upper bound is 1. Each call builds a fresh array, so a caller that
+    ''' edits the result does not change later defaults.
     ''' </summary>
     Public Function SetDefaultEstOutDra() As FileFormat.EstOutDraCtrlxStructure()
         ' デフォルトの帳票条件をセットする
@@ -28,7 +28,7 @@ Partial Module DefaultDataSet
         '
         ' 帳票条件、一般設定、用紙システムの設定
         '
-        Ctrl(lp) = New FileFormat.EstOutDraCtrlxStructure(lp, "標準テーブル", "1", FileFormat.PapelType.A3Yoko)
+        Ctrl(lp) = New FileFormat.EstOutDraCtrlxStructure(lp, "標準テーブル", "1", FileFormat.EstDraCtrlxTableVersion)
         Ctrl(lp).OutDra.PARAM1 = 1.1 ' 文字ピッチ */
         Ctrl(lp).OutDra.PARAM8 = 1.1 ' 行ピッチ */
         Ctrl(lp).OutDra.PARAM2 = 0.9 ' 図面サイズ */

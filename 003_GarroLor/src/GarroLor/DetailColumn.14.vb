@@ -1,7 +1,7 @@
 Imports System.Data.SQLite
 Imports System.Math
 Imports SCL = SCLib4.CsvTool
-Imports CT = SCLib4.CoordTool
+Imports CT = GarroLor.CoordTool
 Imports FF = GarroLor.FileFormat
 Imports D3 = GarroLor.Detail3D
 

@@ -1552,7 +1552,7 @@ Partial Public Class DetailColumn
             End If
 
             ' With a column linked above, the head hoop and bar ends are not built in this method.
-            ' Both bar lists, the levels and all four offsets go to BuildColumnDetails, and elems
+            ' Both bar lists, the levels and all four offsets go to BuildColumnHoops, and elems
             ' is written afterwards.
             If linkedPoly <> 0 Then
                 '上階の柱と接続
@@ -1631,7 +1631,7 @@ Partial Public Class DetailColumn
                             End Select
                         End If
                     Next
-                    BuildColumnDetails(poly, upperDet3DRec, haiFile, rebars, upperRebars, elemCount, elems, bNodeX, bNodeY, bNodeZ, fgoName, staFile, polyIndex, upperIndex, upperZ, lowerZ, Val(hoopDia), colEndX, colEndY, colEndZ, colStX, colStY, colStZ, -1, upperOffset, lowerOffset, topUpperOffset, topLowerOffset)
+                    BuildColumnHoops(poly, upperDet3DRec, haiFile, rebars, upperRebars, elemCount, elems, bNodeX, bNodeY, bNodeZ, fgoName, staFile, polyIndex, upperIndex, upperZ, lowerZ, Val(hoopDia), colEndX, colEndY, colEndZ, colStX, colStY, colStZ, -1, upperOffset, lowerOffset, topUpperOffset, topLowerOffset)
                 End If
             Else
                 ' Without a column above, the head end comes from the girders. upperZ falls back

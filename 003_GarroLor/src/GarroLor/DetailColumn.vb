@@ -79,11 +79,12 @@ Partial Public Class DetailColumn
         '3D作図配列数のセット
         If Not (_detailResult Is Nothing) Then
             DetNum += 1
-            ' ReDim without Preserve with DetNum = 1 gives two slots. Slot 0 stays Nothing and the
-            ' result sits in slot 1.
-            ReDim BuildDetails(DetNum)
+            ' With DetNum = 1 the array has two slots. Slot 0 stays Nothing and the result sits in
+            ' slot 1.
+            Dim details(DetNum) As FileFormat.Detail3DArrayxStructure
             ' A clone is returned because _detailResult is shared and the next call rebuilds it.
-            BuildDetails(DetNum) = CType(_detailResult.Clone, FileFormat.Detail3DArrayxStructure)
+            details(DetNum) = CType(_detailResult.Clone, FileFormat.Detail3DArrayxStructure)
+            BuildDetails = details
         End If
     End Function
 
@@ -168,10 +169,12 @@ Partial Public Class DetailColumn
         BuildDetailGeometry(PolygonLine)
 
         '3D作図配列数のセット
+        Dim details(0) As FileFormat.Detail3DArrayxStructure
         If Not (_detailResult Is Nothing) Then
             DetNum += 1
-            ReDim BuildDetailsFromPolygon(DetNum)
-            BuildDetailsFromPolygon(DetNum) = CType(_detailResult.Clone, FileFormat.Detail3DArrayxStructure)
+            ReDim details(DetNum)
+            details(DetNum) = CType(_detailResult.Clone, FileFormat.Detail3DArrayxStructure)
+            BuildDetailsFromPolygon = details
 
             ' The count is raised before storing, so DetailArray must already be large enough for
             ' the new index. It is not grown here.
@@ -181,7 +184,7 @@ Partial Public Class DetailColumn
         End If
         If Not (_detailResult Is Nothing) Then
             ' The returned element is cloned again here, before BuildColumnRebar runs.
-            _detailStructure = CType(BuildDetailsFromPolygon(DetNum).Clone, FileFormat.Detail3DArrayxStructure)
+            _detailStructure = CType(details(DetNum).Clone, FileFormat.Detail3DArrayxStructure)
 
             'ハッチング処理
             BuildColumnRebar(PolygonLine)

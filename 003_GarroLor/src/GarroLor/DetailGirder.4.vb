@@ -146,7 +146,7 @@ Partial Public Class DetailGirder
 
         FileFormat.GirderGroupHatch = SetDataClass.SearchJobDataGGhai(girderHaiRec)
 
-        sectionWidth = CalcGirderWidth(sinSx, sinSy, sinSz, sinEx, sinEy, sinEz, FileFormat.GirderGroupSettings)
+        sectionWidth = CalcGirderLength(sinSx, sinSy, sinSz, sinEx, sinEy, sinEz, FileFormat.GirderGroupSettings)
         cutoffStart = FileFormat.GirderGroupHatch.Cutoff.S       '始点延長
         cutoffEnd = FileFormat.GirderGroupHatch.Cutoff.E         '終点延長
 

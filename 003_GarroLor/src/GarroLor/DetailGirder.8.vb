@@ -167,7 +167,7 @@ Partial Public Class DetailGirder
 
     End Sub
 
-    Private Shared Function GetKaburiLLL(ByVal Px As Double, ByVal Py As Double, ByVal Pz As Double, ByVal wx As Double, ByVal wy As Double, ByVal wz As Double, ByRef GGs As FileFormat.GGGSTAxStructure) As Double
+    Private Shared Function CalcGirderLength(ByVal Px As Double, ByVal Py As Double, ByVal Pz As Double, ByVal wx As Double, ByVal wy As Double, ByVal wz As Double, ByRef GGs As FileFormat.GGGSTAxStructure) As Double
 
         Dim L As Double
 
@@ -185,7 +185,7 @@ Partial Public Class DetailGirder
             End If
         End If
 
-        GetKaburiLLL = GetKaburiLLL
+        Return L
 
     End Function
 
@@ -208,7 +208,7 @@ Partial Public Class DetailGirder
 
 
         Select Case JobData.PolygonArray(CL).LineID
-            Case eObjectType.CCC
+            Case CadLineID.RhasID
                 ' These lookups also overwrite the shared FileFormat settings and hatch records as
                 ' a side effect.
                 FileFormat.ColumnCoreSettings = SetDataClass.SetCCCsta(JobData.CCCSTA(JobData.PolygonArray(CL).StaRec))
@@ -219,7 +219,7 @@ Partial Public Class DetailGirder
                 lbm = FileFormat.ColumnCoreHatch.Kbr.L
                 ltr = FileFormat.ColumnCoreHatch.Kbr.R
 
-            Case eObjectType.FCC
+            Case CadLineID.FhasID
                 FileFormat.ColumnCoreSettings = SetDataClass.SetFCCsta(JobData.FCCSTA(JobData.PolygonArray(CL).StaRec))
                 FileFormat.FoundationCoreHatch = SetDataClass.SearchJobDataFCChai(JobData.PolygonArray(CL).HaiRec)
                 llt = FileFormat.FoundationCoreHatch.Kbr.M
@@ -228,21 +228,21 @@ Partial Public Class DetailGirder
                 lbm = FileFormat.FoundationCoreHatch.Kbr.L
                 ltr = FileFormat.FoundationCoreHatch.Kbr.R
 
-            Case eObjectType.Slab
+            Case CadLineID.SlabID
                 llt = JobData.BuildSettings.Kaburi.FCom
                 ltm = JobData.BuildSettings.Kaburi.FCom
                 lbl = JobData.BuildSettings.Kaburi.FCom
                 lbm = JobData.BuildSettings.Kaburi.FCom
                 ltr = JobData.BuildSettings.Kaburi.FCom
 
-            Case eObjectType.Wall
+            Case CadLineID.RkabID
                 llt = JobData.BuildSettings.Kaburi.ListZu.Hoop
                 ltm = JobData.BuildSettings.Kaburi.ListZu.Hoop
                 lbl = JobData.BuildSettings.Kaburi.ListZu.Hoop
                 lbm = JobData.BuildSettings.Kaburi.ListZu.Hoop
                 ltr = JobData.BuildSettings.Kaburi.ListZu.Hoop
 
-            Case eObjectType.Opening
+            Case CadLineID.RkaiID
                 Return 1
         End Select
         ' Ret is overwritten for each solid, so the result is that of the last solid that sets it.

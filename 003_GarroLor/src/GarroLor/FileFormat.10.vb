@@ -1030,9 +1030,10 @@ Partial Public Class FileFormat
 
         ''' <summary>
         ''' TableVersion is not assigned here and keeps the Integer default 0, the same as the
-        ''' parameterless constructor. Diameter gets one default entry.
+        ''' parameterless constructor. Diameter gets one default entry. A table given without a use
+        ''' flag gets "0", not in use.
         ''' </summary>
-        Public Sub New(ByVal no As Integer, ByVal TblName As String, ByVal use As String)
+        Public Sub New(ByVal no As Integer, ByVal TblName As String, Optional ByVal use As String = "0")
             TblID = no
             TableName = TblName
             UseFlag = use

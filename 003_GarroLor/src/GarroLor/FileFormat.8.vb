@@ -1315,6 +1315,14 @@ Partial Public Class FileFormat
         ''' </remarks>
         Public ShapeType As Integer = 0
         ''' <summary>
+        ''' ShapeType codes named by the builders. Type_PolySolid marks a solid given by a free
+        ''' polygon outline (slab pieces); its code stands apart from the taper (0, 1), footing
+        ''' (11-16) and steel section (101-103, 171-178) codes.
+        ''' </summary>
+        Public Enum Polygon3DShape
+            Type_PolySolid = 200
+        End Enum
+        ''' <summary>
         ''' ソリッド数
         ''' </summary>
         Public SolidNum As Integer = 0

@@ -249,7 +249,7 @@ Partial Public Class SircadTool
     End Class
 
     <Serializable>
-    Public Class Ind
+    Public Class IndicatorRecord
         Friend Enabled As String = ""
         Friend Title As String = ""
         Friend Note As String = ""
