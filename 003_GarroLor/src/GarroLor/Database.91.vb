@@ -35,9 +35,9 @@ Partial Public Class Database
         If AutoAccess = True Then Open()
 
         If (No = 1) Then
-            defaults = DefaultDataSet.GetColumnBaseDefaults()
+            defaults = DefaultDataSet.SetDefaultColumnBase1()
         Else
-            defaults = DefaultDataSet.GetColumnBaseDefaults2()
+            defaults = DefaultDataSet.SetDefaultColumnBase2()
         End If
 
         ' make records check

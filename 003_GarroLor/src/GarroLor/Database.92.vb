@@ -39,9 +39,9 @@ Partial Public Class Database
             Open()
         End If
         If No = 1 Then
-            defdat = DefaultDataSet.ColumnBasex
+            defdat = DefaultDataSet.SetDefaultColumnBase1()
         Else
-            defdat = DefaultDataSet.ColumnBaseDatax
+            defdat = DefaultDataSet.SetDefaultColumnBase2()
         End If
         defrec = GetRecordNumber(fs, "")
         ' An empty table, or a count below 1, returns the defaults without running the query.

@@ -173,5 +173,18 @@ Partial Public Module DefaultDataSet
     End Sub
 #End Region
 
+    ''' <summary>
+    ''' The built-in column base catalogues, No 1 (TblCBP, ColumnBase) and No 2 (TblCBP2,
+    ''' ColumnBase2). No product rows of them are in this source, so each is the 1-based array with
+    ''' only the blank slot 0; the readers then return what the table holds.
+    ''' </summary>
+    Public Function SetDefaultColumnBase1() As FileFormat.ColumnBasexStructure()
+        Return New FileFormat.ColumnBasexStructure() {New FileFormat.ColumnBasexStructure}
+    End Function
+
+    Public Function SetDefaultColumnBase2() As FileFormat.ColumnBasexStructure()
+        Return New FileFormat.ColumnBasexStructure() {New FileFormat.ColumnBasexStructure}
+    End Function
+
 End Module
 End Namespace

@@ -319,5 +319,16 @@ Partial Public Module DefaultDataSet
         Return tblret
     End Function
 
+    ''' <summary>
+    ''' The C400 and C490 section catalogues. Like C520 (UpdateStructures) and G520
+    ''' (ProcessStructures), no rows of them are in this source, so l stays as passed: the
+    ''' one-slot array with no catalogue row.
+    ''' </summary>
+    Private Sub PopulateSections(ByRef l() As FileFormat.CG400490520xStructure)
+    End Sub
+
+    Private Sub FillSectionTable(ByRef l() As FileFormat.CG400490520xStructure)
+    End Sub
+
 End Module
 End Namespace

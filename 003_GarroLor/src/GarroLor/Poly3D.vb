@@ -826,8 +826,8 @@ Partial Public Class Poly3D
         ' the job file is not read. Otherwise the read must succeed; if it fails, this whole block
         ' is skipped and only the return section below runs.
         If Not (CalcHaiData Is Nothing Or AllHaiData Is Nothing) OrElse JobData.ReadAllJobData(IOjob, "", 0, -1) Then
-            ' With no full-model data, AllData starts from defaults, and only the CalcHaiData
-            ' records merged below end up in it.
+            ' With no full-model data, AllData starts from the job's own records, and the
+            ' CalcHaiData records are merged into it below.
             If AllHaiData Is Nothing Then
                 AllData = CalcHaiData_CreateDefaultValues()
                 AllData.IsEmpty = True
@@ -1759,6 +1759,53 @@ NextI:
 
 
     End Function
+
+    ''' <summary>
+    ''' The job as JobData holds it: the span counts and every member array, each cloned through
+    ''' its CalcHaiData_Copy* function, which also marks in MemberFlags the steps those members
+    ''' need. PolygonArray stays Nothing, so the polygons are built afresh.
+    ''' </summary>
+    Private Shared Function CalcHaiData_CreateDefaultValues() As CalcHaitiData
+        Return New CalcHaitiData With {
+            .Nspx = JobData.Nspx,
+            .Nspy = JobData.Nspy,
+            .Nspz = JobData.Nspz,
+            .FFhai = CalcHaiData_CopyFFFhai(JobData.FootingHais),
+            .FChai = CalcHaiData_CopyFCChai(JobData.FChai),
+            .NNhai = CalcHaiData_CopyNNNhai(JobData.WallHais),
+            .CChai = CalcHaiData_CopyCCChai(JobData.CChai),
+            .PPhai = CalcHaiData_CopyPPPhai(JobData.PPhai),
+            .GGhai = CalcHaiData_CopyGGGhai(JobData.GGhai),
+            .WWhai = CalcHaiData_CopyWWWhai(JobData.WWhai),
+            .XWhai = CalcHaiData_CopyXWWhai(JobData.XWhai),
+            .BRAThai = CalcHaiData_CopyBRAThai(JobData.BRAThai),
+            .KOBAhai = CalcHaiData_CopyKOBAhai(JobData.KobHais),
+            .SLABhai = CalcHaiData_CopySLABhai(JobData.SLABhai)}
+    End Function
+
+    ''' <summary>
+    ''' Member records handed in by the caller (AllData, then CalcData) are folded into the JobData
+    ''' arrays by GID, replacing a record with the same GID and appending the others, so that the
+    ''' builders' lookups in JobData (SetDataClass.SearchJobData*) find them. Records built from
+    ''' JobData itself need no such step. Nothing is folded while no job has been loaded.
+    ''' </summary>
+    Private Shared Sub PrepareHaiData()
+        If JobData.CChai Is Nothing Then Return
+        For Each d As CalcHaitiData In {AllData, CalcData}
+            If d Is Nothing Then Continue For
+            CalcHaiData_CopyFFFhai(JobData.FootingHais, d.FFhai)
+            CalcHaiData_CopyFCChai(JobData.FChai, d.FChai)
+            CalcHaiData_CopyNNNhai(JobData.WallHais, d.NNhai)
+            CalcHaiData_CopyCCChai(JobData.CChai, d.CChai)
+            CalcHaiData_CopyPPPhai(JobData.PPhai, d.PPhai)
+            CalcHaiData_CopyGGGhai(JobData.GGhai, d.GGhai)
+            CalcHaiData_CopyWWWhai(JobData.WWhai, d.WWhai)
+            CalcHaiData_CopyXWWhai(JobData.XWhai, d.XWhai)
+            CalcHaiData_CopyBRAThai(JobData.BRAThai, d.BRAThai)
+            CalcHaiData_CopyKOBAhai(JobData.KobHais, d.KOBAhai)
+            CalcHaiData_CopySLABhai(JobData.SLABhai, d.SLABhai)
+        Next
+    End Sub
 
     '追加20111102
     Private Shared Function CalcHaiData_CopyPolygonArray(PolygonArray() As FileFormat.Polygon3DArrayxStructure) As FileFormat.Polygon3DArrayxStructure()

@@ -17,6 +17,34 @@ Partial Public Class SircadTool
     Private Const TitleLength As Integer = 64
     Private Const CommentLength As Integer = 128
 
+    '----------------------------------------------------------------------
+    '   Layer table codes (LAYER.IND, Layer{n}.tbl)
+    '----------------------------------------------------------------------
+    ' Attribute column: the member code of the row, as PredicateCache reads it too.
+    Friend Const gc_sCOMMON As String = "COMMON"
+    Friend Const gc_sFFF As String = "FFF"
+    Friend Const gc_sFCC As String = "FCC"
+    Friend Const gc_sNEMAKI As String = "NEMAKI"
+    Friend Const gc_sCOLBASE As String = "COLBASE"
+    ' DataKind column.
+    Friend Const gc_DK_gridCommon As String = "GridCommon"
+    Friend Const gc_DK_gridLevel As String = "GridLevel"
+    Friend Const gc_DK_gridWork As String = "GridWork"
+    Friend Const gc_DK_FCC As String = "FCC"
+    Friend Const gc_DK_Beam As String = "Beam"
+    Friend Const gc_DK_Bead As String = "Bead"
+    Friend Const gc_DK_Token As String = "Token"
+    Friend Const gc_DK_Jiban As String = "Jiban"
+    ' DataType column.
+    Friend Const gc_DTP As String = "P"
+    Friend Const gc_DTC As String = "C"
+    Friend Const gc_DTB As String = "B"
+    Friend Const gc_PRE As String = "PRE"
+    Friend Const gc_RC As String = "RC"
+    ' LAYER.IND: the flag of a table in use, and the file name of the table read first.
+    Friend Const gc_i1 As String = "1"
+    Friend Const gc_BaseTableNAME As String = "標準テーブル"
+
     '===========================================================================
     '   外部公開プロシージャ
     '
