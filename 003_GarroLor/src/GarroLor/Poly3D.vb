@@ -1615,7 +1615,7 @@ NextI:
                 Case Is = 2602, 2605
                     DA(n) = App.Geometry.ElementGeometryBuilder.BuildArrangedDraw(PolyData(n), Frame, FramePlane)
                 Case Is = 2652
-                    DA(n) = App.Geometry.ElementGeometryBuilder.CreateArrangeDraw(PolyData(n), Frame, FramePlane)
+                    DA(n) = App.Geometry.ElementGeometryBuilder.BuildArrangedDraw(PolyData(n), Frame, FramePlane)
                 Case Is = 3401
                     DA(n) = App.Geometry.PolygonBuilder2.ArrangeDiaphragmDraw(PolyData(n), Frame, FramePlane)
                 Case Is = 3403

@@ -8,7 +8,7 @@ Namespace App.Geometry
         ''' Returns the outline lines of the flashing solids for a plan ("Z") or a section ("X" or
         ''' "Y"). Only the 4th coordinates (X4, Y4, Z4) of each point are read.
         ''' </summary>
-        Friend Shared Function BuildWwhaiPolygons(polygon As FileFormat.Polygon3DArrayxStructure,
+        Friend Shared Function BuildArrangedDraw(polygon As FileFormat.Polygon3DArrayxStructure,
                                                   axis As String,
                                                   plane As CoordTool.Plane3D) As Poly3D.PolyDataArrangeDraw
             Dim drawData As New Poly3D.PolyDataArrangeDraw
@@ -98,7 +98,7 @@ Namespace App.Geometry
                     End With
             End Select
 
-            BuildWwhaiPolygons = drawData
+            BuildArrangedDraw = drawData
         End Function
 
         ''' <summary>

@@ -15,7 +15,7 @@ Namespace App.Geometry
         ''' <summary>
         ''' PP配置データのソリッドを取得する
         ''' </summary>
-        Friend Shared Function MakeKeiPolyGon(ByVal CCHpis As Polygon3DArrayxStructure, ByVal flname As String, ByVal ZPlane As Plane3D) As PolyDataArrangeDraw
+        Friend Shared Function ArrangeWindowWallDraw(ByVal CCHpis As Polygon3DArrayxStructure, ByVal flname As String, ByVal ZPlane As Plane3D) As PolyDataArrangeDraw
 
             Dim PDAD As New PolyDataArrangeDraw
 
@@ -177,7 +177,7 @@ Namespace App.Geometry
         ''' <summary>
         ''' CCH直方体配置データのソリッドを取得する
         ''' </summary>
-        Friend Shared Function MakeKeiCube(ByVal CCHpis As Polygon3DArrayxStructure,
+        Friend Shared Function ArrangeDiaphragmDraw(ByVal CCHpis As Polygon3DArrayxStructure,
                                            ByVal flname As String,
                                            ByVal ZPlane As Plane3D) As PolyDataArrangeDraw
 
@@ -201,7 +201,7 @@ Namespace App.Geometry
         ''' <summary>
         ''' 円柱体配置データのソリッドを取得する
         ''' </summary>
-        Friend Shared Function MakeKeiCylinder(ByVal CCHpis As Polygon3DArrayxStructure, ByVal flname As String,
+        Friend Shared Function ArrangeSteelDiaphragmDraw(ByVal CCHpis As Polygon3DArrayxStructure, ByVal flname As String,
                                                ByVal ZPlane As Plane3D) As PolyDataArrangeDraw
 
             Dim PDAD As New PolyDataArrangeDraw
@@ -234,7 +234,7 @@ Namespace App.Geometry
         ''' <summary>
         ''' CCH配置データのソリッドを取得する
         ''' </summary>
-        Private Shared Sub BuildColumnSolids(ByVal KEINOD0 As KEINODExStructure,
+        Private Shared Sub BuildBodySolids(ByVal KEINOD0 As KEINODExStructure,
                                              ByVal KEINOD1 As KEINODExStructure,
                                              ByRef CCHpis As Polygon3DArrayxStructure,
                                              ByRef CCHpisBase As Polygon3DArrayxStructure)

@@ -230,7 +230,7 @@ Namespace App.Geometry
                     End If
                 Next
 
-                DoNothing2()
+                DoNothing()
 
                 For index As Integer = 1 To count
                     kind = 0
@@ -309,8 +309,7 @@ Namespace App.Geometry
                     End If
                 Next
 
-                NoOpFirst()
-                NoOpSecond()
+                DoNothing()
 
                 ' totalCounts(17) is counted whatever this flag is set to, but polygons of kind 17
                 ' are processed only when it is set.

@@ -9,6 +9,14 @@ Imports GarroLor.SetDataClass
 Namespace App.Geometry
     Partial Friend Class SectionSolidBuilder
         ''' <summary>
+        ''' Shape codes of the beam centre-line and core solids. These carry no section shape, so
+        ''' they keep 0 like the girder body solids.
+        ''' </summary>
+        Private Enum KOBAMENTypeNUM
+            KOBAMENType_NAZO = 0
+        End Enum
+
+        ''' <summary>
         '''  構面交点をSoild（立体）に変換
         ''' </summary>
         Friend Shared Function BuildSolids() As Polygon3DArrayxStructure()

@@ -10,7 +10,7 @@ Partial Friend Class SolidBuilder2
     ''' one record at a time. Returns Nothing when girders are disabled; otherwise the array is
     ''' 1-based, slot 0 stays empty, and it holds only polygons that produced solids.
     ''' </summary>
-    Friend Shared Function CreatePolygons() As FileFormat.Polygon3DArrayxStructure()
+    Friend Shared Function BuildPolygonArray() As FileFormat.Polygon3DArrayxStructure()
         Dim polygons() As FileFormat.Polygon3DArrayxStructure = Nothing
         Dim polygonMax As Integer = 1000
         Dim polygonCount As Integer = 0
