@@ -467,6 +467,73 @@ Namespace App.Geometry
 
         End Sub
         ''' <summary>
+        ''' Splits the line where it crosses the outlines of the openings and appends the pieces
+        ''' lying outside every opening to resultLines, after the entries it already holds. Row i
+        ''' (1 to openCount) of the corner tables is one opening, corners 1 to 4 on one wall face.
+        ''' The test runs in the wall plane given by obsMatrix; pieces along an opening's edge count
+        ''' as inside, and kept pieces are mapped back with slopeMatrix.
+        ''' </summary>
+        Private Shared Sub SplitLineByInflowLines(ByVal line As Line3D, ByVal openCount As Integer,
+                          ByVal cornerX(,) As Double, ByVal cornerY(,) As Double, ByVal cornerZ(,) As Double,
+                          ByVal obsMatrix(,) As Double, ByVal slopeMatrix(,) As Double, ByRef resultLines() As Line3D)
+            Dim obsStart As New Point3D
+            Dim obsEnd As New Point3D
+            Observation(New Point3D(line.sx, line.sy, line.sz), obsMatrix, obsStart)
+            Observation(New Point3D(line.ex, line.ey, line.ez), obsMatrix, obsEnd)
+
+            ' As in SplitLineByPolygon: index 1 is the start, index 2 the end, crossings follow.
+            Dim crossPoints(2) As Point3D
+            Dim crossDists(2) As Double
+            crossPoints(1) = New Point3D(obsStart)
+            crossDists(1) = 0
+            crossPoints(2) = New Point3D(obsEnd)
+            crossDists(2) = PointPointDist(obsStart.x, obsStart.y, obsEnd.x, obsEnd.y)
+
+            ' Each opening as a 1-based region in the wall plane.
+            Dim regions(openCount)() As Point2D
+            For i As Integer = 1 To openCount
+                Dim region(4) As Point2D
+                For c As Integer = 1 To 4
+                    Dim corner As New Point3D
+                    Observation(New Point3D(cornerX(i, c), cornerY(i, c), cornerZ(i, c)), obsMatrix, corner)
+                    region(c) = New Point2D(corner.x, corner.y)
+                Next
+                regions(i) = region
+                For c As Integer = 1 To 4
+                    Dim nextC As Integer = c + 1
+                    If nextC > 4 Then nextC = 1
+                    Dim cross As New Point3D
+                    If CalcCross(obsStart.x, obsStart.y, obsEnd.x, obsEnd.y, region(c).x, region(c).y, region(nextC).x, region(nextC).y, cross.x, cross.y) = 0 Then
+                        ReDim Preserve crossPoints(UBound(crossPoints) + 1)
+                        ReDim Preserve crossDists(UBound(crossDists) + 1)
+                        crossPoints(UBound(crossPoints)) = New Point3D(cross.x, cross.y, 0)
+                        crossDists(UBound(crossDists)) = PointPointDist(obsStart.x, obsStart.y, cross.x, cross.y)
+                    End If
+                Next
+            Next
+            Array.Sort(crossDists, crossPoints, 1, UBound(crossPoints))
+
+            For i As Integer = 1 To UBound(crossPoints) - 1
+                If Math.Abs(crossDists(i) - crossDists(i + 1)) < 0.000001 Then Continue For
+                Dim mid As New Point2D((crossPoints(i).x + crossPoints(i + 1).x) / 2, (crossPoints(i).y + crossPoints(i + 1).y) / 2)
+                Dim inside As Boolean = False
+                For j As Integer = 1 To openCount
+                    If CalcPointIntoRegion(regions(j), mid, True) Then
+                        inside = True
+                        Exit For
+                    End If
+                Next
+                If inside Then Continue For
+                Dim p1 As New Point3D
+                Dim p2 As New Point3D
+                Observation(crossPoints(i).x, crossPoints(i).y, crossPoints(i).z, slopeMatrix, p1.x, p1.y, p1.z)
+                Observation(crossPoints(i + 1).x, crossPoints(i + 1).y, crossPoints(i + 1).z, slopeMatrix, p2.x, p2.y, p2.z)
+                ReDim Preserve resultLines(UBound(resultLines) + 1)
+                resultLines(UBound(resultLines)) = New Line3D(p1, p2)
+            Next
+        End Sub
+
+        ''' <summary>
         ''' 線が既に登録されているか判定する
         ''' </summary>
         ''' <param name="lines">線データ</param>

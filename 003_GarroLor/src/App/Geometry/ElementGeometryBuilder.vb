@@ -5,6 +5,157 @@ Namespace App.Geometry
         Private Shared SkippedIndices() As Integer
 
         ''' <summary>
+        ''' Builds the solids of every wall record: the body (2602), the body widened by the
+        ''' thickening widths (2605) and one solid per opening (2652, WWKHAI). Returns Nothing when
+        ''' the job has no walls to build; otherwise a 1-based array whose slot 0 stays empty,
+        ''' merged into the model before it is returned.
+        ''' </summary>
+        Friend Shared Function BuildWwhaiPolygons() As FileFormat.Polygon3DArrayxStructure()
+            Return BuildWallPolygons(False)
+        End Function
+
+        ''' <summary>
+        ''' The same for the misc wall records (XWWHAI), whose openings are XWKHAI.
+        ''' </summary>
+        Friend Shared Function BuildXwwhaiPolygons() As FileFormat.Polygon3DArrayxStructure()
+            Return BuildWallPolygons(True)
+        End Function
+
+        Private Shared Function BuildWallPolygons(ByVal misc As Boolean) As FileFormat.Polygon3DArrayxStructure()
+            If misc AndAlso Poly3D.MemberFlags.HasMiscWall = False Then Return Nothing
+            If Not misc AndAlso Poly3D.MemberFlags.HasWall = False Then Return Nothing
+
+            Dim wallFile As String = If(misc, "XWWHAI", "WWWHAI")
+            Dim openFile As String = If(misc, "XWKHAI", "WWKHAI")
+            Dim stepName As String = Poly3D.MemberFlags.ItemNames(If(misc, Poly3D.MemberFlags.MiscWallIndex, Poly3D.MemberFlags.WallIndex))
+            Dim lastIndex As Integer = If(misc, UBound(Poly3D.CalcData.XWhai), UBound(Poly3D.CalcData.WWhai))
+            Dim polygons(0) As FileFormat.Polygon3DArrayxStructure
+            Dim polygonCount As Integer = 0
+            ' TryBuildSolids appends the records it skips, so the list must exist before the first
+            ' call.
+            ReDim SkippedIndices(0)
+
+            For index As Integer = 1 To lastIndex
+                If Poly3D.GaugeEnabled Then
+                    BasicTool.GaugeProgress.GaugePercent(CInt(index / lastIndex * 100), stepName)
+                End If
+
+                ' The record is placed in the shared field that TryBuildSolids and its helpers
+                ' read. Its corners are Point(1) to Point(Corner).
+                Dim gid As Integer, fugo As String, guid As String, openCount As Integer
+                Dim leftWidth As Double, rightWidth As Double
+                Dim nodeIds() As Integer, offsets() As CoordTool.Point3D
+                If misc Then
+                    FileFormat.CrossWallHatch = SetDataClass.SetXWWhai(Poly3D.CalcData.XWhai(index))
+                    With FileFormat.CrossWallHatch
+                        gid = .GID : fugo = .WFugo : guid = .GUID : openCount = UBound(.Open)
+                        leftWidth = .Thickness.LW : rightWidth = .Thickness.RW
+                        ReDim nodeIds(.Corner), offsets(.Corner)
+                        For i As Integer = 1 To .Corner
+                            nodeIds(i) = .Point(i).NodeID
+                            offsets(i) = New CoordTool.Point3D(.Point(i).Offset.X, .Point(i).Offset.Y, .Point(i).Offset.Z)
+                        Next
+                    End With
+                Else
+                    FileFormat.WebWallHatch = SetDataClass.SetWWWhai(Poly3D.CalcData.WWhai(index))
+                    With FileFormat.WebWallHatch
+                        gid = .GID : fugo = .WFugo : guid = .GUID : openCount = UBound(.Open)
+                        leftWidth = .Thickness.LW : rightWidth = .Thickness.RW
+                        ReDim nodeIds(.Corner), offsets(.Corner)
+                        For i As Integer = 1 To .Corner
+                            nodeIds(i) = .Point(i).NodeID
+                            offsets(i) = New CoordTool.Point3D(.Point(i).Offset.X, .Point(i).Offset.Y, .Point(i).Offset.Z)
+                        Next
+                    End With
+                End If
+
+                ' The outline is 0-based: corner i sits at points(i - 1), its node position plus
+                ' its offset. Floors run from the lowest to the highest corner floor. A corner
+                ' whose node is missing drops the wall, and TryBuildSolids needs three corners.
+                Dim cornerCount As Integer = UBound(nodeIds)
+                If cornerCount < 3 Then Continue For
+                Dim nodes(cornerCount - 1) As FileFormat.KEINODExStructure
+                Dim points(cornerCount - 1) As CoordTool.Point3D
+                Dim floorFrom As Integer = Integer.MaxValue, floorTo As Integer = Integer.MinValue
+                Dim resolved As Boolean = True
+                For i As Integer = 1 To cornerCount
+                    Dim gridX As Integer, gridY As Integer, gridZ As Integer
+                    nodes(i - 1) = CalcSub.GetPolyNode(nodeIds(i))
+                    If nodes(i - 1).ID = 0 OrElse CalcSub.GetNodeCoordinates(nodes(i - 1), gridX, gridY, gridZ, "", "", "") = False Then
+                        resolved = False
+                        Exit For
+                    End If
+                    points(i - 1) = New CoordTool.Point3D(nodes(i - 1).PosiX + offsets(i).x, nodes(i - 1).PosiY + offsets(i).y, nodes(i - 1).PosiZ + offsets(i).z)
+                    If floorFrom > gridZ Then floorFrom = gridZ
+                    If floorTo < gridZ Then floorTo = gridZ
+                Next
+                If resolved = False Then Continue For
+
+                ' A blank mark, or one with no wall section, skips the record.
+                Dim memberCode As String = SCLib4.RemoveSpaces(fugo)
+                If memberCode = "" Then Continue For
+                Dim staFile As String = ""
+                Dim staRec As Integer = SetDataClass.SetWWWstaData(memberCode, staFile)
+                If staRec = 0 Then Continue For
+
+                Dim body As New FileFormat.Polygon3DArrayxStructure With {
+                        .LineID = 2602, .HaiFile = wallFile, .HaiRec = gid, .StaFile = staFile, .StaRec = staRec,
+                        .JointId = 2601, .FgoName = memberCode, .Buzai1 = FileFormat.WebWallSettings.ATU,
+                        .GUID = guid, .FloorFrom = floorFrom, .FloorTo = floorTo}
+                Dim frame As New FileFormat.Polygon3DArrayxStructure With {
+                        .LineID = 2605, .HaiFile = wallFile, .HaiRec = gid, .StaFile = staFile, .StaRec = staRec,
+                        .JointId = 2601, .FgoName = memberCode, .Buzai1 = FileFormat.WebWallSettings.ATU + leftWidth + rightWidth,
+                        .GUID = guid, .FloorFrom = floorFrom, .FloorTo = floorTo}
+                ' One slot per opening; TryBuildSolids sets the mark, record and GUID of each.
+                Dim openings(openCount) As FileFormat.Polygon3DArrayxStructure
+                For i As Integer = 0 To openCount
+                    openings(i) = New FileFormat.Polygon3DArrayxStructure With {
+                        .LineID = 2652, .HaiFile = openFile, .StaFile = staFile, .StaRec = staRec,
+                        .JointId = 2651, .FloorFrom = floorFrom, .FloorTo = floorTo}
+                Next
+
+                If misc Then
+                    If TryBuildSolids(gid, floorFrom, floorTo, Poly3D.PolyNodes, nodes, points, body, frame, openings) = False Then Continue For
+                Else
+                    Dim slits As New FileFormat.Polygon3DArrayxStructure
+                    If TryBuildSolids(index, floorFrom, floorTo, Poly3D.PolyNodes, nodes, points, body, frame, openings, slits) = False Then Continue For
+                    ' The slit solids are flagged PointNot and join the body ahead of its closing
+                    ' outline solid, which later steps read as Solids(SolidNum).
+                    If body.SolidNum > 0 AndAlso slits.SolidNum > 0 Then
+                        Dim outline As FileFormat.Polygon3DArrayxStructure.Polygon3DSolid = body.Solids(body.SolidNum)
+                        ReDim Preserve body.Solids(body.SolidNum + slits.SolidNum)
+                        For i As Integer = 1 To slits.SolidNum
+                            body.Solids(body.SolidNum - 1 + i) = slits.Solids(i)
+                        Next
+                        body.SolidNum += slits.SolidNum
+                        body.Solids(body.SolidNum) = outline
+                    End If
+                End If
+
+                ' The thickening and the openings are kept only with a body, and follow it.
+                If body.SolidNum = 0 Then Continue For
+                StoreWallPolygon(polygons, polygonCount, body)
+                If frame.SolidNum > 0 Then StoreWallPolygon(polygons, polygonCount, frame)
+                For i As Integer = 1 To UBound(openings)
+                    If openings(i).SolidNum > 0 Then StoreWallPolygon(polygons, polygonCount, openings(i))
+                Next
+            Next
+
+            ReDim Preserve polygons(polygonCount)
+            Poly3D.MergePolygonsIntoModel(polygons)
+            If Poly3D.GaugeEnabled Then
+                BasicTool.GaugeProgress.GaugePercent(100, stepName)
+            End If
+            Return polygons
+        End Function
+
+        Private Shared Sub StoreWallPolygon(ByRef polygons() As FileFormat.Polygon3DArrayxStructure, ByRef polygonCount As Integer, ByVal polygon As FileFormat.Polygon3DArrayxStructure)
+            polygonCount += 1
+            If polygonCount > UBound(polygons) Then ReDim Preserve polygons(polygonCount + 999)
+            polygons(polygonCount) = polygon.Clone()
+        End Sub
+
+        ''' <summary>
         ''' Returns the outline lines of the flashing solids for a plan ("Z") or a section ("X" or
         ''' "Y"). Only the 4th coordinates (X4, Y4, Z4) of each point are read.
         ''' </summary>

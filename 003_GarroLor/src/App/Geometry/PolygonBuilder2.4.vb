@@ -462,5 +462,83 @@ Partial Friend Class PolygonBuilder2
     End Sub
 
 
+    ''' <summary>
+    ''' Appends the steel solids of one column segment from startPoint to endPoint, with both ends
+    ''' levelled. Segment 0 takes the top section (TPat and the T shapes), segments 1 and 2 the
+    ''' bottom one (BPat and the B shapes). As for the base plate, a Y-direction shape is the
+    ''' X-direction form turned a further 90 degrees. The T part of a T or L section stands on the
+    ''' web of the H part, on the side the sign marks give, and the second T of LX and LY stands on
+    ''' the web of the first. Solids per pattern match BuildCoordinateTable: H 3, B 4, P 2, T and L
+    ''' 5, LX and LY 4, C 7. Any other pattern adds nothing.
+    ''' </summary>
+    Private Shared Sub AppendSectionSolids(ByVal segment As Integer, ByVal startPoint As Point3D, ByVal endPoint As Point3D,
+                                           ByVal angleX As Double, ByVal widthX As Double, ByVal markX As String, ByVal valueX As Double,
+                                           ByVal angleY As Double, ByVal widthY As Double, ByVal markY As String, ByVal valueY As Double,
+                                           ByVal kind As String, ByRef solids() As Polygon3DSolid)
+        Dim pattern As String
+        Dim shapeX As FileFormat.CCCSTAxStructure.SCCSTAxSHAPE
+        Dim shapeY As FileFormat.CCCSTAxStructure.SCCSTAxSHAPE
+        If segment = 0 Then
+            pattern = SCLib4.RemoveSpaces(FileFormat.ColumnCoreSettings.TPat)
+            shapeX = FileFormat.ColumnCoreSettings.TXShape
+            shapeY = FileFormat.ColumnCoreSettings.TYShape
+        Else
+            pattern = SCLib4.RemoveSpaces(FileFormat.ColumnCoreSettings.BPat)
+            shapeX = FileFormat.ColumnCoreSettings.BXShape
+            shapeY = FileFormat.ColumnCoreSettings.BYShape
+        End If
+        Dim keiX As String = SCLib4.RemoveSpaces(shapeX.KEI)
+        Dim keiY As String = SCLib4.RemoveSpaces(shapeY.KEI)
+
+        Dim axisX As New Vector3D
+        Dim axisY As New Vector3D
+        Dim axisZ As New Vector3D
+        CalcSub.ComputeOrthoFrame(startPoint, endPoint, axisX, axisY, axisZ)
+
+        ' The main shape is the Y one when it is given (for T and L, when it is an H), else the X
+        ' one; the other shape makes the attached part.
+        Dim useY As Boolean
+        If pattern = "T" OrElse pattern = "L" Then
+            useY = keiY.Contains("H")
+        Else
+            useY = (keiY <> "")
+        End If
+        If pattern = "LX" Then useY = False
+        If pattern = "LY" Then useY = True
+        Dim main As FileFormat.CCCSTAxStructure.SCCSTAxSHAPE = If(useY, shapeY, shapeX)
+        Dim other As FileFormat.CCCSTAxStructure.SCCSTAxSHAPE = If(useY, shapeX, shapeY)
+        Dim angle As Double = If(useY, angleY, angleX)
+        Dim turn As Double = If(useY, 90, 0)
+        ' "+" puts the attached part on the positive local x side of the main part, "-" on the
+        ' negative one, the sides BuildCoordinateTable extends the outline to.
+        Dim side As Double = If(markX = "-" OrElse markY = "-", 90, -90)
+        ' An attached H-family shape gives half its height, a cut T its whole height.
+        Dim otherKei As String = SCLib4.RemoveSpaces(other.KEI)
+        Dim otherHeight As Double = other.HH
+        If otherKei = "H" OrElse otherKei = "BH" OrElse otherKei = "HY" OrElse otherKei = "SH" Then otherHeight = other.HH / 2
+
+        Select Case pattern
+            Case "H"
+                BuildCutBoxSolids(0, main.HH, main.BB, main.TW, main.TF, angle, turn, 3, startPoint, endPoint, axisX, axisY, axisZ, startPoint, endPoint, solids)
+            Case "B"
+                BuildClippedBoxSolids(0, main.BB, main.HH, main.TF, main.TW, angle + turn, 3, startPoint, endPoint, axisX, axisY, axisZ, startPoint, endPoint, solids)
+            Case "P"
+                AppendEndCapSolids(shapeX.HH, shapeX.TW, startPoint, endPoint, solids)
+            Case "T", "L"
+                BuildCutBoxSolids(0, main.HH, main.BB, main.TW, main.TF, angle, turn, 3, startPoint, endPoint, axisX, axisY, axisZ, startPoint, endPoint, solids)
+                BuildTrimmedBoxSolids(0, otherHeight, other.BB, other.TW, other.TF, main.TW, angle, turn + side, 3, startPoint, endPoint, axisX, axisY, axisZ, startPoint, endPoint, solids)
+            Case "LX", "LY"
+                BuildTrimmedBoxSolids(0, main.HH, main.BB, main.TW, main.TF, 0, angle, turn, 3, startPoint, endPoint, axisX, axisY, axisZ, startPoint, endPoint, solids)
+                BuildTrimmedBoxSolids(0, other.HH, other.BB, other.TW, other.TF, main.TW, angle, turn + side, 3, startPoint, endPoint, axisX, axisY, axisZ, startPoint, endPoint, solids)
+            Case "C"
+                ' Two crossing H sections; AppendTrimmedSolid then cuts one web at the other by
+                ' TOSI.
+                Dim baseIndex As Integer = UBound(solids)
+                BuildCutBoxSolids(0, shapeX.HH, shapeX.BB, shapeX.TW, shapeX.TF, angleX, 0, 3, startPoint, endPoint, axisX, axisY, axisZ, startPoint, endPoint, solids)
+                BuildCutBoxSolids(0, shapeY.HH, shapeY.BB, shapeY.TW, shapeY.TF, angleY, 90, 3, startPoint, endPoint, axisX, axisY, axisZ, startPoint, endPoint, solids)
+                AppendTrimmedSolid(baseIndex, solids)
+        End Select
+    End Sub
+
 End Class
 End Namespace
