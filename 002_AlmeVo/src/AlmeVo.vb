@@ -14,8 +14,8 @@ Module AlmeVo
     Public Sub Main()
         Dim exeAssembly As Assembly = System.Reflection.Assembly.GetExecutingAssembly()
         Dim ExePath As String = exeAssembly.Location.ToString()
-        ' Keeps the trailing backslash so the folder can be searched directly for files.
-        Dim exeFullPath As String = ExePath.Substring(0, ExePath.LastIndexOf("\" + "") + 1)
+        ' Keeps the trailing backslash (slash on Linux) so the folder can be searched directly for files.
+        Dim exeFullPath As String = ExePath.Substring(0, ExePath.LastIndexOfAny("\/") + 1)
         Dim commandLine As String()
         Dim commandAra As String()
         '実行ファイル
@@ -27,7 +27,7 @@ Module AlmeVo
 
         If Not commandLine.Length = 1 Then
             commandAra = commandLine(1).Split(","c)
-            If commandAra.Length >= 4 Then
+            If commandAra.Length >= 5 Then
                 '1.ライセンスチェックかどうか
                 '2.pass
                 '3.連番

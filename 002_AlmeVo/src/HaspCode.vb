@@ -429,9 +429,12 @@ Friend Class HaspCode
     '   Revision            ：   プログラムリビジョンを指定します
     '   OptionExist         ：   このアプリケーションがオプションを持つまたは持たない(False)を指定します
     '   AppPath具体的はコードファイルが『WSP\App』に保存させる場合『\』付きパスで設定してください。
-    Friend Shared Function HaspCodeSetAppInfo(ByVal AppID As Long, ByVal AppName As String, _
+    '   MsgTitle, MsgText, MsgFlg ：   the licence service's part of the registration; HASP does not use them
+    ' Returns -1 to go on to the licence check, or the licence service's answer (2: install its tool).
+    Friend Shared Function ScnpHaspCodeSetAppInfo(ByVal AppID As Long, ByVal AppName As String, _
                                             ByVal MajorVersion As Integer, ByVal MinorVersion As Integer, ByVal Revision As Integer, _
-                                            ByVal OptionExist As Boolean, ByVal AppPath As String) As Boolean
+                                            ByVal OptionExist As Boolean, ByVal AppPath As String, _
+                                            ByVal MsgTitle As String, ByVal MsgText As String, ByVal MsgFlg As Boolean) As Integer
         Dim OK As Boolean = True
         AppInfo.ID = AppID
         AppInfo.Name = AppName & " Ver." & Format(MajorVersion) & "." & Format(MinorVersion, "00")
@@ -445,13 +448,15 @@ Friend Class HaspCode
         HaspCodeOptionCount = 0
         ReDim HaspCodeOptionID(HaspCodeOptionCount)
         ReDim appOptions(0)
-        HaspCodeSetAppInfo = OK
+        ScnpHaspCodeSetAppInfo = OK
+        If OK Then ScnpHaspCodeSetAppInfo = ClientDll.SetAppInfoRetCode
     End Function
 
     'このアプリがサポートするオプションを追加します
     '   OptionID                ：   オプションID
     '   OptionName              ：   オプション名称（ライセンスエラーときに表示されるメッセージ）
-    Friend Shared Function HaspCodeSetOptionName(ByVal OptionID As Long, ByVal OptionName As String) As Boolean
+    '   OptionKind              ：   the licence service's; HASP does not use it
+    Friend Shared Function ScnpHaspCodeSetOptionName(ByVal OptionID As Long, ByVal OptionName As String, ByVal OptionKind As Integer) As Boolean
         Dim OK As Boolean = False
         For intI As Integer = 1 To appOptions.Length - 1
             If appOptions(intI).appOptionID = OptionID Then Exit Function
@@ -460,12 +465,12 @@ Friend Class HaspCode
         appOptions(appOptions.Length - 1).appOptionID = OptionID
         appOptions(appOptions.Length - 1).appOptionName = OptionName
         OK = True
-        HaspCodeSetOptionName = OK
+        ScnpHaspCodeSetOptionName = OK
     End Function
 
     'ライセンス認証を行います
-    Friend Shared Function HaspCodeGetLicense(Optional ByVal SilentOption As Boolean = False) As Boolean
-        HaspCodeGetLicense = False
+    Friend Shared Function ScnpHaspCodeGetLicense(Optional ByVal SilentOption As Boolean = False) As Boolean
+        ScnpHaspCodeGetLicense = False
         Dim OK As Boolean = False, HaspErrorCode As Short = 0
         OK = False
         If Not AccessHasp(SilentOption, HaspErrorCode) Then
@@ -513,21 +518,21 @@ Friend Class HaspCode
                 End If
             End If
         End If
-        HaspCodeGetLicense = OK
+        ScnpHaspCodeGetLicense = OK
         Exit Function
     End Function
-    Friend Shared Function HaspCodeReleaceLicense(Optional ByVal SilentOption As Boolean = False) As Boolean
+    Friend Shared Function scnpReleaceLIcense(Optional ByVal SilentOption As Boolean = False) As Boolean
         Dim OK As Boolean = True
-        HaspCodeReleaceLicense = OK
+        scnpReleaceLIcense = OK
     End Function
 
-    Friend Shared Function HaspCodeCheckOption(ByVal OptionID As Integer, Optional ByVal MsgFlg As Boolean = False) As Boolean
+    Friend Shared Function ScnpHaspCodeCheckOption(ByVal OptionID As Integer, Optional ByVal MsgFlg As Boolean = False) As Boolean
         Dim intI As Integer
         For intI = HaspCodeOptionCount To 1 Step -1
             If HaspCodeOptionID(intI) = OptionID Then Exit For
         Next
-        HaspCodeCheckOption = (intI > 0)
-        If MsgFlg And Not HaspCodeCheckOption Then
+        ScnpHaspCodeCheckOption = (intI > 0)
+        If MsgFlg And Not ScnpHaspCodeCheckOption Then
             Dim optionName As String = ""
             For intI = 1 To appOptions.Length - 1
                 If appOptions(intI).appOptionID = OptionID Then
