@@ -6,6 +6,165 @@ Partial Friend Class GaugeForm2
     Inherits System.Windows.Forms.Form
 
     Friend JobFilePath As String
+    Friend Precedent As Integer
+    Friend BasicDatum As Integer
+    Friend StructData As Integer
+    Friend IW_NoData As Integer
+    ''' <summary>
+    ''' Filled from the controls by OK. Cancel leaves it as the caller set it.
+    ''' </summary>
+    Friend Detail As DetailData
+    ''' <summary>
+    ''' OK sets 1. Cancel, or closing the window, leaves the caller's value.
+    ''' </summary>
+    Friend ResultCode As Integer
+
+    ''' <summary>
+    ''' One field per input, in the order Main writes them. Flags are 0/1 as BasicTool stores them,
+    ''' the axis pickers give their list index and the Kakusu pickers the count itself.
+    ''' </summary>
+    Friend Class DetailData
+        Public Precedent As Short           ' RadioButton2 範囲指定
+        Public BasicDatum As Integer        ' ComboBox1 X
+        Public JiyuuMado As Integer         ' ComboBox2 X
+        Public hngZ As Integer              ' ComboBox3 Y
+        Public SrcEckErckr As Integer       ' ComboBox4 Y
+        Public Slb2Way As Integer           ' ComboBox5 Z
+        Public MltSrcObjct As Integer       ' ComboBox6 Z
+        Public Wlpp(13) As Short            ' CheckBox1..13 部材
+        Public VrBndSp As Decimal           ' NumericUpDown3 ピン空き
+        Public SettingU As Short            ' CheckBox14 削除/生成
+        Public SettingReach As Short        ' CheckBox15 敷き直し
+        Public CurveKind3 As Short          ' CheckBox16 グリッド
+        Public SettingReach0 As Short       ' CheckBox17 原点移動
+        Public SettingF As Decimal          ' NumericUpDown1 X
+        Public SettingG As Decimal          ' NumericUpDown2 Y
+        Public WallY As Short               ' CheckBox18 鉄筋マッピング
+        Public WallK As Short               ' RadioButton4 鉄筋範囲指定
+        Public SettingUG As Integer         ' ComboBox7 X
+        Public SettingUH As Integer         ' ComboBox8 X
+        Public SettingUI As Integer         ' ComboBox9 Y
+        Public WallJ As Integer             ' ComboBox10 Y
+        Public SettingUJ As Integer         ' ComboBox11 Z
+        Public WakuRate As Integer          ' ComboBox12 Z
+        Public Wp(4) As Short               ' CheckBox19, 20, 21, 23 主筋修正
+        Public hnsr(4) As Short             ' ComboBox13..16 角数
+        Public HoseiBouAutoFlg As Short     ' CheckBox22 梁アンカー
+    End Class
+
+    Private Sub GaugeForm2_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        InitializeControls()
+        TextBox2.Text = BasicTool.TableFile
+        ' Hooked here, not by Handles: the designer's ClientSize raises Resize before TextBox1 exists.
+        AddHandler Resize, AddressOf GaugeForm2_Resize
+        Width = BasicTool.ConvSetFormWidth
+    End Sub
+
+    ' The job is read once the form is on screen, so the gauge panel can be painted over it.
+    Private Sub GaugeForm2_Shown(sender As Object, e As EventArgs) Handles MyBase.Shown
+        LoadJob()
+    End Sub
+
+    Private Sub GaugeForm2_Resize(sender As Object, e As EventArgs)
+        ResizeComboBoxes()
+    End Sub
+
+    ''' <summary>
+    ''' Everything is locked while the job loads; afterwards only the members found in it open.
+    ''' </summary>
+    Private Sub LoadJob()
+        SetSectionsEnabled(False)
+        InitializeFromJob()
+        SetSectionsEnabled(True)
+    End Sub
+
+    ' 物件ファイルの参照
+    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
+        Using dlg As New OpenFileDialog()
+            dlg.Filter = "物件ファイル (*" & BasicTool.DatabaseExtension & ")|*" & BasicTool.DatabaseExtension
+            dlg.FileName = JobFilePath
+            If dlg.ShowDialog(Me) = DialogResult.OK Then
+                JobFilePath = dlg.FileName
+                LoadJob()
+            End If
+        End Using
+    End Sub
+
+    ' テーブルファイルの参照
+    Private Sub Button6_Click(sender As Object, e As EventArgs) Handles Button6.Click
+        Using dlg As New OpenFileDialog()
+            dlg.Filter = "テーブルファイル (*" & BasicTool.SystemExtension & ")|*" & BasicTool.SystemExtension
+            dlg.FileName = TextBox2.Text
+            If dlg.ShowDialog(Me) = DialogResult.OK Then
+                BasicTool.TableFile = dlg.FileName
+                TextBox2.Text = dlg.FileName
+                LoadJob()
+            End If
+        End Using
+    End Sub
+
+    ' 全選択 (Button2) / 全解除 (Button3). Only members found in the job can be checked.
+    Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click, Button3.Click
+        For Each box As CheckBox In {CheckBox1, CheckBox2, CheckBox3, CheckBox4, CheckBox5, CheckBox6, CheckBox7, CheckBox8, CheckBox9, CheckBox10, CheckBox11, CheckBox12, CheckBox13}
+            box.Checked = sender Is Button2 AndAlso box.Tag.ToString <> "None"
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' OK: the choices go to Detail for the caller and are saved through BasicTool, where
+    ''' InitializeFromJob restores them on the next start. Cancel (Button5) only closes.
+    ''' </summary>
+    Private Sub Button4_Click(sender As Object, e As EventArgs) Handles Button4.Click
+        Dim members() As CheckBox = {Nothing, CheckBox1, CheckBox2, CheckBox3, CheckBox4, CheckBox5, CheckBox6, CheckBox7, CheckBox8, CheckBox9, CheckBox10, CheckBox11, CheckBox12, CheckBox13}
+        Dim rebars() As CheckBox = {Nothing, CheckBox19, CheckBox20, CheckBox21, CheckBox23}
+        Dim kakusu() As ComboBox = {Nothing, ComboBox13, ComboBox14, ComboBox15, ComboBox16}
+        With Detail
+            .Precedent = If(RadioButton2.Checked, 1, 0)
+            .BasicDatum = ComboBox1.SelectedIndex
+            .JiyuuMado = ComboBox2.SelectedIndex
+            .hngZ = ComboBox3.SelectedIndex
+            .SrcEckErckr = ComboBox4.SelectedIndex
+            .Slb2Way = ComboBox5.SelectedIndex
+            .MltSrcObjct = ComboBox6.SelectedIndex
+            For i As Integer = 1 To 13
+                .Wlpp(i) = If(members(i).Checked, 1, 0)
+                BasicTool.SetBuzaiOnOff(i, .Wlpp(i))
+            Next
+            .VrBndSp = NumericUpDown3.Value
+            .SettingU = If(CheckBox14.Checked, 1, 0)
+            .SettingReach = If(CheckBox15.Checked, 1, 0)
+            .CurveKind3 = If(CheckBox16.Checked, 1, 0)
+            .SettingReach0 = If(CheckBox17.Checked, 1, 0)
+            .SettingF = NumericUpDown1.Value
+            .SettingG = NumericUpDown2.Value
+            .WallY = If(CheckBox18.Checked, 1, 0)
+            .WallK = If(RadioButton4.Checked, 1, 0)
+            .SettingUG = ComboBox7.SelectedIndex
+            .SettingUH = ComboBox8.SelectedIndex
+            .SettingUI = ComboBox9.SelectedIndex
+            .WallJ = ComboBox10.SelectedIndex
+            .SettingUJ = ComboBox11.SelectedIndex
+            .WakuRate = ComboBox12.SelectedIndex
+            For i As Integer = 1 To 4
+                .Wp(i) = If(rebars(i).Checked, 1, 0)
+                .hnsr(i) = CShort(kakusu(i).Text)
+                BasicTool.SetRebarBuzaiFlag(i, .Wp(i))
+                BasicTool.SetRebarKakusu(i, .hnsr(i))
+            Next
+            .HoseiBouAutoFlg = If(CheckBox22.Checked, 1, 0)
+            BasicTool.AreaFlag = .Precedent
+            BasicTool.DeleteFlag = .SettingU
+            BasicTool.RemakeFloor = .SettingReach
+            BasicTool.MakeGrid = .CurveKind3
+            BasicTool.OriginFlag = .SettingReach0
+            BasicTool.RebarFlag = .WallY
+            BasicTool.RebarAreaFlag = .WallK
+            BasicTool.RebarBeamAnchor = .HoseiBouAutoFlg
+        End With
+        BasicTool.ConvSetFormWidth = Width
+        ResultCode = 1
+        DialogResult = DialogResult.OK
+    End Sub
 
     Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
     Friend WithEvents ComboBox1 As System.Windows.Forms.ComboBox

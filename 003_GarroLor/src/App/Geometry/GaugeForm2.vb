@@ -177,6 +177,100 @@ Partial Friend Class GaugeForm2
         GaugeBox.BringToFront()
         GaugeBox.Visible = False
     End Sub
+    ' 範囲指定の時だけ X/Y/Z の範囲を選べる
+    Private Sub SchemeOption_CheckedChanged(sender As Object, e As EventArgs)
+        For Each item As Control In {Label2, ComboBox1, Label3, ComboBox2, Label4, ComboBox3, Label5, ComboBox4, Label6, ComboBox5, Label7, ComboBox6}
+            item.Enabled = RadioButton2.Checked
+        Next
+    End Sub
+    ' CheckBox3 is open only while both CheckBox1 and CheckBox2 are checked, as in SetSectionsEnabled.
+    Private Sub BasicFunction_CheckedChanged(sender As Object, e As EventArgs)
+        CheckBox3.Enabled = CheckBox1.Checked AndAlso CheckBox2.Checked
+    End Sub
+    ' CheckBox11 follows CheckBox10, as in SetSectionsEnabled.
+    Private Sub MeasureUnit_CheckedChanged(sender As Object, e As EventArgs)
+        CheckBox11.Enabled = CheckBox10.Checked
+    End Sub
+    ' 原点移動の X/Y は CheckBox17 に従う
+    Private Sub CustomItem_CheckedChanged(sender As Object, e As EventArgs)
+        Label13.Enabled = CheckBox17.Checked
+        NumericUpDown1.Enabled = CheckBox17.Checked
+        Label14.Enabled = CheckBox17.Checked
+        NumericUpDown2.Enabled = CheckBox17.Checked
+    End Sub
+    ' 入力欄に入ったら値を全選択
+    Private Sub WorkHourAdjust_Enter(sender As Object, e As EventArgs)
+        Dim box As NumericUpDown = TryCast(sender, NumericUpDown)
+        box.Select(0, box.Text.Length)
+    End Sub
+    Private Sub ValueOption_CheckedChanged(sender As Object, e As EventArgs)
+        UpdateUnifyUnitControls()
+    End Sub
+    Private Sub UnifyUnit_CheckedChanged(sender As Object, e As EventArgs)
+        UpdateUnifyUnitControls()
+    End Sub
+    Private Sub TypeOption_CheckedChanged(sender As Object, e As EventArgs)
+        UpdateUnifyUnitControls()
+    End Sub
+    Private Sub CategoryOption_CheckedChanged(sender As Object, e As EventArgs)
+        UpdateUnifyUnitControls()
+    End Sub
+    Private Sub MaterialOption_CheckedChanged(sender As Object, e As EventArgs)
+        UpdateUnifyUnitControls()
+    End Sub
+    Private Sub AreaOption_CheckedChanged(sender As Object, e As EventArgs)
+        UpdateUnifyUnitControls()
+    End Sub
+    ' Each rebar box belongs to the members its saved flag is restored with: CheckBox19 to 5/6/7,
+    ' CheckBox20 to 8, CheckBox21 to 9 and CheckBox23 to 1/2.
+    Private Sub OutputOption_CheckedChanged(sender As Object, e As EventArgs)
+        SetRebarTarget(CheckBox19, CheckBox5.Checked OrElse CheckBox6.Checked OrElse CheckBox7.Checked)
+    End Sub
+    Private Sub CheckBox8_CheckedChanged(sender As Object, e As EventArgs)
+        SetRebarTarget(CheckBox20, CheckBox8.Checked)
+    End Sub
+    Private Sub CheckBox9_CheckedChanged(sender As Object, e As EventArgs)
+        SetRebarTarget(CheckBox21, CheckBox9.Checked)
+    End Sub
+    Private Sub OutputType_CheckedChanged(sender As Object, e As EventArgs)
+        SetRebarTarget(CheckBox23, CheckBox1.Checked OrElse CheckBox2.Checked)
+    End Sub
+    ' A rebar box whose members are all off gets the tag "None" and is cleared.
+    Private Sub SetRebarTarget(box As CheckBox, isTarget As Boolean)
+        If isTarget Then
+            box.Tag = ""
+        Else
+            box.Tag = "None"
+            box.Checked = False
+        End If
+        UpdateUnifyUnitControls()
+    End Sub
+    ''' <summary>
+    ''' The rebar controls open only with SoftwareCenterFlag and CheckBox18 checked. The range
+    ''' pickers follow RadioButton4; a rebar box opens while its tag is not "None", and its picker
+    ''' while it is checked.
+    ''' </summary>
+    Private Sub UpdateUnifyUnitControls()
+        Dim isAllowed As Boolean = GarroLor.BasicTool.SoftwareCenterFlag
+        CheckBox18.Enabled = isAllowed
+        Dim isRebar As Boolean = isAllowed AndAlso CheckBox18.Checked
+        RadioButton3.Enabled = isRebar
+        RadioButton4.Enabled = isRebar
+        For Each item As Control In {GroupBox5, Label17, ComboBox7, Label18, ComboBox8, Label19, ComboBox9, Label20, ComboBox10, Label21, ComboBox11, Label22, ComboBox12}
+            item.Enabled = isRebar AndAlso RadioButton4.Checked
+        Next
+        SetRebarRowEnabled(isRebar, CheckBox19, Label23, Label24, ComboBox13)
+        SetRebarRowEnabled(isRebar, CheckBox20, Label25, Label26, ComboBox14)
+        SetRebarRowEnabled(isRebar, CheckBox21, Label27, Label28, ComboBox15)
+        SetRebarRowEnabled(isRebar, CheckBox23, Label29, Label30, ComboBox16)
+        CheckBox22.Enabled = isRebar
+    End Sub
+    Private Sub SetRebarRowEnabled(isRebar As Boolean, box As CheckBox, ParamArray items() As Control)
+        box.Enabled = isRebar AndAlso box.Tag.ToString <> "None"
+        For Each item As Control In items
+            item.Enabled = isRebar AndAlso box.Tag.ToString <> "None" AndAlso box.Checked
+        Next
+    End Sub
     ' 設定下拉式選單的樣式
     Private Sub DrawComboBoxItem(sender As Object, e As DrawItemEventArgs)
         ' 清空畫面
