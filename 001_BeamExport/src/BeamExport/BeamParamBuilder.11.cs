@@ -1,7 +1,7 @@
 using DiffCommon;
 using DiffTool;
 using GarroLor;
-using GarroLor.FileFormat;
+using static GarroLor.FileFormat;
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -136,14 +136,14 @@ namespace BeamExport
                 }
             }
             DiffCommon.EnumParamType paramType = DiffCommon.EnumParamType.部材の符号;
-            // The slab's floor is the lowest awn among its ends. It is used 1-based, so
-            // CurrentGrid.avs[floorIndex - 1] must exist. An empty Ends list makes Min throw.
-            int floorIndex = member.Ends.Min((DiffBuilder.MemberEnd e) => (int)e.awn);
+            // The slab's floor is the lowest floor index among its ends. It is used 1-based, so
+            // CurrentGrid.Floors[floorIndex - 1] must exist. An empty Ends list makes Min throw.
+            int floorIndex = member.Ends.Min((DiffBuilder.MemberEnd e) => e.AxisIndices.Item3);
             member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.LoadText_18506_6(), BuildLabel(slab.Fugo, floorIndex, false, DiffTool.EnumOCI.no), DiffCommon.EnumIfcKind.stringKind, paramType, DiffTool.EnumKind.no, false, false, false));
             member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.Ί(), slab.Fugo, DiffCommon.EnumIfcKind.stringKind, paramType, DiffTool.EnumKind.no, true, false, false));
             // The floor name comes from the grid entry of that floor. The fifth flag is set true
             // here, as on the mark and on the fixed entries at the end.
-            member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.Ό(), DiffBuilder.CurrentGrid.avs[floorIndex - 1].Item1, DiffCommon.EnumIfcKind.stringKind, paramType, DiffTool.EnumKind.no, true, false, false));
+            member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.Ό(), DiffBuilder.CurrentGrid.Floors[floorIndex - 1].Item1, DiffCommon.EnumIfcKind.stringKind, paramType, DiffTool.EnumKind.no, true, false, false));
             if (!isSloped)
             {
                 List<Vector3> @add = new List<Vector3>();
@@ -176,7 +176,7 @@ namespace BeamExport
                 paramType = DiffCommon.EnumParamType.部材のレベル;
                 // The level is reported relative to the floor height held in Item2. For example, a
                 // top at 3500 on a floor at 3000 gives 500.
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bwv(), topLevel - DiffBuilder.CurrentGrid.avs[floorIndex - 1].Item2, DiffCommon.EnumIfcKind.doubleKind, paramType, DiffTool.EnumKind.no, false, false, true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bwv(), topLevel - DiffBuilder.CurrentGrid.Floors[floorIndex - 1].Item2, DiffCommon.EnumIfcKind.doubleKind, paramType, DiffTool.EnumKind.no, false, false, true));
             }
             else
             {
@@ -220,7 +220,7 @@ namespace BeamExport
                 // For sloped slabs, the reported level is the top minus the floor height minus
                 // that vertical depth. For example, 3500 - 3000 - 201.0 gives 299.0. Flat slabs
                 // report the top level without this subtraction.
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bwv(), topLevel - DiffBuilder.CurrentGrid.avs[floorIndex - 1].Item2 - slopedThickness, DiffCommon.EnumIfcKind.doubleKind, paramType, DiffTool.EnumKind.no, false, false, true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bwv(), topLevel - DiffBuilder.CurrentGrid.Floors[floorIndex - 1].Item2 - slopedThickness, DiffCommon.EnumIfcKind.doubleKind, paramType, DiffTool.EnumKind.no, false, false, true));
                 paramType = DiffCommon.EnumParamType.断面寸法;
                 member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bwu(), thickness, DiffCommon.EnumIfcKind.doubleKind, paramType, DiffTool.EnumKind.no, false, false, true));
             }
@@ -302,9 +302,9 @@ namespace BeamExport
             list.Add(new BeamParamBuilder.ParamEntry(StringTable.Ί(), slab.ID, DiffCommon.EnumIfcKind.stringKind, paramType, DiffTool.EnumKind.no, true, false, false));
             list.Add(new BeamParamBuilder.ParamEntry(StringTable.Ό(), slab.FloorName, DiffCommon.EnumIfcKind.stringKind, paramType, DiffTool.EnumKind.no, true, false, false));
             paramType = DiffCommon.EnumParamType.部材のXY座標;
-            // Each slab point is converted with ToXYZ, giving the same xyzKind outline form as the
-            // other side.
-            list.Add(new BeamParamBuilder.ParamEntry(StringTable.bwr(), slab.Positions.Select((SlabPoint p) => p.ToXYZ()).ToList<Vector3>(), DiffCommon.EnumIfcKind.xyzKind, paramType, DiffTool.EnumKind.no, false, false, true));
+            // Each slab point is taken in plan, giving the same xyzKind outline form as the other
+            // side.
+            list.Add(new BeamParamBuilder.ParamEntry(StringTable.bwr(), slab.Positions.Select(new Func<SlabPoint, Vector3>(BeamParamBuilder.DelegateCache.Instance.RoundedSlabPoint)).ToList<Vector3>(), DiffCommon.EnumIfcKind.xyzKind, paramType, DiffTool.EnumKind.no, false, false, true));
             list.Add(new BeamParamBuilder.ParamEntry(StringTable.bws(), StringTable.bwt(), DiffCommon.EnumIfcKind.stringKind, paramType, DiffTool.EnumKind.no, false, false, true));
             paramType = DiffCommon.EnumParamType.断面寸法;
             list.Add(new BeamParamBuilder.ParamEntry(StringTable.bwu(), slab.Thickness, DiffCommon.EnumIfcKind.doubleKind, paramType, DiffTool.EnumKind.no, false, false, true));

@@ -6,7 +6,7 @@ using DiffCommon;
 
 using static System.Math;
 using GarroLor;
-using GarroLor.FileFormat;
+using static GarroLor.FileFormat;
 
 using DiffTool;
 
@@ -315,7 +315,7 @@ namespace BeamExport
         /// </summary>
         internal static bool FillFoundationParams(GarroLor.FileFormat.Polygon3DArrayxStructure poly, GarroLor.FileFormat.FFFSTAxStructure st, GarroLor.FileFormat.FFFHAIxStructure ha, ref DiffBuilder.DiffMember de)
         {
-            int iStB = de.Ends[0].Index.Item3;
+            int iStB = de.Ends[0].AxisIndices.Item3;
 
             double floorHightDouble = JobData.KeiNode[ha.NodeID].PosiZ;
 
@@ -398,7 +398,7 @@ namespace BeamExport
             param = DiffCommon.EnumParamType.部材の回転;
             // The angle comes back from the outline in degrees and is stored in radians, so a 90°
             // foundation is written as about 1.5708.
-            prop = new ParamEntry(Settei.Angle, GeometryExtensions.ToRadians(angle), DiffCommon.EnumIfcKind.doubleKind, param, kind);
+            prop = new ParamEntry(Settei.Angle, GeometryUtil.ToRadians(angle), DiffCommon.EnumIfcKind.doubleKind, param, kind);
             de.ParameterList.Add(prop);
 
 
@@ -546,11 +546,11 @@ namespace BeamExport
 
             //部材かぶり
             param = DiffCommon.EnumParamType.部材のかぶり;
-            prop = new ParamEntry("COV_COM", (int)ha.Kbr.Com, DiffCommon.EnumIfcKind.intKind, param, kind);
+            prop = new ParamEntry("COV_COM", (int)ha.Cover.Com, DiffCommon.EnumIfcKind.intKind, param, kind);
             de.ParameterList.Add(prop);
-            prop = new ParamEntry("COV_TOP", (int)ha.Kbr.Top, DiffCommon.EnumIfcKind.intKind, param, kind);
+            prop = new ParamEntry("COV_TOP", (int)ha.Cover.Top, DiffCommon.EnumIfcKind.intKind, param, kind);
             de.ParameterList.Add(prop);
-            prop = new ParamEntry("COV_BTM", (int)ha.Kbr.Btm, DiffCommon.EnumIfcKind.intKind, param, kind);
+            prop = new ParamEntry("COV_BTM", (int)ha.Cover.Btm, DiffCommon.EnumIfcKind.intKind, param, kind);
             de.ParameterList.Add(prop);
 
             //部材その他パラメータ

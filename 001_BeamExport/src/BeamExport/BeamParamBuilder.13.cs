@@ -6,7 +6,7 @@ using System.Windows.Forms;
 
 using DiffCommon;
 using GarroLor;
-using GarroLor.FileFormat;
+using static GarroLor.FileFormat;
 using DiffTool;
 
 namespace BeamExport {

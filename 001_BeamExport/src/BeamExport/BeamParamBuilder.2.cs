@@ -32,8 +32,8 @@ namespace BeamExport
             list.Add(new ParamEntry(StringTable.Ί(), f.ID, EnumIfcKind.stringKind, _部材の符号, g, true, false, false));
             list.Add(new ParamEntry(StringTable.Ό(), f.FloorName, EnumIfcKind.stringKind, _部材の符号, g, true, false, false));
             _部材の符号 = EnumParamType.部材のXY座標;
-            list.Add(new ParamEntry(StringTable.Fragment019(), f.Bottom.ho, EnumIfcKind.stringKind, _部材の符号, g, false, false, true));
-            list.Add(new ParamEntry(StringTable.Fragment020(), f.Bottom.hp, EnumIfcKind.stringKind, _部材の符号, g, false, false, true));
+            list.Add(new ParamEntry(StringTable.Fragment019(), f.Bottom.X, EnumIfcKind.stringKind, _部材の符号, g, false, false, true));
+            list.Add(new ParamEntry(StringTable.Fragment020(), f.Bottom.Y, EnumIfcKind.stringKind, _部材の符号, g, false, false, true));
             // The slant flag and the core anchor are stored as integers, while the two angles are
             // doubles. The value kind decides how each pair is compared.
             list.Add(new ParamEntry(StringTable.cau(), f.IsSlanted, EnumIfcKind.intKind, _部材の符号, g, false, false, true));
@@ -43,7 +43,7 @@ namespace BeamExport
             _部材の符号 = EnumParamType.部材のレベル;
             // Bottom offset and height go to the level group. The RC branch adds its floor index
             // to the same group later.
-            list.Add(new ParamEntry(StringTable.byt(), f.OffsetBottom.hq, EnumIfcKind.doubleKind, _部材の符号, g, false, false, true));
+            list.Add(new ParamEntry(StringTable.byt(), f.OffsetBottom.Z, EnumIfcKind.doubleKind, _部材の符号, g, false, false, true));
             list.Add(new ParamEntry(StringTable.bys(), f.ColumnHeight, EnumIfcKind.doubleKind, _部材の符号, g, false, false, true));
             _部材の符号 = EnumParamType.部材の回転;
             list.Add(new ParamEntry(StringTable.Fragment023(), f.Angle, EnumIfcKind.doubleKind, _部材の符号, g, false, false, true));

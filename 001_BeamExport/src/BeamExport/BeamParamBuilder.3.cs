@@ -17,17 +17,17 @@ namespace BeamExport
         /// </summary>
         internal static void LoadSourceData()
         {
-            ModelViewer.FrameXNames = DiffBuilder.CurrentGrid.XFrames.Select(a => a.Item1).ToList();
-            ModelViewer.FrameYNames = DiffBuilder.CurrentGrid.YFrames.Select(a => a.Item1).ToList();
+            ModelViewer.FrameXNames = DiffBuilder.CurrentGrid.XGrids.Select(a => a.Item1).ToList();
+            ModelViewer.FrameYNames = DiffBuilder.CurrentGrid.YGrids.Select(a => a.Item1).ToList();
             // Levels are ordered from the highest Item2 downwards.
-            ModelViewer.SourceNames = DiffBuilder.CurrentGrid.Stories.OrderByDescending(a => a.Item2).Select(a => a.Item1).ToList();
+            ModelViewer.SourceNames = DiffBuilder.CurrentGrid.Floors.OrderByDescending(a => a.Item2).Select(a => a.Item1).ToList();
 
             ModelViewer.Members = new List<ModelViewer.Element>();
             foreach (DiffBuilder.DiffMember clmSB in DiffBuilder.MemberList)
             {
                 try
                 {
-                    var ptList = clmSB.Ends.Select(a => a.MakeLTXY()).ToList();
+                    var ptList = clmSB.Ends.Select(DelegateCache.Instance.PolyPointWorldPosition).ToList();
 
                     // Special-end members with a default Kind are left out of the viewer only when
                     // they are columns, girders or beams; other kinds still get an element.
@@ -87,19 +87,18 @@ namespace BeamExport
             BuildDiffEntries();
 
             DiffRecords.BuzaiRecords = new List<DiffRecords.BuzaiRecord>();
-            // Records with CompareIndex -1 have no comparison partner and are left out of the
-            // summary.
-            var compairTargets = DiffRecords.ChangeRecords.Where(a => a.CompareIndex != -1).ToList();
+            // Only changed records, which have a partner on both sides, are summarised.
+            var compairTargets = DiffRecords.ChangeRecords.Where(DelegateCache.Instance.IsChanged).ToList();
 
             // 差分対象の部材名でグループ分けする
-            foreach (var buzaiName in compairTargets.Select(a => a.BuzaiName).Distinct().ToList())
+            foreach (var buzaiName in compairTargets.Select(DelegateCache.Instance.GetChangeOldValue).Distinct().ToList())
             {
                 try
                 {
                     // 差分対象部材で、
-                    var preInformation = compairTargets.Where(a => a.BuzaiName == buzaiName).ToList();
+                    var preInformation = compairTargets.Where(new ElementNameMatcher { TargetName = buzaiName }.MatchesName).ToList();
                     // かつ、集計ではない方
-                    var information = preInformation.Where(a => a.IsSummary == false).ToList();
+                    var information = preInformation.Where(DelegateCache.Instance.IsUnchanged).ToList();
                     // Names that have only summary records produce no entry.
                     if (information.Count == 0)
                         continue;
@@ -109,21 +108,21 @@ namespace BeamExport
                     var buzaiType = information[0].BuzaiType;
 
                     // この部材名の部材要素を格納する
-                    var information_2 = information.Find(a => a.IsDirty);
+                    var information_2 = information.Find(DelegateCache.Instance.IsChangedFlag);
                     if (information_2 == null)
                         continue;
 
                     DiffCommon.EnumState EnumState = DiffCommon.EnumState.変更;
                     // Missing before or after values become empty strings instead of null.
-                    string mae = (string)(information_2.Params.Find(a => a.IsBefore)?.Value ?? "");
-                    string ato = (string)(information_2.Params.Find(a => a.IsAfter)?.Value ?? "");
+                    string mae = (string)(information_2.Params.Find(DelegateCache.Instance.HasParamKindOne)?.Value ?? "");
+                    string ato = (string)(information_2.Params.Find(DelegateCache.Instance.HasParamKindTwo)?.Value ?? "");
 
                     // Only target parameters that hold a value are kept, and the record is added
                     // only if at least one of them differs.
-                    var items = information_2.Params.Where(a => a.IsTarget == true).ToList();
-                    items = items.Where(a => a.HasValue == true).ToList();
+                    var items = information_2.Params.Where(DelegateCache.Instance.IsSecondaryParam).ToList();
+                    items = items.Where(DelegateCache.Instance.HasParamValue).ToList();
                     // 差分がなければ対象外
-                    if (!items.Any(a => a.IsDifferent == true))
+                    if (!items.Any(DelegateCache.Instance.IsNotEqual))
                         continue;
 
                     // 差分対象部材情報を作る
@@ -153,10 +152,10 @@ namespace BeamExport
 
             var shijisAll = srcShijisAll;
             // The primary groups hold several column kinds, so columns are narrowed to those whose
-            // first entry's Fgo matches this kind's text.
+            // first entry's kind parameter matches this kind's text.
             if (etype == DiffCommon.EnumBuzaiType.柱)
             {
-                shijisAll = shijisAll.Where(a => a[0].Fgo == ustatus.ToText()).ToList();
+                shijisAll = shijisAll.Where(new BuzaiTextMatcher { buzaiText = ustatus.ToText() }.MatchesBuzaiText).ToList();
             }
 
             // 差分対象部材でなければ、図データのみ作成して終了
@@ -176,7 +175,7 @@ namespace BeamExport
                 var clmPol = clmSB[0].DisplayFugo;
 
                 // 断面図情報
-                var shijiArea = ModelViewer.Members.FindIndex(a => a.Guid == clmSB[0].Guid);
+                var shijiArea = ModelViewer.Members.FindIndex(a => a.ReferenceId == clmSB[0].Guid);
 
                 // 指示情報作成
                 var shijis = shijisAll.Where(a => a[0].Sign == clmSB[0].Guid).ToList();
@@ -280,9 +279,9 @@ namespace BeamExport
             var shijisAll = srcShijisAll;
             var isTarget = ustatus switch
             {
-                DiffCommon.EnumBuzaiType.スラブ => DiffContext.CurrentParams.IsTargetSlab,
-                DiffCommon.EnumBuzaiType.壁 => DiffContext.CurrentParams.IsTargetWall,
-                DiffCommon.EnumBuzaiType.ブレース => DiffContext.CurrentParams.IsTargetBrace,
+                DiffCommon.EnumBuzaiType.スラブ => DiffContext.CurrentParams.IncludeSlab,
+                DiffCommon.EnumBuzaiType.壁 => DiffContext.CurrentParams.IncludeWall,
+                DiffCommon.EnumBuzaiType.ブレース => DiffContext.CurrentParams.IncludeBrace,
                 _ => false,
             };
 
@@ -303,7 +302,7 @@ namespace BeamExport
                 var clmPol = clmSB.DisplayFugo;
 
                 // 断面図情報
-                var shijiArea = ModelViewer.Members.FindIndex(a => a.Guid == clmSB.Guid);
+                var shijiArea = ModelViewer.Members.FindIndex(a => a.ReferenceId == clmSB.Guid);
 
                 // 指示情報作成
                 var shijis = shijisAll.Where(a => a.Sign == clmSB.Guid).ToList();
@@ -315,9 +314,9 @@ namespace BeamExport
                     if (ustatus == DiffCommon.EnumBuzaiType.ブレース)
                     {
                         // Braces are range-checked with a flag that is true only when their
-                        // parameter named by 平 equals the value from StringTable.ccd(); every
+                        // parameter named by Έ equals the value from StringTable.ccd(); every
                         // other kind uses true.
-                        sentakus1 = ((string)clmSB.ParameterList.Find(a => a.Name == EnumBuzai建物更新刺激.平.ToText())?.Values[0] ?? "") == StringTable.ccd();
+                        sentakus1 = ((string)clmSB.ParameterList.Find(DelegateCache.Instance.IsParamKindEta)?.Values[0] ?? "") == StringTable.ccd();
                     }
                     if (IsWithinMember(ustatus, clmSB.Ends, sentakus1))
                     {
@@ -347,7 +346,7 @@ namespace BeamExport
                     // Same brace flag as for unmatched members, recomputed for each instruction.
                     if (ustatus == DiffCommon.EnumBuzaiType.ブレース)
                     {
-                        sentakus1 = ((string)clmSB.ParameterList.Find(a => a.Name == EnumBuzai建物更新刺激.平.ToText())?.Values[0] ?? "") == StringTable.ccd();
+                        sentakus1 = ((string)clmSB.ParameterList.Find(DelegateCache.Instance.IsParamKindEta)?.Values[0] ?? "") == StringTable.ccd();
                     }
                     if (IsWithinMember(ustatus, clmSB.Ends, sentakus1))
                     {
@@ -357,7 +356,7 @@ namespace BeamExport
                             // 壁の場合、4点の隣り合う辺が直交していなければ対象外とする
                             if (ustatus == DiffCommon.EnumBuzaiType.壁)
                             {
-                                var oPtList = clmSB.Ends.Select(a => a.MakeLTXY()).ToList();
+                                var oPtList = clmSB.Ends.Select(DelegateCache.Instance.GetPointXyz).ToList();
                                 // Only four-point outlines are checked; walls with any other point
                                 // count go straight to comparison.
                                 if (oPtList.Count == 4)

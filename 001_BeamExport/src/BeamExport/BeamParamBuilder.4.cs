@@ -2,7 +2,7 @@ using DiffCommon;
 using DiffReport;
 using DiffTool;
 using GarroLor;
-using GarroLor.FileFormat;
+using static GarroLor.FileFormat;
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -18,7 +18,7 @@ namespace BeamExport
 			List<ElementData2[]> list2 = BeamParamBuilder.CachedSets.ExtraGroups.Select(new Func<ElementData2[], ElementData2[]>(DelegateCache.Instance.ArrayIdentityAlt3)).ToList<ElementData2[]>();
 			// When foundation comparison is off, the old groups are only added to the viewer and
 			// no change records are produced.
-			if (!(DiffContext.CurrentParams.UseOptions && DiffContext.CurrentParams.Options.CompareFoundation))
+			if (!(DiffContext.CurrentParams.IncludeFoundation))
 			{
 				foreach (ElementData2[] array in list2)
 				{
@@ -123,12 +123,12 @@ namespace BeamExport
 		internal static List<ValueTuple<List<ParamEntry>, Vector3>> AllPointsInBounds(List<ParamEntry> uclList)
 		{
 			List<ValueTuple<List<ParamEntry>, Vector3>> list = new List<ValueTuple<List<ParamEntry>, Vector3>>();
-			List<ValueTuple<ParamEntry, int>> list2 = uclList.Select(new Func<ParamEntry, int, ValueTuple<ParamEntry, int>>(DelegateCache.Instance.PairParamWithIndex)).Where(new Func<ValueTuple<ParamEntry, int>, bool>(DelegateCache.Instance.NameOfDistance)).ToList<ValueTuple<ParamEntry, int>>();
+			List<ValueTuple<ParamEntry, int>> list2 = uclList.Select(new Func<ParamEntry, int, ValueTuple<ParamEntry, int>>(DelegateCache.Instance.PairParamWithIndex)).Where(new Func<ValueTuple<ParamEntry, int>, bool>(DelegateCache.Instance.IsIndexedParamMatch)).ToList<ValueTuple<ParamEntry, int>>();
 			for (int i = 0; i < list2.Count; i++)
 			{
 				int begin = list2[i].Item2;
-				// Each group runs from one entry that passes the NameOfDistance filter up to the
-				// next such entry, or to the end of the list for the last group. With filtered
+				// Each group runs from one entry that passes the IsIndexedParamMatch filter up to
+				// the next such entry, or to the end of the list for the last group. With filtered
 				// positions 0 and 4 in a list of 9 entries, the groups are entries 0..3 and 4..8.
 				// Entries before the first filtered position belong to no group.
 				int end = (i == list2.Count - 1) ? uclList.Count : list2[i + 1].Item2;
@@ -283,8 +283,8 @@ namespace BeamExport
 			{
 				// The X, Y and Z ranges are 1-based grid numbers, so 1 is subtracted to index the
 				// grid lists. Item1 gives the lower corner of the box and Item2 the upper corner.
-				Vector3 xyz = new Vector3((double)DiffBuilder.CurrentGrid.XGrids[DiffContext.CurrentParams.XRange.Item1 - 1].Item2, (double)DiffBuilder.CurrentGrid.YGrids[DiffContext.CurrentParams.YRange.Item1 - 1].Item2, (double)DiffBuilder.CurrentGrid.ZGrids[DiffContext.CurrentParams.ZRange.Item1 - 1].Item2);
-				Vector3 xyz2 = new Vector3((double)DiffBuilder.CurrentGrid.XGrids[DiffContext.CurrentParams.XRange.Item2 - 1].Item2, (double)DiffBuilder.CurrentGrid.YGrids[DiffContext.CurrentParams.YRange.Item2 - 1].Item2, (double)DiffBuilder.CurrentGrid.ZGrids[DiffContext.CurrentParams.ZRange.Item2 - 1].Item2);
+				Vector3 xyz = new Vector3((double)DiffBuilder.CurrentGrid.XGrids[DiffContext.CurrentParams.XRange.Item1 - 1].Item2, (double)DiffBuilder.CurrentGrid.YGrids[DiffContext.CurrentParams.YRange.Item1 - 1].Item2, (double)DiffBuilder.CurrentGrid.Floors[DiffContext.CurrentParams.ZRange.Item1 - 1].Item2);
+				Vector3 xyz2 = new Vector3((double)DiffBuilder.CurrentGrid.XGrids[DiffContext.CurrentParams.XRange.Item2 - 1].Item2, (double)DiffBuilder.CurrentGrid.YGrids[DiffContext.CurrentParams.YRange.Item2 - 1].Item2, (double)DiffBuilder.CurrentGrid.Floors[DiffContext.CurrentParams.ZRange.Item2 - 1].Item2);
 				foreach (Vector3 xyz3 in airXyzList)
 				{
 					// A point counts as outside only when it lies 100 or more beyond the selected
@@ -348,11 +348,11 @@ namespace BeamExport
 		internal static bool HasAnyChange()
 		{
 			bool result;
-			if (DiffContext.CurrentParams.Options.IsLevelChanged)
+			if (DiffContext.CurrentParams.DiffOptions.IsLevelChanged)
 			{
 				result = true;
 			}
-			else if (DiffContext.CurrentParams.Options.IsGridChanged)
+			else if (DiffContext.CurrentParams.DiffOptions.IsGridChanged)
 			{
 				result = true;
 			}
@@ -389,7 +389,7 @@ namespace BeamExport
 		{
 			GridDistanceSearch search = new GridDistanceSearch();
 			search.ReferenceValue = z;
-			search.diffList = DiffBuilder.CurrentGrid.ZGrids.Select(new Func<ValueTuple<string, double>, double>(search.AbsDiffFromReference)).ToList<double>();
+			search.diffList = DiffBuilder.CurrentGrid.Floors.Select(new Func<ValueTuple<string, double>, double>(search.AbsDiffFromReference)).ToList<double>();
 			// The grid index is 1-based, matching the Z range numbering, hence the + 1 added to
 			// the list index.
 			return search.diffList.FindIndex(new Predicate<double>(search.EqualsMinDiff)) + 1;

@@ -1,6 +1,6 @@
 using System;
 using System.Linq;
-using GarroLor.FileFormat;
+using static GarroLor.FileFormat;
 using GarroLor;
 using DiffCommon;
 using DiffTool;

@@ -1,6 +1,6 @@
 using DiffCommon;
 using DiffTool;
-using GarroLor.FileFormat;
+using static GarroLor.FileFormat;
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -177,8 +177,8 @@ namespace BeamExport
         /// <summary>
         /// Works out which end of an RC beam is the top or the bottom of a haunch and returns it as
         /// an EnumOCI. When the result is not no, the paired left and right values in section are
-        /// swapped through SwapByOci, SwapMainTek and SwapStp. The section is passed by ref, so the
-        /// caller's copy is changed.
+        /// swapped through SwapByOci. The section is passed by ref, so the caller's copy is
+        /// changed.
         /// </summary>
         private static EnumOCI GetOciKind(int mode, Polygon3DArrayxStructure polygon, ref GGGSTAxStructure section, string startKind, string endKind)
         {
@@ -257,8 +257,8 @@ namespace BeamExport
             BeamParamBuilder.SwapByOci<double>(oci, ref section.RBB, ref section.LBB);
             BeamParamBuilder.SwapByOci<double>(oci, ref section.RDD, ref section.LDD);
             BeamParamBuilder.SwapByOci<double>(oci, ref section.RLLRC, ref section.LLLRC);
-            BeamParamBuilder.SwapMainTek(oci, ref section.RTEK, ref section.LTEK);
-            BeamParamBuilder.SwapStp(oci, ref section.RSTP, ref section.LSTP);
+            BeamParamBuilder.SwapByOci(oci, ref section.RTEK, ref section.LTEK);
+            BeamParamBuilder.SwapByOci(oci, ref section.RSTP, ref section.LSTP);
             BeamParamBuilder.SwapByOci<double>(oci, ref section.SCUTOFF, ref section.ECUTOFF);
 
             return oci;

@@ -1,6 +1,6 @@
 using DiffCommon;
 using DiffTool;
-using GarroLor.FileFormat;
+using static GarroLor.FileFormat;
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -210,24 +210,24 @@ namespace BeamExport
                             xYZ += pinAki * (a - xYZ).Normalized();
                         }
                         EnumParamType k2 = EnumParamType.部材の符号;
-                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_BuzaiSign", z.Describe(), EnumIfcKind.stringKind, k2, da, notOut: false, notWrite: false, isBasedOnSanten: false));
-                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_BuzaiTypeText", p2, EnumIfcKind.stringKind, k2, da, notOut: false, notWrite: false, isBasedOnSanten: true));
+                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_BuzaiSign", z.Describe(), EnumIfcKind.stringKind, k2, da, modify: false, _IfcSort: false, editable: false));
+                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_BuzaiTypeText", p2, EnumIfcKind.stringKind, k2, da, modify: false, _IfcSort: false, editable: true));
                         // The key uses the smallest third axis index over all ends, which is
                         // 1-based and not reduced by one.
-                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_BuzaiKey", BuildLabel(v.GggstRecord.Fugo, System.Linq.Enumerable.Min(h.Ends, (DiffBuilder.MemberEnd aa) => aa.AxisIndices.Item3), x | flag, EnumOCI.no), EnumIfcKind.stringKind, k2, da, notOut: false, notWrite: false, isBasedOnSanten: true));
-                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_BuzaiTypeKey", "鍛", EnumIfcKind.stringKind, k2, da, notOut: false, notWrite: false, isBasedOnSanten: true));
-                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_BuzaiNumber", v.GggstRecord.Fugo, EnumIfcKind.stringKind, k2, da, notOut: true, notWrite: false, isBasedOnSanten: false));
-                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_BuzaiNumberText", x | flag ? "" : DiffBuilder.CurrentGrid.Levels[num].Item1, EnumIfcKind.stringKind, k2, da, notOut: true, notWrite: false, isBasedOnSanten: false));
+                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_BuzaiKey", BuildLabel(v.GggstRecord.Fugo, System.Linq.Enumerable.Min(h.Ends, (DiffBuilder.MemberEnd aa) => aa.AxisIndices.Item3), x | flag, EnumOCI.no), EnumIfcKind.stringKind, k2, da, modify: false, _IfcSort: false, editable: true));
+                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_BuzaiTypeKey", "鍛", EnumIfcKind.stringKind, k2, da, modify: false, _IfcSort: false, editable: true));
+                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_BuzaiNumber", v.GggstRecord.Fugo, EnumIfcKind.stringKind, k2, da, modify: true, _IfcSort: false, editable: false));
+                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_BuzaiNumberText", x | flag ? "" : DiffBuilder.CurrentGrid.Floors[num].Item1, EnumIfcKind.stringKind, k2, da, modify: true, _IfcSort: false, editable: false));
                         k2 = EnumParamType.部材のXY座標;
                         h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_XYList", new List<Vector3>
         {
             a.ToPlanar(),
             xYZ.ToPlanar()
-        }, EnumIfcKind.xyzKind, k2, da, notOut: false, notWrite: false, isBasedOnSanten: true));
-                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_XStart", a.X, EnumIfcKind.doubleKind, k2, da, notOut: false, notWrite: false, isBasedOnSanten: false));
-                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_YStart", a.Y, EnumIfcKind.doubleKind, k2, da, notOut: false, notWrite: false, isBasedOnSanten: false));
-                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_XEnd", xYZ.X, EnumIfcKind.doubleKind, k2, da, notOut: false, notWrite: false, isBasedOnSanten: false));
-                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_YEnd", xYZ.Y, EnumIfcKind.doubleKind, k2, da, notOut: false, notWrite: false, isBasedOnSanten: false));
+        }, EnumIfcKind.xyzKind, k2, da, modify: false, _IfcSort: false, editable: true));
+                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_XStart", a.X, EnumIfcKind.doubleKind, k2, da, modify: false, _IfcSort: false, editable: false));
+                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_YStart", a.Y, EnumIfcKind.doubleKind, k2, da, modify: false, _IfcSort: false, editable: false));
+                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_XEnd", xYZ.X, EnumIfcKind.doubleKind, k2, da, modify: false, _IfcSort: false, editable: false));
+                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_YEnd", xYZ.Y, EnumIfcKind.doubleKind, k2, da, modify: false, _IfcSort: false, editable: false));
                         // A member is flagged as rotated only when its end heights differ by more
                         // than Tolerance. The angle is measured between the plan projection of the
                         // member and the member itself. It is made negative when the member
@@ -240,35 +240,35 @@ namespace BeamExport
                             {
                                 v2 = -v2;
                             }
-                            h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_IsRotate", 1, EnumIfcKind.intKind, k2, da, notOut: false, notWrite: false, isBasedOnSanten: true));
-                            h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_Rotate", v2, EnumIfcKind.doubleKind, k2, da, notOut: false, notWrite: false, isBasedOnSanten: true));
+                            h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_IsRotate", 1, EnumIfcKind.intKind, k2, da, modify: false, _IfcSort: false, editable: true));
+                            h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_Rotate", v2, EnumIfcKind.doubleKind, k2, da, modify: false, _IfcSort: false, editable: true));
                         }
                         else
                         {
-                            h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_IsRotate", 0, EnumIfcKind.intKind, k2, da, notOut: false, notWrite: false, isBasedOnSanten: true));
-                            h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_Rotate", 0.0, EnumIfcKind.doubleKind, k2, da, notOut: false, notWrite: false, isBasedOnSanten: true));
+                            h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_IsRotate", 0, EnumIfcKind.intKind, k2, da, modify: false, _IfcSort: false, editable: true));
+                            h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_Rotate", 0.0, EnumIfcKind.doubleKind, k2, da, modify: false, _IfcSort: false, editable: true));
                         }
                         k2 = EnumParamType.部材のレベル;
                         // A level index equal to Levels.Count + 2 is written out as -1. Any other
                         // value is passed through as computed.
                         int num2 = h.Ends[0].AxisIndices.Item3 - 1;
-                        if (num2 == DiffBuilder.CurrentGrid.Levels.Count + 2)
+                        if (num2 == DiffBuilder.CurrentGrid.Floors.Count + 2)
                         {
                             num2 = -1;
                         }
-                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_LevelNumber", num2, EnumIfcKind.intKind, k2, da, notOut: false, notWrite: false, isBasedOnSanten: true));
+                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_LevelNumber", num2, EnumIfcKind.intKind, k2, da, modify: false, _IfcSort: false, editable: true));
                         // This is the start height relative to the elevation of end 0's level. It
                         // uses the start point after any snapping and pin shift.
-                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_Top", a.Z - DiffBuilder.CurrentGrid.Levels[h.Ends[0].AxisIndices.Item3 - 1].Item2, EnumIfcKind.doubleKind, k2, da, notOut: false, notWrite: false, isBasedOnSanten: true));
+                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_Top", a.Z - DiffBuilder.CurrentGrid.Floors[h.Ends[0].AxisIndices.Item3 - 1].Item2, EnumIfcKind.doubleKind, k2, da, modify: false, _IfcSort: false, editable: true));
                         k2 = EnumParamType.断面寸法;
-                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("B_KEI", v.GggstRecord.CShape.KEI, EnumIfcKind.stringKind, k2, da, notOut: false, notWrite: false, isBasedOnSanten: true));
+                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("B_KEI", v.GggstRecord.CShape.KEI, EnumIfcKind.stringKind, k2, da, modify: false, _IfcSort: false, editable: true));
                         // Width and flange thickness are reported as 0 only when KEI is exactly
                         // "C", not "C型".
-                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("BW", v.GggstRecord.CShape.KEI == "C" ? 0.0 : v.GggstRecord.CShape.BB, EnumIfcKind.doubleKind, k2, da, notOut: false, notWrite: false, isBasedOnSanten: true));
-                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("BSW", v.GggstRecord.CShape.KEI == "C" ? 0.0 : v.GggstRecord.CShape.TF, EnumIfcKind.doubleKind, k2, da, notOut: false, notWrite: false, isBasedOnSanten: true));
-                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("H", v.GggstRecord.CShape.HH, EnumIfcKind.doubleKind, k2, da, notOut: false, notWrite: false, isBasedOnSanten: true));
-                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("TW", v.GggstRecord.CShape.TW, EnumIfcKind.doubleKind, k2, da, notOut: false, notWrite: false, isBasedOnSanten: true));
-                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("RR", v.GggstRecord.CShape.RR, EnumIfcKind.doubleKind, k2, da, notOut: false, notWrite: false, isBasedOnSanten: true));
+                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("BW", v.GggstRecord.CShape.KEI == "C" ? 0.0 : v.GggstRecord.CShape.BB, EnumIfcKind.doubleKind, k2, da, modify: false, _IfcSort: false, editable: true));
+                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("BSW", v.GggstRecord.CShape.KEI == "C" ? 0.0 : v.GggstRecord.CShape.TF, EnumIfcKind.doubleKind, k2, da, modify: false, _IfcSort: false, editable: true));
+                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("H", v.GggstRecord.CShape.HH, EnumIfcKind.doubleKind, k2, da, modify: false, _IfcSort: false, editable: true));
+                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("TW", v.GggstRecord.CShape.TW, EnumIfcKind.doubleKind, k2, da, modify: false, _IfcSort: false, editable: true));
+                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("RR", v.GggstRecord.CShape.RR, EnumIfcKind.doubleKind, k2, da, modify: false, _IfcSort: false, editable: true));
                         break;
                     }
                 default:
@@ -276,49 +276,49 @@ namespace BeamExport
             }
             // The splice-joint record is the first one, after Remove0, that the matcher accepts
             // for this beam's record. When none matches, no joint parameters are added at all.
-            GJTSTAxStructure gJTSTAxStructure = GarroLor.JobData.GJTSTA.Remove0().ToList().Find(v.MatchesGjtstFugo);
+            GJTSTAxStructure gJTSTAxStructure = GarroLor.JobData.GirderJointStarts.Remove0().ToList().Find(v.MatchesGjtstFugo);
             EnumParamType k3;
             if (gJTSTAxStructure != null)
             {
                 k3 = EnumParamType.部材の継手;
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_TakabugawaKey", gJTSTAxStructure.Fugo, EnumIfcKind.stringKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointBoltKei", gJTSTAxStructure.BoltKEI, EnumIfcKind.stringKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointBoltMate", gJTSTAxStructure.BoltMate, EnumIfcKind.stringKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_KutiSuuryou", gJTSTAxStructure.ShapeClearance, EnumIfcKind.doubleKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeIsZig", gJTSTAxStructure.Flange.isZigzag, EnumIfcKind.intKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeN_L", gJTSTAxStructure.Flange.nf, EnumIfcKind.intKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeN_C", gJTSTAxStructure.Flange.mf, EnumIfcKind.intKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeKubiLength", gJTSTAxStructure.Flange.KubiL, EnumIfcKind.doubleKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeG1", gJTSTAxStructure.Flange.g1, EnumIfcKind.doubleKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeG2", gJTSTAxStructure.Flange.g2, EnumIfcKind.doubleKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePitch", gJTSTAxStructure.Flange.pitch, EnumIfcKind.doubleKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeE", gJTSTAxStructure.Flange.e1, EnumIfcKind.doubleKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_L_BTK", gJTSTAxStructure.Flange.OutsideThickness, EnumIfcKind.doubleKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_L_BW", gJTSTAxStructure.Flange.OutsideWidth, EnumIfcKind.doubleKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_L_BL", gJTSTAxStructure.Flange.OutsideLength, EnumIfcKind.doubleKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_C_BTK", gJTSTAxStructure.Flange.InsideThickness, EnumIfcKind.doubleKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_C_BW", gJTSTAxStructure.Flange.InsideWidth, EnumIfcKind.doubleKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_C_BL", gJTSTAxStructure.Flange.InsideLength, EnumIfcKind.doubleKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebN_L", gJTSTAxStructure.Web.mw, EnumIfcKind.intKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebN_C", gJTSTAxStructure.Web.nw, EnumIfcKind.intKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebKubiLength", gJTSTAxStructure.Web.KubiL, EnumIfcKind.doubleKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebPC", gJTSTAxStructure.Web.pC, EnumIfcKind.doubleKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebPL", gJTSTAxStructure.Web.pL, EnumIfcKind.doubleKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebE", gJTSTAxStructure.Web.e1, EnumIfcKind.doubleKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebPlateBTK", gJTSTAxStructure.Web.PlateThickness, EnumIfcKind.doubleKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebPlateBW", gJTSTAxStructure.Web.PlateWidth, EnumIfcKind.doubleKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebPlateBL", gJTSTAxStructure.Web.PlateLength, EnumIfcKind.doubleKind, k3, da, notOut: false, notWrite: false, isBasedOnSanten: true));
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_TakabugawaKey", gJTSTAxStructure.Fugo, EnumIfcKind.stringKind, k3, da, modify: false, _IfcSort: false, editable: true));
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointBoltKei", gJTSTAxStructure.BoltKEI, EnumIfcKind.stringKind, k3, da, modify: false, _IfcSort: false, editable: true));
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointBoltMate", gJTSTAxStructure.BoltMate, EnumIfcKind.stringKind, k3, da, modify: false, _IfcSort: false, editable: true));
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_KutiSuuryou", gJTSTAxStructure.ShapeClearance, EnumIfcKind.doubleKind, k3, da, modify: false, _IfcSort: false, editable: true));
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeIsZig", gJTSTAxStructure.Flange.isZigzag, EnumIfcKind.intKind, k3, da, modify: false, _IfcSort: false, editable: true));
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeN_L", gJTSTAxStructure.Flange.nf, EnumIfcKind.intKind, k3, da, modify: false, _IfcSort: false, editable: true));
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeN_C", gJTSTAxStructure.Flange.mf, EnumIfcKind.intKind, k3, da, modify: false, _IfcSort: false, editable: true));
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeKubiLength", gJTSTAxStructure.Flange.KubiL, EnumIfcKind.doubleKind, k3, da, modify: false, _IfcSort: false, editable: true));
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeG1", gJTSTAxStructure.Flange.g1, EnumIfcKind.doubleKind, k3, da, modify: false, _IfcSort: false, editable: true));
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeG2", gJTSTAxStructure.Flange.g2, EnumIfcKind.doubleKind, k3, da, modify: false, _IfcSort: false, editable: true));
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePitch", gJTSTAxStructure.Flange.pitch, EnumIfcKind.doubleKind, k3, da, modify: false, _IfcSort: false, editable: true));
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeE", gJTSTAxStructure.Flange.e1, EnumIfcKind.doubleKind, k3, da, modify: false, _IfcSort: false, editable: true));
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_L_BTK", gJTSTAxStructure.Flange.OutsideThickness, EnumIfcKind.doubleKind, k3, da, modify: false, _IfcSort: false, editable: true));
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_L_BW", gJTSTAxStructure.Flange.OutsideWidth, EnumIfcKind.doubleKind, k3, da, modify: false, _IfcSort: false, editable: true));
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_L_BL", gJTSTAxStructure.Flange.OutsideLength, EnumIfcKind.doubleKind, k3, da, modify: false, _IfcSort: false, editable: true));
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_C_BTK", gJTSTAxStructure.Flange.InsideThickness, EnumIfcKind.doubleKind, k3, da, modify: false, _IfcSort: false, editable: true));
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_C_BW", gJTSTAxStructure.Flange.InsideWidth, EnumIfcKind.doubleKind, k3, da, modify: false, _IfcSort: false, editable: true));
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_C_BL", gJTSTAxStructure.Flange.InsideLength, EnumIfcKind.doubleKind, k3, da, modify: false, _IfcSort: false, editable: true));
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebN_L", gJTSTAxStructure.Web.mw, EnumIfcKind.intKind, k3, da, modify: false, _IfcSort: false, editable: true));
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebN_C", gJTSTAxStructure.Web.nw, EnumIfcKind.intKind, k3, da, modify: false, _IfcSort: false, editable: true));
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebKubiLength", gJTSTAxStructure.Web.KubiL, EnumIfcKind.doubleKind, k3, da, modify: false, _IfcSort: false, editable: true));
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebPC", gJTSTAxStructure.Web.pC, EnumIfcKind.doubleKind, k3, da, modify: false, _IfcSort: false, editable: true));
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebPL", gJTSTAxStructure.Web.pL, EnumIfcKind.doubleKind, k3, da, modify: false, _IfcSort: false, editable: true));
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebE", gJTSTAxStructure.Web.e1, EnumIfcKind.doubleKind, k3, da, modify: false, _IfcSort: false, editable: true));
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebPlateBTK", gJTSTAxStructure.Web.PlateThickness, EnumIfcKind.doubleKind, k3, da, modify: false, _IfcSort: false, editable: true));
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebPlateBW", gJTSTAxStructure.Web.PlateWidth, EnumIfcKind.doubleKind, k3, da, modify: false, _IfcSort: false, editable: true));
+                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebPlateBL", gJTSTAxStructure.Web.PlateLength, EnumIfcKind.doubleKind, k3, da, modify: false, _IfcSort: false, editable: true));
             }
             // The display and layer parameters below are added for every member that reaches this
             // point, whether or not a joint record was found.
             k3 = EnumParamType.部材その他;
-            h.ParameterList.Add(new BeamParamBuilder.ParamEntry("B_ShapeLayer", StringTable.LoadText_26_2(), EnumIfcKind.stringKind, k3, da, notOut: true, notWrite: false, isBasedOnSanten: false));
-            h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_黒丸", x ? "大梁" : StringTable.LoadText_4692_4(), EnumIfcKind.stringKind, k3, da, notOut: true, notWrite: false, isBasedOnSanten: false));
-            h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_KEY", h.Guid, EnumIfcKind.stringKind, k3, da, notOut: true, notWrite: false, isBasedOnSanten: false));
+            h.ParameterList.Add(new BeamParamBuilder.ParamEntry("B_ShapeLayer", StringTable.LoadText_26_2(), EnumIfcKind.stringKind, k3, da, modify: true, _IfcSort: false, editable: false));
+            h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_黒丸", x ? "大梁" : StringTable.LoadText_4692_4(), EnumIfcKind.stringKind, k3, da, modify: true, _IfcSort: false, editable: false));
+            h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_KEY", h.Guid, EnumIfcKind.stringKind, k3, da, modify: true, _IfcSort: false, editable: false));
             // Both display flags depend only on o, the start-side pin setting. They use
             // EnumKind.no rather than da.
-            h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_DiagZaiDisp", o == 0 ? StringTable.DispOffText() : StringTable.DispOnText(), EnumIfcKind.stringKind, k3, EnumKind.no, notOut: true, notWrite: false, isBasedOnSanten: false));
-            h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_DiagZaiDisp2", o == 0 ? StringTable.DispOffText() : StringTable.DispOnText(), EnumIfcKind.stringKind, k3, EnumKind.no, notOut: true, notWrite: false, isBasedOnSanten: false));
+            h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_DiagZaiDisp", o == 0 ? StringTable.DispOffText() : StringTable.DispOnText(), EnumIfcKind.stringKind, k3, EnumKind.no, modify: true, _IfcSort: false, editable: false));
+            h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_DiagZaiDisp2", o == 0 ? StringTable.DispOffText() : StringTable.DispOnText(), EnumIfcKind.stringKind, k3, EnumKind.no, modify: true, _IfcSort: false, editable: false));
             return true;
         }
 
@@ -334,11 +334,23 @@ namespace BeamExport
             {
                 enumOCI = ((g == "OCI" && h == "OS2") ? EnumOCI.OCI : ((g == "OS2" && h == "OCI") ? EnumOCI.OS2 : ((g == "OS2" && h == "OS2") ? EnumOCI.OS3 : ((g == "OCI" && h == "OCI") ? EnumOCI.OS : EnumOCI.OCI))));
             }
-            SwapShape(enumOCI, ref f.RShape, ref f.LShape);
+            SwapByOci(enumOCI, ref f.RShape, ref f.LShape);
             SwapByOci(enumOCI, ref f.RKbr.e1, ref f.LKbr.e1);
             SwapByOci(enumOCI, ref f.RKbr.e2, ref f.LKbr.e2);
             SwapByOci(enumOCI, ref f.RLLS, ref f.LLLS);
             return enumOCI;
+        }
+
+        /// <summary>
+        /// Swaps the right and left values unless the mode is the plain one (no or OCI), in which
+        /// the start and end sides already lie as the section defines them.
+        /// </summary>
+        internal static void SwapByOci<T>(EnumOCI oci, ref T right, ref T left)
+        {
+            if (oci != EnumOCI.no && oci != EnumOCI.OCI)
+            {
+                AppUtilities.SwapValues(ref right, ref left);
+            }
         }
 
         /// <summary>

@@ -1,6 +1,6 @@
 using DiffCommon;
 using DiffTool;
-using GarroLor.FileFormat;
+using static GarroLor.FileFormat;
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -22,7 +22,7 @@ namespace BeamExport
             // Ends must not be empty here, because Min throws on an empty sequence and this line
             // runs before the count check. The lowest Item3 is later used as a 1-based index into
             // Floors, so it must be at least 1.
-            var baseFloor = h.Ends.Min(e => e.Item3);
+            var baseFloor = h.Ends.Min(e => e.AxisIndices.Item3);
             // Only members with exactly four end entries are treated as walls. Any other count
             // returns false with h left unchanged.
             if (h.Ends.Count != 4) return false;
@@ -41,11 +41,11 @@ namespace BeamExport
                     // Remove0 is applied before taking Z extremes, so entries it drops cannot pull
                     // the top or bottom toward zero. Both values stay in the model's raw units,
                     // which the divisions by 1000 below treat as millimetres.
-                    var topZ = g.Solids[n].Points.Remove0().Max(o => o.Z);
-                    var bottomZ = g.Solids[n].Points.Remove0().Min(o => o.Z);
+                    var topZ = g.Solids[n].Points.Remove0().Max(o => o.z);
+                    var bottomZ = g.Solids[n].Points.Remove0().Min(o => o.z);
                     // Null entries become the origin instead of being dropped, so every index
                     // keeps its slot. The fixed indices up to 11 below require at least 12 points.
-                    var points = g.Solids[n].Points.Select(o => o != null ? new Vector3(o.X, o.Y, o.Z) : new Vector3(0d, 0d, 0d)).ToList();
+                    var points = g.Solids[n].Points.Select(o => o != null ? new Vector3(o.x, o.y, o.z) : new Vector3(0d, 0d, 0d)).ToList();
                     // Folding angles above 180 maps opposite directions of the same wall line onto
                     // one value. For example, 270 becomes 90, so both orientations choose the same
                     // swap set.
@@ -137,7 +137,7 @@ namespace BeamExport
                     EnumParamType paramType = EnumParamType.部材の符号;
                     // The floor used for the mark and floor name is the lowest positive Item3. It
                     // throws if no end has a positive value. It is a 1-based index into Floors.
-                    var floorIndex = h.Ends.Where(o => o.Item3 > 0).Min(o => o.Item3);
+                    var floorIndex = h.Ends.Where(o => o.AxisIndices.Item3 > 0).Min(o => o.AxisIndices.Item3);
                     // The label entry combines the mark with the floor index, so identical marks
                     // on different floors stay distinct.
                     h.ParameterList.Add(new ParamEntry(StringTable.LoadText_18506_6(), BuildLabel(f.Fugo, floorIndex, false, EnumOCI.no), EnumIfcKind.stringKind, paramType, EnumKind.no, false, false, true));

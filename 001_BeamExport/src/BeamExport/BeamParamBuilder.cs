@@ -81,7 +81,7 @@ namespace BeamExport
 					if (@string == StringTable.Ї())
 					{
 						string iD = current2.ID;
-						List<BeamParamBuilder.ParamEntry> pro = BeamParamBuilder.BuildBeamParameters(current2);
+						List<BeamParamBuilder.ParamEntry> pro = BeamParamBuilder.BuildParams(current2, EnumKind.no);
 						list.Add(new BeamParamBuilder.ElementData2(EnumBuzaiType.ブレース, list3, iD, guid_ifc2, pro, current2.GUID, EnumKind.no));
 					}
 					else

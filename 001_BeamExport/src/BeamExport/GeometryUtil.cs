@@ -10,7 +10,7 @@ namespace BeamExport
     /// Static 2D geometry helpers; every calculation reads only X and Y, and Z is carried through
     /// at most as the line start's Z in ProjectOntoLine.
     /// </summary>
-    internal class GeometryUtil
+    internal static class GeometryUtil
     {
         internal const int DecimalDigits = 3;
 
@@ -24,7 +24,7 @@ namespace BeamExport
         /// Converts radians to degrees rounded to one decimal place. With mode 0 the result is
         /// folded into (-180, 180], so 270 becomes -90; any other mode keeps values above 180.
         /// </summary>
-        internal static double ToDegrees(double radians, int mode = 0)
+        internal static double ToDegrees(this double radians, int mode = 0)
         {
             double val = radians * 180.0 / 3.1415926535897931;
             // Rounding to three places first and then to one avoids a double-rounding surprise on
@@ -39,7 +39,7 @@ namespace BeamExport
             return val;
         }
 
-        internal static double ToRadians(double degrees)
+        internal static double ToRadians(this double degrees)
         {
             return degrees / 180.0 * 3.1415926535897931;
         }

@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.Linq;
+using DiffCommon;
 using DiffTool;
 
 namespace BeamExport {
@@ -83,9 +84,10 @@ namespace BeamExport {
         internal static void RebuildDetail3D() {
             if (DiffContext.CurrentParams.a) {
                 GarroLor.Detail3D.MakeDetail3D("", true, 0);
-                // This copies the job file in CurrentParams.anu over the shared temp file before
-                // writing, so the detail data goes into a fresh copy, not the copy loaded earlier.
-                GarroLor.DB db = new GarroLor.DB(CopyToTempJobFile(DiffContext.CurrentParams.anu), "");
+                // This copies the job file in CurrentParams.ProjectName over the shared temp file
+                // before writing, so the detail data goes into a fresh copy, not the copy loaded
+                // earlier.
+                GarroLor.DB db = new GarroLor.DB(CopyToTempJobFile(DiffContext.CurrentParams.ProjectName), "");
                 db.WriteDetail3DArray(0, GarroLor.JobData.DetailArray);
             }
         }
@@ -201,7 +203,7 @@ namespace BeamExport {
             // The first search passes 8 and the second passes 2. Their results are appended in
             // that order, so indices from the first search always come before those from the
             // second.
-            GarroLor.CalcSub.SearchConnectRGG(
+            GarroLor.CalcSub.CollectIntersectingMembers(
                 gg, grpID, sider, node,
                 pos.ToPoint3D(),
                 ref keyLongs,
@@ -213,7 +215,7 @@ namespace BeamExport {
 
             int[] ni_b_id = new int[0]; int[] ni_tub_id = new int[0];
             GarroLor.CoordTool.Point3D[] ni_b_pos = new GarroLor.CoordTool.Point3D[0], ni_tub_pos = new GarroLor.CoordTool.Point3D[0];
-            GarroLor.CalcSub.SearchConnectSGG(
+            GarroLor.CalcSub.CollectOverlapCandidates(
                 gg, grpID, sider, node,
                 pos.ToPoint3D(),
                 ref keyLongs,
@@ -282,10 +284,10 @@ namespace BeamExport {
 
         internal static bool GetPolyNodeCoords(GarroLor.FileFormat.KEINODExStructure node,
             out int hid, out int fl, out int vid, out string qcst, out string ddst, out string rpst) {
-            // The outs are zeroed or emptied first because GetPolyNodeXYZ takes them by ref. This
-            // is also the value they hold if the lookup fails.
+            // The outs are zeroed or emptied first because GetNodeCoordinates takes them by ref.
+            // This is also the value they hold if the lookup fails.
             hid = 0; fl = 0; vid = 0; qcst = ""; ddst = ""; rpst = "";
-            return GarroLor.CalcSub.GetPolyNodeXYZ(
+            return GarroLor.CalcSub.GetNodeCoordinates(
                 node, ref hid, ref fl, ref vid, ref qcst, ref ddst, ref rpst);
         }
 

@@ -2,8 +2,8 @@ namespace BeamExport
 {
     using DiffCommon;
     using DiffTool;
-    using DiffTool.Data;
-    using DiffTool.STBclass.StbModelClass.StbSectionsClass.StbSecSteel_Class;
+    using static DiffTool.Data;
+    using static DiffTool.STBclass.StbModelClass.StbSectionsClass.StbSecSteel_Class;
     using System;
     using System.Collections.Generic;
     using System.IO;
@@ -659,8 +659,8 @@ namespace BeamExport
                             }
                             // The geometry above works in degrees. The stored slope and rotation
                             // are converted to radians only after the points are built.
-                            slopeAngle = GeometryExtensions.ToRadians(slopeAngle);
-                            rotation = GeometryExtensions.ToRadians(rotation);
+                            slopeAngle = GeometryUtil.ToRadians(slopeAngle);
+                            rotation = GeometryUtil.ToRadians(rotation);
                             line = reader.ReadLine();
                             line = reader.ReadLine();
                             iFCProperties = this.ParseIfcProperties(line);

@@ -3,7 +3,7 @@ using System.Collections.Generic;
 using System.Linq;
 using System.Windows.Forms;
 using DiffTool;
-using DiffTool.Data;
+using static DiffTool.Data;
 
 namespace BeamExport
 {

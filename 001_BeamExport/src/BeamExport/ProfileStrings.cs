@@ -2,7 +2,6 @@ using System.Collections.Generic;
 using FarPoint.Win.Spread;
 using FarPoint.Win.Spread.CellType;
 using DiffCommon;
-using SBIMathLib;
 using GarroLor;
 using DiffTool;
 using BeamExport;

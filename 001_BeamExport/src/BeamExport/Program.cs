@@ -59,8 +59,8 @@ namespace BeamExport {
             var levelTo = ParseComboIndex(f.RightComboBottom.Text);
             DiffContext.CurrentParams = new DiffContext.DiffParameters {
                 ProjectName = f.PathTextBox.Text,
-                IncludeFrame = f.DefaultModeRadio.Checked,
-                IncludeOther = f.ExtraOptionCheck.Checked,
+                IsAllRange = f.DefaultModeRadio.Checked,
+                IncludeSameLevel = f.ExtraOptionCheck.Checked,
                 XRange = (Math.Min(row, rowTo), Math.Max(row, rowTo)),
                 YRange = (Math.Min(col, colTo), Math.Max(col, colTo)),
                 ZRange = (Math.Min(level, levelTo), Math.Max(level, levelTo)),
@@ -166,7 +166,7 @@ namespace BeamExport {
                 DiffBuilder.ApplyGridOffsets(new Vector3((double) f.MinValueSpin.Value,
                     (double) f.MaxValueSpin.Value, 0));
 
-                var list3 = DiffBuilder.CurrentGrid.Sections.Select(s => (s.Item1, s.Item2)).ToList();
+                var list3 = DiffBuilder.CurrentGrid.Floors.Select(s => (s.Item1, s.Item2)).ToList();
                 var list1 = DataRegistry.profileNameAttributes.Values.Select(a => (a.name, a.doubleValue)).ToList();
 
                 if (list3.Count != list1.Count) {
@@ -341,17 +341,17 @@ namespace BeamExport {
 
 
         /// <summary>
-        /// Always returns true; CompareAttributeLists does not affect the result.
+        /// Always returns true; MatchLevels does not affect the result.
         /// </summary>
         internal static bool SyncAttributeLists(FrmConfInitial f) {
             var ret = true;
 
             DiffBuilder.ApplyGridOffsets(new Vector3((double) f.MinValueSpin.Value, (double) f.MaxValueSpin.Value,
                 0));
-            var list3 = DiffBuilder.CurrentGrid.Sections.Select(s => (s.Item1, s.Item2)).ToList();
+            var list3 = DiffBuilder.CurrentGrid.Floors.Select(s => (s.Item1, s.Item2)).ToList();
             var list1 = DataRegistry.profileNameAttributes.Values.Select(a => (a.name, a.doubleValue)).ToList();
 
-            SpreadHelpers.CompareAttributeLists(list3, list1);
+            SpreadHelpers.MatchLevels(list3, list1);
             return ret;
         }
 

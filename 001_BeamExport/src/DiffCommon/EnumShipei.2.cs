@@ -35,7 +35,7 @@ namespace DiffCommon {
     /// 部材の種類
     /// </summary>
     public enum EnumBuzaiType {
-        柱, 梁, 小梁, ブレース, 壁, スラブ, 基礎
+        柱, 梁, 小梁, ブレース, 壁, スラブ, 基礎, 間柱
     }
 
     /// <summary>
@@ -45,7 +45,7 @@ namespace DiffCommon {
         /// <summary>
         /// Values are 変更 0, 追加 1, 削除 2 and no 3, so reordering changes the integer of each.
         /// </summary>
-        変更, 追加, 削除, no
+        変更, 追加, 削除, no, NotFound
     }
     public enum EnumValueType {
         文字列, 整数, 実数

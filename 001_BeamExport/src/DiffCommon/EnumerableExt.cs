@@ -1,4 +1,5 @@
 using System.Collections.Generic;
+using System.Linq;
 
 namespace DiffCommon
 {
@@ -17,6 +18,14 @@ namespace DiffCommon
             // string.Join calls ToString on each element and writes null elements as empty text,
             // so an empty sequence gives an empty string and a null source throws.
             return string.Join(separator, source);
+        }
+
+        /// <summary>
+        /// 1始まりの配列の、使われない先頭要素を除く
+        /// </summary>
+        public static IEnumerable<T> Remove0<T>(this IEnumerable<T> source)
+        {
+            return source.Skip(1);
         }
     }
 }

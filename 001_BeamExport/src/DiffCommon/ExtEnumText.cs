@@ -115,6 +115,36 @@ namespace DiffCommon
             }
         }
 
+        /// <summary>
+        /// 部材の材種をパラメータの種類に変換する（木造・仮・既存は no）
+        /// </summary>
+        public static EnumParamKind ToDiffEnum(this DiffTool.EnumKind kind)
+        {
+            switch (kind)
+            {
+                case DiffTool.EnumKind.RC: return EnumParamKind.RC;
+                case DiffTool.EnumKind.S: return EnumParamKind.S;
+                case DiffTool.EnumKind.基礎: return EnumParamKind.基礎;
+                case DiffTool.EnumKind.杭: return EnumParamKind.杭;
+                default: return EnumParamKind.no;
+            }
+        }
+
+        /// <summary>
+        /// 梁端の取り合いを符号に付ける文字列に変換する
+        /// </summary>
+        public static string ToText(this DiffTool.EnumOCI oci)
+        {
+            return oci == DiffTool.EnumOCI.no ? "" : oci.ToString();
+        }
+
+        /// <summary>
+        /// 鉄骨断面の形を文字列に変換する
+        /// </summary>
+        public static string ToText(this DiffTool.EnumTekkotsuShape shape)
+        {
+            return shape == DiffTool.EnumTekkotsuShape.NoType ? "" : shape.ToString();
+        }
     }
     
 }

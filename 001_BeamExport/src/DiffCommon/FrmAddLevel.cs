@@ -44,7 +44,7 @@ namespace DiffCommon
 		{
 			base.Icon = ModelViewer.AppIcon;
 			SheetView sheetView = this.levelSheet;
-			SpreadHelpers.InitSpread(this.levelSpread, false, false);
+			SpreadHelpers.ApplyCommonSettings(this.levelSpread, false, false);
 			sheetView.ColumnHeader.Cells[0, 3].Value = ModelViewer.WindowTitle;
 			this.upButton.BackColor = FrmAddLevel.EnabledButtonColor;
 			this.downButton.BackColor = FrmAddLevel.EnabledButtonColor;

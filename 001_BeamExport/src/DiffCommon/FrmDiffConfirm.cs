@@ -61,8 +61,8 @@ namespace DiffCommon
         {
             // The hosts are added in Load rather than in the designer. Each click re-applies the
             // confirm view.
-            toolStripHostPrimary = SpreadHelpers.CreateToolStripHost(StringTable.Fragment292(), true, "");
-            toolStripHostSecondary = SpreadHelpers.CreateToolStripHost(StringTable.Fragment293(), false, "");
+            toolStripHostPrimary = SpreadHelpers.CreateRadioButtonHost(StringTable.Fragment292(), true, "");
+            toolStripHostSecondary = SpreadHelpers.CreateRadioButtonHost(StringTable.Fragment293(), false, "");
             toolStripHostPrimary.Click += OnToolStripHostClick;
             toolStripHostSecondary.Click += OnToolStripHostClick;
             menuStrip.Items.Add(toolStripHostPrimary);
@@ -82,12 +82,12 @@ namespace DiffCommon
             categoryTree.NodeMouseDoubleClick += OnCategoryTreeDoubleClick;
             checkTree.AfterCheck += OnCheckTreeAfterCheck;
 
-            SpreadHelpers.InitializeSpread(headerSpread, true, true);
-            SpreadHelpers.InitializeSpread(summarySpread, true, true);
-            SpreadHelpers.InitializeSpread(detailSpread, true, true);
+            SpreadHelpers.ApplyCommonSettings(headerSpread, true, true);
+            SpreadHelpers.ApplyCommonSettings(summarySpread, true, true);
+            SpreadHelpers.ApplyCommonSettings(detailSpread, true, true);
 
-            SpreadHelpers.SetupHeaderSheet(headerSheet);
-            SpreadHelpers.SetupDetailSheet(detailSheet);
+            SpreadHelpers.SetupSectionListSheet(headerSheet);
+            SpreadHelpers.SetupChangeListSheet(detailSheet);
             SpreadHelpers.LockHeaderCell(summarySheet);
             headerSpread.Dock = DockStyle.Fill;
             summarySpread.Dock = DockStyle.Fill;
@@ -123,8 +123,8 @@ namespace DiffCommon
 
             // Both pictures share one Workspace.View. The second call overwrites the angle and
             // offsets from the first, so the view ends up fitted to acPicture.
-            ModelViewer.ResetViewAngles(ModelViewer.DrawEnum.全体, ref ModelViewer.Workspace.View.Angle, out ModelViewer.Workspace.View.Quadrant, out ModelViewer.Workspace.View.Mirrored, out ModelViewer.Workspace.View.OffsetX, out ModelViewer.Workspace.View.OffsetY, sirbimPicture);
-            ModelViewer.ResetViewAngles(ModelViewer.DrawEnum.全体, ref ModelViewer.Workspace.View.Angle, out ModelViewer.Workspace.View.Quadrant, out ModelViewer.Workspace.View.Mirrored, out ModelViewer.Workspace.View.OffsetX, out ModelViewer.Workspace.View.OffsetY, acPicture);
+            ModelViewer.ResetViewAngles(ModelViewer.DrawEnum.全体, ref ModelViewer.Workspace.View.RotationDegrees, out ModelViewer.Workspace.View.ElevationDegrees, out ModelViewer.Workspace.View.NeedsRedraw, out ModelViewer.Workspace.View.CenterX, out ModelViewer.Workspace.View.CenterY, sirbimPicture);
+            ModelViewer.ResetViewAngles(ModelViewer.DrawEnum.全体, ref ModelViewer.Workspace.View.RotationDegrees, out ModelViewer.Workspace.View.ElevationDegrees, out ModelViewer.Workspace.View.NeedsRedraw, out ModelViewer.Workspace.View.CenterX, out ModelViewer.Workspace.View.CenterY, acPicture);
             // Scale grows by 1%, e.g. 200 becomes 202, before the first paint.
             ModelViewer.Workspace.Bounds.Scale += ModelViewer.Workspace.Bounds.Scale / 100d;
             sirbimPicture.Refresh();
@@ -158,13 +158,13 @@ namespace DiffCommon
         /// </summary>
         void OnSirbimMouseClick(object sender, MouseEventArgs e)
         {
-            bool linkSelection = SpreadHelpers.GetLinkSelection(this);
+            bool linkSelection = SpreadHelpers.IsHeaderViewSelected(this);
             ModelViewer.OnMouseClickSelect(sender, e, sirbimPicture, acPicture, ModelViewer.Workspace.View, ModelViewer.Workspace.Bounds, ModelViewer.Members, ModelViewer.SecondaryMembers, true, linkSelection, this);
         }
 
         void OnAcMouseClick(object sender, MouseEventArgs e)
         {
-            bool linkSelection = SpreadHelpers.GetLinkSelection(this);
+            bool linkSelection = SpreadHelpers.IsHeaderViewSelected(this);
             ModelViewer.OnMouseClickSelect(sender, e, sirbimPicture, acPicture, ModelViewer.Workspace.View, ModelViewer.Workspace.Bounds, ModelViewer.Members, ModelViewer.SecondaryMembers, false, linkSelection, this);
         }
 
@@ -309,25 +309,25 @@ namespace DiffCommon
         /// </summary>
         void OnHeaderLeaveCell(object sender, FarPoint.Win.Spread.LeaveCellEventArgs e)
         {
-            SpreadHelpers.SelectHeaderRow(e.NewRow, summarySheet, headerSheet);
+            SpreadHelpers.ShowSectionDetail(e.NewRow, summarySheet, headerSheet);
             acPicture.Refresh();
             sirbimPicture.Refresh();
         }
 
         void OnDetailLeaveCell(object sender, FarPoint.Win.Spread.LeaveCellEventArgs e)
         {
-            SpreadHelpers.SelectDetailRow(e.NewRow, summarySheet, detailSheet);
+            SpreadHelpers.ShowChangeDetail(e.NewRow, summarySheet, detailSheet);
             acPicture.Refresh();
             sirbimPicture.Refresh();
         }
 
         /// <summary>
-        /// CommitConfirm runs before DialogResult is set, because setting DialogResult closes a
+        /// ApplyConfirmResults runs before DialogResult is set, because setting DialogResult closes a
         /// modal form. If the commit throws, the dialog stays open.
         /// </summary>
         void ClickButtonSaiYu(object sender, EventArgs e)
         {
-            SpreadHelpers.CommitConfirm(this);
+            SpreadHelpers.ApplyConfirmResults(this);
             DialogResult = DialogResult.OK;
         }
 
@@ -341,7 +341,7 @@ namespace DiffCommon
             // Columns 7 to 12 are not unlocked in the designer, so they depend on later setup.
             if (detailSheet.ActiveColumnIndex >= 4 && detailSheet.ActiveColumnIndex <= 12 && !detailSheet.ActiveCell.Locked)
             {
-                SpreadHelpers.RecalculateDetailRow(summarySheet, detailSheet, detailSheet.ActiveRowIndex);
+                SpreadHelpers.ColorChangeParamRows(summarySheet, detailSheet, detailSheet.ActiveRowIndex);
             }
         }
 
@@ -350,13 +350,13 @@ namespace DiffCommon
             // The header sheet recalculates only for unlocked columns 4 to 6.
             if (headerSheet.ActiveColumnIndex >= 4 && headerSheet.ActiveColumnIndex <= 6 && !headerSheet.ActiveCell.Locked)
             {
-                SpreadHelpers.RecalculateHeaderRow(summarySheet, headerSheet, headerSheet.ActiveRowIndex);
+                SpreadHelpers.ColorSectionParamRows(summarySheet, headerSheet, headerSheet.ActiveRowIndex);
             }
         }
 
-        void OnHeaderCellClick(object sender, FarPoint.Win.Spread.CellClickEventArgs e) => SpreadHelpers.HandleHeaderCellClick(headerSheet, summarySheet, e);
+        void OnHeaderCellClick(object sender, FarPoint.Win.Spread.CellClickEventArgs e) => SpreadHelpers.OnSectionHeaderClick(headerSheet, summarySheet, e);
 
-        void OnDetailCellClick(object sender, FarPoint.Win.Spread.CellClickEventArgs e) => SpreadHelpers.HandleDetailCellClick(detailSheet, summarySheet, e);
+        void OnDetailCellClick(object sender, FarPoint.Win.Spread.CellClickEventArgs e) => SpreadHelpers.OnChangeHeaderClick(detailSheet, summarySheet, e);
 
         /// <summary>
         /// Only the designer components container is disposed here. Event handlers attached to

@@ -62,15 +62,15 @@ namespace DiffReport
                 // The false argument appears to start a row without a leading separator, and later
                 // append calls add a comma before their field. The header carries the count of
                 // unequal parameters, while the lines after it list every parameter.
-                sb.append(this.BuzaiType.ToText(), false);
-                sb.append(this.TypePrefix);
-                sb.append(this.TypeSuffix);
-                sb.append(this.State.ToText());
-                sb.append(this.IsSectionFlag);
-                sb.append(this.IsRebarFlag);
-                sb.append(this.IsSteelFlag);
+                AppendField(sb, this.BuzaiType.ToText(), false);
+                AppendField(sb, this.TypePrefix);
+                AppendField(sb, this.TypeSuffix);
+                AppendField(sb, this.State.ToText());
+                AppendField(sb, this.IsSectionFlag);
+                AppendField(sb, this.IsRebarFlag);
+                AppendField(sb, this.IsSteelFlag);
                 var temp = this.Params.Where(i => !i.IsEqual).ToList();
-                sb.append(temp.Count);
+                AppendField(sb, temp.Count);
                 sb.AppendLine();
                 this.Params.ForEach(i =>
                 {
@@ -222,44 +222,44 @@ namespace DiffReport
                 // The header row is followed by three counted blocks: parameters, labels and ids.
                 // Each count sits on its own line, ahead of its items. OtherIds is not written
                 // out.
-                sb.append(this.indexSb, false);
-                sb.append(this.indexRvtAc);
-                sb.append(this.BuzaiType.ToText());
-                sb.append(this.Name);
-                sb.append(this.Code);
-                sb.append(this.State.ToText());
-                sb.append(this.HasSbChange);
-                sb.append(this.HasLengthChange);
-                sb.append(this.HasPositionChange);
-                sb.append(this.HasAngleChange);
-                sb.append(this.HasRvtChange);
-                sb.append(this.HasCountChange);
-                sb.append(this.HasMaterialChange);
-                sb.append(this.HasNoteChange);
-                sb.append(this.HasStateChange);
-                sb.append(this.IsMarked);
-                sb.append(this.IsDirty);
-                sb.append(this.IsLocked);
+                AppendField(sb, this.indexSb, false);
+                AppendField(sb, this.indexRvtAc);
+                AppendField(sb, this.BuzaiType.ToText());
+                AppendField(sb, this.Name);
+                AppendField(sb, this.Code);
+                AppendField(sb, this.State.ToText());
+                AppendField(sb, this.HasSbChange);
+                AppendField(sb, this.HasLengthChange);
+                AppendField(sb, this.HasPositionChange);
+                AppendField(sb, this.HasAngleChange);
+                AppendField(sb, this.HasRvtChange);
+                AppendField(sb, this.HasCountChange);
+                AppendField(sb, this.HasMaterialChange);
+                AppendField(sb, this.HasNoteChange);
+                AppendField(sb, this.HasStateChange);
+                AppendField(sb, this.IsMarked);
+                AppendField(sb, this.IsDirty);
+                AppendField(sb, this.IsLocked);
                 sb.AppendLine();
                 
                 // Here the count is of all parameters, whereas BuzaiRecord writes the number of
                 // unequal ones.
                 var temp = this.Params.ToList();
-                sb.append(temp.Count, false);
+                AppendField(sb, temp.Count, false);
                 sb.AppendLine();
                 this.Params.ForEach(i =>
                 {
                     sb.AppendLine(i.ToDiffText());
                 });
 
-                sb.append(this.Labels.Count, false);
+                AppendField(sb, this.Labels.Count, false);
                 sb.AppendLine();
                 this.Labels.ForEach(i =>
                 {
                     sb.AppendLine(i);
                 });
 
-                sb.append(this.Ids.Count, false);
+                AppendField(sb, this.Ids.Count, false);
                 sb.AppendLine();
                 this.Ids.ForEach(i =>
                 {
@@ -363,9 +363,9 @@ namespace DiffReport
                             // Lists of three or more points are compared as sets, so order does
                             // not matter. Shorter lists are compared by count with the same
                             // tolerance.
-                            if (valueArray.Length >= 3) { return valueArray.ToList().CompareAsSet(targetArray.ToList(), dValAns); }
-                            else if (valueArray.Length == 2) { return valueArray.ToList().CompareAsCount(targetArray.ToList(), dValAns); }
-                            else { return valueArray.CompareAsCount(targetArray, dValAns); }
+                            if (valueArray.Length >= 3) { return MatchesPolygon(valueArray.ToList(), targetArray.ToList(), dValAns); }
+                            else if (valueArray.Length == 2) { return IsOnSegment(valueArray.ToList(), targetArray.ToList(), dValAns); }
+                            else { return MatchesPointSet(valueArray, targetArray, dValAns); }
                         }
 
                         // XYZ[]
@@ -380,7 +380,7 @@ namespace DiffReport
                                 double marg = 0.1;
                                 return (valueArray[0].IsWithin(targetArray[0], marg) && valueArray[1].IsWithin(targetArray[1], marg)) || (valueArray[0].IsWithin(targetArray[1], marg) && valueArray[1].IsWithin(targetArray[0], marg));
                             }
-                            else { return valueArray.CompareAsCount(targetArray, 0.1); }
+                            else { return MatchesPointSet(valueArray, targetArray, 0.1); }
                         }
 
                         // BoundingList
@@ -398,7 +398,7 @@ namespace DiffReport
                             {
                                 var temp1 = new DiffCommon.Vector3[] { valueArray[i][0], valueArray[i][1] };
                                 var temp2 = new DiffCommon.Vector3[] { targetArray[i][0], targetArray[i][1] };
-                                if (!temp1.CompareAsCount(temp2, dValAns))
+                                if (!MatchesPointSet(temp1, temp2, dValAns))
                                 {
                                     return false;
                                 }
@@ -433,21 +433,21 @@ namespace DiffReport
             {
                 StringBuilder sb = new StringBuilder();
                 
-                sb.append(this.Kind.ToText(), false);
-                sb.append(this.ParamType.ToText());
-                sb.append( this.Name );
+                AppendField(sb, this.Kind.ToText(), false);
+                AppendField(sb, this.ParamType.ToText());
+                AppendField(sb, this.Name );
                 // A null value is written as a fixed placeholder text, so the column count does
                 // not change.
-                sb.append( (this.Value == null) ? BeamExport.StringTable.Λ() : this.Value.using_tostring(true).ToString() );
-                sb.append(this.IsHidden);
+                AppendField(sb, (this.Value == null) ? BeamExport.StringTable.Λ() : FormatValue(this.Value, true).ToString() );
+                AppendField(sb, this.IsHidden);
                 // An IfcKind that is not bool, double or int is written as the default label when
                 // it equals default(EnumIfcKind), and as the remaining label otherwise.
-                sb.append(
+                AppendField(sb,
                 this.IfcKind == DiffCommon.EnumIfcKind.boolKind ? BeamExport.StringTable.Ρ() : this.IfcKind == DiffCommon.EnumIfcKind.doubleKind ? BeamExport.StringTable.Π() : this.IfcKind == DiffCommon.EnumIfcKind.intKind ? BeamExport.StringTable.Ο() : this.IfcKind == default(DiffCommon.EnumIfcKind) ? BeamExport.StringTable.Ξ() : BeamExport.StringTable.Μ()
                 );
                 // IsEqual reads the current tolerance settings, so the text reflects those
                 // settings at the time of writing.
-                sb.append(this.IsEqual);
+                AppendField(sb, this.IsEqual);
                 
                 // A failure while formatting the target values is ignored. The row then ends
                 // partway through the values, but everything written before it is kept.
@@ -455,11 +455,11 @@ namespace DiffReport
                 {
                     if(this.Values == null)
                     {
-                        sb.append(BeamExport.StringTable.Λ());
+                        AppendField(sb, BeamExport.StringTable.Λ());
                     }
                     else
                     {
-                         this.Values.ToList().ForEach(i => { sb.append( i.using_tostring(true).ToString() ); });
+                         this.Values.ToList().ForEach(i => { AppendField(sb, FormatValue(i, true).ToString() ); });
                     }
                 }
                 catch 

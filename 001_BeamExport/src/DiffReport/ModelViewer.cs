@@ -1036,7 +1036,7 @@ namespace DiffReport
                     int richRow_Pre = DiffRecords.BuzaiRecords.FindIndex(context.MatchesSelectedPoint);
                     if (richRow_Pre != -1)
                     {
-                        SpreadHelpers.fv(richRow_Pre, m.summarySheet, m.headerSheet);
+                        SpreadHelpers.ShowSectionDetail(richRow_Pre, m.summarySheet, m.headerSheet);
                         m.headerSpread.ActiveSheet.SetActiveCell(richRow_Pre, 0);
                     }
                 }
@@ -1045,7 +1045,7 @@ namespace DiffReport
                     int richRow_Fin = DiffRecords.ChangeRecords.FindIndex(context.MatchesSelectedRow);
                     if (richRow_Fin > -1 && m.detailSheet.Rows[richRow_Fin].Visible)
                     {
-                        SpreadHelpers.fw(richRow_Fin, m.summarySheet, m.detailSheet);
+                        SpreadHelpers.ShowChangeDetail(richRow_Fin, m.summarySheet, m.detailSheet);
                         m.detailSheet.SetActiveCell(richRow_Fin, 0);
                     }
                 }

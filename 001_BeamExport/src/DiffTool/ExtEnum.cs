@@ -403,6 +403,52 @@ namespace DiffTool
                     return EnumKind.no;
             }
         }
+
+        /// <summary>
+        /// The beam kinds carried by girders: the small beams, cantilevered or on the foundation.
+        /// </summary>
+        public static bool IsBeam(this EnumBuzai buzai)
+        {
+            return buzai == EnumBuzai.小梁 || buzai == EnumBuzai.片持小梁 || buzai == EnumBuzai.基礎小梁 || buzai == EnumBuzai.片持基礎小梁;
+        }
+
+        public static bool IsCanti(this EnumBuzai buzai)
+        {
+            return buzai == EnumBuzai.片持大梁 || buzai == EnumBuzai.片持小梁 || buzai == EnumBuzai.片持基礎大梁 || buzai == EnumBuzai.片持基礎小梁;
+        }
+
+        /// <summary>
+        /// Studs count as columns, so both take the column path of the comparison.
+        /// </summary>
+        public static DiffCommon.EnumBuzaiType ToEnumBuzaiType(this EnumBuzai buzai)
+        {
+            switch (buzai)
+            {
+                case EnumBuzai.柱:
+                case EnumBuzai.間柱:
+                    return DiffCommon.EnumBuzaiType.柱;
+                case EnumBuzai.壁:
+                    return DiffCommon.EnumBuzaiType.壁;
+                default:
+                    return buzai.IsBeam() ? DiffCommon.EnumBuzaiType.小梁 : DiffCommon.EnumBuzaiType.梁;
+            }
+        }
+
+        /// <summary>
+        /// The kind text a column carries in its Ή parameter, as the job side writes it.
+        /// </summary>
+        public static string ToText(this EnumBuzai buzai)
+        {
+            switch (buzai)
+            {
+                case EnumBuzai.柱:
+                    return BeamExport.StringTable.В();
+                case EnumBuzai.間柱:
+                    return BeamExport.StringTable.А();
+                default:
+                    return "";
+            }
+        }
     }
 
 }

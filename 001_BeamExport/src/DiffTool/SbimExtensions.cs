@@ -3,8 +3,8 @@ using System.Collections.Generic;
 using System.Linq;
 using System.Security;
 using GarroLor;
-using GarroLor.CoordTool;
-using GarroLor.FileFormat;
+using static GarroLor.CoordTool;
+using static GarroLor.FileFormat;
 using DiffCommon;
 
 namespace DiffTool
@@ -34,9 +34,9 @@ namespace DiffTool
                 HKEI = dat.HKEI
             };
         }
-        public static GGGSTAxStructure.RGGSTAxSTP Clone(this GGGSTAxStructure.RGGSTAxSTP dat)
+        public static GGGSTAxStructure.GirderStirrupSet Clone(this GGGSTAxStructure.GirderStirrupSet dat)
         {
-            return new GGGSTAxStructure.RGGSTAxSTP
+            return new GGGSTAxStructure.GirderStirrupSet
             {
                 KEI = dat.KEI,
                 NUM = dat.NUM,
@@ -216,6 +216,12 @@ namespace DiffTool
                     return (sta.FH1 == sta.FH2) ? EnumFamily.BOX基礎 : EnumFamily.BOX基礎テーパ付;
             }
         }
+        /// <summary>
+        /// The identifier at the end of a footing's GDL name. Like the names themselves it is a
+        /// hidden text; no file gives it, so it is empty.
+        /// </summary>
+        public static string Isitu => "";
+
         public static string GetGDLName(this FFFSTAxStructure sta)
         {
             switch (sta.Type)
@@ -268,7 +274,7 @@ namespace DiffTool
                 return true;
             if (bra.Kind == 2)
                 return false;
-            return bra.Skai != bra.Ekai;
+            return bra.Skai != bra.EndFloor;
         }
 
         /// <summary>

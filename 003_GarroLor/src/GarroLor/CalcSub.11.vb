@@ -13,7 +13,7 @@ Partial Public Class CalcSub
     ''' RShape side otherwise. GGGFlag bit &amp;H1 selects channel braces and bit &amp;H2 ordinary
     ''' braces.
     ''' </summary>
-    Friend Shared Sub CollectOverlapCandidates(ByVal S柱 As FileFormat.GGGSTAxStructure, _
+    Public Shared Sub CollectOverlapCandidates(ByVal S柱 As FileFormat.GGGSTAxStructure, _
         ByVal GID As Integer, ByVal PS As Integer, ByVal PO As FileFormat.KEINODExStructure, ByVal CenterPoint As CoordTool.Point3D, ByRef GGGFName() As String, ByRef GGGID() As Integer, ByRef GGGNo() As Integer, Optional ByVal GGGFlag As Integer = &HFF, Optional ByRef GGGLPoint() As CoordTool.Point3D = Nothing, Optional ByRef GGGRPoint() As CoordTool.Point3D = Nothing)
         Dim SNodeID As Integer, ENodeID As Integer, SRotate As Integer
         Dim CK As Integer, z As Integer

@@ -9,7 +9,7 @@ Partial Public Class CalcSub
     ''' passes run. The default 255 runs every pass and collects chains with CollectPolygonChain
     ''' instead of per kind.
     ''' </summary>
-    Friend Shared Sub CollectIntersectingMembers(ByVal targServiceLevel As FileFormat.GGGSTAxStructure,
+    Public Shared Sub CollectIntersectingMembers(ByVal targServiceLevel As FileFormat.GGGSTAxStructure,
                                ByVal targGID As Integer, ByVal targLR As Integer,
                                ByVal NPointData As FileFormat.KEINODExStructure,
                                ByVal NPoint As Point3D,

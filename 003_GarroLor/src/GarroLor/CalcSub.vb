@@ -202,7 +202,7 @@ NextLoop2:
     ''' Resolves the group the same way as GetPolyNode and returns that node's grid indices and
     ''' names. Always returns True.
     ''' </summary>
-    Friend Shared Function GetNodeCoordinates(ByVal node As FileFormat.KEINODExStructure, ByRef gridX As Integer, ByRef gridY As Integer, ByRef gridZ As Integer, Optional ByRef xName As String = "", Optional ByRef yName As String = "", Optional ByRef zName As String = "") As Boolean
+    Public Shared Function GetNodeCoordinates(ByVal node As FileFormat.KEINODExStructure, ByRef gridX As Integer, ByRef gridY As Integer, ByRef gridZ As Integer, Optional ByRef xName As String = "", Optional ByRef yName As String = "", Optional ByRef zName As String = "") As Boolean
         Dim index As Integer = node.ID
 
         If (0 < Poly3D.PolyNodes(index).Node.GroupID And Poly3D.PolyNodes(index).Node.GroupID <= UBound(Poly3D.PolyNodes)) Then
