@@ -73,7 +73,7 @@ Partial Public Class CalcSub
                     For CK = 1 To UBound(Poly3D.AllData.CChai)
                         ' This skips channels the chain search already added, so no GID is listed
                         ' twice.
-                        If Not ContainsIndex(Poly3D.AllData.CChai(CK).GID, GGGID) Then
+                        If Not ContainsIndex(Poly3D.AllData.CChai(CK).GroupId3, GGGID) Then
                             Dim D1 As Boolean = False
                             Dim SPoint As New CoordTool.Point3D
                             Dim EPoint As New CoordTool.Point3D
@@ -103,7 +103,7 @@ Partial Public Class CalcSub
                                                 ' If no polygon is found, SearchMaxh stays 0 and a
                                                 ' channel passes only when the center lies within
                                                 ' Tolerance of its axis.
-                                                Dim PolyArrayindex As Integer = SetDataClass.SearchPolyData(New Integer() {0, &HBBA}, FileFormat.ColumnCoreHatch.GID, Poly3D.AllData.PolygonArray)
+                                                Dim PolyArrayindex As Integer = SetDataClass.SearchPolyData(New Integer() {0, &HBBA}, FileFormat.ColumnCoreHatch.GroupId3, Poly3D.AllData.PolygonArray)
                                                 If PolyArrayindex > 0 Then
                                                     For J As Integer = 1 To Poly3D.AllData.PolygonArray(PolyArrayindex).SolidNum
                                                         ' A solid with PointNum -1 is taken as the segment
@@ -112,8 +112,8 @@ Partial Public Class CalcSub
                                                         ' the brace axis.
                                                         If Poly3D.AllData.PolygonArray(PolyArrayindex).Solids(J).PointNum = -1 Then
                                                             Dim Maxh1 As Double = Poly3D.AllData.PolygonArray(PolyArrayindex).Solids(J).PointFlag
-                                                            Dim p1 As New CoordTool.Point3D(Poly3D.AllData.PolygonArray(PolyArrayindex).Solids(J).Points(1).X, Poly3D.AllData.PolygonArray(PolyArrayindex).Solids(J).Points(1).Y, Poly3D.AllData.PolygonArray(PolyArrayindex).Solids(J).Points(1).Z)
-                                                            Dim p2 As New CoordTool.Point3D(Poly3D.AllData.PolygonArray(PolyArrayindex).Solids(J).Points(2).X, Poly3D.AllData.PolygonArray(PolyArrayindex).Solids(J).Points(2).Y, Poly3D.AllData.PolygonArray(PolyArrayindex).Solids(J).Points(2).Z)
+                                                            Dim p1 As New CoordTool.Point3D(Poly3D.AllData.PolygonArray(PolyArrayindex).Solids(J).Points(1).x, Poly3D.AllData.PolygonArray(PolyArrayindex).Solids(J).Points(1).y, Poly3D.AllData.PolygonArray(PolyArrayindex).Solids(J).Points(1).z)
+                                                            Dim p2 As New CoordTool.Point3D(Poly3D.AllData.PolygonArray(PolyArrayindex).Solids(J).Points(2).x, Poly3D.AllData.PolygonArray(PolyArrayindex).Solids(J).Points(2).y, Poly3D.AllData.PolygonArray(PolyArrayindex).Solids(J).Points(2).z)
                                                             CoordTool.MinMax3D(p1, Maxh1 + Maxh, MMx)
                                                             CoordTool.MinMax3D(p2, Maxh1 + Maxh, MMx)
 
@@ -125,7 +125,7 @@ Partial Public Class CalcSub
                                                             End If
                                                         Else
                                                             For z = 1 To Poly3D.AllData.PolygonArray(PolyArrayindex).Solids(J).PointNum
-                                                                Dim Point As New CoordTool.Point3D(Poly3D.AllData.PolygonArray(PolyArrayindex).Solids(J).Points(z).X, Poly3D.AllData.PolygonArray(PolyArrayindex).Solids(J).Points(z).Y, Poly3D.AllData.PolygonArray(PolyArrayindex).Solids(J).Points(z).Z)
+                                                                Dim Point As New CoordTool.Point3D(Poly3D.AllData.PolygonArray(PolyArrayindex).Solids(J).Points(z).x, Poly3D.AllData.PolygonArray(PolyArrayindex).Solids(J).Points(z).y, Poly3D.AllData.PolygonArray(PolyArrayindex).Solids(J).Points(z).z)
                                                                 Dim Maxh1 As Double = CoordTool.LinePointDist3D(SPoint, EPoint, Point)
                                                                 CoordTool.MinMax3D(Point, Maxh1 + Maxh, MMx)
 
@@ -146,7 +146,7 @@ Partial Public Class CalcSub
                                                     If SRotate = GNTz Then
                                                         With Poly3D.AllData
                                                             For I As Integer = 1 To UBound(.PolygonArray)
-                                                                If (.PolygonArray(I).LineID = &HBBA AndAlso .PolygonArray(I).Kai2 = SRotate) And .PolygonArray(I).Kai2 > .PolygonArray(I).Kai1 Then
+                                                                If (.PolygonArray(I).LineID = &HBBA AndAlso .PolygonArray(I).FloorTo = SRotate) And .PolygonArray(I).FloorTo > .PolygonArray(I).FloorFrom Then
                                                                     GoTo ToNext
                                                                 End If
                                                             Next
@@ -171,7 +171,7 @@ ToNext:
                                 ' データ追加
                                 ReDim Preserve GGGFName(UBound(GGGFName) + 1), GGGID(UBound(GGGID) + 1), GGGNo(UBound(GGGNo) + 1), GGGLPoint(UBound(GGGLPoint) + 1), GGGRPoint(UBound(GGGRPoint) + 1)
                                 GGGFName(UBound(GGGFName)) = "CCCHAI"
-                                GGGID(UBound(GGGID)) = Poly3D.AllData.CChai(CK).GID
+                                GGGID(UBound(GGGID)) = Poly3D.AllData.CChai(CK).GroupId3
                                 ' GGGNo holds the position in CChai, while GGGID holds the group
                                 ' id.
                                 GGGNo(UBound(GGGNo)) = CK

@@ -83,7 +83,7 @@ Partial Public Class CalcSub
                             Case "CGGSTA"
                                 FileFormat.GirderGroupSettings = SetDataClass.SetGGGsta(JobData.CGGSTA(Poly3D.AllData.PolygonArray(polyIdx).StaRec))
                         End Select
-                        If FileFormat.GirderGroupSettings.ST = FileFormat.ConstructionState.Construction Then Continue For
+                        If FileFormat.GirderGroupSettings.StageNumber = FileFormat.ConstructionState.Construction Then Continue For
                     Case LINEID.I3202
                         Select Case Poly3D.AllData.PolygonArray(polyIdx).StaFile
                             Case "BBBSTA"
@@ -91,7 +91,7 @@ Partial Public Class CalcSub
                             Case "CBBSTA"
                                 FileFormat.GirderGroupSettings = SetDataClass.SetBBBsta(JobData.CBBSTA(Poly3D.AllData.PolygonArray(polyIdx).StaRec))
                         End Select
-                        If FileFormat.GirderGroupSettings.ST = FileFormat.ConstructionState.Construction Then Continue For
+                        If FileFormat.GirderGroupSettings.StageNumber = FileFormat.ConstructionState.Construction Then Continue For
                 End Select
                 ' The member's floor range must include the solid's FloorFrom, inclusive at both
                 ' ends.
@@ -459,7 +459,7 @@ Partial Public Class CalcSub
         For polyIdx As Integer = 1 To Poly3D.PolygonCount
             If Poly3D.AllData.PolygonArray(polyIdx).HaiRec = startHaiRec Then
                 For conIdx As Integer = 1 To UBound(Poly3D.AllData.PolygonArray(polyIdx).Connect)
-                    If Poly3D.AllData.PolygonArray(polyIdx).Connect(conIdx).BuildingId = buildingId Then
+                    If Poly3D.AllData.PolygonArray(polyIdx).Connect(conIdx).BUI = buildingId Then
                         Dim conPoly As Integer = Poly3D.AllData.PolygonArray(polyIdx).Connect(conIdx).ConnectHaiRec
                         ' A ConnectHaiRec past the end of PolygonArray is skipped instead of being
                         ' indexed.

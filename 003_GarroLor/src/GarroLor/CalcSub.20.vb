@@ -18,15 +18,15 @@ Partial Public Class CalcSub
 
         Select Case nam
             Case "FFFHAI"
-                For i = 1 To UBound(Poly3D.AllData.FootingHais)
-                    If Poly3D.AllData.FootingHais(i).GID = GID Then
+                For i = 1 To UBound(Poly3D.AllData.FFhai)
+                    If Poly3D.AllData.FFhai(i).GID = GID Then
                         ii = i
                         Exit For
                     End If
                 Next
             Case "NNNHAI"
-                For i = 1 To UBound(Poly3D.AllData.WallHais)
-                    If Poly3D.AllData.WallHais(i).GID = GID Then
+                For i = 1 To UBound(Poly3D.AllData.NNhai)
+                    If Poly3D.AllData.NNhai(i).GID = GID Then
                         ii = i
                         Exit For
                     End If
@@ -55,21 +55,21 @@ Partial Public Class CalcSub
                 Next
             Case "GGGHAI"
                 For i = 1 To UBound(Poly3D.AllData.GGhai)
-                    If Poly3D.AllData.GGhai(i).GID = GID Then
+                    If Poly3D.AllData.GGhai(i).GroupId6 = GID Then
                         ii = i
                         Exit For
                     End If
                 Next
             Case "WWWHAI"
                 For i = 1 To UBound(Poly3D.AllData.WWhai)
-                    If Poly3D.AllData.WWhai(i).GID = GID Then
+                    If Poly3D.AllData.WWhai(i).GroupId11 = GID Then
                         ii = i
                         Exit For
                     End If
                 Next
             Case "XWWHAI"
                 For i = 1 To UBound(Poly3D.AllData.XWhai)
-                    If Poly3D.AllData.XWhai(i).GID = GID Then
+                    If Poly3D.AllData.XWhai(i).GroupId13 = GID Then
                         ii = i
                         Exit For
                     End If
@@ -82,8 +82,8 @@ Partial Public Class CalcSub
                     End If
                 Next
             Case "KOBAHAI"
-                For i = 1 To UBound(Poly3D.AllData.KobHais)
-                    If Poly3D.AllData.KobHais(i).GID = GID Then
+                For i = 1 To UBound(Poly3D.AllData.KOBAhai)
+                    If Poly3D.AllData.KOBAhai(i).GID = GID Then
                         ii = i
                         Exit For
                     End If

@@ -17,7 +17,7 @@ Partial Public Class CalcSub
         ' Index 0 is skipped, and the first hatch whose GroupId9 equals HaiRec wins. If none
         ' matches, ColumnCoreHatch keeps whatever an earlier call left in it.
         For k = 1 To UBound(PPhai)
-            If PPhai(k).GroupId9 = Poly.HaiRec Then
+            If PPhai(k).GID = Poly.HaiRec Then
                 FileFormat.ColumnCoreHatch = SetDataClass.SetCCChai(PPhai(k))
                 Exit For
             End If
@@ -333,7 +333,7 @@ Partial Public Class CalcSub
         Dim rot As Double = 0
         Dim i As Integer
         For i = 1 To UBound(KOBAhai)
-            If KOBAhai(i).GroupId7 = Poly.HaiRec Then
+            If KOBAhai(i).GID = Poly.HaiRec Then
                 FileFormat.GirderGroupHatch = SetDataClass.SetGGGhai(KOBAhai(i))
                 rot = KOBAhai(i).Angle
                 Exit For

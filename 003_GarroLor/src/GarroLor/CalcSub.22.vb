@@ -23,40 +23,40 @@ Partial Public Class CalcSub
             Kazu = 1
             Kanza(Kazu) = 1
             '柱ハイテク対応手入力追加
-            If FileFormat.GirderGroupHatch.DeLengS > 0 And System.Math.Abs(FileFormat.GirderGroupHatch.DeLengS) < FileFormat.GirderGroupSettings.LLLS Then
+            If FileFormat.GirderGroupHatch.DeLengS > 0 And System.Math.Abs(FileFormat.GirderGroupHatch.DeLengS) < FileFormat.GirderGroupSettings.LeftLengthS Then
                 Kazu = Kazu + 1
                 Kanza(Kazu) = 4
                 FileFormat.GirderGroupHatch.Joint.SL = 0
                 FileFormat.GirderGroupHatch.Joint.EL = 0
-            ElseIf FileFormat.GirderGroupHatch.DeLengS < 0 And System.Math.Abs(FileFormat.GirderGroupHatch.DeLengS) < FileFormat.GirderGroupSettings.RLLS Then
+            ElseIf FileFormat.GirderGroupHatch.DeLengS < 0 And System.Math.Abs(FileFormat.GirderGroupHatch.DeLengS) < FileFormat.GirderGroupSettings.RightLengthS Then
                 Kazu = Kazu + 1
                 Kanza(Kazu) = 5
                 FileFormat.GirderGroupHatch.Joint.SL = 0
                 FileFormat.GirderGroupHatch.Joint.EL = 0
             Else
-                If FileFormat.GirderGroupHatch.Joint.SL > 0 And FileFormat.GirderGroupHatch.Joint.SL > FileFormat.GirderGroupSettings.LLLS Then
+                If FileFormat.GirderGroupHatch.Joint.SL > 0 And FileFormat.GirderGroupHatch.Joint.SL > FileFormat.GirderGroupSettings.LeftLengthS Then
                     Kazu = Kazu + 1
                     Kanza(Kazu) = 2
                 End If
-                If FileFormat.GirderGroupHatch.Joint.EL > 0 And FileFormat.GirderGroupHatch.Joint.EL > FileFormat.GirderGroupSettings.RLLS Then
+                If FileFormat.GirderGroupHatch.Joint.EL > 0 And FileFormat.GirderGroupHatch.Joint.EL > FileFormat.GirderGroupSettings.RightLengthS Then
                     Kazu = Kazu + 1
                     Kanza(Kazu) = 3
                 End If
                 If FileFormat.GirderGroupHatch.DeLengS = 0 Then
-                    If FileFormat.GirderGroupSettings.LLLS > 0 Then
+                    If FileFormat.GirderGroupSettings.LeftLengthS > 0 Then
                         Kazu = Kazu + 1
                         Kanza(Kazu) = 4
                     End If
-                    If FileFormat.GirderGroupSettings.RLLS > 0 Then
+                    If FileFormat.GirderGroupSettings.RightLengthS > 0 Then
                         Kazu = Kazu + 1
                         Kanza(Kazu) = 5
                     End If
                 Else
-                    If FileFormat.GirderGroupHatch.DeLengS > 0 And FileFormat.GirderGroupSettings.LLLS > 0 Then
+                    If FileFormat.GirderGroupHatch.DeLengS > 0 And FileFormat.GirderGroupSettings.LeftLengthS > 0 Then
                         Kazu = Kazu + 1
                         Kanza(Kazu) = 4
                     End If
-                    If FileFormat.GirderGroupHatch.DeLengS < 0 And FileFormat.GirderGroupSettings.RLLS > 0 Then
+                    If FileFormat.GirderGroupHatch.DeLengS < 0 And FileFormat.GirderGroupSettings.RightLengthS > 0 Then
                         Kazu = Kazu + 1
                         Kanza(Kazu) = 5
                     End If
@@ -67,11 +67,11 @@ Partial Public Class CalcSub
             ReDim Kanza(3)
             Kazu = 1
             Kanza(Kazu) = 1
-            If FileFormat.GirderGroupSettings.LLLS > 0 Then
+            If FileFormat.GirderGroupSettings.LeftLengthS > 0 Then
                 Kazu = Kazu + 1
                 Kanza(Kazu) = 2
             End If
-            If FileFormat.GirderGroupSettings.RLLS > 0 Then
+            If FileFormat.GirderGroupSettings.RightLengthS > 0 Then
                 Kazu = Kazu + 1
                 Kanza(Kazu) = 3
             End If
@@ -210,7 +210,7 @@ Partial Public Class CalcSub
     Public Shared Sub GetBraceBoxCoordinate(BRAThai() As FileFormat.BRATHAIxStructure, Poly As FileFormat.Polygon3DArrayxStructure, ByRef Px As Double(), ByRef Py As Double(), ByRef Pz As Double())
         '端部符号
         For MB = 1 To UBound(BRAThai)
-            If BRAThai(MB).GroupId2 = Poly.HaiRec Then
+            If BRAThai(MB).GID = Poly.HaiRec Then
                 FileFormat.BRATH = SetDataClass.SetBRAThai(BRAThai(MB))
                 Exit For
             End If
@@ -235,15 +235,15 @@ Partial Public Class CalcSub
             ' radius.
             If Poly3D.AllData.PolygonArray(n).Solids(HenNum).PointNum = -1 Then
                 '点の場合、距離が閾値以下か
-                If CoordTool.PointPointDist(X, Y, Poly3D.AllData.PolygonArray(n).Solids(HenNum).Points(1).X4, Poly3D.AllData.PolygonArray(n).Solids(HenNum).Points(1).Y4) <=
+                If CoordTool.PointPointDist(X, Y, Poly3D.AllData.PolygonArray(n).Solids(HenNum).Points(1).x, Poly3D.AllData.PolygonArray(n).Solids(HenNum).Points(1).y) <=
                     Poly3D.AllData.PolygonArray(n).Solids(HenNum).PointFlag + Tolerance Then
                     r100 = r
                     Exit For
                 End If
             Else
                 For PointNum = 1 To Poly3D.AllData.PolygonArray(n).Solids(HenNum).PointNum
-                    CoordTool.MinMax3D(New CoordTool.Point3D(Poly3D.AllData.PolygonArray(n).Solids(HenNum).Points(PointNum).X4,
-                                       Poly3D.AllData.PolygonArray(n).Solids(HenNum).Points(PointNum).Y4, Poly3D.AllData.PolygonArray(n).Solids(HenNum).Points(PointNum).Z4),
+                    CoordTool.MinMax3D(New CoordTool.Point3D(Poly3D.AllData.PolygonArray(n).Solids(HenNum).Points(PointNum).x,
+                                       Poly3D.AllData.PolygonArray(n).Solids(HenNum).Points(PointNum).y, Poly3D.AllData.PolygonArray(n).Solids(HenNum).Points(PointNum).z),
                                        Tolerance, PS)
                 Next
                 ' Only X and Y are compared, so the Z extent of the box has no effect.

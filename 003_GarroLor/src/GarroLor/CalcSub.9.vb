@@ -93,7 +93,7 @@ Partial Public Class CalcSub
         If (ChkGtype And 1) = 1 Then
             If Poly3D.AllData.FChai IsNot Nothing Then
                 For i = 1 To UBound(Poly3D.AllData.FChai)
-                    If ContainsIndex(Poly3D.AllData.FChai(i).GroupId4, HGIDList) = True Then
+                    If ContainsIndex(Poly3D.AllData.FChai(i).GID, HGIDList) = True Then
                         Continue For
                     End If
 
@@ -165,7 +165,7 @@ Partial Public Class CalcSub
                         ReDim Preserve PESTTList(UBound(PESTTList) + 1)
                         ReDim Preserve PEENDList(UBound(PEENDList) + 1)
                         HList(UBound(HList)) = "FFFHAI"
-                        HGIDList(UBound(HGIDList)) = Poly3D.AllData.FChai(i).GroupId4
+                        HGIDList(UBound(HGIDList)) = Poly3D.AllData.FChai(i).GID
                         HHaiList(UBound(HHaiList)) = i
                         PESTTList(UBound(PESTTList)) = gkoord1
                         PEENDList(UBound(PEENDList)) = gkoord2
@@ -179,7 +179,7 @@ Partial Public Class CalcSub
         If (ChkGtype And 2) = 2 Then
             If Poly3D.AllData.NNhai IsNot Nothing Then
                 For i = 1 To UBound(Poly3D.AllData.NNhai)
-                    If ContainsIndex(Poly3D.AllData.NNhai(i).GroupId8, HGIDList) = True Then
+                    If ContainsIndex(Poly3D.AllData.NNhai(i).GID, HGIDList) = True Then
                         Continue For
                     End If
 
@@ -243,7 +243,7 @@ Partial Public Class CalcSub
                         ReDim Preserve PESTTList(UBound(PESTTList) + 1)
                         ReDim Preserve PEENDList(UBound(PEENDList) + 1)
                         HList(UBound(HList)) = "NNNHAI"
-                        HGIDList(UBound(HGIDList)) = Poly3D.AllData.NNhai(i).GroupId8
+                        HGIDList(UBound(HGIDList)) = Poly3D.AllData.NNhai(i).GID
                         HHaiList(UBound(HHaiList)) = i
                         PESTTList(UBound(PESTTList)) = gkoord1
                         PEENDList(UBound(PEENDList)) = gkoord2
@@ -275,8 +275,8 @@ Partial Public Class CalcSub
                                           Poly3D.AllData.PolygonArray(KGRA).SinEy,
                                           Poly3D.AllData.PolygonArray(KGRA).SinEz)
 
-                    Dim Kai1 As Integer = Poly3D.AllData.PolygonArray(KGRA).Kai1
-                    Dim Kai2 As Integer = Poly3D.AllData.PolygonArray(KGRA).Kai2
+                    Dim Kai1 As Integer = Poly3D.AllData.PolygonArray(KGRA).FloorFrom
+                    Dim Kai2 As Integer = Poly3D.AllData.PolygonArray(KGRA).FloorTo
 
                     Dim Buzai As Double = 0
                     If Poly3D.AllData.PolygonArray(KGRA).Buzai1 = 0 Then
@@ -343,7 +343,7 @@ Partial Public Class CalcSub
                                     ' Index 0 of PolygonArray is not scanned.
                                     For CLS = 1 To UBound(Poly3D.AllData.PolygonArray)
                                         If Poly3D.AllData.PolygonArray(CLS).LineID = 2302 Then
-                                            If (Poly3D.AllData.PolygonArray(CLS).Kai2 = NLR And Poly3D.AllData.PolygonArray(CLS).Kai2 > Poly3D.AllData.PolygonArray(CLS).Kai1) Then
+                                            If (Poly3D.AllData.PolygonArray(CLS).FloorTo = NLR And Poly3D.AllData.PolygonArray(CLS).FloorTo > Poly3D.AllData.PolygonArray(CLS).FloorFrom) Then
                                                 GoTo NextCCCHAI
                                             End If
                                         End If

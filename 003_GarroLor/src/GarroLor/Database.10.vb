@@ -507,7 +507,7 @@ Partial Public Class Database
                     ' The upper bound is the three ZFloorLevel values plus 2, so the array holds
                     ' their sum plus 3 entries. Example: 5, 1 and 0 give an upper bound of 8 and
                     ' nine entries.
-                    ReDim rdata(kei001.ZFloorLevel1 + kei001.ZFloorLevel2 + kei001.ZFloorLevel3 + 1 + 1)
+                    ReDim rdata(kei001.Zkai1 + kei001.Zkai2 + kei001.Zkai3 + 1 + 1)
                     For k As Integer = 0 To UBound(rdata)
                         rdata(k) = Basedata.Clone()
                     Next

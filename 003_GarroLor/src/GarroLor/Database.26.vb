@@ -1428,7 +1428,7 @@ Partial Public Class Database
 
             ' The centre stirrup group uses the same four members as the left, under the CSTP_
             ' prefix.
-            If oldBeam.CenterStiffener.KEI <> newBeam.CenterStiffener.KEI Then
+            If oldBeam.CSTP.KEI <> newBeam.CSTP.KEI Then
                 ReDim Preserve history(count)
 
                 history(count) = New FileFormat.HISTORYINFOxStructure
@@ -1445,12 +1445,12 @@ Partial Public Class Database
                 history(count).UpdateDate = updateDate
                 history(count).PcName = Environment.MachineName
                 history(count).NickName = Environment.UserName
-                history(count).OldContents = oldBeam.CenterStiffener.KEI
-                history(count).NewContents = newBeam.CenterStiffener.KEI
+                history(count).OldContents = oldBeam.CSTP.KEI
+                history(count).NewContents = newBeam.CSTP.KEI
                 count = count + 1
             End If
 
-            If oldBeam.CenterStiffener.NUM <> newBeam.CenterStiffener.NUM Then
+            If oldBeam.CSTP.NUM <> newBeam.CSTP.NUM Then
                 ReDim Preserve history(count)
 
                 history(count) = New FileFormat.HISTORYINFOxStructure
@@ -1467,12 +1467,12 @@ Partial Public Class Database
                 history(count).UpdateDate = updateDate
                 history(count).PcName = Environment.MachineName
                 history(count).NickName = Environment.UserName
-                history(count).OldContents = oldBeam.CenterStiffener.NUM
-                history(count).NewContents = newBeam.CenterStiffener.NUM
+                history(count).OldContents = oldBeam.CSTP.NUM
+                history(count).NewContents = newBeam.CSTP.NUM
                 count = count + 1
             End If
 
-            If oldBeam.CenterStiffener.TYPS <> newBeam.CenterStiffener.TYPS Then
+            If oldBeam.CSTP.TYPS <> newBeam.CSTP.TYPS Then
                 ReDim Preserve history(count)
 
                 history(count) = New FileFormat.HISTORYINFOxStructure
@@ -1489,12 +1489,12 @@ Partial Public Class Database
                 history(count).UpdateDate = updateDate
                 history(count).PcName = Environment.MachineName
                 history(count).NickName = Environment.UserName
-                history(count).OldContents = oldBeam.CenterStiffener.TYPS
-                history(count).NewContents = newBeam.CenterStiffener.TYPS
+                history(count).OldContents = oldBeam.CSTP.TYPS
+                history(count).NewContents = newBeam.CSTP.TYPS
                 count = count + 1
             End If
 
-            If oldBeam.CenterStiffener.PIT <> newBeam.CenterStiffener.PIT Then
+            If oldBeam.CSTP.PIT <> newBeam.CSTP.PIT Then
                 ReDim Preserve history(count)
 
                 history(count) = New FileFormat.HISTORYINFOxStructure
@@ -1511,8 +1511,8 @@ Partial Public Class Database
                 history(count).UpdateDate = updateDate
                 history(count).PcName = Environment.MachineName
                 history(count).NickName = Environment.UserName
-                history(count).OldContents = oldBeam.CenterStiffener.PIT
-                history(count).NewContents = newBeam.CenterStiffener.PIT
+                history(count).OldContents = oldBeam.CSTP.PIT
+                history(count).NewContents = newBeam.CSTP.PIT
                 count = count + 1
             End If
 

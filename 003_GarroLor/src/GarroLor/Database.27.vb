@@ -330,16 +330,16 @@ Partial Public Class Database
                                 GGG(rowsNo).LeftStiffener.PIT = CDbl(SQLdr.Item("LSTP_PIT"))
 
                             Case "CSTP_KEI"
-                                GGG(rowsNo).CenterStiffener.KEI = CStr(SQLdr.Item("CSTP_KEI"))
+                                GGG(rowsNo).CSTP.KEI = CStr(SQLdr.Item("CSTP_KEI"))
 
                             Case "CSTP_NUM"
-                                GGG(rowsNo).CenterStiffener.NUM = CInt(SQLdr.Item("CSTP_NUM"))
+                                GGG(rowsNo).CSTP.NUM = CInt(SQLdr.Item("CSTP_NUM"))
 
                             Case "CSTP_TYPS"
-                                GGG(rowsNo).CenterStiffener.TYPS = CStr(SQLdr.Item("CSTP_TYPS"))
+                                GGG(rowsNo).CSTP.TYPS = CStr(SQLdr.Item("CSTP_TYPS"))
 
                             Case "CSTP_PIT"
-                                GGG(rowsNo).CenterStiffener.PIT = CDbl(SQLdr.Item("CSTP_PIT"))
+                                GGG(rowsNo).CSTP.PIT = CDbl(SQLdr.Item("CSTP_PIT"))
 
                             Case "RSTP_KEI"
                                 GGG(rowsNo).RightStiffener.KEI = CStr(SQLdr.Item("RSTP_KEI"))

@@ -589,10 +589,10 @@ Partial Public Class Database
             _command.Parameters.Add("@Type", DbType.Int16).Value = wdata.Type
             _command.Parameters.Add("@Xspan", DbType.Int16).Value = wdata.Xspan
             _command.Parameters.Add("@Yspan", DbType.Int16).Value = wdata.Yspan
-            _command.Parameters.Add("@Zkai1", DbType.Int16).Value = wdata.ZFloorLevel1
-            _command.Parameters.Add("@Zkai2", DbType.Int16).Value = wdata.ZFloorLevel2
-            _command.Parameters.Add("@Zkai3", DbType.Int16).Value = wdata.ZFloorLevel3
-            _command.Parameters.Add("@KKAI", DbType.Int16).Value = wdata.FloorCount
+            _command.Parameters.Add("@Zkai1", DbType.Int16).Value = wdata.Zkai1
+            _command.Parameters.Add("@Zkai2", DbType.Int16).Value = wdata.Zkai2
+            _command.Parameters.Add("@Zkai3", DbType.Int16).Value = wdata.Zkai3
+            _command.Parameters.Add("@KKAI", DbType.Int16).Value = wdata.KKAI
             _command.Parameters.Add("@GL", DbType.Double).Value = wdata.GL
             _command.Parameters.Add("@NearL", DbType.Double).Value = wdata.NearL
             _command.Parameters.Add("@MaxNID", DbType.Int32).Value = wdata.MaxNID

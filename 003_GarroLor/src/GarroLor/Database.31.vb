@@ -220,7 +220,7 @@ Partial Public Class Database
                 _command.Parameters.Add("@ID", DbType.Int16).Value = i
                 _command.Parameters.Add("@Fugo", DbType.String).Value = wdata(i).Fugo
                 _command.Parameters.Add("@SYU", DbType.String).Value = wdata(i).SteelKind
-                _command.Parameters.Add("@ATU", DbType.Double).Value = wdata(i).UpperLength
+                _command.Parameters.Add("@ATU", DbType.Double).Value = wdata(i).ATU
                 _command.Parameters.Add("@JYU", DbType.Double).Value = wdata(i).LowerLength
                 _command.Parameters.Add("@HTyp", DbType.String).Value = wdata(i).HeadType
                 _command.Parameters.Add("@HOKO", DbType.String).Value = wdata(i).HOKO
@@ -260,7 +260,7 @@ Partial Public Class Database
                 _command.Parameters.Add("@SAYDTEK_KEI1", DbType.String).Value = wdata(i).SideAuxLowerPlate.KEI1
                 _command.Parameters.Add("@SAYDTEK_KEI2", DbType.String).Value = wdata(i).SideAuxLowerPlate.KEI2
                 _command.Parameters.Add("@SAYDTEK_PIT", DbType.Double).Value = wdata(i).SideAuxLowerPlate.PIT
-                _command.Parameters.Add("@HN1ATU", DbType.Double).Value = wdata(i).Haunch1UpperLength
+                _command.Parameters.Add("@HN1ATU", DbType.Double).Value = wdata(i).HN1ATU
                 _command.Parameters.Add("@HN1LNG", DbType.Double).Value = wdata(i).HN1LNG
                 _command.Parameters.Add("@HN2ATU", DbType.Double).Value = wdata(i).Haunch2UpperLength
                 _command.Parameters.Add("@HN2LNG", DbType.Double).Value = wdata(i).HN2LNG

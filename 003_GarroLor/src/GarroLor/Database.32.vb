@@ -40,7 +40,7 @@ Partial Public Class Database
                             Case "SYU"
                                 rdata(rNum).SteelKind = CType(sr("SYU"), String)
                             Case "ATU"
-                                rdata(rNum).UpperLength = CType(sr("ATU"), Double)
+                                rdata(rNum).ATU = CType(sr("ATU"), Double)
                             Case "JYU"
                                 rdata(rNum).LowerLength = CType(sr("JYU"), Double)
                             Case "HTyp"
@@ -120,7 +120,7 @@ Partial Public Class Database
                             Case "SAYDTEK_PIT"
                                 rdata(rNum).SideAuxLowerPlate.PIT = CType(sr("SAYDTEK_PIT"), Double)
                             Case "HN1ATU"
-                                rdata(rNum).Haunch1UpperLength = CType(sr("HN1ATU"), Double)
+                                rdata(rNum).HN1ATU = CType(sr("HN1ATU"), Double)
                             Case "HN1LNG"
                                 rdata(rNum).HN1LNG = CType(sr("HN1LNG"), Double)
                             Case "HN2ATU"

@@ -304,17 +304,17 @@ Partial Public Class Database
                 ' Parameters are cleared for each record so no value from the previous record can
                 ' carry over.
                 _command.Parameters.Clear()
-                _command.Parameters.Add("@GID", System.Data.DbType.Int32).Value = wdata(i).GroupId5
+                _command.Parameters.Add("@GID", System.Data.DbType.Int32).Value = wdata(i).GID
                 _command.Parameters.Add("@NodeID", System.Data.DbType.Int32).Value = wdata(i).NodeID
                 _command.Parameters.Add("@Fugo", System.Data.DbType.String).Value = wdata(i).Fugo
                 _command.Parameters.Add("@Angle", System.Data.DbType.Double).Value = wdata(i).Angle
                 _command.Parameters.Add("@Offset_X", System.Data.DbType.Double).Value = wdata(i).Offset.X
                 _command.Parameters.Add("@Offset_Y", System.Data.DbType.Double).Value = wdata(i).Offset.Y
                 _command.Parameters.Add("@Offset_Z", System.Data.DbType.Double).Value = wdata(i).Offset.Z
-                _command.Parameters.Add("@Fks_LW", System.Data.DbType.Double).Value = wdata(i).Thickness.LW
-                _command.Parameters.Add("@Fks_DW", System.Data.DbType.Double).Value = wdata(i).Thickness.DW
-                _command.Parameters.Add("@Fks_RW", System.Data.DbType.Double).Value = wdata(i).Thickness.RW
-                _command.Parameters.Add("@Fks_UW", System.Data.DbType.Double).Value = wdata(i).Thickness.UW
+                _command.Parameters.Add("@Fks_LW", System.Data.DbType.Double).Value = wdata(i).Fks.LW
+                _command.Parameters.Add("@Fks_DW", System.Data.DbType.Double).Value = wdata(i).Fks.DW
+                _command.Parameters.Add("@Fks_RW", System.Data.DbType.Double).Value = wdata(i).Fks.RW
+                _command.Parameters.Add("@Fks_UW", System.Data.DbType.Double).Value = wdata(i).Fks.UW
                 _command.Parameters.Add("@Kbr_Com", System.Data.DbType.Double).Value = wdata(i).Cover.Com
                 _command.Parameters.Add("@Kbr_Top", System.Data.DbType.Double).Value = wdata(i).Cover.Top
                 _command.Parameters.Add("@Kbr_Btm", System.Data.DbType.Double).Value = wdata(i).Cover.Btm
@@ -434,7 +434,7 @@ Partial Public Class Database
                         ' at the value of the freshly created structure.
                         Select Case dr.GetName(i)
                             Case "GID"
-                                rdatas(num).GroupId5 = dr.Item("GID")
+                                rdatas(num).GID = dr.Item("GID")
                             Case "NodeID"
                                 rdatas(num).NodeID = dr.Item("NodeID")
                             Case "Fugo"
@@ -454,13 +454,13 @@ Partial Public Class Database
                             Case "Offset_Z"
                                 rdatas(num).Offset.Z = dr.Item("Offset_Z")
                             Case "Fks_LW"
-                                rdatas(num).Thickness.LW = dr.Item("Fks_LW")
+                                rdatas(num).Fks.LW = dr.Item("Fks_LW")
                             Case "Fks_DW"
-                                rdatas(num).Thickness.DW = dr.Item("Fks_DW")
+                                rdatas(num).Fks.DW = dr.Item("Fks_DW")
                             Case "Fks_RW"
-                                rdatas(num).Thickness.RW = dr.Item("Fks_RW")
+                                rdatas(num).Fks.RW = dr.Item("Fks_RW")
                             Case "Fks_UW"
-                                rdatas(num).Thickness.UW = dr.Item("Fks_UW")
+                                rdatas(num).Fks.UW = dr.Item("Fks_UW")
                             Case "Kbr_Com"
                                 rdatas(num).Cover.Com = dr.Item("Kbr_Com")
                             Case "Kbr_Top"

@@ -92,18 +92,18 @@ Partial Public Class Database
                 ' The same command object is reused for every row, so the previous row's
                 ' parameters are removed first.
                 _command.Parameters.Clear()
-                _command.Parameters.Add("@GID", DbType.Int32).Value = wdata(W_I).GroupId8
+                _command.Parameters.Add("@GID", DbType.Int32).Value = wdata(W_I).GID
                 _command.Parameters.Add("@NodeID", DbType.Int32).Value = wdata(W_I).NodeID
                 _command.Parameters.Add("@Fugo", DbType.String).Value = wdata(W_I).Fugo
                 _command.Parameters.Add("@Angle", DbType.Double).Value = wdata(W_I).Angle
                 _command.Parameters.Add("@Offset_X", DbType.Double).Value = wdata(W_I).Offset.X
                 _command.Parameters.Add("@Offset_Y", DbType.Double).Value = wdata(W_I).Offset.Y
                 _command.Parameters.Add("@Offset_Z", DbType.Double).Value = wdata(W_I).Offset.Z
-                _command.Parameters.Add("@Fks_LW", DbType.Double).Value = wdata(W_I).Thickness.LW
-                _command.Parameters.Add("@Fks_DW", DbType.Double).Value = wdata(W_I).Thickness.DW
-                _command.Parameters.Add("@Fks_RW", DbType.Double).Value = wdata(W_I).Thickness.RW
-                _command.Parameters.Add("@Fks_UW", DbType.Double).Value = wdata(W_I).Thickness.UW
-                _command.Parameters.Add("@Fks_MW", DbType.Double).Value = wdata(W_I).Thickness.MW
+                _command.Parameters.Add("@Fks_LW", DbType.Double).Value = wdata(W_I).Fks.LW
+                _command.Parameters.Add("@Fks_DW", DbType.Double).Value = wdata(W_I).Fks.DW
+                _command.Parameters.Add("@Fks_RW", DbType.Double).Value = wdata(W_I).Fks.RW
+                _command.Parameters.Add("@Fks_UW", DbType.Double).Value = wdata(W_I).Fks.UW
+                _command.Parameters.Add("@Fks_MW", DbType.Double).Value = wdata(W_I).Fks.MW
                 _command.Parameters.Add("@FugoPos_FuseU_Flag", DbType.String).Value = wdata(W_I).FugoPos.FuseU.Flag
                 _command.Parameters.Add("@FugoPos_FuseU_Xpos", DbType.Double).Value = wdata(W_I).FugoPos.FuseU.Xpos
                 _command.Parameters.Add("@FugoPos_FuseU_Ypos", DbType.Double).Value = wdata(W_I).FugoPos.FuseU.Ypos
@@ -215,7 +215,7 @@ Partial Public Class Database
                         Case "GID"
                             ' Option Strict Off lets the Object from Item convert implicitly to
                             ' the field type. A value that cannot convert throws and yields 10000.
-                            rdatas(R_CNT).GroupId8 = records.Item("GID")
+                            rdatas(R_CNT).GID = records.Item("GID")
                         Case "NodeID"
                             rdatas(R_CNT).NodeID = records.Item("NodeID")
                         Case "Fugo"
@@ -235,15 +235,15 @@ Partial Public Class Database
                         Case "Offset_Z"
                             rdatas(R_CNT).Offset.Z = records.Item("Offset_Z")
                         Case "Fks_LW"
-                            rdatas(R_CNT).Thickness.LW = records.Item("Fks_LW")
+                            rdatas(R_CNT).Fks.LW = records.Item("Fks_LW")
                         Case "Fks_DW"
-                            rdatas(R_CNT).Thickness.DW = records.Item("Fks_DW")
+                            rdatas(R_CNT).Fks.DW = records.Item("Fks_DW")
                         Case "Fks_RW"
-                            rdatas(R_CNT).Thickness.RW = records.Item("Fks_RW")
+                            rdatas(R_CNT).Fks.RW = records.Item("Fks_RW")
                         Case "Fks_UW"
-                            rdatas(R_CNT).Thickness.UW = records.Item("Fks_UW")
+                            rdatas(R_CNT).Fks.UW = records.Item("Fks_UW")
                         Case "Fks_MW"
-                            rdatas(R_CNT).Thickness.MW = records.Item("Fks_MW")
+                            rdatas(R_CNT).Fks.MW = records.Item("Fks_MW")
                         Case "FugoPos_FuseU_Flag"
                             rdatas(R_CNT).FugoPos.FuseU.Flag = records.Item("FugoPos_FuseU_Flag")
                         Case "FugoPos_FuseU_Xpos"

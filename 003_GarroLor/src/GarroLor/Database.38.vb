@@ -185,7 +185,7 @@ Partial Public Class Database
                 ' パラメータの設定
                 Call _command.Parameters.Clear()
                 ' The GID column takes the record's GroupId4 value.
-                _command.Parameters.Add("@GID", DbType.Int32).Value = wdata(ii).GroupId4
+                _command.Parameters.Add("@GID", DbType.Int32).Value = wdata(ii).GID
                 _command.Parameters.Add("@NodeID", DbType.Int32).Value = wdata(ii).NodeID
                 _command.Parameters.Add("@Fugo", DbType.String).Value = wdata(ii).Fugo
                 _command.Parameters.Add("@Angle", DbType.Double).Value = wdata(ii).Angle
@@ -234,11 +234,11 @@ Partial Public Class Database
                 _command.Parameters.Add("@Teichaku_Btm_L2", DbType.Int16).Value = wdata(ii).Teichaku.Btm.L2
                 _command.Parameters.Add("@Teichaku_Btm_R1", DbType.Int16).Value = wdata(ii).Teichaku.Btm.R1
                 _command.Parameters.Add("@Teichaku_Btm_R2", DbType.Int16).Value = wdata(ii).Teichaku.Btm.R2
-                _command.Parameters.Add("@Kbr_L", DbType.Double).Value = wdata(ii).Cover.L
-                _command.Parameters.Add("@Kbr_D", DbType.Double).Value = wdata(ii).Cover.D
-                _command.Parameters.Add("@Kbr_R", DbType.Double).Value = wdata(ii).Cover.R
-                _command.Parameters.Add("@Kbr_U", DbType.Double).Value = wdata(ii).Cover.U
-                _command.Parameters.Add("@Kbr_M", DbType.Double).Value = wdata(ii).Cover.M
+                _command.Parameters.Add("@Kbr_L", DbType.Double).Value = wdata(ii).Kbr.L
+                _command.Parameters.Add("@Kbr_D", DbType.Double).Value = wdata(ii).Kbr.D
+                _command.Parameters.Add("@Kbr_R", DbType.Double).Value = wdata(ii).Kbr.R
+                _command.Parameters.Add("@Kbr_U", DbType.Double).Value = wdata(ii).Kbr.U
+                _command.Parameters.Add("@Kbr_M", DbType.Double).Value = wdata(ii).Kbr.M
                 _command.Parameters.Add("@FugoPos_FuseU_Flag", DbType.String).Value = wdata(ii).FugoPos.FuseU.Flag
                 _command.Parameters.Add("@FugoPos_FuseU_Xpos", DbType.Double).Value = wdata(ii).FugoPos.FuseU.Xpos
                 _command.Parameters.Add("@FugoPos_FuseU_Ypos", DbType.Double).Value = wdata(ii).FugoPos.FuseU.Ypos

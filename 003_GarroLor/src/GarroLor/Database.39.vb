@@ -66,7 +66,7 @@ Partial Public Class Database
                             ' With Option Strict Off each value is converted on assignment. A
                             ' value that cannot be converted throws, which ends the read and
                             ' returns 10000.
-                            rdatas(rn).GroupId4 = dr("GID")
+                            rdatas(rn).GID = dr("GID")
                         Case "NodeID"
                             rdatas(rn).NodeID = dr("NodeID")
 
@@ -189,15 +189,15 @@ Partial Public Class Database
 
                         '-----------------------------------------------------------------
                         Case "Kbr_L"
-                            rdatas(rn).Cover.L = dr("Kbr_L")
+                            rdatas(rn).Kbr.L = dr("Kbr_L")
                         Case "Kbr_D"
-                            rdatas(rn).Cover.D = dr("Kbr_D")
+                            rdatas(rn).Kbr.D = dr("Kbr_D")
                         Case "Kbr_R"
-                            rdatas(rn).Cover.R = dr("Kbr_R")
+                            rdatas(rn).Kbr.R = dr("Kbr_R")
                         Case "Kbr_U"
-                            rdatas(rn).Cover.U = dr("Kbr_U")
+                            rdatas(rn).Kbr.U = dr("Kbr_U")
                         Case "Kbr_M"
-                            rdatas(rn).Cover.M = dr("Kbr_M")
+                            rdatas(rn).Kbr.M = dr("Kbr_M")
 
                         '-----------------------------------------------------------------
                         Case "FugoPos_FuseU_Flag"

@@ -75,13 +75,13 @@ Namespace GarroLor
                             Case "Yspan"
                                 rdata.Yspan = CInt(r.Item("Yspan"))
                             Case "Zkai1"
-                                rdata.ZFloorLevel1 = CInt(r.Item("Zkai1"))
+                                rdata.Zkai1 = CInt(r.Item("Zkai1"))
                             Case "Zkai2"
-                                rdata.ZFloorLevel2 = CInt(r.Item("Zkai2"))
+                                rdata.Zkai2 = CInt(r.Item("Zkai2"))
                             Case "Zkai3"
-                                rdata.ZFloorLevel3 = CInt(r.Item("Zkai3"))
+                                rdata.Zkai3 = CInt(r.Item("Zkai3"))
                             Case "KKAI"
-                                rdata.FloorCount = CInt(r.Item("KKAI"))
+                                rdata.KKAI = CInt(r.Item("KKAI"))
                             Case "GL"
                                 ' GL and NearL are REAL columns. Val keeps the fractional part
                                 ' where CInt would round to a whole number.

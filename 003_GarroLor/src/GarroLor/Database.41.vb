@@ -92,22 +92,22 @@ Partial Public Class Database
                                 ' alone is enough to mark Fx as "C" even if BX is NULL. The Z
                                 ' offsets below have no YoriRC counterpart.
                                 rdata(ri).OffsetRC.TX = CDbl(dr("OffsetRC_TX"))
-                                rdata(ri).YoriRC.Fx = "C"
-                                rdata(ri).YoriRC.TX = rdata(ri).OffsetRC.TX
+                                rdata(ri).YoriRC.XDirection = "C"
+                                rdata(ri).YoriRC.TopX = rdata(ri).OffsetRC.TX
                             Case "OffsetRC_TY"
                                 rdata(ri).OffsetRC.TY = CDbl(dr("OffsetRC_TY"))
-                                rdata(ri).YoriRC.Fy = "C"
-                                rdata(ri).YoriRC.TY = rdata(ri).OffsetRC.TY
+                                rdata(ri).YoriRC.YDirection = "C"
+                                rdata(ri).YoriRC.TopY = rdata(ri).OffsetRC.TY
                             Case "OffsetRC_TZ"
                                 rdata(ri).OffsetRC.TZ = CDbl(dr("OffsetRC_TZ"))
                             Case "OffsetRC_BX"
                                 rdata(ri).OffsetRC.BX = CDbl(dr("OffsetRC_BX"))
-                                rdata(ri).YoriRC.Fx = "C"
-                                rdata(ri).YoriRC.BX = rdata(ri).OffsetRC.BX
+                                rdata(ri).YoriRC.XDirection = "C"
+                                rdata(ri).YoriRC.BottomX = rdata(ri).OffsetRC.BX
                             Case "OffsetRC_BY"
                                 rdata(ri).OffsetRC.BY = CDbl(dr("OffsetRC_BY"))
-                                rdata(ri).YoriRC.Fy = "C"
-                                rdata(ri).YoriRC.BY = rdata(ri).OffsetRC.BY
+                                rdata(ri).YoriRC.YDirection = "C"
+                                rdata(ri).YoriRC.BottomY = rdata(ri).OffsetRC.BY
                             Case "OffsetRC_BZ"
                                 rdata(ri).OffsetRC.BZ = CDbl(dr("OffsetRC_BZ"))
 
@@ -158,57 +158,57 @@ Partial Public Class Database
                                 rdata(ri).Thickness.TekS2.LENG = CDbl(dr("Fks_TekS2_LENG"))
 
                             Case "Kbr_L"
-                                rdata(ri).Cover.L = CDbl(dr("Kbr_L"))
+                                rdata(ri).Kbr.L = CDbl(dr("Kbr_L"))
                             Case "Kbr_D"
-                                rdata(ri).Cover.D = CDbl(dr("Kbr_D"))
+                                rdata(ri).Kbr.D = CDbl(dr("Kbr_D"))
                             Case "Kbr_R"
-                                rdata(ri).Cover.R = CDbl(dr("Kbr_R"))
+                                rdata(ri).Kbr.R = CDbl(dr("Kbr_R"))
                             Case "Kbr_U"
-                                rdata(ri).Cover.U = CDbl(dr("Kbr_U"))
+                                rdata(ri).Kbr.U = CDbl(dr("Kbr_U"))
                             Case "Kbr_M"
-                                rdata(ri).Cover.M = CDbl(dr("Kbr_M"))
+                                rdata(ri).Kbr.M = CDbl(dr("Kbr_M"))
 
                             Case "Teichaku_Top_KEI"
-                                rdata(ri).Teichaku.Top.KEI = CInt(dr("Teichaku_Top_KEI"))
+                                rdata(ri).Teichaku.Top.Kind3 = CInt(dr("Teichaku_Top_KEI"))
                             Case "Teichaku_Top_EN"
-                                rdata(ri).Teichaku.Top.EN = CInt(dr("Teichaku_Top_EN"))
+                                rdata(ri).Teichaku.Top.Number = CInt(dr("Teichaku_Top_EN"))
                             Case "Teichaku_Top_U1"
-                                rdata(ri).Teichaku.Top.U1 = CInt(dr("Teichaku_Top_U1"))
+                                rdata(ri).Teichaku.Top.UpFirst = CInt(dr("Teichaku_Top_U1"))
                             Case "Teichaku_Top_U2"
-                                rdata(ri).Teichaku.Top.U2 = CInt(dr("Teichaku_Top_U2"))
+                                rdata(ri).Teichaku.Top.UpSecond = CInt(dr("Teichaku_Top_U2"))
                             Case "Teichaku_Top_D1"
-                                rdata(ri).Teichaku.Top.D1 = CInt(dr("Teichaku_Top_D1"))
+                                rdata(ri).Teichaku.Top.DownFirst = CInt(dr("Teichaku_Top_D1"))
                             Case "Teichaku_Top_D2"
-                                rdata(ri).Teichaku.Top.D2 = CInt(dr("Teichaku_Top_D2"))
+                                rdata(ri).Teichaku.Top.DownSecond = CInt(dr("Teichaku_Top_D2"))
                             Case "Teichaku_Top_L1"
-                                rdata(ri).Teichaku.Top.L1 = CInt(dr("Teichaku_Top_L1"))
+                                rdata(ri).Teichaku.Top.LeftFirst = CInt(dr("Teichaku_Top_L1"))
                             Case "Teichaku_Top_L2"
-                                rdata(ri).Teichaku.Top.L2 = CInt(dr("Teichaku_Top_L2"))
+                                rdata(ri).Teichaku.Top.LeftSecond = CInt(dr("Teichaku_Top_L2"))
                             Case "Teichaku_Top_R1"
-                                rdata(ri).Teichaku.Top.R1 = CInt(dr("Teichaku_Top_R1"))
+                                rdata(ri).Teichaku.Top.RightFirst = CInt(dr("Teichaku_Top_R1"))
                             Case "Teichaku_Top_R2"
-                                rdata(ri).Teichaku.Top.R2 = CInt(dr("Teichaku_Top_R2"))
+                                rdata(ri).Teichaku.Top.RightSecond = CInt(dr("Teichaku_Top_R2"))
 
                             Case "Teichaku_Btm_KEI"
-                                rdata(ri).Teichaku.Btm.KEI = CInt(dr("Teichaku_Btm_KEI"))
+                                rdata(ri).Teichaku.Bottom.Kind3 = CInt(dr("Teichaku_Btm_KEI"))
                             Case "Teichaku_Btm_EN"
-                                rdata(ri).Teichaku.Btm.EN = CInt(dr("Teichaku_Btm_EN"))
+                                rdata(ri).Teichaku.Bottom.Number = CInt(dr("Teichaku_Btm_EN"))
                             Case "Teichaku_Btm_U1"
-                                rdata(ri).Teichaku.Btm.U1 = CInt(dr("Teichaku_Btm_U1"))
+                                rdata(ri).Teichaku.Bottom.UpFirst = CInt(dr("Teichaku_Btm_U1"))
                             Case "Teichaku_Btm_U2"
-                                rdata(ri).Teichaku.Btm.U2 = CInt(dr("Teichaku_Btm_U2"))
+                                rdata(ri).Teichaku.Bottom.UpSecond = CInt(dr("Teichaku_Btm_U2"))
                             Case "Teichaku_Btm_D1"
-                                rdata(ri).Teichaku.Btm.D1 = CInt(dr("Teichaku_Btm_D1"))
+                                rdata(ri).Teichaku.Bottom.DownFirst = CInt(dr("Teichaku_Btm_D1"))
                             Case "Teichaku_Btm_D2"
-                                rdata(ri).Teichaku.Btm.D2 = CInt(dr("Teichaku_Btm_D2"))
+                                rdata(ri).Teichaku.Bottom.DownSecond = CInt(dr("Teichaku_Btm_D2"))
                             Case "Teichaku_Btm_L1"
-                                rdata(ri).Teichaku.Btm.L1 = CInt(dr("Teichaku_Btm_L1"))
+                                rdata(ri).Teichaku.Bottom.LeftFirst = CInt(dr("Teichaku_Btm_L1"))
                             Case "Teichaku_Btm_L2"
-                                rdata(ri).Teichaku.Btm.L2 = CInt(dr("Teichaku_Btm_L2"))
+                                rdata(ri).Teichaku.Bottom.LeftSecond = CInt(dr("Teichaku_Btm_L2"))
                             Case "Teichaku_Btm_R1"
-                                rdata(ri).Teichaku.Btm.R1 = CInt(dr("Teichaku_Btm_R1"))
+                                rdata(ri).Teichaku.Bottom.RightFirst = CInt(dr("Teichaku_Btm_R1"))
                             Case "Teichaku_Btm_R2"
-                                rdata(ri).Teichaku.Btm.R2 = CInt(dr("Teichaku_Btm_R2"))
+                                rdata(ri).Teichaku.Bottom.RightSecond = CInt(dr("Teichaku_Btm_R2"))
 
                             Case "AngleS_X"
                                 rdata(ri).AngleS.X = CDbl(dr("AngleS_X"))

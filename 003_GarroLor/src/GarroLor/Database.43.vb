@@ -786,7 +786,7 @@ Partial Public Class Database
             ' The cover entries store ColumnName with a dot, as in Kbr.L, where the other entries
             ' use an underscore. Anything matching history rows on ColumnName must use these exact
             ' strings. The same holds for the Comment texts, some of which end in a space.
-            If oldColumn.Cover.L <> newColumn.Cover.L Then
+            If oldColumn.Kbr.L <> newColumn.Kbr.L Then
                 ReDim Preserve histories(historyCount)
                 histories(historyCount) = New FileFormat.HISTORYINFOxStructure With {
                     .GID = newColumn.GroupId3,
@@ -802,14 +802,14 @@ Partial Public Class Database
                     .UpdateDate = updateDate,
                     .PcName = System.Environment.MachineName,
                     .NickName = System.Environment.UserName,
-                    .OldContents = oldColumn.Cover.L,
-                    .NewContents = newColumn.Cover.L
+                    .OldContents = oldColumn.Kbr.L,
+                    .NewContents = newColumn.Kbr.L
                 }
                 historyCount += 1
                 result = 0
             End If
 
-            If oldColumn.Cover.D <> newColumn.Cover.D Then
+            If oldColumn.Kbr.D <> newColumn.Kbr.D Then
                 ReDim Preserve histories(historyCount)
                 histories(historyCount) = New FileFormat.HISTORYINFOxStructure With {
                     .GID = newColumn.GroupId3,
@@ -825,14 +825,14 @@ Partial Public Class Database
                     .UpdateDate = updateDate,
                     .PcName = System.Environment.MachineName,
                     .NickName = System.Environment.UserName,
-                    .OldContents = oldColumn.Cover.D,
-                    .NewContents = newColumn.Cover.D
+                    .OldContents = oldColumn.Kbr.D,
+                    .NewContents = newColumn.Kbr.D
                 }
                 historyCount += 1
                 result = 0
             End If
 
-            If oldColumn.Cover.R <> newColumn.Cover.R Then
+            If oldColumn.Kbr.R <> newColumn.Kbr.R Then
                 ReDim Preserve histories(historyCount)
                 histories(historyCount) = New FileFormat.HISTORYINFOxStructure With {
                     .GID = newColumn.GroupId3,
@@ -848,14 +848,14 @@ Partial Public Class Database
                     .UpdateDate = updateDate,
                     .PcName = System.Environment.MachineName,
                     .NickName = System.Environment.UserName,
-                    .OldContents = oldColumn.Cover.R,
-                    .NewContents = newColumn.Cover.R
+                    .OldContents = oldColumn.Kbr.R,
+                    .NewContents = newColumn.Kbr.R
                 }
                 historyCount += 1
                 result = 0
             End If
 
-            If oldColumn.Cover.U <> newColumn.Cover.U Then
+            If oldColumn.Kbr.U <> newColumn.Kbr.U Then
                 ReDim Preserve histories(historyCount)
                 histories(historyCount) = New FileFormat.HISTORYINFOxStructure With {
                     .GID = newColumn.GroupId3,
@@ -871,14 +871,14 @@ Partial Public Class Database
                     .UpdateDate = updateDate,
                     .PcName = System.Environment.MachineName,
                     .NickName = System.Environment.UserName,
-                    .OldContents = oldColumn.Cover.U,
-                    .NewContents = newColumn.Cover.U
+                    .OldContents = oldColumn.Kbr.U,
+                    .NewContents = newColumn.Kbr.U
                 }
                 historyCount += 1
                 result = 0
             End If
 
-            If oldColumn.Cover.M <> newColumn.Cover.M Then
+            If oldColumn.Kbr.M <> newColumn.Kbr.M Then
                 ReDim Preserve histories(historyCount)
                 histories(historyCount) = New FileFormat.HISTORYINFOxStructure With {
                     .GID = newColumn.GroupId3,
@@ -894,8 +894,8 @@ Partial Public Class Database
                     .UpdateDate = updateDate,
                     .PcName = System.Environment.MachineName,
                     .NickName = System.Environment.UserName,
-                    .OldContents = oldColumn.Cover.M,
-                    .NewContents = newColumn.Cover.M
+                    .OldContents = oldColumn.Kbr.M,
+                    .NewContents = newColumn.Kbr.M
                 }
                 historyCount += 1
                 result = 0

@@ -101,7 +101,7 @@ Partial Public Class Database
                 ' Parameters.Add appends to the collection. Without this Clear, every record after
                 ' the first would add a second set of the same names.
                 _command.Parameters.Clear()
-                _command.Parameters.Add("@GID", System.Data.DbType.Int32).Value = wdata(i).GroupId9
+                _command.Parameters.Add("@GID", System.Data.DbType.Int32).Value = wdata(i).GID
                 _command.Parameters.Add("@TNodeID", System.Data.DbType.Int32).Value = wdata(i).TNodeID
                 _command.Parameters.Add("@BNodeID", System.Data.DbType.Int32).Value = wdata(i).BNodeID
                 _command.Parameters.Add("@Fugo", System.Data.DbType.String).Value = wdata(i).Fugo
@@ -213,7 +213,7 @@ Partial Public Class Database
                         ' default.
                         Select Case dr.GetName(i)
                         Case "GID"
-                            rdatas(reccnt).GroupId9 = dr("GID")
+                            rdatas(reccnt).GID = dr("GID")
                         Case "TNodeID"
                             rdatas(reccnt).TNodeID = dr("TNodeID")
                         Case "BNodeID"

@@ -384,8 +384,8 @@ Partial Public Class Database
                 ' OsaeS takes SideHold.
                 _command.Parameters.Add("@Ho", DbType.Int16).Value = wdata(i).Correction
                 _command.Parameters.Add("@Fugo", DbType.String).Value = wdata(i).Fugo
-                _command.Parameters.Add("@ATT_Flag", DbType.Int16).Value = wdata(i).Attribute.Flag
-                _command.Parameters.Add("@ATT_HVID", DbType.Int32).Value = wdata(i).Attribute.HVID
+                _command.Parameters.Add("@ATT_Flag", DbType.Int16).Value = wdata(i).ATT.Flag
+                _command.Parameters.Add("@ATT_HVID", DbType.Int32).Value = wdata(i).ATT.HVID
                 _command.Parameters.Add("@SUIHEIRC_S", DbType.Double).Value = wdata(i).RcSlope.S
                 _command.Parameters.Add("@SUIHEIRC_E", DbType.Double).Value = wdata(i).RcSlope.E
                 _command.Parameters.Add("@DeLengRC", DbType.Double).Value = wdata(i).DeLengRC
@@ -421,10 +421,10 @@ Partial Public Class Database
                 _command.Parameters.Add("@Fks_TekH_KEI", DbType.String).Value = wdata(i).Thickness.TekH.KEI
                 _command.Parameters.Add("@Fks_TekH_NUM", DbType.Int16).Value = wdata(i).Thickness.TekH.NUM
                 _command.Parameters.Add("@Fks_TekH_LENG", DbType.Double).Value = wdata(i).Thickness.TekH.LENG
-                _command.Parameters.Add("@Kbr_L", DbType.Double).Value = wdata(i).Cover.L
-                _command.Parameters.Add("@Kbr_D", DbType.Double).Value = wdata(i).Cover.D
-                _command.Parameters.Add("@Kbr_R", DbType.Double).Value = wdata(i).Cover.R
-                _command.Parameters.Add("@Kbr_U", DbType.Double).Value = wdata(i).Cover.U
+                _command.Parameters.Add("@Kbr_L", DbType.Double).Value = wdata(i).Kbr.L
+                _command.Parameters.Add("@Kbr_D", DbType.Double).Value = wdata(i).Kbr.D
+                _command.Parameters.Add("@Kbr_R", DbType.Double).Value = wdata(i).Kbr.R
+                _command.Parameters.Add("@Kbr_U", DbType.Double).Value = wdata(i).Kbr.U
                 _command.Parameters.Add("@Teichaku_St_Flag", DbType.Int16).Value = wdata(i).Teichaku.St.Flag
                 _command.Parameters.Add("@Teichaku_En_Flag", DbType.Int16).Value = wdata(i).Teichaku.En.Flag
                 _command.Parameters.Add("@Teichaku_St_KEI", DbType.Int16).Value = wdata(i).Teichaku.St.KEI

@@ -104,7 +104,7 @@ Partial Public Class Database
                 Me._command.Parameters.Clear()
                 ' GID takes GroupId2, GroupID takes GroupID and Keijyo takes Shape2. ReadBRATHAI
                 ' maps the same columns back, so both sides must change together.
-                Me._command.Parameters.Add("@GID", DbType.Int32).Value = wdata(i).GroupId2
+                Me._command.Parameters.Add("@GID", DbType.Int32).Value = wdata(i).GID
                 Me._command.Parameters.Add("@SNodeID", DbType.Int32).Value = wdata(i).SNodeID
                 Me._command.Parameters.Add("@ENodeID", DbType.Int32).Value = wdata(i).ENodeID
                 Me._command.Parameters.Add("@Offset_SX", DbType.Double).Value = wdata(i).Offset.SX
@@ -222,7 +222,7 @@ Partial Public Class Database
                         Select Case sdr.GetName(i)
                             ' Values convert late-bound under Option Strict Off; a value that
                             ' cannot convert throws and is reported as 10000.
-                            Case "GID" : rdatas(reccou).GroupId2 = sdr("GID")
+                            Case "GID" : rdatas(reccou).GID = sdr("GID")
                             Case "SNodeID" : rdatas(reccou).SNodeID = sdr("SNodeID")
                             Case "ENodeID" : rdatas(reccou).ENodeID = sdr("ENodeID")
                             Case "Offset_SX" : rdatas(reccou).Offset.SX = sdr("Offset_SX")

@@ -55,7 +55,7 @@ Partial Public Class Database
                         ' Columns are matched by name, so whereinfo may select any subset, and
                         ' unknown columns are ignored.
                         Select Case readstr
-                            Case "GID" : rdatas(Num).GroupId7 = r("GID")
+                            Case "GID" : rdatas(Num).GID = r("GID")
                             Case "SNodeID" : rdatas(Num).SNodeID = r("SNodeID")
                             Case "ENodeID" : rdatas(Num).ENodeID = r("ENodeID")
                             Case "Fugo" : rdatas(Num).Fugo = r("Fugo")
@@ -66,14 +66,14 @@ Partial Public Class Database
                             Case "OffsetRC_EY" : rdatas(Num).OffsetRC.EY = r("OffsetRC_EY")
                             Case "OffsetRC_EZ" : rdatas(Num).OffsetRC.EZ = r("OffsetRC_EZ")
 
-                            Case "Fks_LW" : rdatas(Num).Thickness.LW = r("Fks_LW")
-                            Case "Fks_DW" : rdatas(Num).Thickness.DW = r("Fks_DW")
-                            Case "Fks_RW" : rdatas(Num).Thickness.RW = r("Fks_RW")
-                            Case "Fks_UW" : rdatas(Num).Thickness.UW = r("Fks_UW")
+                            Case "Fks_LW" : rdatas(Num).Fks.LW = r("Fks_LW")
+                            Case "Fks_DW" : rdatas(Num).Fks.DW = r("Fks_DW")
+                            Case "Fks_RW" : rdatas(Num).Fks.RW = r("Fks_RW")
+                            Case "Fks_UW" : rdatas(Num).Fks.UW = r("Fks_UW")
                             Case "Sigu_S" : rdatas(Num).Sigu.S = r("Sigu_S")
                             Case "Sigu_E" : rdatas(Num).Sigu.E = r("Sigu_E")
                             Case "Angle" : rdatas(Num).Angle = r("Angle")
-                            Case "OsaeS" : rdatas(Num).HoldStart = r("OsaeS")
+                            Case "OsaeS" : rdatas(Num).OsaeS = r("OsaeS")
                             Case "FugoPos_FuseU_Flag" : rdatas(Num).FugoPos.FuseU.Flag = r("FugoPos_FuseU_Flag")
                             Case "FugoPos_FuseU_Xpos" : rdatas(Num).FugoPos.FuseU.Xpos = r("FugoPos_FuseU_Xpos")
                             Case "FugoPos_FuseU_Ypos" : rdatas(Num).FugoPos.FuseU.Ypos = r("FugoPos_FuseU_Ypos")
@@ -83,10 +83,10 @@ Partial Public Class Database
                             Case "GUID" : rdatas(Num).GUID = r("GUID")
                             Case "AutoFlagS" : rdatas(Num).AutoFlagS = r("AutoFlagS")
                             Case "AutoFlagE" : rdatas(Num).AutoFlagE = r("AutoFlagE")
-                            Case "Kbr_L" : rdatas(Num).Cover.L = r("Kbr_L")
-                            Case "Kbr_D" : rdatas(Num).Cover.D = r("Kbr_D")
-                            Case "Kbr_R" : rdatas(Num).Cover.R = r("Kbr_R")
-                            Case "Kbr_U" : rdatas(Num).Cover.U = r("Kbr_U")
+                            Case "Kbr_L" : rdatas(Num).Kbr.L = r("Kbr_L")
+                            Case "Kbr_D" : rdatas(Num).Kbr.D = r("Kbr_D")
+                            Case "Kbr_R" : rdatas(Num).Kbr.R = r("Kbr_R")
+                            Case "Kbr_U" : rdatas(Num).Kbr.U = r("Kbr_U")
                             Case "Rebar_NigeS_U1" : rdatas(Num).Rebar.NigeS.U1 = r("Rebar_NigeS_U1")
                             Case "Rebar_NigeS_U2" : rdatas(Num).Rebar.NigeS.U2 = r("Rebar_NigeS_U2")
                             Case "Rebar_NigeS_U3" : rdatas(Num).Rebar.NigeS.U3 = r("Rebar_NigeS_U3")
@@ -120,10 +120,10 @@ Partial Public Class Database
                     For i = 1 To Num - 1
                         ' Each call overwrites the return value, so only the code from the last
                         ' load call made is returned.
-                        ReadKOBTHAI = LoadBeamPoints(rdatas(i).GroupId7, rdatas(i).LoadCase.LoadPoint)
-                        ReadKOBTHAI = LoadBeamLines(rdatas(i).GroupId7, rdatas(i).LoadCase.LoadLine)
-                        ReadKOBTHAI = LoadBeamTriangles(rdatas(i).GroupId7, rdatas(i).LoadCase.LoadTriangle)
-                        ReadKOBTHAI = LoadBeamTrapezoids(rdatas(i).GroupId7, rdatas(i).LoadCase.LoadTrapezoid)
+                        ReadKOBTHAI = LoadBeamPoints(rdatas(i).GID, rdatas(i).LoadCase.LoadPoint)
+                        ReadKOBTHAI = LoadBeamLines(rdatas(i).GID, rdatas(i).LoadCase.LoadLine)
+                        ReadKOBTHAI = LoadBeamTriangles(rdatas(i).GID, rdatas(i).LoadCase.LoadTriangle)
+                        ReadKOBTHAI = LoadBeamTrapezoids(rdatas(i).GID, rdatas(i).LoadCase.LoadTrapezoid)
                     Next i
                 End If
             End If

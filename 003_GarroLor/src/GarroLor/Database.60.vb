@@ -109,7 +109,7 @@ Partial Public Class Database
                             Case "XWebH3_mw"
                                 CJTSTAdata(iCnt).XWebH3.mw = SQLite.Item("XWebH3_mw")
                             Case "XWebH3_nw"
-                                CJTSTAdata(iCnt).XWebH3.nw = SQLite.Item("XWebH3_nw")
+                                CJTSTAdata(iCnt).XWebH3.BoltColumnCount = SQLite.Item("XWebH3_nw")
                             Case "XWebH3_KubiL"
                                 CJTSTAdata(iCnt).XWebH3.KubiL = SQLite.Item("XWebH3_KubiL")
                             Case "XWebH3_pC"
@@ -117,7 +117,7 @@ Partial Public Class Database
                             Case "XWebH3_pL"
                                 CJTSTAdata(iCnt).XWebH3.pL = SQLite.Item("XWebH3_pL")
                             Case "XWebH3_e1"
-                                CJTSTAdata(iCnt).XWebH3.e1 = SQLite.Item("XWebH3_e1")
+                                CJTSTAdata(iCnt).XWebH3.EdgeDistance = SQLite.Item("XWebH3_e1")
                             Case "XWebH3_PlateThickness"
                                 CJTSTAdata(iCnt).XWebH3.PlateThickness = SQLite.Item("XWebH3_PlateThickness")
                             Case "XWebH3_PlateWidth"
@@ -128,7 +128,7 @@ Partial Public Class Database
                             Case "XWebH4_mw"
                                 CJTSTAdata(iCnt).XWebH4.mw = SQLite.Item("XWebH4_mw")
                             Case "XWebH4_nw"
-                                CJTSTAdata(iCnt).XWebH4.nw = SQLite.Item("XWebH4_nw")
+                                CJTSTAdata(iCnt).XWebH4.BoltColumnCount = SQLite.Item("XWebH4_nw")
                             Case "XWebH4_KubiL"
                                 CJTSTAdata(iCnt).XWebH4.KubiL = SQLite.Item("XWebH4_KubiL")
                             Case "XWebH4_pC"
@@ -136,7 +136,7 @@ Partial Public Class Database
                             Case "XWebH4_pL"
                                 CJTSTAdata(iCnt).XWebH4.pL = SQLite.Item("XWebH4_pL")
                             Case "XWebH4_e1"
-                                CJTSTAdata(iCnt).XWebH4.e1 = SQLite.Item("XWebH4_e1")
+                                CJTSTAdata(iCnt).XWebH4.EdgeDistance = SQLite.Item("XWebH4_e1")
                             Case "XWebH4_PlateThickness"
                                 CJTSTAdata(iCnt).XWebH4.PlateThickness = SQLite.Item("XWebH4_PlateThickness")
                             Case "XWebH4_PlateWidth"
@@ -176,7 +176,7 @@ Partial Public Class Database
                             Case "YWebH3_mw"
                                 CJTSTAdata(iCnt).YWebH3.mw = SQLite.Item("YWebH3_mw")
                             Case "YWebH3_nw"
-                                CJTSTAdata(iCnt).YWebH3.nw = SQLite.Item("YWebH3_nw")
+                                CJTSTAdata(iCnt).YWebH3.BoltColumnCount = SQLite.Item("YWebH3_nw")
                             Case "YWebH3_KubiL"
                                 CJTSTAdata(iCnt).YWebH3.KubiL = SQLite.Item("YWebH3_KubiL")
                             Case "YWebH3_pC"
@@ -184,7 +184,7 @@ Partial Public Class Database
                             Case "YWebH3_pL"
                                 CJTSTAdata(iCnt).YWebH3.pL = SQLite.Item("YWebH3_pL")
                             Case "YWebH3_e1"
-                                CJTSTAdata(iCnt).YWebH3.e1 = SQLite.Item("YWebH3_e1")
+                                CJTSTAdata(iCnt).YWebH3.EdgeDistance = SQLite.Item("YWebH3_e1")
                             Case "YWebH3_PlateThickness"
                                 CJTSTAdata(iCnt).YWebH3.PlateThickness = SQLite.Item("YWebH3_PlateThickness")
                             Case "YWebH3_PlateWidth"
@@ -195,7 +195,7 @@ Partial Public Class Database
                             Case "YWebH4_mw"
                                 CJTSTAdata(iCnt).YWebH4.mw = SQLite.Item("YWebH4_mw")
                             Case "YWebH4_nw"
-                                CJTSTAdata(iCnt).YWebH4.nw = SQLite.Item("YWebH4_nw")
+                                CJTSTAdata(iCnt).YWebH4.BoltColumnCount = SQLite.Item("YWebH4_nw")
                             Case "YWebH4_KubiL"
                                 CJTSTAdata(iCnt).YWebH4.KubiL = SQLite.Item("YWebH4_KubiL")
                             Case "YWebH4_pC"
@@ -203,7 +203,7 @@ Partial Public Class Database
                             Case "YWebH4_pL"
                                 CJTSTAdata(iCnt).YWebH4.pL = SQLite.Item("YWebH4_pL")
                             Case "YWebH4_e1"
-                                CJTSTAdata(iCnt).YWebH4.e1 = SQLite.Item("YWebH4_e1")
+                                CJTSTAdata(iCnt).YWebH4.EdgeDistance = SQLite.Item("YWebH4_e1")
                             Case "YWebH4_PlateThickness"
                                 CJTSTAdata(iCnt).YWebH4.PlateThickness = SQLite.Item("YWebH4_PlateThickness")
                             Case "YWebH4_PlateWidth"

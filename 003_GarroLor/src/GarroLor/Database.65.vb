@@ -119,32 +119,32 @@ Partial Public Class Database
 
                 _command.Parameters.Add("@ID", DbType.Int16).Value = ix
                 _command.Parameters.Add("@Fugo", DbType.String).Value = GJJSTAdata(ix).Fugo
-                _command.Parameters.Add("@Shape_KEI", DbType.String).Value = GJJSTAdata(ix).Shape.KEI
-                _command.Parameters.Add("@Shape_HH", DbType.Double).Value = GJJSTAdata(ix).Shape.HH
-                _command.Parameters.Add("@Shape_BB", DbType.Double).Value = GJJSTAdata(ix).Shape.BB
-                _command.Parameters.Add("@Shape_TW", DbType.Double).Value = GJJSTAdata(ix).Shape.TW
-                _command.Parameters.Add("@Shape_TF", DbType.Double).Value = GJJSTAdata(ix).Shape.TF
+                _command.Parameters.Add("@Shape_KEI", DbType.String).Value = GJJSTAdata(ix).Shape.SectionName
+                _command.Parameters.Add("@Shape_HH", DbType.Double).Value = GJJSTAdata(ix).Shape.Height9
+                _command.Parameters.Add("@Shape_BB", DbType.Double).Value = GJJSTAdata(ix).Shape.Width6
+                _command.Parameters.Add("@Shape_TW", DbType.Double).Value = GJJSTAdata(ix).Shape.WebThickness
+                _command.Parameters.Add("@Shape_TF", DbType.Double).Value = GJJSTAdata(ix).Shape.FlangeThickness
                 _command.Parameters.Add("@Shape_RR", DbType.Double).Value = GJJSTAdata(ix).Shape.RR
-                _command.Parameters.Add("@Shape_MM", DbType.Int16).Value = GJJSTAdata(ix).Shape.MM
-                _command.Parameters.Add("@JOIN_FNN", DbType.Int16).Value = GJJSTAdata(ix).JOIN.FNN
-                _command.Parameters.Add("@JOIN_FBN", DbType.Int16).Value = GJJSTAdata(ix).JOIN.FBN
-                _command.Parameters.Add("@JOIN_FBKEI", DbType.String).Value = GJJSTAdata(ix).JOIN.FBKEI
-                _command.Parameters.Add("@JOIN_FT1", DbType.Double).Value = GJJSTAdata(ix).JOIN.FT1
-                _command.Parameters.Add("@JOIN_FT2", DbType.Double).Value = GJJSTAdata(ix).JOIN.FT2
-                _command.Parameters.Add("@JOIN_FlaPN", DbType.Int16).Value = GJJSTAdata(ix).JOIN.FlaPN
-                _command.Parameters.Add("@JOIN_FlaPP", DbType.Double).Value = GJJSTAdata(ix).JOIN.FlaPP
-                _command.Parameters.Add("@JOIN_FlaPE", DbType.Double).Value = GJJSTAdata(ix).JOIN.FlaPE
-                _command.Parameters.Add("@JOIN_FlaPES", DbType.Double).Value = GJJSTAdata(ix).JOIN.FlaPES
-                _command.Parameters.Add("@JOIN_FlaGN", DbType.Int16).Value = GJJSTAdata(ix).JOIN.FlaGN
-                _command.Parameters.Add("@JOIN_FlaGP", DbType.Double).Value = GJJSTAdata(ix).JOIN.FlaGP
-                _command.Parameters.Add("@JOIN_FlaGE", DbType.Double).Value = GJJSTAdata(ix).JOIN.FlaGE
-                _command.Parameters.Add("@JOIN_FlaGES", DbType.Double).Value = GJJSTAdata(ix).JOIN.FlaGES
-                _command.Parameters.Add("@JOIN_FlaBH", DbType.Double).Value = GJJSTAdata(ix).JOIN.FlaBH
-                _command.Parameters.Add("@JOIN_WNN", DbType.Int16).Value = GJJSTAdata(ix).JOIN.WNN
-                _command.Parameters.Add("@JOIN_WBN", DbType.Int16).Value = GJJSTAdata(ix).JOIN.WBN
-                _command.Parameters.Add("@JOIN_WBKei", DbType.String).Value = GJJSTAdata(ix).JOIN.WBKei
-                _command.Parameters.Add("@JOIN_WP3", DbType.Double).Value = GJJSTAdata(ix).JOIN.WP3
-                _command.Parameters.Add("@JOIN_WT3", DbType.Double).Value = GJJSTAdata(ix).JOIN.WT3
+                _command.Parameters.Add("@Shape_MM", DbType.Int16).Value = GJJSTAdata(ix).Shape.Count
+                _command.Parameters.Add("@JOIN_FNN", DbType.Int16).Value = GJJSTAdata(ix).JOIN.FlangeBoltRows
+                _command.Parameters.Add("@JOIN_FBN", DbType.Int16).Value = GJJSTAdata(ix).JOIN.FlangeBoltCount
+                _command.Parameters.Add("@JOIN_FBKEI", DbType.String).Value = GJJSTAdata(ix).JOIN.FlangeBoltSection
+                _command.Parameters.Add("@JOIN_FT1", DbType.Double).Value = GJJSTAdata(ix).JOIN.FlangeThickness1
+                _command.Parameters.Add("@JOIN_FT2", DbType.Double).Value = GJJSTAdata(ix).JOIN.FlangeThickness2
+                _command.Parameters.Add("@JOIN_FlaPN", DbType.Int16).Value = GJJSTAdata(ix).JOIN.FlangePlateCount
+                _command.Parameters.Add("@JOIN_FlaPP", DbType.Double).Value = GJJSTAdata(ix).JOIN.FlangePlatePitch
+                _command.Parameters.Add("@JOIN_FlaPE", DbType.Double).Value = GJJSTAdata(ix).JOIN.FlangePlateEdge
+                _command.Parameters.Add("@JOIN_FlaPES", DbType.Double).Value = GJJSTAdata(ix).JOIN.FlangePlateEdgeSpacing
+                _command.Parameters.Add("@JOIN_FlaGN", DbType.Int16).Value = GJJSTAdata(ix).JOIN.FlangeGussetCount
+                _command.Parameters.Add("@JOIN_FlaGP", DbType.Double).Value = GJJSTAdata(ix).JOIN.FlangeGussetPitch
+                _command.Parameters.Add("@JOIN_FlaGE", DbType.Double).Value = GJJSTAdata(ix).JOIN.FlangeGussetEdge
+                _command.Parameters.Add("@JOIN_FlaGES", DbType.Double).Value = GJJSTAdata(ix).JOIN.FlangeGussetEdgeSpacing
+                _command.Parameters.Add("@JOIN_FlaBH", DbType.Double).Value = GJJSTAdata(ix).JOIN.FlangeBoltHeight
+                _command.Parameters.Add("@JOIN_WNN", DbType.Int16).Value = GJJSTAdata(ix).JOIN.WebBoltRows
+                _command.Parameters.Add("@JOIN_WBN", DbType.Int16).Value = GJJSTAdata(ix).JOIN.WebBoltCount
+                _command.Parameters.Add("@JOIN_WBKei", DbType.String).Value = GJJSTAdata(ix).JOIN.WebBoltSection
+                _command.Parameters.Add("@JOIN_WP3", DbType.Double).Value = GJJSTAdata(ix).JOIN.WebPitch
+                _command.Parameters.Add("@JOIN_WT3", DbType.Double).Value = GJJSTAdata(ix).JOIN.WebThickness
                 _command.Parameters.Add("@JOIN_WebPN", DbType.Int16).Value = GJJSTAdata(ix).JOIN.WebPN
                 _command.Parameters.Add("@JOIN_WebPP", DbType.Double).Value = GJJSTAdata(ix).JOIN.WebPP
                 _command.Parameters.Add("@JOIN_WebPE", DbType.Double).Value = GJJSTAdata(ix).JOIN.WebPE
@@ -254,57 +254,57 @@ Partial Public Class Database
                             Case "Fugo"
                                 GJJSTAdata(rno).Fugo = CStr(dbr.Item("Fugo"))
                             Case "Shape_KEI"
-                                GJJSTAdata(rno).Shape.KEI = CStr(dbr.Item("Shape_KEI"))
+                                GJJSTAdata(rno).Shape.SectionName = CStr(dbr.Item("Shape_KEI"))
                             Case "Shape_HH"
-                                GJJSTAdata(rno).Shape.HH = CDbl(dbr.Item("Shape_HH"))
+                                GJJSTAdata(rno).Shape.Height9 = CDbl(dbr.Item("Shape_HH"))
                             Case "Shape_BB"
-                                GJJSTAdata(rno).Shape.BB = CDbl(dbr.Item("Shape_BB"))
+                                GJJSTAdata(rno).Shape.Width6 = CDbl(dbr.Item("Shape_BB"))
                             Case "Shape_TW"
-                                GJJSTAdata(rno).Shape.TW = CDbl(dbr.Item("Shape_TW"))
+                                GJJSTAdata(rno).Shape.WebThickness = CDbl(dbr.Item("Shape_TW"))
                             Case "Shape_TF"
-                                GJJSTAdata(rno).Shape.TF = CDbl(dbr.Item("Shape_TF"))
+                                GJJSTAdata(rno).Shape.FlangeThickness = CDbl(dbr.Item("Shape_TF"))
                             Case "Shape_RR"
                                 GJJSTAdata(rno).Shape.RR = CDbl(dbr.Item("Shape_RR"))
                             Case "Shape_MM"
-                                GJJSTAdata(rno).Shape.MM = CInt(dbr.Item("Shape_MM"))
+                                GJJSTAdata(rno).Shape.Count = CInt(dbr.Item("Shape_MM"))
                             Case "JOIN_FNN"
-                                GJJSTAdata(rno).JOIN.FNN = CInt(dbr.Item("JOIN_FNN"))
+                                GJJSTAdata(rno).JOIN.FlangeBoltRows = CInt(dbr.Item("JOIN_FNN"))
                             Case "JOIN_FBN"
-                                GJJSTAdata(rno).JOIN.FBN = CInt(dbr.Item("JOIN_FBN"))
+                                GJJSTAdata(rno).JOIN.FlangeBoltCount = CInt(dbr.Item("JOIN_FBN"))
                             Case "JOIN_FBKEI"
-                                GJJSTAdata(rno).JOIN.FBKEI = CStr(dbr.Item("JOIN_FBKEI"))
+                                GJJSTAdata(rno).JOIN.FlangeBoltSection = CStr(dbr.Item("JOIN_FBKEI"))
                             Case "JOIN_FT1"
-                                GJJSTAdata(rno).JOIN.FT1 = CDbl(dbr.Item("JOIN_FT1"))
+                                GJJSTAdata(rno).JOIN.FlangeThickness1 = CDbl(dbr.Item("JOIN_FT1"))
                             Case "JOIN_FT2"
-                                GJJSTAdata(rno).JOIN.FT2 = CDbl(dbr.Item("JOIN_FT2"))
+                                GJJSTAdata(rno).JOIN.FlangeThickness2 = CDbl(dbr.Item("JOIN_FT2"))
                             Case "JOIN_FlaPN"
-                                GJJSTAdata(rno).JOIN.FlaPN = CInt(dbr.Item("JOIN_FlaPN"))
+                                GJJSTAdata(rno).JOIN.FlangePlateCount = CInt(dbr.Item("JOIN_FlaPN"))
                             Case "JOIN_FlaPP"
-                                GJJSTAdata(rno).JOIN.FlaPP = CDbl(dbr.Item("JOIN_FlaPP"))
+                                GJJSTAdata(rno).JOIN.FlangePlatePitch = CDbl(dbr.Item("JOIN_FlaPP"))
                             Case "JOIN_FlaPE"
-                                GJJSTAdata(rno).JOIN.FlaPE = CDbl(dbr.Item("JOIN_FlaPE"))
+                                GJJSTAdata(rno).JOIN.FlangePlateEdge = CDbl(dbr.Item("JOIN_FlaPE"))
                             Case "JOIN_FlaPES"
-                                GJJSTAdata(rno).JOIN.FlaPES = CDbl(dbr.Item("JOIN_FlaPES"))
+                                GJJSTAdata(rno).JOIN.FlangePlateEdgeSpacing = CDbl(dbr.Item("JOIN_FlaPES"))
                             Case "JOIN_FlaGN"
-                                GJJSTAdata(rno).JOIN.FlaGN = CInt(dbr.Item("JOIN_FlaGN"))
+                                GJJSTAdata(rno).JOIN.FlangeGussetCount = CInt(dbr.Item("JOIN_FlaGN"))
                             Case "JOIN_FlaGP"
-                                GJJSTAdata(rno).JOIN.FlaGP = CDbl(dbr.Item("JOIN_FlaGP"))
+                                GJJSTAdata(rno).JOIN.FlangeGussetPitch = CDbl(dbr.Item("JOIN_FlaGP"))
                             Case "JOIN_FlaGE"
-                                GJJSTAdata(rno).JOIN.FlaGE = CDbl(dbr.Item("JOIN_FlaGE"))
+                                GJJSTAdata(rno).JOIN.FlangeGussetEdge = CDbl(dbr.Item("JOIN_FlaGE"))
                             Case "JOIN_FlaGES"
-                                GJJSTAdata(rno).JOIN.FlaGES = CDbl(dbr.Item("JOIN_FlaGES"))
+                                GJJSTAdata(rno).JOIN.FlangeGussetEdgeSpacing = CDbl(dbr.Item("JOIN_FlaGES"))
                             Case "JOIN_FlaBH"
-                                GJJSTAdata(rno).JOIN.FlaBH = CDbl(dbr.Item("JOIN_FlaBH"))
+                                GJJSTAdata(rno).JOIN.FlangeBoltHeight = CDbl(dbr.Item("JOIN_FlaBH"))
                             Case "JOIN_WNN"
-                                GJJSTAdata(rno).JOIN.WNN = CInt(dbr.Item("JOIN_WNN"))
+                                GJJSTAdata(rno).JOIN.WebBoltRows = CInt(dbr.Item("JOIN_WNN"))
                             Case "JOIN_WBN"
-                                GJJSTAdata(rno).JOIN.WBN = CInt(dbr.Item("JOIN_WBN"))
+                                GJJSTAdata(rno).JOIN.WebBoltCount = CInt(dbr.Item("JOIN_WBN"))
                             Case "JOIN_WBKei"
-                                GJJSTAdata(rno).JOIN.WBKei = CStr(dbr.Item("JOIN_WBKei"))
+                                GJJSTAdata(rno).JOIN.WebBoltSection = CStr(dbr.Item("JOIN_WBKei"))
                             Case "JOIN_WP3"
-                                GJJSTAdata(rno).JOIN.WP3 = CDbl(dbr.Item("JOIN_WP3"))
+                                GJJSTAdata(rno).JOIN.WebPitch = CDbl(dbr.Item("JOIN_WP3"))
                             Case "JOIN_WT3"
-                                GJJSTAdata(rno).JOIN.WT3 = CDbl(dbr.Item("JOIN_WT3"))
+                                GJJSTAdata(rno).JOIN.WebThickness = CDbl(dbr.Item("JOIN_WT3"))
                             Case "JOIN_WebPN"
                                 GJJSTAdata(rno).JOIN.WebPN = CInt(dbr.Item("JOIN_WebPN"))
                             Case "JOIN_WebPP"

@@ -428,7 +428,7 @@ Partial Public Class Database
                 ' No is the 1-based position in the array, not a value taken from the element.
                 _command.Parameters.Add("@No", Data.DbType.Int32).Value = k
                 ' BUI holds BuildingId.
-                _command.Parameters.Add("@BUI", Data.DbType.Int16).Value = take3Ddata(k).BuildingId
+                _command.Parameters.Add("@BUI", Data.DbType.Int16).Value = take3Ddata(k).BUI
                 _command.Parameters.Add("@ConnectHaiRec", Data.DbType.Int32).Value = take3Ddata(k).ConnectHaiRec
                 _command.CommandText = sqlstr
                 SaveConnects = _command.ExecuteNonQuery()
@@ -525,9 +525,9 @@ Partial Public Class Database
                 ' PointID is the 1-based position of the point within its solid.
                 _command.Parameters.Add("@PointID", Data.DbType.Int16).Value = k
                 ' X, Y and Z come from the X4, Y4 and Z4 fields.
-                _command.Parameters.Add("@X", Data.DbType.Double).Value = take3Ddata(k).X4
-                _command.Parameters.Add("@Y", Data.DbType.Double).Value = take3Ddata(k).Y4
-                _command.Parameters.Add("@Z", Data.DbType.Double).Value = take3Ddata(k).Z4
+                _command.Parameters.Add("@X", Data.DbType.Double).Value = take3Ddata(k).x
+                _command.Parameters.Add("@Y", Data.DbType.Double).Value = take3Ddata(k).y
+                _command.Parameters.Add("@Z", Data.DbType.Double).Value = take3Ddata(k).z
                 _command.CommandText = sqlstr
                 SavePoints = _command.ExecuteNonQuery()
                 If SavePoints > 0 Then

@@ -51,7 +51,7 @@ Partial Public Class Database
                         fName = myReader.GetName(fNum)
                         Select Case fName
                             Case "BUI"
-                                Polygon3DConnect(rNum).BuildingId = CInt(myReader("BUI"))
+                                Polygon3DConnect(rNum).BUI = CInt(myReader("BUI"))
                             Case "ConnectHaiRec"
                                 Polygon3DConnect(rNum).ConnectHaiRec = CInt(myReader("ConnectHaiRec"))
                         End Select
@@ -177,11 +177,11 @@ Partial Public Class Database
                         fName = myReader.GetName(fNum)
                         Select Case fName
                             Case "X"
-                                Polygon3DPoint(rNum).X4 = CDbl(myReader("X"))
+                                Polygon3DPoint(rNum).x = CDbl(myReader("X"))
                             Case "Y"
-                                Polygon3DPoint(rNum).Y4 = CDbl(myReader("Y"))
+                                Polygon3DPoint(rNum).y = CDbl(myReader("Y"))
                             Case "Z"
-                                Polygon3DPoint(rNum).Z4 = CDbl(myReader("Z"))
+                                Polygon3DPoint(rNum).z = CDbl(myReader("Z"))
                         End Select
                     End If
                 Next
@@ -359,7 +359,7 @@ Partial Public Class Database
                 _command.Parameters.Add("@Fugo", DbType.String).Value = Detail3Ddata(num).Fugo
                 _command.Parameters.Add("@STX", DbType.Int16).Value = Detail3Ddata(num).StartX
                 _command.Parameters.Add("@STY", DbType.Int16).Value = Detail3Ddata(num).StartY
-                _command.Parameters.Add("@STZ", DbType.Int16).Value = Detail3Ddata(num).StartZ
+                _command.Parameters.Add("@STZ", DbType.Int16).Value = Detail3Ddata(num).STZ
                 _command.Parameters.Add("@Ho", DbType.Int16).Value = Detail3Ddata(num).Height5
                 _command.Parameters.Add("@ENX", DbType.Int16).Value = Detail3Ddata(num).EndX
                 _command.Parameters.Add("@ENY", DbType.Int16).Value = Detail3Ddata(num).EndY
@@ -381,12 +381,12 @@ Partial Public Class Database
                 _command.Parameters.Add("@STA3", DbType.String).Value = Detail3Ddata(num).StationName3
                 _command.Parameters.Add("@HaiRec", DbType.Int16).Value = Detail3Ddata(num).HaiRec
                 _command.Parameters.Add("@KEIJYO", DbType.Int16).Value = Detail3Ddata(num).SectionShape
-                _command.Parameters.Add("@Danm1_BB", DbType.Double).Value = Detail3Ddata(num).Danm(1).BB
-                _command.Parameters.Add("@Danm1_DD", DbType.Double).Value = Detail3Ddata(num).Danm(1).DD
-                _command.Parameters.Add("@Danm2_BB", DbType.Double).Value = Detail3Ddata(num).Danm(2).BB
-                _command.Parameters.Add("@Danm2_DD", DbType.Double).Value = Detail3Ddata(num).Danm(2).DD
-                _command.Parameters.Add("@Danm3_BB", DbType.Double).Value = Detail3Ddata(num).Danm(3).BB
-                _command.Parameters.Add("@Danm3_DD", DbType.Double).Value = Detail3Ddata(num).Danm(3).DD
+                _command.Parameters.Add("@Danm1_BB", DbType.Double).Value = Detail3Ddata(num).Danm(1).Width3
+                _command.Parameters.Add("@Danm1_DD", DbType.Double).Value = Detail3Ddata(num).Danm(1).Depth
+                _command.Parameters.Add("@Danm2_BB", DbType.Double).Value = Detail3Ddata(num).Danm(2).Width3
+                _command.Parameters.Add("@Danm2_DD", DbType.Double).Value = Detail3Ddata(num).Danm(2).Depth
+                _command.Parameters.Add("@Danm3_BB", DbType.Double).Value = Detail3Ddata(num).Danm(3).Width3
+                _command.Parameters.Add("@Danm3_DD", DbType.Double).Value = Detail3Ddata(num).Danm(3).Depth
                 _command.Parameters.Add("@Kbr_Top", DbType.Int16).Value = Detail3Ddata(num).Margin.Top
                 _command.Parameters.Add("@Kbr_Btm", DbType.Int16).Value = Detail3Ddata(num).Margin.Btm
                 _command.Parameters.Add("@Kbr_Lft", DbType.Int16).Value = Detail3Ddata(num).Margin.Lft

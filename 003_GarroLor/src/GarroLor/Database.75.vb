@@ -367,7 +367,7 @@ Partial Public Class Database
                 _command.Parameters.Add("@Y8", DbType.Double).Value = hoopStps(i).Points(8).y
                 _command.Parameters.Add("@Z8", DbType.Double).Value = hoopStps(i).Points(8).z
                 _command.Parameters.Add("@TekMark", DbType.String).Value = hoopStps(i).TekMark
-                _command.Parameters.Add("@Kei", DbType.String).Value = hoopStps(i).SectionName
+                _command.Parameters.Add("@Kei", DbType.String).Value = hoopStps(i).Kei
                 _command.Parameters.Add("@Mate", DbType.String).Value = hoopStps(i).Mate
                 _command.Parameters.Add("@SpFlag", DbType.Int16).Value = hoopStps(i).SpFlag
                 _command.Parameters.Add("@Typ", DbType.Int16).Value = hoopStps(i).Type2
@@ -473,7 +473,7 @@ Partial Public Class Database
                 _command.Parameters.Add("@RecID", DbType.Int32).Value = recId
                 _command.Parameters.Add("@ShukinID", DbType.Int16).Value = i
                 _command.Parameters.Add("@TekMark", DbType.String).Value = shukins(i).TekMark
-                _command.Parameters.Add("@Kei", DbType.String).Value = shukins(i).SectionName
+                _command.Parameters.Add("@Kei", DbType.String).Value = shukins(i).Kei
                 _command.Parameters.Add("@Mate", DbType.String).Value = shukins(i).Mate
                 _command.Parameters.Add("@MainPointNum", DbType.Int16).Value = shukins(i).MainPointNum
                 _command.Parameters.Add("@MainPointFlag", DbType.Double).Value = shukins(i).MainPointFlag

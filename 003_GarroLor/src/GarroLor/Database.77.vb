@@ -53,7 +53,7 @@ Partial Public Class Database
                                 ' Children are keyed by this ID. A NULL ID leaves 0 here.
                                 IDData(intNumberOfData) = r.Item("ShukinID")
                             Case "TekMark" : 図形情報(intNumberOfData).TekMark = r.Item("TekMark")
-                            Case "Kei" : 図形情報(intNumberOfData).SectionName = r.Item("Kei")
+                            Case "Kei" : 図形情報(intNumberOfData).Kei = r.Item("Kei")
                             Case "Mate" : 図形情報(intNumberOfData).Mate = r.Item("Mate")
                             Case "MainPointNot" : 図形情報(intNumberOfData).MainPointNot = r.Item("MainPointNot")
                             Case "MainPointNum" : 図形情報(intNumberOfData).MainPointNum = r.Item("MainPointNum")

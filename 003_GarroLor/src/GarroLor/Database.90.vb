@@ -45,8 +45,8 @@ Partial Public Class Database
             'データ書き込み
             For i As Integer = 1 To UBound(wdata)
                 _command.Parameters.Clear()
-                _command.Parameters.Add("@KeiM", DbType.String).Value = wdata(i).KeiM
-                _command.Parameters.Add("@KeiS", DbType.Double).Value = wdata(i).KeiS
+                _command.Parameters.Add("@KeiM", DbType.String).Value = wdata(i).BarDiameter
+                _command.Parameters.Add("@KeiS", DbType.Double).Value = wdata(i).NominalDiameter
                 _command.Parameters.Add("@Mate", DbType.String).Value = wdata(i).Mate
                 _command.Parameters.Add("@Area", DbType.Double).Value = wdata(i).Area
                 _command.Parameters.Add("@Weight", DbType.Double).Value = wdata(i).Weight
@@ -135,9 +135,9 @@ Partial Public Class Database
                     If DBtbl.IsDBNull(j) = False Then
                         Select Case DBtbl.GetName(j)
                             Case "KeiM"
-                                rdata(i).KeiM = DBtbl("KeiM")
+                                rdata(i).BarDiameter = DBtbl("KeiM")
                             Case "KeiS"
-                                rdata(i).KeiS = DBtbl("KeiS")
+                                rdata(i).NominalDiameter = DBtbl("KeiS")
                             Case "Mate"
                                 rdata(i).Mate = DBtbl("Mate")
                             Case "Area"

@@ -83,9 +83,9 @@ Partial Public Class Database
                             Case "Fugo"
                                 rdatas(cnt_r).Fugo = sqlValue.Item("Fugo")
                             Case "ATT_Flag"
-                                rdatas(cnt_r).Attribute.Flag = sqlValue.Item("ATT_Flag")
+                                rdatas(cnt_r).ATT.Flag = sqlValue.Item("ATT_Flag")
                             Case "ATT_HVID"
-                                rdatas(cnt_r).Attribute.HVID = sqlValue.Item("ATT_HVID")
+                                rdatas(cnt_r).ATT.HVID = sqlValue.Item("ATT_HVID")
                             Case "SUIHEIRC_S"
                                 rdatas(cnt_r).RcSlope.S = sqlValue.Item("SUIHEIRC_S")
                             Case "SUIHEIRC_E"
@@ -160,13 +160,13 @@ Partial Public Class Database
                                 rdatas(cnt_r).Thickness.TekH.LENG = sqlValue.Item("Fks_TekH_LENG")
 
                             Case "Kbr_L"
-                                rdatas(cnt_r).Cover.L = sqlValue.Item("Kbr_L")
+                                rdatas(cnt_r).Kbr.L = sqlValue.Item("Kbr_L")
                             Case "Kbr_D"
-                                rdatas(cnt_r).Cover.D = sqlValue.Item("Kbr_D")
+                                rdatas(cnt_r).Kbr.D = sqlValue.Item("Kbr_D")
                             Case "Kbr_R"
-                                rdatas(cnt_r).Cover.R = sqlValue.Item("Kbr_R")
+                                rdatas(cnt_r).Kbr.R = sqlValue.Item("Kbr_R")
                             Case "Kbr_U"
-                                rdatas(cnt_r).Cover.U = sqlValue.Item("Kbr_U")
+                                rdatas(cnt_r).Kbr.U = sqlValue.Item("Kbr_U")
 
                             Case "Teichaku_St_Flag"
                                 rdatas(cnt_r).Teichaku.St.Flag = sqlValue.Item("Teichaku_St_Flag")

@@ -232,7 +232,7 @@ Partial Public Class Database
                     Me._command.Parameters.Clear()
                     ' GroupId7 is stored as GID and also keys this member's load records further
                     ' down.
-                    Me._command.Parameters.Add("@GID", DbType.Int32).Value = wdata(i).GroupId7
+                    Me._command.Parameters.Add("@GID", DbType.Int32).Value = wdata(i).GID
                     Me._command.Parameters.Add("@SNodeID", DbType.Int32).Value = wdata(i).SNodeID
                     Me._command.Parameters.Add("@ENodeID", DbType.Int32).Value = wdata(i).ENodeID
                     Me._command.Parameters.Add("@Fugo", DbType.String).Value = wdata(i).Fugo
@@ -242,15 +242,15 @@ Partial Public Class Database
                     Me._command.Parameters.Add("@OffsetRC_EX", DbType.Double).Value = wdata(i).OffsetRC.EX
                     Me._command.Parameters.Add("@OffsetRC_EY", DbType.Double).Value = wdata(i).OffsetRC.EY
                     Me._command.Parameters.Add("@OffsetRC_EZ", DbType.Double).Value = wdata(i).OffsetRC.EZ
-                    Me._command.Parameters.Add("@Fks_LW", DbType.Double).Value = wdata(i).Thickness.LW
-                    Me._command.Parameters.Add("@Fks_DW", DbType.Double).Value = wdata(i).Thickness.DW
-                    Me._command.Parameters.Add("@Fks_RW", DbType.Double).Value = wdata(i).Thickness.RW
-                    Me._command.Parameters.Add("@Fks_UW", DbType.Double).Value = wdata(i).Thickness.UW
+                    Me._command.Parameters.Add("@Fks_LW", DbType.Double).Value = wdata(i).Fks.LW
+                    Me._command.Parameters.Add("@Fks_DW", DbType.Double).Value = wdata(i).Fks.DW
+                    Me._command.Parameters.Add("@Fks_RW", DbType.Double).Value = wdata(i).Fks.RW
+                    Me._command.Parameters.Add("@Fks_UW", DbType.Double).Value = wdata(i).Fks.UW
                     Me._command.Parameters.Add("@Sigu_S", DbType.Int16).Value = wdata(i).Sigu.S
                     Me._command.Parameters.Add("@Sigu_E", DbType.Int16).Value = wdata(i).Sigu.E
                     Me._command.Parameters.Add("@Angle", DbType.Double).Value = wdata(i).Angle
                     ' HoldStart is saved into the OsaeS column as text.
-                    Me._command.Parameters.Add("@OsaeS", DbType.String).Value = wdata(i).HoldStart
+                    Me._command.Parameters.Add("@OsaeS", DbType.String).Value = wdata(i).OsaeS
                     Me._command.Parameters.Add("@FugoPos_FuseU_Flag", DbType.String).Value = wdata(i).FugoPos.FuseU.Flag
                     Me._command.Parameters.Add("@FugoPos_FuseU_Xpos", DbType.Double).Value = wdata(i).FugoPos.FuseU.Xpos
                     Me._command.Parameters.Add("@FugoPos_FuseU_Ypos", DbType.Double).Value = wdata(i).FugoPos.FuseU.Ypos
@@ -260,10 +260,10 @@ Partial Public Class Database
                     Me._command.Parameters.Add("@GUID", DbType.String).Value = wdata(i).GUID
                     Me._command.Parameters.Add("@AutoFlagS", DbType.Int16).Value = wdata(i).AutoFlagS
                     Me._command.Parameters.Add("@AutoFlagE", DbType.Int16).Value = wdata(i).AutoFlagE
-                    Me._command.Parameters.Add("@Kbr_L", DbType.Double).Value = wdata(i).Cover.L
-                    Me._command.Parameters.Add("@Kbr_D", DbType.Double).Value = wdata(i).Cover.D
-                    Me._command.Parameters.Add("@Kbr_R", DbType.Double).Value = wdata(i).Cover.R
-                    Me._command.Parameters.Add("@Kbr_U", DbType.Double).Value = wdata(i).Cover.U
+                    Me._command.Parameters.Add("@Kbr_L", DbType.Double).Value = wdata(i).Kbr.L
+                    Me._command.Parameters.Add("@Kbr_D", DbType.Double).Value = wdata(i).Kbr.D
+                    Me._command.Parameters.Add("@Kbr_R", DbType.Double).Value = wdata(i).Kbr.R
+                    Me._command.Parameters.Add("@Kbr_U", DbType.Double).Value = wdata(i).Kbr.U
 
 
                     Me._command.Parameters.Add("@Rebar_NigeS_U1", DbType.Double).Value = wdata(i).Rebar.NigeS.U1
@@ -303,10 +303,10 @@ Partial Public Class Database
                     If BasicTool.DevelopmentFlag.SecondaryMemberCalculationFlag = True Then
                         'Ver1.4.2_Plus(89)
                         '二次部材計算
-                        result = SaveBeamPoints(wdata(i).GroupId7, wdata(i).LoadCase.LoadPoint)
-                        result = InsertBeamLineLoads(wdata(i).GroupId7, wdata(i).LoadCase.LoadLine)
-                        result = InsertBeamTriangleLoads(wdata(i).GroupId7, wdata(i).LoadCase.LoadTriangle)
-                        result = InsertBeamTrapezoidLoads(wdata(i).GroupId7, wdata(i).LoadCase.LoadTrapezoid)
+                        result = SaveBeamPoints(wdata(i).GID, wdata(i).LoadCase.LoadPoint)
+                        result = InsertBeamLineLoads(wdata(i).GID, wdata(i).LoadCase.LoadLine)
+                        result = InsertBeamTriangleLoads(wdata(i).GID, wdata(i).LoadCase.LoadTriangle)
+                        result = InsertBeamTrapezoidLoads(wdata(i).GID, wdata(i).LoadCase.LoadTrapezoid)
                     End If
                 Next
             Catch ex As SQLiteException

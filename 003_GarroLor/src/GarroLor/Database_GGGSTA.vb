@@ -496,10 +496,10 @@ Partial Public Class Database
                 _command.Parameters.Add("@LSTP_NUM", DbType.Int16).Value = structures(i).LeftStiffener.NUM
                 _command.Parameters.Add("@LSTP_TYPS", DbType.String).Value = structures(i).LeftStiffener.TYPS
                 _command.Parameters.Add("@LSTP_PIT", DbType.Double).Value = structures(i).LeftStiffener.PIT
-                _command.Parameters.Add("@CSTP_KEI", DbType.String).Value = structures(i).CenterStiffener.KEI
-                _command.Parameters.Add("@CSTP_NUM", DbType.Int16).Value = structures(i).CenterStiffener.NUM
-                _command.Parameters.Add("@CSTP_TYPS", DbType.String).Value = structures(i).CenterStiffener.TYPS
-                _command.Parameters.Add("@CSTP_PIT", DbType.Double).Value = structures(i).CenterStiffener.PIT
+                _command.Parameters.Add("@CSTP_KEI", DbType.String).Value = structures(i).CSTP.KEI
+                _command.Parameters.Add("@CSTP_NUM", DbType.Int16).Value = structures(i).CSTP.NUM
+                _command.Parameters.Add("@CSTP_TYPS", DbType.String).Value = structures(i).CSTP.TYPS
+                _command.Parameters.Add("@CSTP_PIT", DbType.Double).Value = structures(i).CSTP.PIT
                 _command.Parameters.Add("@RSTP_KEI", DbType.String).Value = structures(i).RightStiffener.KEI
                 _command.Parameters.Add("@RSTP_NUM", DbType.Int16).Value = structures(i).RightStiffener.NUM
                 _command.Parameters.Add("@RSTP_TYPS", DbType.String).Value = structures(i).RightStiffener.TYPS

@@ -41,24 +41,24 @@ Partial Public Module DefaultDataSet
         r(i).Common.KozaiMark5 = ""                                '構材符号文字5(総括表用)
         r(i).Common.KozaiMark6 = ""                                '構材符号文字6(総括表用)
         '配筋方向名
-        r(i).HariPosName.A = "全断面"
-        r(i).HariPosName.E2 = "端部"
-        r(i).HariPosName.C2 = "中央"
+        r(i).HariPosName.FullSectionLabel = "全断面"
+        r(i).HariPosName.EndLabel = "端部"
+        r(i).HariPosName.CenterLabel = "中央"
         ' Several position names share text: LL and L3 are both "左端", C2 and C3 are both "中央", and
         ' RR and R3 are both "右端". They are separate fields, so changing the label for one layout
         ' leaves the other as it was.
-        r(i).HariPosName.LL = "左端"
-        r(i).HariPosName.CR = "中央・右端"
-        r(i).HariPosName.LC = "左端・中央"
-        r(i).HariPosName.RR = "右端"
+        r(i).HariPosName.LeftEndLabel = "左端"
+        r(i).HariPosName.CenterRightLabel = "中央・右端"
+        r(i).HariPosName.LeftCenterLabel = "左端・中央"
+        r(i).HariPosName.RightEndLabel = "右端"
         r(i).HariPosName.CantiBase = "元端"
         r(i).HariPosName.CantiTip = "先端"
-        r(i).HariPosName.L3 = "左端"
-        r(i).HariPosName.C3 = "中央"
-        r(i).HariPosName.R3 = "右端"
-        r(i).HariPosName.OciO = "外端"
-        r(i).HariPosName.OciC = "中端"
-        r(i).HariPosName.OciI = "内端"
+        r(i).HariPosName.Span3LeftLabel = "左端"
+        r(i).HariPosName.Span3CenterLabel = "中央"
+        r(i).HariPosName.Span3RightLabel = "右端"
+        r(i).HariPosName.OuterEndLabel = "外端"
+        r(i).HariPosName.MiddleLabel = "中端"
+        r(i).HariPosName.InnerEndLabel = "内端"
         r(i).HariPosName.Dan3TanbuType = 0
         '基礎リスト
         r(i).ListFFF.Title = "基礎リスト"                            'タイトル

@@ -458,12 +458,12 @@ Partial Public Module DefaultDataSet
             .LeftBottomWidth = 350.0#, .LeftDeckDepth = 700.0#,
             .CenterBottomWidth = 350.0#, .CenterDeckDepth = 700.0#,
             .RightBottomWidth = 350.0#, .RightDeckDepth = 700.0#,
-            .LTEK = New FileFormat.GGGSTAxStructure.RGGSTAxMAINTEK With {.FlangeLabel = "D25", .u1futo = 2, .d1futo = 2},
-            .CTEK = New FileFormat.GGGSTAxStructure.RGGSTAxMAINTEK With {.FlangeLabel = "D25", .u1futo = 2, .d1futo = 2},
-            .RTEK = New FileFormat.GGGSTAxStructure.RGGSTAxMAINTEK With {.FlangeLabel = "D25", .u1futo = 2, .d1futo = 2},
-            .LeftStiffener = New FileFormat.GGGSTAxStructure.GirderStirrupSet With {.Label = "D13", .NUM = 2, .TYPS = "", .Pitch5 = 200.0#},
-            .CenterStiffener = New FileFormat.GGGSTAxStructure.GirderStirrupSet With {.Label = "D13", .NUM = 2, .TYPS = "", .Pitch5 = 200.0#},
-            .RightStiffener = New FileFormat.GGGSTAxStructure.GirderStirrupSet With {.Label = "D13", .NUM = 2, .TYPS = "", .Pitch5 = 200.0#},
+            .LTEK = New FileFormat.GGGSTAxStructure.RGGSTAxMAINTEK With {.FKEI = "D25", .u1futo = 2, .d1futo = 2},
+            .CTEK = New FileFormat.GGGSTAxStructure.RGGSTAxMAINTEK With {.FKEI = "D25", .u1futo = 2, .d1futo = 2},
+            .RTEK = New FileFormat.GGGSTAxStructure.RGGSTAxMAINTEK With {.FKEI = "D25", .u1futo = 2, .d1futo = 2},
+            .LeftStiffener = New FileFormat.GGGSTAxStructure.GirderStirrupSet With {.KEI = "D13", .NUM = 2, .TYPS = "", .PIT = 200.0#},
+            .CSTP = New FileFormat.GGGSTAxStructure.GirderStirrupSet With {.KEI = "D13", .NUM = 2, .TYPS = "", .PIT = 200.0#},
+            .RightStiffener = New FileFormat.GGGSTAxStructure.GirderStirrupSet With {.KEI = "D13", .NUM = 2, .TYPS = "", .PIT = 200.0#},
             .StiffenerCount = 1, .HARD = 1, .HARK = "D10", .ActiveFlag = 0
         }
         rtn = db.WriteGGGSTA(3, JobData.FGGSTA, False)
@@ -477,12 +477,12 @@ Partial Public Module DefaultDataSet
             .LeftBottomWidth = 350.0#, .LeftDeckDepth = 700.0#,
             .CenterBottomWidth = 350.0#, .CenterDeckDepth = 700.0#,
             .RightBottomWidth = 350.0#, .RightDeckDepth = 700.0#,
-            .LTEK = New FileFormat.GGGSTAxStructure.RGGSTAxMAINTEK With {.FlangeLabel = "D25", .u1futo = 2, .d1futo = 2},
-            .CTEK = New FileFormat.GGGSTAxStructure.RGGSTAxMAINTEK With {.FlangeLabel = "D25", .u1futo = 2, .d1futo = 2},
-            .RTEK = New FileFormat.GGGSTAxStructure.RGGSTAxMAINTEK With {.FlangeLabel = "D25", .u1futo = 2, .d1futo = 2},
-            .LeftStiffener = New FileFormat.GGGSTAxStructure.GirderStirrupSet With {.Label = "D13", .NUM = 2, .TYPS = "", .Pitch5 = 200.0#},
-            .CenterStiffener = New FileFormat.GGGSTAxStructure.GirderStirrupSet With {.Label = "D13", .NUM = 2, .TYPS = "", .Pitch5 = 200.0#},
-            .RightStiffener = New FileFormat.GGGSTAxStructure.GirderStirrupSet With {.Label = "D13", .NUM = 2, .TYPS = "", .Pitch5 = 200.0#},
+            .LTEK = New FileFormat.GGGSTAxStructure.RGGSTAxMAINTEK With {.FKEI = "D25", .u1futo = 2, .d1futo = 2},
+            .CTEK = New FileFormat.GGGSTAxStructure.RGGSTAxMAINTEK With {.FKEI = "D25", .u1futo = 2, .d1futo = 2},
+            .RTEK = New FileFormat.GGGSTAxStructure.RGGSTAxMAINTEK With {.FKEI = "D25", .u1futo = 2, .d1futo = 2},
+            .LeftStiffener = New FileFormat.GGGSTAxStructure.GirderStirrupSet With {.KEI = "D13", .NUM = 2, .TYPS = "", .PIT = 200.0#},
+            .CSTP = New FileFormat.GGGSTAxStructure.GirderStirrupSet With {.KEI = "D13", .NUM = 2, .TYPS = "", .PIT = 200.0#},
+            .RightStiffener = New FileFormat.GGGSTAxStructure.GirderStirrupSet With {.KEI = "D13", .NUM = 2, .TYPS = "", .PIT = 200.0#},
             .StiffenerCount = 1, .HARD = 1, .HARK = "D10", .ActiveFlag = 0
         }
         ' FBBSTA goes to WriteBBBSTA even though it uses the same GGGSTAxStructure type as FGGSTA.
@@ -497,10 +497,10 @@ Partial Public Module DefaultDataSet
         JobData.WebWallStarts(1) = New FileFormat.WWWSTAxStructure With {
             .Fugo = "W0", .KIND = "WWW", .Position = "O", .UpperLength = 150.0#,
             .HeadType = "D",
-            .TOTEK = New FileFormat.WWWSTAxStructure.WWWSTAxTEKIN With {.Label1 = "D10", .Pitch10 = 200.0#},
-            .BottomOuterPlate = New FileFormat.WWWSTAxStructure.WWWSTAxTEKIN With {.Label1 = "D10", .Pitch10 = 200.0#},
-            .TITEK = New FileFormat.WWWSTAxStructure.WWWSTAxTEKIN With {.Label1 = "D10", .Pitch10 = 200.0#},
-            .BottomInnerPlate = New FileFormat.WWWSTAxStructure.WWWSTAxTEKIN With {.Label1 = "D10", .Pitch10 = 200.0#},
+            .TOTEK = New FileFormat.WWWSTAxStructure.WWWSTAxTEKIN With {.KEI1 = "D10", .PIT = 200.0#},
+            .BottomOuterPlate = New FileFormat.WWWSTAxStructure.WWWSTAxTEKIN With {.KEI1 = "D10", .PIT = 200.0#},
+            .TITEK = New FileFormat.WWWSTAxStructure.WWWSTAxTEKIN With {.KEI1 = "D10", .PIT = 200.0#},
+            .BottomInnerPlate = New FileFormat.WWWSTAxStructure.WWWSTAxTEKIN With {.KEI1 = "D10", .PIT = 200.0#},
             .ActiveFlag = 0
         }
         rtn = db.WriteWWWSTA(1, JobData.WebWallStarts)
@@ -510,16 +510,16 @@ Partial Public Module DefaultDataSet
 
         ReDim JobData.SSSSTA(1)
         JobData.SSSSTA(1) = New FileFormat.SSSSTAxStructure With {
-            .Fugo = "S0", .SteelKind = "1", .UpperLength = 150.0#, .HeadType = "D", .HOKO = "M",
-            .MEUTEK = New FileFormat.SSSSTAxStructure.SSSSTAxTEKIN With {.Label1 = "D10", .Pitch7 = 200.0#},
-            .MEDTEK = New FileFormat.SSSSTAxStructure.SSSSTAxTEKIN With {.Label1 = "D10", .Pitch7 = 200.0#},
-            .MCUTEK = New FileFormat.SSSSTAxStructure.SSSSTAxTEKIN With {.Label1 = "D10", .Pitch7 = 200.0#},
-            .CenterLowerPlate = New FileFormat.SSSSTAxStructure.SSSSTAxTEKIN With {.Label1 = "D10", .Pitch7 = 200.0#},
-            .SEUTEK = New FileFormat.SSSSTAxStructure.SSSSTAxTEKIN With {.Label1 = "D10", .Pitch7 = 200.0#},
-            .SEDTEK = New FileFormat.SSSSTAxStructure.SSSSTAxTEKIN With {.Label1 = "D10", .Pitch7 = 200.0#},
-            .SCUTEK = New FileFormat.SSSSTAxStructure.SSSSTAxTEKIN With {.Label1 = "D10", .Pitch7 = 200.0#},
-            .SideCenterLowerPlate = New FileFormat.SSSSTAxStructure.SSSSTAxTEKIN With {.Label1 = "D10", .Pitch7 = 200.0#},
-            .Haunch1UpperLength = 150.0#, .Haunch2UpperLength = 150.0#, .ActiveFlag = 0,
+            .Fugo = "S0", .SteelKind = "1", .ATU = 150.0#, .HeadType = "D", .HOKO = "M",
+            .MEUTEK = New FileFormat.SSSSTAxStructure.SSSSTAxTEKIN With {.KEI1 = "D10", .PIT = 200.0#},
+            .MEDTEK = New FileFormat.SSSSTAxStructure.SSSSTAxTEKIN With {.KEI1 = "D10", .PIT = 200.0#},
+            .MCUTEK = New FileFormat.SSSSTAxStructure.SSSSTAxTEKIN With {.KEI1 = "D10", .PIT = 200.0#},
+            .CenterLowerPlate = New FileFormat.SSSSTAxStructure.SSSSTAxTEKIN With {.KEI1 = "D10", .PIT = 200.0#},
+            .SEUTEK = New FileFormat.SSSSTAxStructure.SSSSTAxTEKIN With {.KEI1 = "D10", .PIT = 200.0#},
+            .SEDTEK = New FileFormat.SSSSTAxStructure.SSSSTAxTEKIN With {.KEI1 = "D10", .PIT = 200.0#},
+            .SCUTEK = New FileFormat.SSSSTAxStructure.SSSSTAxTEKIN With {.KEI1 = "D10", .PIT = 200.0#},
+            .SideCenterLowerPlate = New FileFormat.SSSSTAxStructure.SSSSTAxTEKIN With {.KEI1 = "D10", .PIT = 200.0#},
+            .HN1ATU = 150.0#, .Haunch2UpperLength = 150.0#, .ActiveFlag = 0,
             .DeckDepth = 0, .DeckPit = 0, .DeckWay = 0
         }
         rtn = db.WriteSSSSTA(JobData.SSSSTA)

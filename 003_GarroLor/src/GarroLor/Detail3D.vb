@@ -236,14 +236,14 @@ Public Class Detail3D
                             ' A column that moves in plan registers both ends, each pointing to
                             ' the other through the Neighbor fields.
                             If baseX <> topX Or baseY <> topY Then
-                                Poly3D.NodeGrid(baseX, baseY, baseZ) = New Poly3D.NodeHaiRef With {.NodeID = JobData.CChai(ci).BNodeID, .HaiIndex = ci, .HaiFile = "CCCHAI", .HaiRec = JobData.CChai(ci).GID, .Fugo = JobData.CChai(ci).Fugo, .Xpos = Poly3D.PolyNodes(JobData.CChai(ci).BNodeID).Node.PosiX, .Ypos = Poly3D.PolyNodes(JobData.CChai(ci).BNodeID).Node.PosiY, .Zpos = Poly3D.PolyNodes(JobData.CChai(ci).BNodeID).Node.PosiZ, .NeighborX = topX, .NeighborY = topY, .NeighborZ = topZ}
+                                Poly3D.NodeGrid(baseX, baseY, baseZ) = New Poly3D.NodeHaiRef With {.NodeID = JobData.CChai(ci).BNodeID, .HaiIndex = ci, .HaiFile = "CCCHAI", .HaiRec = JobData.CChai(ci).GroupId3, .Fugo = JobData.CChai(ci).Fugo, .Xpos = Poly3D.PolyNodes(JobData.CChai(ci).BNodeID).Node.PosiX, .Ypos = Poly3D.PolyNodes(JobData.CChai(ci).BNodeID).Node.PosiY, .Zpos = Poly3D.PolyNodes(JobData.CChai(ci).BNodeID).Node.PosiZ, .NeighborX = topX, .NeighborY = topY, .NeighborZ = topZ}
                                 ' When both ends lie on one floor, the top is placed one floor up,
                                 ' capped at Nspz+1. With baseZ = topZ = 3 and Nspz = 6, the top
                                 ' goes to cell Z 4.
                                 If baseZ = topZ AndAlso topZ < JobData.Nspz + 1 Then
                                     topZ += 1
                                 End If
-                                Poly3D.NodeGrid(topX, topY, topZ) = New Poly3D.NodeHaiRef With {.NodeID = JobData.CChai(ci).TNodeID, .HaiIndex = ci, .HaiFile = "CCCHAI", .HaiRec = JobData.CChai(ci).GID, .Fugo = JobData.CChai(ci).Fugo, .Xpos = Poly3D.PolyNodes(JobData.CChai(ci).TNodeID).Node.PosiX, .Ypos = Poly3D.PolyNodes(JobData.CChai(ci).TNodeID).Node.PosiY, .Zpos = Poly3D.PolyNodes(JobData.CChai(ci).TNodeID).Node.PosiZ, .NeighborX = baseX, .NeighborY = baseY, .NeighborZ = baseZ}
+                                Poly3D.NodeGrid(topX, topY, topZ) = New Poly3D.NodeHaiRef With {.NodeID = JobData.CChai(ci).TNodeID, .HaiIndex = ci, .HaiFile = "CCCHAI", .HaiRec = JobData.CChai(ci).GroupId3, .Fugo = JobData.CChai(ci).Fugo, .Xpos = Poly3D.PolyNodes(JobData.CChai(ci).TNodeID).Node.PosiX, .Ypos = Poly3D.PolyNodes(JobData.CChai(ci).TNodeID).Node.PosiY, .Zpos = Poly3D.PolyNodes(JobData.CChai(ci).TNodeID).Node.PosiZ, .NeighborX = baseX, .NeighborY = baseY, .NeighborZ = baseZ}
                             Else
                                 If baseZ = topZ AndAlso topZ < JobData.Nspz + 1 Then
                                     topZ += 1
@@ -255,7 +255,7 @@ Public Class Detail3D
                                 ' wall or FChai record already there is kept.
                                 For colZ As Integer = baseZ To topZ
                                     If colZ <> baseZ OrElse Poly3D.NodeGrid(colX, colY, colZ) Is Nothing Then
-                                        Poly3D.NodeGrid(colX, colY, colZ) = New Poly3D.NodeHaiRef With {.NodeID = JobData.CChai(ci).BNodeID, .HaiIndex = ci, .HaiFile = "CCCHAI", .HaiRec = JobData.CChai(ci).GID, .Fugo = JobData.CChai(ci).Fugo, .Xpos = Poly3D.PolyNodes(JobData.CChai(ci).BNodeID).Node.PosiX, .Ypos = Poly3D.PolyNodes(JobData.CChai(ci).BNodeID).Node.PosiY, .Zpos = Poly3D.PolyNodes(JobData.CChai(ci).BNodeID).Node.PosiZ, .NeighborX = 0, .NeighborY = 0, .NeighborZ = 0}
+                                        Poly3D.NodeGrid(colX, colY, colZ) = New Poly3D.NodeHaiRef With {.NodeID = JobData.CChai(ci).BNodeID, .HaiIndex = ci, .HaiFile = "CCCHAI", .HaiRec = JobData.CChai(ci).GroupId3, .Fugo = JobData.CChai(ci).Fugo, .Xpos = Poly3D.PolyNodes(JobData.CChai(ci).BNodeID).Node.PosiX, .Ypos = Poly3D.PolyNodes(JobData.CChai(ci).BNodeID).Node.PosiY, .Zpos = Poly3D.PolyNodes(JobData.CChai(ci).BNodeID).Node.PosiZ, .NeighborX = 0, .NeighborY = 0, .NeighborZ = 0}
                                     End If
                                 Next colZ
                             End If
@@ -300,7 +300,7 @@ Public Class Detail3D
                                             Poly3D.GirderGrid(gridX, gridY, gridZ, direction).NodeID = gridNode.Node.ID
                                             Poly3D.GirderGrid(gridX, gridY, gridZ, direction).HaiIndex = gi
                                             Poly3D.GirderGrid(gridX, gridY, gridZ, direction).HaiFile = "GGGHAI"
-                                            Poly3D.GirderGrid(gridX, gridY, gridZ, direction).HaiRec = JobData.GGhai(gi).GID
+                                            Poly3D.GirderGrid(gridX, gridY, gridZ, direction).HaiRec = JobData.GGhai(gi).GroupId6
                                             Poly3D.GirderGrid(gridX, gridY, gridZ, direction).Fugo = JobData.GGhai(gi).Fugo
                                             Poly3D.GirderGrid(gridX, gridY, gridZ, direction).Xpos = gridNode.Node.PosiX
                                             Poly3D.GirderGrid(gridX, gridY, gridZ, direction).Ypos = gridNode.Node.PosiY
@@ -327,7 +327,7 @@ Public Class Detail3D
                                             Poly3D.GirderGrid(gridX, gridY, gridZ, direction).NodeID = gridNode.Node.ID
                                             Poly3D.GirderGrid(gridX, gridY, gridZ, direction).HaiIndex = gi
                                             Poly3D.GirderGrid(gridX, gridY, gridZ, direction).HaiFile = "GGGHAI"
-                                            Poly3D.GirderGrid(gridX, gridY, gridZ, direction).HaiRec = JobData.GGhai(gi).GID
+                                            Poly3D.GirderGrid(gridX, gridY, gridZ, direction).HaiRec = JobData.GGhai(gi).GroupId6
                                             Poly3D.GirderGrid(gridX, gridY, gridZ, direction).Fugo = JobData.GGhai(gi).Fugo
                                             Poly3D.GirderGrid(gridX, gridY, gridZ, direction).Xpos = gridNode.Node.PosiX
                                             Poly3D.GirderGrid(gridX, gridY, gridZ, direction).Ypos = gridNode.Node.PosiY
@@ -1327,8 +1327,8 @@ NextBarSize:
     Private Shared Sub InitAnchorTable2D(ByRef table(,) As Integer)
 
         table = New Integer(8, JobData.Nspz) {}
-        table(0, 0) = JobData.BuildSettings.GBtmAnc.Top
-        table(0, 1) = JobData.BuildSettings.GBtmAnc.Btm
+        table(0, 0) = JobData.BuildSettings.GirderBottomAnchor.Top
+        table(0, 1) = JobData.BuildSettings.GirderBottomAnchor.Btm
         For kind As Integer = 1 To 8
             For floor As Integer = 0 To JobData.Nspz
                 table(kind, floor) = JobData.BuildSettings.Rebar.GBtmAnchor
@@ -1611,7 +1611,7 @@ NextBarSize:
 
             ' These values are replaced for every member name listed below; any other name
             ' returns.
-            stdBarMate = JobData.MateRebarStd(1).CCC.Main.BarMate
+            stdBarMate = JobData.MateRebarStd(1).RebarSet05.Main.BarMate
             concType = JobData.MateFcStd.Grade05.FcShu
             concFc = JobData.MateFcStd.Grade05.Fc
             ' Direction 2 is stored in the direction 0 cells.
@@ -1628,11 +1628,11 @@ NextBarSize:
                     concFc = JobData.MateFcStd.Grade01.Fc
                     Select Case kind
                         Case 0
-                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).FFF.Main.BarMate
+                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).RebarSet01.Main.BarMate
                         Case 1
-                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).FFF.Hokyo.BarMate
+                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).RebarSet01.Hokyo.BarMate
                         Case 2
-                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).FFF.Other.BarMate
+                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).RebarSet01.Other.BarMate
                     End Select
                 Case "NNNSTA"
                     typeIndex = 2
@@ -1640,11 +1640,11 @@ NextBarSize:
                     concFc = JobData.MateFcStd.Grade03.Fc
                     Select Case kind
                         Case 0
-                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).NNN.Main.BarMate
+                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).RebarSet03.Main.BarMate
                         Case 1
-                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).NNN.Hokyo.BarMate
+                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).RebarSet03.Hokyo.BarMate
                         Case 2
-                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).NNN.Other.BarMate
+                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).RebarSet03.Other.BarMate
                     End Select
                 Case "CCCSTA"
                     typeIndex = 3
@@ -1652,11 +1652,11 @@ NextBarSize:
                     concFc = JobData.MateFcStd.Grade05.Fc
                     Select Case kind
                         Case 0
-                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).CCC.Main.BarMate
+                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).RebarSet05.Main.BarMate
                         Case 1
-                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).CCC.Hokyo.BarMate
+                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).RebarSet05.Hokyo.BarMate
                         Case 2
-                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).CCC.Other.BarMate
+                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).RebarSet05.Other.BarMate
                     End Select
                 Case "PPPSTA"
                     typeIndex = 4
@@ -1664,11 +1664,11 @@ NextBarSize:
                     concFc = JobData.MateFcStd.Grade07.Fc
                     Select Case kind
                         Case 0
-                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).PPP.Main.BarMate
+                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).RebarSet07.Main.BarMate
                         Case 1
-                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).PPP.Hokyo.BarMate
+                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).RebarSet07.Hokyo.BarMate
                         Case 2
-                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).PPP.Other.BarMate
+                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).RebarSet07.Other.BarMate
                     End Select
                 Case "FGGSTA"
                     typeIndex = 5
@@ -1677,21 +1677,21 @@ NextBarSize:
                     Select Case kind
                         Case 0
                             If dirIndex = 0 Then
-                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).FGG.MainX.BarMate
+                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).DirectionalSet01.MainX.BarMate
                             Else
-                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).FGG.MainY.BarMate
+                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).DirectionalSet01.MainY.BarMate
                             End If
                         Case 1
                             If dirIndex = 0 Then
-                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).FGG.HokyoX.BarMate
+                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).DirectionalSet01.HokyoX.BarMate
                             Else
-                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).FGG.HokyoY.BarMate
+                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).DirectionalSet01.HokyoY.BarMate
                             End If
                         Case 2
                             If dirIndex = 0 Then
-                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).FGG.OtherX.BarMate
+                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).DirectionalSet01.OtherX.BarMate
                             Else
-                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).FGG.OtherY.BarMate
+                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).DirectionalSet01.OtherY.BarMate
                             End If
                     End Select
                 Case "CFGSTA"
@@ -1701,21 +1701,21 @@ NextBarSize:
                     Select Case kind
                         Case 0
                             If dirIndex = 0 Then
-                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).CFG.MainX.BarMate
+                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).DirectionalSet02.MainX.BarMate
                             Else
-                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).CFG.MainY.BarMate
+                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).DirectionalSet02.MainY.BarMate
                             End If
                         Case 1
                             If dirIndex = 0 Then
-                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).CFG.HokyoX.BarMate
+                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).DirectionalSet02.HokyoX.BarMate
                             Else
-                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).CFG.HokyoY.BarMate
+                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).DirectionalSet02.HokyoY.BarMate
                             End If
                         Case 2
                             If dirIndex = 0 Then
-                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).CFG.OtherX.BarMate
+                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).DirectionalSet02.OtherX.BarMate
                             Else
-                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).CFG.OtherY.BarMate
+                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).DirectionalSet02.OtherY.BarMate
                             End If
                     End Select
                 Case "GGGSTA"
@@ -1725,21 +1725,21 @@ NextBarSize:
                     Select Case kind
                         Case 0
                             If dirIndex = 0 Then
-                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).GGG.MainX.BarMate
+                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).DirectionalSet03.MainX.BarMate
                             Else
-                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).GGG.MainY.BarMate
+                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).DirectionalSet03.MainY.BarMate
                             End If
                         Case 1
                             If dirIndex = 0 Then
-                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).GGG.HokyoX.BarMate
+                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).DirectionalSet03.HokyoX.BarMate
                             Else
-                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).GGG.HokyoY.BarMate
+                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).DirectionalSet03.HokyoY.BarMate
                             End If
                         Case 2
                             If dirIndex = 0 Then
-                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).GGG.OtherX.BarMate
+                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).DirectionalSet03.OtherX.BarMate
                             Else
-                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).GGG.OtherY.BarMate
+                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).DirectionalSet03.OtherY.BarMate
                             End If
                     End Select
                 Case "CGGSTA"
@@ -1749,21 +1749,21 @@ NextBarSize:
                     Select Case kind
                         Case 0
                             If dirIndex = 0 Then
-                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).CGG.MainX.BarMate
+                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).DirectionalSet04.MainX.BarMate
                             Else
-                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).CGG.MainY.BarMate
+                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).DirectionalSet04.MainY.BarMate
                             End If
                         Case 1
                             If dirIndex = 0 Then
-                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).CGG.HokyoX.BarMate
+                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).DirectionalSet04.HokyoX.BarMate
                             Else
-                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).CGG.HokyoY.BarMate
+                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).DirectionalSet04.HokyoY.BarMate
                             End If
                         Case 2
                             If dirIndex = 0 Then
-                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).CGG.OtherX.BarMate
+                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).DirectionalSet04.OtherX.BarMate
                             Else
-                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).CGG.OtherY.BarMate
+                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).DirectionalSet04.OtherY.BarMate
                             End If
                     End Select
                 Case "FBBSTA"
@@ -1773,21 +1773,21 @@ NextBarSize:
                     Select Case kind
                         Case 0
                             If dirIndex = 0 Then
-                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).FBB.MainX.BarMate
+                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).DirectionalSet05.MainX.BarMate
                             Else
-                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).FBB.MainY.BarMate
+                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).DirectionalSet05.MainY.BarMate
                             End If
                         Case 1
                             If dirIndex = 0 Then
-                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).FBB.HokyoX.BarMate
+                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).DirectionalSet05.HokyoX.BarMate
                             Else
-                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).FBB.HokyoY.BarMate
+                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).DirectionalSet05.HokyoY.BarMate
                             End If
                         Case 2
                             If dirIndex = 0 Then
-                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).FBB.OtherX.BarMate
+                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).DirectionalSet05.OtherX.BarMate
                             Else
-                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).FBB.OtherY.BarMate
+                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).DirectionalSet05.OtherY.BarMate
                             End If
                     End Select
                 Case "CFBSTA"
@@ -1797,21 +1797,21 @@ NextBarSize:
                     Select Case kind
                         Case 0
                             If dirIndex = 0 Then
-                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).CFB.MainX.BarMate
+                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).DirectionalSet06.MainX.BarMate
                             Else
-                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).CFB.MainY.BarMate
+                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).DirectionalSet06.MainY.BarMate
                             End If
                         Case 1
                             If dirIndex = 0 Then
-                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).CFB.HokyoX.BarMate
+                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).DirectionalSet06.HokyoX.BarMate
                             Else
-                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).CFB.HokyoY.BarMate
+                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).DirectionalSet06.HokyoY.BarMate
                             End If
                         Case 2
                             If dirIndex = 0 Then
-                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).CFB.OtherX.BarMate
+                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).DirectionalSet06.OtherX.BarMate
                             Else
-                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).CFB.OtherY.BarMate
+                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).DirectionalSet06.OtherY.BarMate
                             End If
                     End Select
                 Case "BBBSTA"
@@ -1821,21 +1821,21 @@ NextBarSize:
                     Select Case kind
                         Case 0
                             If dirIndex = 0 Then
-                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).BBB.MainX.BarMate
+                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).DirectionalSet07.MainX.BarMate
                             Else
-                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).BBB.MainY.BarMate
+                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).DirectionalSet07.MainY.BarMate
                             End If
                         Case 1
                             If dirIndex = 0 Then
-                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).BBB.HokyoX.BarMate
+                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).DirectionalSet07.HokyoX.BarMate
                             Else
-                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).BBB.HokyoY.BarMate
+                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).DirectionalSet07.HokyoY.BarMate
                             End If
                         Case 2
                             If dirIndex = 0 Then
-                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).BBB.OtherX.BarMate
+                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).DirectionalSet07.OtherX.BarMate
                             Else
-                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).BBB.OtherY.BarMate
+                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).DirectionalSet07.OtherY.BarMate
                             End If
                     End Select
                 Case "CBBSTA"
@@ -1845,21 +1845,21 @@ NextBarSize:
                     Select Case kind
                         Case 0
                             If dirIndex = 0 Then
-                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).CBB.MainX.BarMate
+                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).DirectionalSet08.MainX.BarMate
                             Else
-                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).CBB.MainY.BarMate
+                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).DirectionalSet08.MainY.BarMate
                             End If
                         Case 1
                             If dirIndex = 0 Then
-                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).CBB.HokyoX.BarMate
+                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).DirectionalSet08.HokyoX.BarMate
                             Else
-                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).CBB.HokyoY.BarMate
+                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).DirectionalSet08.HokyoY.BarMate
                             End If
                         Case 2
                             If dirIndex = 0 Then
-                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).CBB.OtherX.BarMate
+                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).DirectionalSet08.OtherX.BarMate
                             Else
-                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).CBB.OtherY.BarMate
+                                stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).DirectionalSet08.OtherY.BarMate
                             End If
                     End Select
                 Case "WWWSTA"
@@ -1868,11 +1868,11 @@ NextBarSize:
                     concFc = JobData.MateFcStd.Grade16.Fc
                     Select Case kind
                         Case 0
-                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).WWW.Main.BarMate
+                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).RebarSet08.Main.BarMate
                         Case 1
-                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).WWW.Hokyo.BarMate
+                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).RebarSet08.Hokyo.BarMate
                         Case 2
-                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).WWW.Other.BarMate
+                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).RebarSet08.Other.BarMate
                     End Select
                 Case "OWWSTA"
                     typeIndex = 14
@@ -1880,11 +1880,11 @@ NextBarSize:
                     concFc = JobData.MateFcStd.Grade17.Fc
                     Select Case kind
                         Case 0
-                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).BWW.Main.BarMate
+                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).RebarSet09.Main.BarMate
                         Case 1
-                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).BWW.Hokyo.BarMate
+                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).RebarSet09.Hokyo.BarMate
                         Case 2
-                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).BWW.Other.BarMate
+                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).RebarSet09.Other.BarMate
                     End Select
                 Case "SSSSTA"
                     typeIndex = 15
@@ -1892,11 +1892,11 @@ NextBarSize:
                     concFc = JobData.MateFcStd.Grade18.Fc
                     Select Case kind
                         Case 0
-                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).SSS.BarMate
+                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).Spec01.BarMate
                         Case 1
-                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).SSS.BarMate
+                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).Spec01.BarMate
                         Case 2
-                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).SSS.BarMate
+                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).Spec01.BarMate
                     End Select
                 Case "SSSFKS"
                     typeIndex = 16
@@ -1904,11 +1904,11 @@ NextBarSize:
                     concFc = JobData.MateFcStd.Grade19.Fc
                     Select Case kind
                         Case 0
-                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).SSF.BarMate
+                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).Spec02.BarMate
                         Case 1
-                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).SSF.BarMate
+                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).Spec02.BarMate
                         Case 2
-                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).SSF.BarMate
+                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).Spec02.BarMate
                     End Select
                 Case "VOIDSTA"
                     typeIndex = 17
@@ -1929,11 +1929,11 @@ NextBarSize:
                     concFc = JobData.MateFcStd.Grade04.Fc
                     Select Case kind
                         Case 0
-                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).FCC.Main.BarMate
+                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).RebarSet04.Main.BarMate
                         Case 1
-                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).FCC.Hokyo.BarMate
+                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).RebarSet04.Hokyo.BarMate
                         Case 2
-                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).FCC.Other.BarMate
+                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).RebarSet04.Other.BarMate
                     End Select
                 ' CCCCFT uses the column concrete and CCC grades but keeps its own type 18.
                 Case "CCCCFT"
@@ -1942,11 +1942,11 @@ NextBarSize:
                     concFc = JobData.MateFcStd.Grade05.Fc
                     Select Case kind
                         Case 0
-                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).CCC.Main.BarMate
+                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).RebarSet05.Main.BarMate
                         Case 1
-                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).CCC.Hokyo.BarMate
+                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).RebarSet05.Hokyo.BarMate
                         Case 2
-                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).CCC.Other.BarMate
+                            stdBarMate = JobData.MateRebarZs(floorIndex, sizeIndex).RebarSet05.Other.BarMate
                     End Select
                 Case Else
                     Return

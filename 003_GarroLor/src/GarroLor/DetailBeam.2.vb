@@ -169,9 +169,9 @@ Partial Public Class DetailBeam
                             CoordTool.SwapValue(poly.Solids(solidNum).Points(ii).z, poly.Solids(solidNum).Points(ii + 4).z)
                         Next
 
-                        CoordTool.SwapValue(FileFormat.GirderGroupSettings.LBB, FileFormat.GirderGroupSettings.RBB)
-                        CoordTool.SwapValue(FileFormat.GirderGroupSettings.LDD, FileFormat.GirderGroupSettings.RDD)
-                        CoordTool.SwapValue(FileFormat.GirderGroupSettings.LLLRC, FileFormat.GirderGroupSettings.RLLRC)
+                        CoordTool.SwapValue(FileFormat.GirderGroupSettings.LeftBottomWidth, FileFormat.GirderGroupSettings.RightBottomWidth)
+                        CoordTool.SwapValue(FileFormat.GirderGroupSettings.LeftDeckDepth, FileFormat.GirderGroupSettings.RightDeckDepth)
+                        CoordTool.SwapValue(FileFormat.GirderGroupSettings.LeftLengthRc, FileFormat.GirderGroupSettings.RightLengthRc)
 
                         CoordTool.SwapValue(FileFormat.GirderGroupSettings.LTEK.FKEI, FileFormat.GirderGroupSettings.RTEK.FKEI)
                         CoordTool.SwapValue(FileFormat.GirderGroupSettings.LTEK.HKEI, FileFormat.GirderGroupSettings.RTEK.HKEI)
@@ -188,10 +188,10 @@ Partial Public Class DetailBeam
                         CoordTool.SwapValue(FileFormat.GirderGroupSettings.LTEK.d3futo, FileFormat.GirderGroupSettings.RTEK.d3futo)
                         CoordTool.SwapValue(FileFormat.GirderGroupSettings.LTEK.d3hoso, FileFormat.GirderGroupSettings.RTEK.d3hoso)
 
-                        CoordTool.SwapValue(FileFormat.GirderGroupSettings.LSTP.KEI, FileFormat.GirderGroupSettings.RSTP.KEI)
-                        CoordTool.SwapValue(FileFormat.GirderGroupSettings.LSTP.NUM, FileFormat.GirderGroupSettings.RSTP.NUM)
-                        CoordTool.SwapValue(FileFormat.GirderGroupSettings.LSTP.TYPS, FileFormat.GirderGroupSettings.RSTP.TYPS)
-                        CoordTool.SwapValue(FileFormat.GirderGroupSettings.LSTP.PIT, FileFormat.GirderGroupSettings.RSTP.PIT)
+                        CoordTool.SwapValue(FileFormat.GirderGroupSettings.LeftStiffener.KEI, FileFormat.GirderGroupSettings.RightStiffener.KEI)
+                        CoordTool.SwapValue(FileFormat.GirderGroupSettings.LeftStiffener.NUM, FileFormat.GirderGroupSettings.RightStiffener.NUM)
+                        CoordTool.SwapValue(FileFormat.GirderGroupSettings.LeftStiffener.TYPS, FileFormat.GirderGroupSettings.RightStiffener.TYPS)
+                        CoordTool.SwapValue(FileFormat.GirderGroupSettings.LeftStiffener.PIT, FileFormat.GirderGroupSettings.RightStiffener.PIT)
 
                         CoordTool.SwapValue(FileFormat.GirderGroupSettings.SCUTOFF, FileFormat.GirderGroupSettings.ECUTOFF)
                     End If
@@ -283,14 +283,14 @@ Partial Public Class DetailBeam
             ' Stirrup defaults: a pitch without a numeric diameter gets D13, and a zero count
             ' becomes 2. A mark without a pitch gets pitch 200 and count 2. With neither mark nor
             ' pitch, the values stay empty and no hoop is built for that section.
-            If FileFormat.GirderGroupSettings.LSTP.PIT > 0 Then
+            If FileFormat.GirderGroupSettings.LeftStiffener.PIT > 0 Then
                 barDia = ""
-                tekMark = Detail3D.SplitNumericSuffix(SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.LSTP.KEI), barDia)
-                If Val(barDia) = 0 Then FileFormat.GirderGroupSettings.LSTP.KEI = "D13"
-                If FileFormat.GirderGroupSettings.LSTP.NUM = 0 Then FileFormat.GirderGroupSettings.LSTP.NUM = 2
-            ElseIf SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.LSTP.KEI) <> "" Then
-                If FileFormat.GirderGroupSettings.LSTP.PIT = 0 Then FileFormat.GirderGroupSettings.LSTP.PIT = 200
-                If FileFormat.GirderGroupSettings.LSTP.NUM = 0 Then FileFormat.GirderGroupSettings.LSTP.NUM = 2
+                tekMark = Detail3D.SplitNumericSuffix(SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.LeftStiffener.KEI), barDia)
+                If Val(barDia) = 0 Then FileFormat.GirderGroupSettings.LeftStiffener.KEI = "D13"
+                If FileFormat.GirderGroupSettings.LeftStiffener.NUM = 0 Then FileFormat.GirderGroupSettings.LeftStiffener.NUM = 2
+            ElseIf SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.LeftStiffener.KEI) <> "" Then
+                If FileFormat.GirderGroupSettings.LeftStiffener.PIT = 0 Then FileFormat.GirderGroupSettings.LeftStiffener.PIT = 200
+                If FileFormat.GirderGroupSettings.LeftStiffener.NUM = 0 Then FileFormat.GirderGroupSettings.LeftStiffener.NUM = 2
             End If
 
             If FileFormat.GirderGroupSettings.CSTP.PIT > 0 Then
@@ -303,14 +303,14 @@ Partial Public Class DetailBeam
                 If FileFormat.GirderGroupSettings.CSTP.NUM = 0 Then FileFormat.GirderGroupSettings.CSTP.NUM = 2
             End If
 
-            If FileFormat.GirderGroupSettings.RSTP.PIT > 0 Then
+            If FileFormat.GirderGroupSettings.RightStiffener.PIT > 0 Then
                 barDia = ""
-                tekMark = Detail3D.SplitNumericSuffix(SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.RSTP.KEI), barDia)
-                If Val(barDia) = 0 Then FileFormat.GirderGroupSettings.RSTP.KEI = "D13"
-                If FileFormat.GirderGroupSettings.RSTP.NUM = 0 Then FileFormat.GirderGroupSettings.RSTP.NUM = 2
-            ElseIf SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.RSTP.KEI) <> "" Then
-                If FileFormat.GirderGroupSettings.RSTP.PIT = 0 Then FileFormat.GirderGroupSettings.RSTP.PIT = 200
-                If FileFormat.GirderGroupSettings.RSTP.NUM = 0 Then FileFormat.GirderGroupSettings.RSTP.NUM = 2
+                tekMark = Detail3D.SplitNumericSuffix(SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.RightStiffener.KEI), barDia)
+                If Val(barDia) = 0 Then FileFormat.GirderGroupSettings.RightStiffener.KEI = "D13"
+                If FileFormat.GirderGroupSettings.RightStiffener.NUM = 0 Then FileFormat.GirderGroupSettings.RightStiffener.NUM = 2
+            ElseIf SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.RightStiffener.KEI) <> "" Then
+                If FileFormat.GirderGroupSettings.RightStiffener.PIT = 0 Then FileFormat.GirderGroupSettings.RightStiffener.PIT = 200
+                If FileFormat.GirderGroupSettings.RightStiffener.NUM = 0 Then FileFormat.GirderGroupSettings.RightStiffener.NUM = 2
             End If
 
             ' Mid(...,2) drops the first character; for example, "D10" gives 10. A positive layer
@@ -325,8 +325,8 @@ Partial Public Class DetailBeam
             ' The axis runs between the farthest face midpoints, lowered by half the center depth;
             ' for example, CDD 600 lowers it by 300.
             FindFarthestMidpoints(poly, midStartX, midStartY, midStartZ, midEndX, midEndY, midEndZ)
-            startPtX = midStartX : startPtY = midStartY : startPtZ = midStartZ - FileFormat.GirderGroupSettings.CDD / 2
-            endPtX = midEndX : endPtY = midEndY : endPtZ = midEndZ - FileFormat.GirderGroupSettings.CDD / 2
+            startPtX = midStartX : startPtY = midStartY : startPtZ = midStartZ - FileFormat.GirderGroupSettings.CenterDeckDepth / 2
+            endPtX = midEndX : endPtY = midEndY : endPtZ = midEndZ - FileFormat.GirderGroupSettings.CenterDeckDepth / 2
 
             crossFlag = 0
             ' searchWidth is the member size plus a 300 margin, never below 300. For 2302 the
@@ -510,11 +510,11 @@ Partial Public Class DetailBeam
                                 If crossFlag = 1 Then
                                     midStartX = hitPoint.X
                                     midStartY = hitPoint.Y
-                                    midStartZ = hitPoint.Z + FileFormat.GirderGroupSettings.CDD / 2
+                                    midStartZ = hitPoint.Z + FileFormat.GirderGroupSettings.CenterDeckDepth / 2
                                 Else
                                     midEndX = hitPoint.X
                                     midEndY = hitPoint.Y
-                                    midEndZ = hitPoint.Z + FileFormat.GirderGroupSettings.CDD / 2
+                                    midEndZ = hitPoint.Z + FileFormat.GirderGroupSettings.CenterDeckDepth / 2
                                 End If
                             End If
                         End If
@@ -524,8 +524,8 @@ Partial Public Class DetailBeam
 
             ' The axis ends are refreshed once, after all connections, with the same CDD/2
             ' lowering used above.
-            startPtX = midStartX : startPtY = midStartY : startPtZ = midStartZ - FileFormat.GirderGroupSettings.CDD / 2
-            endPtX = midEndX : endPtY = midEndY : endPtZ = midEndZ - FileFormat.GirderGroupSettings.CDD / 2
+            startPtX = midStartX : startPtY = midStartY : startPtZ = midStartZ - FileFormat.GirderGroupSettings.CenterDeckDepth / 2
+            endPtX = midEndX : endPtY = midEndY : endPtZ = midEndZ - FileFormat.GirderGroupSettings.CenterDeckDepth / 2
 
             ' Row 3 is the beam axis, pointing from end to start. Row 1 is the up vector
             ' (0,0,1000) crossed with it, so it is horizontal. Row 2 is row 3 × row 1. Example: an
@@ -568,7 +568,7 @@ Partial Public Class DetailBeam
             SourceDetail.HaiRec = haiRec
             SourceDetail.StartX = startX
             SourceDetail.StartY = startY
-            SourceDetail.StartZ = startZ
+            SourceDetail.STZ = startZ
             SourceDetail.EndX = endX
             SourceDetail.EndY = endY
             SourceDetail.EndZ = endZ
@@ -589,19 +589,19 @@ Partial Public Class DetailBeam
             ' StationName1-3 are comma-joined records for the left, center and right sections. NUM
             ' and TYPS are joined with no comma between them; for example, 2 and "S" give "2S".
             ' The center record puts 0 where the left and right records carry LLLRC/RLLRC.
-            SourceDetail.StationName1 = SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.Fugo) & "," & FileFormat.GirderGroupSettings.TypeRC & "," & Format(FileFormat.GirderGroupSettings.LBB, "") & "," & Format(FileFormat.GirderGroupSettings.LDD, "") & "," & Format(FileFormat.GirderGroupSettings.LLLRC, "")
+            SourceDetail.StationName1 = SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.Fugo) & "," & FileFormat.GirderGroupSettings.TypeRC & "," & Format(FileFormat.GirderGroupSettings.LeftBottomWidth, "") & "," & Format(FileFormat.GirderGroupSettings.LeftDeckDepth, "") & "," & Format(FileFormat.GirderGroupSettings.LeftLengthRc, "")
             SourceDetail.StationName1 &= "," & SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.LTEK.FKEI) & "," & SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.LTEK.HKEI)
             SourceDetail.StationName1 &= "," & Format(FileFormat.GirderGroupSettings.LTEK.u1futo, "") & "," & Format(FileFormat.GirderGroupSettings.LTEK.u1hoso, "")
             SourceDetail.StationName1 &= "," & Format(FileFormat.GirderGroupSettings.LTEK.u2futo, "") & "," & Format(FileFormat.GirderGroupSettings.LTEK.u2hoso, "")
             SourceDetail.StationName1 &= "," & Format(FileFormat.GirderGroupSettings.LTEK.d1futo, "") & "," & Format(FileFormat.GirderGroupSettings.LTEK.d1hoso, "")
             SourceDetail.StationName1 &= "," & Format(FileFormat.GirderGroupSettings.LTEK.d2futo, "") & "," & Format(FileFormat.GirderGroupSettings.LTEK.d2hoso, "")
-            SourceDetail.StationName1 &= "," & SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.LSTP.KEI) & "," & Format(FileFormat.GirderGroupSettings.LSTP.NUM, "") & SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.LSTP.TYPS) & "," & Format(FileFormat.GirderGroupSettings.LSTP.PIT, "")
+            SourceDetail.StationName1 &= "," & SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.LeftStiffener.KEI) & "," & Format(FileFormat.GirderGroupSettings.LeftStiffener.NUM, "") & SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.LeftStiffener.TYPS) & "," & Format(FileFormat.GirderGroupSettings.LeftStiffener.PIT, "")
             SourceDetail.StationName1 &= "," & Format(FileFormat.GirderGroupSettings.HARD, "") & "," & SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.HARK)
             SourceDetail.StationName1 &= "," & Format(FileFormat.GirderGroupSettings.LTEK.u3futo, "") & "," & Format(FileFormat.GirderGroupSettings.LTEK.u3hoso, "")
             SourceDetail.StationName1 &= "," & Format(FileFormat.GirderGroupSettings.LTEK.d3futo, "") & "," & Format(FileFormat.GirderGroupSettings.LTEK.d3hoso, "")
 
             SourceDetail.StationName2 = ""
-            SourceDetail.StationName2 = SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.Fugo) & "," & FileFormat.GirderGroupSettings.TypeRC & "," & Format(FileFormat.GirderGroupSettings.CBB, "") & "," & Format(FileFormat.GirderGroupSettings.CDD, "") & ",0"
+            SourceDetail.StationName2 = SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.Fugo) & "," & FileFormat.GirderGroupSettings.TypeRC & "," & Format(FileFormat.GirderGroupSettings.CenterBottomWidth, "") & "," & Format(FileFormat.GirderGroupSettings.CenterDeckDepth, "") & ",0"
             SourceDetail.StationName2 &= "," & SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.CTEK.FKEI) & "," & SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.CTEK.HKEI)
             SourceDetail.StationName2 &= "," & Format(FileFormat.GirderGroupSettings.CTEK.u1futo, "") & "," & Format(FileFormat.GirderGroupSettings.CTEK.u1hoso, "")
             SourceDetail.StationName2 &= "," & Format(FileFormat.GirderGroupSettings.CTEK.u2futo, "") & "," & Format(FileFormat.GirderGroupSettings.CTEK.u2hoso, "")
@@ -613,13 +613,13 @@ Partial Public Class DetailBeam
             SourceDetail.StationName2 &= "," & Format(FileFormat.GirderGroupSettings.CTEK.d3futo, "") & "," & Format(FileFormat.GirderGroupSettings.CTEK.d3hoso, "")
 
             SourceDetail.StationName3 = ""
-            SourceDetail.StationName3 = SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.Fugo) & "," & FileFormat.GirderGroupSettings.TypeRC & "," & Format(FileFormat.GirderGroupSettings.RBB, "") & "," & Format(FileFormat.GirderGroupSettings.RDD, "") & "," & Format(FileFormat.GirderGroupSettings.RLLRC, "")
+            SourceDetail.StationName3 = SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.Fugo) & "," & FileFormat.GirderGroupSettings.TypeRC & "," & Format(FileFormat.GirderGroupSettings.RightBottomWidth, "") & "," & Format(FileFormat.GirderGroupSettings.RightDeckDepth, "") & "," & Format(FileFormat.GirderGroupSettings.RightLengthRc, "")
             SourceDetail.StationName3 &= "," & SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.RTEK.FKEI) & "," & SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.RTEK.HKEI)
             SourceDetail.StationName3 &= "," & Format(FileFormat.GirderGroupSettings.RTEK.u1futo, "") & "," & Format(FileFormat.GirderGroupSettings.RTEK.u1hoso, "")
             SourceDetail.StationName3 &= "," & Format(FileFormat.GirderGroupSettings.RTEK.u2futo, "") & "," & Format(FileFormat.GirderGroupSettings.RTEK.u2hoso, "")
             SourceDetail.StationName3 &= "," & Format(FileFormat.GirderGroupSettings.RTEK.d1futo, "") & "," & Format(FileFormat.GirderGroupSettings.RTEK.d1hoso, "")
             SourceDetail.StationName3 &= "," & Format(FileFormat.GirderGroupSettings.RTEK.d2futo, "") & "," & Format(FileFormat.GirderGroupSettings.RTEK.d2hoso, "")
-            SourceDetail.StationName3 &= "," & SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.RSTP.KEI) & "," & Format(FileFormat.GirderGroupSettings.RSTP.NUM, "") & SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.RSTP.TYPS) & "," & Format(FileFormat.GirderGroupSettings.RSTP.PIT, "")
+            SourceDetail.StationName3 &= "," & SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.RightStiffener.KEI) & "," & Format(FileFormat.GirderGroupSettings.RightStiffener.NUM, "") & SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.RightStiffener.TYPS) & "," & Format(FileFormat.GirderGroupSettings.RightStiffener.PIT, "")
             SourceDetail.StationName3 &= "," & Format(FileFormat.GirderGroupSettings.HARD, "") & "," & SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.HARK)
             SourceDetail.StationName3 &= "," & Format(FileFormat.GirderGroupSettings.RTEK.u3futo, "") & "," & Format(FileFormat.GirderGroupSettings.RTEK.u3hoso, "")
             SourceDetail.StationName3 &= "," & Format(FileFormat.GirderGroupSettings.RTEK.d3futo, "") & "," & Format(FileFormat.GirderGroupSettings.RTEK.d3hoso, "")
@@ -627,9 +627,9 @@ Partial Public Class DetailBeam
             SourceDetail.SectionShape = 0
             ' Entries 1-3 are left, center and right; entry 0 is unused.
             SourceDetail.Danm = New FileFormat.Detail3DArrayxStructure.Detail3DArrayxDanm(3) {}
-            SourceDetail.Danm(1) = New FileFormat.Detail3DArrayxStructure.Detail3DArrayxDanm() With {.Width3 = FileFormat.GirderGroupSettings.LBB, .Depth = FileFormat.GirderGroupSettings.LDD}
-            SourceDetail.Danm(2) = New FileFormat.Detail3DArrayxStructure.Detail3DArrayxDanm() With {.Width3 = FileFormat.GirderGroupSettings.CBB, .Depth = FileFormat.GirderGroupSettings.CDD}
-            SourceDetail.Danm(3) = New FileFormat.Detail3DArrayxStructure.Detail3DArrayxDanm() With {.Width3 = FileFormat.GirderGroupSettings.RBB, .Depth = FileFormat.GirderGroupSettings.RDD}
+            SourceDetail.Danm(1) = New FileFormat.Detail3DArrayxStructure.Detail3DArrayxDanm() With {.Width3 = FileFormat.GirderGroupSettings.LeftBottomWidth, .Depth = FileFormat.GirderGroupSettings.LeftDeckDepth}
+            SourceDetail.Danm(2) = New FileFormat.Detail3DArrayxStructure.Detail3DArrayxDanm() With {.Width3 = FileFormat.GirderGroupSettings.CenterBottomWidth, .Depth = FileFormat.GirderGroupSettings.CenterDeckDepth}
+            SourceDetail.Danm(3) = New FileFormat.Detail3DArrayxStructure.Detail3DArrayxDanm() With {.Width3 = FileFormat.GirderGroupSettings.RightBottomWidth, .Depth = FileFormat.GirderGroupSettings.RightDeckDepth}
             SourceDetail.Margin.Top = CInt(FileFormat.KobanHatch.Kbr.U)
             SourceDetail.Margin.Btm = CInt(FileFormat.KobanHatch.Kbr.D)
             SourceDetail.Margin.Lft = CInt(FileFormat.KobanHatch.Kbr.L)
@@ -790,10 +790,10 @@ Partial Public Class DetailBeam
                             barCounts(10) = FileFormat.GirderGroupSettings.RTEK.u3hoso
                             barCounts(11) = FileFormat.GirderGroupSettings.RTEK.d3futo
                             barCounts(12) = FileFormat.GirderGroupSettings.RTEK.d3hoso
-                            stirrupDia = FileFormat.GirderGroupSettings.RSTP.KEI
-                            stirrupNum = FileFormat.GirderGroupSettings.RSTP.NUM
-                            stirrupType = SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.RSTP.TYPS)
-                            stirrupPitch = FileFormat.GirderGroupSettings.RSTP.PIT
+                            stirrupDia = FileFormat.GirderGroupSettings.RightStiffener.KEI
+                            stirrupNum = FileFormat.GirderGroupSettings.RightStiffener.NUM
+                            stirrupType = SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.RightStiffener.TYPS)
+                            stirrupPitch = FileFormat.GirderGroupSettings.RightStiffener.PIT
                         Else
                             mainBarMark = SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.LTEK.FKEI)
                             subBarMark = SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.LTEK.HKEI)
@@ -809,10 +809,10 @@ Partial Public Class DetailBeam
                             barCounts(10) = FileFormat.GirderGroupSettings.LTEK.u3hoso
                             barCounts(11) = FileFormat.GirderGroupSettings.LTEK.d3futo
                             barCounts(12) = FileFormat.GirderGroupSettings.LTEK.d3hoso
-                            stirrupDia = FileFormat.GirderGroupSettings.LSTP.KEI
-                            stirrupNum = FileFormat.GirderGroupSettings.LSTP.NUM
-                            stirrupType = SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.LSTP.TYPS)
-                            stirrupPitch = FileFormat.GirderGroupSettings.LSTP.PIT
+                            stirrupDia = FileFormat.GirderGroupSettings.LeftStiffener.KEI
+                            stirrupNum = FileFormat.GirderGroupSettings.LeftStiffener.NUM
+                            stirrupType = SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.LeftStiffener.TYPS)
+                            stirrupPitch = FileFormat.GirderGroupSettings.LeftStiffener.PIT
                         End If
 
                         ' Each slot holds the largest count among the three sections, so every
@@ -1054,7 +1054,7 @@ Partial Public Class DetailBeam
                                 SourceDetail.HoopStps(hoopIndex) = New FileFormat.Detail3DHoopStpxStructure() With {.BzType = 3}
                                 SourceDetail.HoopStps(hoopIndex).HoopStpKind = 0
                                 SourceDetail.HoopStps(hoopIndex).TekMark = tekMark
-                                SourceDetail.HoopStps(hoopIndex).SectionName = barDia
+                                SourceDetail.HoopStps(hoopIndex).Kei = barDia
                                 SourceDetail.HoopStps(hoopIndex).Type2 = stirrupNum
                                 SourceDetail.HoopStps(hoopIndex).SpFlag = CInt(IIf(stirrupType = "S", 1, 0))
                                 SourceDetail.HoopStps(hoopIndex).Pitch4 = CInt(stirrupPitch)

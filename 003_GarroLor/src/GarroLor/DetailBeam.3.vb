@@ -241,9 +241,9 @@ Partial Public Class DetailBeam
                         Call CoordTool.SwapValue(soliddata.Solids(jj).Points(j).y, soliddata.Solids(jj).Points(j + 4).y)
                         Call CoordTool.SwapValue(soliddata.Solids(jj).Points(j).z, soliddata.Solids(jj).Points(j + 4).z)
                     Next j
-                    Call CoordTool.SwapValue(FileFormat.GirderGroupSettings.LBB, FileFormat.GirderGroupSettings.RBB)
-                    Call CoordTool.SwapValue(FileFormat.GirderGroupSettings.LDD, FileFormat.GirderGroupSettings.RDD)
-                    Call CoordTool.SwapValue(FileFormat.GirderGroupSettings.LLLRC, FileFormat.GirderGroupSettings.RLLRC)
+                    Call CoordTool.SwapValue(FileFormat.GirderGroupSettings.LeftBottomWidth, FileFormat.GirderGroupSettings.RightBottomWidth)
+                    Call CoordTool.SwapValue(FileFormat.GirderGroupSettings.LeftDeckDepth, FileFormat.GirderGroupSettings.RightDeckDepth)
+                    Call CoordTool.SwapValue(FileFormat.GirderGroupSettings.LeftLengthRc, FileFormat.GirderGroupSettings.RightLengthRc)
                     Call CoordTool.SwapValue(FileFormat.GirderGroupSettings.LTEK.FKEI, FileFormat.GirderGroupSettings.RTEK.FKEI)
                     Call CoordTool.SwapValue(FileFormat.GirderGroupSettings.LTEK.HKEI, FileFormat.GirderGroupSettings.RTEK.HKEI)
                     Call CoordTool.SwapValue(FileFormat.GirderGroupSettings.LTEK.u1futo, FileFormat.GirderGroupSettings.RTEK.u1futo)
@@ -258,10 +258,10 @@ Partial Public Class DetailBeam
                     Call CoordTool.SwapValue(FileFormat.GirderGroupSettings.LTEK.d2hoso, FileFormat.GirderGroupSettings.RTEK.d2hoso)
                     Call CoordTool.SwapValue(FileFormat.GirderGroupSettings.LTEK.d3futo, FileFormat.GirderGroupSettings.RTEK.d3futo)
                     Call CoordTool.SwapValue(FileFormat.GirderGroupSettings.LTEK.d3hoso, FileFormat.GirderGroupSettings.RTEK.d3hoso)
-                    Call CoordTool.SwapValue(FileFormat.GirderGroupSettings.LSTP.KEI, FileFormat.GirderGroupSettings.RSTP.KEI)
-                    Call CoordTool.SwapValue(FileFormat.GirderGroupSettings.LSTP.NUM, FileFormat.GirderGroupSettings.RSTP.NUM)
-                    Call CoordTool.SwapValue(FileFormat.GirderGroupSettings.LSTP.TYPS, FileFormat.GirderGroupSettings.RSTP.TYPS)
-                    Call CoordTool.SwapValue(FileFormat.GirderGroupSettings.LSTP.PIT, FileFormat.GirderGroupSettings.RSTP.PIT)
+                    Call CoordTool.SwapValue(FileFormat.GirderGroupSettings.LeftStiffener.KEI, FileFormat.GirderGroupSettings.RightStiffener.KEI)
+                    Call CoordTool.SwapValue(FileFormat.GirderGroupSettings.LeftStiffener.NUM, FileFormat.GirderGroupSettings.RightStiffener.NUM)
+                    Call CoordTool.SwapValue(FileFormat.GirderGroupSettings.LeftStiffener.TYPS, FileFormat.GirderGroupSettings.RightStiffener.TYPS)
+                    Call CoordTool.SwapValue(FileFormat.GirderGroupSettings.LeftStiffener.PIT, FileFormat.GirderGroupSettings.RightStiffener.PIT)
                     Call CoordTool.SwapValue(FileFormat.GirderGroupSettings.SCUTOFF, FileFormat.GirderGroupSettings.ECUTOFF)
                 End If
 

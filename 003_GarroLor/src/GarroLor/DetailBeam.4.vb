@@ -1054,7 +1054,7 @@ NoChange1:
                         ' so the new record lands at the new count.
                         ReDim Preserve SourceDetail.Shukins(SourceDetail.ShukinN)
                         SourceDetail.Shukins(SourceDetail.ShukinN) = New FileFormat.Detail3DShukinxStructure With {.BzType = shukinType}
-                        SourceDetail.Shukins(SourceDetail.ShukinN).SectionName = sizes(sizeIndex).ToString
+                        SourceDetail.Shukins(SourceDetail.ShukinN).Kei = sizes(sizeIndex).ToString
 
                         SourceDetail.Shukins(SourceDetail.ShukinN).MainPointFlag = shukinCount
                         SourceDetail.Shukins(SourceDetail.ShukinN).MainPointNot = sectionCode
@@ -1132,7 +1132,7 @@ NoChange1:
                         SourceDetail.ShukinN += 1
                         ReDim Preserve SourceDetail.Shukins(SourceDetail.ShukinN)
                         SourceDetail.Shukins(SourceDetail.ShukinN) = New FileFormat.Detail3DShukinxStructure With {.BzType = shukinType}
-                        SourceDetail.Shukins(SourceDetail.ShukinN).SectionName = sizes(sizeIndex).ToString
+                        SourceDetail.Shukins(SourceDetail.ShukinN).Kei = sizes(sizeIndex).ToString
 
                         SourceDetail.Shukins(SourceDetail.ShukinN).MainPointFlag = shukinCount
                         SourceDetail.Shukins(SourceDetail.ShukinN).MainPointNot = sectionCode
@@ -1221,7 +1221,7 @@ NoChange1:
                         SourceDetail.ShukinN += 1
                         ReDim Preserve SourceDetail.Shukins(SourceDetail.ShukinN)
                         SourceDetail.Shukins(SourceDetail.ShukinN) = New FileFormat.Detail3DShukinxStructure With {.BzType = shukinType}
-                        SourceDetail.Shukins(SourceDetail.ShukinN).SectionName = sizes(sizeIndex).ToString
+                        SourceDetail.Shukins(SourceDetail.ShukinN).Kei = sizes(sizeIndex).ToString
                         SourceDetail.Shukins(SourceDetail.ShukinN).MainPointFlag = shukinCount
                         SourceDetail.Shukins(SourceDetail.ShukinN).MainPointNot = sectionCode
                         SourceDetail.Shukins(SourceDetail.ShukinN).MainPointNum = 3

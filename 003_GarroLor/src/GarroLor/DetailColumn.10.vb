@@ -1832,7 +1832,7 @@ Partial Public Class DetailColumn
                     detail.ShukinN += 1
                     ReDim Preserve detail.Shukins(detail.ShukinN)
                     detail.Shukins(detail.ShukinN) = New FileFormat.Detail3DShukinxStructure With {.BzType = bzType}
-                    detail.Shukins(detail.ShukinN).SectionName = KeiDT(nk).ToString()
+                    detail.Shukins(detail.ShukinN).Kei = KeiDT(nk).ToString()
                     detail.Shukins(detail.ShukinN).MainPointNum = 2
                     detail.Shukins(detail.ShukinN).MainPoints = New FileFormat.Detail3DPointxStructure(2) {}
                     detail.Shukins(detail.ShukinN).MainPoints(1) = New FileFormat.Detail3DPointxStructure With {.x = stX, .y = stY, .z = stZ}
@@ -1884,7 +1884,7 @@ Partial Public Class DetailColumn
                     detail.ShukinN += 1
                     ReDim Preserve detail.Shukins(detail.ShukinN)
                     detail.Shukins(detail.ShukinN) = New FileFormat.Detail3DShukinxStructure With {.BzType = bzType}
-                    detail.Shukins(detail.ShukinN).SectionName = KeiDT(nk).ToString()
+                    detail.Shukins(detail.ShukinN).Kei = KeiDT(nk).ToString()
                     detail.Shukins(detail.ShukinN).MainPointNum = 2
                     detail.Shukins(detail.ShukinN).MainPoints = New FileFormat.Detail3DPointxStructure(2) {}
                     detail.Shukins(detail.ShukinN).MainPoints(1) = New FileFormat.Detail3DPointxStructure With {.x = botStX, .y = botStY, .z = botStZ}
@@ -1928,7 +1928,7 @@ Partial Public Class DetailColumn
                     detail.ShukinN += 1
                     ReDim Preserve detail.Shukins(detail.ShukinN)
                     detail.Shukins(detail.ShukinN) = New FileFormat.Detail3DShukinxStructure With {.BzType = bzType}
-                    detail.Shukins(detail.ShukinN).SectionName = KeiDT(nk).ToString()
+                    detail.Shukins(detail.ShukinN).Kei = KeiDT(nk).ToString()
                     detail.Shukins(detail.ShukinN).MainPointNum = 2
                     detail.Shukins(detail.ShukinN).MainPoints = New FileFormat.Detail3DPointxStructure(2) {}
                     detail.Shukins(detail.ShukinN).MainPoints(1) = New FileFormat.Detail3DPointxStructure With {.x = topStX, .y = topStY, .z = topStZ}

@@ -829,7 +829,7 @@ Partial Public Class DetailColumn
                         End If
                     End If
 
-                    If JobData.DetailArray(sn).KEIJYO = 1 Then
+                    If JobData.DetailArray(sn).SectionShape = 1 Then
 
                         ' Each panel stores 8 points, so elements must carry at least that many.
                         pointCount = 8
@@ -843,7 +843,7 @@ Partial Public Class DetailColumn
                                 .HoopStpKind = 1,
                                 .Pitch4 = elements(gi_waribasyo_sn).PIT,
                                 .Num = elements(gi_waribasyo_sn).HNum,
-                                .SectionName = elements(gi_waribasyo_sn).Thickness.ToString,
+                                .Kei = elements(gi_waribasyo_sn).Thickness.ToString,
                                 .TekMark = elements(gi_waribasyo_sn).TekMark,
                                 .SpFlag = spMark,
                                 .Type2 = typeHigh * 100 + typeLow
@@ -876,7 +876,7 @@ Partial Public Class DetailColumn
                                 .HoopStpKind = 1,
                                 .Pitch4 = elements(gi_waribasyo_sn).PIT,
                                 .Num = elements(gi_waribasyo_sn).HNum,
-                                .SectionName = elements(gi_waribasyo_sn).Thickness.ToString,
+                                .Kei = elements(gi_waribasyo_sn).Thickness.ToString,
                                 .TekMark = elements(gi_waribasyo_sn).TekMark,
                                 .SpFlag = spMark,
                                 .Type2 = typeHigh * 100 + typeLow

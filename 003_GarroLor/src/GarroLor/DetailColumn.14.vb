@@ -38,12 +38,12 @@ Partial Public Class DetailColumn
         If FF.FrameFormSettings IsNot Nothing Then
             If FF.FrameFormSettings.Type > 0 Then
                 If FF.FrameFormSettings.KUIDep = 0.0 Then
-                    _depz = 100.0 + FF.FrameFormHatch.Margin.Btm
+                    _depz = 100.0 + FF.FrameFormHatch.Cover.Btm
                 Else
-                    _depz = FF.FrameFormSettings.KUIDep + FF.FrameFormHatch.Margin.Btm
+                    _depz = FF.FrameFormSettings.KUIDep + FF.FrameFormHatch.Cover.Btm
                 End If
             Else
-                If FF.FrameFormHatch IsNot Nothing Then _depz = FF.FrameFormHatch.Margin.Btm
+                If FF.FrameFormHatch IsNot Nothing Then _depz = FF.FrameFormHatch.Cover.Btm
             End If
         End If
 
@@ -241,12 +241,12 @@ Partial Public Class DetailColumn
         If shapeType > 0 Then
             If pileType > 0 Then
                 If FF.FrameFormSettings.KUIDep = 0.0 Then
-                    _z = 100.0 + FF.FrameFormHatch.Margin.Btm
+                    _z = 100.0 + FF.FrameFormHatch.Cover.Btm
                 Else
-                    _z = FF.FrameFormSettings.KUIDep + FF.FrameFormHatch.Margin.Btm
+                    _z = FF.FrameFormSettings.KUIDep + FF.FrameFormHatch.Cover.Btm
                 End If
             Else
-                _z = FF.FrameFormHatch.Margin.Btm
+                _z = FF.FrameFormHatch.Cover.Btm
             End If
 
             If _detailStructure.Shukins(shukinIndex).MainOrgDataBui <> -1 Then
@@ -407,12 +407,12 @@ Partial Public Class DetailColumn
             ' match that overload, with _z as the foot depth.
             If pileType > 0 Then
                 If FF.FrameFormSettings.KUIDep = 0.0 Then
-                    _z = 100.0 + FF.FrameFormHatch.Margin.Btm
+                    _z = 100.0 + FF.FrameFormHatch.Cover.Btm
                 Else
-                    _z = FF.FrameFormSettings.KUIDep + FF.FrameFormHatch.Margin.Btm
+                    _z = FF.FrameFormSettings.KUIDep + FF.FrameFormHatch.Cover.Btm
                 End If
             Else
-                _z = FF.FrameFormHatch.Margin.Btm
+                _z = FF.FrameFormHatch.Cover.Btm
             End If
 
             If _detailStructure.Shukins(shukinIndex).MainOrgDataBui <> -1 Then

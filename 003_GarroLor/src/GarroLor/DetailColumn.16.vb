@@ -932,7 +932,7 @@ Partial Public Class DetailColumn
                         ' Bars smaller than Teichaku.Top.KEI, and flags ending in 8 or 9, always
                         ' get a bent hook instead of a plate. The settings read here are whatever
                         ' core hatch was last loaded into FileFormat.ColumnCoreHatch.
-                        If CTeityaku(k).Tkei < FileFormat.ColumnCoreHatch.Teichaku.Top.KEI Then
+                        If CTeityaku(k).Tkei < FileFormat.ColumnCoreHatch.Teichaku.Top.Kind3 Then
                             teichakuKind = 0
                         ElseIf ones = 8 OrElse ones = 9 Then
                             teichakuKind = 0
@@ -940,27 +940,27 @@ Partial Public Class DetailColumn
                             Select Case hundreds
                                 Case 100
                                     If ones = 1 Then
-                                        teichakuKind = FileFormat.ColumnCoreHatch.Teichaku.Top.D1
+                                        teichakuKind = FileFormat.ColumnCoreHatch.Teichaku.Top.DownFirst
                                     ElseIf ones = 2 Then
-                                        teichakuKind = FileFormat.ColumnCoreHatch.Teichaku.Top.D2
+                                        teichakuKind = FileFormat.ColumnCoreHatch.Teichaku.Top.DownSecond
                                     End If
                                 Case 400
                                     If ones = 1 Then
-                                        teichakuKind = FileFormat.ColumnCoreHatch.Teichaku.Top.U1
+                                        teichakuKind = FileFormat.ColumnCoreHatch.Teichaku.Top.UpFirst
                                     ElseIf ones = 2 Then
-                                        teichakuKind = FileFormat.ColumnCoreHatch.Teichaku.Top.U2
+                                        teichakuKind = FileFormat.ColumnCoreHatch.Teichaku.Top.UpSecond
                                     End If
                                 Case 200
                                     If ones = 1 Then
-                                        teichakuKind = FileFormat.ColumnCoreHatch.Teichaku.Top.R1
+                                        teichakuKind = FileFormat.ColumnCoreHatch.Teichaku.Top.RightFirst
                                     ElseIf ones = 2 Then
-                                        teichakuKind = FileFormat.ColumnCoreHatch.Teichaku.Top.R2
+                                        teichakuKind = FileFormat.ColumnCoreHatch.Teichaku.Top.RightSecond
                                     End If
                                 Case 800
                                     If ones = 1 Then
-                                        teichakuKind = FileFormat.ColumnCoreHatch.Teichaku.Top.L1
+                                        teichakuKind = FileFormat.ColumnCoreHatch.Teichaku.Top.LeftFirst
                                     ElseIf ones = 2 Then
-                                        teichakuKind = FileFormat.ColumnCoreHatch.Teichaku.Top.L2
+                                        teichakuKind = FileFormat.ColumnCoreHatch.Teichaku.Top.LeftSecond
                                     End If
                                 ' The combined hundreds values are sums of two single sides: 300 =
                                 ' 100 + 200, 900 = 100 + 800, 600 = 400 + 200, 1200 = 400 + 800.
@@ -968,38 +968,38 @@ Partial Public Class DetailColumn
                                 ' taken. Tens 20 selects the first side and tens 10 the second.
                                 Case 300
                                     If ones = 0 Then
-                                        teichakuKind = MinPositive(FileFormat.ColumnCoreHatch.Teichaku.Top.D1, FileFormat.ColumnCoreHatch.Teichaku.Top.R1)
+                                        teichakuKind = MinPositive(FileFormat.ColumnCoreHatch.Teichaku.Top.DownFirst, FileFormat.ColumnCoreHatch.Teichaku.Top.RightFirst)
                                     ElseIf tens = 20 Then
-                                        teichakuKind = FileFormat.ColumnCoreHatch.Teichaku.Top.D1
+                                        teichakuKind = FileFormat.ColumnCoreHatch.Teichaku.Top.DownFirst
                                     ElseIf tens = 10 Then
-                                        teichakuKind = FileFormat.ColumnCoreHatch.Teichaku.Top.R1
+                                        teichakuKind = FileFormat.ColumnCoreHatch.Teichaku.Top.RightFirst
                                     End If
                                 Case 900
                                     If ones = 0 Then
-                                        teichakuKind = MinPositive(FileFormat.ColumnCoreHatch.Teichaku.Top.D1, FileFormat.ColumnCoreHatch.Teichaku.Top.L1)
+                                        teichakuKind = MinPositive(FileFormat.ColumnCoreHatch.Teichaku.Top.DownFirst, FileFormat.ColumnCoreHatch.Teichaku.Top.LeftFirst)
                                     ElseIf tens = 20 Then
-                                        teichakuKind = FileFormat.ColumnCoreHatch.Teichaku.Top.D1
+                                        teichakuKind = FileFormat.ColumnCoreHatch.Teichaku.Top.DownFirst
                                     ElseIf tens = 10 Then
-                                        teichakuKind = FileFormat.ColumnCoreHatch.Teichaku.Top.L1
+                                        teichakuKind = FileFormat.ColumnCoreHatch.Teichaku.Top.LeftFirst
                                     End If
                                 Case 600
                                     If ones = 0 Then
-                                        teichakuKind = MinPositive(FileFormat.ColumnCoreHatch.Teichaku.Top.U1, FileFormat.ColumnCoreHatch.Teichaku.Top.R1)
+                                        teichakuKind = MinPositive(FileFormat.ColumnCoreHatch.Teichaku.Top.UpFirst, FileFormat.ColumnCoreHatch.Teichaku.Top.RightFirst)
                                     ElseIf tens = 20 Then
-                                        teichakuKind = FileFormat.ColumnCoreHatch.Teichaku.Top.U1
+                                        teichakuKind = FileFormat.ColumnCoreHatch.Teichaku.Top.UpFirst
                                     ElseIf tens = 10 Then
-                                        teichakuKind = FileFormat.ColumnCoreHatch.Teichaku.Top.R1
+                                        teichakuKind = FileFormat.ColumnCoreHatch.Teichaku.Top.RightFirst
                                     End If
                                 Case 1200
                                     If ones = 0 Then
-                                        teichakuKind = MinPositive(FileFormat.ColumnCoreHatch.Teichaku.Top.U1, FileFormat.ColumnCoreHatch.Teichaku.Top.L1)
+                                        teichakuKind = MinPositive(FileFormat.ColumnCoreHatch.Teichaku.Top.UpFirst, FileFormat.ColumnCoreHatch.Teichaku.Top.LeftFirst)
                                     ElseIf tens = 20 Then
-                                        teichakuKind = FileFormat.ColumnCoreHatch.Teichaku.Top.U1
+                                        teichakuKind = FileFormat.ColumnCoreHatch.Teichaku.Top.UpFirst
                                     ElseIf tens = 10 Then
-                                        teichakuKind = FileFormat.ColumnCoreHatch.Teichaku.Top.L1
+                                        teichakuKind = FileFormat.ColumnCoreHatch.Teichaku.Top.LeftFirst
                                     End If
                                 Case Else
-                                    teichakuKind = FileFormat.ColumnCoreHatch.Teichaku.Top.EN
+                                    teichakuKind = FileFormat.ColumnCoreHatch.Teichaku.Top.Number
                             End Select
                         End If
                         ' A nonzero teichakuKind produces an anchor plate; zero produces a bent

@@ -238,7 +238,7 @@ Partial Public Class DetailColumn
 
         ' Entries start at 1 and the first GID match wins. A return of 0 means not found.
         For GCounter As Integer = 1 To UBound(GGhai)
-            If EdaNo = GGhai(GCounter).GID Then
+            If EdaNo = GGhai(GCounter).GroupId6 Then
                 EdaYesNo = GCounter
                 Return EdaYesNo
             End If
@@ -255,7 +255,7 @@ Partial Public Class DetailColumn
         Dim SNodeID As Integer
         Dim ENodeID As Integer
 
-        Ho = GGhai(CGCounter).Ho
+        Ho = GGhai(CGCounter).Correction
         SNodeID = GGhai(CGCounter).SNodeID
         ENodeID = GGhai(CGCounter).ENodeID
 

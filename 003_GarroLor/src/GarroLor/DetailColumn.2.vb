@@ -386,7 +386,7 @@ Namespace GarroLor
                 _detailResult.HaiRec = haiRec
                 _detailResult.StartX = stx
                 _detailResult.StartY = sty
-                _detailResult.StartZ = stz
+                _detailResult.STZ = stz
                 _detailResult.EndX = enx
                 _detailResult.EndY = eny
                 _detailResult.EndZ = enz
@@ -1022,7 +1022,7 @@ Jump2:
 
                                                     ' StartZ is the integer node level stz, compared
                                                     ' directly with the solid coordinate zzz.
-                                                    If _detailResult.StartZ <= zzz Then
+                                                    If _detailResult.STZ <= zzz Then
                                                         BKKYOU = True
                                                     End If
                                                     GoTo Jump3
@@ -1445,7 +1445,7 @@ Jump5:
 
                                 _detailResult.HoopStps(kk).HoopStpKind = 0
                                 _detailResult.HoopStps(kk).TekMark = mk
-                                _detailResult.HoopStps(kk).SectionName = store
+                                _detailResult.HoopStps(kk).Kei = store
                                 ' Type2 packs the two counts as "XXYY": XNUM 2 and YNUM 3 give
                                 ' "0203", and so 203.
                                 _detailResult.HoopStps(kk).Type2 = CInt(Format(FileFormat.ColumnCoreSettings.BHOOP.XNUM, "00") & Format(FileFormat.ColumnCoreSettings.BHOOP.YNUM, "00"))
@@ -1603,7 +1603,7 @@ Jump5:
 
                                     _detailResult.HoopStps(ipn3).HoopStpKind = 0
                                     _detailResult.HoopStps(ipn3).TekMark = mk
-                                    _detailResult.HoopStps(ipn3).SectionName = store
+                                    _detailResult.HoopStps(ipn3).Kei = store
                                     _detailResult.HoopStps(ipn3).Type2 = CInt(Format(FileFormat.ColumnCoreSettings.BHOOP.XNUM, "00") & Format(FileFormat.ColumnCoreSettings.BHOOP.YNUM, "00"))
                                     _detailResult.HoopStps(ipn3).SpFlag = CInt(IIf(FileFormat.ColumnCoreSettings.BHOOP.TYPS = "S", 1, 0))
                                     _detailResult.HoopStps(ipn3).Pitch4 = CInt(FileFormat.ColumnCoreSettings.BHOOP.PIT)

@@ -786,7 +786,7 @@ Partial Public Class DetailColumn
                                                     ' first character, so a value like "D25" reads as
                                                     ' 25; an empty or one-character KEI reads as 0.
                                                     Case 1
-                                                        offset = Detail3D.ToLargerBarSize(Val(Mid(FileFormat.GirderGroupSettings.LSTP.KEI, 2)))
+                                                        offset = Detail3D.ToLargerBarSize(Val(Mid(FileFormat.GirderGroupSettings.LeftStiffener.KEI, 2)))
                                                         If FileFormat.GirderGroupSettings.LTEK.u1futo > 0 Then
                                                             offset += Val(Mid(FileFormat.GirderGroupSettings.LTEK.FKEI, 2)) / 2
                                                         ElseIf FileFormat.GirderGroupSettings.LTEK.u1hoso > 0 Then
@@ -812,7 +812,7 @@ Partial Public Class DetailColumn
                                                             offset = offset + Val(Mid(FileFormat.GirderGroupSettings.CTEK.HKEI, 2)) + GetRebarDiameter(CInt(Val(Mid(FileFormat.GirderGroupSettings.CTEK.HKEI, 2)))) + Val(Mid(FileFormat.GirderGroupSettings.CTEK.HKEI, 2)) / 2
                                                         End If
                                                     Case 3
-                                                        offset = Detail3D.ToLargerBarSize(Val(Mid(FileFormat.GirderGroupSettings.RSTP.KEI, 2)))
+                                                        offset = Detail3D.ToLargerBarSize(Val(Mid(FileFormat.GirderGroupSettings.RightStiffener.KEI, 2)))
                                                         If FileFormat.GirderGroupSettings.RTEK.u1futo > 0 Then
                                                             offset += Val(Mid(FileFormat.GirderGroupSettings.RTEK.FKEI, 2)) / 2
                                                         ElseIf FileFormat.GirderGroupSettings.RTEK.u1hoso > 0 Then
@@ -855,7 +855,7 @@ Partial Public Class DetailColumn
                                                 '梁下端筋の位置
                                                 Select Case girderSide
                                                     Case 1
-                                                        offset = Detail3D.ToLargerBarSize(Val(Mid(FileFormat.GirderGroupSettings.LSTP.KEI, 2)))
+                                                        offset = Detail3D.ToLargerBarSize(Val(Mid(FileFormat.GirderGroupSettings.LeftStiffener.KEI, 2)))
                                                         If FileFormat.GirderGroupSettings.LTEK.d1futo > 0 Then
                                                             offset += Val(Mid(FileFormat.GirderGroupSettings.LTEK.FKEI, 2)) / 2
                                                         ElseIf FileFormat.GirderGroupSettings.LTEK.d1hoso > 0 Then
@@ -877,7 +877,7 @@ Partial Public Class DetailColumn
                                                             offset = offset + Val(Mid(FileFormat.GirderGroupSettings.CTEK.HKEI, 2)) + GetRebarDiameter(CInt(Val(Mid(FileFormat.GirderGroupSettings.CTEK.HKEI, 2)))) + Val(Mid(FileFormat.GirderGroupSettings.CTEK.HKEI, 2)) / 2
                                                         End If
                                                     Case 3
-                                                        offset = Detail3D.ToLargerBarSize(Val(Mid(FileFormat.GirderGroupSettings.RSTP.KEI, 2)))
+                                                        offset = Detail3D.ToLargerBarSize(Val(Mid(FileFormat.GirderGroupSettings.RightStiffener.KEI, 2)))
                                                         If FileFormat.GirderGroupSettings.RTEK.d1futo > 0 Then
                                                             offset += Val(Mid(FileFormat.GirderGroupSettings.RTEK.FKEI, 2)) / 2
                                                         ElseIf FileFormat.GirderGroupSettings.RTEK.d1hoso > 0 Then
@@ -1386,7 +1386,7 @@ Partial Public Class DetailColumn
                                         '梁上端筋の位置
                                         Select Case girderSide
                                             Case 1
-                                                offset = Detail3D.ToLargerBarSize(Val(Mid(FileFormat.GirderGroupSettings.LSTP.KEI, 2)))
+                                                offset = Detail3D.ToLargerBarSize(Val(Mid(FileFormat.GirderGroupSettings.LeftStiffener.KEI, 2)))
                                                 If FileFormat.GirderGroupSettings.LTEK.u1futo > 0 Then
                                                     offset += Val(Mid(FileFormat.GirderGroupSettings.LTEK.FKEI, 2)) / 2
                                                 ElseIf FileFormat.GirderGroupSettings.LTEK.u1hoso > 0 Then
@@ -1408,7 +1408,7 @@ Partial Public Class DetailColumn
                                                     offset = offset + Val(Mid(FileFormat.GirderGroupSettings.CTEK.HKEI, 2)) + GetRebarDiameter(CInt(Val(Mid(FileFormat.GirderGroupSettings.CTEK.HKEI, 2)))) + Val(Mid(FileFormat.GirderGroupSettings.CTEK.HKEI, 2)) / 2
                                                 End If
                                             Case 3
-                                                offset = Detail3D.ToLargerBarSize(Val(Mid(FileFormat.GirderGroupSettings.RSTP.KEI, 2)))
+                                                offset = Detail3D.ToLargerBarSize(Val(Mid(FileFormat.GirderGroupSettings.RightStiffener.KEI, 2)))
                                                 If FileFormat.GirderGroupSettings.RTEK.u1futo > 0 Then
                                                     offset += Val(Mid(FileFormat.GirderGroupSettings.RTEK.FKEI, 2)) / 2
                                                 ElseIf FileFormat.GirderGroupSettings.RTEK.u1hoso > 0 Then
@@ -1442,7 +1442,7 @@ Partial Public Class DetailColumn
                                         '梁下端筋の位置
                                         Select Case girderSide
                                             Case 1
-                                                offset = Detail3D.ToLargerBarSize(Val(Mid(FileFormat.GirderGroupSettings.LSTP.KEI, 2)))
+                                                offset = Detail3D.ToLargerBarSize(Val(Mid(FileFormat.GirderGroupSettings.LeftStiffener.KEI, 2)))
                                                 If FileFormat.GirderGroupSettings.LTEK.d1futo > 0 Then
                                                     offset += Val(Mid(FileFormat.GirderGroupSettings.LTEK.FKEI, 2)) / 2
                                                 ElseIf FileFormat.GirderGroupSettings.LTEK.d1hoso > 0 Then
@@ -1464,7 +1464,7 @@ Partial Public Class DetailColumn
                                                     offset = offset + Val(Mid(FileFormat.GirderGroupSettings.CTEK.HKEI, 2)) + GetRebarDiameter(CInt(Val(Mid(FileFormat.GirderGroupSettings.CTEK.HKEI, 2)))) + Val(Mid(FileFormat.GirderGroupSettings.CTEK.HKEI, 2)) / 2
                                                 End If
                                             Case 3
-                                                offset = Detail3D.ToLargerBarSize(Val(Mid(FileFormat.GirderGroupSettings.RSTP.KEI, 2)))
+                                                offset = Detail3D.ToLargerBarSize(Val(Mid(FileFormat.GirderGroupSettings.RightStiffener.KEI, 2)))
                                                 If FileFormat.GirderGroupSettings.RTEK.d1futo > 0 Then
                                                     offset += Val(Mid(FileFormat.GirderGroupSettings.RTEK.FKEI, 2)) / 2
                                                 ElseIf FileFormat.GirderGroupSettings.RTEK.d1hoso > 0 Then

@@ -821,7 +821,7 @@ Namespace GarroLor
                                                     ' first layer adds 12.5 to the stirrup size.
                                                     Select Case bottomSide
                                                         Case 1
-                                                            bottomCover = Detail3D.ToLargerBarSize(Val(Mid(FileFormat.GirderGroupSettings.LSTP.KEI, 2)))
+                                                            bottomCover = Detail3D.ToLargerBarSize(Val(Mid(FileFormat.GirderGroupSettings.LeftStiffener.KEI, 2)))
                                                             If FileFormat.GirderGroupSettings.LTEK.u1futo > 0 Then
                                                                 bottomCover += Val(Mid(FileFormat.GirderGroupSettings.LTEK.FKEI, 2)) / 2
                                                             ElseIf FileFormat.GirderGroupSettings.LTEK.u1hoso > 0 Then
@@ -843,7 +843,7 @@ Namespace GarroLor
                                                                 bottomCover = bottomCover + Val(Mid(FileFormat.GirderGroupSettings.CTEK.HKEI, 2)) + GetRebarDiameter(CInt(Val(Mid(FileFormat.GirderGroupSettings.CTEK.HKEI, 2)))) + Val(Mid(FileFormat.GirderGroupSettings.CTEK.HKEI, 2)) / 2
                                                             End If
                                                         Case 3
-                                                            bottomCover = Detail3D.ToLargerBarSize(Val(Mid(FileFormat.GirderGroupSettings.RSTP.KEI, 2)))
+                                                            bottomCover = Detail3D.ToLargerBarSize(Val(Mid(FileFormat.GirderGroupSettings.RightStiffener.KEI, 2)))
                                                             If FileFormat.GirderGroupSettings.RTEK.u1futo > 0 Then
                                                                 bottomCover += Val(Mid(FileFormat.GirderGroupSettings.RTEK.FKEI, 2)) / 2
                                                             ElseIf FileFormat.GirderGroupSettings.RTEK.u1hoso > 0 Then
@@ -893,7 +893,7 @@ Namespace GarroLor
                                                     ' face below the girder.
                                                     Select Case bottomSide
                                                         Case 1
-                                                            bottomCover = Detail3D.ToLargerBarSize(Val(Mid(FileFormat.GirderGroupSettings.LSTP.KEI, 2)))
+                                                            bottomCover = Detail3D.ToLargerBarSize(Val(Mid(FileFormat.GirderGroupSettings.LeftStiffener.KEI, 2)))
                                                             If FileFormat.GirderGroupSettings.LTEK.d1futo > 0 Then
                                                                 bottomCover += Val(Mid(FileFormat.GirderGroupSettings.LTEK.FKEI, 2)) / 2
                                                             ElseIf FileFormat.GirderGroupSettings.LTEK.d1hoso > 0 Then
@@ -915,7 +915,7 @@ Namespace GarroLor
                                                                 bottomCover = bottomCover + Val(Mid(FileFormat.GirderGroupSettings.CTEK.HKEI, 2)) + GetRebarDiameter(CInt(Val(Mid(FileFormat.GirderGroupSettings.CTEK.HKEI, 2)))) + Val(Mid(FileFormat.GirderGroupSettings.CTEK.HKEI, 2)) / 2
                                                             End If
                                                         Case 3
-                                                            bottomCover = Detail3D.ToLargerBarSize(Val(Mid(FileFormat.GirderGroupSettings.RSTP.KEI, 2)))
+                                                            bottomCover = Detail3D.ToLargerBarSize(Val(Mid(FileFormat.GirderGroupSettings.RightStiffener.KEI, 2)))
                                                             If FileFormat.GirderGroupSettings.RTEK.d1futo > 0 Then
                                                                 bottomCover += Val(Mid(FileFormat.GirderGroupSettings.RTEK.FKEI, 2)) / 2
                                                             ElseIf FileFormat.GirderGroupSettings.RTEK.d1hoso > 0 Then
@@ -1530,7 +1530,7 @@ Namespace GarroLor
                                             ' applied to the head girder's upper bars.
                                             Select Case topSide
                                                 Case 1
-                                                    topCover = Detail3D.ToLargerBarSize(Val(Mid(FileFormat.GirderGroupSettings.LSTP.KEI, 2)))
+                                                    topCover = Detail3D.ToLargerBarSize(Val(Mid(FileFormat.GirderGroupSettings.LeftStiffener.KEI, 2)))
                                                     If FileFormat.GirderGroupSettings.LTEK.u1futo > 0 Then
                                                         topCover += Val(Mid(FileFormat.GirderGroupSettings.LTEK.FKEI, 2)) / 2
                                                     ElseIf FileFormat.GirderGroupSettings.LTEK.u1hoso > 0 Then
@@ -1552,7 +1552,7 @@ Namespace GarroLor
                                                         topCover = topCover + Val(Mid(FileFormat.GirderGroupSettings.CTEK.HKEI, 2)) + GetRebarDiameter(CInt(Val(Mid(FileFormat.GirderGroupSettings.CTEK.HKEI, 2)))) + Val(Mid(FileFormat.GirderGroupSettings.CTEK.HKEI, 2)) / 2
                                                     End If
                                                 Case 3
-                                                    topCover = Detail3D.ToLargerBarSize(Val(Mid(FileFormat.GirderGroupSettings.RSTP.KEI, 2)))
+                                                    topCover = Detail3D.ToLargerBarSize(Val(Mid(FileFormat.GirderGroupSettings.RightStiffener.KEI, 2)))
                                                     If FileFormat.GirderGroupSettings.RTEK.u1futo > 0 Then
                                                         topCover += Val(Mid(FileFormat.GirderGroupSettings.RTEK.FKEI, 2)) / 2
                                                     ElseIf FileFormat.GirderGroupSettings.RTEK.u1hoso > 0 Then
@@ -1587,7 +1587,7 @@ Namespace GarroLor
 
                                             Select Case topSide
                                                 Case 1
-                                                    topCover = Detail3D.ToLargerBarSize(Val(Mid(FileFormat.GirderGroupSettings.LSTP.KEI, 2)))
+                                                    topCover = Detail3D.ToLargerBarSize(Val(Mid(FileFormat.GirderGroupSettings.LeftStiffener.KEI, 2)))
                                                     If FileFormat.GirderGroupSettings.LTEK.d1futo > 0 Then
                                                         topCover += Val(Mid(FileFormat.GirderGroupSettings.LTEK.FKEI, 2)) / 2
                                                     ElseIf FileFormat.GirderGroupSettings.LTEK.d1hoso > 0 Then
@@ -1609,7 +1609,7 @@ Namespace GarroLor
                                                         topCover = topCover + Val(Mid(FileFormat.GirderGroupSettings.CTEK.HKEI, 2)) + GetRebarDiameter(CInt(Val(Mid(FileFormat.GirderGroupSettings.CTEK.HKEI, 2)))) + Val(Mid(FileFormat.GirderGroupSettings.CTEK.HKEI, 2)) / 2
                                                     End If
                                                 Case 3
-                                                    topCover = Detail3D.ToLargerBarSize(Val(Mid(FileFormat.GirderGroupSettings.RSTP.KEI, 2)))
+                                                    topCover = Detail3D.ToLargerBarSize(Val(Mid(FileFormat.GirderGroupSettings.RightStiffener.KEI, 2)))
                                                     If FileFormat.GirderGroupSettings.RTEK.d1futo > 0 Then
                                                         topCover += Val(Mid(FileFormat.GirderGroupSettings.RTEK.FKEI, 2)) / 2
                                                     ElseIf FileFormat.GirderGroupSettings.RTEK.d1hoso > 0 Then

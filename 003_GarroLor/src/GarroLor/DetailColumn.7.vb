@@ -364,7 +364,7 @@ Partial Public Class DetailColumn
             _detailResult.HaiRec = haiRec
             _detailResult.StartX = nodeX1
             _detailResult.StartY = nodeY1
-            _detailResult.StartZ = nodeZ1
+            _detailResult.STZ = nodeZ1
             _detailResult.EndX = nodeX2
             _detailResult.EndY = nodeY2
             _detailResult.EndZ = nodeZ2
@@ -1014,7 +1014,7 @@ Partial Public Class DetailColumn
                        }
                         _detailResult.HoopStps(hoopNo).HoopStpKind = 0
                         _detailResult.HoopStps(hoopNo).TekMark = barMark
-                        _detailResult.HoopStps(hoopNo).SectionName = barSize
+                        _detailResult.HoopStps(hoopNo).Kei = barSize
                         ' Gives the counts as one number. Example: XNUM 2 and YNUM 3 give "0203",
                         ' which becomes 203.
                         _detailResult.HoopStps(hoopNo).Type2 = CInt(Format$(FileFormat.ColumnCoreSettings.BHOOP.XNUM, "00") & Format$(FileFormat.ColumnCoreSettings.BHOOP.YNUM, "00"))
@@ -1110,7 +1110,7 @@ Partial Public Class DetailColumn
                             }
                             _detailResult.HoopStps(hoopNo2).HoopStpKind = 0
                             _detailResult.HoopStps(hoopNo2).TekMark = barMark
-                            _detailResult.HoopStps(hoopNo2).SectionName = barSize
+                            _detailResult.HoopStps(hoopNo2).Kei = barSize
                             _detailResult.HoopStps(hoopNo2).Type2 = CInt(Format$(FileFormat.ColumnCoreSettings.BHOOP.XNUM, "00") & Format$(FileFormat.ColumnCoreSettings.BHOOP.YNUM, "00"))
                             _detailResult.HoopStps(hoopNo2).SpFlag = CInt(IIf(FileFormat.ColumnCoreSettings.BHOOP.TYPS = "S", 1, 0))
                             _detailResult.HoopStps(hoopNo2).Pitch4 = CInt(FileFormat.ColumnCoreSettings.BHOOP.PIT)

@@ -136,7 +136,7 @@ Partial Public Class DetailColumn
             '足場（アンカー）のセット
             Kbn0 = False
             ' KEIJYO 1 selects the round hoop path later on.
-            If _detailStructure.KEIJYO = 1 Then
+            If _detailStructure.SectionShape = 1 Then
                 Kbn0 = True
             End If
             Dim TblAshiba(0) As RebarSegment
@@ -548,7 +548,7 @@ Partial Public Class DetailColumn
                         HoopZ = Hi
                         ' The start height is raised by the footing bottom cover only when the top
                         ' hole grid entry is nonzero.
-                        If _holeGrid(1, _detailIndex) <> 0 Then HoopZ = HoopZ + FileFormat.FrameFormHatch.Kbr.Btm
+                        If _holeGrid(1, _detailIndex) <> 0 Then HoopZ = HoopZ + FileFormat.FrameFormHatch.Cover.Btm
                         ' A hoop is produced only when the span from Hi up to SinSz is positive.
                         If Hi < SinSz Then
                             Cnt = Cnt + 1

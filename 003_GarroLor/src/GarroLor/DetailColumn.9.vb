@@ -1474,7 +1474,7 @@ NextSide:
                         ReDim Preserve detail.Shukins(detail.ShukinN)
                         detail.Shukins(detail.ShukinN) = New FileFormat.Detail3DShukinxStructure
                         detail.Shukins(detail.ShukinN).BzType = bzType
-                        detail.Shukins(detail.ShukinN).SectionName = barSizes(sizeNo).ToString
+                        detail.Shukins(detail.ShukinN).Kei = barSizes(sizeNo).ToString
                         detail.Shukins(detail.ShukinN).MainPointNum = 2
                         ReDim detail.Shukins(detail.ShukinN).MainPoints(2)
                         detail.Shukins(detail.ShukinN).MainPoints(1) = New FileFormat.Detail3DPointxStructure
@@ -1555,7 +1555,7 @@ NextSide:
                         ReDim Preserve detail.Shukins(detail.ShukinN)
                         detail.Shukins(detail.ShukinN) = New FileFormat.Detail3DShukinxStructure
                         detail.Shukins(detail.ShukinN).BzType = bzType
-                        detail.Shukins(detail.ShukinN).SectionName = barSizes(sizeNo).ToString
+                        detail.Shukins(detail.ShukinN).Kei = barSizes(sizeNo).ToString
                         detail.Shukins(detail.ShukinN).MainPointNum = 2
                         ReDim detail.Shukins(detail.ShukinN).MainPoints(2)
                         detail.Shukins(detail.ShukinN).MainPoints(1) = New FileFormat.Detail3DPointxStructure
@@ -1623,7 +1623,7 @@ NextSide:
                         ReDim Preserve detail.Shukins(detail.ShukinN)
                         detail.Shukins(detail.ShukinN) = New FileFormat.Detail3DShukinxStructure
                         detail.Shukins(detail.ShukinN).BzType = bzType
-                        detail.Shukins(detail.ShukinN).SectionName = barSizes(sizeNo).ToString
+                        detail.Shukins(detail.ShukinN).Kei = barSizes(sizeNo).ToString
                         detail.Shukins(detail.ShukinN).MainPointNum = 2
                         ReDim detail.Shukins(detail.ShukinN).MainPoints(2)
                         detail.Shukins(detail.ShukinN).MainPoints(1) = New FileFormat.Detail3DPointxStructure

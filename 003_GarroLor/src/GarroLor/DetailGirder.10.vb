@@ -208,18 +208,18 @@ Partial Public Class DetailGirder
             ' PointNum -1 marks a cylinder whose axis is Points(1) to Points(2). Otherwise the
             ' axis runs from the midpoint of points 3 and 4 to the midpoint of points 7 and 8.
             If polygon.Solids(solidIndex).PointNum = -1 Then
-                solidStartX = polygon.Solids(solidIndex).Points(1).X4
-                solidStartY = polygon.Solids(solidIndex).Points(1).Y4
+                solidStartX = polygon.Solids(solidIndex).Points(1).x
+                solidStartY = polygon.Solids(solidIndex).Points(1).y
                 solidStartZ = 0
-                solidEndX = polygon.Solids(solidIndex).Points(2).X4
-                solidEndY = polygon.Solids(solidIndex).Points(2).Y4
+                solidEndX = polygon.Solids(solidIndex).Points(2).x
+                solidEndY = polygon.Solids(solidIndex).Points(2).y
                 solidEndZ = 0
             Else
-                solidStartX = (polygon.Solids(solidIndex).Points(3).X4 + polygon.Solids(solidIndex).Points(4).X4) / 2
-                solidStartY = (polygon.Solids(solidIndex).Points(3).Y4 + polygon.Solids(solidIndex).Points(4).Y4) / 2
+                solidStartX = (polygon.Solids(solidIndex).Points(3).x + polygon.Solids(solidIndex).Points(4).x) / 2
+                solidStartY = (polygon.Solids(solidIndex).Points(3).y + polygon.Solids(solidIndex).Points(4).y) / 2
                 solidStartZ = 0
-                solidEndX = (polygon.Solids(solidIndex).Points(7).X4 + polygon.Solids(solidIndex).Points(8).X4) / 2
-                solidEndY = (polygon.Solids(solidIndex).Points(7).Y4 + polygon.Solids(solidIndex).Points(8).Y4) / 2
+                solidEndX = (polygon.Solids(solidIndex).Points(7).x + polygon.Solids(solidIndex).Points(8).x) / 2
+                solidEndY = (polygon.Solids(solidIndex).Points(7).y + polygon.Solids(solidIndex).Points(8).y) / 2
                 solidEndZ = 0
             End If
 
@@ -373,16 +373,16 @@ Partial Public Class DetailGirder
                             idxA = 8
                             idxB = 6
                     End Select
-                    e1X = JobData.PolygonArray(polygonIndex).Solids(1).Points(idxA).X4 - JobData.PolygonArray(polygonIndex).Solids(1).Points(baseIdx).X4
-                    e1Y = JobData.PolygonArray(polygonIndex).Solids(1).Points(idxA).Y4 - JobData.PolygonArray(polygonIndex).Solids(1).Points(baseIdx).Y4
-                    e1Z = JobData.PolygonArray(polygonIndex).Solids(1).Points(idxA).Z4 - JobData.PolygonArray(polygonIndex).Solids(1).Points(baseIdx).Z4
-                    e2X = JobData.PolygonArray(polygonIndex).Solids(1).Points(idxB).X4 - JobData.PolygonArray(polygonIndex).Solids(1).Points(baseIdx).X4
-                    e2Y = JobData.PolygonArray(polygonIndex).Solids(1).Points(idxB).Y4 - JobData.PolygonArray(polygonIndex).Solids(1).Points(baseIdx).Y4
-                    e2Z = JobData.PolygonArray(polygonIndex).Solids(1).Points(idxB).Z4 - JobData.PolygonArray(polygonIndex).Solids(1).Points(baseIdx).Z4
+                    e1X = JobData.PolygonArray(polygonIndex).Solids(1).Points(idxA).x - JobData.PolygonArray(polygonIndex).Solids(1).Points(baseIdx).x
+                    e1Y = JobData.PolygonArray(polygonIndex).Solids(1).Points(idxA).y - JobData.PolygonArray(polygonIndex).Solids(1).Points(baseIdx).y
+                    e1Z = JobData.PolygonArray(polygonIndex).Solids(1).Points(idxA).z - JobData.PolygonArray(polygonIndex).Solids(1).Points(baseIdx).z
+                    e2X = JobData.PolygonArray(polygonIndex).Solids(1).Points(idxB).x - JobData.PolygonArray(polygonIndex).Solids(1).Points(baseIdx).x
+                    e2Y = JobData.PolygonArray(polygonIndex).Solids(1).Points(idxB).y - JobData.PolygonArray(polygonIndex).Solids(1).Points(baseIdx).y
+                    e2Z = JobData.PolygonArray(polygonIndex).Solids(1).Points(idxB).z - JobData.PolygonArray(polygonIndex).Solids(1).Points(baseIdx).z
                     normX = e1Y * e2Z - e1Z * e2Y
                     normY = e1Z * e2X - e1X * e2Z
                     normZ = e1X * e2Y - e1Y * e2X
-                    normD = -(normX * JobData.PolygonArray(polygonIndex).Solids(1).Points(baseIdx).X4 + normY * JobData.PolygonArray(polygonIndex).Solids(1).Points(baseIdx).Y4 + normZ * JobData.PolygonArray(polygonIndex).Solids(1).Points(baseIdx).Z4)
+                    normD = -(normX * JobData.PolygonArray(polygonIndex).Solids(1).Points(baseIdx).x + normY * JobData.PolygonArray(polygonIndex).Solids(1).Points(baseIdx).y + normZ * JobData.PolygonArray(polygonIndex).Solids(1).Points(baseIdx).z)
                     normLen = Math.Sqrt(normX * normX + normY * normY + normZ * normZ)
                     ' Three collinear corners give a zero normal. The length is set to 1 to avoid
                     ' dividing by zero; the face is still stored, but the whole result becomes
@@ -430,8 +430,8 @@ Partial Public Class DetailGirder
             If JobData.PolygonArray(polygonIndex).Solids(1).PointNum = -1 Then
                 ' Corners are indexed 1 to 8, so the array needs nine slots.
                 ReDim corners(8)
-                Dim startPoint As New CoordTool.Point3D(JobData.PolygonArray(polygonIndex).Solids(1).Points(1).X4, JobData.PolygonArray(polygonIndex).Solids(1).Points(1).Y4, JobData.PolygonArray(polygonIndex).Solids(1).Points(1).Z4)
-                Dim endPoint As New CoordTool.Point3D(JobData.PolygonArray(polygonIndex).Solids(1).Points(2).X4, JobData.PolygonArray(polygonIndex).Solids(1).Points(2).Y4, JobData.PolygonArray(polygonIndex).Solids(1).Points(2).Z4)
+                Dim startPoint As New CoordTool.Point3D(JobData.PolygonArray(polygonIndex).Solids(1).Points(1).x, JobData.PolygonArray(polygonIndex).Solids(1).Points(1).y, JobData.PolygonArray(polygonIndex).Solids(1).Points(1).z)
+                Dim endPoint As New CoordTool.Point3D(JobData.PolygonArray(polygonIndex).Solids(1).Points(2).x, JobData.PolygonArray(polygonIndex).Solids(1).Points(2).y, JobData.PolygonArray(polygonIndex).Solids(1).Points(2).z)
                 CalcSub.SetCylinderBox(startPoint, endPoint, JobData.PolygonArray(polygonIndex).Solids(1).PointFlag, CoordTool.PointPointDegree360(0, 0, dirX, dirY), corners)
                 result = True
                 For faceIndex = 0 To 5
@@ -576,7 +576,7 @@ Partial Public Class DetailGirder
                 If polygon.HaiFile = JobData.PolygonArray(connectRec).HaiFile Then
                     otherStart = New FileFormat.Polygon3DArrayxStructure.Polygon3DPoint(JobData.PolygonArray(connectRec).SinSx, JobData.PolygonArray(connectRec).SinSy, JobData.PolygonArray(connectRec).SinSz)
                     otherEnd = New FileFormat.Polygon3DArrayxStructure.Polygon3DPoint(JobData.PolygonArray(connectRec).SinEx, JobData.PolygonArray(connectRec).SinEy, JobData.PolygonArray(connectRec).SinEz)
-                    angle = CoordTool.LineLineDegree(lineStart.X4, lineStart.Y4, lineEnd.X4, lineEnd.Y4, otherStart.X4, otherStart.Y4, otherEnd.X4, otherEnd.Y4)
+                    angle = CoordTool.LineLineDegree(lineStart.x, lineStart.y, lineEnd.x, lineEnd.y, otherStart.x, otherStart.y, otherEnd.x, otherEnd.y)
                     If polygon.Connect(connectIndex).BUI = 1 Then
                         If -180 <= angle And angle <= -135 Then startSide = 1
                         If -45 <= angle And angle <= 0 Then startSide = 1
@@ -870,16 +870,16 @@ Partial Public Class DetailGirder
                             ' with the crossing plane. Corners 1–4 are then moved onto that plane,
                             ' which lengthens or shortens the solid at its start.
                             For pointIndex = 1 To 4
-                                lineStartX = polygon.Solids(solidCount).Points(pointIndex).X4
-                                lineStartY = polygon.Solids(solidCount).Points(pointIndex).Y4
-                                lineStartZ = polygon.Solids(solidCount).Points(pointIndex).Z4
-                                lineEndX = polygon.Solids(solidCount).Points(pointIndex + 4).X4
-                                lineEndY = polygon.Solids(solidCount).Points(pointIndex + 4).Y4
-                                lineEndZ = polygon.Solids(solidCount).Points(pointIndex + 4).Z4
+                                lineStartX = polygon.Solids(solidCount).Points(pointIndex).x
+                                lineStartY = polygon.Solids(solidCount).Points(pointIndex).y
+                                lineStartZ = polygon.Solids(solidCount).Points(pointIndex).z
+                                lineEndX = polygon.Solids(solidCount).Points(pointIndex + 4).x
+                                lineEndY = polygon.Solids(solidCount).Points(pointIndex + 4).y
+                                lineEndZ = polygon.Solids(solidCount).Points(pointIndex + 4).z
                                 CoordTool.CalcCrossLinePlane(lineStartX, lineStartY, lineStartZ, lineEndX, lineEndY, lineEndZ, planeA, planeB, planeC, planeD, crossX, crossY, crossZ)
-                                polygon.Solids(solidCount).Points(pointIndex).X4 = crossX
-                                polygon.Solids(solidCount).Points(pointIndex).Y4 = crossY
-                                polygon.Solids(solidCount).Points(pointIndex).Z4 = crossZ
+                                polygon.Solids(solidCount).Points(pointIndex).x = crossX
+                                polygon.Solids(solidCount).Points(pointIndex).y = crossY
+                                polygon.Solids(solidCount).Points(pointIndex).z = crossZ
                             Next
                         End If
                     End If
@@ -897,16 +897,16 @@ Partial Public Class DetailGirder
                             ' Mirror of the start cut: corners 5–8 move along their edges toward
                             ' corners 1–4 until they meet the plane.
                             For pointIndex = 5 To 8
-                                lineStartX = polygon.Solids(solidCount).Points(pointIndex).X4
-                                lineStartY = polygon.Solids(solidCount).Points(pointIndex).Y4
-                                lineStartZ = polygon.Solids(solidCount).Points(pointIndex).Z4
-                                lineEndX = polygon.Solids(solidCount).Points(pointIndex - 4).X4
-                                lineEndY = polygon.Solids(solidCount).Points(pointIndex - 4).Y4
-                                lineEndZ = polygon.Solids(solidCount).Points(pointIndex - 4).Z4
+                                lineStartX = polygon.Solids(solidCount).Points(pointIndex).x
+                                lineStartY = polygon.Solids(solidCount).Points(pointIndex).y
+                                lineStartZ = polygon.Solids(solidCount).Points(pointIndex).z
+                                lineEndX = polygon.Solids(solidCount).Points(pointIndex - 4).x
+                                lineEndY = polygon.Solids(solidCount).Points(pointIndex - 4).y
+                                lineEndZ = polygon.Solids(solidCount).Points(pointIndex - 4).z
                                 CoordTool.CalcCrossLinePlane(lineStartX, lineStartY, lineStartZ, lineEndX, lineEndY, lineEndZ, planeA, planeB, planeC, planeD, crossX, crossY, crossZ)
-                                polygon.Solids(solidCount).Points(pointIndex).X4 = crossX
-                                polygon.Solids(solidCount).Points(pointIndex).Y4 = crossY
-                                polygon.Solids(solidCount).Points(pointIndex).Z4 = crossZ
+                                polygon.Solids(solidCount).Points(pointIndex).x = crossX
+                                polygon.Solids(solidCount).Points(pointIndex).y = crossY
+                                polygon.Solids(solidCount).Points(pointIndex).z = crossZ
                             Next
                         End If
                     End If

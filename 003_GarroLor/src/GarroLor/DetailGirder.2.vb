@@ -148,17 +148,17 @@ Partial Public Class DetailGirder
 
 
 				If Err = True Then
-					TMP_HO = GirderGroupHatch.Ho
+					TMP_HO = GirderGroupHatch.Correction
 
 					' The lower of the two end levels becomes the girder level. It is the level
 					' key in every abort test.
 					TMP_Z = System.Math.Min(STZ, ENZ)
-					GirderGroupHatch.STX = STX
-					GirderGroupHatch.STY = STY
+					GirderGroupHatch.StartX = STX
+					GirderGroupHatch.StartY = STY
 					GirderGroupHatch.Z = TMP_Z
 
-					GirderGroupHatch.ENX = ENX
-					GirderGroupHatch.ENY = ENY
+					GirderGroupHatch.EndX = ENX
+					GirderGroupHatch.EndY = ENY
 					YB_STX = STX
 					YB_STY = STY
 
@@ -511,11 +511,11 @@ Partial Public Class DetailGirder
 
 			' Stirrup defaults apply only when a pitch is set: a size whose number is 0 becomes
 			' D13, and NUM 0 becomes 2.
-			If GirderGroupSettings.LSTP.PIT > 0 Then
+			If GirderGroupSettings.LeftStiffener.PIT > 0 Then
 				TekMrk = ""
-				SubB = Detail3D.SplitNumericSuffix(RemoveSpaces(GirderGroupSettings.LSTP.KEI), TekMrk)
-				If Val(TekMrk) = 0 Then GirderGroupSettings.LSTP.KEI = "D13"
-				If GirderGroupSettings.LSTP.NUM = 0 Then GirderGroupSettings.LSTP.NUM = 2
+				SubB = Detail3D.SplitNumericSuffix(RemoveSpaces(GirderGroupSettings.LeftStiffener.KEI), TekMrk)
+				If Val(TekMrk) = 0 Then GirderGroupSettings.LeftStiffener.KEI = "D13"
+				If GirderGroupSettings.LeftStiffener.NUM = 0 Then GirderGroupSettings.LeftStiffener.NUM = 2
 			End If
 			If GirderGroupSettings.CSTP.PIT > 0 Then
 				TekMrk = ""
@@ -523,11 +523,11 @@ Partial Public Class DetailGirder
 				If Val(TekMrk) = 0 Then GirderGroupSettings.CSTP.KEI = "D13"
 				If GirderGroupSettings.CSTP.NUM = 0 Then GirderGroupSettings.CSTP.NUM = 2
 			End If
-			If GirderGroupSettings.RSTP.PIT > 0 Then
+			If GirderGroupSettings.RightStiffener.PIT > 0 Then
 				TekMrk = ""
-				SubB = Detail3D.SplitNumericSuffix(RemoveSpaces(GirderGroupSettings.RSTP.KEI), TekMrk)
-				If Val(TekMrk) = 0 Then GirderGroupSettings.RSTP.KEI = "D13"
-				If GirderGroupSettings.RSTP.NUM = 0 Then GirderGroupSettings.RSTP.NUM = 2
+				SubB = Detail3D.SplitNumericSuffix(RemoveSpaces(GirderGroupSettings.RightStiffener.KEI), TekMrk)
+				If Val(TekMrk) = 0 Then GirderGroupSettings.RightStiffener.KEI = "D13"
+				If GirderGroupSettings.RightStiffener.NUM = 0 Then GirderGroupSettings.RightStiffener.NUM = 2
 			End If
 
 			If GirderGroupSettings.HARD > 0 And Val(Mid(GirderGroupSettings.HARK, 2)) = 0 Then GirderGroupSettings.HARK = "D13"
@@ -588,7 +588,7 @@ Partial Public Class DetailGirder
 			DetailTemplate.HaiRec = k
 			DetailTemplate.StartX = STX
 			DetailTemplate.StartY = STY
-			DetailTemplate.StartZ = STZ
+			DetailTemplate.STZ = STZ
 			DetailTemplate.EndX = ENX
 			DetailTemplate.EndY = ENY
 			DetailTemplate.EndZ = ENZ
@@ -614,7 +614,7 @@ Partial Public Class DetailGirder
 			' Field order: Fugo, TypeRC, width, depth and length; main and sub sizes; then the u1,
 			' u2, d1 and d2 count pairs; the stirrup size; NUM and TYPS joined without a comma
 			' (for example, "2S"); the pitch; HARD and HARK; then the u3 and d3 pairs.
-			DetailTemplate.StationName1 = RemoveSpaces(GirderGroupSettings.Fugo) & "," & GirderGroupSettings.TypeRC & "," & Format(GirderGroupSettings.LBB, "") & "," & Format(GirderGroupSettings.LDD, "") & "," & Format(GirderGroupSettings.LLLRC, "")
+			DetailTemplate.StationName1 = RemoveSpaces(GirderGroupSettings.Fugo) & "," & GirderGroupSettings.TypeRC & "," & Format(GirderGroupSettings.LeftBottomWidth, "") & "," & Format(GirderGroupSettings.LeftDeckDepth, "") & "," & Format(GirderGroupSettings.LeftLengthRc, "")
 
 			With DetailTemplate
 				.StationName1 = .StationName1 & "," & RemoveSpaces(GirderGroupSettings.LTEK.FKEI) & "," & RemoveSpaces(GirderGroupSettings.LTEK.HKEI)
@@ -622,7 +622,7 @@ Partial Public Class DetailGirder
 				.StationName1 = .StationName1 & "," & Format(GirderGroupSettings.LTEK.u2futo, "") & "," & Format(GirderGroupSettings.LTEK.u2hoso, "")
 				.StationName1 = .StationName1 & "," & Format(GirderGroupSettings.LTEK.d1futo, "") & "," & Format(GirderGroupSettings.LTEK.d1hoso, "")
 				.StationName1 = .StationName1 & "," & Format(GirderGroupSettings.LTEK.d2futo, "") & "," & Format(GirderGroupSettings.LTEK.d2hoso, "")
-				.StationName1 = .StationName1 & "," & RemoveSpaces(GirderGroupSettings.LSTP.KEI) & "," & Format(GirderGroupSettings.LSTP.NUM, "") & RemoveSpaces(GirderGroupSettings.LSTP.TYPS) & "," & Format(GirderGroupSettings.LSTP.PIT, "")
+				.StationName1 = .StationName1 & "," & RemoveSpaces(GirderGroupSettings.LeftStiffener.KEI) & "," & Format(GirderGroupSettings.LeftStiffener.NUM, "") & RemoveSpaces(GirderGroupSettings.LeftStiffener.TYPS) & "," & Format(GirderGroupSettings.LeftStiffener.PIT, "")
 				.StationName1 = .StationName1 & "," & Format(GirderGroupSettings.HARD, "") & "," & RemoveSpaces(GirderGroupSettings.HARK)
 				.StationName1 = .StationName1 & "," & Format(GirderGroupSettings.LTEK.u3futo, "") & "," & Format(GirderGroupSettings.LTEK.u3hoso, "")
 				.StationName1 = .StationName1 & "," & Format(GirderGroupSettings.LTEK.d3futo, "") & "," & Format(GirderGroupSettings.LTEK.d3hoso, "")
@@ -632,7 +632,7 @@ Partial Public Class DetailGirder
 			DetailTemplate.StationName2 = ""
 
 			' The C section has no length, so its length field is always "0".
-			DetailTemplate.StationName2 = RemoveSpaces(GirderGroupSettings.Fugo) & "," & GirderGroupSettings.TypeRC & "," & Format(GirderGroupSettings.CBB, "") & "," & Format(GirderGroupSettings.CDD, "") & ",0"
+			DetailTemplate.StationName2 = RemoveSpaces(GirderGroupSettings.Fugo) & "," & GirderGroupSettings.TypeRC & "," & Format(GirderGroupSettings.CenterBottomWidth, "") & "," & Format(GirderGroupSettings.CenterDeckDepth, "") & ",0"
 
 			With DetailTemplate
 				.StationName2 = .StationName2 & "," & RemoveSpaces(GirderGroupSettings.CTEK.FKEI) & "," & RemoveSpaces(GirderGroupSettings.CTEK.HKEI)
@@ -648,7 +648,7 @@ Partial Public Class DetailGirder
 
 			DetailTemplate.StationName3 = ""
 
-			DetailTemplate.StationName3 = RemoveSpaces(GirderGroupSettings.Fugo) & "," & GirderGroupSettings.TypeRC & "," & Format(GirderGroupSettings.RBB, "") & "," & Format(GirderGroupSettings.RDD, "") & "," & Format(GirderGroupSettings.RLLRC, "")
+			DetailTemplate.StationName3 = RemoveSpaces(GirderGroupSettings.Fugo) & "," & GirderGroupSettings.TypeRC & "," & Format(GirderGroupSettings.RightBottomWidth, "") & "," & Format(GirderGroupSettings.RightDeckDepth, "") & "," & Format(GirderGroupSettings.RightLengthRc, "")
 
 			With DetailTemplate
 				.StationName3 = .StationName3 & "," & RemoveSpaces(GirderGroupSettings.RTEK.FKEI) & "," & RemoveSpaces(GirderGroupSettings.RTEK.HKEI)
@@ -656,7 +656,7 @@ Partial Public Class DetailGirder
 				.StationName3 = .StationName3 & "," & Format(GirderGroupSettings.RTEK.u2futo, "") & "," & Format(GirderGroupSettings.RTEK.u2hoso, "")
 				.StationName3 = .StationName3 & "," & Format(GirderGroupSettings.RTEK.d1futo, "") & "," & Format(GirderGroupSettings.RTEK.d1hoso, "")
 				.StationName3 = .StationName3 & "," & Format(GirderGroupSettings.RTEK.d2futo, "") & "," & Format(GirderGroupSettings.RTEK.d2hoso, "")
-				.StationName3 = .StationName3 & "," & RemoveSpaces(GirderGroupSettings.RSTP.KEI) & "," & Format(GirderGroupSettings.RSTP.NUM, "") & RemoveSpaces(GirderGroupSettings.RSTP.TYPS) & "," & Format(GirderGroupSettings.RSTP.PIT, "")
+				.StationName3 = .StationName3 & "," & RemoveSpaces(GirderGroupSettings.RightStiffener.KEI) & "," & Format(GirderGroupSettings.RightStiffener.NUM, "") & RemoveSpaces(GirderGroupSettings.RightStiffener.TYPS) & "," & Format(GirderGroupSettings.RightStiffener.PIT, "")
 				.StationName3 = .StationName3 & "," & Format(GirderGroupSettings.HARD, "") & "," & RemoveSpaces(GirderGroupSettings.HARK)
 				.StationName3 = .StationName3 & "," & Format(GirderGroupSettings.RTEK.u3futo, "") & "," & Format(GirderGroupSettings.RTEK.u3hoso, "")
 				.StationName3 = .StationName3 & "," & Format(GirderGroupSettings.RTEK.d3futo, "") & "," & Format(GirderGroupSettings.RTEK.d3hoso, "")
@@ -670,16 +670,16 @@ Partial Public Class DetailGirder
 			ReDim DetailTemplate.Danm(3)
 
 			DetailTemplate.Danm(1) = New Detail3DArrayxStructure.Detail3DArrayxDanm
-			DetailTemplate.Danm(1).Width3 = GirderGroupSettings.LBB
-			DetailTemplate.Danm(1).Depth = GirderGroupSettings.LDD
+			DetailTemplate.Danm(1).Width3 = GirderGroupSettings.LeftBottomWidth
+			DetailTemplate.Danm(1).Depth = GirderGroupSettings.LeftDeckDepth
 
 			DetailTemplate.Danm(2) = New Detail3DArrayxStructure.Detail3DArrayxDanm
-			DetailTemplate.Danm(2).Width3 = GirderGroupSettings.CBB
-			DetailTemplate.Danm(2).Depth = GirderGroupSettings.CDD
+			DetailTemplate.Danm(2).Width3 = GirderGroupSettings.CenterBottomWidth
+			DetailTemplate.Danm(2).Depth = GirderGroupSettings.CenterDeckDepth
 
 			DetailTemplate.Danm(3) = New Detail3DArrayxStructure.Detail3DArrayxDanm
-			DetailTemplate.Danm(3).Width3 = GirderGroupSettings.RBB
-			DetailTemplate.Danm(3).Depth = GirderGroupSettings.RDD
+			DetailTemplate.Danm(3).Width3 = GirderGroupSettings.RightBottomWidth
+			DetailTemplate.Danm(3).Depth = GirderGroupSettings.RightDeckDepth
 
 
 			DetailTemplate.Margin.Top = GirderGroupHatch.Kbr.U
@@ -804,10 +804,10 @@ Partial Public Class DetailGirder
 							CurTekKou(11) = GirderGroupSettings.RTEK.d3futo
 							CurTekKou(12) = GirderGroupSettings.RTEK.d3hoso
 
-							CurHoshuu = GirderGroupSettings.RSTP.KEI
-							CurHoTypNum = GirderGroupSettings.RSTP.NUM
-							CurHoTyp = RemoveSpaces(GirderGroupSettings.RSTP.TYPS)
-							CurHoCPit = GirderGroupSettings.RSTP.PIT
+							CurHoshuu = GirderGroupSettings.RightStiffener.KEI
+							CurHoTypNum = GirderGroupSettings.RightStiffener.NUM
+							CurHoTyp = RemoveSpaces(GirderGroupSettings.RightStiffener.TYPS)
+							CurHoCPit = GirderGroupSettings.RightStiffener.PIT
 
 						Else
 
@@ -827,10 +827,10 @@ Partial Public Class DetailGirder
 							CurTekKou(11) = GirderGroupSettings.LTEK.d3futo
 							CurTekKou(12) = GirderGroupSettings.LTEK.d3hoso
 
-							CurHoshuu = GirderGroupSettings.LSTP.KEI
-							CurHoTypNum = GirderGroupSettings.LSTP.NUM
-							CurHoTyp = RemoveSpaces(GirderGroupSettings.LSTP.TYPS)
-							CurHoCPit = GirderGroupSettings.LSTP.PIT
+							CurHoshuu = GirderGroupSettings.LeftStiffener.KEI
+							CurHoTypNum = GirderGroupSettings.LeftStiffener.NUM
+							CurHoTyp = RemoveSpaces(GirderGroupSettings.LeftStiffener.TYPS)
+							CurHoCPit = GirderGroupSettings.LeftStiffener.PIT
 						End If
 
 						Dim MaxTekKou(12) As Integer
@@ -1249,7 +1249,7 @@ Partial Public Class DetailGirder
 								DetailTemplate.HoopStps(NoOfHoopStp).BzType = 2
 								DetailTemplate.HoopStps(NoOfHoopStp).HoopStpKind = 0
 								DetailTemplate.HoopStps(NoOfHoopStp).TekMark = SubB
-								DetailTemplate.HoopStps(NoOfHoopStp).SectionName = TekMrk
+								DetailTemplate.HoopStps(NoOfHoopStp).Kei = TekMrk
 
 								DetailTemplate.HoopStps(NoOfHoopStp).Type2 = CurHoTypNum
 

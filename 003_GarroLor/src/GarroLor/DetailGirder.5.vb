@@ -768,7 +768,7 @@ Partial Public Class DetailGirder
                         DetailTemplate.ShukinN = DetailTemplate.ShukinN + 1
                         ReDim Preserve DetailTemplate.Shukins(DetailTemplate.ShukinN)
                         DetailTemplate.Shukins(DetailTemplate.ShukinN) = New FileFormat.Detail3DShukinxStructure With {.BzType = memberType}
-                        DetailTemplate.Shukins(DetailTemplate.ShukinN).SectionName = sizes(sizeNo).ToString()
+                        DetailTemplate.Shukins(DetailTemplate.ShukinN).Kei = sizes(sizeNo).ToString()
                         DetailTemplate.Shukins(DetailTemplate.ShukinN).MainPointFlag = pointFlag
                         DetailTemplate.Shukins(DetailTemplate.ShukinN).MainPointNot = sectionFlag
                         ' There are eight points: 1 start, 2 end, 3 the bar code (not a point), 4
@@ -822,7 +822,7 @@ Partial Public Class DetailGirder
                         DetailTemplate.ShukinN = DetailTemplate.ShukinN + 1
                         ReDim Preserve DetailTemplate.Shukins(DetailTemplate.ShukinN)
                         DetailTemplate.Shukins(DetailTemplate.ShukinN) = New FileFormat.Detail3DShukinxStructure With {.BzType = memberType}
-                        DetailTemplate.Shukins(DetailTemplate.ShukinN).SectionName = sizes(sizeNo).ToString()
+                        DetailTemplate.Shukins(DetailTemplate.ShukinN).Kei = sizes(sizeNo).ToString()
                         DetailTemplate.Shukins(DetailTemplate.ShukinN).MainPointFlag = pointFlag
                         DetailTemplate.Shukins(DetailTemplate.ShukinN).MainPointNot = sectionFlag
                         DetailTemplate.Shukins(DetailTemplate.ShukinN).MainPointNum = 8
@@ -879,7 +879,7 @@ Partial Public Class DetailGirder
                         DetailTemplate.ShukinN = DetailTemplate.ShukinN + 1
                         ReDim Preserve DetailTemplate.Shukins(DetailTemplate.ShukinN)
                         DetailTemplate.Shukins(DetailTemplate.ShukinN) = New FileFormat.Detail3DShukinxStructure With {.BzType = memberType}
-                        DetailTemplate.Shukins(DetailTemplate.ShukinN).SectionName = sizes(sizeNo).ToString()
+                        DetailTemplate.Shukins(DetailTemplate.ShukinN).Kei = sizes(sizeNo).ToString()
                         DetailTemplate.Shukins(DetailTemplate.ShukinN).MainPointFlag = pointFlag
                         DetailTemplate.Shukins(DetailTemplate.ShukinN).MainPointNot = sectionFlag
                         DetailTemplate.Shukins(DetailTemplate.ShukinN).MainPointNum = 3

@@ -627,19 +627,19 @@ Namespace GarroLor
             Select Case JobData.PolygonArray(polyNo).HaiFile
                 Case "FGGSTA"
                     If UBound(JobData.FGGSTA) >= JobData.PolygonArray(polyNo).StaRec Then
-                        limit = JobData.FGGSTA(JobData.PolygonArray(polyNo).StaRec).CBB
+                        limit = JobData.FGGSTA(JobData.PolygonArray(polyNo).StaRec).CenterBottomWidth
                     End If
                 Case "CFGSTA"
                     If UBound(JobData.CFGSTA) >= JobData.PolygonArray(polyNo).StaRec Then
-                        limit = JobData.CFGSTA(JobData.PolygonArray(polyNo).StaRec).CBB
+                        limit = JobData.CFGSTA(JobData.PolygonArray(polyNo).StaRec).CenterBottomWidth
                     End If
                 Case "GGGSTA"
                     If UBound(JobData.GGGSTA) >= JobData.PolygonArray(polyNo).StaRec Then
-                        limit = JobData.GGGSTA(JobData.PolygonArray(polyNo).StaRec).CBB
+                        limit = JobData.GGGSTA(JobData.PolygonArray(polyNo).StaRec).CenterBottomWidth
                     End If
                 Case "CGGSTA"
                     If UBound(JobData.CGGSTA) >= JobData.PolygonArray(polyNo).StaRec Then
-                        limit = JobData.CGGSTA(JobData.PolygonArray(polyNo).StaRec).CBB
+                        limit = JobData.CGGSTA(JobData.PolygonArray(polyNo).StaRec).CenterBottomWidth
                     End If
             End Select
             limit = limit * 2

@@ -296,14 +296,14 @@ Partial Public Class FileFormat
                 ''' Basic.
                 ''' </summary>
                 Public Default_ As New EstmSetxRebarxTugite1xStructure
-                Public LapLevelGgg As New EstmSetxRebarxTugite1xStructure
-                Public LapLevelFgg As New EstmSetxRebarxTugite1xStructure
+                Public GGG As New EstmSetxRebarxTugite1xStructure
+                Public FGG As New EstmSetxRebarxTugite1xStructure
                 ''' <summary>
                 ''' Bbb and Fbb use the shorter Tugite2 shape, which has no OneNum, LengLength or
                 ''' LengNum. Code that expects those fields on these two members will not compile.
                 ''' </summary>
-                Public LapLevelBbb As New EstmSetxRebarxTugite2xStructure
-                Public LapLevelFbb As New EstmSetxRebarxTugite2xStructure
+                Public BBB As New EstmSetxRebarxTugite2xStructure
+                Public FBB As New EstmSetxRebarxTugite2xStructure
 
                 <System.Serializable()>
                 Public Class EstmSetxRebarxTugite1xStructure
@@ -524,7 +524,7 @@ Partial Public Class FileFormat
             ''' step.
             ''' </summary>
             Public DupFFFNum As Integer = 0 'Layer2
-            Public OverlapItems(0) As EstmConcDupFxStructure 'Layer2
+            Public DupFFF(0) As EstmConcDupFxStructure 'Layer2
             Public DeltFGG As Double = 0R
             ''' <summary>
             ''' Filling index 0 here means OverlapItems(0) is not Nothing on a newly constructed
@@ -532,7 +532,7 @@ Partial Public Class FileFormat
             ''' element was stored.
             ''' </summary>
             Public Sub New()
-                OverlapItems(0) = New EstmConcDupFxStructure
+                DupFFF(0) = New EstmConcDupFxStructure
             End Sub
         End Class
 

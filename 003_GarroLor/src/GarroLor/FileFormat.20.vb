@@ -196,30 +196,30 @@ Partial Public Class FileFormat
         End Class
         <System.Serializable()>
         Public Class SiguxStructure
-            Public Start As Integer
+            Public S As Integer
             ''' <summary>
             ''' Brackets are required because End is a reserved word in Visual Basic.
             ''' </summary>
-            Public [End] As Integer
+            Public E As Integer
 
             Public Sub New()
-                Start = 0
-                [End] = 0
+                S = 0
+                [E] = 0
             End Sub
         End Class
         <System.Serializable()>
         Public Class TugiteBozaixStructure
             Public Hoko As Integer    '型
             Public Sunpo As String      '寸法
-            Public Height3 As Double
-            Public Height4 As Double
+            Public h3 As Double
+            Public h4 As Double
             Public Mate As String     '材料
 
             Public Sub New()
                 Hoko = 0
                 Sunpo = ""
-                Height3 = 0
-                Height4 = 0
+                h3 = 0
+                h4 = 0
                 Mate = ""
             End Sub
         End Class
@@ -246,7 +246,7 @@ Partial Public Class FileFormat
             <System.Serializable()>
             Public Class ItemxStructure
                 Public Sunpo As String      '寸法
-                Public Thickness As Double          '板厚
+                Public t As Double          '板厚
                 Public Mate As String     '材料
                 Public WeiPlate As Double   '単重
                 Public NN As Integer        '本数
@@ -254,7 +254,7 @@ Partial Public Class FileFormat
 
                 Public Sub New()
                     Sunpo = ""
-                    Thickness = 0
+                    t = 0
                     Mate = ""
                     WeiPlate = 0
                     NN = 0

@@ -13,9 +13,9 @@ Partial Public Class FileFormat
             <Serializable()> _
             Public Class BLDSTDxKABURIxLIST
                 Public Hoop As Double = 40
-                Public StirrupUpper As Double = 50
-                Public StirrupLower As Double = 50
-                Public StirrupSide As Double = 50
+                Public StpU As Double = 50
+                Public StpD As Double = 50
+                Public StpLR As Double = 50
             End Class
             ''' <summary>
             ''' Column cover lives in ListZu. Its Hoop is a separate field from this class's Hoop,
@@ -26,25 +26,25 @@ Partial Public Class FileFormat
             '梁かぶり
             <Serializable()> _
             Public Class CoverDistance
-                Public Upper As Double = 40
-                Public Lower As Double = 40
-                Public Left2 As Double = 40
-                Public Right2 As Double = 40
+                Public U As Double = 40
+                Public D As Double = 40
+                Public L As Double = 40
+                Public R As Double = 40
             End Class
-            Public CompressionCover As Double = 70
+            Public FCom As Double = 70
             Public FTop As Double = 70
-            Public BottomCover As Double = 70
+            Public FBtm As Double = 70
             Public Hoop As Double = 40
 
             ''' <summary>
             ''' Each of the four cover sets is its own CoverDistance instance, so editing
             ''' GirderStirrupX leaves GirderStirrupY and the flange sets unchanged.
             ''' </summary>
-            Public GirderStirrupX As New CoverDistance
-            Public GirderStirrupY As New CoverDistance
+            Public GStpX As New CoverDistance
+            Public GStpY As New CoverDistance
 
-            Public FlangeStirrupX As New CoverDistance
-            Public FlangeStirrupY As New CoverDistance
+            Public FGStpX As New CoverDistance
+            Public FGStpY As New CoverDistance
 
 
         End Class
@@ -54,31 +54,31 @@ Partial Public Class FileFormat
         <Serializable()> _
         Public Class BLDSTDxFUKASIxHOKYO
             '補強筋
-            Public Width1 As Double = 70          '補強筋　端部位置
-            Public Width2 As Double = 200         '補強筋　中段　端部位置
+            Public Atu1 As Double = 70          '補強筋　端部位置
+            Public Atu2 As Double = 200         '補強筋　中段　端部位置
 
             ''' <summary>
             ''' Every diameter and pitch here defaults to 0. Diameters are Integer, so a fractional
             ''' size cannot be stored.
             ''' </summary>
-            Public Diameter1 As Integer = 0          'ホゾ下　中段筋径
+            Public Kei1 As Integer = 0          'ホゾ下　中段筋径
             Public Pitch1 As Double = 0            '〃　　　ピッチ
-            Public Diameter2 As Integer = 0          'ホゾ上　上中段筋径
+            Public Kei2 As Integer = 0          'ホゾ上　上中段筋径
             Public Pitch2 As Double = 0            '〃　　　ピッチ
 
-            Public Diameter3 As Integer = 0          'その他箇所（FG,FB,FBのB大梁）
+            Public Kei3 As Integer = 0          'その他箇所（FG,FB,FBのB大梁）
             Public Pitch3 As Double = 0            '〃　　　ピッチ
             '段差箇所の場合の非充填率の補正
             Public TeiType As Integer = 1       '0:計算に拾わない
             '                                       1:スラブ厚さから自動計算
             '                                       2:寸法指定
 
-            Public EndDistance As Double = 20          '計算用段差寸法D
+            Public TeiD As Double = 20          '計算用段差寸法D
             ''' <summary>
             ''' The default pair here is D 20 and H 320. BLDSTDxFUKASIxSUB defaults to 15 and 200,
             ''' so the two classes do not share step defaults.
             ''' </summary>
-            Public EndLengthMm As Double = 320        '　　　　　　 〃　　　　H　
+            Public TeiMM As Double = 320        '　　　　　　 〃　　　　H　
         End Class
 
         '----------------------------------------------------
@@ -89,7 +89,7 @@ Partial Public Class FileFormat
             ''' listed in the comments.
             ''' </summary>
             Public KeiFlag As Integer = 0       '0:梁せいにより算定　1:指定径
-            Public Diameter5 As Integer = 0           'TypeがCの時
+            Public Kei As Integer = 0           'TypeがCの時
             Public PitchFlag As Integer = 0     '0:梁せいにより算定　1:指定ピッチ
             Public Pitch As Double = 0             '                   〃
 
@@ -98,8 +98,8 @@ Partial Public Class FileFormat
             '                                       1:スラブ厚さから自動計算
             '                                       2:寸法指定
 
-            Public EndDistance As Double = 15          '計算用段差寸法D
-            Public EndLengthMm As Double = 200        '　　　　　　 〃　　　　H　
+            Public TeiD As Double = 15          '計算用段差寸法D
+            Public TeiMM As Double = 200        '　　　　　　 〃　　　　H　
             ''' <summary>
             ''' There is no initializer, so Kaburi is 0.0 until filled. Per its comment it is for
             ''' display.
@@ -112,7 +112,7 @@ Partial Public Class FileFormat
         <Serializable()> _
         Public Class BLDSTDxFUKASIxHARA
             Public KeiFlag As Integer = 0       '0:梁せいにより算定　1:指定径
-            Public Diameter4 As Integer = 0           'TypeがCの時
+            Public Kei As Integer = 0           'TypeがCの時
         End Class
 
         '----------------------------------------------------
@@ -134,15 +134,15 @@ Partial Public Class FileFormat
             ''' girder.
             ''' </summary>
             Public Hokyo As New BLDSTDxFUKASIxHOKYO '補強筋
-            Public Stirrup As New BLDSTDxFUKASIxSUB     'あばら筋
+            Public Stp As New BLDSTDxFUKASIxSUB     'あばら筋
             Public Hara As New BLDSTDxFUKASIxHARA   '腹筋
         End Class
 
         '----------------------------------------------------
         <Serializable()> _
         Public Class BLDSTDxBARJOINT
-            Public Diameter1 As Integer = 19
-            Public Diameter2 As Integer = 41
+            Public Kei1 As Integer = 19
+            Public Kei2 As Integer = 41
             Public Rank As Integer = 7
         End Class
 
@@ -150,7 +150,7 @@ Partial Public Class FileFormat
         <Serializable()> _
         Public Class BLDSTDxGBTMANC
             Public Top As Integer = 0       '基礎梁天端のManc
-            Public BottomAnchor As Integer = 0       '基礎梁下のManc
+            Public Btm As Integer = 0       '基礎梁下のManc
         End Class
 
         '----------------------------------------------------
@@ -161,12 +161,12 @@ Partial Public Class FileFormat
                 ''' <summary>
                 ''' None of the six fields has an initializer, so all start at 0.0.
                 ''' </summary>
-                Public Upper1 As Double
-                Public Upper2 As Double
-                Public Upper3 As Double
-                Public Lower1 As Double
-                Public Lower2 As Double
-                Public Lower3 As Double
+                Public U1 As Double
+                Public U2 As Double
+                Public U3 As Double
+                Public D1 As Double
+                Public D2 As Double
+                Public D3 As Double
             End Class
             ''' <summary>
             ''' Unlike the other setting classes, Nige, TopYocho and Hara have no New initializer.
@@ -213,26 +213,26 @@ Partial Public Class FileFormat
         ''' Each Grade field gets its own ConcreteStrength instance, so changing one grade's
         ''' Strength never alters another. All start at 24 with an empty StrengthType.
         ''' </summary>
-        Public Grade01 As New ConcreteStrength With {.StrengthType = "", .Strength = 24}
-        Public Grade02 As New ConcreteStrength With {.StrengthType = "", .Strength = 24}
-        Public Grade03 As New ConcreteStrength With {.StrengthType = "", .Strength = 24}
-        Public Grade04 As New ConcreteStrength With {.StrengthType = "", .Strength = 24}
-        Public Grade05 As New ConcreteStrength With {.StrengthType = "", .Strength = 24}
-        Public Grade06 As New ConcreteStrength With {.StrengthType = "", .Strength = 24}
-        Public Grade07 As New ConcreteStrength With {.StrengthType = "", .Strength = 24}
-        Public Grade08 As New ConcreteStrength With {.StrengthType = "", .Strength = 24}
-        Public Grade09 As New ConcreteStrength With {.StrengthType = "", .Strength = 24}
-        Public Grade10 As New ConcreteStrength With {.StrengthType = "", .Strength = 24}
-        Public Grade11 As New ConcreteStrength With {.StrengthType = "", .Strength = 24}
-        Public Grade12 As New ConcreteStrength With {.StrengthType = "", .Strength = 24}
-        Public Grade13 As New ConcreteStrength With {.StrengthType = "", .Strength = 24}
-        Public Grade14 As New ConcreteStrength With {.StrengthType = "", .Strength = 24}
-        Public Grade15 As New ConcreteStrength With {.StrengthType = "", .Strength = 24}
-        Public Grade16 As New ConcreteStrength With {.StrengthType = "", .Strength = 24}
-        Public Grade17 As New ConcreteStrength With {.StrengthType = "", .Strength = 24}
-        Public Grade18 As New ConcreteStrength With {.StrengthType = "", .Strength = 24}
-        Public Grade19 As New ConcreteStrength With {.StrengthType = "", .Strength = 24}
-        Public VOID As New ConcreteStrength With {.StrengthType = "", .Strength = 24}
+        Public Grade01 As New ConcreteStrength With {.FcShu = "", .Fc = 24}
+        Public Grade02 As New ConcreteStrength With {.FcShu = "", .Fc = 24}
+        Public Grade03 As New ConcreteStrength With {.FcShu = "", .Fc = 24}
+        Public Grade04 As New ConcreteStrength With {.FcShu = "", .Fc = 24}
+        Public Grade05 As New ConcreteStrength With {.FcShu = "", .Fc = 24}
+        Public Grade06 As New ConcreteStrength With {.FcShu = "", .Fc = 24}
+        Public Grade07 As New ConcreteStrength With {.FcShu = "", .Fc = 24}
+        Public Grade08 As New ConcreteStrength With {.FcShu = "", .Fc = 24}
+        Public Grade09 As New ConcreteStrength With {.FcShu = "", .Fc = 24}
+        Public Grade10 As New ConcreteStrength With {.FcShu = "", .Fc = 24}
+        Public Grade11 As New ConcreteStrength With {.FcShu = "", .Fc = 24}
+        Public Grade12 As New ConcreteStrength With {.FcShu = "", .Fc = 24}
+        Public Grade13 As New ConcreteStrength With {.FcShu = "", .Fc = 24}
+        Public Grade14 As New ConcreteStrength With {.FcShu = "", .Fc = 24}
+        Public Grade15 As New ConcreteStrength With {.FcShu = "", .Fc = 24}
+        Public Grade16 As New ConcreteStrength With {.FcShu = "", .Fc = 24}
+        Public Grade17 As New ConcreteStrength With {.FcShu = "", .Fc = 24}
+        Public Grade18 As New ConcreteStrength With {.FcShu = "", .Fc = 24}
+        Public Grade19 As New ConcreteStrength With {.FcShu = "", .Fc = 24}
+        Public VOID As New ConcreteStrength With {.FcShu = "", .Fc = 24}
 
         '-----------------------------------------------------------------------------------       
         Public Function Clone() As MATESTDxStructure
@@ -254,8 +254,8 @@ Partial Public Class FileFormat
 
         <Serializable()> _
         Public Class ConcreteStrength
-            Public StrengthType As String = ""
-            Public Strength As Double = 0
+            Public FcShu As String = ""
+            Public Fc As Double = 0
 
             ''' <summary>
             ''' Declaring New(String, Double) removes the implicit parameterless constructor. The
@@ -267,8 +267,8 @@ Partial Public Class FileFormat
 
             Sub New(ByVal Shubetu As String, ByVal FcValue As Double)
 
-                StrengthType = Shubetu
-                Strength = FcValue
+                FcShu = Shubetu
+                Fc = FcValue
 
             End Sub
 

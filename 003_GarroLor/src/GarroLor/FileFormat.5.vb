@@ -2,7 +2,7 @@ Namespace GarroLor
 Partial Public Class FileFormat
 
     <Serializable()> Public Class NNNHAIxStructure
-        Public GroupId8 As Integer = 0
+        Public GID As Integer = 0
         Public NodeID As Integer = 0
         Public X As Integer = 0
         Public Y As Integer = 0
@@ -17,7 +17,7 @@ Partial Public Class FileFormat
         Public Angle As Double = 0
         Public Level As New LevelxStructure
         Public Offset As New OffsetxStructure
-        Public Thickness As New FUKASIxStructure
+        Public Fks As New FUKASIxStructure
         Public Cover As New KABURIxStructure
         Public FugoPos As New FUGOPOSxStructure
 
@@ -49,8 +49,8 @@ Partial Public Class FileFormat
         End Function
 
         <Serializable()> Public Class YORIxStructure
-            Public XDirection As String = ""
-            Public YDirection As String = ""
+            Public Fx As String = ""
+            Public Fy As String = ""
             Public X As Double = 0
             Public Y As Double = 0
         End Class
@@ -64,14 +64,14 @@ Partial Public Class FileFormat
             Public Z As Double = 0
         End Class
         <Serializable()> Public Class FUKASIxStructure
-            Public LeftWidth As Double = 0
-            Public DownWidth As Double = 0
-            Public RightWidth As Double = 0
-            Public UpWidth As Double = 0
-            Public MidWidth As Double = 0
+            Public LW As Double = 0
+            Public DW As Double = 0
+            Public RW As Double = 0
+            Public UW As Double = 0
+            Public MW As Double = 0
         End Class
         <Serializable()> Public Class KABURIxStructure
-            Public Common3 As Double = 0
+            Public Com As Double = 0
             Public Top As Double = 0
             Public Bottom As Double = 0
         End Class
@@ -79,8 +79,8 @@ Partial Public Class FileFormat
         <Serializable()> Public Class FUGOPOSxStructure
             Public FuseU As New FUGOPOSxSUB
             Public FuseD As New FUGOPOSxSUB
-            Public AxisX As New FUGOPOSxSUB
-            Public AxisY As New FUGOPOSxSUB
+            Public JikuX As New FUGOPOSxSUB
+            Public JikuY As New FUGOPOSxSUB
             <Serializable()> Public Class FUGOPOSxSUB
                 Public Flag As String = ""
                 Public Xpos As Double = 0
@@ -90,7 +90,7 @@ Partial Public Class FileFormat
     End Class
 
     <Serializable()> Public Class FCCHAIxStructure
-        Public GroupId4 As Integer = 0
+        Public GID As Integer = 0
         Public NodeID As Integer = 0
         Public X As Integer = 0
         Public Y As Integer = 0
@@ -105,7 +105,7 @@ Partial Public Class FileFormat
         Public Level As New LevelxStructure
         Public Offset As New OffsetxStructure
         Public Thickness As New FUKASIxStructure
-        Public Cover As New KABURIxStructure
+        Public Kbr As New KABURIxStructure
         Public Teichaku As New TEKTEICHAKUxStructure
         Public FugoPos As New FUGOPOSxStructure
 
@@ -133,18 +133,18 @@ Partial Public Class FileFormat
         ''' the same four fields in a different order.
         ''' </summary>
         <Serializable()> Public Class YORIxStructure
-            Public XDirection As String = ""
+            Public Fx As String = ""
             Public X As Double = 0
-            Public YDirection As String = ""
+            Public Fy As String = ""
             Public Y As Double = 0
         End Class
         <Serializable()> Public Class LevelxStructure
-            Public Stage As Integer = 0
-            Public LevelValue As Double = 0
+            Public KKAI As Integer = 0
+            Public KLVL As Double = 0
             ''' <summary>
             ''' Only this record's level type has a second level value.
             ''' </summary>
-            Public SecondLevelValue As Double = 0
+            Public KLVL2 As Double = 0
         End Class
         <Serializable()> Public Class OffsetxStructure
             Public X As Double = 0
@@ -152,58 +152,58 @@ Partial Public Class FileFormat
             Public Z As Double = 0
         End Class
         <Serializable()> Public Class FUKASIxStructure
-            Public LeftWidth As Double = 0
-            Public DownWidth As Double = 0
-            Public RightWidth As Double = 0
-            Public UpWidth As Double = 0
-            Public MidWidth As Double = 0
+            Public LW As Double = 0
+            Public DW As Double = 0
+            Public RW As Double = 0
+            Public UW As Double = 0
+            Public MW As Double = 0
 
             ''' <summary>
             ''' Each FUKASIxSURYO holds a kind, a count (NUM) and a length (LENG). The five entries
             ''' are separate instances.
             ''' </summary>
-            Public Main1 As New FUKASIxSURYO
-            Public Main2 As New FUKASIxSURYO
-            Public Main3 As New FUKASIxSURYO
-            Public Side1 As New FUKASIxSURYO
-            Public Side2 As New FUKASIxSURYO
+            Public TekM1 As New FUKASIxSURYO
+            Public TekM2 As New FUKASIxSURYO
+            Public TekM3 As New FUKASIxSURYO
+            Public TekS1 As New FUKASIxSURYO
+            Public TekS2 As New FUKASIxSURYO
             <Serializable()> Public Class FUKASIxSURYO
-                Public Kind4 As String = ""
+                Public KEI As String = ""
                 Public NUM As Integer = 0
                 Public LENG As Double = 0
             End Class
         End Class
         <Serializable()> Public Class KABURIxStructure
-            Public Left5 As Double = 0
-            Public Down As Double = 0
-            Public Right5 As Double = 0
-            Public Up As Double = 0
-            Public Middle As Double = 0
+            Public L As Double = 0
+            Public D As Double = 0
+            Public R As Double = 0
+            Public U As Double = 0
+            Public M As Double = 0
         End Class
         ''' <summary>
         ''' Top and Bottom are separate instances, so changing one leaves the other unchanged.
         ''' </summary>
         <Serializable()> Public Class TEKTEICHAKUxStructure
             Public Top As New TEKTEICHAKUxStructureTB
-            Public Bottom As New TEKTEICHAKUxStructureTB
+            Public Btm As New TEKTEICHAKUxStructureTB
             <Serializable()> Public Class TEKTEICHAKUxStructureTB
-                Public Kind5 As Integer = 0
-                Public Number As Integer = 0
-                Public UpFirst As Integer = 0
-                Public UpSecond As Integer = 0
-                Public DownFirst As Integer = 0
-                Public DownSecond As Integer = 0
-                Public LeftFirst As Integer = 0
-                Public LeftSecond As Integer = 0
-                Public RightFirst As Integer = 0
-                Public RightSecond As Integer = 0
+                Public KEI As Integer = 0
+                Public EN As Integer = 0
+                Public U1 As Integer = 0
+                Public U2 As Integer = 0
+                Public D1 As Integer = 0
+                Public D2 As Integer = 0
+                Public L1 As Integer = 0
+                Public L2 As Integer = 0
+                Public R1 As Integer = 0
+                Public R2 As Integer = 0
             End Class
         End Class
         <Serializable()> Public Class FUGOPOSxStructure
             Public FuseU As New FUGOPOSxSUB
             Public FuseD As New FUGOPOSxSUB
-            Public AxisX As New FUGOPOSxSUB
-            Public AxisY As New FUGOPOSxSUB
+            Public JikuX As New FUGOPOSxSUB
+            Public JikuY As New FUGOPOSxSUB
             <Serializable()> Public Class FUGOPOSxSUB
                 Public Flag As String = ""
                 Public Xpos As Double = 0
@@ -230,7 +230,7 @@ Partial Public Class FileFormat
         Public AngleRC As Double = 0
         Public OffsetRC As New OFFSETxStructure
         Public Thickness As New FUKASIxStructure
-        Public Cover As New KABURIxStructure
+        Public Kbr As New KABURIxStructure
         Public Teichaku As New TEKTEICHAKUxStructure
         Public AngleS As New AnglexStructure
         Public Joint As New JointxStructure
@@ -269,36 +269,36 @@ Partial Public Class FileFormat
             Public BottomY As Double = 0
         End Class
         <Serializable()> Public Class OFFSETxStructure
-            Public TopX As Double = 0
-            Public TopY As Double = 0
-            Public TopZ As Double = 0
-            Public BottomX As Double = 0
-            Public BottomY As Double = 0
-            Public BottomZ As Double = 0
+            Public TX As Double = 0
+            Public TY As Double = 0
+            Public TZ As Double = 0
+            Public BX As Double = 0
+            Public BY As Double = 0
+            Public BZ As Double = 0
         End Class
         <Serializable()> Public Class FUKASIxStructure
-            Public LeftWidth As Double = 0
-            Public DownWidth As Double = 0
-            Public RightWidth As Double = 0
-            Public UpWidth As Double = 0
-            Public MidWidth As Double = 0
-            Public Main1 As New FUKASIxSURYO
-            Public Main2 As New FUKASIxSURYO
-            Public Main3 As New FUKASIxSURYO
-            Public Side1 As New FUKASIxSURYO
-            Public Side2 As New FUKASIxSURYO
+            Public LW As Double = 0
+            Public DW As Double = 0
+            Public RW As Double = 0
+            Public UW As Double = 0
+            Public MW As Double = 0
+            Public TekM1 As New FUKASIxSURYO
+            Public TekM2 As New FUKASIxSURYO
+            Public TekM3 As New FUKASIxSURYO
+            Public TekS1 As New FUKASIxSURYO
+            Public TekS2 As New FUKASIxSURYO
             <Serializable()> Public Class FUKASIxSURYO
-                Public Kind2 As String = ""
+                Public KEI As String = ""
                 Public NUM As Integer = 0
                 Public LENG As Double = 0
             End Class
         End Class
         <Serializable()> Public Class KABURIxStructure
-            Public Left3 As Double = 0
-            Public Down As Double = 0
-            Public Right3 As Double = 0
-            Public Up As Double = 0
-            Public Middle As Double = 0
+            Public L As Double = 0
+            Public D As Double = 0
+            Public R As Double = 0
+            Public U As Double = 0
+            Public M As Double = 0
         End Class
         <Serializable()> Public Class TEKTEICHAKUxStructure
             Public Top As New TEKTEICHAKUxStructureTB
@@ -325,14 +325,14 @@ Partial Public Class FileFormat
             Public Pos As Double = 0
         End Class
         <Serializable()> Public Class SiguxStructure
-            Public Top2 As Integer = 0
-            Public Bottom As Integer = 0
+            Public T As Integer = 0
+            Public B As Integer = 0
         End Class
         <Serializable()> Public Class FUGOPOSxStructure
             Public FuseU As New FUGOPOSxSUB
             Public FuseD As New FUGOPOSxSUB
-            Public AxisX As New FUGOPOSxSUB
-            Public AxisY As New FUGOPOSxSUB
+            Public JikuX As New FUGOPOSxSUB
+            Public JikuY As New FUGOPOSxSUB
             <Serializable()> Public Class FUGOPOSxSUB
                 Public Flag As String = ""
                 Public Xpos As Double = 0
@@ -346,7 +346,7 @@ Partial Public Class FileFormat
     ''' fields match.
     ''' </summary>
     <Serializable()> Public Class PPTHAIxStructure
-        Public GroupId9 As Integer = 0
+        Public GID As Integer = 0
         Public TNodeID As Integer = 0
         Public BNodeID As Integer = 0
         Public X As Integer = 0
@@ -388,26 +388,26 @@ Partial Public Class FileFormat
             Public Y As Double = 0
         End Class
         <Serializable()> Public Class OFFSETxStructure
-            Public TopX As Double = 0
-            Public TopY As Double = 0
-            Public TopZ As Double = 0
-            Public BottomX As Double = 0
-            Public BottomY As Double = 0
-            Public BottomZ As Double = 0
+            Public TX As Double = 0
+            Public TY As Double = 0
+            Public TZ As Double = 0
+            Public BX As Double = 0
+            Public BY As Double = 0
+            Public BZ As Double = 0
         End Class
         <Serializable()> Public Class AnglexStructure
             Public X As Double = 0
             Public Y As Double = 0
         End Class
         <Serializable()> Public Class SiguxStructure
-            Public Top3 As Integer = 0
-            Public Bottom As Integer = 0
+            Public T As Integer = 0
+            Public B As Integer = 0
         End Class
         <Serializable()> Public Class FUGOPOSxStructure
             Public FuseU As New FUGOPOSxSUB
             Public FuseD As New FUGOPOSxSUB
-            Public AxisX As New FUGOPOSxSUB
-            Public AxisY As New FUGOPOSxSUB
+            Public JikuX As New FUGOPOSxSUB
+            Public JikuY As New FUGOPOSxSUB
             <Serializable()> Public Class FUGOPOSxSUB
                 Public Flag As String = ""
                 Public Xpos As Double = 0
@@ -432,7 +432,7 @@ Partial Public Class FileFormat
         Public Z As Integer = 0
         Public Correction As Integer = 0
         Public Fugo As String = ""
-        Public Attribute As New ATTxStructure
+        Public ATT As New ATTxStructure
         Public OutIn As New OutInxStructure
         Public Level As Double = 0
         Public YoriRC As New YORIxStructure
@@ -444,7 +444,7 @@ Partial Public Class FileFormat
         Public OffsetRC As New OFFSETxStructure
         Public Cutoff As New CutoffxStructure
         Public Thickness As New FUKASIxStructure
-        Public Cover As New KABURIxStructure
+        Public Kbr As New KABURIxStructure
         Public Teichaku As New TEKTEICHAKUxStructure
         Public Rebar As New RebarxStructure
         Public SideHold As String = ""
@@ -481,54 +481,54 @@ Partial Public Class FileFormat
             Public HVID As Integer = 0
         End Class
         <Serializable()> Public Class OutInxStructure
-            Public Start As String = ""
+            Public S As String = ""
             ''' <summary>
             ''' The brackets are needed because End is a Visual Basic keyword.
             ''' </summary>
-            Public [End] As String = ""
+            Public E As String = ""
         End Class
         <Serializable()> Public Class YORIxStructure
             ''' <summary>
             ''' Starts as "C" rather than an empty string. It is the only string field in these
             ''' records with a non-empty default.
             ''' </summary>
-            Public Type3 As String = "C"
-            Public Shift As Double = 0
+            Public T As String = "C"
+            Public S As Double = 0
         End Class
         <Serializable()> Public Class SUIHEIxStructure
-            Public Start As Double = 0
-            Public [End] As Double = 0
+            Public S As Double = 0
+            Public E As Double = 0
         End Class
         <Serializable()> Public Class OFFSETxStructure
-            Public StartX As Double = 0
-            Public StartY As Double = 0
-            Public StartZ As Double = 0
-            Public EndX As Double = 0
-            Public EndY As Double = 0
-            Public EndZ As Double = 0
+            Public SX As Double = 0
+            Public SY As Double = 0
+            Public SZ As Double = 0
+            Public EX As Double = 0
+            Public EY As Double = 0
+            Public EZ As Double = 0
         End Class
         <Serializable()> Public Class CutoffxStructure
-            Public Start As Double = 0
-            Public [End] As Double = 0
+            Public S As Double = 0
+            Public E As Double = 0
         End Class
         <Serializable()> Public Class FUKASIxStructure
-            Public LeftWidth As Double = 0
-            Public DownWidth As Double = 0
-            Public RightWidth As Double = 0
-            Public UpWidth As Double = 0
+            Public LW As Double = 0
+            Public DW As Double = 0
+            Public RW As Double = 0
+            Public UW As Double = 0
             '鉄筋量
-            Public Main1 As New FUKASIxSURYO
-            Public Main2 As New FUKASIxSURYO
-            Public Main3 As New FUKASIxSURYO
-            Public Side1 As New FUKASIxSURYO
-            Public Side2 As New FUKASIxSURYO
+            Public TekM1 As New FUKASIxSURYO
+            Public TekM2 As New FUKASIxSURYO
+            Public TekM3 As New FUKASIxSURYO
+            Public TekS1 As New FUKASIxSURYO
+            Public TekS2 As New FUKASIxSURYO
             ''' <summary>
             ''' Only this record's rebar quantities include Height6, in addition to the five entries
             ''' shared with the column and footing records.
             ''' </summary>
-            Public Height6 As New FUKASIxSURYO
+            Public TekH As New FUKASIxSURYO
             <Serializable()> Public Class FUKASIxSURYO
-                Public Kind6 As String = ""
+                Public KEI As String = ""
                 Public NUM As Integer = 0          '本数
                 Public LENG As Double = 0          '長さ
             End Class
@@ -537,10 +537,10 @@ Partial Public Class FileFormat
             ''' <summary>
             ''' These fields have no initializers, but as Double fields they still start at 0.
             ''' </summary>
-            Public Left6 As Double
-            Public Down As Double
-            Public Right6 As Double
-            Public Up As Double
+            Public L As Double
+            Public D As Double
+            Public R As Double
+            Public U As Double
         End Class
     End Class
 

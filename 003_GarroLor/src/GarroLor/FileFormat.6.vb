@@ -8,7 +8,7 @@ Partial Public Class FileFormat
     Partial Public Class GGGHAIxStructure
         Partial Public Class KABURIxStructure
             Public Sub New()
-                Left6 = 0 : Down = 0 : Right6 = 0 : Up = 0
+                L = 0 : D = 0 : R = 0 : U = 0
             End Sub
         End Class
 
@@ -17,20 +17,20 @@ Partial Public Class FileFormat
             ''' Start and Finish each get their own instance, so changing the settings at one end
             ''' never changes the other.
             ''' </summary>
-            Public Start As New TEKTEICHAKUxStructureSE
-            Public Finish As New TEKTEICHAKUxStructureSE
+            Public St As New TEKTEICHAKUxStructureSE
+            Public En As New TEKTEICHAKUxStructureSE
             <Serializable()> Public Class TEKTEICHAKUxStructureSE
                 Public Flag As Integer '定着詳細（1:未入力）
-                Public Diameter6 As Integer ' 直角/直角以外（1:直角）
-                Public Upper1 As Integer ' 余長分割数（上段）
-                Public Upper2 As Integer ' 余長分割数（中段）
-                Public Upper3 As Integer ' 余長分割数（下段）
-                Public Lower1 As Integer  ' 余長分割数（上段）
-                Public Lower2 As Integer  ' 余長分割数（中段）
-                Public Lower3 As Integer ' 余長分割数（下段）
+                Public KEI As Integer ' 直角/直角以外（1:直角）
+                Public U1 As Integer ' 余長分割数（上段）
+                Public U2 As Integer ' 余長分割数（中段）
+                Public U3 As Integer ' 余長分割数（下段）
+                Public D1 As Integer  ' 余長分割数（上段）
+                Public D2 As Integer  ' 余長分割数（中段）
+                Public D3 As Integer ' 余長分割数（下段）
                 Public Sub New()
-                    Flag = 0 : Diameter6 = 0 : Upper1 = 0 : Upper2 = 0 : Upper3 = 0
-                    Lower1 = 0 : Lower2 = 0 : Lower3 = 0
+                    Flag = 0 : KEI = 0 : U1 = 0 : U2 = 0 : U3 = 0
+                    D1 = 0 : D2 = 0 : D3 = 0
                 End Sub
             End Class
         End Class
@@ -47,14 +47,14 @@ Partial Public Class FileFormat
             Public Hara As New RebarxHaraxStructure
 
             <Serializable()> Public Class RebarxNigexStructure
-                Public Upper1 As Double ' 余長(1段目上部)
-                Public Upper2 As Double ' 余長(2段目上部)
-                Public Upper3 As Double ' 余長(3段目上部)
-                Public Lower1 As Double ' 余長(1段目下部)
-                Public Lower2 As Double ' 余長(2段目下部)
-                Public Lower3 As Double ' 余長(3段目下部)
+                Public U1 As Double ' 余長(1段目上部)
+                Public U2 As Double ' 余長(2段目上部)
+                Public U3 As Double ' 余長(3段目上部)
+                Public D1 As Double ' 余長(1段目下部)
+                Public D2 As Double ' 余長(2段目下部)
+                Public D3 As Double ' 余長(3段目下部)
                 Public Sub New()
-                    Upper1 = 0 : Upper2 = 0 : Upper3 = 0 : Lower1 = 0 : Lower2 = 0 : Lower3 = 0
+                    U1 = 0 : U2 = 0 : U3 = 0 : D1 = 0 : D2 = 0 : D3 = 0
                 End Sub
             End Class
 
@@ -78,20 +78,20 @@ Partial Public Class FileFormat
         End Class
 
         <Serializable()> Public Class JointxStructure
-            Public StartFlag As Integer '開始端部ジョイント種別
-            Public StartLength As Double '開始端部ジョイント長さ
-            Public EndFlag As Integer '終了端部ジョイント種別
-            Public EndLength As Double '終了端部ジョイント長さ
+            Public SF As Integer '開始端部ジョイント種別
+            Public SL As Double '開始端部ジョイント長さ
+            Public EF As Integer '終了端部ジョイント種別
+            Public EL As Double '終了端部ジョイント長さ
             Public Sub New()
-                StartFlag = 0 : StartLength = 0 : EndFlag = 0 : EndLength = 0
+                SF = 0 : SL = 0 : EF = 0 : EL = 0
             End Sub
         End Class
 
         <Serializable()> Public Class SiguxStructure
-            Public Start As Integer ' 開始端部仕口面
-            Public [End] As Integer '終了端部仕口面
+            Public S As Integer ' 開始端部仕口面
+            Public E As Integer '終了端部仕口面
             Public Sub New()
-                Start = 0 : [End] = 0
+                S = 0 : [E] = 0
             End Sub
         End Class
 
@@ -103,8 +103,8 @@ Partial Public Class FileFormat
         <Serializable()> Public Class FUGOPOSxStructure
             Public FuseU As New FUGOPOSxSUB
             Public FuseD As New FUGOPOSxSUB
-            Public AxisX As New FUGOPOSxSUB
-            Public AxisY As New FUGOPOSxSUB
+            Public JikuX As New FUGOPOSxSUB
+            Public JikuY As New FUGOPOSxSUB
             <Serializable()> Public Class FUGOPOSxSUB
                 Public Flag As String
                 Public Xpos As Double
@@ -266,10 +266,10 @@ Partial Public Class FileFormat
         End Class
 
         <Serializable()> Public Class FUKASIxStructure
-            Public LeftWidth As Double
-            Public RightWidth As Double
+            Public LW As Double
+            Public RW As Double
             Public Sub New()
-                LeftWidth = 0 : RightWidth = 0
+                LW = 0 : RW = 0
             End Sub
         End Class
 
@@ -288,8 +288,8 @@ Partial Public Class FileFormat
         <Serializable()> Public Class FUGOPOSxStructure
             Public FuseU As New FUGOPOSxSUB
             Public FuseD As New FUGOPOSxSUB
-            Public AxisX As New FUGOPOSxSUB
-            Public AxisY As New FUGOPOSxSUB
+            Public JikuX As New FUGOPOSxSUB
+            Public JikuY As New FUGOPOSxSUB
             <Serializable()> Public Class FUGOPOSxSUB
                 Public Flag As String
                 Public Xpos As Double
@@ -349,10 +349,10 @@ Partial Public Class FileFormat
 
         <Serializable()> Public Class WWWHAIxOPENTEK
             Public NUM As Integer
-            Public Diameter7 As String
+            Public KEI As String
             Public Length As Double
             Public Sub New()
-                NUM = 0 : Diameter7 = "" : Length = 0
+                NUM = 0 : KEI = "" : Length = 0
             End Sub
         End Class
 
@@ -443,10 +443,10 @@ Partial Public Class FileFormat
         End Class
 
         <Serializable()> Public Class FUKASIxStructure
-            Public LeftWidth As Double
-            Public RightWidth As Double
+            Public LW As Double
+            Public RW As Double
             Public Sub New()
-                LeftWidth = 0 : RightWidth = 0
+                LW = 0 : RW = 0
             End Sub
         End Class
 
@@ -460,8 +460,8 @@ Partial Public Class FileFormat
         <Serializable()> Public Class FUGOPOSxStructure
             Public FuseU As New FUGOPOSxSUB
             Public FuseD As New FUGOPOSxSUB
-            Public AxisX As New FUGOPOSxSUB
-            Public AxisY As New FUGOPOSxSUB
+            Public JikuX As New FUGOPOSxSUB
+            Public JikuY As New FUGOPOSxSUB
             <Serializable()> Public Class FUGOPOSxSUB
                 Public Flag As String
                 Public Xpos As Double
@@ -514,17 +514,17 @@ Partial Public Class FileFormat
 
         <Serializable()> Public Class XWWHAIxOPENTEK
             Public NUM As Integer
-            Public Diameter8 As String
+            Public KEI As String
             Public Length As Double
             Public Sub New()
-                NUM = 0 : Diameter8 = "" : Length = 0
+                NUM = 0 : KEI = "" : Length = 0
             End Sub
         End Class
 
     End Class
 
     <Serializable()> Public Class BRATHAIxStructure
-        Public GroupId2 As Integer
+        Public GID As Integer
         Public SNodeID As Integer
         Public ENodeID As Integer
         Public StartX As Integer
@@ -548,7 +548,7 @@ Partial Public Class FileFormat
         Public AutoFlagS As Integer  '自動取込フラグ 0:自動 1:手動
         Public AutoFlagE As Integer  '自動取込フラグ 0:自動 1:手動
         Public Sub New()
-            GroupId2 = 0 : SNodeID = 0 : ENodeID = 0 : StartX = 0 : StartY = 0 : Skai = 0
+            GID = 0 : SNodeID = 0 : ENodeID = 0 : StartX = 0 : StartY = 0 : Skai = 0
             EndX = 0 : EndY = 0 : EndFloor = 0 : Fugo = ""
             Offset = New OFFSETxStructure
             Attribute = New ATTxStructure
@@ -571,15 +571,15 @@ Partial Public Class FileFormat
         End Function
 
         <Serializable()> Public Class OFFSETxStructure
-            Public StartX As Double
-            Public StartY As Double
-            Public StartZ As Double
-            Public EndX As Double
-            Public EndY As Double
-            Public EndZ As Double
+            Public SX As Double
+            Public SY As Double
+            Public SZ As Double
+            Public EX As Double
+            Public EY As Double
+            Public EZ As Double
             Public Sub New()
-                StartX = 0 : StartY = 0 : StartZ = 0
-                EndX = 0 : EndY = 0 : EndZ = 0
+                SX = 0 : SY = 0 : SZ = 0
+                EX = 0 : EY = 0 : EZ = 0
             End Sub
         End Class
 
@@ -592,36 +592,36 @@ Partial Public Class FileFormat
         End Class
 
         <Serializable()> Public Class LevelxStructure
-            Public Hold As String
-            Public Start As Double
-            Public [End] As Double
+            Public Osae As String
+            Public S As Double
+            Public E As Double
             Public Sub New()
-                Hold = ""
-                Start = 0 : [End] = 0
+                Osae = ""
+                S = 0 : [E] = 0
             End Sub
         End Class
 
         <Serializable()> Public Class SiguxStructure
-            Public Start As Integer
-            Public [End] As Integer
+            Public S As Integer
+            Public E As Integer
             Public Sub New()
-                Start = 0 : [End] = 0
+                S = 0 : [E] = 0
             End Sub
         End Class
 
         <Serializable()> Public Class StretchxStructure
-            Public Start As Double
-            Public [End] As Double
+            Public S As Double
+            Public E As Double
             Public Sub New()
-                Start = 0 : [End] = 0
+                S = 0 : [E] = 0
             End Sub
         End Class
 
         <Serializable()> Public Class FUGOPOSxStructure
             Public FuseU As New FUGOPOSxSUB
             Public FuseD As New FUGOPOSxSUB
-            Public AxisX As New FUGOPOSxSUB
-            Public AxisY As New FUGOPOSxSUB
+            Public JikuX As New FUGOPOSxSUB
+            Public JikuY As New FUGOPOSxSUB
             <Serializable()> Public Class FUGOPOSxSUB
                 Public Flag As String
                 Public Xpos As Double
@@ -642,15 +642,15 @@ Partial Public Class FileFormat
         ''' Double. Under Option Strict Off, a fractional value stored in an Integer field is
         ''' rounded to even, so 2.5 becomes 2 and 3.5 becomes 4.
         ''' </summary>
-        Public GroupId7 As Integer
+        Public GID As Integer
         Public SNodeID As Integer
         Public ENodeID As Integer
-        Public StartX As Integer
-        Public StartY As Integer
-        Public EndX As Integer
-        Public EndY As Integer
-        Public Elevation As Integer
-        Public StartXPosition As Double
+        Public STX As Integer
+        Public STY As Integer
+        Public ENX As Integer
+        Public ENY As Integer
+        Public Z As Integer
+        Public STXP As Double
         Public STYP As Double
         Public ENXP As Double
         Public ENYP As Double
@@ -662,26 +662,26 @@ Partial Public Class FileFormat
         ''' </summary>
         Public Level As Double
         Public OffsetRC As OFFSETxStructure
-        Public Thickness As FUKASIxStructure
-        Public Cover As KABURIxStructure
+        Public Fks As FUKASIxStructure
+        Public Kbr As KABURIxStructure
         Public Rebar As RebarxStructure
         Public Sigu As SiguxStructure
         Public Angle As Double
-        Public HoldStart As String
+        Public OsaeS As String
         Public FugoPos As FUGOPOSxStructure
         Public GUID As String
         Public AutoFlagS As Integer  '自動取込フラグ 0:自動 1:手動
         Public AutoFlagE As Integer  '自動取込フラグ 0:自動 1:手動
         Public LoadCase As LoadCasexStructure
         Public Sub New()
-            GroupId7 = 0 : SNodeID = 0 : ENodeID = 0 : StartX = 0 : StartXPosition = 0.0#
-            StartY = 0 : STYP = 0 : EndX = 0 : ENXP = 0 : EndY = 0 : ENYP = 0 : Elevation = 0 : Fugo = ""
+            GID = 0 : SNodeID = 0 : ENodeID = 0 : STX = 0 : STXP = 0.0#
+            STY = 0 : STYP = 0 : ENX = 0 : ENXP = 0 : ENY = 0 : ENYP = 0 : Z = 0 : Fugo = ""
             YoriRC = New YORIxStructure : Level = 0
-            OffsetRC = New OFFSETxStructure : Thickness = New FUKASIxStructure
+            OffsetRC = New OFFSETxStructure : Fks = New FUKASIxStructure
             ' Cover, Rebar and the other parts use the types nested in this class, not the ones in
             ' GGGHAIxStructure, so instances cannot be assigned between the two.
-            Cover = New KABURIxStructure : Rebar = New RebarxStructure
-            Sigu = New SiguxStructure : Angle = 0 : HoldStart = ""
+            Kbr = New KABURIxStructure : Rebar = New RebarxStructure
+            Sigu = New SiguxStructure : Angle = 0 : OsaeS = ""
             FugoPos = New FUGOPOSxStructure : GUID = ""
             AutoFlagS = 1 : AutoFlagE = 1
             LoadCase = New LoadCasexStructure
@@ -701,47 +701,47 @@ Partial Public Class FileFormat
         End Function
 
         <Serializable()> Public Class YORIxStructure
-            Public Label As String '位置
-            Public Size As Double '寄り量
+            Public T As String '位置
+            Public S As Double '寄り量
 
             Public Sub New()
-                Label = "" : Size = 0
+                T = "" : S = 0
             End Sub
         End Class
 
         <Serializable()> Public Class OFFSETxStructure
-            Public StartX As Double
-            Public StartY As Double
-            Public StartZ As Double
-            Public EndX As Double
-            Public EndY As Double
-            Public EndZ As Double
+            Public SX As Double
+            Public SY As Double
+            Public SZ As Double
+            Public EX As Double
+            Public EY As Double
+            Public EZ As Double
 
             Public Sub New()
-                StartX = 0 : StartY = 0 : StartZ = 0
-                EndX = 0 : EndY = 0 : EndZ = 0
+                SX = 0 : SY = 0 : SZ = 0
+                EX = 0 : EY = 0 : EZ = 0
             End Sub
         End Class
 
         <Serializable()> Public Class FUKASIxStructure
 
-            Public LeftWidth As Double
-            Public DownWidth As Double
-            Public RightWidth As Double
-            Public UpWidth As Double
+            Public LW As Double
+            Public DW As Double
+            Public RW As Double
+            Public UW As Double
             Public Sub New()
-                LeftWidth = 0 : DownWidth = 0 : RightWidth = 0 : UpWidth = 0
+                LW = 0 : DW = 0 : RW = 0 : UW = 0
             End Sub
         End Class
 
         <Serializable()> Public Class KABURIxStructure
 
-            Public Left7 As Double
-            Public Down As Double
-            Public Right7 As Double
-            Public Up As Double
+            Public L As Double
+            Public D As Double
+            Public R As Double
+            Public U As Double
             Public Sub New()
-                Left7 = 0 : Down = 0 : Right7 = 0 : Up = 0
+                L = 0 : D = 0 : R = 0 : U = 0
             End Sub
 
         End Class
@@ -755,16 +755,16 @@ Partial Public Class FileFormat
 
             <Serializable()> Public Class RebarxNigexStructure
 
-                Public Upper1 As Double
-                Public Upper2 As Double
-                Public Upper3 As Double
-                Public Lower1 As Double
-                Public Lower2 As Double
-                Public Lower3 As Double
+                Public U1 As Double
+                Public U2 As Double
+                Public U3 As Double
+                Public D1 As Double
+                Public D2 As Double
+                Public D3 As Double
 
                 Public Sub New()
-                    Upper1 = 0 : Upper2 = 0 : Upper3 = 0
-                    Lower1 = 0 : Lower2 = 0 : Lower3 = 0
+                    U1 = 0 : U2 = 0 : U3 = 0
+                    D1 = 0 : D2 = 0 : D3 = 0
                 End Sub
             End Class
 
@@ -794,11 +794,11 @@ Partial Public Class FileFormat
 
         <Serializable()> Public Class SiguxStructure
 
-            Public Start As Integer
-            Public [End] As Integer
+            Public S As Integer
+            Public E As Integer
 
             Public Sub New()
-                Start = 0 : [End] = 0
+                S = 0 : [E] = 0
             End Sub
 
         End Class

@@ -527,20 +527,20 @@ Partial Public Class FileFormat
         ''' <summary>計算結果 'Result of calculation </summary>
         ''' <remarks></remarks>
         <Serializable()> Public Class JudgxStructure
-            Public Ratio As Double
-            Public Index As Integer
-            Public WeightedRatio As Double
-            Public Offset2 As Double
+            Public A As Double
+            Public n As Integer
+            Public Aw As Double
+            Public b As Double
             Public X As Double
-            Public WeightedPitch As Double
+            Public Pw As Double
             Public Judg As String
             Public Sub New()
-                Ratio = 0
-                Index = 0
-                WeightedRatio = 0
-                Offset2 = 0
+                A = 0
+                n = 0
+                Aw = 0
+                b = 0
                 X = 0
-                WeightedPitch = 0
+                Pw = 0
                 Judg = ""
             End Sub
         End Class
@@ -729,8 +729,8 @@ Partial Public Class FileFormat
             Public TF As Double
             Public RR As Double
             Public MM As Integer
-            Public Height3 As Double
-            Public Height4 As Double
+            Public h3 As Double
+            Public h4 As Double
             Public BltMei As String
             Public Sub New()
                 KEI = ""
@@ -740,8 +740,8 @@ Partial Public Class FileFormat
                 TF = 0
                 RR = 0
                 MM = 0
-                Height3 = 0
-                Height4 = 0
+                h3 = 0
+                h4 = 0
                 BltMei = ""
             End Sub
         End Class
@@ -750,8 +750,8 @@ Partial Public Class FileFormat
             Public Blt_nf As Integer
             Public Blt_mf As Integer
             Public KubiLen As Double
-            Public Gap1 As Double
-            Public Gap2 As Double
+            Public g1 As Double
+            Public g2 As Double
             Public PIT As Double
             Public Aki As Double
             Public chidori As Integer
@@ -765,8 +765,8 @@ Partial Public Class FileFormat
                 Blt_nf = 0
                 Blt_mf = 0
                 KubiLen = 0
-                Gap1 = 0
-                Gap2 = 0
+                g1 = 0
+                g2 = 0
                 PIT = 0
                 Aki = 0
                 chidori = 0
@@ -783,10 +783,10 @@ Partial Public Class FileFormat
             Public Blt_mw As Integer
             Public Blt_nw As Integer
             Public KubiLen As Double
-            Public PlateCoefficient As Double
-            Public PlateLength2 As Double
+            Public Pc As Double
+            Public pL As Double
             Public Aki As Double
-            Public AkiBase As Double
+            Public Aki0 As Double
             Public pl_Atu As Double
             Public pl_Wid As Double
             Public pl_Len As Double
@@ -794,10 +794,10 @@ Partial Public Class FileFormat
                 Blt_mw = 0
                 Blt_nw = 0
                 KubiLen = 0
-                PlateCoefficient = 0
-                PlateLength2 = 0
+                Pc = 0
+                pL = 0
                 Aki = 0
-                AkiBase = 0
+                Aki0 = 0
                 pl_Atu = 0
                 pl_Wid = 0
                 pl_Len = 0

@@ -15,27 +15,27 @@ Partial Public Class FileFormat
             ''' フランジ接合用横列数
             ''' </summary>
             ''' <remarks></remarks>
-            Public BoltRowCount As Integer = 0
+            Public nf As Integer = 0
             ''' <summary>
             ''' フランジ接合用縦列数
             ''' </summary>
             ''' <remarks></remarks>
-            Public BoltColumnCount As Integer = 0
+            Public mf As Integer = 0
             ''' <summary>
             ''' フランジ接合用鼓型部長さ
             ''' </summary>
             ''' <remarks></remarks>
-            Public NeckLength As Double = 0
+            Public KubiL As Double = 0
             ''' <summary>
             ''' フランジ接合用鋼材端距離
             ''' </summary>
             ''' <remarks></remarks>
-            Public GaugeFirst As Double = 0
+            Public g1 As Double = 0
             ''' <summary>
             ''' フランジ接合用鋼材縁距離
             ''' </summary>
             ''' <remarks></remarks>
-            Public GaugeSecond As Double = 0
+            Public g2 As Double = 0
             ''' <summary>
             ''' フランジ接合用ピッチ
             ''' </summary>
@@ -45,7 +45,7 @@ Partial Public Class FileFormat
             ''' フランジ接合用裏板天端距離
             ''' </summary>
             ''' <remarks></remarks>
-            Public EdgeDistance As Double = 0
+            Public e1 As Double = 0
             ''' <summary>
             ''' 外側プレート厚
             ''' </summary>
@@ -114,7 +114,7 @@ Partial Public Class FileFormat
             ''' ボルト配列Ｍ
             ''' </summary>
             ''' <remarks></remarks>
-            Public BoltRowCount As Integer = 0
+            Public mw As Integer = 0
             ''' <summary>
             ''' ボルト配列Ｎ　(Ｍ・Ｎ共に２ＪＯＩＮを基本とする。）
             ''' </summary>
@@ -124,17 +124,17 @@ Partial Public Class FileFormat
             ''' 鼓型部長さ
             ''' </summary>
             ''' <remarks></remarks>
-            Public NeckLength As Double = 0
+            Public KubiL As Double = 0
             ''' <summary>
             ''' 鋼材縁　状況に応じて値を設定する
             ''' </summary>
             ''' <remarks></remarks>
-            Public BoltPitch As Double = 0
+            Public pC As Double = 0
             ''' <summary>
             ''' 鋼材端
             ''' </summary>
             ''' <remarks></remarks>
-            Public BoltGauge As Double = 0
+            Public pL As Double = 0
             ''' <summary>
             ''' 端鋼材～ボルトの作用縁
             ''' </summary>
@@ -184,7 +184,7 @@ Partial Public Class FileFormat
             ''' ボルト配列Ｍ
             ''' </summary>
             ''' <remarks></remarks>
-            Public BoltRowCount As Integer = 0
+            Public mw As Integer = 0
             ''' <summary>
             ''' ボルト配列Ｎ　(Ｍ・Ｎ共に２ＪＯＩＮを基本とする。）
             ''' </summary>
@@ -194,17 +194,17 @@ Partial Public Class FileFormat
             ''' 鼓型部長さ
             ''' </summary>
             ''' <remarks></remarks>
-            Public NeckLength As Double = 0
+            Public KubiL As Double = 0
             ''' <summary>
             ''' 鋼材縁　状況に応じて値を設定する
             ''' </summary>
             ''' <remarks></remarks>
-            Public BoltPitch As Double = 0
+            Public pC As Double = 0
             ''' <summary>
             ''' 鋼材端
             ''' </summary>
             ''' <remarks></remarks>
-            Public BoltGauge As Double = 0
+            Public pL As Double = 0
             ''' <summary>
             ''' 端鋼材～ボルトの作用縁
             ''' </summary>
@@ -282,42 +282,42 @@ Partial Public Class FileFormat
             ''' 形鋼の種類
             ''' </summary>
             ''' <remarks></remarks>
-            Public SectionName As String = ""
+            Public KEI As String = ""
             ''' <summary>
             ''' H[500
             ''' </summary>
             ''' <remarks></remarks>
-            Public Height8 As Double = 0.0
+            Public HH As Double = 0.0
             ''' <summary>
             ''' B  270
             ''' </summary>
             ''' <remarks></remarks>
-            Public Width5 As Double = 0.0
+            Public BB As Double = 0.0
             ''' <summary>
             ''' tw  12
             ''' </summary>
             ''' <remarks></remarks>
-            Public WebThickness As Double = 0.0
+            Public TW As Double = 0.0
             ''' <summary>
             ''' tf  19
             ''' </summary>
             ''' <remarks></remarks>
-            Public FlangeThickness As Double = 0.0
+            Public TF As Double = 0.0
             ''' <summary>
             ''' R   13
             ''' </summary>
             ''' <remarks></remarks>
-            Public FilletRadius As Double = 0.0
+            Public RR As Double = 0.0
             ''' <summary>
             ''' 形鋼の材質図番
             ''' </summary>
             ''' <remarks></remarks>
-            Public Count As Integer = 0
+            Public MM As Integer = 0
             ''' <summary>
             ''' ボルト等級(参照用）
             ''' </summary>
             ''' <remarks></remarks>
-            Public BoltName As String = ""
+            Public BltMei As String = ""
         End Class
         ''' <summary>
         ''' 形状情報
@@ -349,12 +349,12 @@ Partial Public Class FileFormat
             ''' Ｍ・Ｎ共に２ＪＯＩＮを基本とする。ジグザグを考慮した場合はそれ以上となる。
             ''' </summary>
             ''' <remarks></remarks>
-            Public BoltRowCount As Integer = 0
+            Public Blt_nf As Integer = 0
             ''' <summary>
             ''' Ｍ・Ｎ共に２ＪＯＩＮを基本とする。ジグザグを考慮した場合はそれ以上となる。
             ''' </summary>
             ''' <remarks></remarks>
-            Public BoltColumnCount As Integer = 0
+            Public Blt_mf As Integer = 0
             ''' <summary>
             ''' 鼓型部長さ
             ''' </summary>
@@ -364,22 +364,22 @@ Partial Public Class FileFormat
             ''' 鋼材縁　状況に応じて値を設定する
             ''' </summary>
             ''' <remarks></remarks>
-            Public GaugeFirst As Double = 0.0
+            Public g1 As Double = 0.0
             ''' <summary>
             ''' 鋼材端	70mm固定
             ''' </summary>
             ''' <remarks></remarks>
-            Public GaugeSecond As Double = 0.0
+            Public g2 As Double = 0.0
             ''' <summary>
             ''' ボルトの欠孔ピッチ
             ''' </summary>
             ''' <remarks></remarks>
-            Public BoltPitch As Double = 0.0
+            Public PIT As Double = 0.0
             ''' <summary>
             ''' フランジ開口部　建地の材軸間隔からフランジ形鋼を引く
             ''' </summary>
             ''' <remarks></remarks>
-            Public Clearance2 As Double = 0.0
+            Public Aki As Double = 0.0
             ''' <summary>
             ''' ジグザグ指示
             ''' </summary>
@@ -390,12 +390,12 @@ Partial Public Class FileFormat
             ''' プレートの情報
             ''' </summary>
             ''' <remarks></remarks>
-            Public PlateThickness1 As Double = 0.0 '厚さ
+            Public pl_Atu1 As Double = 0.0 '厚さ
             ''' <summary>
             ''' プレートの情報
             ''' </summary>
             ''' <remarks></remarks>
-            Public PlateWidth1 As Double = 0.0 '幅
+            Public pl_Wid1 As Double = 0.0 '幅
             ''' <summary>
             ''' プレートの情報
             ''' </summary>
@@ -405,12 +405,12 @@ Partial Public Class FileFormat
             ''' プレートの情報
             ''' </summary>
             ''' <remarks></remarks>
-            Public PlateThickness2 As Double = 0.0 '厚さ
+            Public pl_Atu2 As Double = 0.0 '厚さ
             ''' <summary>
             ''' プレートの情報
             ''' </summary>
             ''' <remarks></remarks>
-            Public PlateWidth2 As Double = 0.0 '幅
+            Public pl_Wid2 As Double = 0.0 '幅
             ''' <summary>
             ''' プレートの情報
             ''' </summary>
@@ -428,12 +428,12 @@ Partial Public Class FileFormat
             ''' ボルト配列Ｍ
             ''' </summary>
             ''' <remarks>１列</remarks>
-            Public BoltRowCount As Integer = 0
+            Public Blt_mw As Integer = 0
             ''' <summary>
             ''' ボルト配列Ｎ　(Ｍ・Ｎ共に２ＪＯＩＮを基本とする。）
             ''' </summary>
             ''' <remarks></remarks>
-            Public BoltColumnCount As Integer = 0
+            Public Blt_nw As Integer = 0
             ''' <summary>
             ''' 鼓型部長さ
             ''' </summary>
@@ -443,33 +443,33 @@ Partial Public Class FileFormat
             ''' 鋼材縁　状況に応じて値を設定する
             ''' </summary>
             ''' <remarks></remarks>
-            Public BoltPitch As Double = 0.0
+            Public Pc As Double = 0.0
             ''' <summary>
             ''' 鋼材端	70mm固定
             ''' </summary>
             ''' <remarks></remarks>
-            Public BoltGauge As Double = 0.0
+            Public pL As Double = 0.0
             ''' <summary>
             ''' 欠損控除量qは使用ボルト径に応じて定まる係数。７０　（Ｍ２０以下）　８０（Ｍ２２以上）
             ''' </summary>
             ''' <remarks></remarks>
-            Public Clearance3 As Double = 0.0
+            Public Aki As Double = 0.0
             ''' <summary>
             ''' 欠損控除量qは使用ボルト径に応じて定まる係数。７０　（Ｍ２０以下）　８０（Ｍ２２以上）
             ''' </summary>
             ''' <remarks></remarks>
-            Public BaseClearance As Double = 0.0
+            Public Aki0 As Double = 0.0
             ''' <summary>
             ''' 作用縁	e1	47.5、51.5
             ''' プレートの情報
             ''' </summary>
             ''' <remarks></remarks>
-            Public PlateThickness3 As Double = 0.0 '厚さ
+            Public pl_Atu As Double = 0.0 '厚さ
             ''' <summary>
             ''' プレートの情報
             ''' </summary>
             ''' <remarks></remarks>
-            Public PlateWidth3 As Double = 0.0 '幅
+            Public pl_Wid As Double = 0.0 '幅
             ''' <summary>
             ''' プレートの情報
             ''' </summary>
@@ -582,7 +582,7 @@ Partial Public Class FileFormat
             ''' R   
             ''' </summary>
             ''' <remarks></remarks>
-            Public FilletRadius As Double = 0.0
+            Public RR As Double = 0.0
             ''' <summary>
             ''' 材質図番号
             ''' </summary>
@@ -814,27 +814,27 @@ Partial Public Class FileFormat
             ''' フランジ接合用横列数
             ''' </summary>
             ''' <remarks></remarks>
-            Public BoltRowCount As Integer = 0
+            Public nf As Integer = 0
             ''' <summary>
             ''' フランジ接合用縦列数
             ''' </summary>
             ''' <remarks></remarks>
-            Public BoltColumnCount As Integer = 0
+            Public mf As Integer = 0
             ''' <summary>
             ''' フランジ接合用鼓型部長さ
             ''' </summary>
             ''' <remarks></remarks>
-            Public NeckLength As Double = 0
+            Public KubiL As Double = 0
             ''' <summary>
             ''' フランジ接合用鋼材端距離
             ''' </summary>
             ''' <remarks></remarks>
-            Public GaugeFirst As Double = 0
+            Public g1 As Double = 0
             ''' <summary>
             ''' フランジ接合用鋼材縁距離
             ''' </summary>
             ''' <remarks></remarks>
-            Public GaugeSecond As Double = 0
+            Public g2 As Double = 0
             ''' <summary>
             ''' フランジ接合用ピッチ
             ''' </summary>
@@ -844,7 +844,7 @@ Partial Public Class FileFormat
             ''' フランジ接合用裏板天端距離
             ''' </summary>
             ''' <remarks></remarks>
-            Public EdgeDistance As Double = 0
+            Public e1 As Double = 0
             ''' <summary>
             ''' 外側プレート厚
             ''' </summary>
@@ -886,32 +886,32 @@ Partial Public Class FileFormat
             ''' ボルト配列Ｍ
             ''' </summary>
             ''' <remarks></remarks>
-            Public BoltRowCount As Integer = 0
+            Public mw As Integer = 0
             ''' <summary>
             ''' ボルト配列Ｎ　(Ｍ・Ｎ共に２ＪＯＩＮを基本とする。）
             ''' </summary>
             ''' <remarks></remarks>
-            Public BoltColumnCount As Integer = 0
+            Public nw As Integer = 0
             ''' <summary>
             ''' 鼓型部長さ
             ''' </summary>
             ''' <remarks></remarks>
-            Public NeckLength As Double = 0
+            Public KubiL As Double = 0
             ''' <summary>
             ''' 鋼材縁　状況に応じて値を設定する
             ''' </summary>
             ''' <remarks></remarks>
-            Public BoltPitch As Double = 0
+            Public pC As Double = 0
             ''' <summary>
             ''' 鋼材端	70mm固定
             ''' </summary>
             ''' <remarks></remarks>
-            Public BoltGauge As Double = 0
+            Public pL As Double = 0
             ''' <summary>
             ''' 端鋼材～ボルトの作用縁
             ''' </summary>
             ''' <remarks></remarks>
-            Public EdgeDistance As Double = 0
+            Public e1 As Double = 0
             ''' <summary>
             ''' プレート厚
             ''' </summary>
@@ -1022,27 +1022,27 @@ Partial Public Class FileFormat
                 ''' ボルト列
                 ''' </summary>
                 ''' <remarks></remarks>
-                Public BoltRowCount As Integer = 0
+                Public m As Integer = 0
                 ''' <summary>
                 ''' ボルト横ピッチ
                 ''' </summary>
                 ''' <remarks></remarks>
-                Public BoltPitch As Double = 0
+                Public pC As Double = 0
                 ''' <summary>
                 ''' ボルト段数
                 ''' </summary>
                 ''' <remarks></remarks>
-                Public BoltColumnCount As Integer = 0
+                Public n As Integer = 0
                 ''' <summary>
                 ''' ボルト縦ピッチ
                 ''' </summary>
                 ''' <remarks></remarks>
-                Public BoltGauge As Double = 0
+                Public pL As Double = 0
                 ''' <summary>
                 ''' ボルト鼓型部長さ
                 ''' </summary>
                 ''' <remarks></remarks>
-                Public NeckLength As Double = 0
+                Public KubiL As Double = 0
             End Class
             ''' <summary>
             ''' ボルト情報
@@ -1063,47 +1063,47 @@ Partial Public Class FileFormat
             ''' ボルト応力直交方向最外縁と砂測地との距離
             ''' </summary>
             ''' <remarks></remarks>
-            Public EdgeDistance1 As Double = 0
+            Public e1 As Double = 0
             ''' <summary>
             ''' ボルト応力直交方向ボルト間距離
             ''' </summary>
             ''' <remarks></remarks>
-            Public EdgeDistance2 As Double = 0
+            Public e2 As Double = 0
             ''' <summary>
             ''' ボルト応力直交方向最外縁と弦材端部との距離
             ''' </summary>
             ''' <remarks></remarks>
-            Public EdgeDistance3 As Double = 0
+            Public e3 As Double = 0
             ''' <summary>
             ''' ボルトが2群合計で4列以上の場合の応力直交方向最外縁と砂測地との距離
             ''' </summary>
             ''' <remarks></remarks>
-            Public EdgeDistance4 As Double = 0
+            Public e4 As Double = 0
             ''' <summary>
             ''' ボルト応力方向最外縁と砂測地との距離
             ''' </summary>
             ''' <remarks></remarks>
-            Public Height1 As Double = 0
+            Public h1 As Double = 0
             ''' <summary>
             ''' ボルト応力方向ピッチ
             ''' </summary>
             ''' <remarks></remarks>
-            Public Height2 As Double = 0
+            Public h2 As Double = 0
             ''' <summary>
             ''' リベット応力方向偏心量
             ''' </summary>
             ''' <remarks></remarks>
-            Public EccentricityY As Double = 0
+            Public ey As Double = 0
             ''' <summary>
             ''' リベット軸方向偏心量
             ''' </summary>
             ''' <remarks></remarks>
-            Public EccentricityZ As Double = 0
+            Public ez As Double = 0
             ''' <summary>
             ''' ガセットの応力方向の曲げ半径
             ''' </summary>
             ''' <remarks></remarks>
-            Public Radius2 As Double = 0
+            Public R As Double = 0
         End Class
         ''' <summary>
         ''' リブ情報
@@ -1411,31 +1411,31 @@ Partial Public Class FileFormat
         <Serializable()>
         Public Class Polygon3DPoint
             Public Sub New()
-                X4 = 0
-                Y4 = 0
-                Z4 = 0
+                x = 0
+                y = 0
+                z = 0
             End Sub
             ''' <summary>
             ''' Stores the arguments as X4, Y4, Z4 in that order, with no checking of range or
             ''' value.
             ''' </summary>
             Public Sub New(ByVal px As Double, ByVal py As Double, ByVal pz As Double)
-                X4 = px
-                Y4 = py
-                Z4 = pz
+                x = px
+                y = py
+                z = pz
             End Sub
             ''' <summary>
             ''' x座標
             ''' </summary>
-            Public X4 As Double = 0
+            Public x As Double = 0
             ''' <summary>
             ''' y座標
             ''' </summary>
-            Public Y4 As Double = 0
+            Public y As Double = 0
             ''' <summary>
             ''' z座標
             ''' </summary>
-            Public Z4 As Double = 0
+            Public z As Double = 0
 
         End Class
         ''' <summary>
@@ -1445,14 +1445,14 @@ Partial Public Class FileFormat
         <Serializable()>
         Public Class Polygon3DConnect
             Public Sub New()
-                BuildingId = 0
+                BUI = 0
                 ConnectHaiRec = 0
             End Sub
             Public Sub New(ByVal nBUI As Integer, ByVal nConnectHaiRec As Integer)
-                BuildingId = nBUI
+                BUI = nBUI
                 ConnectHaiRec = nConnectHaiRec
             End Sub
-            Public BuildingId As Integer = 0
+            Public BUI As Integer = 0
             ''' <summary>
             ''' ジョイント部材HaiRecno
             ''' </summary>
@@ -1487,7 +1487,7 @@ Partial Public Class FileFormat
         ''' EdPos and the vectors hold Doubles.
         ''' </summary>
         Public StartY As Integer = 0
-        Public StartZ As Integer = 0
+        Public STZ As Integer = 0
         ''' <summary>
         ''' 寸法補助線の終点端(BzType>5:寸法補助線座標を使用)
         ''' </summary>
@@ -1648,9 +1648,9 @@ Partial Public Class FileFormat
         <Serializable()>
         Public Class Detail3DArrayxKbr
             Public Top As Integer = 0 '! 上空きエリア
-            Public Bottom As Integer = 0 '! 下空きエリア
-            Public Left4 As Integer = 0 '! 左空きエリア
-            Public Right4 As Integer = 0 '! 右空きエリア
+            Public Btm As Integer = 0 '! 下空きエリア
+            Public Lft As Integer = 0 '! 左空きエリア
+            Public Rgt As Integer = 0 '! 右空きエリア
         End Class
     End Class
     ''' <summary>
@@ -1673,7 +1673,7 @@ Partial Public Class FileFormat
         ''' <summary>
         ''' 形状
         ''' </summary>
-        Public SectionName As String = ""
+        Public Kei As String = ""
         ''' <summary>
         ''' 材質
         ''' </summary>
@@ -1744,7 +1744,7 @@ Partial Public Class FileFormat
         ''' <summary>
         ''' 形状
         ''' </summary>
-        Public SectionName As String = ""
+        Public Kei As String = ""
         ''' <summary>
         ''' 材質
         ''' </summary>

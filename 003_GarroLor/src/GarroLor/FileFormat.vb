@@ -211,10 +211,10 @@ Partial Public Class FileFormat
         Public Type As Integer                    '型式区分
         Public Xspan As Integer                 'X軸通り芯総数（構面数＋１）
         Public Yspan As Integer                 'Y軸通り芯総数
-        Public ZFloorLevel1 As Integer
-        Public ZFloorLevel2 As Integer
-        Public ZFloorLevel3 As Integer                 'Z方向の最大階数(地上＋地下)
-        Public FloorCount As Integer                  'K/B基準階
+        Public Zkai1 As Integer
+        Public Zkai2 As Integer
+        Public Zkai3 As Integer                 'Z方向の最大階数(地上＋地下)
+        Public KKAI As Integer                  'K/B基準階
         Public GL As Double                      'GL(地表面高-Z0level)
         Public NearL As Double                   '隣接距離
         Public Z0level As Double                 '設定地盤面高さ（マイナスは地下）
@@ -231,10 +231,10 @@ Partial Public Class FileFormat
             Type = 0   '型式区分0=普通1=側面
             Xspan = 0     '構面数 
             Yspan = 0
-            ZFloorLevel1 = 0    '地下デフォルト階数 
-            ZFloorLevel2 = 1    '地上デフォルト階数
-            ZFloorLevel3 = 0    '最上階階数
-            FloorCount = 1     '基準階
+            Zkai1 = 0    '地下デフォルト階数 
+            Zkai2 = 1    '地上デフォルト階数
+            Zkai3 = 0    '最上階階数
+            KKAI = 1     '基準階
             GL = 0   '地盤面高さマイナスは地下
             NearL = 10  '隣接距離
             Z0level = 0
@@ -515,7 +515,7 @@ Partial Public Class FileFormat
                 .PileStretch = New BLDSTDxKUTAI.BLDSTDxKUTAIxPILESTRETCH With {.Girder = True, .Beam = True, .Slab = True},
                 .Diaphragm = True,
                 .PinAki = 0,
-                .BearingCapacity = 1,
+                .Chihanryoku = 1,
                 .BuzaiConnectDist = 300}
 
             Rebar = New BLDSTDxREBAR With {
@@ -558,37 +558,37 @@ Partial Public Class FileFormat
             Rebar.TeichakuType = 0
 
             Kaburi = New BLDSTDxKABURI With {
-                .ListZu = New BLDSTDxKABURI.BLDSTDxKABURIxLIST With {.Hoop = 40, .StirrupUpper = 50, .StirrupLower = 50, .StirrupSide = 40},
+                .ListZu = New BLDSTDxKABURI.BLDSTDxKABURIxLIST With {.Hoop = 40, .StpU = 50, .StpD = 50, .StpLR = 40},
                 .Hoop = 40,
-                .GirderStirrupX = New BLDSTDxKABURI.CoverDistance With {.Upper = 40, .Lower = 80, .Left2 = 40, .Right2 = 40},
-                .GirderStirrupY = New BLDSTDxKABURI.CoverDistance With {.Upper = 80, .Lower = 40, .Left2 = 40, .Right2 = 40},
-                .FlangeStirrupX = New BLDSTDxKABURI.CoverDistance With {.Upper = 50, .Lower = 110, .Left2 = 50, .Right2 = 50},
-                .FlangeStirrupY = New BLDSTDxKABURI.CoverDistance With {.Upper = 90, .Lower = 70, .Left2 = 50, .Right2 = 50}}
+                .GStpX = New BLDSTDxKABURI.CoverDistance With {.U = 40, .D = 80, .L = 40, .R = 40},
+                .GStpY = New BLDSTDxKABURI.CoverDistance With {.U = 80, .D = 40, .L = 40, .R = 40},
+                .FGStpX = New BLDSTDxKABURI.CoverDistance With {.U = 50, .D = 110, .L = 50, .R = 50},
+                .FGStpY = New BLDSTDxKABURI.CoverDistance With {.U = 90, .D = 70, .L = 50, .R = 50}}
 
             ColumnFukasi = New BLDSTDxCOLUMNFUKASI With {
-                .Hokyo = New BLDSTDxFUKASIxHOKYO With {.Width1 = 70, .Width2 = 200, .Diameter1 = 16, .Pitch1 = 300, .Diameter2 = 16, .Pitch2 = 300, .Diameter3 = 16, .Pitch3 = 300, .TeiType = 1, .EndDistance = 20, .EndLengthMm = 32 * 10},
-                .Hoop = New BLDSTDxFUKASIxSUB With {.KeiFlag = 1, .Diameter5 = 16, .PitchFlag = 0, .Pitch = 200, .TeiType = 1, .EndDistance = 15, .EndLengthMm = 200, .Kaburi = 40}}
+                .Hokyo = New BLDSTDxFUKASIxHOKYO With {.Atu1 = 70, .Atu2 = 200, .Kei1 = 16, .Pitch1 = 300, .Kei2 = 16, .Pitch2 = 300, .Kei3 = 16, .Pitch3 = 300, .TeiType = 1, .TeiD = 20, .TeiMM = 32 * 10},
+                .Hoop = New BLDSTDxFUKASIxSUB With {.KeiFlag = 1, .Kei = 16, .PitchFlag = 0, .Pitch = 200, .TeiType = 1, .TeiD = 15, .TeiMM = 200, .Kaburi = 40}}
 
             GirderFukasi = New BLDSTDxGIRDERFUKASI With {
-                .Hokyo = New BLDSTDxFUKASIxHOKYO With {.Width1 = 70, .Width2 = 200, .Diameter1 = 16, .Pitch1 = 300, .Diameter2 = 16, .Pitch2 = 300, .Diameter3 = 16, .Pitch3 = 300, .TeiType = 1, .EndDistance = 20, .EndLengthMm = 32 * 10},
-                .Stirrup = New BLDSTDxFUKASIxSUB With {.KeiFlag = 1, .Diameter5 = 16, .PitchFlag = 0, .Pitch = 200, .TeiType = 1, .EndDistance = 15, .EndLengthMm = 200, .Kaburi = 40},
-                .Hara = New BLDSTDxFUKASIxHARA With {.KeiFlag = 1, .Diameter4 = 16}}
+                .Hokyo = New BLDSTDxFUKASIxHOKYO With {.Atu1 = 70, .Atu2 = 200, .Kei1 = 16, .Pitch1 = 300, .Kei2 = 16, .Pitch2 = 300, .Kei3 = 16, .Pitch3 = 300, .TeiType = 1, .TeiD = 20, .TeiMM = 32 * 10},
+                .Stp = New BLDSTDxFUKASIxSUB With {.KeiFlag = 1, .Kei = 16, .PitchFlag = 0, .Pitch = 200, .TeiType = 1, .TeiD = 15, .TeiMM = 200, .Kaburi = 40},
+                .Hara = New BLDSTDxFUKASIxHARA With {.KeiFlag = 1, .Kei = 16}}
 
-            BarJoint = New BLDSTDxBARJOINT With {.Diameter1 = 19, .Diameter2 = 41}
+            BarJoint = New BLDSTDxBARJOINT With {.Kei1 = 19, .Kei2 = 41}
 
-            GirderBottomAnchor = New BLDSTDxGBTMANC With {.Top = 2, .BottomAnchor = 1}
+            GirderBottomAnchor = New BLDSTDxGBTMANC With {.Top = 2, .Btm = 1}
 
 
             '梁筋配筋設定
             GirderRebar = New BLDSTDxHARIHAIKIN With {
-                .Nige = New BLDSTDxHARIHAIKIN.BLDSTDxHARIHAIKINxNIGE With {.Upper1 = 150, .Upper2 = 220, .Upper3 = 250, .Lower3 = 250, .Lower2 = 220, .Lower1 = 150},
+                .Nige = New BLDSTDxHARIHAIKIN.BLDSTDxHARIHAIKINxNIGE With {.U1 = 150, .U2 = 220, .U3 = 250, .D3 = 250, .D2 = 220, .D1 = 150},
                 .TopYocho = New BLDSTDxHARIHAIKIN.BLDSTDxHARIHAIKINxTOPYOCHO With {.Tanbu = 15, .Chuou = 20},
                 .AnchorMinLength = 8,
                 .Hara = New BLDSTDxHARIHAIKIN.BLDSTDxHARIHAIKINxHARA With {.Yocho = 30, .MinKEI = 16, .Teichaku = 5}}
 
             '小梁筋配筋設定
             BeamRebar = New BLDSTDxHARIHAIKIN With {
-                .Nige = New BLDSTDxHARIHAIKIN.BLDSTDxHARIHAIKINxNIGE With {.Upper1 = 100, .Upper2 = 155, .Upper3 = 210, .Lower3 = 210, .Lower2 = 155, .Lower1 = 100},
+                .Nige = New BLDSTDxHARIHAIKIN.BLDSTDxHARIHAIKINxNIGE With {.U1 = 100, .U2 = 155, .U3 = 210, .D3 = 210, .D2 = 155, .D1 = 100},
                 .TopYocho = New BLDSTDxHARIHAIKIN.BLDSTDxHARIHAIKINxTOPYOCHO With {.Tanbu = 15, .Chuou = 20},
                 .AnchorMinLength = 8,
                 .Hara = New BLDSTDxHARIHAIKIN.BLDSTDxHARIHAIKINxHARA With {.Yocho = 30, .MinKEI = 16, .Teichaku = 5}}
@@ -616,7 +616,7 @@ Partial Public Class FileFormat
             Public PileStretch As BLDSTDxKUTAIxPILESTRETCH
             Public Diaphragm As Boolean
             Public PinAki As Integer
-            Public BearingCapacity As Integer
+            Public Chihanryoku As Integer
             Public BuzaiConnectDist As Double
             Public Sub New()
                 Me.WallStretch = True
@@ -625,7 +625,7 @@ Partial Public Class FileFormat
                 Me.PinAki = 0
                 ' This nested default of 0 differs from the value 1 set by BLDSTDxStructure's
                 ' constructor.
-                Me.BearingCapacity = 0
+                Me.Chihanryoku = 0
                 Me.BuzaiConnectDist = 300
             End Sub
             <Serializable> _

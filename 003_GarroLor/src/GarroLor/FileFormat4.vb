@@ -38,7 +38,7 @@ Partial Public Class FileFormat
         Public CTEK As RGGSTAxMAINTEK
         Public RTEK As RGGSTAxMAINTEK
         Public LeftStiffener As GirderStirrupSet
-        Public CenterStiffener As GirderStirrupSet
+        Public CSTP As GirderStirrupSet
         Public RightStiffener As GirderStirrupSet
         Public StiffenerCount As Integer
         Public HARD As Integer
@@ -82,8 +82,8 @@ Partial Public Class FileFormat
 
         <Serializable()> _
         Public Class RGGSTAxMAINTEK
-            Public FlangeLabel As String         '部材記号
-            Public HeadLabel As String         '部材記号
+            Public FKEI As String         '部材記号
+            Public HKEI As String         '部材記号
 
             Public u1futo As Integer
             Public u1hoso As Integer
@@ -100,8 +100,8 @@ Partial Public Class FileFormat
             Public d3hoso As Integer
 
             Public Sub New()
-                FlangeLabel = ""
-                HeadLabel = ""
+                FKEI = ""
+                HKEI = ""
                 u1futo = 0
                 u1hoso = 0
                 u2futo = 0
@@ -121,36 +121,36 @@ Partial Public Class FileFormat
         ''' </summary>
         <Serializable()> _
         Public Class GirderStirrupSet
-            Public Label As String         '部材記号
+            Public KEI As String         '部材記号
             Public NUM As Integer
             Public TYPS As String
-            Public Pitch5 As Double
+            Public PIT As Double
 
             Public Sub New()
-                Label = ""
+                KEI = ""
                 NUM = 0
                 TYPS = ""
-                Pitch5 = 0.0
+                PIT = 0.0
             End Sub
         End Class
         <Serializable()> _
         Public Class SGGSTAxSHAPE
-            Public Label As String         '部材記号
-            Public Height7 As Double
-            Public Width4 As Double
-            Public WebThickness As Double
-            Public FlangeThickness As Double
-            Public Radius3 As Double
-            Public Multiplier As Integer
+            Public KEI As String         '部材記号
+            Public HH As Double
+            Public BB As Double
+            Public TW As Double
+            Public TF As Double
+            Public RR As Double
+            Public MM As Integer
 
             Public Sub New()
-                Label = ""
-                Height7 = 0.0
-                Width4 = 0.0
-                WebThickness = 0.0
-                FlangeThickness = 0.0
-                Radius3 = 0.0
-                Multiplier = 0
+                KEI = ""
+                HH = 0.0
+                BB = 0.0
+                TW = 0.0
+                TF = 0.0
+                RR = 0.0
+                MM = 0
             End Sub
 
             ''' <summary>
@@ -168,12 +168,12 @@ Partial Public Class FileFormat
         End Class
         <Serializable()> _
         Public Class SGGSTAxKABURI
-            Public Start As Double
-            Public [End] As Double
+            Public e1 As Double
+            Public e2 As Double
 
             Public Sub New()
-                Start = 0.0
-                [End] = 0.0
+                e1 = 0.0
+                [e2] = 0.0
             End Sub
         End Class
 
@@ -202,7 +202,7 @@ Partial Public Class FileFormat
             LTEK = New RGGSTAxMAINTEK
             LeftStiffener = New GirderStirrupSet
             CTEK = New RGGSTAxMAINTEK
-            CenterStiffener = New GirderStirrupSet
+            CSTP = New GirderStirrupSet
             RTEK = New RGGSTAxMAINTEK
             RightStiffener = New GirderStirrupSet
             StiffenerCount = 0
@@ -318,22 +318,22 @@ Partial Public Class FileFormat
 
         <Serializable()> _
         Public Class BRACSTAxSHAPE
-            Public Label As String         '部材記号
-            Public Point1 As Double
-            Public Point2 As Double
-            Public Point3 As Double
-            Public Point4 As Double
-            Public Point5 As Double
-            Public Multiplier As Integer
+            Public KEI As String         '部材記号
+            Public P1 As Double
+            Public P2 As Double
+            Public P3 As Double
+            Public P4 As Double
+            Public P5 As Double
+            Public MM As Integer
 
             Public Sub New()
-                Label = ""
-                Point1 = 0.0
-                Point2 = 0.0
-                Point3 = 0.0
-                Point4 = 0.0
-                Point5 = 0.0
-                Multiplier = 0
+                KEI = ""
+                P1 = 0.0
+                P2 = 0.0
+                P3 = 0.0
+                P4 = 0.0
+                P5 = 0.0
+                MM = 0
             End Sub
         End Class
 
@@ -399,24 +399,24 @@ Partial Public Class FileFormat
 
         <Serializable()> _
          Public Class WWWSTAxTEKIN
-            Public Label1 As String         '部材記号1
-            Public Label2 As String         '部材記号2
-            Public Pitch10 As Double
+            Public KEI1 As String         '部材記号1
+            Public KEI2 As String         '部材記号2
+            Public PIT As Double
 
             Public Sub New()
-                Label1 = ""
-                Label2 = ""
-                Pitch10 = 0.0
+                KEI1 = ""
+                KEI2 = ""
+                PIT = 0.0
             End Sub
         End Class
         <Serializable()> _
         Public Class WWWSTAxOPENTEK
             Public NUM As Integer
-            Public Label As String
+            Public KEI As String
 
             Public Sub New()
                 NUM = 0
-                Label = ""
+                KEI = ""
             End Sub
         End Class
         ' 複製作成
@@ -486,7 +486,7 @@ Partial Public Class FileFormat
         ''' </summary>
         Public Fugo As String
         Public SteelKind As String
-        Public UpperLength As Double
+        Public ATU As Double
         Public LowerLength As Double
         Public HeadType As String
         Public HOKO As String
@@ -502,7 +502,7 @@ Partial Public Class FileFormat
         Public SideCenterLowerPlate As SSSSTAxTEKIN
         Public SAYUTEK As SSSSTAxTEKIN
         Public SideAuxLowerPlate As SSSSTAxTEKIN
-        Public Haunch1UpperLength As Double
+        Public HN1ATU As Double
         Public HN1LNG As Double
         Public Haunch2UpperLength As Double
         Public HN2LNG As Double
@@ -514,14 +514,14 @@ Partial Public Class FileFormat
 
         <Serializable()> _
         Public Class SSSSTAxTEKIN
-            Public Label1 As String         '部材記号1
-            Public Label2 As String         '部材記号2
-            Public Pitch7 As Double
+            Public KEI1 As String         '部材記号1
+            Public KEI2 As String         '部材記号2
+            Public PIT As Double
 
             Public Sub New()
-                Label1 = ""
-                Label2 = ""
-                Pitch7 = 0.0
+                KEI1 = ""
+                KEI2 = ""
+                PIT = 0.0
             End Sub
         End Class
 
@@ -540,7 +540,7 @@ Partial Public Class FileFormat
         Public Sub New()
             Fugo = ""
             SteelKind = ""
-            UpperLength = 0.0
+            ATU = 0.0
             LowerLength = 0.0
             HeadType = ""
             HOKO = ""
@@ -556,7 +556,7 @@ Partial Public Class FileFormat
             SideCenterLowerPlate = New SSSSTAxTEKIN
             SAYUTEK = New SSSSTAxTEKIN
             SideAuxLowerPlate = New SSSSTAxTEKIN
-            Haunch1UpperLength = 0.0
+            HN1ATU = 0.0
             HN1LNG = 0.0
             Haunch2UpperLength = 0.0
             HN2LNG = 0.0
@@ -607,28 +607,28 @@ Partial Public Class FileFormat
         <Serializable()> _
         Public Class VOIDSTAxSTEK
             Public NUM1 As Integer
-            Public Label1 As String
+            Public KEI1 As String
             Public NUM2 As Integer
-            Public Label2 As String
+            Public KEI2 As String
 
             Public Sub New()
                 NUM1 = 0
-                Label1 = ""
+                KEI1 = ""
                 NUM2 = 0
-                Label2 = ""
+                KEI2 = ""
             End Sub
         End Class
 
         <Serializable()> _
          Public Class VOIDSTAxHTEK
-            Public Label1 As String         '部材記号1
-            Public Label2 As String         '部材記号2
-            Public Pitch9 As Double
+            Public KEI1 As String         '部材記号1
+            Public KEI2 As String         '部材記号2
+            Public PIT As Double
 
             Public Sub New()
-                Label1 = ""
-                Label2 = ""
-                Pitch9 = 0.0
+                KEI1 = ""
+                KEI2 = ""
+                PIT = 0.0
             End Sub
         End Class
 
@@ -735,23 +735,23 @@ Partial Public Class FileFormat
 
         <Serializable()> _
         Public Class SiguxStructure       ' 仕口情報
-            Public Start As Integer
-            Public [End] As Integer
+            Public S As Integer
+            Public E As Integer
 
             Public Sub New()
-                Start = 0
-                [End] = 0
+                S = 0
+                [E] = 0
             End Sub
         End Class
 
         <Serializable()> _
         Public Class StretchxStructure    ' 伸縮情報
-            Public Start As Double
-            Public [End] As Double
+            Public S As Double
+            Public E As Double
 
             Public Sub New()
-                Start = 0.0
-                [End] = 0.0
+                S = 0.0
+                [E] = 0.0
             End Sub
         End Class
 
@@ -861,7 +861,7 @@ Partial Public Class FileFormat
         ''' Under Option Strict Off, assigning a Double here rounds it silently to the nearest even
         ''' number on a tie, so 2.5 becomes 2 and 3.5 becomes 4.
         ''' </summary>
-        Public GroupId5 As Integer                 ' 部材ＩＤ
+        Public GID As Integer                 ' 部材ＩＤ
         Public NodeID As Integer
         Public X As Integer
         Public Y As Integer
@@ -871,22 +871,22 @@ Partial Public Class FileFormat
         Public Angle As Double
         Public Level As LevelxStructure
         Public Offset As OffsetxStructure     ' クリアランス
-        Public Thickness As FUKASIxStructure        ' フカシ
+        Public Fks As FUKASIxStructure        ' フカシ
         Public Cover As KABURIxStructure        ' カブリ
         Public FugoPos As FUGOPOSxStructure   '  符号位置
         Public GUID As String                 ' 部材ＩＤ
 
         <Serializable()> _
         Public Class YORIxStructure       ' 寄り
-            Public LabelX As String           ' A=付き、C=芯
+            Public Fx As String           ' A=付き、C=芯
             Public X As Double
-            Public LabelY As String           ' A=付き、C=芯
+            Public Fy As String           ' A=付き、C=芯
             Public Y As Double
 
             Public Sub New()
-                LabelX = ""
+                Fx = ""
                 X = 0.0
-                LabelY = ""
+                Fy = ""
                 Y = 0.0
             End Sub
         End Class
@@ -923,29 +923,29 @@ Partial Public Class FileFormat
 
         <Serializable()> _
         Public Class FUKASIxStructure    ' フカシ
-            Public LeftWidth As Double           ' 左フカシ
-            Public DownWidth As Double           ' 下フカシ
-            Public RightWidth As Double           ' 右フカシ
-            Public UpWidth As Double           ' 上フカシ
+            Public LW As Double           ' 左フカシ
+            Public DW As Double           ' 下フカシ
+            Public RW As Double           ' 右フカシ
+            Public UW As Double           ' 上フカシ
 
             Public Sub New()
-                LeftWidth = 0.0
-                DownWidth = 0.0
-                RightWidth = 0.0
-                UpWidth = 0.0
+                LW = 0.0
+                DW = 0.0
+                RW = 0.0
+                UW = 0.0
             End Sub
         End Class
 
         <Serializable()> _
         Public Class KABURIxStructure    ' かぶり
-            Public Common2 As Double          ' 全部材
+            Public Com As Double          ' 全部材
             Public Top As Double          ' 頭
-            Public Bottom As Double          ' 腰
+            Public Btm As Double          ' 腰
 
             Public Sub New()
-                Common2 = 0.0
+                Com = 0.0
                 Top = 0.0
-                Bottom = 0.0
+                Btm = 0.0
             End Sub
         End Class
 
@@ -953,14 +953,14 @@ Partial Public Class FileFormat
         Public Class FUGOPOSxStructure   ' 符号位置
             Public FuseU As FUGOPOSxSUB   '  符号位置（付け梁）
             Public FuseD As FUGOPOSxSUB   '  符号位置（付け梁）
-            Public AxisX As FUGOPOSxSUB   '  符号位置（通り芯）
-            Public AxisY As FUGOPOSxSUB   '  符号位置（通り芯）
+            Public JikuX As FUGOPOSxSUB   '  符号位置（通り芯）
+            Public JikuY As FUGOPOSxSUB   '  符号位置（通り芯）
 
             Public Sub New()
                 FuseU = New FUGOPOSxSUB
                 FuseD = New FUGOPOSxSUB
-                AxisX = New FUGOPOSxSUB
-                AxisY = New FUGOPOSxSUB
+                JikuX = New FUGOPOSxSUB
+                JikuY = New FUGOPOSxSUB
             End Sub
 
             <Serializable()> _
@@ -998,7 +998,7 @@ Partial Public Class FileFormat
         ''' GUID starts empty.
         ''' </summary>
         Public Sub New()
-            GroupId5 = 0
+            GID = 0
             NodeID = 0
             X = 0
             Y = 0
@@ -1008,7 +1008,7 @@ Partial Public Class FileFormat
             Angle = 0
             Level = New LevelxStructure
             Offset = New OffsetxStructure
-            Thickness = New FUKASIxStructure
+            Fks = New FUKASIxStructure
             Cover = New KABURIxStructure
             FugoPos = New FUGOPOSxStructure
             GUID = ""      ' 部材ＩＤ

@@ -147,7 +147,7 @@ Partial Public Class JobData
                     If JobData.KeiEnko(Ii) IsNot Nothing Then KeiEnko(Ii) = JobData.KeiEnko(Ii).Clone()
                 Next Ii
             End If
-            If JobData.BLDSTD IsNot Nothing Then BLDSTD = JobData.BLDSTD.Clone()
+            If JobData.BuildSettings IsNot Nothing Then BLDSTD = JobData.BuildSettings.Clone()
             If JobData.MateFcStd IsNot Nothing Then MateFcStd = JobData.MateFcStd.Clone()
             If JobData.MateFcZs IsNot Nothing Then
                 ReDim MateFcZs(UBound(JobData.MateFcZs))

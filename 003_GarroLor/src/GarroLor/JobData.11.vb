@@ -182,7 +182,7 @@ Partial Public Class JobData
             If BLDSTD IsNot Nothing Then
                 ' BLDSTD and MateFcStd are single records, so they get one Clone each and no
                 ' ReDim.
-                JobData.BLDSTD = BLDSTD.Clone
+                JobData.BuildSettings = BLDSTD.Clone
             End If
             If MateFcStd IsNot Nothing Then
                 JobData.MateFcStd = MateFcStd.Clone

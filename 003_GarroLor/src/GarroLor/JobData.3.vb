@@ -34,7 +34,7 @@ Partial Public Class JobData
         ReDim HorizontalPlane(0) : HorizontalPlane(0) = New FileFormat.HorizontalPlanexStructure
         ReDim KeiToolLine(0) : KeiToolLine(0) = New FileFormat.KTSPTLxStructure
         ReDim KeiEnko(0) : KeiEnko(0) = New FileFormat.KEIENKOxStructure
-        BLDSTD = New FileFormat.BLDSTDxStructure
+        BuildSettings = New FileFormat.BLDSTDxStructure
         MateFcStd = New FileFormat.MATESTDxStructure
         ReDim MateFcZs(0) : MateFcZs(0) = New FileFormat.MATESTDxStructure
         MateFcZsBase = New FileFormat.MATESTDxStructure

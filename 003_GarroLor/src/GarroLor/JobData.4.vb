@@ -103,7 +103,7 @@ Partial Public Class JobData
         ret = db.ReadKTSPTL(KeiToolLine)
         ret = db.ReadKEIENKO(KeiEnko)
 
-        ret = db.ReadBLDSTD(BLDSTD)
+        ret = db.ReadBLDSTD(BuildSettings)
         ret = db.ReadMATESTD(MateFcStd)
         ret = db.ReadMATEZS(MateFcZs, MateFcZsBase)
         ret = db.ReadMATETKSTD(DiaNumber, MateRebarStd)
@@ -215,55 +215,55 @@ Partial Public Class JobData
         ' bound of 0 means there are no placements.
         If GGhai IsNot Nothing AndAlso UBound(GGhai) <> 0 Then
             For i As Integer = 1 To UBound(GGhai)
-                GGhai(i).Rebar.NigeS.U1 = BLDSTD.GirderRebar.Nige.U1
-                GGhai(i).Rebar.NigeS.U2 = BLDSTD.GirderRebar.Nige.U2
-                GGhai(i).Rebar.NigeS.U3 = BLDSTD.GirderRebar.Nige.U3
-                GGhai(i).Rebar.NigeS.D1 = BLDSTD.GirderRebar.Nige.D1
-                GGhai(i).Rebar.NigeS.D2 = BLDSTD.GirderRebar.Nige.D2
-                GGhai(i).Rebar.NigeS.D3 = BLDSTD.GirderRebar.Nige.D3
+                GGhai(i).Rebar.NigeS.U1 = BuildSettings.GirderRebar.Nige.U1
+                GGhai(i).Rebar.NigeS.U2 = BuildSettings.GirderRebar.Nige.U2
+                GGhai(i).Rebar.NigeS.U3 = BuildSettings.GirderRebar.Nige.U3
+                GGhai(i).Rebar.NigeS.D1 = BuildSettings.GirderRebar.Nige.D1
+                GGhai(i).Rebar.NigeS.D2 = BuildSettings.GirderRebar.Nige.D2
+                GGhai(i).Rebar.NigeS.D3 = BuildSettings.GirderRebar.Nige.D3
 
-                GGhai(i).Rebar.NigeE.U1 = BLDSTD.GirderRebar.Nige.U1
-                GGhai(i).Rebar.NigeE.U2 = BLDSTD.GirderRebar.Nige.U2
-                GGhai(i).Rebar.NigeE.U3 = BLDSTD.GirderRebar.Nige.U3
-                GGhai(i).Rebar.NigeE.D1 = BLDSTD.GirderRebar.Nige.D1
-                GGhai(i).Rebar.NigeE.D2 = BLDSTD.GirderRebar.Nige.D2
-                GGhai(i).Rebar.NigeE.D3 = BLDSTD.GirderRebar.Nige.D3
+                GGhai(i).Rebar.NigeE.U1 = BuildSettings.GirderRebar.Nige.U1
+                GGhai(i).Rebar.NigeE.U2 = BuildSettings.GirderRebar.Nige.U2
+                GGhai(i).Rebar.NigeE.U3 = BuildSettings.GirderRebar.Nige.U3
+                GGhai(i).Rebar.NigeE.D1 = BuildSettings.GirderRebar.Nige.D1
+                GGhai(i).Rebar.NigeE.D2 = BuildSettings.GirderRebar.Nige.D2
+                GGhai(i).Rebar.NigeE.D3 = BuildSettings.GirderRebar.Nige.D3
 
-                GGhai(i).Rebar.TopYocho.Tanbu = BLDSTD.GirderRebar.TopYocho.Tanbu
-                GGhai(i).Rebar.TopYocho.Chuou = BLDSTD.GirderRebar.TopYocho.Chuou
+                GGhai(i).Rebar.TopYocho.Tanbu = BuildSettings.GirderRebar.TopYocho.Tanbu
+                GGhai(i).Rebar.TopYocho.Chuou = BuildSettings.GirderRebar.TopYocho.Chuou
 
-                GGhai(i).Rebar.AnchorMinLength = BLDSTD.GirderRebar.AnchorMinLength
+                GGhai(i).Rebar.AnchorMinLength = BuildSettings.GirderRebar.AnchorMinLength
 
-                GGhai(i).Rebar.Hara.Yocho = BLDSTD.GirderRebar.Hara.Yocho
-                GGhai(i).Rebar.Hara.MinKEI = BLDSTD.GirderRebar.Hara.MinKEI
-                GGhai(i).Rebar.Hara.Teichaku = BLDSTD.GirderRebar.Hara.Teichaku
+                GGhai(i).Rebar.Hara.Yocho = BuildSettings.GirderRebar.Hara.Yocho
+                GGhai(i).Rebar.Hara.MinKEI = BuildSettings.GirderRebar.Hara.MinKEI
+                GGhai(i).Rebar.Hara.Teichaku = BuildSettings.GirderRebar.Hara.Teichaku
             Next
         End If
         ' Same override for beams, taken from BeamRebar instead of GirderRebar.
         If KobHais IsNot Nothing AndAlso UBound(KobHais) <> 0 Then
             For i As Integer = 1 To UBound(KobHais)
-                KobHais(i).Rebar.NigeS.U1 = BLDSTD.BeamRebar.Nige.U1
-                KobHais(i).Rebar.NigeS.U2 = BLDSTD.BeamRebar.Nige.U2
-                KobHais(i).Rebar.NigeS.U3 = BLDSTD.BeamRebar.Nige.U3
-                KobHais(i).Rebar.NigeS.D1 = BLDSTD.BeamRebar.Nige.D1
-                KobHais(i).Rebar.NigeS.D2 = BLDSTD.BeamRebar.Nige.D2
-                KobHais(i).Rebar.NigeS.D3 = BLDSTD.BeamRebar.Nige.D3
+                KobHais(i).Rebar.NigeS.U1 = BuildSettings.BeamRebar.Nige.U1
+                KobHais(i).Rebar.NigeS.U2 = BuildSettings.BeamRebar.Nige.U2
+                KobHais(i).Rebar.NigeS.U3 = BuildSettings.BeamRebar.Nige.U3
+                KobHais(i).Rebar.NigeS.D1 = BuildSettings.BeamRebar.Nige.D1
+                KobHais(i).Rebar.NigeS.D2 = BuildSettings.BeamRebar.Nige.D2
+                KobHais(i).Rebar.NigeS.D3 = BuildSettings.BeamRebar.Nige.D3
 
-                KobHais(i).Rebar.NigeE.U1 = BLDSTD.BeamRebar.Nige.U1
-                KobHais(i).Rebar.NigeE.U2 = BLDSTD.BeamRebar.Nige.U2
-                KobHais(i).Rebar.NigeE.U3 = BLDSTD.BeamRebar.Nige.U3
-                KobHais(i).Rebar.NigeE.D1 = BLDSTD.BeamRebar.Nige.D1
-                KobHais(i).Rebar.NigeE.D2 = BLDSTD.BeamRebar.Nige.D2
-                KobHais(i).Rebar.NigeE.D3 = BLDSTD.BeamRebar.Nige.D3
+                KobHais(i).Rebar.NigeE.U1 = BuildSettings.BeamRebar.Nige.U1
+                KobHais(i).Rebar.NigeE.U2 = BuildSettings.BeamRebar.Nige.U2
+                KobHais(i).Rebar.NigeE.U3 = BuildSettings.BeamRebar.Nige.U3
+                KobHais(i).Rebar.NigeE.D1 = BuildSettings.BeamRebar.Nige.D1
+                KobHais(i).Rebar.NigeE.D2 = BuildSettings.BeamRebar.Nige.D2
+                KobHais(i).Rebar.NigeE.D3 = BuildSettings.BeamRebar.Nige.D3
 
-                KobHais(i).Rebar.TopYocho.Tanbu = BLDSTD.BeamRebar.TopYocho.Tanbu
-                KobHais(i).Rebar.TopYocho.Chuou = BLDSTD.BeamRebar.TopYocho.Chuou
+                KobHais(i).Rebar.TopYocho.Tanbu = BuildSettings.BeamRebar.TopYocho.Tanbu
+                KobHais(i).Rebar.TopYocho.Chuou = BuildSettings.BeamRebar.TopYocho.Chuou
 
-                KobHais(i).Rebar.AnchorMinLength = BLDSTD.BeamRebar.AnchorMinLength
+                KobHais(i).Rebar.AnchorMinLength = BuildSettings.BeamRebar.AnchorMinLength
 
-                KobHais(i).Rebar.Hara.Yocho = BLDSTD.BeamRebar.Hara.Yocho
-                KobHais(i).Rebar.Hara.MinKEI = BLDSTD.BeamRebar.Hara.MinKEI
-                KobHais(i).Rebar.Hara.Teichaku = BLDSTD.BeamRebar.Hara.Teichaku
+                KobHais(i).Rebar.Hara.Yocho = BuildSettings.BeamRebar.Hara.Yocho
+                KobHais(i).Rebar.Hara.MinKEI = BuildSettings.BeamRebar.Hara.MinKEI
+                KobHais(i).Rebar.Hara.Teichaku = BuildSettings.BeamRebar.Hara.Teichaku
             Next
         End If
 
@@ -540,7 +540,7 @@ Partial Public Class JobData
         db.AutoAccess = False
         db.Open()
 
-        ret = db.ReadBLDSTD(BLDSTD)
+        ret = db.ReadBLDSTD(BuildSettings)
 
         ret = db.ReadMATESTD(MateFcStd)
         ret = db.ReadMATEZS(MateFcZs, MateFcZsBase)

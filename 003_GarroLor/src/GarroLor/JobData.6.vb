@@ -38,7 +38,7 @@ Partial Public Class JobData
                     ' KEI is compared with KeiM and KeiS joined directly, with no separator, so a
                     ' caller must pass a non-standard diameter in that joined form. When no entry
                     ' matches, MateName keeps its empty start value.
-                    If HighBar(i).KeiM & HighBar(i).KeiS.ToString = KEI Then
+                    If HighBar(i).BarDiameter & HighBar(i).NominalDiameter.ToString = KEI Then
                         MateName = HighBar(i).Mate
                         Exit For
                     End If
@@ -67,42 +67,42 @@ Partial Public Class JobData
                     ' Buzai 1 to 4 read only the Main field, and Bui and Hoko have no effect on
                     ' them.
                     Case 1
-                        strMateRebar = TblMateRebar(Kei_Number).FFF.Main.BarMate
+                        strMateRebar = TblMateRebar(Kei_Number).RebarSet01.Main.BarMate
                     Case 2
-                        strMateRebar = TblMateRebar(Kei_Number).KUI.Main.BarMate
+                        strMateRebar = TblMateRebar(Kei_Number).RebarSet02.Main.BarMate
                     Case 3
-                        strMateRebar = TblMateRebar(Kei_Number).NNN.Main.BarMate
+                        strMateRebar = TblMateRebar(Kei_Number).RebarSet03.Main.BarMate
                     Case 4
-                        strMateRebar = TblMateRebar(Kei_Number).FCC.Main.BarMate
+                        strMateRebar = TblMateRebar(Kei_Number).RebarSet04.Main.BarMate
                     Case 5  '柱主筋
                         ' Bui selects main, sub or other bars. A Bui outside 0 to 2 assigns
                         ' nothing, so the value carried over from the previous table is kept, or
                         ' the empty start value if this is the first table that applies.
                         Select Case Bui
                             Case 0  '主筋
-                                strMateRebar = TblMateRebar(Kei_Number).CCC.Main.BarMate
+                                strMateRebar = TblMateRebar(Kei_Number).RebarSet05.Main.BarMate
                             Case 1  '副筋
-                                strMateRebar = TblMateRebar(Kei_Number).CCC.Hokyo.BarMate
+                                strMateRebar = TblMateRebar(Kei_Number).RebarSet05.Hokyo.BarMate
                             Case 2  'その他筋
-                                strMateRebar = TblMateRebar(Kei_Number).CCC.Other.BarMate
+                                strMateRebar = TblMateRebar(Kei_Number).RebarSet05.Other.BarMate
                         End Select
                     Case 6  '柱帯筋
                         Select Case Bui
                             Case 0  '主筋
-                                strMateRebar = TblMateRebar(Kei_Number).CFT.Main.BarMate
+                                strMateRebar = TblMateRebar(Kei_Number).RebarSet06.Main.BarMate
                             Case 1  '副筋
-                                strMateRebar = TblMateRebar(Kei_Number).CFT.Hokyo.BarMate
+                                strMateRebar = TblMateRebar(Kei_Number).RebarSet06.Hokyo.BarMate
                             Case 2  'その他筋
-                                strMateRebar = TblMateRebar(Kei_Number).CFT.Other.BarMate
+                                strMateRebar = TblMateRebar(Kei_Number).RebarSet06.Other.BarMate
                         End Select
                     Case 7
                         Select Case Bui
                             Case 0  '主筋
-                                strMateRebar = TblMateRebar(Kei_Number).PPP.Main.BarMate
+                                strMateRebar = TblMateRebar(Kei_Number).RebarSet07.Main.BarMate
                             Case 1  '副筋
-                                strMateRebar = TblMateRebar(Kei_Number).PPP.Hokyo.BarMate
+                                strMateRebar = TblMateRebar(Kei_Number).RebarSet07.Hokyo.BarMate
                             Case 2  'その他筋
-                                strMateRebar = TblMateRebar(Kei_Number).PPP.Other.BarMate
+                                strMateRebar = TblMateRebar(Kei_Number).RebarSet07.Other.BarMate
                         End Select
                     Case 8  '基礎スラブ筋
                         Select Case Bui
@@ -111,124 +111,124 @@ Partial Public Class JobData
                                 ' assigns nothing, so for Buzai 8 to 15 the result from the
                                 ' previous table survives. If no earlier table applied, it stays
                                 ' an empty string.
-                                If Hoko = 0 Then strMateRebar = TblMateRebar(Kei_Number).FGG.MainX.BarMate
-                                If Hoko = 1 Then strMateRebar = TblMateRebar(Kei_Number).FGG.MainY.BarMate
+                                If Hoko = 0 Then strMateRebar = TblMateRebar(Kei_Number).DirectionalSet01.MainX.BarMate
+                                If Hoko = 1 Then strMateRebar = TblMateRebar(Kei_Number).DirectionalSet01.MainY.BarMate
                             Case 1  '副筋
-                                If Hoko = 0 Then strMateRebar = TblMateRebar(Kei_Number).FGG.HokyoX.BarMate
-                                If Hoko = 1 Then strMateRebar = TblMateRebar(Kei_Number).FGG.HokyoY.BarMate
+                                If Hoko = 0 Then strMateRebar = TblMateRebar(Kei_Number).DirectionalSet01.HokyoX.BarMate
+                                If Hoko = 1 Then strMateRebar = TblMateRebar(Kei_Number).DirectionalSet01.HokyoY.BarMate
                             Case 2  'その他筋
-                                If Hoko = 0 Then strMateRebar = TblMateRebar(Kei_Number).FGG.OtherX.BarMate
-                                If Hoko = 1 Then strMateRebar = TblMateRebar(Kei_Number).FGG.OtherY.BarMate
+                                If Hoko = 0 Then strMateRebar = TblMateRebar(Kei_Number).DirectionalSet01.OtherX.BarMate
+                                If Hoko = 1 Then strMateRebar = TblMateRebar(Kei_Number).DirectionalSet01.OtherY.BarMate
                         End Select
                     Case 9  '地中梁主筋
                         Select Case Bui
                             Case 0  '主筋
-                                If Hoko = 0 Then strMateRebar = TblMateRebar(Kei_Number).CFG.MainX.BarMate
-                                If Hoko = 1 Then strMateRebar = TblMateRebar(Kei_Number).CFG.MainY.BarMate
+                                If Hoko = 0 Then strMateRebar = TblMateRebar(Kei_Number).DirectionalSet02.MainX.BarMate
+                                If Hoko = 1 Then strMateRebar = TblMateRebar(Kei_Number).DirectionalSet02.MainY.BarMate
                             Case 1  '副筋
-                                If Hoko = 0 Then strMateRebar = TblMateRebar(Kei_Number).CFG.HokyoX.BarMate
-                                If Hoko = 1 Then strMateRebar = TblMateRebar(Kei_Number).CFG.HokyoY.BarMate
+                                If Hoko = 0 Then strMateRebar = TblMateRebar(Kei_Number).DirectionalSet02.HokyoX.BarMate
+                                If Hoko = 1 Then strMateRebar = TblMateRebar(Kei_Number).DirectionalSet02.HokyoY.BarMate
                             Case 2  'その他筋
-                                If Hoko = 0 Then strMateRebar = TblMateRebar(Kei_Number).CFG.OtherX.BarMate
-                                If Hoko = 1 Then strMateRebar = TblMateRebar(Kei_Number).CFG.OtherY.BarMate
+                                If Hoko = 0 Then strMateRebar = TblMateRebar(Kei_Number).DirectionalSet02.OtherX.BarMate
+                                If Hoko = 1 Then strMateRebar = TblMateRebar(Kei_Number).DirectionalSet02.OtherY.BarMate
                         End Select
                     Case 10  '大梁主筋
                         Select Case Bui
                             Case 0  '主筋
-                                If Hoko = 0 Then strMateRebar = TblMateRebar(Kei_Number).GGG.MainX.BarMate
-                                If Hoko = 1 Then strMateRebar = TblMateRebar(Kei_Number).GGG.MainY.BarMate
+                                If Hoko = 0 Then strMateRebar = TblMateRebar(Kei_Number).DirectionalSet03.MainX.BarMate
+                                If Hoko = 1 Then strMateRebar = TblMateRebar(Kei_Number).DirectionalSet03.MainY.BarMate
                             Case 1  '副筋
-                                If Hoko = 0 Then strMateRebar = TblMateRebar(Kei_Number).GGG.HokyoX.BarMate
-                                If Hoko = 1 Then strMateRebar = TblMateRebar(Kei_Number).GGG.HokyoY.BarMate
+                                If Hoko = 0 Then strMateRebar = TblMateRebar(Kei_Number).DirectionalSet03.HokyoX.BarMate
+                                If Hoko = 1 Then strMateRebar = TblMateRebar(Kei_Number).DirectionalSet03.HokyoY.BarMate
                             Case 2  'その他筋
-                                If Hoko = 0 Then strMateRebar = TblMateRebar(Kei_Number).GGG.OtherX.BarMate
-                                If Hoko = 1 Then strMateRebar = TblMateRebar(Kei_Number).GGG.OtherY.BarMate
+                                If Hoko = 0 Then strMateRebar = TblMateRebar(Kei_Number).DirectionalSet03.OtherX.BarMate
+                                If Hoko = 1 Then strMateRebar = TblMateRebar(Kei_Number).DirectionalSet03.OtherY.BarMate
                         End Select
                     Case 11  '小梁主筋
                         Select Case Bui
                             Case 0  '主筋
-                                If Hoko = 0 Then strMateRebar = TblMateRebar(Kei_Number).CGG.MainX.BarMate
-                                If Hoko = 1 Then strMateRebar = TblMateRebar(Kei_Number).CGG.MainY.BarMate
+                                If Hoko = 0 Then strMateRebar = TblMateRebar(Kei_Number).DirectionalSet04.MainX.BarMate
+                                If Hoko = 1 Then strMateRebar = TblMateRebar(Kei_Number).DirectionalSet04.MainY.BarMate
                             Case 1  '副筋
-                                If Hoko = 0 Then strMateRebar = TblMateRebar(Kei_Number).CGG.HokyoX.BarMate
-                                If Hoko = 1 Then strMateRebar = TblMateRebar(Kei_Number).CGG.HokyoY.BarMate
+                                If Hoko = 0 Then strMateRebar = TblMateRebar(Kei_Number).DirectionalSet04.HokyoX.BarMate
+                                If Hoko = 1 Then strMateRebar = TblMateRebar(Kei_Number).DirectionalSet04.HokyoY.BarMate
                             Case 2  'その他筋
-                                If Hoko = 0 Then strMateRebar = TblMateRebar(Kei_Number).CGG.OtherX.BarMate
-                                If Hoko = 1 Then strMateRebar = TblMateRebar(Kei_Number).CGG.OtherY.BarMate
+                                If Hoko = 0 Then strMateRebar = TblMateRebar(Kei_Number).DirectionalSet04.OtherX.BarMate
+                                If Hoko = 1 Then strMateRebar = TblMateRebar(Kei_Number).DirectionalSet04.OtherY.BarMate
                         End Select
                     Case 12  '片持梁主筋
                         Select Case Bui
                             Case 0  '主筋
-                                If Hoko = 0 Then strMateRebar = TblMateRebar(Kei_Number).FBB.MainX.BarMate
-                                If Hoko = 1 Then strMateRebar = TblMateRebar(Kei_Number).FBB.MainY.BarMate
+                                If Hoko = 0 Then strMateRebar = TblMateRebar(Kei_Number).DirectionalSet05.MainX.BarMate
+                                If Hoko = 1 Then strMateRebar = TblMateRebar(Kei_Number).DirectionalSet05.MainY.BarMate
                             Case 1  '副筋
-                                If Hoko = 0 Then strMateRebar = TblMateRebar(Kei_Number).FBB.HokyoX.BarMate
-                                If Hoko = 1 Then strMateRebar = TblMateRebar(Kei_Number).FBB.HokyoY.BarMate
+                                If Hoko = 0 Then strMateRebar = TblMateRebar(Kei_Number).DirectionalSet05.HokyoX.BarMate
+                                If Hoko = 1 Then strMateRebar = TblMateRebar(Kei_Number).DirectionalSet05.HokyoY.BarMate
                             Case 2  'その他筋
-                                If Hoko = 0 Then strMateRebar = TblMateRebar(Kei_Number).FBB.OtherX.BarMate
-                                If Hoko = 1 Then strMateRebar = TblMateRebar(Kei_Number).FBB.OtherY.BarMate
+                                If Hoko = 0 Then strMateRebar = TblMateRebar(Kei_Number).DirectionalSet05.OtherX.BarMate
+                                If Hoko = 1 Then strMateRebar = TblMateRebar(Kei_Number).DirectionalSet05.OtherY.BarMate
                         End Select
                     Case 13  '地中梁片持主筋
                         Select Case Bui
                             Case 0  '主筋
-                                If Hoko = 0 Then strMateRebar = TblMateRebar(Kei_Number).CFB.MainX.BarMate
-                                If Hoko = 1 Then strMateRebar = TblMateRebar(Kei_Number).CFB.MainY.BarMate
+                                If Hoko = 0 Then strMateRebar = TblMateRebar(Kei_Number).DirectionalSet06.MainX.BarMate
+                                If Hoko = 1 Then strMateRebar = TblMateRebar(Kei_Number).DirectionalSet06.MainY.BarMate
                             Case 1  '副筋
-                                If Hoko = 0 Then strMateRebar = TblMateRebar(Kei_Number).CFB.HokyoX.BarMate
-                                If Hoko = 1 Then strMateRebar = TblMateRebar(Kei_Number).CFB.HokyoY.BarMate
+                                If Hoko = 0 Then strMateRebar = TblMateRebar(Kei_Number).DirectionalSet06.HokyoX.BarMate
+                                If Hoko = 1 Then strMateRebar = TblMateRebar(Kei_Number).DirectionalSet06.HokyoY.BarMate
                             Case 2  'その他筋
-                                If Hoko = 0 Then strMateRebar = TblMateRebar(Kei_Number).CFB.OtherX.BarMate
-                                If Hoko = 1 Then strMateRebar = TblMateRebar(Kei_Number).CFB.OtherY.BarMate
+                                If Hoko = 0 Then strMateRebar = TblMateRebar(Kei_Number).DirectionalSet06.OtherX.BarMate
+                                If Hoko = 1 Then strMateRebar = TblMateRebar(Kei_Number).DirectionalSet06.OtherY.BarMate
                         End Select
                     Case 14  '壁梁主筋
                         Select Case Bui
                             Case 0  '主筋
-                                If Hoko = 0 Then strMateRebar = TblMateRebar(Kei_Number).BBB.MainX.BarMate
-                                If Hoko = 1 Then strMateRebar = TblMateRebar(Kei_Number).BBB.MainY.BarMate
+                                If Hoko = 0 Then strMateRebar = TblMateRebar(Kei_Number).DirectionalSet07.MainX.BarMate
+                                If Hoko = 1 Then strMateRebar = TblMateRebar(Kei_Number).DirectionalSet07.MainY.BarMate
                             Case 1  '副筋
-                                If Hoko = 0 Then strMateRebar = TblMateRebar(Kei_Number).BBB.HokyoX.BarMate
-                                If Hoko = 1 Then strMateRebar = TblMateRebar(Kei_Number).BBB.HokyoY.BarMate
+                                If Hoko = 0 Then strMateRebar = TblMateRebar(Kei_Number).DirectionalSet07.HokyoX.BarMate
+                                If Hoko = 1 Then strMateRebar = TblMateRebar(Kei_Number).DirectionalSet07.HokyoY.BarMate
                             Case 2  'その他筋
-                                If Hoko = 0 Then strMateRebar = TblMateRebar(Kei_Number).BBB.OtherX.BarMate
-                                If Hoko = 1 Then strMateRebar = TblMateRebar(Kei_Number).BBB.OtherY.BarMate
+                                If Hoko = 0 Then strMateRebar = TblMateRebar(Kei_Number).DirectionalSet07.OtherX.BarMate
+                                If Hoko = 1 Then strMateRebar = TblMateRebar(Kei_Number).DirectionalSet07.OtherY.BarMate
                         End Select
                     Case 15  '地中梁壁梁主筋
                         Select Case Bui
                             Case 0  '主筋
-                                If Hoko = 0 Then strMateRebar = TblMateRebar(Kei_Number).CBB.MainX.BarMate
-                                If Hoko = 1 Then strMateRebar = TblMateRebar(Kei_Number).CBB.MainY.BarMate
+                                If Hoko = 0 Then strMateRebar = TblMateRebar(Kei_Number).DirectionalSet08.MainX.BarMate
+                                If Hoko = 1 Then strMateRebar = TblMateRebar(Kei_Number).DirectionalSet08.MainY.BarMate
                             Case 1  '副筋
-                                If Hoko = 0 Then strMateRebar = TblMateRebar(Kei_Number).CBB.HokyoX.BarMate
-                                If Hoko = 1 Then strMateRebar = TblMateRebar(Kei_Number).CBB.HokyoY.BarMate
+                                If Hoko = 0 Then strMateRebar = TblMateRebar(Kei_Number).DirectionalSet08.HokyoX.BarMate
+                                If Hoko = 1 Then strMateRebar = TblMateRebar(Kei_Number).DirectionalSet08.HokyoY.BarMate
                             Case 2  'その他筋
-                                If Hoko = 0 Then strMateRebar = TblMateRebar(Kei_Number).CBB.OtherX.BarMate
-                                If Hoko = 1 Then strMateRebar = TblMateRebar(Kei_Number).CBB.OtherY.BarMate
+                                If Hoko = 0 Then strMateRebar = TblMateRebar(Kei_Number).DirectionalSet08.OtherX.BarMate
+                                If Hoko = 1 Then strMateRebar = TblMateRebar(Kei_Number).DirectionalSet08.OtherY.BarMate
                         End Select
                     ' Walls use Bui but ignore Hoko, the same way as Buzai 5 to 7.
                     Case 16  '壁の筋
                         Select Case Bui
                             Case 0   '主筋
-                                strMateRebar = TblMateRebar(Kei_Number).WWW.Main.BarMate
+                                strMateRebar = TblMateRebar(Kei_Number).RebarSet08.Main.BarMate
                             Case 1   '副筋
-                                strMateRebar = TblMateRebar(Kei_Number).WWW.Hokyo.BarMate
+                                strMateRebar = TblMateRebar(Kei_Number).RebarSet08.Hokyo.BarMate
                             Case 2   'その他筋
-                                strMateRebar = TblMateRebar(Kei_Number).WWW.Other.BarMate
+                                strMateRebar = TblMateRebar(Kei_Number).RebarSet08.Other.BarMate
                         End Select
                     Case 17  '地中梁壁の筋
                         Select Case Bui
                             Case 0   '主筋
-                                strMateRebar = TblMateRebar(Kei_Number).BWW.Main.BarMate
+                                strMateRebar = TblMateRebar(Kei_Number).RebarSet09.Main.BarMate
                             Case 1   '副筋
-                                strMateRebar = TblMateRebar(Kei_Number).BWW.Hokyo.BarMate
+                                strMateRebar = TblMateRebar(Kei_Number).RebarSet09.Hokyo.BarMate
                             Case 2   'その他筋
-                                strMateRebar = TblMateRebar(Kei_Number).BWW.Other.BarMate
+                                strMateRebar = TblMateRebar(Kei_Number).RebarSet09.Other.BarMate
                         End Select
                     ' Buzai 18 and 19 each have a single field per diameter, so Bui and Hoko have
                     ' no effect on them.
                     Case 18 '小梁側筋 (小梁主筋と共通)
-                        strMateRebar = TblMateRebar(Kei_Number).SSS.BarMate
+                        strMateRebar = TblMateRebar(Kei_Number).Spec01.BarMate
                     Case 19 '片持梁側筋 (片持梁主筋と共通)
-                        strMateRebar = TblMateRebar(Kei_Number).SSF.BarMate
+                        strMateRebar = TblMateRebar(Kei_Number).Spec02.BarMate
                     ' Buzai 20 reads the VOID field, and Bui and Hoko are ignored.
                     Case 20
                         strMateRebar = TblMateRebar(Kei_Number).VOID.BarMate
@@ -236,7 +236,7 @@ Partial Public Class JobData
                     ' TKSTD. A new member type that is not added to all four blocks gets the TKSTD
                     ' grade from the blocks that lack it, with no error.
                     Case Else
-                        strMateRebar = TblMateRebar(Kei_Number).TKSTD.BarMate
+                        strMateRebar = TblMateRebar(Kei_Number).StandardRebar.BarMate
                 End Select
             End If
             ' Each later table overwrites strMateRebar without looking at what it holds, so a
@@ -248,164 +248,164 @@ Partial Public Class JobData
                 ' replaces the base grade.
                 Select Case Buzai
                     Case 1
-                        strMateRebar = MateRebarStd(Kei_Number).FFF.Main.BarMate
+                        strMateRebar = MateRebarStd(Kei_Number).RebarSet01.Main.BarMate
                     Case 2
-                        strMateRebar = MateRebarStd(Kei_Number).KUI.Main.BarMate
+                        strMateRebar = MateRebarStd(Kei_Number).RebarSet02.Main.BarMate
                     Case 3
-                        strMateRebar = MateRebarStd(Kei_Number).NNN.Main.BarMate
+                        strMateRebar = MateRebarStd(Kei_Number).RebarSet03.Main.BarMate
                     Case 4
-                        strMateRebar = MateRebarStd(Kei_Number).FCC.Main.BarMate
+                        strMateRebar = MateRebarStd(Kei_Number).RebarSet04.Main.BarMate
                     Case 5  '柱主筋
                         Select Case Bui
                             Case 0  '主筋
-                                strMateRebar = MateRebarStd(Kei_Number).CCC.Main.BarMate
+                                strMateRebar = MateRebarStd(Kei_Number).RebarSet05.Main.BarMate
                             Case 1  '副筋
-                                strMateRebar = MateRebarStd(Kei_Number).CCC.Hokyo.BarMate
+                                strMateRebar = MateRebarStd(Kei_Number).RebarSet05.Hokyo.BarMate
                             Case 2  'その他筋
-                                strMateRebar = MateRebarStd(Kei_Number).CCC.Other.BarMate
+                                strMateRebar = MateRebarStd(Kei_Number).RebarSet05.Other.BarMate
                         End Select
                     Case 6  '柱帯筋
                         Select Case Bui
                             Case 0  '主筋
-                                strMateRebar = MateRebarStd(Kei_Number).CFT.Main.BarMate
+                                strMateRebar = MateRebarStd(Kei_Number).RebarSet06.Main.BarMate
                             Case 1  '副筋
-                                strMateRebar = MateRebarStd(Kei_Number).CFT.Hokyo.BarMate
+                                strMateRebar = MateRebarStd(Kei_Number).RebarSet06.Hokyo.BarMate
                             Case 2  'その他筋
-                                strMateRebar = MateRebarStd(Kei_Number).CFT.Other.BarMate
+                                strMateRebar = MateRebarStd(Kei_Number).RebarSet06.Other.BarMate
                         End Select
                     Case 7
                         Select Case Bui
                             Case 0  '主筋
-                                strMateRebar = MateRebarStd(Kei_Number).PPP.Main.BarMate
+                                strMateRebar = MateRebarStd(Kei_Number).RebarSet07.Main.BarMate
                             Case 1  '副筋
-                                strMateRebar = MateRebarStd(Kei_Number).PPP.Hokyo.BarMate
+                                strMateRebar = MateRebarStd(Kei_Number).RebarSet07.Hokyo.BarMate
                             Case 2  'その他筋
-                                strMateRebar = MateRebarStd(Kei_Number).PPP.Other.BarMate
+                                strMateRebar = MateRebarStd(Kei_Number).RebarSet07.Other.BarMate
                         End Select
                     Case 8  '基礎スラブ筋
                         Select Case Bui
                             Case 0  '主筋
                                 ' A Hoko other than 0 or 1 keeps the grade taken from the base
                                 ' table.
-                                If Hoko = 0 Then strMateRebar = MateRebarStd(Kei_Number).FGG.MainX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarStd(Kei_Number).FGG.MainY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarStd(Kei_Number).DirectionalSet01.MainX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarStd(Kei_Number).DirectionalSet01.MainY.BarMate
                             Case 1  '副筋
-                                If Hoko = 0 Then strMateRebar = MateRebarStd(Kei_Number).FGG.HokyoX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarStd(Kei_Number).FGG.HokyoY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarStd(Kei_Number).DirectionalSet01.HokyoX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarStd(Kei_Number).DirectionalSet01.HokyoY.BarMate
                             Case 2  'その他筋
-                                If Hoko = 0 Then strMateRebar = MateRebarStd(Kei_Number).FGG.OtherX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarStd(Kei_Number).FGG.OtherY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarStd(Kei_Number).DirectionalSet01.OtherX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarStd(Kei_Number).DirectionalSet01.OtherY.BarMate
                         End Select
                     Case 9  '地中梁主筋
                         Select Case Bui
                             Case 0  '主筋
-                                If Hoko = 0 Then strMateRebar = MateRebarStd(Kei_Number).CFG.MainX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarStd(Kei_Number).CFG.MainY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarStd(Kei_Number).DirectionalSet02.MainX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarStd(Kei_Number).DirectionalSet02.MainY.BarMate
                             Case 1  '副筋
-                                If Hoko = 0 Then strMateRebar = MateRebarStd(Kei_Number).CFG.HokyoX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarStd(Kei_Number).CFG.HokyoY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarStd(Kei_Number).DirectionalSet02.HokyoX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarStd(Kei_Number).DirectionalSet02.HokyoY.BarMate
                             Case 2  'その他筋
-                                If Hoko = 0 Then strMateRebar = MateRebarStd(Kei_Number).CFG.OtherX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarStd(Kei_Number).CFG.OtherY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarStd(Kei_Number).DirectionalSet02.OtherX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarStd(Kei_Number).DirectionalSet02.OtherY.BarMate
                         End Select
                     Case 10  '大梁主筋
                         Select Case Bui
                             Case 0  '主筋
-                                If Hoko = 0 Then strMateRebar = MateRebarStd(Kei_Number).GGG.MainX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarStd(Kei_Number).GGG.MainY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarStd(Kei_Number).DirectionalSet03.MainX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarStd(Kei_Number).DirectionalSet03.MainY.BarMate
                             Case 1  '副筋
-                                If Hoko = 0 Then strMateRebar = MateRebarStd(Kei_Number).GGG.HokyoX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarStd(Kei_Number).GGG.HokyoY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarStd(Kei_Number).DirectionalSet03.HokyoX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarStd(Kei_Number).DirectionalSet03.HokyoY.BarMate
                             Case 2  'その他筋
-                                If Hoko = 0 Then strMateRebar = MateRebarStd(Kei_Number).GGG.OtherX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarStd(Kei_Number).GGG.OtherY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarStd(Kei_Number).DirectionalSet03.OtherX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarStd(Kei_Number).DirectionalSet03.OtherY.BarMate
                         End Select
                     Case 11  '小梁主筋
                         Select Case Bui
                             Case 0  '主筋
-                                If Hoko = 0 Then strMateRebar = MateRebarStd(Kei_Number).CGG.MainX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarStd(Kei_Number).CGG.MainY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarStd(Kei_Number).DirectionalSet04.MainX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarStd(Kei_Number).DirectionalSet04.MainY.BarMate
                             Case 1  '副筋
-                                If Hoko = 0 Then strMateRebar = MateRebarStd(Kei_Number).CGG.HokyoX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarStd(Kei_Number).CGG.HokyoY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarStd(Kei_Number).DirectionalSet04.HokyoX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarStd(Kei_Number).DirectionalSet04.HokyoY.BarMate
                             Case 2  'その他筋
-                                If Hoko = 0 Then strMateRebar = MateRebarStd(Kei_Number).CGG.OtherX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarStd(Kei_Number).CGG.OtherY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarStd(Kei_Number).DirectionalSet04.OtherX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarStd(Kei_Number).DirectionalSet04.OtherY.BarMate
                         End Select
                     Case 12  '片持梁主筋
                         Select Case Bui
                             Case 0  '主筋
-                                If Hoko = 0 Then strMateRebar = MateRebarStd(Kei_Number).FBB.MainX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarStd(Kei_Number).FBB.MainY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarStd(Kei_Number).DirectionalSet05.MainX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarStd(Kei_Number).DirectionalSet05.MainY.BarMate
                             Case 1  '副筋
-                                If Hoko = 0 Then strMateRebar = MateRebarStd(Kei_Number).FBB.HokyoX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarStd(Kei_Number).FBB.HokyoY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarStd(Kei_Number).DirectionalSet05.HokyoX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarStd(Kei_Number).DirectionalSet05.HokyoY.BarMate
                             Case 2  'その他筋
-                                If Hoko = 0 Then strMateRebar = MateRebarStd(Kei_Number).FBB.OtherX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarStd(Kei_Number).FBB.OtherY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarStd(Kei_Number).DirectionalSet05.OtherX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarStd(Kei_Number).DirectionalSet05.OtherY.BarMate
                         End Select
                     Case 13  '地中梁片持主筋
                         Select Case Bui
                             Case 0  '主筋
-                                If Hoko = 0 Then strMateRebar = MateRebarStd(Kei_Number).CFB.MainX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarStd(Kei_Number).CFB.MainY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarStd(Kei_Number).DirectionalSet06.MainX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarStd(Kei_Number).DirectionalSet06.MainY.BarMate
                             Case 1  '副筋
-                                If Hoko = 0 Then strMateRebar = MateRebarStd(Kei_Number).CFB.HokyoX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarStd(Kei_Number).CFB.HokyoY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarStd(Kei_Number).DirectionalSet06.HokyoX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarStd(Kei_Number).DirectionalSet06.HokyoY.BarMate
                             Case 2  'その他筋
-                                If Hoko = 0 Then strMateRebar = MateRebarStd(Kei_Number).CFB.OtherX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarStd(Kei_Number).CFB.OtherY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarStd(Kei_Number).DirectionalSet06.OtherX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarStd(Kei_Number).DirectionalSet06.OtherY.BarMate
                         End Select
                     Case 14  '壁梁主筋
                         Select Case Bui
                             Case 0  '主筋
-                                If Hoko = 0 Then strMateRebar = MateRebarStd(Kei_Number).BBB.MainX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarStd(Kei_Number).BBB.MainY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarStd(Kei_Number).DirectionalSet07.MainX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarStd(Kei_Number).DirectionalSet07.MainY.BarMate
                             Case 1  '副筋
-                                If Hoko = 0 Then strMateRebar = MateRebarStd(Kei_Number).BBB.HokyoX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarStd(Kei_Number).BBB.HokyoY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarStd(Kei_Number).DirectionalSet07.HokyoX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarStd(Kei_Number).DirectionalSet07.HokyoY.BarMate
                             Case 2  'その他筋
-                                If Hoko = 0 Then strMateRebar = MateRebarStd(Kei_Number).BBB.OtherX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarStd(Kei_Number).BBB.OtherY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarStd(Kei_Number).DirectionalSet07.OtherX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarStd(Kei_Number).DirectionalSet07.OtherY.BarMate
                         End Select
                     Case 15  '地中梁壁梁主筋
                         Select Case Bui
                             Case 0  '主筋
-                                If Hoko = 0 Then strMateRebar = MateRebarStd(Kei_Number).CBB.MainX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarStd(Kei_Number).CBB.MainY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarStd(Kei_Number).DirectionalSet08.MainX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarStd(Kei_Number).DirectionalSet08.MainY.BarMate
                             Case 1  '副筋
-                                If Hoko = 0 Then strMateRebar = MateRebarStd(Kei_Number).CBB.HokyoX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarStd(Kei_Number).CBB.HokyoY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarStd(Kei_Number).DirectionalSet08.HokyoX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarStd(Kei_Number).DirectionalSet08.HokyoY.BarMate
                             Case 2  'その他筋
-                                If Hoko = 0 Then strMateRebar = MateRebarStd(Kei_Number).CBB.OtherX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarStd(Kei_Number).CBB.OtherY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarStd(Kei_Number).DirectionalSet08.OtherX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarStd(Kei_Number).DirectionalSet08.OtherY.BarMate
                         End Select
                     Case 16  '壁の筋
                         Select Case Bui
                             Case 0   '主筋
-                                strMateRebar = MateRebarStd(Kei_Number).WWW.Main.BarMate
+                                strMateRebar = MateRebarStd(Kei_Number).RebarSet08.Main.BarMate
                             Case 1   '副筋
-                                strMateRebar = MateRebarStd(Kei_Number).WWW.Hokyo.BarMate
+                                strMateRebar = MateRebarStd(Kei_Number).RebarSet08.Hokyo.BarMate
                             Case 2   'その他筋
-                                strMateRebar = MateRebarStd(Kei_Number).WWW.Other.BarMate
+                                strMateRebar = MateRebarStd(Kei_Number).RebarSet08.Other.BarMate
                         End Select
                     Case 17  '地中梁壁の筋
                         Select Case Bui
                             Case 0   '主筋
-                                strMateRebar = MateRebarStd(Kei_Number).BWW.Main.BarMate
+                                strMateRebar = MateRebarStd(Kei_Number).RebarSet09.Main.BarMate
                             Case 1   '副筋
-                                strMateRebar = MateRebarStd(Kei_Number).BWW.Hokyo.BarMate
+                                strMateRebar = MateRebarStd(Kei_Number).RebarSet09.Hokyo.BarMate
                             Case 2   'その他筋
-                                strMateRebar = MateRebarStd(Kei_Number).BWW.Other.BarMate
+                                strMateRebar = MateRebarStd(Kei_Number).RebarSet09.Other.BarMate
                         End Select
                     Case 18 '小梁側筋 (小梁主筋と共通)
-                        strMateRebar = MateRebarStd(Kei_Number).SSS.BarMate
+                        strMateRebar = MateRebarStd(Kei_Number).Spec01.BarMate
                     Case 19 '片持梁側筋 (片持梁主筋と共通)
-                        strMateRebar = MateRebarStd(Kei_Number).SSF.BarMate
+                        strMateRebar = MateRebarStd(Kei_Number).Spec02.BarMate
                     Case 20
                         strMateRebar = MateRebarStd(Kei_Number).VOID.BarMate
                     Case Else
-                        strMateRebar = MateRebarStd(Kei_Number).TKSTD.BarMate
+                        strMateRebar = MateRebarStd(Kei_Number).StandardRebar.BarMate
                 End Select
             End If
 
@@ -414,164 +414,164 @@ Partial Public Class JobData
                 ' diameter and is itself overridden by the per-floor table.
                 Select Case Buzai
                     Case 1
-                        strMateRebar = MateRebarZsBase(Kei_Number).FFF.Main.BarMate
+                        strMateRebar = MateRebarZsBase(Kei_Number).RebarSet01.Main.BarMate
                     Case 2
-                        strMateRebar = MateRebarZsBase(Kei_Number).KUI.Main.BarMate
+                        strMateRebar = MateRebarZsBase(Kei_Number).RebarSet02.Main.BarMate
                     Case 3
-                        strMateRebar = MateRebarZsBase(Kei_Number).NNN.Main.BarMate
+                        strMateRebar = MateRebarZsBase(Kei_Number).RebarSet03.Main.BarMate
                     Case 4
-                        strMateRebar = MateRebarZsBase(Kei_Number).FCC.Main.BarMate
+                        strMateRebar = MateRebarZsBase(Kei_Number).RebarSet04.Main.BarMate
                     Case 5  '柱主筋
                         Select Case Bui
                             Case 0  '主筋
-                                strMateRebar = MateRebarZsBase(Kei_Number).CCC.Main.BarMate
+                                strMateRebar = MateRebarZsBase(Kei_Number).RebarSet05.Main.BarMate
                             Case 1  '副筋
-                                strMateRebar = MateRebarZsBase(Kei_Number).CCC.Hokyo.BarMate
+                                strMateRebar = MateRebarZsBase(Kei_Number).RebarSet05.Hokyo.BarMate
                             Case 2  'その他筋
-                                strMateRebar = MateRebarZsBase(Kei_Number).CCC.Other.BarMate
+                                strMateRebar = MateRebarZsBase(Kei_Number).RebarSet05.Other.BarMate
                         End Select
                     Case 6  '柱帯筋
                         Select Case Bui
                             Case 0  '主筋
-                                strMateRebar = MateRebarZsBase(Kei_Number).CFT.Main.BarMate
+                                strMateRebar = MateRebarZsBase(Kei_Number).RebarSet06.Main.BarMate
                             Case 1  '副筋
-                                strMateRebar = MateRebarZsBase(Kei_Number).CFT.Hokyo.BarMate
+                                strMateRebar = MateRebarZsBase(Kei_Number).RebarSet06.Hokyo.BarMate
                             Case 2  'その他筋
-                                strMateRebar = MateRebarZsBase(Kei_Number).CFT.Other.BarMate
+                                strMateRebar = MateRebarZsBase(Kei_Number).RebarSet06.Other.BarMate
                         End Select
                     Case 7
                         Select Case Bui
                             Case 0  '主筋
-                                strMateRebar = MateRebarZsBase(Kei_Number).PPP.Main.BarMate
+                                strMateRebar = MateRebarZsBase(Kei_Number).RebarSet07.Main.BarMate
                             Case 1  '副筋
-                                strMateRebar = MateRebarZsBase(Kei_Number).PPP.Hokyo.BarMate
+                                strMateRebar = MateRebarZsBase(Kei_Number).RebarSet07.Hokyo.BarMate
                             Case 2  'その他筋
-                                strMateRebar = MateRebarZsBase(Kei_Number).PPP.Other.BarMate
+                                strMateRebar = MateRebarZsBase(Kei_Number).RebarSet07.Other.BarMate
                         End Select
                     Case 8  '基礎スラブ筋
                         Select Case Bui
                             Case 0  '主筋
                                 ' A Hoko other than 0 or 1 keeps the grade from the earlier
                                 ' tables.
-                                If Hoko = 0 Then strMateRebar = MateRebarZsBase(Kei_Number).FGG.MainX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarZsBase(Kei_Number).FGG.MainY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarZsBase(Kei_Number).DirectionalSet01.MainX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarZsBase(Kei_Number).DirectionalSet01.MainY.BarMate
                             Case 1  '副筋
-                                If Hoko = 0 Then strMateRebar = MateRebarZsBase(Kei_Number).FGG.HokyoX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarZsBase(Kei_Number).FGG.HokyoY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarZsBase(Kei_Number).DirectionalSet01.HokyoX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarZsBase(Kei_Number).DirectionalSet01.HokyoY.BarMate
                             Case 2  'その他筋
-                                If Hoko = 0 Then strMateRebar = MateRebarZsBase(Kei_Number).FGG.OtherX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarZsBase(Kei_Number).FGG.OtherY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarZsBase(Kei_Number).DirectionalSet01.OtherX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarZsBase(Kei_Number).DirectionalSet01.OtherY.BarMate
                         End Select
                     Case 9  '地中梁主筋
                         Select Case Bui
                             Case 0  '主筋
-                                If Hoko = 0 Then strMateRebar = MateRebarZsBase(Kei_Number).CFG.MainX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarZsBase(Kei_Number).CFG.MainY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarZsBase(Kei_Number).DirectionalSet02.MainX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarZsBase(Kei_Number).DirectionalSet02.MainY.BarMate
                             Case 1  '副筋
-                                If Hoko = 0 Then strMateRebar = MateRebarZsBase(Kei_Number).CFG.HokyoX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarZsBase(Kei_Number).CFG.HokyoY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarZsBase(Kei_Number).DirectionalSet02.HokyoX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarZsBase(Kei_Number).DirectionalSet02.HokyoY.BarMate
                             Case 2  'その他筋
-                                If Hoko = 0 Then strMateRebar = MateRebarZsBase(Kei_Number).CFG.OtherX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarZsBase(Kei_Number).CFG.OtherY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarZsBase(Kei_Number).DirectionalSet02.OtherX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarZsBase(Kei_Number).DirectionalSet02.OtherY.BarMate
                         End Select
                     Case 10  '大梁主筋
                         Select Case Bui
                             Case 0  '主筋
-                                If Hoko = 0 Then strMateRebar = MateRebarZsBase(Kei_Number).GGG.MainX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarZsBase(Kei_Number).GGG.MainY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarZsBase(Kei_Number).DirectionalSet03.MainX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarZsBase(Kei_Number).DirectionalSet03.MainY.BarMate
                             Case 1  '副筋
-                                If Hoko = 0 Then strMateRebar = MateRebarZsBase(Kei_Number).GGG.HokyoX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarZsBase(Kei_Number).GGG.HokyoY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarZsBase(Kei_Number).DirectionalSet03.HokyoX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarZsBase(Kei_Number).DirectionalSet03.HokyoY.BarMate
                             Case 2  'その他筋
-                                If Hoko = 0 Then strMateRebar = MateRebarZsBase(Kei_Number).GGG.OtherX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarZsBase(Kei_Number).GGG.OtherY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarZsBase(Kei_Number).DirectionalSet03.OtherX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarZsBase(Kei_Number).DirectionalSet03.OtherY.BarMate
                         End Select
                     Case 11  '小梁主筋
                         Select Case Bui
                             Case 0  '主筋
-                                If Hoko = 0 Then strMateRebar = MateRebarZsBase(Kei_Number).CGG.MainX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarZsBase(Kei_Number).CGG.MainY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarZsBase(Kei_Number).DirectionalSet04.MainX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarZsBase(Kei_Number).DirectionalSet04.MainY.BarMate
                             Case 1  '副筋
-                                If Hoko = 0 Then strMateRebar = MateRebarZsBase(Kei_Number).CGG.HokyoX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarZsBase(Kei_Number).CGG.HokyoY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarZsBase(Kei_Number).DirectionalSet04.HokyoX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarZsBase(Kei_Number).DirectionalSet04.HokyoY.BarMate
                             Case 2  'その他筋
-                                If Hoko = 0 Then strMateRebar = MateRebarZsBase(Kei_Number).CGG.OtherX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarZsBase(Kei_Number).CGG.OtherY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarZsBase(Kei_Number).DirectionalSet04.OtherX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarZsBase(Kei_Number).DirectionalSet04.OtherY.BarMate
                         End Select
                     Case 12  '片持梁主筋
                         Select Case Bui
                             Case 0  '主筋
-                                If Hoko = 0 Then strMateRebar = MateRebarZsBase(Kei_Number).FBB.MainX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarZsBase(Kei_Number).FBB.MainY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarZsBase(Kei_Number).DirectionalSet05.MainX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarZsBase(Kei_Number).DirectionalSet05.MainY.BarMate
                             Case 1  '副筋
-                                If Hoko = 0 Then strMateRebar = MateRebarZsBase(Kei_Number).FBB.HokyoX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarZsBase(Kei_Number).FBB.HokyoY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarZsBase(Kei_Number).DirectionalSet05.HokyoX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarZsBase(Kei_Number).DirectionalSet05.HokyoY.BarMate
                             Case 2  'その他筋
-                                If Hoko = 0 Then strMateRebar = MateRebarZsBase(Kei_Number).FBB.OtherX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarZsBase(Kei_Number).FBB.OtherY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarZsBase(Kei_Number).DirectionalSet05.OtherX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarZsBase(Kei_Number).DirectionalSet05.OtherY.BarMate
                         End Select
                     Case 13  '地中梁片持主筋
                         Select Case Bui
                             Case 0  '主筋
-                                If Hoko = 0 Then strMateRebar = MateRebarZsBase(Kei_Number).CFB.MainX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarZsBase(Kei_Number).CFB.MainY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarZsBase(Kei_Number).DirectionalSet06.MainX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarZsBase(Kei_Number).DirectionalSet06.MainY.BarMate
                             Case 1  '副筋
-                                If Hoko = 0 Then strMateRebar = MateRebarZsBase(Kei_Number).CFB.HokyoX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarZsBase(Kei_Number).CFB.HokyoY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarZsBase(Kei_Number).DirectionalSet06.HokyoX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarZsBase(Kei_Number).DirectionalSet06.HokyoY.BarMate
                             Case 2  'その他筋
-                                If Hoko = 0 Then strMateRebar = MateRebarZsBase(Kei_Number).CFB.OtherX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarZsBase(Kei_Number).CFB.OtherY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarZsBase(Kei_Number).DirectionalSet06.OtherX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarZsBase(Kei_Number).DirectionalSet06.OtherY.BarMate
                         End Select
                     Case 14  '壁梁主筋
                         Select Case Bui
                             Case 0  '主筋
-                                If Hoko = 0 Then strMateRebar = MateRebarZsBase(Kei_Number).BBB.MainX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarZsBase(Kei_Number).BBB.MainY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarZsBase(Kei_Number).DirectionalSet07.MainX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarZsBase(Kei_Number).DirectionalSet07.MainY.BarMate
                             Case 1  '副筋
-                                If Hoko = 0 Then strMateRebar = MateRebarZsBase(Kei_Number).BBB.HokyoX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarZsBase(Kei_Number).BBB.HokyoY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarZsBase(Kei_Number).DirectionalSet07.HokyoX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarZsBase(Kei_Number).DirectionalSet07.HokyoY.BarMate
                             Case 2  'その他筋
-                                If Hoko = 0 Then strMateRebar = MateRebarZsBase(Kei_Number).BBB.OtherX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarZsBase(Kei_Number).BBB.OtherY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarZsBase(Kei_Number).DirectionalSet07.OtherX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarZsBase(Kei_Number).DirectionalSet07.OtherY.BarMate
                         End Select
                     Case 15  '地中梁壁梁主筋
                         Select Case Bui
                             Case 0  '主筋
-                                If Hoko = 0 Then strMateRebar = MateRebarZsBase(Kei_Number).CBB.MainX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarZsBase(Kei_Number).CBB.MainY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarZsBase(Kei_Number).DirectionalSet08.MainX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarZsBase(Kei_Number).DirectionalSet08.MainY.BarMate
                             Case 1  '副筋
-                                If Hoko = 0 Then strMateRebar = MateRebarZsBase(Kei_Number).CBB.HokyoX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarZsBase(Kei_Number).CBB.HokyoY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarZsBase(Kei_Number).DirectionalSet08.HokyoX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarZsBase(Kei_Number).DirectionalSet08.HokyoY.BarMate
                             Case 2  'その他筋
-                                If Hoko = 0 Then strMateRebar = MateRebarZsBase(Kei_Number).CBB.OtherX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarZsBase(Kei_Number).CBB.OtherY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarZsBase(Kei_Number).DirectionalSet08.OtherX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarZsBase(Kei_Number).DirectionalSet08.OtherY.BarMate
                         End Select
                     Case 16  '壁の筋
                         Select Case Bui
                             Case 0   '主筋
-                                strMateRebar = MateRebarZsBase(Kei_Number).WWW.Main.BarMate
+                                strMateRebar = MateRebarZsBase(Kei_Number).RebarSet08.Main.BarMate
                             Case 1   '副筋
-                                strMateRebar = MateRebarZsBase(Kei_Number).WWW.Hokyo.BarMate
+                                strMateRebar = MateRebarZsBase(Kei_Number).RebarSet08.Hokyo.BarMate
                             Case 2   'その他筋
-                                strMateRebar = MateRebarZsBase(Kei_Number).WWW.Other.BarMate
+                                strMateRebar = MateRebarZsBase(Kei_Number).RebarSet08.Other.BarMate
                         End Select
                     Case 17  '地中梁壁の筋
                         Select Case Bui
                             Case 0   '主筋
-                                strMateRebar = MateRebarZsBase(Kei_Number).BWW.Main.BarMate
+                                strMateRebar = MateRebarZsBase(Kei_Number).RebarSet09.Main.BarMate
                             Case 1   '副筋
-                                strMateRebar = MateRebarZsBase(Kei_Number).BWW.Hokyo.BarMate
+                                strMateRebar = MateRebarZsBase(Kei_Number).RebarSet09.Hokyo.BarMate
                             Case 2   'その他筋
-                                strMateRebar = MateRebarZsBase(Kei_Number).BWW.Other.BarMate
+                                strMateRebar = MateRebarZsBase(Kei_Number).RebarSet09.Other.BarMate
                         End Select
                     Case 18 '小梁側筋 (小梁主筋と共通)
-                        strMateRebar = MateRebarZsBase(Kei_Number).SSS.BarMate
+                        strMateRebar = MateRebarZsBase(Kei_Number).Spec01.BarMate
                     Case 19 '片持梁側筋 (片持梁主筋と共通)
-                        strMateRebar = MateRebarZsBase(Kei_Number).SSF.BarMate
+                        strMateRebar = MateRebarZsBase(Kei_Number).Spec02.BarMate
                     Case 20
                         strMateRebar = MateRebarZsBase(Kei_Number).VOID.BarMate
                     Case Else
-                        strMateRebar = MateRebarZsBase(Kei_Number).TKSTD.BarMate
+                        strMateRebar = MateRebarZsBase(Kei_Number).StandardRebar.BarMate
                 End Select
             End If
 
@@ -583,39 +583,39 @@ Partial Public Class JobData
                 ' Same mapping as the base table, indexed by floor first and diameter second.
                 Select Case Buzai
                     Case 1
-                        strMateRebar = MateRebarZs(Sou, Kei_Number).FFF.Main.BarMate
+                        strMateRebar = MateRebarZs(Sou, Kei_Number).RebarSet01.Main.BarMate
                     Case 2
-                        strMateRebar = MateRebarZs(Sou, Kei_Number).KUI.Main.BarMate
+                        strMateRebar = MateRebarZs(Sou, Kei_Number).RebarSet02.Main.BarMate
                     Case 3
-                        strMateRebar = MateRebarZs(Sou, Kei_Number).NNN.Main.BarMate
+                        strMateRebar = MateRebarZs(Sou, Kei_Number).RebarSet03.Main.BarMate
                     Case 4
-                        strMateRebar = MateRebarZs(Sou, Kei_Number).FCC.Main.BarMate
+                        strMateRebar = MateRebarZs(Sou, Kei_Number).RebarSet04.Main.BarMate
                     Case 5  '柱主筋
                         Select Case Bui
                             Case 0  '主筋
-                                strMateRebar = MateRebarZs(Sou, Kei_Number).CCC.Main.BarMate
+                                strMateRebar = MateRebarZs(Sou, Kei_Number).RebarSet05.Main.BarMate
                             Case 1  '副筋
-                                strMateRebar = MateRebarZs(Sou, Kei_Number).CCC.Hokyo.BarMate
+                                strMateRebar = MateRebarZs(Sou, Kei_Number).RebarSet05.Hokyo.BarMate
                             Case 2  'その他筋
-                                strMateRebar = MateRebarZs(Sou, Kei_Number).CCC.Other.BarMate
+                                strMateRebar = MateRebarZs(Sou, Kei_Number).RebarSet05.Other.BarMate
                         End Select
                     Case 6  '柱帯筋
                         Select Case Bui
                             Case 0  '主筋
-                                strMateRebar = MateRebarZs(Sou, Kei_Number).CFT.Main.BarMate
+                                strMateRebar = MateRebarZs(Sou, Kei_Number).RebarSet06.Main.BarMate
                             Case 1  '副筋
-                                strMateRebar = MateRebarZs(Sou, Kei_Number).CFT.Hokyo.BarMate
+                                strMateRebar = MateRebarZs(Sou, Kei_Number).RebarSet06.Hokyo.BarMate
                             Case 2  'その他筋
-                                strMateRebar = MateRebarZs(Sou, Kei_Number).CFT.Other.BarMate
+                                strMateRebar = MateRebarZs(Sou, Kei_Number).RebarSet06.Other.BarMate
                         End Select
                     Case 7
                         Select Case Bui
                             Case 0  '主筋
-                                strMateRebar = MateRebarZs(Sou, Kei_Number).PPP.Main.BarMate
+                                strMateRebar = MateRebarZs(Sou, Kei_Number).RebarSet07.Main.BarMate
                             Case 1  '副筋
-                                strMateRebar = MateRebarZs(Sou, Kei_Number).PPP.Hokyo.BarMate
+                                strMateRebar = MateRebarZs(Sou, Kei_Number).RebarSet07.Hokyo.BarMate
                             Case 2  'その他筋
-                                strMateRebar = MateRebarZs(Sou, Kei_Number).PPP.Other.BarMate
+                                strMateRebar = MateRebarZs(Sou, Kei_Number).RebarSet07.Other.BarMate
                         End Select
                     Case 8  '基礎スラブ筋
                         Select Case Bui
@@ -623,125 +623,125 @@ Partial Public Class JobData
                                 ' In the per-floor table a Hoko other than 0 or 1 leaves the grade
                                 ' found without regard to floor, so the floor cannot override that
                                 ' member type in an unknown direction.
-                                If Hoko = 0 Then strMateRebar = MateRebarZs(Sou, Kei_Number).FGG.MainX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarZs(Sou, Kei_Number).FGG.MainY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarZs(Sou, Kei_Number).DirectionalSet01.MainX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarZs(Sou, Kei_Number).DirectionalSet01.MainY.BarMate
                             Case 1  '副筋
-                                If Hoko = 0 Then strMateRebar = MateRebarZs(Sou, Kei_Number).FGG.HokyoX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarZs(Sou, Kei_Number).FGG.HokyoY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarZs(Sou, Kei_Number).DirectionalSet01.HokyoX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarZs(Sou, Kei_Number).DirectionalSet01.HokyoY.BarMate
                             Case 2  'その他筋
-                                If Hoko = 0 Then strMateRebar = MateRebarZs(Sou, Kei_Number).FGG.OtherX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarZs(Sou, Kei_Number).FGG.OtherY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarZs(Sou, Kei_Number).DirectionalSet01.OtherX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarZs(Sou, Kei_Number).DirectionalSet01.OtherY.BarMate
                         End Select
                     Case 9  '地中梁主筋
                         Select Case Bui
                             Case 0  '主筋
-                                If Hoko = 0 Then strMateRebar = MateRebarZs(Sou, Kei_Number).CFG.MainX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarZs(Sou, Kei_Number).CFG.MainY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarZs(Sou, Kei_Number).DirectionalSet02.MainX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarZs(Sou, Kei_Number).DirectionalSet02.MainY.BarMate
                             Case 1  '副筋
-                                If Hoko = 0 Then strMateRebar = MateRebarZs(Sou, Kei_Number).CFG.HokyoX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarZs(Sou, Kei_Number).CFG.HokyoY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarZs(Sou, Kei_Number).DirectionalSet02.HokyoX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarZs(Sou, Kei_Number).DirectionalSet02.HokyoY.BarMate
                             Case 2  'その他筋
-                                If Hoko = 0 Then strMateRebar = MateRebarZs(Sou, Kei_Number).CFG.OtherX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarZs(Sou, Kei_Number).CFG.OtherY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarZs(Sou, Kei_Number).DirectionalSet02.OtherX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarZs(Sou, Kei_Number).DirectionalSet02.OtherY.BarMate
                         End Select
                     Case 10  '大梁主筋
                         Select Case Bui
                             Case 0  '主筋
-                                If Hoko = 0 Then strMateRebar = MateRebarZs(Sou, Kei_Number).GGG.MainX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarZs(Sou, Kei_Number).GGG.MainY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarZs(Sou, Kei_Number).DirectionalSet03.MainX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarZs(Sou, Kei_Number).DirectionalSet03.MainY.BarMate
                             Case 1  '副筋
-                                If Hoko = 0 Then strMateRebar = MateRebarZs(Sou, Kei_Number).GGG.HokyoX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarZs(Sou, Kei_Number).GGG.HokyoY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarZs(Sou, Kei_Number).DirectionalSet03.HokyoX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarZs(Sou, Kei_Number).DirectionalSet03.HokyoY.BarMate
                             Case 2  'その他筋
-                                If Hoko = 0 Then strMateRebar = MateRebarZs(Sou, Kei_Number).GGG.OtherX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarZs(Sou, Kei_Number).GGG.OtherY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarZs(Sou, Kei_Number).DirectionalSet03.OtherX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarZs(Sou, Kei_Number).DirectionalSet03.OtherY.BarMate
                         End Select
                     Case 11  '小梁主筋
                         Select Case Bui
                             Case 0  '主筋
-                                If Hoko = 0 Then strMateRebar = MateRebarZs(Sou, Kei_Number).CGG.MainX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarZs(Sou, Kei_Number).CGG.MainY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarZs(Sou, Kei_Number).DirectionalSet04.MainX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarZs(Sou, Kei_Number).DirectionalSet04.MainY.BarMate
                             Case 1  '副筋
-                                If Hoko = 0 Then strMateRebar = MateRebarZs(Sou, Kei_Number).CGG.HokyoX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarZs(Sou, Kei_Number).CGG.HokyoY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarZs(Sou, Kei_Number).DirectionalSet04.HokyoX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarZs(Sou, Kei_Number).DirectionalSet04.HokyoY.BarMate
                             Case 2  'その他筋
-                                If Hoko = 0 Then strMateRebar = MateRebarZs(Sou, Kei_Number).CGG.OtherX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarZs(Sou, Kei_Number).CGG.OtherY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarZs(Sou, Kei_Number).DirectionalSet04.OtherX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarZs(Sou, Kei_Number).DirectionalSet04.OtherY.BarMate
                         End Select
                     Case 12  '片持梁主筋
                         Select Case Bui
                             Case 0  '主筋
-                                If Hoko = 0 Then strMateRebar = MateRebarZs(Sou, Kei_Number).FBB.MainX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarZs(Sou, Kei_Number).FBB.MainY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarZs(Sou, Kei_Number).DirectionalSet05.MainX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarZs(Sou, Kei_Number).DirectionalSet05.MainY.BarMate
                             Case 1  '副筋
-                                If Hoko = 0 Then strMateRebar = MateRebarZs(Sou, Kei_Number).FBB.HokyoX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarZs(Sou, Kei_Number).FBB.HokyoY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarZs(Sou, Kei_Number).DirectionalSet05.HokyoX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarZs(Sou, Kei_Number).DirectionalSet05.HokyoY.BarMate
                             Case 2  'その他筋
-                                If Hoko = 0 Then strMateRebar = MateRebarZs(Sou, Kei_Number).FBB.OtherX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarZs(Sou, Kei_Number).FBB.OtherY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarZs(Sou, Kei_Number).DirectionalSet05.OtherX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarZs(Sou, Kei_Number).DirectionalSet05.OtherY.BarMate
                         End Select
                     Case 13  '地中梁片持主筋
                         Select Case Bui
                             Case 0  '主筋
-                                If Hoko = 0 Then strMateRebar = MateRebarZs(Sou, Kei_Number).CFB.MainX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarZs(Sou, Kei_Number).CFB.MainY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarZs(Sou, Kei_Number).DirectionalSet06.MainX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarZs(Sou, Kei_Number).DirectionalSet06.MainY.BarMate
                             Case 1  '副筋
-                                If Hoko = 0 Then strMateRebar = MateRebarZs(Sou, Kei_Number).CFB.HokyoX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarZs(Sou, Kei_Number).CFB.HokyoY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarZs(Sou, Kei_Number).DirectionalSet06.HokyoX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarZs(Sou, Kei_Number).DirectionalSet06.HokyoY.BarMate
                             Case 2  'その他筋
-                                If Hoko = 0 Then strMateRebar = MateRebarZs(Sou, Kei_Number).CFB.OtherX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarZs(Sou, Kei_Number).CFB.OtherY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarZs(Sou, Kei_Number).DirectionalSet06.OtherX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarZs(Sou, Kei_Number).DirectionalSet06.OtherY.BarMate
                         End Select
                     Case 14  '壁梁主筋
                         Select Case Bui
                             Case 0  '主筋
-                                If Hoko = 0 Then strMateRebar = MateRebarZs(Sou, Kei_Number).BBB.MainX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarZs(Sou, Kei_Number).BBB.MainY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarZs(Sou, Kei_Number).DirectionalSet07.MainX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarZs(Sou, Kei_Number).DirectionalSet07.MainY.BarMate
                             Case 1  '副筋
-                                If Hoko = 0 Then strMateRebar = MateRebarZs(Sou, Kei_Number).BBB.HokyoX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarZs(Sou, Kei_Number).BBB.HokyoY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarZs(Sou, Kei_Number).DirectionalSet07.HokyoX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarZs(Sou, Kei_Number).DirectionalSet07.HokyoY.BarMate
                             Case 2  'その他筋
-                                If Hoko = 0 Then strMateRebar = MateRebarZs(Sou, Kei_Number).BBB.OtherX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarZs(Sou, Kei_Number).BBB.OtherY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarZs(Sou, Kei_Number).DirectionalSet07.OtherX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarZs(Sou, Kei_Number).DirectionalSet07.OtherY.BarMate
                         End Select
                     Case 15  '地中梁壁梁主筋
                         Select Case Bui
                             Case 0  '主筋
-                                If Hoko = 0 Then strMateRebar = MateRebarZs(Sou, Kei_Number).CBB.MainX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarZs(Sou, Kei_Number).CBB.MainY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarZs(Sou, Kei_Number).DirectionalSet08.MainX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarZs(Sou, Kei_Number).DirectionalSet08.MainY.BarMate
                             Case 1  '副筋
-                                If Hoko = 0 Then strMateRebar = MateRebarZs(Sou, Kei_Number).CBB.HokyoX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarZs(Sou, Kei_Number).CBB.HokyoY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarZs(Sou, Kei_Number).DirectionalSet08.HokyoX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarZs(Sou, Kei_Number).DirectionalSet08.HokyoY.BarMate
                             Case 2  'その他筋
-                                If Hoko = 0 Then strMateRebar = MateRebarZs(Sou, Kei_Number).CBB.OtherX.BarMate
-                                If Hoko = 1 Then strMateRebar = MateRebarZs(Sou, Kei_Number).CBB.OtherY.BarMate
+                                If Hoko = 0 Then strMateRebar = MateRebarZs(Sou, Kei_Number).DirectionalSet08.OtherX.BarMate
+                                If Hoko = 1 Then strMateRebar = MateRebarZs(Sou, Kei_Number).DirectionalSet08.OtherY.BarMate
                         End Select
                     Case 16  '壁の筋
                         Select Case Bui
                             Case 0   '主筋
-                                strMateRebar = MateRebarZs(Sou, Kei_Number).WWW.Main.BarMate
+                                strMateRebar = MateRebarZs(Sou, Kei_Number).RebarSet08.Main.BarMate
                             Case 1   '副筋
-                                strMateRebar = MateRebarZs(Sou, Kei_Number).WWW.Hokyo.BarMate
+                                strMateRebar = MateRebarZs(Sou, Kei_Number).RebarSet08.Hokyo.BarMate
                             Case 2   'その他筋
-                                strMateRebar = MateRebarZs(Sou, Kei_Number).WWW.Other.BarMate
+                                strMateRebar = MateRebarZs(Sou, Kei_Number).RebarSet08.Other.BarMate
                         End Select
                     Case 17  '地中梁壁の筋
                         Select Case Bui
                             Case 0   '主筋
-                                strMateRebar = MateRebarZs(Sou, Kei_Number).BWW.Main.BarMate
+                                strMateRebar = MateRebarZs(Sou, Kei_Number).RebarSet09.Main.BarMate
                             Case 1   '副筋
-                                strMateRebar = MateRebarZs(Sou, Kei_Number).BWW.Hokyo.BarMate
+                                strMateRebar = MateRebarZs(Sou, Kei_Number).RebarSet09.Hokyo.BarMate
                             Case 2   'その他筋
-                                strMateRebar = MateRebarZs(Sou, Kei_Number).BWW.Other.BarMate
+                                strMateRebar = MateRebarZs(Sou, Kei_Number).RebarSet09.Other.BarMate
                         End Select
                     Case 18 '小梁側筋 (小梁主筋と共通)
-                        strMateRebar = MateRebarZs(Sou, Kei_Number).SSS.BarMate
+                        strMateRebar = MateRebarZs(Sou, Kei_Number).Spec01.BarMate
                     Case 19 '片持梁側筋 (片持梁主筋と共通)
-                        strMateRebar = MateRebarZs(Sou, Kei_Number).SSF.BarMate
+                        strMateRebar = MateRebarZs(Sou, Kei_Number).Spec02.BarMate
                     Case 20
                         strMateRebar = MateRebarZs(Sou, Kei_Number).VOID.BarMate
                     Case Else
-                        strMateRebar = MateRebarZs(Sou, Kei_Number).TKSTD.BarMate
+                        strMateRebar = MateRebarZs(Sou, Kei_Number).StandardRebar.BarMate
                 End Select
             End If
             ' The table result is whatever the last covering table assigned. If no table is loaded

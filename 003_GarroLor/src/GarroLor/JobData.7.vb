@@ -93,7 +93,7 @@ Partial Public Class JobData
                 ' Only beams with some width or cover beyond 0.1 are looked at. All-zero beams
                 ' gain nothing from a swap.
                 If Math.Abs(GGhai(i).Thickness.LW) > nijo Or Math.Abs(GGhai(i).Thickness.RW) > nijo _
-                    Or Math.Abs(GGhai(i).Cover.L) > nijo Or Math.Abs(GGhai(i).Cover.R) > nijo Then
+                    Or Math.Abs(GGhai(i).Kbr.L) > nijo Or Math.Abs(GGhai(i).Kbr.R) > nijo Then
                     ggh_sposi = New CoordTool.Point2D With {
                         .x = KeiNode(GGhai(i).SNodeID).PosiX + GGhai(i).OffsetRC.SX,
                         .y = KeiNode(GGhai(i).SNodeID).PosiY + GGhai(i).OffsetRC.SY
@@ -137,11 +137,11 @@ Partial Public Class JobData
                         '左右を入れ替える
                         ngx = GGhai(i).Thickness.LW
                         ngy = GGhai(i).Thickness.RW
-                        tmp = GGhai(i).Cover.L
+                        tmp = GGhai(i).Kbr.L
                         GGhai(i).Thickness.LW = ngy
                         GGhai(i).Thickness.RW = ngx
-                        GGhai(i).Cover.L = GGhai(i).Cover.R
-                        GGhai(i).Cover.R = tmp
+                        GGhai(i).Kbr.L = GGhai(i).Kbr.R
+                        GGhai(i).Kbr.R = tmp
                         gghflg = True	'更新
                     End If
                 End If
@@ -151,8 +151,8 @@ Partial Public Class JobData
         ' Same rule as for girders, applied to small beams.
         If KobHais Is Nothing = False AndAlso UBound(KobHais) <> 0 Then
             For i As Integer = 1 To UBound(KobHais)
-                If Math.Abs(KobHais(i).Thickness.LW) > nijo Or Math.Abs(KobHais(i).Thickness.RW) > nijo _
-                    Or Math.Abs(KobHais(i).Cover.L) > nijo Or Math.Abs(KobHais(i).Cover.R) > nijo Then
+                If Math.Abs(KobHais(i).Fks.LW) > nijo Or Math.Abs(KobHais(i).Fks.RW) > nijo _
+                    Or Math.Abs(KobHais(i).Kbr.L) > nijo Or Math.Abs(KobHais(i).Kbr.R) > nijo Then
                     kobah_sposi = New CoordTool.Point2D With {
                         .x = KeiNode(KobHais(i).SNodeID).PosiX + KobHais(i).OffsetRC.SX,
                         .y = KeiNode(KobHais(i).SNodeID).PosiY + KobHais(i).OffsetRC.SY
@@ -184,13 +184,13 @@ Partial Public Class JobData
                     End If
                     If sw Then
                         '左右を入れ替える
-                        ngx = KobHais(i).Thickness.LW
-                        ngy = KobHais(i).Thickness.RW
-                        tmp = KobHais(i).Cover.L
-                        KobHais(i).Thickness.LW = ngy
-                        KobHais(i).Thickness.RW = ngx
-                        KobHais(i).Cover.L = KobHais(i).Cover.R
-                        KobHais(i).Cover.R = tmp
+                        ngx = KobHais(i).Fks.LW
+                        ngy = KobHais(i).Fks.RW
+                        tmp = KobHais(i).Kbr.L
+                        KobHais(i).Fks.LW = ngy
+                        KobHais(i).Fks.RW = ngx
+                        KobHais(i).Kbr.L = KobHais(i).Kbr.R
+                        KobHais(i).Kbr.R = tmp
                         kobflg = True	'更新
                     End If
                 End If
@@ -268,8 +268,8 @@ Partial Public Class JobData
     '開発者チェック
     Public Shared Sub SetKOBAHFks(ByRef LW As Double, ByRef RW As Double)
         ' Same as SetGGHFks but for KobanHatch. KobanHatch itself is not modified.
-        LW = KobanHatch.Thickness.LW
-        RW = KobanHatch.Thickness.RW
+        LW = KobanHatch.Fks.LW
+        RW = KobanHatch.Fks.RW
 
         If DevelopmentFlag.GirderBeamSideLeftRight = True Then
             Dim nijo As Double = 0.1
@@ -302,8 +302,8 @@ Partial Public Class JobData
                 End If
             End If
             If sw Then
-                LW = KobanHatch.Thickness.RW
-                RW = KobanHatch.Thickness.LW
+                LW = KobanHatch.Fks.RW
+                RW = KobanHatch.Fks.LW
             End If
         End If
     End Sub
@@ -399,9 +399,9 @@ Partial Public Class JobData
                             ' 200 - 40 - 120 = 40. FlaGES is half the first gauge, so 140 gives
                             ' 70.
                             cjj.XJOIN = New CJJSTAxStructure.JOINxStructure With {
-                                .FBN = RoundToGrid(fx.BoltColumnCount * fx.BoltRowCount, 0), .FBKEI = JointStarts(i).BoltKEI, .FT1 = fx.OutsideThickness, .FT2 = fx.InsideThickness,
-                                .FlaPN = RoundToGrid(fx.BoltRowCount - 1, 0), .FlaPP = fx.pitch, .FlaPE = fx.EdgeDistance, .FlaPES = RoundToGrid(fx.OutsideLength / 2.0 - fx.EdgeDistance - (fx.BoltRowCount - 1) * fx.pitch, 0),
-                                .FlaGP = fx.GaugeSecond, .FlaGE = 0.0, .FlaGES = RoundToGrid(fx.GaugeFirst / 2.0, 0), .FNN = 0, .FlaGN = 0, .FlaBH = fx.NeckLength
+                                .FBN = RoundToGrid(fx.mf * fx.nf, 0), .FBKEI = JointStarts(i).BoltKEI, .FT1 = fx.OutsideThickness, .FT2 = fx.InsideThickness,
+                                .FlaPN = RoundToGrid(fx.nf - 1, 0), .FlaPP = fx.pitch, .FlaPE = fx.e1, .FlaPES = RoundToGrid(fx.OutsideLength / 2.0 - fx.e1 - (fx.nf - 1) * fx.pitch, 0),
+                                .FlaGP = fx.g2, .FlaGE = 0.0, .FlaGES = RoundToGrid(fx.g1 / 2.0, 0), .FNN = 0, .FlaGN = 0, .FlaBH = fx.KubiL
                             }
 
                             ' For zigzag bolts FNN is set to the marker 9 and one gauge gap is
@@ -412,17 +412,17 @@ Partial Public Class JobData
                             Else
                                 ' Otherwise FNN is half the column count through RoundToGrid, so 4
                                 ' columns give FNN 2 and FlaGN 1.
-                                cjj.XJOIN.FNN = RoundToGrid(fx.BoltColumnCount / 2.0, 0)
+                                cjj.XJOIN.FNN = RoundToGrid(fx.mf / 2.0, 0)
                                 cjj.XJOIN.FlaGN = RoundToGrid(Val(cjj.XJOIN.FNN) - 1.0, 0)
                             End If
                             ' Example: OutsideWidth 300, GaugeFirst 140, FlaGN 1, GaugeSecond 40
                             ' gives (300 - 140) / 2 - 40 = 40.
-                            cjj.XJOIN.FlaGE = RoundToGrid((fx.OutsideWidth - fx.GaugeFirst) / 2.0 - cjj.XJOIN.FlaGN * fx.GaugeSecond, 0)
+                            cjj.XJOIN.FlaGE = RoundToGrid((fx.OutsideWidth - fx.g1) / 2.0 - cjj.XJOIN.FlaGN * fx.g2, 0)
 
                             ' A neck length of 30 or less is replaced by the bolt edge distance
                             ' for the grip thickness. Example: flange 16 plus plates 9 and 12
                             ' gives a grip of 37.
-                            If fx.NeckLength <= 30.0 Then
+                            If fx.KubiL <= 30.0 Then
                                 Dim chum As Double = CCCSTA(f).TXShape.TF + fx.OutsideThickness + fx.InsideThickness
                                 Dim bli As Double = GetBoltEdgeDistance(JointStarts(i).BoltMate, JointStarts(i).BoltKEI, chum)
                                 cjj.XJOIN.FlaBH = bli
@@ -430,19 +430,19 @@ Partial Public Class JobData
 
                             ' Web plate values are filled only when the web has at least one bolt
                             ' row. Otherwise the fields keep their defaults.
-                            If wx.BoltRowCount >= 1 Then
+                            If wx.mw >= 1 Then
                                 cjj.XJOIN.W1N = wx.BoltColumnCount
                                 cjj.XJOIN.W1H3 = dh3
-                                cjj.XJOIN.W1BN = RoundToGrid(wx.BoltRowCount * wx.BoltColumnCount, 0)
+                                cjj.XJOIN.W1BN = RoundToGrid(wx.mw * wx.BoltColumnCount, 0)
                                 cjj.XJOIN.W1BKei = JointStarts(i).BoltKEI
-                                cjj.XJOIN.W1P3 = wx.BoltPitch
+                                cjj.XJOIN.W1P3 = wx.pC
                                 cjj.XJOIN.W1T3 = wx.PlateThickness
                                 ' Gap counts are always one less than the count of bolts, e.g. 3
                                 ' rows give 2 gaps.
-                                cjj.XJOIN.Web1GN = wx.BoltRowCount - 1
-                                cjj.XJOIN.Web1GP = wx.BoltPitch
+                                cjj.XJOIN.Web1GN = wx.mw - 1
+                                cjj.XJOIN.Web1GP = wx.pC
                                 cjj.XJOIN.Web1GE = wx.EdgeDistance
-                                cjj.XJOIN.Web1BH = wx.NeckLength
+                                cjj.XJOIN.Web1BH = wx.KubiL
 
                                 Dim ees As Double = 0.0
                                 ' ees is the distance from the plate edge line to the bolts. It
@@ -469,7 +469,7 @@ Partial Public Class JobData
                                 ' and those defaults feed Web1PES below.
                                 If wx.BoltColumnCount >= 1 Then
                                     cjj.XJOIN.Web1PN = wx.BoltColumnCount - 1
-                                    cjj.XJOIN.Web1PP = wx.BoltGauge
+                                    cjj.XJOIN.Web1PP = wx.pL
                                 End If
                                 cjj.XJOIN.Web1PE = wx.EdgeDistance
                                 ' Example: PlateLength 300, edge 40, one pitch gap of 60 gives 150
@@ -477,23 +477,23 @@ Partial Public Class JobData
                                 cjj.XJOIN.Web1PES = RoundToGrid(wx.PlateLength / 2.0 - wx.EdgeDistance - Val(cjj.XJOIN.Web1PN) * cjj.XJOIN.Web1PP, 0)
                                 ' The web grip is the web thickness plus a plate on each side,
                                 ' e.g. 10 + 2 × 9 = 28.
-                                If wx.NeckLength <= 30.0 Then
+                                If wx.KubiL <= 30.0 Then
                                     Dim chum As Double = CCCSTA(f).TXShape.TW + cjj.XJOIN.W1T3 * 2.0
                                     Dim bli As Double = GetBoltEdgeDistance(JointStarts(i).BoltMate, JointStarts(i).BoltKEI, chum)
                                     cjj.XJOIN.Web1BH = bli
                                 End If
                             End If
-                            If wx4.BoltRowCount >= 1 Then
+                            If wx4.mw >= 1 Then
                                 cjj.XJOIN.W2N = wx4.BoltColumnCount
                                 cjj.XJOIN.W2H4 = dh4
-                                cjj.XJOIN.W2BN = RoundToGrid(wx4.BoltRowCount * wx4.BoltColumnCount, 0)
+                                cjj.XJOIN.W2BN = RoundToGrid(wx4.mw * wx4.BoltColumnCount, 0)
                                 cjj.XJOIN.W2BKei = JointStarts(i).BoltKEI
-                                cjj.XJOIN.W2P4 = wx4.BoltPitch
+                                cjj.XJOIN.W2P4 = wx4.pC
                                 cjj.XJOIN.W2T4 = wx4.PlateThickness
-                                cjj.XJOIN.Web2GN = wx4.BoltRowCount - 1
-                                cjj.XJOIN.Web2GP = wx4.BoltPitch
+                                cjj.XJOIN.Web2GN = wx4.mw - 1
+                                cjj.XJOIN.Web2GP = wx4.pC
                                 cjj.XJOIN.Web2GE = wx4.EdgeDistance
-                                cjj.XJOIN.Web2BH = wx4.NeckLength
+                                cjj.XJOIN.Web2BH = wx4.KubiL
 
                                 Dim ees As Double = 0.0
                                 If kei = "H" Then
@@ -512,11 +512,11 @@ Partial Public Class JobData
                                 cjj.XJOIN.Web2GES = RoundToGrid(ees, 1)	'作図はこれを使用
                                 If wx4.BoltColumnCount >= 1 Then
                                     cjj.XJOIN.Web2PN = wx4.BoltColumnCount - 1
-                                    cjj.XJOIN.Web2PP = wx4.BoltGauge
+                                    cjj.XJOIN.Web2PP = wx4.pL
                                 End If
                                 cjj.XJOIN.Web2PE = wx4.EdgeDistance
                                 cjj.XJOIN.Web2PES = RoundToGrid(wx4.PlateLength / 2.0 - wx4.EdgeDistance - Val(cjj.XJOIN.Web2PN) * cjj.XJOIN.Web2PP, 0)
-                                If wx4.NeckLength <= 30.0 Then
+                                If wx4.KubiL <= 30.0 Then
                                     Dim chum As Double = CCCSTA(f).TXShape.TW + cjj.XJOIN.W2T4 * 2.0
                                     Dim bli As Double = GetBoltEdgeDistance(JointStarts(i).BoltMate, JointStarts(i).BoltKEI, chum)
                                     cjj.XJOIN.Web2BH = bli
@@ -548,37 +548,37 @@ Partial Public Class JobData
                             Dim tw As Double = CCCSTA(f).TXShape.TW
 
                             cjj.YJOIN = New CJJSTAxStructure.JOINxStructure With {
-                                .FBN = RoundToGrid(fy.BoltColumnCount * fy.BoltRowCount, 0), .FBKEI = JointStarts(i).BoltKEI, .FT1 = fy.OutsideThickness, .FT2 = fy.InsideThickness,
-                                .FlaPN = RoundToGrid(fy.BoltRowCount - 1, 0), .FlaPP = fy.pitch, .FlaPE = fy.EdgeDistance, .FlaPES = RoundToGrid(fy.OutsideLength / 2.0 - fy.EdgeDistance - (fy.BoltRowCount - 1) * fy.pitch, 0),
-                                .FlaGP = fy.GaugeSecond, .FlaGE = 0.0, .FlaGES = RoundToGrid(fy.GaugeFirst / 2.0, 0), .FNN = 0, .FlaGN = 0, .FlaBH = fy.NeckLength
+                                .FBN = RoundToGrid(fy.mf * fy.nf, 0), .FBKEI = JointStarts(i).BoltKEI, .FT1 = fy.OutsideThickness, .FT2 = fy.InsideThickness,
+                                .FlaPN = RoundToGrid(fy.nf - 1, 0), .FlaPP = fy.pitch, .FlaPE = fy.e1, .FlaPES = RoundToGrid(fy.OutsideLength / 2.0 - fy.e1 - (fy.nf - 1) * fy.pitch, 0),
+                                .FlaGP = fy.g2, .FlaGE = 0.0, .FlaGES = RoundToGrid(fy.g1 / 2.0, 0), .FNN = 0, .FlaGN = 0, .FlaBH = fy.KubiL
                             }
 
                             If fy.isZigzag = 1 Then
                                 cjj.YJOIN.FNN = 9
                                 cjj.YJOIN.FlaGN = 1
                             Else
-                                cjj.YJOIN.FNN = RoundToGrid(fy.BoltColumnCount / 2.0, 0)
+                                cjj.YJOIN.FNN = RoundToGrid(fy.mf / 2.0, 0)
                                 cjj.YJOIN.FlaGN = RoundToGrid(Val(cjj.YJOIN.FNN) - 1.0, 0)
                             End If
-                            cjj.YJOIN.FlaGE = (fy.OutsideWidth - fy.GaugeFirst) / 2.0 - cjj.YJOIN.FlaGN * Val(fy.GaugeSecond)
+                            cjj.YJOIN.FlaGE = (fy.OutsideWidth - fy.g1) / 2.0 - cjj.YJOIN.FlaGN * Val(fy.g2)
 
-                            If fy.NeckLength <= 30.0 Then
+                            If fy.KubiL <= 30.0 Then
                                 Dim chum As Double = CCCSTA(f).TYShape.TF + fy.OutsideThickness + fy.InsideThickness
                                 Dim bli As Double = GetBoltEdgeDistance(JointStarts(i).BoltMate, JointStarts(i).BoltKEI, chum)
                                 cjj.YJOIN.FlaBH = bli
                             End If
 
-                            If wy.BoltRowCount >= 1 Then
+                            If wy.mw >= 1 Then
                                 cjj.YJOIN.W1N = wy.BoltColumnCount
                                 cjj.YJOIN.W1H3 = dh3
-                                cjj.YJOIN.W1BN = RoundToGrid(wy.BoltRowCount * wy.BoltColumnCount, 0)
+                                cjj.YJOIN.W1BN = RoundToGrid(wy.mw * wy.BoltColumnCount, 0)
                                 cjj.YJOIN.W1BKei = JointStarts(i).BoltKEI
-                                cjj.YJOIN.W1P3 = wy.BoltPitch
+                                cjj.YJOIN.W1P3 = wy.pC
                                 cjj.YJOIN.W1T3 = wy.PlateThickness
-                                cjj.YJOIN.Web1GN = wy.BoltRowCount - 1
-                                cjj.YJOIN.Web1GP = wy.BoltPitch
+                                cjj.YJOIN.Web1GN = wy.mw - 1
+                                cjj.YJOIN.Web1GP = wy.pC
                                 cjj.YJOIN.Web1GE = wy.EdgeDistance
-                                cjj.YJOIN.Web1BH = wy.NeckLength
+                                cjj.YJOIN.Web1BH = wy.KubiL
 
                                 Dim ees As Double = 0.0
                                 If kei = "H" Then
@@ -598,27 +598,27 @@ Partial Public Class JobData
 
                                 If wy.BoltColumnCount >= 1 Then
                                     cjj.YJOIN.Web1PN = wy.BoltColumnCount - 1
-                                    cjj.YJOIN.Web1PP = wy.BoltGauge
+                                    cjj.YJOIN.Web1PP = wy.pL
                                 End If
                                 cjj.YJOIN.Web1PE = wy.EdgeDistance
                                 cjj.YJOIN.Web1PES = RoundToGrid(wy.PlateLength / 2.0 - wy.EdgeDistance - Val(cjj.YJOIN.Web1PN) * cjj.YJOIN.Web1PP, 0)
-                                If wy.NeckLength <= 30.0 Then
+                                If wy.KubiL <= 30.0 Then
                                     Dim chum As Double = CCCSTA(f).TXShape.TW + cjj.YJOIN.W1T3 * 2.0
                                     Dim bli As Double = GetBoltEdgeDistance(JointStarts(i).BoltMate, JointStarts(i).BoltKEI, chum)
                                     cjj.YJOIN.Web1BH = bli
                                 End If
                             End If
-                            If wy4.BoltRowCount >= 1 Then
+                            If wy4.mw >= 1 Then
                                 cjj.YJOIN.W2N = wy4.BoltColumnCount
                                 cjj.YJOIN.W2H4 = dh4
-                                cjj.YJOIN.W2BN = RoundToGrid(wy4.BoltRowCount * wy4.BoltColumnCount, 0)
+                                cjj.YJOIN.W2BN = RoundToGrid(wy4.mw * wy4.BoltColumnCount, 0)
                                 cjj.YJOIN.W2BKei = JointStarts(i).BoltKEI
-                                cjj.YJOIN.W2P4 = wy4.BoltPitch
+                                cjj.YJOIN.W2P4 = wy4.pC
                                 cjj.YJOIN.W2T4 = wy4.PlateThickness
-                                cjj.YJOIN.Web2GN = wy4.BoltRowCount - 1
-                                cjj.YJOIN.Web2GP = wy4.BoltPitch
+                                cjj.YJOIN.Web2GN = wy4.mw - 1
+                                cjj.YJOIN.Web2GP = wy4.pC
                                 cjj.YJOIN.Web2GE = wy4.EdgeDistance
-                                cjj.YJOIN.Web2BH = wy4.NeckLength
+                                cjj.YJOIN.Web2BH = wy4.KubiL
 
                                 Dim ees As Double = 0.0
                                 If kei = "H" Then
@@ -638,11 +638,11 @@ Partial Public Class JobData
 
                                 If wy4.BoltColumnCount >= 1 Then
                                     cjj.YJOIN.Web2PN = wy4.BoltColumnCount - 1
-                                    cjj.YJOIN.Web2PP = wy4.BoltGauge
+                                    cjj.YJOIN.Web2PP = wy4.pL
                                 End If
                                 cjj.YJOIN.Web2PE = wy4.EdgeDistance
                                 cjj.YJOIN.Web2PES = RoundToGrid(wy4.PlateLength / 2.0 - wy4.EdgeDistance - Val(cjj.YJOIN.Web2PN) * cjj.YJOIN.Web2PP, 0)
-                                If wy4.NeckLength <= 30.0 Then
+                                If wy4.KubiL <= 30.0 Then
                                     Dim chum As Double = CCCSTA(f).TXShape.TW + cjj.YJOIN.W2T4 * 2.0
                                     Dim bli As Double = GetBoltEdgeDistance(JointStarts(i).BoltMate, JointStarts(i).BoltKEI, chum)
                                     cjj.YJOIN.Web2BH = bli

@@ -32,7 +32,7 @@ Partial Public Class JobData
                                     .Width6 = GGGSTA(i).CShape.BB,
                                     .FlangeThickness = GGGSTA(i).CShape.TF,
                                     .WebThickness = GGGSTA(i).CShape.TW,
-                                    .FilletRadius = GGGSTA(i).CShape.RR,
+                                    .RR = GGGSTA(i).CShape.RR,
                                     .Count = GGGSTA(i).CShape.MM
                                 }
                             }

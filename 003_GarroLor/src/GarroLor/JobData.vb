@@ -46,7 +46,7 @@ Partial Public Class JobData
     Public Shared HorizontalPlane() As HorizontalPlanexStructure
     Public Shared KeiToolLine() As KTSPTLxStructure
     Public Shared KeiEnko() As KEIENKOxStructure
-    Public Shared BLDSTD As BLDSTDxStructure
+    Public Shared BuildSettings As BLDSTDxStructure
     Public Shared MateFcStd As MATESTDxStructure
     Public Shared MateFcZsBase As MATESTDxStructure
     Public Shared MateFcZs() As MATESTDxStructure
@@ -232,7 +232,7 @@ Partial Public Class JobData
         KeiToolLine(0) = New KTSPTLxStructure
         ReDim KeiEnko(0)
         KeiEnko(0) = New KEIENKOxStructure
-        BLDSTD = New BLDSTDxStructure
+        BuildSettings = New BLDSTDxStructure
         MateFcStd = New MATESTDxStructure
         ReDim MateFcZs(0)
         MateFcZs(0) = New MATESTDxStructure

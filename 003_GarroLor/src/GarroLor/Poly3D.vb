@@ -513,12 +513,12 @@ Partial Public Class Poly3D
         Public GGGHaiGID As Integer
         Public GGGStaIndex As Integer
         Public Kind As Integer
-        Public EndSide As Integer
+        Public SE As Integer
         Public Sub New()
             GGGHaiGID = VB.Constants.vbEmpty
             GGGStaIndex = VB.Constants.vbEmpty
             Kind = VB.Constants.vbEmpty
-            EndSide = VB.Constants.vbEmpty
+            SE = VB.Constants.vbEmpty
         End Sub
     End Class
 
@@ -1044,7 +1044,7 @@ Partial Public Class Poly3D
                     NodeGrid(Index1, Index2, Index3).NodeID = AllData.CChai(i).BNodeID
                     NodeGrid(Index1, Index2, Index3).HaiIndex = i
                     NodeGrid(Index1, Index2, Index3).HaiFile = "CCCHAI"
-                    NodeGrid(Index1, Index2, Index3).HaiRec = AllData.CChai(i).GID
+                    NodeGrid(Index1, Index2, Index3).HaiRec = AllData.CChai(i).GroupId3
                     NodeGrid(Index1, Index2, Index3).Fugo = AllData.CChai(i).Fugo
                     NodeGrid(Index1, Index2, Index3).Xpos = PolyNodes(AllData.CChai(i).BNodeID).Node.PosiX
                     NodeGrid(Index1, Index2, Index3).Ypos = PolyNodes(AllData.CChai(i).BNodeID).Node.PosiY
@@ -1057,7 +1057,7 @@ Partial Public Class Poly3D
                     NodeGrid(Index1End, Index2End, Index3End).NodeID = AllData.CChai(i).TNodeID
                     NodeGrid(Index1End, Index2End, Index3End).HaiIndex = i
                     NodeGrid(Index1End, Index2End, Index3End).HaiFile = "CCCHAI"
-                    NodeGrid(Index1End, Index2End, Index3End).HaiRec = AllData.CChai(i).GID
+                    NodeGrid(Index1End, Index2End, Index3End).HaiRec = AllData.CChai(i).GroupId3
                     NodeGrid(Index1End, Index2End, Index3End).Fugo = AllData.CChai(i).Fugo
                     NodeGrid(Index1End, Index2End, Index3End).Xpos = PolyNodes(AllData.CChai(i).TNodeID).Node.PosiX
                     NodeGrid(Index1End, Index2End, Index3End).Ypos = PolyNodes(AllData.CChai(i).TNodeID).Node.PosiY
@@ -1089,7 +1089,7 @@ Partial Public Class Poly3D
                             NodeGrid(l, m, n).NodeID = AllData.CChai(i).BNodeID
                             NodeGrid(l, m, n).HaiIndex = i
                             NodeGrid(l, m, n).HaiFile = "CCCHAI"
-                            NodeGrid(l, m, n).HaiRec = AllData.CChai(i).GID
+                            NodeGrid(l, m, n).HaiRec = AllData.CChai(i).GroupId3
                             NodeGrid(l, m, n).Fugo = AllData.CChai(i).Fugo
                             NodeGrid(l, m, n).Xpos = PolyNodes(AllData.CChai(i).BNodeID).Node.PosiX
                             NodeGrid(l, m, n).Ypos = PolyNodes(AllData.CChai(i).BNodeID).Node.PosiY
@@ -1145,7 +1145,7 @@ Partial Public Class Poly3D
                                 GirderGrid(mm, s, nn, ss).NodeID = TmpNode.Node.ID
                                 GirderGrid(mm, s, nn, ss).HaiIndex = i
                                 GirderGrid(mm, s, nn, ss).HaiFile = "GGGHAI"
-                                GirderGrid(mm, s, nn, ss).HaiRec = AllData.GGhai(i).GID
+                                GirderGrid(mm, s, nn, ss).HaiRec = AllData.GGhai(i).GroupId6
                                 GirderGrid(mm, s, nn, ss).Fugo = AllData.GGhai(i).Fugo
                                 GirderGrid(mm, s, nn, ss).Xpos = TmpNode.Node.PosiX
                                 GirderGrid(mm, s, nn, ss).Ypos = TmpNode.Node.PosiY
@@ -1180,7 +1180,7 @@ Partial Public Class Poly3D
                                 GirderGrid(s, mm, nn, ss).NodeID = TmpNode.Node.ID
                                 GirderGrid(s, mm, nn, ss).HaiIndex = i
                                 GirderGrid(s, mm, nn, ss).HaiFile = "GGGHAI"
-                                GirderGrid(s, mm, nn, ss).HaiRec = AllData.GGhai(i).GID
+                                GirderGrid(s, mm, nn, ss).HaiRec = AllData.GGhai(i).GroupId6
                                 GirderGrid(s, mm, nn, ss).Fugo = AllData.GGhai(i).Fugo
                                 GirderGrid(s, mm, nn, ss).Xpos = TmpNode.Node.PosiX
                                 GirderGrid(s, mm, nn, ss).Ypos = TmpNode.Node.PosiY
@@ -1346,7 +1346,7 @@ Partial Public Class Poly3D
                         End If
                     Next
                     For k = 1 To UBound(CalcHaiData.CChai)
-                        If AllData.PolygonArray(i).HaiRec = CalcHaiData.CChai(k).GID Then
+                        If AllData.PolygonArray(i).HaiRec = CalcHaiData.CChai(k).GroupId3 Then
                             S3di = S3di + 1
                             ReDim Preserve rReturnValue(S3di)
                             rReturnValue(S3di) = AllData.PolygonArray(i).Clone
@@ -1362,7 +1362,7 @@ Partial Public Class Poly3D
                         End If
                     Next
                     For k = 1 To UBound(CalcHaiData.GGhai)
-                        If AllData.PolygonArray(i).HaiRec = CalcHaiData.GGhai(k).GID Then
+                        If AllData.PolygonArray(i).HaiRec = CalcHaiData.GGhai(k).GroupId6 Then
                             S3di = S3di + 1
                             ReDim Preserve rReturnValue(S3di)
                             rReturnValue(S3di) = AllData.PolygonArray(i).Clone
@@ -1373,14 +1373,14 @@ Partial Public Class Poly3D
                     ' openings match as "WWKHAI" against Open(m).GID. Every wall's Open array must
                     ' be allocated, because UBound is taken on it.
                     For k = 1 To UBound(CalcHaiData.WWhai)
-                        If AllData.PolygonArray(i).HaiFile = "WWWHAI" And AllData.PolygonArray(i).HaiRec = CalcHaiData.WWhai(k).GID Then
+                        If AllData.PolygonArray(i).HaiFile = "WWWHAI" And AllData.PolygonArray(i).HaiRec = CalcHaiData.WWhai(k).GroupId11 Then
                             S3di = S3di + 1
                             ReDim Preserve rReturnValue(S3di)
                             rReturnValue(S3di) = AllData.PolygonArray(i).Clone
                             GoTo NextI
                         Else
                             For m As Integer = 1 To UBound(CalcHaiData.WWhai(k).Open)
-                                If AllData.PolygonArray(i).HaiFile = "WWKHAI" And AllData.PolygonArray(i).HaiRec = CalcHaiData.WWhai(k).Open(m).GID Then
+                                If AllData.PolygonArray(i).HaiFile = "WWKHAI" And AllData.PolygonArray(i).HaiRec = CalcHaiData.WWhai(k).Open(m).GroupId10 Then
                                     S3di = S3di + 1
                                     ReDim Preserve rReturnValue(S3di)
                                     rReturnValue(S3di) = AllData.PolygonArray(i).Clone
@@ -1393,14 +1393,14 @@ Partial Public Class Poly3D
                     ' Misc walls use the same two-way match, as "XWWHAI" for the wall and "XWKHAI"
                     ' for its openings.
                     For k = 1 To UBound(CalcHaiData.XWhai)
-                        If AllData.PolygonArray(i).HaiFile = "XWWHAI" And AllData.PolygonArray(i).HaiRec = CalcHaiData.XWhai(k).GID Then
+                        If AllData.PolygonArray(i).HaiFile = "XWWHAI" And AllData.PolygonArray(i).HaiRec = CalcHaiData.XWhai(k).GroupId13 Then
                             S3di = S3di + 1
                             ReDim Preserve rReturnValue(S3di)
                             rReturnValue(S3di) = AllData.PolygonArray(i).Clone
                             GoTo NextI
                         Else
                             For m As Integer = 1 To UBound(CalcHaiData.XWhai(k).Open)
-                                If AllData.PolygonArray(i).HaiFile = "XWKHAI" And AllData.PolygonArray(i).HaiRec = CalcHaiData.XWhai(k).Open(m).GID Then
+                                If AllData.PolygonArray(i).HaiFile = "XWKHAI" And AllData.PolygonArray(i).HaiRec = CalcHaiData.XWhai(k).Open(m).GroupId12 Then
                                     S3di = S3di + 1
                                     ReDim Preserve rReturnValue(S3di)
                                     rReturnValue(S3di) = AllData.PolygonArray(i).Clone
@@ -1646,7 +1646,7 @@ NextI:
             ' a girder twice. GirderInfo(0) is a placeholder and is not checked.
             If Not ncc.GirderInfo Is Nothing Then
                 For j As Integer = 1 To UBound(ncc.GirderInfo)
-                    If ncc.GirderInfo(j).GGGHaiGID = CalcData.GGhai(i).GID Then
+                    If ncc.GirderInfo(j).GGGHaiGID = CalcData.GGhai(i).GroupId6 Then
                         GoTo NextI
                     End If
                 Next
@@ -1655,10 +1655,10 @@ NextI:
             ' there.
             If CalcData.GGhai(i).SNodeID = JobData.KeiNode(NodeIndex(k, fs, p)).ID Then
                 For j As Integer = 1 To UBound(JobData.GGGSTA)
-                    If JobData.GGGSTA(j).ST <> 1 Then
+                    If JobData.GGGSTA(j).StageNumber <> 1 Then
                         If JobData.GGGSTA(j).CShape.KEI <> "P" Then
                             If JobData.GGGSTA(j).Fugo = CalcData.GGhai(i).Fugo Then
-                                If JobData.GGGSTA(j).Bkai <= p And JobData.GGGSTA(j).Tkai >= p Then
+                                If JobData.GGGSTA(j).BlockNumber <= p And JobData.GGGSTA(j).SegmentNumber >= p Then
                                     Dim itemcnt As Integer = 0
                                     If Not ncc.GirderInfo Is Nothing Then
                                         itemcnt = UBound(ncc.GirderInfo)
@@ -1667,8 +1667,8 @@ NextI:
                                     ReDim Preserve ncc.GirderInfo(itemcnt)
                                     ncc.GirderInfo(itemcnt) = New GirderLink
                                     ncc.GirderInfo(itemcnt).Kind = 0
-                                    ncc.GirderInfo(itemcnt).EndSide = 1
-                                    ncc.GirderInfo(itemcnt).GGGHaiGID = CalcData.GGhai(i).GID
+                                    ncc.GirderInfo(itemcnt).SE = 1
+                                    ncc.GirderInfo(itemcnt).GGGHaiGID = CalcData.GGhai(i).GroupId6
                                     ncc.GirderInfo(itemcnt).GGGStaIndex = j
                                     SetCCChai = 1
                                     ' After its first matching section a girder is finished, so a
@@ -1680,10 +1680,10 @@ NextI:
                     End If
                 Next
                 For j As Integer = 1 To UBound(JobData.CGGSTA)
-                    If JobData.CGGSTA(j).ST <> 1 Then
+                    If JobData.CGGSTA(j).StageNumber <> 1 Then
                         If JobData.CGGSTA(j).CShape.KEI <> "P" Then
                             If JobData.CGGSTA(j).Fugo = CalcData.GGhai(i).Fugo Then
-                                If JobData.CGGSTA(j).Bkai <= p And JobData.CGGSTA(j).Tkai >= p Then
+                                If JobData.CGGSTA(j).BlockNumber <= p And JobData.CGGSTA(j).SegmentNumber >= p Then
                                     Dim itemcnt As Integer = 0
                                     If Not ncc.GirderInfo Is Nothing Then
                                         itemcnt = UBound(ncc.GirderInfo)
@@ -1692,8 +1692,8 @@ NextI:
                                     ReDim Preserve ncc.GirderInfo(itemcnt)
                                     ncc.GirderInfo(itemcnt) = New GirderLink
                                     ncc.GirderInfo(itemcnt).Kind = 1
-                                    ncc.GirderInfo(itemcnt).EndSide = 1
-                                    ncc.GirderInfo(itemcnt).GGGHaiGID = CalcData.GGhai(i).GID
+                                    ncc.GirderInfo(itemcnt).SE = 1
+                                    ncc.GirderInfo(itemcnt).GGGHaiGID = CalcData.GGhai(i).GroupId6
                                     ncc.GirderInfo(itemcnt).GGGStaIndex = j
                                     SetCCChai = 1
                                     GoTo NextI
@@ -1705,10 +1705,10 @@ NextI:
             End If
             If CalcData.GGhai(i).ENodeID = JobData.KeiNode(NodeIndex(k, fs, p)).ID Then
                 For j As Integer = 1 To UBound(JobData.GGGSTA)
-                    If JobData.GGGSTA(j).ST <> 1 Then
+                    If JobData.GGGSTA(j).StageNumber <> 1 Then
                         If JobData.GGGSTA(j).CShape.KEI <> "P" Then
                             If JobData.GGGSTA(j).Fugo = CalcData.GGhai(i).Fugo Then
-                                If JobData.GGGSTA(j).Bkai <= p And JobData.GGGSTA(j).Tkai >= p Then
+                                If JobData.GGGSTA(j).BlockNumber <= p And JobData.GGGSTA(j).SegmentNumber >= p Then
                                     Dim itemcnt As Integer = 0
                                     If Not ncc.GirderInfo Is Nothing Then
                                         itemcnt = UBound(ncc.GirderInfo)
@@ -1717,8 +1717,8 @@ NextI:
                                     ReDim Preserve ncc.GirderInfo(itemcnt)
                                     ncc.GirderInfo(itemcnt) = New GirderLink
                                     ncc.GirderInfo(itemcnt).Kind = 0
-                                    ncc.GirderInfo(itemcnt).EndSide = 2
-                                    ncc.GirderInfo(itemcnt).GGGHaiGID = CalcData.GGhai(i).GID
+                                    ncc.GirderInfo(itemcnt).SE = 2
+                                    ncc.GirderInfo(itemcnt).GGGHaiGID = CalcData.GGhai(i).GroupId6
                                     ncc.GirderInfo(itemcnt).GGGStaIndex = j
                                     SetCCChai = 1
                                     GoTo NextI
@@ -1728,10 +1728,10 @@ NextI:
                     End If
                 Next
                 For j As Integer = 1 To UBound(JobData.CGGSTA)
-                    If JobData.CGGSTA(j).ST <> 1 Then
+                    If JobData.CGGSTA(j).StageNumber <> 1 Then
                         If JobData.CGGSTA(j).CShape.KEI <> "P" Then
                             If JobData.CGGSTA(j).Fugo = CalcData.GGhai(i).Fugo Then
-                                If JobData.CGGSTA(j).Bkai <= p And JobData.CGGSTA(j).Tkai >= p Then
+                                If JobData.CGGSTA(j).BlockNumber <= p And JobData.CGGSTA(j).SegmentNumber >= p Then
                                     Dim itemcnt As Integer = 0
                                     If Not ncc.GirderInfo Is Nothing Then
                                         itemcnt = UBound(ncc.GirderInfo)
@@ -1740,8 +1740,8 @@ NextI:
                                     ReDim Preserve ncc.GirderInfo(itemcnt)
                                     ncc.GirderInfo(itemcnt) = New GirderLink
                                     ncc.GirderInfo(itemcnt).Kind = 1
-                                    ncc.GirderInfo(itemcnt).EndSide = 2
-                                    ncc.GirderInfo(itemcnt).GGGHaiGID = CalcData.GGhai(i).GID
+                                    ncc.GirderInfo(itemcnt).SE = 2
+                                    ncc.GirderInfo(itemcnt).GGGHaiGID = CalcData.GGhai(i).GroupId6
                                     ncc.GirderInfo(itemcnt).GGGStaIndex = j
                                     SetCCChai = 1
                                     ' Exit For leaves the last section loop, which then reaches
@@ -2128,7 +2128,7 @@ NextI:
         For i As Integer = 1 To UBound(CCChai)
             Dim IsFind As Boolean = False
             For j As Integer = 1 To UBound(rCCChai)
-                If rCCChai(j).GID = CCChai(i).GID Then
+                If rCCChai(j).GroupId3 = CCChai(i).GroupId3 Then
                     'すでにデータがある場合
                     rCCChai(j) = SetDataClass.SetCCChai(CCChai(i))
                     IsFind = True
@@ -2186,7 +2186,7 @@ NextI:
         For i As Integer = 1 To UBound(GGGhai)
             Dim IsFind As Boolean = False
             For j As Integer = 1 To UBound(rGGGhai)
-                If rGGGhai(j).GID = GGGhai(i).GID Then
+                If rGGGhai(j).GroupId6 = GGGhai(i).GroupId6 Then
                     'すでにデータがある場合
                     rGGGhai(j) = SetDataClass.SetGGGhai(GGGhai(i))
                     IsFind = True
@@ -2215,7 +2215,7 @@ NextI:
         For i As Integer = 1 To UBound(WWWhai)
             Dim IsFind As Boolean = False
             For j As Integer = 1 To UBound(rWWWhai)
-                If rWWWhai(j).GID = WWWhai(i).GID Then
+                If rWWWhai(j).GroupId11 = WWWhai(i).GroupId11 Then
                     'すでにデータがある場合
                     rWWWhai(j) = SetDataClass.SetWWWhai(WWWhai(i))
                     IsFind = True
@@ -2244,7 +2244,7 @@ NextI:
         For i As Integer = 1 To UBound(XWWhai)
             Dim IsFind As Boolean = False
             For j As Integer = 1 To UBound(rXWWhai)
-                If rXWWhai(j).GID = XWWhai(i).GID Then
+                If rXWWhai(j).GroupId13 = XWWhai(i).GroupId13 Then
                     'すでにデータがある場合
                     rXWWhai(j) = SetDataClass.SetXWWhai(XWWhai(i))
                     IsFind = True

@@ -666,7 +666,7 @@ Public Class SetDataClass
 
         For i As Integer = 1 To UBound(JobData.FootingHais)
             If JobData.FootingHais(i).GUID = GUID Then
-                RetVal = JobData.FootingHais(i).GroupId5
+                RetVal = JobData.FootingHais(i).GID
                 Exit For
             End If
         Next i
@@ -684,7 +684,7 @@ Public Class SetDataClass
         FileFormat.FrameFormHatch = New FileFormat.FFFHAIxStructure
 
         For i As Integer = 1 To UBound(JobData.FootingHais)
-            If JobData.FootingHais(i).GroupId5 = HaiRec Then
+            If JobData.FootingHais(i).GID = HaiRec Then
                 FileFormat.FrameFormHatch = SetFFFhai(JobData.FootingHais(i))
                 Exit For
             End If
@@ -708,7 +708,7 @@ Public Class SetDataClass
         FileFormat.NodeNameHatch = New FileFormat.NNNHAIxStructure
 
         For i As Integer = 1 To UBound(JobData.WallHais)
-            If JobData.WallHais(i).GroupId8 = HaiRec Then
+            If JobData.WallHais(i).GID = HaiRec Then
                 FileFormat.NodeNameHatch = SetNNNhai(JobData.WallHais(i))
                 Exit For
             End If
@@ -780,7 +780,7 @@ Public Class SetDataClass
         FileFormat.FoundationCoreHatch = New FileFormat.FCCHAIxStructure
 
         For j As Integer = 1 To UBound(JobData.FChai)
-            If JobData.FChai(j).GroupId4 = HaiRec Then
+            If JobData.FChai(j).GID = HaiRec Then
                 FileFormat.FoundationCoreHatch = SetFCChai(JobData.FChai(j))
                 Exit For
             End If
@@ -850,7 +850,7 @@ Public Class SetDataClass
                     .BottomStage = NodeZ,
                     .TopStage = NodeZ,
                     .Fugo = FChai.Fugo,
-                    .GroupId3 = FChai.GroupId4,
+                    .GroupId3 = FChai.GID,
                     .GUID = FChai.GUID,
                     .AutoFlagB = FChai.AutoFlagB,
                     .YoriRC = New FileFormat.CCCHAIxStructure.YoriRCxStructure With {
@@ -862,24 +862,24 @@ Public Class SetDataClass
                         .BottomY = FChai.Yori.Y},
                     .AngleRC = FChai.Angle,
                     .OffsetRC = New FileFormat.CCCHAIxStructure.OFFSETxStructure With {
-                         .BottomX = FChai.Offset.X,
-                         .BottomY = FChai.Offset.Y,
-                         .BottomZ = FChai.Offset.Z + Tkai,
-                         .TopX = FChai.Offset.X,
-                         .TopY = FChai.Offset.Y,
-                         .TopZ = FChai.Offset.Z + Bkai},
+                         .BX = FChai.Offset.X,
+                         .BY = FChai.Offset.Y,
+                         .BZ = FChai.Offset.Z + Tkai,
+                         .TX = FChai.Offset.X,
+                         .TY = FChai.Offset.Y,
+                         .TZ = FChai.Offset.Z + Bkai},
                     .Thickness = New FileFormat.CCCHAIxStructure.FUKASIxStructure With {
-                        .LeftWidth = FChai.Thickness.LW,
-                        .RightWidth = FChai.Thickness.RW,
-                        .UpWidth = FChai.Thickness.UW,
-                        .DownWidth = FChai.Thickness.DW,
-                        .MidWidth = FChai.Thickness.MW},
-                    .Cover = New FileFormat.CCCHAIxStructure.KABURIxStructure With {
-                        .Left3 = FChai.Cover.L,
-                        .Down = FChai.Cover.D,
-                        .Right3 = FChai.Cover.R,
-                        .Up = FChai.Cover.U,
-                        .Middle = FChai.Cover.M},
+                        .LW = FChai.Thickness.LW,
+                        .RW = FChai.Thickness.RW,
+                        .UW = FChai.Thickness.UW,
+                        .DW = FChai.Thickness.DW,
+                        .MW = FChai.Thickness.MW},
+                    .Kbr = New FileFormat.CCCHAIxStructure.KABURIxStructure With {
+                        .L = FChai.Kbr.L,
+                        .D = FChai.Kbr.D,
+                        .R = FChai.Kbr.R,
+                        .U = FChai.Kbr.U,
+                        .M = FChai.Kbr.M},
                     .Teichaku = New FileFormat.CCCHAIxStructure.TEKTEICHAKUxStructure With {
                         .Bottom = New FileFormat.CCCHAIxStructure.TEKTEICHAKUxStructure.TEKTEICHAKUxStructureTB With {
                             .Kind3 = FChai.Teichaku.Btm.KEI,
@@ -912,11 +912,11 @@ Public Class SetDataClass
                             .Flag = FChai.FugoPos.FuseD.Flag,
                             .Xpos = FChai.FugoPos.FuseD.Xpos,
                             .Ypos = FChai.FugoPos.FuseD.Ypos},
-                        .AxisX = New FileFormat.CCCHAIxStructure.FUGOPOSxStructure.FUGOPOSxSUB With {
+                        .JikuX = New FileFormat.CCCHAIxStructure.FUGOPOSxStructure.FUGOPOSxSUB With {
                             .Flag = FChai.FugoPos.JikuX.Flag,
                             .Xpos = FChai.FugoPos.JikuX.Xpos,
                             .Ypos = FChai.FugoPos.JikuX.Ypos},
-                        .AxisY = New FileFormat.CCCHAIxStructure.FUGOPOSxStructure.FUGOPOSxSUB With {
+                        .JikuY = New FileFormat.CCCHAIxStructure.FUGOPOSxStructure.FUGOPOSxSUB With {
                             .Flag = FChai.FugoPos.JikuY.Flag,
                             .Xpos = FChai.FugoPos.JikuY.Xpos,
                             .Ypos = FChai.FugoPos.JikuY.Ypos}}}
@@ -940,7 +940,7 @@ Public Class SetDataClass
                     .BottomStage = PPhai.BottomStage,
                     .TopStage = PPhai.TopStage,
                     .Fugo = PPhai.Fugo,
-                    .GroupId3 = PPhai.GroupId9,
+                    .GroupId3 = PPhai.GID,
                     .GUID = PPhai.GUID,
                     .AutoFlagB = PPhai.AutoFlagB,
                     .AutoFlagT = PPhai.AutoFlagT,
@@ -953,18 +953,18 @@ Public Class SetDataClass
                         .BottomY = PPhai.YoriRC.Y},
                     .AngleRC = PPhai.AngleRC,
                     .OffsetRC = New FileFormat.CCCHAIxStructure.OFFSETxStructure With {
-                         .BottomX = PPhai.OffsetRC.BX,
-                         .BottomY = PPhai.OffsetRC.BY,
-                         .BottomZ = PPhai.OffsetRC.BZ,
-                         .TopX = PPhai.OffsetRC.TX,
-                         .TopY = PPhai.OffsetRC.TY,
-                         .TopZ = PPhai.OffsetRC.TZ},
+                         .BX = PPhai.OffsetRC.BX,
+                         .BY = PPhai.OffsetRC.BY,
+                         .BZ = PPhai.OffsetRC.BZ,
+                         .TX = PPhai.OffsetRC.TX,
+                         .TY = PPhai.OffsetRC.TY,
+                         .TZ = PPhai.OffsetRC.TZ},
                     .AngleS = New FileFormat.CCCHAIxStructure.AnglexStructure With {
                         .X = PPhai.AngleS.X,
                         .Y = PPhai.AngleS.Y},
                     .Sigu = New FileFormat.CCCHAIxStructure.SiguxStructure With {
-                        .Bottom = PPhai.Sigu.B,
-                        .Top2 = PPhai.Sigu.T},
+                        .B = PPhai.Sigu.B,
+                        .T = PPhai.Sigu.T},
                     .FugoPos = New FileFormat.CCCHAIxStructure.FUGOPOSxStructure With {
                         .FuseU = New FileFormat.CCCHAIxStructure.FUGOPOSxStructure.FUGOPOSxSUB With {
                             .Flag = PPhai.FugoPos.FuseU.Flag,
@@ -974,11 +974,11 @@ Public Class SetDataClass
                             .Flag = PPhai.FugoPos.FuseD.Flag,
                             .Xpos = PPhai.FugoPos.FuseD.Xpos,
                             .Ypos = PPhai.FugoPos.FuseD.Ypos},
-                        .AxisX = New FileFormat.CCCHAIxStructure.FUGOPOSxStructure.FUGOPOSxSUB With {
+                        .JikuX = New FileFormat.CCCHAIxStructure.FUGOPOSxStructure.FUGOPOSxSUB With {
                             .Flag = PPhai.FugoPos.JikuX.Flag,
                             .Xpos = PPhai.FugoPos.JikuX.Xpos,
                             .Ypos = PPhai.FugoPos.JikuX.Ypos},
-                        .AxisY = New FileFormat.CCCHAIxStructure.FUGOPOSxStructure.FUGOPOSxSUB With {
+                        .JikuY = New FileFormat.CCCHAIxStructure.FUGOPOSxStructure.FUGOPOSxSUB With {
                             .Flag = PPhai.FugoPos.JikuY.Flag,
                             .Xpos = PPhai.FugoPos.JikuY.Xpos,
                             .Ypos = PPhai.FugoPos.JikuY.Ypos}}}
@@ -1000,7 +1000,7 @@ Public Class SetDataClass
                    .BottomStage = NNhai.Z,
                    .TopStage = NNhai.Z,
                    .Fugo = NNhai.Fugo,
-                   .GroupId3 = NNhai.GroupId8,
+                   .GroupId3 = NNhai.GID,
                    .GUID = NNhai.GUID,
                    .AutoFlagB = NNhai.AutoFlagB,
                    .AutoFlagT = NNhai.AutoFlagB,
@@ -1013,24 +1013,24 @@ Public Class SetDataClass
                         .BottomY = NNhai.Yori.Y},
                     .AngleRC = NNhai.Angle,
                     .OffsetRC = New FileFormat.CCCHAIxStructure.OFFSETxStructure With {
-                         .BottomX = NNhai.Offset.X,
-                         .BottomY = NNhai.Offset.Y,
-                         .BottomZ = NNhai.Offset.Z,
-                         .TopX = NNhai.Offset.X,
-                         .TopY = NNhai.Offset.Y,
-                         .TopZ = NNhai.Offset.Z},
+                         .BX = NNhai.Offset.X,
+                         .BY = NNhai.Offset.Y,
+                         .BZ = NNhai.Offset.Z,
+                         .TX = NNhai.Offset.X,
+                         .TY = NNhai.Offset.Y,
+                         .TZ = NNhai.Offset.Z},
                     .Thickness = New FileFormat.CCCHAIxStructure.FUKASIxStructure With {
-                        .LeftWidth = NNhai.Thickness.LW,
-                        .DownWidth = NNhai.Thickness.DW,
-                        .RightWidth = NNhai.Thickness.RW,
-                        .UpWidth = NNhai.Thickness.UW,
-                        .MidWidth = NNhai.Thickness.MW},
-                    .Cover = New FileFormat.CCCHAIxStructure.KABURIxStructure With {
-                        .Left3 = NNhai.Cover.Com,
-                        .Down = NNhai.Cover.Com,
-                        .Right3 = NNhai.Cover.Com,
-                        .Up = NNhai.Cover.Com,
-                        .Middle = NNhai.Cover.Com},
+                        .LW = NNhai.Fks.LW,
+                        .DW = NNhai.Fks.DW,
+                        .RW = NNhai.Fks.RW,
+                        .UW = NNhai.Fks.UW,
+                        .MW = NNhai.Fks.MW},
+                    .Kbr = New FileFormat.CCCHAIxStructure.KABURIxStructure With {
+                        .L = NNhai.Cover.Com,
+                        .D = NNhai.Cover.Com,
+                        .R = NNhai.Cover.Com,
+                        .U = NNhai.Cover.Com,
+                        .M = NNhai.Cover.Com},
                     .FugoPos = New FileFormat.CCCHAIxStructure.FUGOPOSxStructure With {
                         .FuseU = New FileFormat.CCCHAIxStructure.FUGOPOSxStructure.FUGOPOSxSUB With {
                             .Flag = NNhai.FugoPos.FuseU.Flag,
@@ -1040,11 +1040,11 @@ Public Class SetDataClass
                             .Flag = NNhai.FugoPos.FuseD.Flag,
                             .Xpos = NNhai.FugoPos.FuseD.Xpos,
                             .Ypos = NNhai.FugoPos.FuseD.Ypos},
-                        .AxisX = New FileFormat.CCCHAIxStructure.FUGOPOSxStructure.FUGOPOSxSUB With {
+                        .JikuX = New FileFormat.CCCHAIxStructure.FUGOPOSxStructure.FUGOPOSxSUB With {
                             .Flag = NNhai.FugoPos.JikuX.Flag,
                             .Xpos = NNhai.FugoPos.JikuX.Xpos,
                             .Ypos = NNhai.FugoPos.JikuX.Ypos},
-                        .AxisY = New FileFormat.CCCHAIxStructure.FUGOPOSxStructure.FUGOPOSxSUB With {
+                        .JikuY = New FileFormat.CCCHAIxStructure.FUGOPOSxStructure.FUGOPOSxSUB With {
                             .Flag = NNhai.FugoPos.JikuY.Flag,
                             .Xpos = NNhai.FugoPos.JikuY.Xpos,
                             .Ypos = NNhai.FugoPos.JikuY.Ypos}}}
@@ -1103,7 +1103,7 @@ Public Class SetDataClass
         FileFormat.PilePlanHatch = New FileFormat.PPTHAIxStructure
 
         For i As Integer = 1 To UBound(JobData.PPhai)
-            If JobData.PPhai(i).GroupId9 = HaiRec Then
+            If JobData.PPhai(i).GID = HaiRec Then
                 FileFormat.PilePlanHatch = SetPPPhai(JobData.PPhai(i))
                 Exit For
             End If
@@ -1148,38 +1148,38 @@ Public Class SetDataClass
     ''' <returns></returns>
     Public Shared Function SetGGGhai(KOBAhai As FileFormat.KOBTHAIxStructure) As FileFormat.GGGHAIxStructure
         Dim GGhai As FileFormat.GGGHAIxStructure = New FileFormat.GGGHAIxStructure() With {
-                                .GroupId6 = KOBAhai.GroupId7,
+                                .GroupId6 = KOBAhai.GID,
                                 .SNodeID = KOBAhai.SNodeID,
                                 .ENodeID = KOBAhai.ENodeID,
-                                .StartX = KOBAhai.StartX,
-                                .StartY = KOBAhai.StartY,
-                                .EndX = KOBAhai.EndX,
-                                .EndY = KOBAhai.EndY,
-                                .Z = KOBAhai.Elevation,
+                                .StartX = KOBAhai.STX,
+                                .StartY = KOBAhai.STY,
+                                .EndX = KOBAhai.ENX,
+                                .EndY = KOBAhai.ENY,
+                                .Z = KOBAhai.Z,
                                 .Correction = 0,
                                 .Fugo = KOBAhai.Fugo,
                                 .Level = KOBAhai.Level,
                                 .AutoFlagS = KOBAhai.AutoFlagS,
                                 .AutoFlagE = KOBAhai.AutoFlagE,
                                 .YoriRC = New FileFormat.GGGHAIxStructure.YORIxStructure With {
-                                    .Type3 = KOBAhai.YoriRC.T,
-                                    .Shift = KOBAhai.YoriRC.S},
+                                    .T = KOBAhai.YoriRC.T,
+                                    .S = KOBAhai.YoriRC.S},
                                 .OffsetRC = New FileFormat.GGGHAIxStructure.OFFSETxStructure With {
-                                    .StartX = KOBAhai.OffsetRC.SX + KOBAhai.StartXPosition,
-                                    .StartY = KOBAhai.OffsetRC.SY + KOBAhai.STYP,
-                                    .StartZ = KOBAhai.OffsetRC.SZ,
-                                    .EndX = KOBAhai.OffsetRC.EX + KOBAhai.ENXP,
-                                    .EndY = KOBAhai.OffsetRC.EY + KOBAhai.ENYP,
-                                    .EndZ = KOBAhai.OffsetRC.EZ},
+                                    .SX = KOBAhai.OffsetRC.SX + KOBAhai.STXP,
+                                    .SY = KOBAhai.OffsetRC.SY + KOBAhai.STYP,
+                                    .SZ = KOBAhai.OffsetRC.SZ,
+                                    .EX = KOBAhai.OffsetRC.EX + KOBAhai.ENXP,
+                                    .EY = KOBAhai.OffsetRC.EY + KOBAhai.ENYP,
+                                    .EZ = KOBAhai.OffsetRC.EZ},
                                 .Thickness = New FileFormat.GGGHAIxStructure.FUKASIxStructure With {
-                                    .LeftWidth = KOBAhai.Thickness.LW,
-                                    .DownWidth = KOBAhai.Thickness.DW,
-                                    .RightWidth = KOBAhai.Thickness.RW,
-                                    .UpWidth = KOBAhai.Thickness.UW},
+                                    .LW = KOBAhai.Fks.LW,
+                                    .DW = KOBAhai.Fks.DW,
+                                    .RW = KOBAhai.Fks.RW,
+                                    .UW = KOBAhai.Fks.UW},
                                 .Sigu = New FileFormat.GGGHAIxStructure.SiguxStructure With {
-                                    .Start = KOBAhai.Sigu.S,
-                                    .[End] = KOBAhai.Sigu.E},
-                                .SideHold = KOBAhai.HoldStart,
+                                    .S = KOBAhai.Sigu.S,
+                                    .[E] = KOBAhai.Sigu.E},
+                                .SideHold = KOBAhai.OsaeS,
                                 .FugoPos = New FileFormat.GGGHAIxStructure.FUGOPOSxStructure With {
                                         .FuseU = New FileFormat.GGGHAIxStructure.FUGOPOSxStructure.FUGOPOSxSUB With {
                                             .Flag = KOBAhai.FugoPos.FuseU.Flag,
@@ -1192,19 +1192,19 @@ Public Class SetDataClass
                                 .GUID = KOBAhai.GUID,
                                 .Rebar = New FileFormat.GGGHAIxStructure.RebarxStructure With {
                                    .NigeS = New FileFormat.GGGHAIxStructure.RebarxStructure.RebarxNigexStructure With {
-                                        .Upper1 = KOBAhai.Rebar.NigeS.U1,
-                                        .Upper2 = KOBAhai.Rebar.NigeS.U2,
-                                        .Upper3 = KOBAhai.Rebar.NigeS.U3,
-                                        .Lower1 = KOBAhai.Rebar.NigeS.D1,
-                                        .Lower2 = KOBAhai.Rebar.NigeS.D2,
-                                        .Lower3 = KOBAhai.Rebar.NigeS.D3},
+                                        .U1 = KOBAhai.Rebar.NigeS.U1,
+                                        .U2 = KOBAhai.Rebar.NigeS.U2,
+                                        .U3 = KOBAhai.Rebar.NigeS.U3,
+                                        .D1 = KOBAhai.Rebar.NigeS.D1,
+                                        .D2 = KOBAhai.Rebar.NigeS.D2,
+                                        .D3 = KOBAhai.Rebar.NigeS.D3},
                                     .NigeE = New FileFormat.GGGHAIxStructure.RebarxStructure.RebarxNigexStructure With {
-                                        .Upper1 = KOBAhai.Rebar.NigeE.U1,
-                                        .Upper2 = KOBAhai.Rebar.NigeE.U2,
-                                        .Upper3 = KOBAhai.Rebar.NigeE.U3,
-                                        .Lower1 = KOBAhai.Rebar.NigeE.D1,
-                                        .Lower2 = KOBAhai.Rebar.NigeE.D2,
-                                        .Lower3 = KOBAhai.Rebar.NigeE.D3},
+                                        .U1 = KOBAhai.Rebar.NigeE.U1,
+                                        .U2 = KOBAhai.Rebar.NigeE.U2,
+                                        .U3 = KOBAhai.Rebar.NigeE.U3,
+                                        .D1 = KOBAhai.Rebar.NigeE.D1,
+                                        .D2 = KOBAhai.Rebar.NigeE.D2,
+                                        .D3 = KOBAhai.Rebar.NigeE.D3},
                                     .TopYocho = New FileFormat.GGGHAIxStructure.RebarxStructure.RebarxTopYochoxStructure With {
                                         .Tanbu = KOBAhai.Rebar.TopYocho.Tanbu,
                                         .Chuou = KOBAhai.Rebar.TopYocho.Chuou},
@@ -1276,7 +1276,7 @@ Public Class SetDataClass
         FileFormat.KobanHatch = New FileFormat.KOBTHAIxStructure
 
         For i As Integer = 1 To UBound(JobData.KobHais)
-            If JobData.KobHais(i).GroupId7 = HaiRec Then
+            If JobData.KobHais(i).GID = HaiRec Then
                 FileFormat.KobanHatch = SetKOBAhai(JobData.KobHais(i))
                 Exit For
             End If
@@ -1318,7 +1318,7 @@ Public Class SetDataClass
         FileFormat.BRATH = New FileFormat.BRATHAIxStructure
 
         For i As Integer = 1 To UBound(JobData.BRAThai)
-            If JobData.BRAThai(i).GroupId2 = HaiRec Then
+            If JobData.BRAThai(i).GID = HaiRec Then
                 FileFormat.BRATH = SetBRAThai(JobData.BRAThai(i))
                 Exit For
             End If
@@ -1529,15 +1529,15 @@ Public Class SetDataClass
                     .GUID = XWKhai.GUID,
                     .OpenTTEK = New FileFormat.WWKHAIxStructure.WWWHAIxOPENTEK With {
                          .NUM = XWKhai.OpenTTEK.NUM,
-                         .Diameter7 = XWKhai.OpenTTEK.KEI,
+                         .KEI = XWKhai.OpenTTEK.KEI,
                          .Length = XWKhai.OpenTTEK.Length},
                     .OpenYTEK = New FileFormat.WWKHAIxStructure.WWWHAIxOPENTEK With {
                          .NUM = XWKhai.OpenYTEK.NUM,
-                         .Diameter7 = XWKhai.OpenYTEK.KEI,
+                         .KEI = XWKhai.OpenYTEK.KEI,
                          .Length = XWKhai.OpenYTEK.Length},
                     .OpenNTEK = New FileFormat.WWKHAIxStructure.WWWHAIxOPENTEK With {
                          .NUM = XWKhai.OpenNTEK.NUM,
-                         .Diameter7 = XWKhai.OpenNTEK.KEI,
+                         .KEI = XWKhai.OpenNTEK.KEI,
                          .Length = XWKhai.OpenNTEK.Length}}
 
         Return WWKhai
@@ -3043,8 +3043,8 @@ ExitLine:
             .LeftLengthRc = GGsta.LeftLengthRc,
             .RightLengthRc = GGsta.RightLengthRc,
             .LTEK = New FileFormat.GGGSTAxStructure.RGGSTAxMAINTEK With {
-                .FlangeLabel = GGsta.LTEK.FlangeLabel,
-                .HeadLabel = GGsta.LTEK.HeadLabel,
+                .FKEI = GGsta.LTEK.FKEI,
+                .HKEI = GGsta.LTEK.HKEI,
                 .u1futo = GGsta.LTEK.u1futo,
                 .u1hoso = GGsta.LTEK.u1hoso,
                 .u2futo = GGsta.LTEK.u2futo,
@@ -3058,8 +3058,8 @@ ExitLine:
                 .d3futo = GGsta.LTEK.d3futo,
                 .d3hoso = GGsta.LTEK.d3hoso},
             .CTEK = New FileFormat.GGGSTAxStructure.RGGSTAxMAINTEK With {
-                .FlangeLabel = GGsta.CTEK.FlangeLabel,
-                .HeadLabel = GGsta.CTEK.HeadLabel,
+                .FKEI = GGsta.CTEK.FKEI,
+                .HKEI = GGsta.CTEK.HKEI,
                 .u1futo = GGsta.CTEK.u1futo,
                 .u1hoso = GGsta.CTEK.u1hoso,
                 .u2futo = GGsta.CTEK.u2futo,
@@ -3073,8 +3073,8 @@ ExitLine:
                 .d3futo = GGsta.CTEK.d3futo,
                 .d3hoso = GGsta.CTEK.d3hoso},
             .RTEK = New FileFormat.GGGSTAxStructure.RGGSTAxMAINTEK With {
-                .FlangeLabel = GGsta.RTEK.FlangeLabel,
-                .HeadLabel = GGsta.RTEK.HeadLabel,
+                .FKEI = GGsta.RTEK.FKEI,
+                .HKEI = GGsta.RTEK.HKEI,
                 .u1futo = GGsta.RTEK.u1futo,
                 .u1hoso = GGsta.RTEK.u1hoso,
                 .u2futo = GGsta.RTEK.u2futo,
@@ -3088,20 +3088,20 @@ ExitLine:
                 .d3futo = GGsta.RTEK.d3futo,
                 .d3hoso = GGsta.RTEK.d3hoso},
             .LeftStiffener = New FileFormat.GGGSTAxStructure.GirderStirrupSet With {
-                .Label = GGsta.LeftStiffener.Label,
+                .KEI = GGsta.LeftStiffener.KEI,
                 .NUM = GGsta.LeftStiffener.NUM,
                 .TYPS = GGsta.LeftStiffener.TYPS,
-                .Pitch5 = GGsta.LeftStiffener.Pitch5},
-            .CenterStiffener = New FileFormat.GGGSTAxStructure.GirderStirrupSet With {
-                .Label = GGsta.CenterStiffener.Label,
-                .NUM = GGsta.CenterStiffener.NUM,
-                .TYPS = GGsta.CenterStiffener.TYPS,
-                .Pitch5 = GGsta.CenterStiffener.Pitch5},
+                .PIT = GGsta.LeftStiffener.PIT},
+            .CSTP = New FileFormat.GGGSTAxStructure.GirderStirrupSet With {
+                .KEI = GGsta.CSTP.KEI,
+                .NUM = GGsta.CSTP.NUM,
+                .TYPS = GGsta.CSTP.TYPS,
+                .PIT = GGsta.CSTP.PIT},
             .RightStiffener = New FileFormat.GGGSTAxStructure.GirderStirrupSet With {
-                .Label = GGsta.RightStiffener.Label,
+                .KEI = GGsta.RightStiffener.KEI,
                 .NUM = GGsta.RightStiffener.NUM,
                 .TYPS = GGsta.RightStiffener.TYPS,
-                .Pitch5 = GGsta.RightStiffener.Pitch5},
+                .PIT = GGsta.RightStiffener.PIT},
             .StiffenerCount = GGsta.StiffenerCount,
             .HARD = GGsta.HARD,
             .HARK = GGsta.HARK,
@@ -3109,40 +3109,40 @@ ExitLine:
             .ECUTOFF = GGsta.ECUTOFF,
             .TypeS = GGsta.TypeS,
             .LShape = New FileFormat.GGGSTAxStructure.SGGSTAxSHAPE With {
-                .Label = GGsta.LShape.Label,
-                .Height7 = GGsta.LShape.Height7,
-                .Width4 = GGsta.LShape.Width4,
-                .WebThickness = GGsta.LShape.WebThickness,
-                .FlangeThickness = GGsta.LShape.FlangeThickness,
-                .Radius3 = GGsta.LShape.Radius3,
-                .Multiplier = GGsta.LShape.Multiplier},
+                .KEI = GGsta.LShape.KEI,
+                .HH = GGsta.LShape.HH,
+                .BB = GGsta.LShape.BB,
+                .TW = GGsta.LShape.TW,
+                .TF = GGsta.LShape.TF,
+                .RR = GGsta.LShape.RR,
+                .MM = GGsta.LShape.MM},
             .CShape = New FileFormat.GGGSTAxStructure.SGGSTAxSHAPE With {
-                .Label = GGsta.CShape.Label,
-                .Height7 = GGsta.CShape.Height7,
-                .Width4 = GGsta.CShape.Width4,
-                .WebThickness = GGsta.CShape.WebThickness,
-                .FlangeThickness = GGsta.CShape.FlangeThickness,
-                .Radius3 = GGsta.CShape.Radius3,
-                .Multiplier = GGsta.CShape.Multiplier},
+                .KEI = GGsta.CShape.KEI,
+                .HH = GGsta.CShape.HH,
+                .BB = GGsta.CShape.BB,
+                .TW = GGsta.CShape.TW,
+                .TF = GGsta.CShape.TF,
+                .RR = GGsta.CShape.RR,
+                .MM = GGsta.CShape.MM},
             .RShape = New FileFormat.GGGSTAxStructure.SGGSTAxSHAPE With {
-                .Label = GGsta.RShape.Label,
-                .Height7 = GGsta.RShape.Height7,
-                .Width4 = GGsta.RShape.Width4,
-                .WebThickness = GGsta.RShape.WebThickness,
-                .FlangeThickness = GGsta.RShape.FlangeThickness,
-                .Radius3 = GGsta.RShape.Radius3,
-                .Multiplier = GGsta.RShape.Multiplier},
+                .KEI = GGsta.RShape.KEI,
+                .HH = GGsta.RShape.HH,
+                .BB = GGsta.RShape.BB,
+                .TW = GGsta.RShape.TW,
+                .TF = GGsta.RShape.TF,
+                .RR = GGsta.RShape.RR,
+                .MM = GGsta.RShape.MM},
             .LeftLengthS = GGsta.LeftLengthS,
             .RightLengthS = GGsta.RightLengthS,
             .LeftBracing = New FileFormat.GGGSTAxStructure.SGGSTAxKABURI With {
-                .Start = GGsta.LeftBracing.Start,
-                .[End] = GGsta.LeftBracing.[End]},
+                .e1 = GGsta.LeftBracing.e1,
+                .[e2] = GGsta.LeftBracing.[e2]},
             .CenterBracing = New FileFormat.GGGSTAxStructure.SGGSTAxKABURI With {
-                .Start = GGsta.CenterBracing.Start,
-                .[End] = GGsta.CenterBracing.[End]},
+                .e1 = GGsta.CenterBracing.e1,
+                .[e2] = GGsta.CenterBracing.[e2]},
             .RightBracing = New FileFormat.GGGSTAxStructure.SGGSTAxKABURI With {
-                .Start = GGsta.RightBracing.Start,
-                .[End] = GGsta.RightBracing.[End]},
+                .e1 = GGsta.RightBracing.e1,
+                .[e2] = GGsta.RightBracing.[e2]},
             .ActiveFlag = GGsta.ActiveFlag,
             .JointGroupMark = GGsta.JointGroupMark,
             .JointBoltMark = GGsta.JointBoltMark
@@ -3174,39 +3174,39 @@ ExitLine:
                 If JobData.GjjStarts(i).ActiveFlag = 0 Then
 
                     If Pos = 1 Then
-                        If SCLib4.RemoveSpaces(JobData.GjjStarts(i).Shape.SectionName) <> SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.CShape.Label) OrElse
-                               JobData.GjjStarts(i).Shape.Height9 <> FileFormat.GirderGroupSettings.CShape.Height7 OrElse
-                               JobData.GjjStarts(i).Shape.Width6 <> FileFormat.GirderGroupSettings.CShape.Width4 OrElse
-                               JobData.GjjStarts(i).Shape.WebThickness <> FileFormat.GirderGroupSettings.CShape.WebThickness OrElse
-                               JobData.GjjStarts(i).Shape.FlangeThickness <> FileFormat.GirderGroupSettings.CShape.FlangeThickness Then
+                        If SCLib4.RemoveSpaces(JobData.GjjStarts(i).Shape.SectionName) <> SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.CShape.KEI) OrElse
+                               JobData.GjjStarts(i).Shape.Height9 <> FileFormat.GirderGroupSettings.CShape.HH OrElse
+                               JobData.GjjStarts(i).Shape.Width6 <> FileFormat.GirderGroupSettings.CShape.BB OrElse
+                               JobData.GjjStarts(i).Shape.WebThickness <> FileFormat.GirderGroupSettings.CShape.TW OrElse
+                               JobData.GjjStarts(i).Shape.FlangeThickness <> FileFormat.GirderGroupSettings.CShape.TF Then
                             Continue For
                         End If
 
-                        If JobData.GjjStarts(i).Shape.Count <> FileFormat.GirderGroupSettings.CShape.Multiplier Then
+                        If JobData.GjjStarts(i).Shape.Count <> FileFormat.GirderGroupSettings.CShape.MM Then
                             Continue For
                         End If
 
                     Else
                         If LR = 1 Then
-                            If SCLib4.RemoveSpaces(JobData.GjjStarts(i).Shape.SectionName) <> SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.LShape.Label) OrElse
-                               JobData.GjjStarts(i).Shape.Height9 <> FileFormat.GirderGroupSettings.LShape.Height7 OrElse
-                               JobData.GjjStarts(i).Shape.Width6 <> FileFormat.GirderGroupSettings.LShape.Width4 OrElse
-                               JobData.GjjStarts(i).Shape.WebThickness <> FileFormat.GirderGroupSettings.LShape.WebThickness OrElse
-                               JobData.GjjStarts(i).Shape.FlangeThickness <> FileFormat.GirderGroupSettings.LShape.FlangeThickness Then
+                            If SCLib4.RemoveSpaces(JobData.GjjStarts(i).Shape.SectionName) <> SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.LShape.KEI) OrElse
+                               JobData.GjjStarts(i).Shape.Height9 <> FileFormat.GirderGroupSettings.LShape.HH OrElse
+                               JobData.GjjStarts(i).Shape.Width6 <> FileFormat.GirderGroupSettings.LShape.BB OrElse
+                               JobData.GjjStarts(i).Shape.WebThickness <> FileFormat.GirderGroupSettings.LShape.TW OrElse
+                               JobData.GjjStarts(i).Shape.FlangeThickness <> FileFormat.GirderGroupSettings.LShape.TF Then
                                 Continue For
                             End If
-                            If JobData.GjjStarts(i).Shape.Count <> FileFormat.GirderGroupSettings.LShape.Multiplier Then
+                            If JobData.GjjStarts(i).Shape.Count <> FileFormat.GirderGroupSettings.LShape.MM Then
                                 Continue For
                             End If
 
 
                         Else
-                            If SCLib4.RemoveSpaces(JobData.GjjStarts(i).Shape.SectionName) <> SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.RShape.Label) OrElse
-                           JobData.GjjStarts(i).Shape.Height9 <> FileFormat.GirderGroupSettings.RShape.Height7 OrElse
-                           JobData.GjjStarts(i).Shape.Width6 <> FileFormat.GirderGroupSettings.RShape.Width4 OrElse
-                           JobData.GjjStarts(i).Shape.WebThickness <> FileFormat.GirderGroupSettings.RShape.WebThickness OrElse
-                           JobData.GjjStarts(i).Shape.FlangeThickness <> FileFormat.GirderGroupSettings.RShape.FlangeThickness OrElse
-                               JobData.GjjStarts(i).Shape.Count <> FileFormat.GirderGroupSettings.RShape.Multiplier Then
+                            If SCLib4.RemoveSpaces(JobData.GjjStarts(i).Shape.SectionName) <> SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.RShape.KEI) OrElse
+                           JobData.GjjStarts(i).Shape.Height9 <> FileFormat.GirderGroupSettings.RShape.HH OrElse
+                           JobData.GjjStarts(i).Shape.Width6 <> FileFormat.GirderGroupSettings.RShape.BB OrElse
+                           JobData.GjjStarts(i).Shape.WebThickness <> FileFormat.GirderGroupSettings.RShape.TW OrElse
+                           JobData.GjjStarts(i).Shape.FlangeThickness <> FileFormat.GirderGroupSettings.RShape.TF OrElse
+                               JobData.GjjStarts(i).Shape.Count <> FileFormat.GirderGroupSettings.RShape.MM Then
                                 Continue For
                             End If
 
@@ -3319,7 +3319,7 @@ ExitLine:
                 Ge = GJJ.JOIN.FlangeGussetEdge
                 Ges = GJJ.JOIN.FlangeGussetEdgeSpacing
                 BH = GJJ.JOIN.FlangeBoltHeight
-                BL = GJJ.JOIN.FlangeThickness1 + GGS.CShape.FlangeThickness + GJJ.JOIN.FlangeThickness2
+                BL = GJJ.JOIN.FlangeThickness1 + GGS.CShape.TF + GJJ.JOIN.FlangeThickness2
             Case 2
                 NN = GJJ.JOIN.WebBoltRows
                 BN = GJJ.JOIN.WebBoltCount
@@ -3328,13 +3328,13 @@ ExitLine:
                 Pn = GJJ.JOIN.WebPN
                 Pp = GJJ.JOIN.WebPP
                 Pe = GJJ.JOIN.WebPE
-                Pes = GJJ.JOIN.WebPES - GGS.CShape.FlangeThickness
+                Pes = GJJ.JOIN.WebPES - GGS.CShape.TF
                 Gn = GJJ.JOIN.WebGN
                 Gp = GJJ.JOIN.WebGP
                 Ge = GJJ.JOIN.WebGE
                 Ges = GJJ.JOIN.WebGES
                 BH = GJJ.JOIN.WebBH
-                BL = TT + GGS.CShape.WebThickness + TT
+                BL = TT + GGS.CShape.TW + TT
         End Select
 
         Dim a, b As Integer
@@ -3511,8 +3511,8 @@ ExitLine:
             .LeftLengthRc = BBsta.LeftLengthRc,
             .RightLengthRc = BBsta.RightLengthRc,
             .LTEK = New FileFormat.GGGSTAxStructure.RGGSTAxMAINTEK With {
-                .FlangeLabel = BBsta.LTEK.FlangeLabel,
-                .HeadLabel = BBsta.LTEK.HeadLabel,
+                .FKEI = BBsta.LTEK.FKEI,
+                .HKEI = BBsta.LTEK.HKEI,
                 .u1futo = BBsta.LTEK.u1futo,
                 .u1hoso = BBsta.LTEK.u1hoso,
                 .u2futo = BBsta.LTEK.u2futo,
@@ -3526,8 +3526,8 @@ ExitLine:
                 .d3futo = BBsta.LTEK.d3futo,
                 .d3hoso = BBsta.LTEK.d3hoso},
             .CTEK = New FileFormat.GGGSTAxStructure.RGGSTAxMAINTEK With {
-                .FlangeLabel = BBsta.CTEK.FlangeLabel,
-                .HeadLabel = BBsta.CTEK.HeadLabel,
+                .FKEI = BBsta.CTEK.FKEI,
+                .HKEI = BBsta.CTEK.HKEI,
                 .u1futo = BBsta.CTEK.u1futo,
                 .u1hoso = BBsta.CTEK.u1hoso,
                 .u2futo = BBsta.CTEK.u2futo,
@@ -3541,8 +3541,8 @@ ExitLine:
                 .d3futo = BBsta.CTEK.d3futo,
                 .d3hoso = BBsta.CTEK.d3hoso},
             .RTEK = New FileFormat.GGGSTAxStructure.RGGSTAxMAINTEK With {
-                .FlangeLabel = BBsta.RTEK.FlangeLabel,
-                .HeadLabel = BBsta.RTEK.HeadLabel,
+                .FKEI = BBsta.RTEK.FKEI,
+                .HKEI = BBsta.RTEK.HKEI,
                 .u1futo = BBsta.RTEK.u1futo,
                 .u1hoso = BBsta.RTEK.u1hoso,
                 .u2futo = BBsta.RTEK.u2futo,
@@ -3556,20 +3556,20 @@ ExitLine:
                 .d3futo = BBsta.RTEK.d3futo,
                 .d3hoso = BBsta.RTEK.d3hoso},
             .LeftStiffener = New FileFormat.GGGSTAxStructure.GirderStirrupSet With {
-                .Label = BBsta.LeftStiffener.Label,
+                .KEI = BBsta.LeftStiffener.KEI,
                 .NUM = BBsta.LeftStiffener.NUM,
                 .TYPS = BBsta.LeftStiffener.TYPS,
-                .Pitch5 = BBsta.LeftStiffener.Pitch5},
-            .CenterStiffener = New FileFormat.GGGSTAxStructure.GirderStirrupSet With {
-                .Label = BBsta.CenterStiffener.Label,
-                .NUM = BBsta.CenterStiffener.NUM,
-                .TYPS = BBsta.CenterStiffener.TYPS,
-                .Pitch5 = BBsta.CenterStiffener.Pitch5},
+                .PIT = BBsta.LeftStiffener.PIT},
+            .CSTP = New FileFormat.GGGSTAxStructure.GirderStirrupSet With {
+                .KEI = BBsta.CSTP.KEI,
+                .NUM = BBsta.CSTP.NUM,
+                .TYPS = BBsta.CSTP.TYPS,
+                .PIT = BBsta.CSTP.PIT},
             .RightStiffener = New FileFormat.GGGSTAxStructure.GirderStirrupSet With {
-                .Label = BBsta.RightStiffener.Label,
+                .KEI = BBsta.RightStiffener.KEI,
                 .NUM = BBsta.RightStiffener.NUM,
                 .TYPS = BBsta.RightStiffener.TYPS,
-                .Pitch5 = BBsta.RightStiffener.Pitch5},
+                .PIT = BBsta.RightStiffener.PIT},
             .StiffenerCount = BBsta.StiffenerCount,
             .HARD = BBsta.HARD,
             .HARK = BBsta.HARK,
@@ -3577,40 +3577,40 @@ ExitLine:
             .ECUTOFF = BBsta.ECUTOFF,
             .TypeS = BBsta.TypeS,
             .LShape = New FileFormat.GGGSTAxStructure.SGGSTAxSHAPE With {
-                .Label = BBsta.LShape.Label,
-                .Height7 = BBsta.LShape.Height7,
-                .Width4 = BBsta.LShape.Width4,
-                .WebThickness = BBsta.LShape.WebThickness,
-                .FlangeThickness = BBsta.LShape.FlangeThickness,
-                .Radius3 = BBsta.LShape.Radius3,
-                .Multiplier = BBsta.LShape.Multiplier},
+                .KEI = BBsta.LShape.KEI,
+                .HH = BBsta.LShape.HH,
+                .BB = BBsta.LShape.BB,
+                .TW = BBsta.LShape.TW,
+                .TF = BBsta.LShape.TF,
+                .RR = BBsta.LShape.RR,
+                .MM = BBsta.LShape.MM},
             .CShape = New FileFormat.GGGSTAxStructure.SGGSTAxSHAPE With {
-                .Label = BBsta.CShape.Label,
-                .Height7 = BBsta.CShape.Height7,
-                .Width4 = BBsta.CShape.Width4,
-                .WebThickness = BBsta.CShape.WebThickness,
-                .FlangeThickness = BBsta.CShape.FlangeThickness,
-                .Radius3 = BBsta.CShape.Radius3,
-                .Multiplier = BBsta.CShape.Multiplier},
+                .KEI = BBsta.CShape.KEI,
+                .HH = BBsta.CShape.HH,
+                .BB = BBsta.CShape.BB,
+                .TW = BBsta.CShape.TW,
+                .TF = BBsta.CShape.TF,
+                .RR = BBsta.CShape.RR,
+                .MM = BBsta.CShape.MM},
             .RShape = New FileFormat.GGGSTAxStructure.SGGSTAxSHAPE With {
-                .Label = BBsta.RShape.Label,
-                .Height7 = BBsta.RShape.Height7,
-                .Width4 = BBsta.RShape.Width4,
-                .WebThickness = BBsta.RShape.WebThickness,
-                .FlangeThickness = BBsta.RShape.FlangeThickness,
-                .Radius3 = BBsta.RShape.Radius3,
-                .Multiplier = BBsta.RShape.Multiplier},
+                .KEI = BBsta.RShape.KEI,
+                .HH = BBsta.RShape.HH,
+                .BB = BBsta.RShape.BB,
+                .TW = BBsta.RShape.TW,
+                .TF = BBsta.RShape.TF,
+                .RR = BBsta.RShape.RR,
+                .MM = BBsta.RShape.MM},
             .LeftLengthS = BBsta.LeftLengthS,
             .RightLengthS = BBsta.RightLengthS,
             .LeftBracing = New FileFormat.GGGSTAxStructure.SGGSTAxKABURI With {
-                .Start = BBsta.LeftBracing.Start,
-                .[End] = BBsta.LeftBracing.[End]},
+                .e1 = BBsta.LeftBracing.e1,
+                .[e2] = BBsta.LeftBracing.[e2]},
             .CenterBracing = New FileFormat.GGGSTAxStructure.SGGSTAxKABURI With {
-                .Start = BBsta.CenterBracing.Start,
-                .[End] = BBsta.CenterBracing.[End]},
+                .e1 = BBsta.CenterBracing.e1,
+                .[e2] = BBsta.CenterBracing.[e2]},
             .RightBracing = New FileFormat.GGGSTAxStructure.SGGSTAxKABURI With {
-                .Start = BBsta.RightBracing.Start,
-                .[End] = BBsta.RightBracing.[End]},
+                .e1 = BBsta.RightBracing.e1,
+                .[e2] = BBsta.RightBracing.[e2]},
             .ActiveFlag = BBsta.ActiveFlag,
             .SRot = BBsta.SRot
         }
@@ -3734,13 +3734,13 @@ ExitLine:
         Dim RetSta As FileFormat.BRACSTAxStructure = New FileFormat.BRACSTAxStructure With {
                                 .Fugo = BRACsta.Fugo,
                                 .Shape = New FileFormat.BRACSTAxStructure.BRACSTAxSHAPE With {
-                                    .Label = BRACsta.Shape.Label,
-                                    .Point1 = BRACsta.Shape.Point1,
-                                    .Point2 = BRACsta.Shape.Point2,
-                                    .Point3 = BRACsta.Shape.Point3,
-                                    .Point4 = BRACsta.Shape.Point4,
-                                    .Point5 = BRACsta.Shape.Point5,
-                                    .Multiplier = BRACsta.Shape.Multiplier},
+                                    .KEI = BRACsta.Shape.KEI,
+                                    .P1 = BRACsta.Shape.P1,
+                                    .P2 = BRACsta.Shape.P2,
+                                    .P3 = BRACsta.Shape.P3,
+                                    .P4 = BRACsta.Shape.P4,
+                                    .P5 = BRACsta.Shape.P5,
+                                    .MM = BRACsta.Shape.MM},
                                 .ActiveFlag = BRACsta.ActiveFlag}
 
 
@@ -3778,59 +3778,59 @@ ExitLine:
                             New FileFormat.SSSSTAxStructure With {
                                 .Fugo = SLABsta.Fugo,
                                 .SteelKind = SLABsta.SteelKind,
-                                .UpperLength = SLABsta.UpperLength,
+                                .ATU = SLABsta.ATU,
                                 .LowerLength = SLABsta.LowerLength,
                                 .HeadType = SLABsta.HeadType,
                                 .HOKO = SLABsta.HOKO,
                                 .MEUTEK = New FileFormat.SSSSTAxStructure.SSSSTAxTEKIN With {
-                                    .Label1 = SLABsta.MEUTEK.Label1,
-                                    .Label2 = SLABsta.MEUTEK.Label2,
-                                    .Pitch7 = SLABsta.MEUTEK.Pitch7},
+                                    .KEI1 = SLABsta.MEUTEK.KEI1,
+                                    .KEI2 = SLABsta.MEUTEK.KEI2,
+                                    .PIT = SLABsta.MEUTEK.PIT},
                                 .MEDTEK = New FileFormat.SSSSTAxStructure.SSSSTAxTEKIN With {
-                                    .Label1 = SLABsta.MEDTEK.Label1,
-                                    .Label2 = SLABsta.MEDTEK.Label2,
-                                    .Pitch7 = SLABsta.MEDTEK.Pitch7},
+                                    .KEI1 = SLABsta.MEDTEK.KEI1,
+                                    .KEI2 = SLABsta.MEDTEK.KEI2,
+                                    .PIT = SLABsta.MEDTEK.PIT},
                                 .MCUTEK = New FileFormat.SSSSTAxStructure.SSSSTAxTEKIN With {
-                                    .Label1 = SLABsta.MCUTEK.Label1,
-                                    .Label2 = SLABsta.MCUTEK.Label2,
-                                    .Pitch7 = SLABsta.MCUTEK.Pitch7},
+                                    .KEI1 = SLABsta.MCUTEK.KEI1,
+                                    .KEI2 = SLABsta.MCUTEK.KEI2,
+                                    .PIT = SLABsta.MCUTEK.PIT},
                                 .CenterLowerPlate = New FileFormat.SSSSTAxStructure.SSSSTAxTEKIN With {
-                                    .Label1 = SLABsta.CenterLowerPlate.Label1,
-                                    .Label2 = SLABsta.CenterLowerPlate.Label2,
-                                    .Pitch7 = SLABsta.CenterLowerPlate.Pitch7},
+                                    .KEI1 = SLABsta.CenterLowerPlate.KEI1,
+                                    .KEI2 = SLABsta.CenterLowerPlate.KEI2,
+                                    .PIT = SLABsta.CenterLowerPlate.PIT},
                                 .MAXUTEK = New FileFormat.SSSSTAxStructure.SSSSTAxTEKIN With {
-                                    .Label1 = SLABsta.MAXUTEK.Label1,
-                                    .Label2 = SLABsta.MAXUTEK.Label2,
-                                    .Pitch7 = SLABsta.MAXUTEK.Pitch7},
+                                    .KEI1 = SLABsta.MAXUTEK.KEI1,
+                                    .KEI2 = SLABsta.MAXUTEK.KEI2,
+                                    .PIT = SLABsta.MAXUTEK.PIT},
                                 .MaxLowerPlate = New FileFormat.SSSSTAxStructure.SSSSTAxTEKIN With {
-                                    .Label1 = SLABsta.MaxLowerPlate.Label1,
-                                    .Label2 = SLABsta.MaxLowerPlate.Label2,
-                                    .Pitch7 = SLABsta.MaxLowerPlate.Pitch7},
+                                    .KEI1 = SLABsta.MaxLowerPlate.KEI1,
+                                    .KEI2 = SLABsta.MaxLowerPlate.KEI2,
+                                    .PIT = SLABsta.MaxLowerPlate.PIT},
                                 .SEUTEK = New FileFormat.SSSSTAxStructure.SSSSTAxTEKIN With {
-                                    .Label1 = SLABsta.SEUTEK.Label1,
-                                    .Label2 = SLABsta.SEUTEK.Label2,
-                                    .Pitch7 = SLABsta.SEUTEK.Pitch7},
+                                    .KEI1 = SLABsta.SEUTEK.KEI1,
+                                    .KEI2 = SLABsta.SEUTEK.KEI2,
+                                    .PIT = SLABsta.SEUTEK.PIT},
                                 .SEDTEK = New FileFormat.SSSSTAxStructure.SSSSTAxTEKIN With {
-                                    .Label1 = SLABsta.SEDTEK.Label1,
-                                    .Label2 = SLABsta.SEDTEK.Label2,
-                                    .Pitch7 = SLABsta.SEDTEK.Pitch7},
+                                    .KEI1 = SLABsta.SEDTEK.KEI1,
+                                    .KEI2 = SLABsta.SEDTEK.KEI2,
+                                    .PIT = SLABsta.SEDTEK.PIT},
                                 .SCUTEK = New FileFormat.SSSSTAxStructure.SSSSTAxTEKIN With {
-                                    .Label1 = SLABsta.SCUTEK.Label1,
-                                    .Label2 = SLABsta.SCUTEK.Label2,
-                                    .Pitch7 = SLABsta.SCUTEK.Pitch7},
+                                    .KEI1 = SLABsta.SCUTEK.KEI1,
+                                    .KEI2 = SLABsta.SCUTEK.KEI2,
+                                    .PIT = SLABsta.SCUTEK.PIT},
                                 .SideCenterLowerPlate = New FileFormat.SSSSTAxStructure.SSSSTAxTEKIN With {
-                                    .Label1 = SLABsta.SideCenterLowerPlate.Label1,
-                                    .Label2 = SLABsta.SideCenterLowerPlate.Label2,
-                                    .Pitch7 = SLABsta.SideCenterLowerPlate.Pitch7},
+                                    .KEI1 = SLABsta.SideCenterLowerPlate.KEI1,
+                                    .KEI2 = SLABsta.SideCenterLowerPlate.KEI2,
+                                    .PIT = SLABsta.SideCenterLowerPlate.PIT},
                                 .SAYUTEK = New FileFormat.SSSSTAxStructure.SSSSTAxTEKIN With {
-                                     .Label1 = SLABsta.SAYUTEK.Label1,
-                                    .Label2 = SLABsta.SAYUTEK.Label2,
-                                    .Pitch7 = SLABsta.SAYUTEK.Pitch7},
+                                     .KEI1 = SLABsta.SAYUTEK.KEI1,
+                                    .KEI2 = SLABsta.SAYUTEK.KEI2,
+                                    .PIT = SLABsta.SAYUTEK.PIT},
                                 .SideAuxLowerPlate = New FileFormat.SSSSTAxStructure.SSSSTAxTEKIN With {
-                                    .Label1 = SLABsta.SideAuxLowerPlate.Label1,
-                                    .Label2 = SLABsta.SideAuxLowerPlate.Label2,
-                                    .Pitch7 = SLABsta.SideAuxLowerPlate.Pitch7},
-                                .Haunch1UpperLength = SLABsta.Haunch1UpperLength,
+                                    .KEI1 = SLABsta.SideAuxLowerPlate.KEI1,
+                                    .KEI2 = SLABsta.SideAuxLowerPlate.KEI2,
+                                    .PIT = SLABsta.SideAuxLowerPlate.PIT},
+                                .HN1ATU = SLABsta.HN1ATU,
                                 .HN1LNG = SLABsta.HN1LNG,
                                 .Haunch2UpperLength = SLABsta.Haunch2UpperLength,
                                 .HN2LNG = SLABsta.HN2LNG,
@@ -3952,78 +3952,78 @@ ExitLine:
             .LowerLength = WWWsta.LowerLength,
             .HeadType = WWWsta.HeadType,
             .TOTEK = New FileFormat.WWWSTAxStructure.WWWSTAxTEKIN With {
-                .Label1 = WWWsta.TOTEK.Label1,
-                .Label2 = WWWsta.TOTEK.Label2,
-                .Pitch10 = WWWsta.TOTEK.Pitch10},
+                .KEI1 = WWWsta.TOTEK.KEI1,
+                .KEI2 = WWWsta.TOTEK.KEI2,
+                .PIT = WWWsta.TOTEK.PIT},
             .BottomOuterPlate = New FileFormat.WWWSTAxStructure.WWWSTAxTEKIN With {
-                .Label1 = WWWsta.BottomOuterPlate.Label1,
-                .Label2 = WWWsta.BottomOuterPlate.Label2,
-                .Pitch10 = WWWsta.BottomOuterPlate.Pitch10},
+                .KEI1 = WWWsta.BottomOuterPlate.KEI1,
+                .KEI2 = WWWsta.BottomOuterPlate.KEI2,
+                .PIT = WWWsta.BottomOuterPlate.PIT},
             .TITEK = New FileFormat.WWWSTAxStructure.WWWSTAxTEKIN With {
-                .Label1 = WWWsta.TITEK.Label1,
-                .Label2 = WWWsta.TITEK.Label2,
-                .Pitch10 = WWWsta.TITEK.Pitch10},
+                .KEI1 = WWWsta.TITEK.KEI1,
+                .KEI2 = WWWsta.TITEK.KEI2,
+                .PIT = WWWsta.TITEK.PIT},
             .BottomInnerPlate = New FileFormat.WWWSTAxStructure.WWWSTAxTEKIN With {
-                .Label1 = WWWsta.BottomInnerPlate.Label1,
-                .Label2 = WWWsta.BottomInnerPlate.Label2,
-                .Pitch10 = WWWsta.BottomInnerPlate.Pitch10},
+                .KEI1 = WWWsta.BottomInnerPlate.KEI1,
+                .KEI2 = WWWsta.BottomInnerPlate.KEI2,
+                .PIT = WWWsta.BottomInnerPlate.PIT},
             .OpenTTEK = New FileFormat.WWWSTAxStructure.WWWSTAxOPENTEK With {
                 .NUM = WWWsta.OpenTTEK.NUM,
-                .Label = WWWsta.OpenTTEK.Label},
+                .KEI = WWWsta.OpenTTEK.KEI},
             .OpenYTEK = New FileFormat.WWWSTAxStructure.WWWSTAxOPENTEK With {
                 .NUM = WWWsta.OpenYTEK.NUM,
-                .Label = WWWsta.OpenYTEK.Label},
+                .KEI = WWWsta.OpenYTEK.KEI},
             .OpenNTEK = New FileFormat.WWWSTAxStructure.WWWSTAxOPENTEK With {
                 .NUM = WWWsta.OpenNTEK.NUM,
-                .Label = WWWsta.OpenNTEK.Label},
+                .KEI = WWWsta.OpenNTEK.KEI},
             .T1OTEK = New FileFormat.WWWSTAxStructure.WWWSTAxTEKIN With {
-                .Label1 = WWWsta.T1OTEK.Label1,
-                .Label2 = WWWsta.T1OTEK.Label2,
-                .Pitch10 = WWWsta.T1OTEK.Pitch10},
+                .KEI1 = WWWsta.T1OTEK.KEI1,
+                .KEI2 = WWWsta.T1OTEK.KEI2,
+                .PIT = WWWsta.T1OTEK.PIT},
             .T2OTEK = New FileFormat.WWWSTAxStructure.WWWSTAxTEKIN With {
-                .Label1 = WWWsta.T2OTEK.Label1,
-                .Label2 = WWWsta.T2OTEK.Label2,
-                .Pitch10 = WWWsta.T2OTEK.Pitch10},
+                .KEI1 = WWWsta.T2OTEK.KEI1,
+                .KEI2 = WWWsta.T2OTEK.KEI2,
+                .PIT = WWWsta.T2OTEK.PIT},
             .T3OTEK = New FileFormat.WWWSTAxStructure.WWWSTAxTEKIN With {
-                .Label1 = WWWsta.T3OTEK.Label1,
-                .Label2 = WWWsta.T3OTEK.Label2,
-                .Pitch10 = WWWsta.T3OTEK.Pitch10},
+                .KEI1 = WWWsta.T3OTEK.KEI1,
+                .KEI2 = WWWsta.T3OTEK.KEI2,
+                .PIT = WWWsta.T3OTEK.PIT},
             .Y1OTEK = New FileFormat.WWWSTAxStructure.WWWSTAxTEKIN With {
-                .Label1 = WWWsta.Y1OTEK.Label1,
-                .Label2 = WWWsta.Y1OTEK.Label2,
-                .Pitch10 = WWWsta.Y1OTEK.Pitch10},
+                .KEI1 = WWWsta.Y1OTEK.KEI1,
+                .KEI2 = WWWsta.Y1OTEK.KEI2,
+                .PIT = WWWsta.Y1OTEK.PIT},
             .Y2OTEK = New FileFormat.WWWSTAxStructure.WWWSTAxTEKIN With {
-                .Label1 = WWWsta.Y2OTEK.Label1,
-                .Label2 = WWWsta.Y2OTEK.Label2,
-                .Pitch10 = WWWsta.Y2OTEK.Pitch10},
+                .KEI1 = WWWsta.Y2OTEK.KEI1,
+                .KEI2 = WWWsta.Y2OTEK.KEI2,
+                .PIT = WWWsta.Y2OTEK.PIT},
             .Y3OTEK = New FileFormat.WWWSTAxStructure.WWWSTAxTEKIN With {
-                .Label1 = WWWsta.Y3OTEK.Label1,
-                .Label2 = WWWsta.Y3OTEK.Label2,
-                .Pitch10 = WWWsta.Y3OTEK.Pitch10},
+                .KEI1 = WWWsta.Y3OTEK.KEI1,
+                .KEI2 = WWWsta.Y3OTEK.KEI2,
+                .PIT = WWWsta.Y3OTEK.PIT},
             .T1ITEK = New FileFormat.WWWSTAxStructure.WWWSTAxTEKIN With {
-                .Label1 = WWWsta.T1ITEK.Label1,
-                .Label2 = WWWsta.T1ITEK.Label2,
-                .Pitch10 = WWWsta.T1ITEK.Pitch10},
+                .KEI1 = WWWsta.T1ITEK.KEI1,
+                .KEI2 = WWWsta.T1ITEK.KEI2,
+                .PIT = WWWsta.T1ITEK.PIT},
             .T2ITEK = New FileFormat.WWWSTAxStructure.WWWSTAxTEKIN With {
-                .Label1 = WWWsta.T2ITEK.Label1,
-                .Label2 = WWWsta.T2ITEK.Label2,
-                .Pitch10 = WWWsta.T2ITEK.Pitch10},
+                .KEI1 = WWWsta.T2ITEK.KEI1,
+                .KEI2 = WWWsta.T2ITEK.KEI2,
+                .PIT = WWWsta.T2ITEK.PIT},
             .T3ITEK = New FileFormat.WWWSTAxStructure.WWWSTAxTEKIN With {
-                .Label1 = WWWsta.T3ITEK.Label1,
-                .Label2 = WWWsta.T3ITEK.Label2,
-                .Pitch10 = WWWsta.T3ITEK.Pitch10},
+                .KEI1 = WWWsta.T3ITEK.KEI1,
+                .KEI2 = WWWsta.T3ITEK.KEI2,
+                .PIT = WWWsta.T3ITEK.PIT},
             .Y1ITEK = New FileFormat.WWWSTAxStructure.WWWSTAxTEKIN With {
-                .Label1 = WWWsta.Y1ITEK.Label1,
-                .Label2 = WWWsta.Y1ITEK.Label2,
-                .Pitch10 = WWWsta.Y1ITEK.Pitch10},
+                .KEI1 = WWWsta.Y1ITEK.KEI1,
+                .KEI2 = WWWsta.Y1ITEK.KEI2,
+                .PIT = WWWsta.Y1ITEK.PIT},
             .Y2ITEK = New FileFormat.WWWSTAxStructure.WWWSTAxTEKIN With {
-                .Label1 = WWWsta.Y2ITEK.Label1,
-                .Label2 = WWWsta.Y2ITEK.Label2,
-                .Pitch10 = WWWsta.Y2ITEK.Pitch10},
+                .KEI1 = WWWsta.Y2ITEK.KEI1,
+                .KEI2 = WWWsta.Y2ITEK.KEI2,
+                .PIT = WWWsta.Y2ITEK.PIT},
             .Y3ITEK = New FileFormat.WWWSTAxStructure.WWWSTAxTEKIN With {
-                .Label1 = WWWsta.Y3ITEK.Label1,
-                .Label2 = WWWsta.Y3ITEK.Label2,
-                .Pitch10 = WWWsta.Y3ITEK.Pitch10},
+                .KEI1 = WWWsta.Y3ITEK.KEI1,
+                .KEI2 = WWWsta.Y3ITEK.KEI2,
+                .PIT = WWWsta.Y3ITEK.PIT},
             .ActiveFlag = WWWsta.ActiveFlag}
 
 
@@ -4165,9 +4165,9 @@ ExitLine:
                         For j As Integer = 0 To UBound(PolyData.Solids(i).Points)
                             RetSta.Solids(i).Points(j) = New FileFormat.Polygon3DArrayxStructure.Polygon3DPoint
                             If PolyData.Solids(i).Points(j) Is Nothing = False Then
-                                RetSta.Solids(i).Points(j).X4 = PolyData.Solids(i).Points(j).X4
-                                RetSta.Solids(i).Points(j).Y4 = PolyData.Solids(i).Points(j).Y4
-                                RetSta.Solids(i).Points(j).Z4 = PolyData.Solids(i).Points(j).Z4
+                                RetSta.Solids(i).Points(j).x = PolyData.Solids(i).Points(j).x
+                                RetSta.Solids(i).Points(j).y = PolyData.Solids(i).Points(j).y
+                                RetSta.Solids(i).Points(j).z = PolyData.Solids(i).Points(j).z
                             End If
                         Next j
                     End If
@@ -4181,7 +4181,7 @@ ExitLine:
             For i As Integer = 0 To UBound(PolyData.Connect)
                 RetSta.Connect(i) = New FileFormat.Polygon3DArrayxStructure.Polygon3DConnect
                 If PolyData.Connect(i) Is Nothing = False Then
-                    RetSta.Connect(i).BuildingId = PolyData.Connect(i).BuildingId
+                    RetSta.Connect(i).BUI = PolyData.Connect(i).BUI
                     RetSta.Connect(i).ConnectHaiRec = PolyData.Connect(i).ConnectHaiRec
                 End If
             Next i
@@ -4221,9 +4221,9 @@ ExitLine:
                 msp = 4
             End If
             For j As Integer = 1 To msp
-                Px(i, j) = PolyData.Solids(i).Points(j).X4
-                Py(i, j) = PolyData.Solids(i).Points(j).Y4
-                Pz(i, j) = PolyData.Solids(i).Points(j).Z4
+                Px(i, j) = PolyData.Solids(i).Points(j).x
+                Py(i, j) = PolyData.Solids(i).Points(j).y
+                Pz(i, j) = PolyData.Solids(i).Points(j).z
             Next j
         Next i
 

@@ -31,8 +31,8 @@ Namespace App.Geometry
             ' selects the BZ cell.
             Dim blcode As Integer = JobData.DetailArray(I3).BzType
             K = JobData.DetailArray(I3).STZ
-            i = JobData.DetailArray(I3).STX
-            J = JobData.DetailArray(I3).STY
+            i = JobData.DetailArray(I3).StartX
+            J = JobData.DetailArray(I3).StartY
 
             Dim pn As Integer = JobCls.PolyRec
             ' L is 0 when the polygon line runs along X, 1 along Y and 2 otherwise, within 0.00001
@@ -91,7 +91,7 @@ Namespace App.Geometry
                             FileFormat.ColumnCoreSettings = JobData.FCCSTA(JobCls.Staind(I2))
                         Else
                             For J2 = 1 To UBound(JobData.CChai)
-                                If JobData.CChai(J2).GID = JobCls.HaiRec(I2) Then '該当する柱
+                                If JobData.CChai(J2).GroupId3 = JobCls.HaiRec(I2) Then '該当する柱
                                     BZTOPG = J2
                                     FileFormat.ColumnCoreHatch = JobData.CChai(BZTOPG)
                                     Exit For
@@ -140,7 +140,7 @@ Namespace App.Geometry
                             Dim CNT As Integer = 0
                             Dim POsX1 As Double = 0
                             Dim Ft As Integer = 0
-                            Dim LnX1 As Double = JobData.DetailArray(I3).HoopStps(I4).PIT
+                            Dim LnX1 As Double = JobData.DetailArray(I3).HoopStps(I4).Pitch4
                             Dim Lptx As Double = 0
                             Dim Lpbx As Double = 0
                             ' Pitches under 10 in magnitude skip the whole set. This also keeps a
@@ -496,7 +496,7 @@ Namespace App.Geometry
                             End If
                             Dim CNT As Integer = 0
                             Dim Ft As Integer = 0
-                            Dim LnX1 As Double = JobData.DetailArray(I3).Panels(I4).PIT
+                            Dim LnX1 As Double = JobData.DetailArray(I3).Panels(I4).Pitch4
                             Dim Lptx As Double = 0
                             Dim Lpbx As Double = 0
                             Dim LL1 As Double = 0
@@ -723,9 +723,9 @@ Namespace App.Geometry
                                         ZumaY01 = 0
                                         ' Typ packs the tie counts as X × 100 + Y, so Typ 304
                                         ' gives 3 and 4. Typ 0 or below means no split.
-                                        If JobData.DetailArray(I3).Panels(I4).Typ > 0 Then
-                                            ZumaX01 = JobData.DetailArray(I3).Panels(I4).Typ \ 100
-                                            ZumaY01 = JobData.DetailArray(I3).Panels(I4).Typ - ZumaX01 * 100
+                                        If JobData.DetailArray(I3).Panels(I4).Type2 > 0 Then
+                                            ZumaX01 = JobData.DetailArray(I3).Panels(I4).Type2 \ 100
+                                            ZumaY01 = JobData.DetailArray(I3).Panels(I4).Type2 - ZumaX01 * 100
                                         End If
                                         If ZumaX01 > 2 Or ZumaY01 > 2 Then
                                             ' Panels pass their own material pnM to the split,
@@ -854,7 +854,7 @@ Namespace App.Geometry
                     If (blcode = 2) Then
                         BRNPID = 100
                         For J2 = 1 To UBound(JobData.GGhai)
-                            If JobData.GGhai(J2).GID = JobCls.HaiRec(I2) Then
+                            If JobData.GGhai(J2).GroupId6 = JobCls.HaiRec(I2) Then
                                 BZTOPG = J2
                                 FileFormat.GirderGroupHatch = JobData.GGhai(BZTOPG)
                                 Exit For
@@ -932,11 +932,11 @@ Namespace App.Geometry
                     If (blcode = 2) Then
                         ' TSKR1 and TSKR2 are the VID1 and VID2 steps from start node to end node.
                         ' They are passed to AppendBlock for every section cut at a station.
-                        TSKR1 = JobData.KeiNode(FileFormat.GirderGroupHatch.ENodeID).VID1 - JobData.KeiNode(FileFormat.GirderGroupHatch.SNodeID).VID1
-                        TSKR2 = JobData.KeiNode(FileFormat.GirderGroupHatch.ENodeID).VID2 - JobData.KeiNode(FileFormat.GirderGroupHatch.SNodeID).VID2
+                        TSKR1 = JobData.KeiNode(FileFormat.GirderGroupHatch.ENodeID).VerticalLinkId1 - JobData.KeiNode(FileFormat.GirderGroupHatch.SNodeID).VerticalLinkId1
+                        TSKR2 = JobData.KeiNode(FileFormat.GirderGroupHatch.ENodeID).VerticalLinkId2 - JobData.KeiNode(FileFormat.GirderGroupHatch.SNodeID).VerticalLinkId2
                     Else
-                        TSKR1 = JobData.KeiNode(FileFormat.KobanHatch.ENodeID).VID1 - JobData.KeiNode(FileFormat.KobanHatch.SNodeID).VID1
-                        TSKR2 = JobData.KeiNode(FileFormat.KobanHatch.ENodeID).VID2 - JobData.KeiNode(FileFormat.KobanHatch.SNodeID).VID2
+                        TSKR1 = JobData.KeiNode(FileFormat.KobanHatch.ENodeID).VerticalLinkId1 - JobData.KeiNode(FileFormat.KobanHatch.SNodeID).VerticalLinkId1
+                        TSKR2 = JobData.KeiNode(FileFormat.KobanHatch.ENodeID).VerticalLinkId2 - JobData.KeiNode(FileFormat.KobanHatch.SNodeID).VerticalLinkId2
                     End If
 
                     If JobData.DetailArray(I3).HoopStpN > 0 Then
@@ -949,7 +949,7 @@ Namespace App.Geometry
                             Dim CNT As Integer = 0
                             Dim Ft As Integer = 0
                             Dim KoutenKei As Integer = 0
-                            Dim LnX1 As Double = JobData.DetailArray(I3).HoopStps(I4).PIT
+                            Dim LnX1 As Double = JobData.DetailArray(I3).HoopStps(I4).Pitch4
                             CNT = UBound(JobData.DetailArray(I3).HoopStps(I4).Points) / 2 '前半頂点数(1個の場合1) 1998/01/16
                             Dim aax As Double = 0
                             Dim aay As Double = 0
@@ -1047,8 +1047,8 @@ Namespace App.Geometry
                             ' hoop set; a single set draws every station from 0 to Ft.
                             If HoopCnt > 1 Then
                                 'Hirakiari
-                                If (blcode = 2 And (FileFormat.GirderGroupSettings.LBB <> FileFormat.GirderGroupSettings.CBB Or FileFormat.GirderGroupSettings.CBB <> FileFormat.GirderGroupSettings.RBB) _
-                                    Or (FileFormat.GirderGroupSettings.LDD <> FileFormat.GirderGroupSettings.CDD Or FileFormat.GirderGroupSettings.CDD <> FileFormat.GirderGroupSettings.RDD)) Then
+                                If (blcode = 2 And (FileFormat.GirderGroupSettings.LeftBottomWidth <> FileFormat.GirderGroupSettings.CenterBottomWidth Or FileFormat.GirderGroupSettings.CenterBottomWidth <> FileFormat.GirderGroupSettings.RightBottomWidth) _
+                                    Or (FileFormat.GirderGroupSettings.LeftDeckDepth <> FileFormat.GirderGroupSettings.CenterDeckDepth Or FileFormat.GirderGroupSettings.CenterDeckDepth <> FileFormat.GirderGroupSettings.RightDeckDepth)) Then
                                     ' The If above reads as (blcode = 2 And width differs) Or
                                     ' depth differs, because And binds tighter than Or, so a depth
                                     ' change alone also applies when blcode is 3. In that case set
@@ -1058,8 +1058,8 @@ Namespace App.Geometry
                                         NoKabaF = 1
                                     End If
                                 Else
-                                    If (FileFormat.GirderGroupSettings.LSTP.NUM >= 2) Then
-                                        KMED = Val(Mid(FileFormat.GirderGroupSettings.LSTP.KEI, 2))
+                                    If (FileFormat.GirderGroupSettings.LeftStiffener.NUM >= 2) Then
+                                        KMED = Val(Mid(FileFormat.GirderGroupSettings.LeftStiffener.KEI, 2))
                                     End If
                                     If (FileFormat.GirderGroupSettings.CSTP.NUM >= 2) Then
                                         KMENX = Val(Mid(FileFormat.GirderGroupSettings.CSTP.KEI, 2))
@@ -1142,7 +1142,7 @@ Namespace App.Geometry
                                 End If
 
                                 RVX = -(KabaT0 * AX01 + KabaT1 * BX01 + DZua * CX01)
-                                Dim ReadKBN As Integer = JobData.DetailArray(I3).HoopStps(I4).Typ
+                                Dim ReadKBN As Integer = JobData.DetailArray(I3).HoopStps(I4).Type2
 
                                 Dim Kaba123 As Double = 0
                                 If (WTFLG And 1) > 0 Then
@@ -1227,8 +1227,8 @@ Namespace App.Geometry
                             ' Typ above 2 adds Typ - 2 intermediate ties at fractions i / (Typ -
                             ' 1) between edge 1-2 and edge 4-3, so Typ 4 gives ties at 1/3 and
                             ' 2/3. They use the section points as given, without a station cut.
-                            If Ft > 1 And JobData.DetailArray(I3).HoopStps(I4).Typ > 2 Then
-                                Dim HST As Integer = JobData.DetailArray(I3).HoopStps(I4).Typ - 2
+                            If Ft > 1 And JobData.DetailArray(I3).HoopStps(I4).Type2 > 2 Then
+                                Dim HST As Integer = JobData.DetailArray(I3).HoopStps(I4).Type2 - 2
                                 If HST > 0 Then
                                     If JobData.DetailArray(I3).HoopStps(I4).SpFlag = 1 Then
                                         For i121 = KMBGH To KMENH

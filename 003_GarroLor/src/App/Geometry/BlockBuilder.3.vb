@@ -21,7 +21,7 @@ Partial Module BlockBuilder
         Dim tmpSSTTH As Integer = 0
         Dim BzType As Integer = JobData.DetailArray(i).BzType
 
-        tmpSSTTZ = JobData.DetailArray(i).StartZ : tmpSSTTX = JobData.DetailArray(i).StartX
+        tmpSSTTZ = JobData.DetailArray(i).STZ : tmpSSTTX = JobData.DetailArray(i).StartX
         tmpSSTTY = JobData.DetailArray(i).StartY
 
         Dim pm As Integer = window.PolyRec
@@ -59,7 +59,7 @@ Partial Module BlockBuilder
                         ' GirderGroupHatch keeps its previous value, which the node lookup below
                         ' then uses.
                         For BBIND As Integer = 1 To UBound(JobData.GGhai)
-                            If JobData.GGhai(BBIND).GID = window.HaiRec(win_index) Then
+                            If JobData.GGhai(BBIND).GroupId6 = window.HaiRec(win_index) Then
                                 BarBaseIndex = BBIND : FileFormat.GirderGroupHatch = JobData.GGhai(BarBaseIndex) : Exit For
                             End If
                         Next
@@ -108,11 +108,11 @@ Partial Module BlockBuilder
                 Dim stpx1 As Double = 0.0!, stpy1 As Double = 0.0!, stpz1 As Double = 0.0!, stpx2 As Double = 0.0!, stpy2 As Double = 0.0!, stpz2 As Double = 0.0!
                 Dim dvx As Integer = 0, dvy As Integer = 0
                 If BzType = 2 Then
-                    dvx = JobData.KeiNode(FileFormat.GirderGroupHatch.ENodeID).VID1 - JobData.KeiNode(FileFormat.GirderGroupHatch.SNodeID).VID1
-                    dvy = JobData.KeiNode(FileFormat.GirderGroupHatch.ENodeID).VID2 - JobData.KeiNode(FileFormat.GirderGroupHatch.SNodeID).VID2
+                    dvx = JobData.KeiNode(FileFormat.GirderGroupHatch.ENodeID).VerticalLinkId1 - JobData.KeiNode(FileFormat.GirderGroupHatch.SNodeID).VerticalLinkId1
+                    dvy = JobData.KeiNode(FileFormat.GirderGroupHatch.ENodeID).VerticalLinkId2 - JobData.KeiNode(FileFormat.GirderGroupHatch.SNodeID).VerticalLinkId2
                 Else
-                    dvx = JobData.KeiNode(FileFormat.KobanHatch.ENodeID).VID1 - JobData.KeiNode(FileFormat.KobanHatch.SNodeID).VID1
-                    dvy = JobData.KeiNode(FileFormat.KobanHatch.ENodeID).VID2 - JobData.KeiNode(FileFormat.KobanHatch.SNodeID).VID2
+                    dvx = JobData.KeiNode(FileFormat.KobanHatch.ENodeID).VerticalLinkId1 - JobData.KeiNode(FileFormat.KobanHatch.SNodeID).VerticalLinkId1
+                    dvy = JobData.KeiNode(FileFormat.KobanHatch.ENodeID).VerticalLinkId2 - JobData.KeiNode(FileFormat.KobanHatch.SNodeID).VerticalLinkId2
                 End If
 
 
@@ -123,7 +123,7 @@ Partial Module BlockBuilder
                         labelmode = JobData.DetailArray(i).HoopStps(tj).Num
                         Dim Rn As Integer = 0
                         Dim dv As Integer = 0
-                        Dim pith As Double = JobData.DetailArray(i).HoopStps(tj).PIT
+                        Dim pith As Double = JobData.DetailArray(i).HoopStps(tj).Pitch4
                         ' The first half of Points lies on one end face and the second half on the
                         ' other. With UBound 8, Rn is 4, so points 1 and 2 are paired with points
                         ' 5 and 6.
@@ -182,13 +182,13 @@ Partial Module BlockBuilder
                             ' And binds tighter than Or, so the LDD/CDD/RDD comparison applies to
                             ' BzType 3 as well as 2. Only the LBB/CBB/RBB comparison is limited to
                             ' BzType 2.
-                            If BzType = 2 And (FileFormat.GirderGroupSettings.LBB <> FileFormat.GirderGroupSettings.CBB Or FileFormat.GirderGroupSettings.CBB <> FileFormat.GirderGroupSettings.RBB) Or (FileFormat.GirderGroupSettings.LDD <> FileFormat.GirderGroupSettings.CDD Or FileFormat.GirderGroupSettings.CDD <> FileFormat.GirderGroupSettings.RDD) Then
+                            If BzType = 2 And (FileFormat.GirderGroupSettings.LeftBottomWidth <> FileFormat.GirderGroupSettings.CenterBottomWidth Or FileFormat.GirderGroupSettings.CenterBottomWidth <> FileFormat.GirderGroupSettings.RightBottomWidth) Or (FileFormat.GirderGroupSettings.LeftDeckDepth <> FileFormat.GirderGroupSettings.CenterDeckDepth Or FileFormat.GirderGroupSettings.CenterDeckDepth <> FileFormat.GirderGroupSettings.RightDeckDepth) Then
                                 If labelmode = 2 Then
                                     spflg = 1
                                 End If
                             Else
-                                If FileFormat.GirderGroupSettings.LSTP.NUM >= 2 Then
-                                    mont = Val(Mid(FileFormat.GirderGroupSettings.LSTP.KEI, 2))
+                                If FileFormat.GirderGroupSettings.LeftStiffener.NUM >= 2 Then
+                                    mont = Val(Mid(FileFormat.GirderGroupSettings.LeftStiffener.KEI, 2))
                                 End If
                                 If FileFormat.GirderGroupSettings.CSTP.NUM >= 2 Then
                                     ostp = Val(Mid(FileFormat.GirderGroupSettings.CSTP.KEI, 2))
@@ -262,7 +262,7 @@ Partial Module BlockBuilder
                             ' This plane is used by the &H1 hoop below and must be built before
                             ' the &H2 block, which overwrites pd for each quarter turn.
                             pd = -(ii * px + jj * py + kk * pz)
-                            Dim hptype As Integer = JobData.DetailArray(i).HoopStps(tj).Typ
+                            Dim hptype As Integer = JobData.DetailArray(i).HoopStps(tj).Type2
                             Dim llen As Double = 0.0!
                             If (vcn And &H1) > 0 Then
                                 If hptype = 1 Then

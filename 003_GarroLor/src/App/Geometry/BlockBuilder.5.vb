@@ -213,8 +213,8 @@ Partial Module BlockBuilder
                     ' Fugo and STX/STY/STZ come from the detail record, so all pieces added in
                     ' this call share them.
                     elements(elementIndex).Fugo(pos) = JobData.DetailArray(detailIndex).Fugo
-                    elements(elementIndex).TORIX(pos) = JobData.DetailArray(detailIndex).STX
-                    elements(elementIndex).TORIY(pos) = JobData.DetailArray(detailIndex).STY
+                    elements(elementIndex).TORIX(pos) = JobData.DetailArray(detailIndex).StartX
+                    elements(elementIndex).TORIY(pos) = JobData.DetailArray(detailIndex).StartY
                     elements(elementIndex).ToriZ(pos) = JobData.DetailArray(detailIndex).STZ
                     ' Every piece added in this call gets the same torioValue, worked out once
                     ' from the polygon above.
@@ -276,8 +276,8 @@ Partial Module BlockBuilder
                     End If
                     elements(elementIndex).Angles(elements(elementIndex).Nblock) = angle
                     elements(elementIndex).Fugo(elements(elementIndex).Nblock) = JobData.DetailArray(detailIndex).Fugo
-                    elements(elementIndex).TORIX(elements(elementIndex).Nblock) = JobData.DetailArray(detailIndex).STX
-                    elements(elementIndex).TORIY(elements(elementIndex).Nblock) = JobData.DetailArray(detailIndex).STY
+                    elements(elementIndex).TORIX(elements(elementIndex).Nblock) = JobData.DetailArray(detailIndex).StartX
+                    elements(elementIndex).TORIY(elements(elementIndex).Nblock) = JobData.DetailArray(detailIndex).StartY
                     elements(elementIndex).ToriZ(elements(elementIndex).Nblock) = JobData.DetailArray(detailIndex).STZ
                     elements(elementIndex).Torio(elements(elementIndex).Nblock) = torioValue
                     elements(elementIndex).End1(elements(elementIndex).Nblock) = 0
@@ -453,8 +453,8 @@ Partial Module BlockBuilder
                     End If
                     elements(elementIndex).Angles(pos) = angle
                     elements(elementIndex).Fugo(pos) = JobData.DetailArray(detailIndex).Fugo
-                    elements(elementIndex).TORIX(pos) = JobData.DetailArray(detailIndex).STX
-                    elements(elementIndex).TORIY(pos) = JobData.DetailArray(detailIndex).STY
+                    elements(elementIndex).TORIX(pos) = JobData.DetailArray(detailIndex).StartX
+                    elements(elementIndex).TORIY(pos) = JobData.DetailArray(detailIndex).StartY
                     elements(elementIndex).ToriZ(pos) = JobData.DetailArray(detailIndex).STZ
                     elements(elementIndex).Torio(pos) = torioValue
                     elements(elementIndex).End1(pos) = 0
@@ -517,8 +517,8 @@ Partial Module BlockBuilder
                     End If
                     elements(elementIndex).Angles(elements(elementIndex).Nblock) = angle
                     elements(elementIndex).Fugo(elements(elementIndex).Nblock) = JobData.DetailArray(detailIndex).Fugo
-                    elements(elementIndex).TORIX(elements(elementIndex).Nblock) = JobData.DetailArray(detailIndex).STX
-                    elements(elementIndex).TORIY(elements(elementIndex).Nblock) = JobData.DetailArray(detailIndex).STY
+                    elements(elementIndex).TORIX(elements(elementIndex).Nblock) = JobData.DetailArray(detailIndex).StartX
+                    elements(elementIndex).TORIY(elements(elementIndex).Nblock) = JobData.DetailArray(detailIndex).StartY
                     elements(elementIndex).ToriZ(elements(elementIndex).Nblock) = JobData.DetailArray(detailIndex).STZ
                     elements(elementIndex).Torio(elements(elementIndex).Nblock) = torioValue
                     elements(elementIndex).End1(elements(elementIndex).Nblock) = 0
@@ -577,8 +577,8 @@ Partial Module BlockBuilder
                 End If
                 elements(elementIndex).Angles(elements(elementIndex).Nblock) = angle
                 elements(elementIndex).Fugo(elements(elementIndex).Nblock) = JobData.DetailArray(detailIndex).Fugo
-                elements(elementIndex).TORIX(elements(elementIndex).Nblock) = JobData.DetailArray(detailIndex).STX
-                elements(elementIndex).TORIY(elements(elementIndex).Nblock) = JobData.DetailArray(detailIndex).STY
+                elements(elementIndex).TORIX(elements(elementIndex).Nblock) = JobData.DetailArray(detailIndex).StartX
+                elements(elementIndex).TORIY(elements(elementIndex).Nblock) = JobData.DetailArray(detailIndex).StartY
                 elements(elementIndex).ToriZ(elements(elementIndex).Nblock) = JobData.DetailArray(detailIndex).STZ
                 elements(elementIndex).Torio(elements(elementIndex).Nblock) = torioValue
                 elements(elementIndex).End1(elements(elementIndex).Nblock) = 0

@@ -194,7 +194,7 @@ Namespace App.Geometry
 
             ' Half of ATU is used on both sides, so the core slices are centred on the outline. LW
             ' and RW widen this further for the N grid and the openings.
-            NMLNSX = WebWallSettings.ATU / 2
+            NMLNSX = WebWallSettings.UpperLength / 2
             FillSliceGrid(lefp, _
                 LETST, LETED, _
                 PinRot, _
@@ -265,9 +265,9 @@ Namespace App.Geometry
                     ReDim .Solids(NMBN1).Points(CInt(PSsx(NMBN1, 0)))
                     For NMBN2 As Integer = 1 To CInt(PSsx(NMBN1, 0))
                         .Solids(NMBN1).Points(NMBN2) = New Polygon3DPoint
-                        .Solids(NMBN1).Points(NMBN2).X4 = PSsx(NMBN1, NMBN2)
-                        .Solids(NMBN1).Points(NMBN2).Y4 = PSsy(NMBN1, NMBN2)
-                        .Solids(NMBN1).Points(NMBN2).Z4 = PSsz(NMBN1, NMBN2)
+                        .Solids(NMBN1).Points(NMBN2).x = PSsx(NMBN1, NMBN2)
+                        .Solids(NMBN1).Points(NMBN2).y = PSsy(NMBN1, NMBN2)
+                        .Solids(NMBN1).Points(NMBN2).z = PSsz(NMBN1, NMBN2)
                     Next
                 Next
 
@@ -283,9 +283,9 @@ Namespace App.Geometry
                     ReDim .Solids(.SolidNum).Points(lefp.Count())
                     For NMBN2 As Integer = 1 To lefp.Count()
                         .Solids(.SolidNum).Points(NMBN2) = New Polygon3DPoint
-                        .Solids(.SolidNum).Points(NMBN2).X4 = lefp(NMBN2 - 1).x
-                        .Solids(.SolidNum).Points(NMBN2).Y4 = lefp(NMBN2 - 1).y
-                        .Solids(.SolidNum).Points(NMBN2).Z4 = lefp(NMBN2 - 1).z
+                        .Solids(.SolidNum).Points(NMBN2).x = lefp(NMBN2 - 1).x
+                        .Solids(.SolidNum).Points(NMBN2).y = lefp(NMBN2 - 1).y
+                        .Solids(.SolidNum).Points(NMBN2).z = lefp(NMBN2 - 1).z
                     Next
                 End If
 
@@ -320,9 +320,9 @@ Namespace App.Geometry
                     ReDim .Solids(NMBN1).Points(CInt(NSsx(NMBN1, 0)))
                     For NMBN2 As Integer = 1 To CInt(NSsx(NMBN1, 0))
                         .Solids(NMBN1).Points(NMBN2) = New Polygon3DPoint
-                        .Solids(NMBN1).Points(NMBN2).X4 = NSsx(NMBN1, NMBN2)
-                        .Solids(NMBN1).Points(NMBN2).Y4 = NSsy(NMBN1, NMBN2)
-                        .Solids(NMBN1).Points(NMBN2).Z4 = NSsz(NMBN1, NMBN2)
+                        .Solids(NMBN1).Points(NMBN2).x = NSsx(NMBN1, NMBN2)
+                        .Solids(NMBN1).Points(NMBN2).y = NSsy(NMBN1, NMBN2)
+                        .Solids(NMBN1).Points(NMBN2).z = NSsz(NMBN1, NMBN2)
                     Next
                 Next
 
@@ -336,9 +336,9 @@ Namespace App.Geometry
                     ReDim .Solids(.SolidNum).Points(lefp.Count())
                     For NMBN2 As Integer = 1 To lefp.Count()
                         .Solids(.SolidNum).Points(NMBN2) = New Polygon3DPoint
-                        .Solids(.SolidNum).Points(NMBN2).X4 = lefp(NMBN2 - 1).x
-                        .Solids(.SolidNum).Points(NMBN2).Y4 = lefp(NMBN2 - 1).y
-                        .Solids(.SolidNum).Points(NMBN2).Z4 = lefp(NMBN2 - 1).z
+                        .Solids(.SolidNum).Points(NMBN2).x = lefp(NMBN2 - 1).x
+                        .Solids(.SolidNum).Points(NMBN2).y = lefp(NMBN2 - 1).y
+                        .Solids(.SolidNum).Points(NMBN2).z = lefp(NMBN2 - 1).z
                     Next
                 End If
 
@@ -376,9 +376,9 @@ Namespace App.Geometry
                     ReDim dspsn(NMBC1).Solids(NMBN1).Points(CInt(OSsx(NMBC1, 0)))
                     For NMBN2 As Integer = 1 To CInt(OSsx(NMBC1, 0))
                         dspsn(NMBC1).Solids(NMBN1).Points(NMBN2) = New Polygon3DPoint
-                        dspsn(NMBC1).Solids(NMBN1).Points(NMBN2).X4 = OSsx(NMBC1, NMBN2)
-                        dspsn(NMBC1).Solids(NMBN1).Points(NMBN2).Y4 = OSsy(NMBC1, NMBN2)
-                        dspsn(NMBC1).Solids(NMBN1).Points(NMBN2).Z4 = OSsz(NMBC1, NMBN2)
+                        dspsn(NMBC1).Solids(NMBN1).Points(NMBN2).x = OSsx(NMBC1, NMBN2)
+                        dspsn(NMBC1).Solids(NMBN1).Points(NMBN2).y = OSsy(NMBC1, NMBN2)
+                        dspsn(NMBC1).Solids(NMBN1).Points(NMBN2).z = OSsz(NMBC1, NMBN2)
                     Next
                 Next
             Next

@@ -75,7 +75,7 @@ Partial Friend Class ElementGeometryBuilder
 
             ' The loop starts at 1, so j(0) is never read.
             For Number = 1 To UBound(j)
-                If j(Number).BuildingId = g Then
+                If j(Number).BUI = g Then
                     ReDim Preserve HaInum(UBound(HaInum) + 1)
                     ' HaInum keeps the HaiRec of each connected polygon, with slot 0 as a
                     ' placeholder, so UBound > 0 below means at least one neighbour was found. A

@@ -48,7 +48,7 @@ Partial Friend Class ElementGeometryBuilder
             ' read from index 1.
             Dim haiRecs(0) As Integer
             For connIdx = 1 To UBound(connects)
-                If connects(connIdx).BuildingId = pointId Then
+                If connects(connIdx).BUI = pointId Then
                     ReDim Preserve haiRecs(UBound(haiRecs) + 1)
                     haiRecs(UBound(haiRecs)) = AllData.PolygonArray(connects(connIdx).ConnectHaiRec).HaiRec
                 End If
@@ -103,8 +103,8 @@ Partial Friend Class ElementGeometryBuilder
                                     '一般部材はソリッドデータの2点間が底面の中心となっている。
                                     If AllData.PolygonArray(polyIdx).Solids(solidIdx).PointNum = -1 Then
                                         radius = AllData.PolygonArray(polyIdx).Solids(solidIdx).PointFlag
-                                        bottomCenter = New Point3D(AllData.PolygonArray(polyIdx).Solids(solidIdx).Points(1).X, AllData.PolygonArray(polyIdx).Solids(solidIdx).Points(1).Y, AllData.PolygonArray(polyIdx).Solids(solidIdx).Points(1).Z)
-                                        topCenter = New Point3D(AllData.PolygonArray(polyIdx).Solids(solidIdx).Points(2).X, AllData.PolygonArray(polyIdx).Solids(solidIdx).Points(2).Y, AllData.PolygonArray(polyIdx).Solids(solidIdx).Points(2).Z)
+                                        bottomCenter = New Point3D(AllData.PolygonArray(polyIdx).Solids(solidIdx).Points(1).x, AllData.PolygonArray(polyIdx).Solids(solidIdx).Points(1).y, AllData.PolygonArray(polyIdx).Solids(solidIdx).Points(1).z)
+                                        topCenter = New Point3D(AllData.PolygonArray(polyIdx).Solids(solidIdx).Points(2).x, AllData.PolygonArray(polyIdx).Solids(solidIdx).Points(2).y, AllData.PolygonArray(polyIdx).Solids(solidIdx).Points(2).z)
                                         corners(1) = New Point3D(bottomCenter.X - radius, bottomCenter.Y - radius, bottomCenter.Z)
                                         corners(2) = New Point3D(bottomCenter.X + radius, bottomCenter.Y - radius, bottomCenter.Z)
                                         corners(3) = New Point3D(bottomCenter.X + radius, bottomCenter.Y + radius, bottomCenter.Z)
@@ -120,7 +120,7 @@ Partial Friend Class ElementGeometryBuilder
                                         Next
                                     Else
                                         For cornerIdx = 1 To 8
-                                            corners(cornerIdx) = New Point3D(AllData.PolygonArray(polyIdx).Solids(solidIdx).Points(cornerIdx).X, AllData.PolygonArray(polyIdx).Solids(solidIdx).Points(cornerIdx).Y, AllData.PolygonArray(polyIdx).Solids(solidIdx).Points(cornerIdx).Z)
+                                            corners(cornerIdx) = New Point3D(AllData.PolygonArray(polyIdx).Solids(solidIdx).Points(cornerIdx).x, AllData.PolygonArray(polyIdx).Solids(solidIdx).Points(cornerIdx).y, AllData.PolygonArray(polyIdx).Solids(solidIdx).Points(cornerIdx).z)
                                         Next
                                     End If
                                     ' Corners 1-4 run round the bottom and 5-8 round the top, with
@@ -251,15 +251,15 @@ Partial Friend Class ElementGeometryBuilder
                                         Dim cylStart As Point3D
                                         Dim cylEnd As Point3D
                                         cylRadius = AllData.PolygonArray(polyIdx).Solids(solidIdx).PointFlag
-                                        cylStart = New Point3D(AllData.PolygonArray(polyIdx).Solids(solidIdx).Points(1).X, AllData.PolygonArray(polyIdx).Solids(solidIdx).Points(1).Y, AllData.PolygonArray(polyIdx).Solids(solidIdx).Points(1).Z)
-                                        cylEnd = New Point3D(AllData.PolygonArray(polyIdx).Solids(solidIdx).Points(2).X, AllData.PolygonArray(polyIdx).Solids(solidIdx).Points(2).Y, AllData.PolygonArray(polyIdx).Solids(solidIdx).Points(2).Z)
+                                        cylStart = New Point3D(AllData.PolygonArray(polyIdx).Solids(solidIdx).Points(1).x, AllData.PolygonArray(polyIdx).Solids(solidIdx).Points(1).y, AllData.PolygonArray(polyIdx).Solids(solidIdx).Points(1).z)
+                                        cylEnd = New Point3D(AllData.PolygonArray(polyIdx).Solids(solidIdx).Points(2).x, AllData.PolygonArray(polyIdx).Solids(solidIdx).Points(2).y, AllData.PolygonArray(polyIdx).Solids(solidIdx).Points(2).z)
                                         'ソリッドデータを8点求める
                                         SetCylinderBox(cylStart, cylEnd, cylRadius, boxPoints)
                                     Else
                                         'ソリッドデータから8点取得する
                                         ReDim boxPoints(AllData.PolygonArray(polyIdx).Solids(solidIdx).PointNum)
                                         For pointIdx = 1 To AllData.PolygonArray(polyIdx).Solids(solidIdx).PointNum
-                                            boxPoints(pointIdx) = New Point3D(AllData.PolygonArray(polyIdx).Solids(solidIdx).Points(pointIdx).X, AllData.PolygonArray(polyIdx).Solids(solidIdx).Points(pointIdx).Y, AllData.PolygonArray(polyIdx).Solids(solidIdx).Points(pointIdx).Z)
+                                            boxPoints(pointIdx) = New Point3D(AllData.PolygonArray(polyIdx).Solids(solidIdx).Points(pointIdx).x, AllData.PolygonArray(polyIdx).Solids(solidIdx).Points(pointIdx).y, AllData.PolygonArray(polyIdx).Solids(solidIdx).Points(pointIdx).z)
                                         Next
                                     End If
                                     For faceIdx = 1 To 2
@@ -328,7 +328,7 @@ Partial Friend Class ElementGeometryBuilder
                                     '複数業態の場合寸法を求めている
                                     Dim solidPoints(AllData.PolygonArray(polyIdx).Solids(solidIdx).PointNum) As Point3D
                                     For pointIdx = 1 To AllData.PolygonArray(polyIdx).Solids(solidIdx).PointNum
-                                        solidPoints(pointIdx) = New Point3D(AllData.PolygonArray(polyIdx).Solids(solidIdx).Points(pointIdx).X, AllData.PolygonArray(polyIdx).Solids(solidIdx).Points(pointIdx).Y, AllData.PolygonArray(polyIdx).Solids(solidIdx).Points(pointIdx).Z)
+                                        solidPoints(pointIdx) = New Point3D(AllData.PolygonArray(polyIdx).Solids(solidIdx).Points(pointIdx).x, AllData.PolygonArray(polyIdx).Solids(solidIdx).Points(pointIdx).y, AllData.PolygonArray(polyIdx).Solids(solidIdx).Points(pointIdx).z)
                                     Next
                                     For halfIdx = 1 To 2
                                         Dim halfNum As Integer

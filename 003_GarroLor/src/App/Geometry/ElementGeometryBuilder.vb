@@ -37,8 +37,8 @@ Namespace App.Geometry
                             ' than along Y. For example, (0,0)-(10,2) gives 2 < 10. A section
                             ' along Y takes the opposite case. Equal runs fall to the Else branch.
                             If axis = "X" And
-                                Math.Abs(.Solids(i).Points(1).Y4 - .Solids(i).Points(2).Y4) <
-                                Math.Abs(.Solids(i).Points(1).X4 - .Solids(i).Points(2).X4) Then
+                                Math.Abs(.Solids(i).Points(1).y - .Solids(i).Points(2).y) <
+                                Math.Abs(.Solids(i).Points(1).x - .Solids(i).Points(2).x) Then
                                 CalcSub.DrawSolidEdges(axis,
                                                        .Solids(i),
                                                        drawData.Simple)
@@ -46,8 +46,8 @@ Namespace App.Geometry
                                                        .Solids(i),
                                                        drawData.Detail)
                             ElseIf axis = "Y" And
-                                Math.Abs(.Solids(i).Points(1).Y4 - .Solids(i).Points(2).Y4) >
-                                Math.Abs(.Solids(i).Points(1).X4 - .Solids(i).Points(2).X4) Then
+                                Math.Abs(.Solids(i).Points(1).y - .Solids(i).Points(2).y) >
+                                Math.Abs(.Solids(i).Points(1).x - .Solids(i).Points(2).x) Then
                                 CalcSub.DrawSolidEdges(axis,
                                                        .Solids(i),
                                                        drawData.Simple)
@@ -69,15 +69,15 @@ Namespace App.Geometry
                                     End If
                                     Select Case axis
                                         Case "X"
-                                            lx1 = .Solids(i).Points(li).Y4
-                                            ly1 = .Solids(i).Points(li).Z4
-                                            lx2 = .Solids(i).Points(lo).Y4
-                                            ly2 = .Solids(i).Points(lo).Z4
+                                            lx1 = .Solids(i).Points(li).y
+                                            ly1 = .Solids(i).Points(li).z
+                                            lx2 = .Solids(i).Points(lo).y
+                                            ly2 = .Solids(i).Points(lo).z
                                         Case "Y"
-                                            lx1 = .Solids(i).Points(li).X4
-                                            ly1 = .Solids(i).Points(li).Z4
-                                            lx2 = .Solids(i).Points(lo).X4
-                                            ly2 = .Solids(i).Points(lo).Z4
+                                            lx1 = .Solids(i).Points(li).x
+                                            ly1 = .Solids(i).Points(li).z
+                                            lx2 = .Solids(i).Points(lo).x
+                                            ly2 = .Solids(i).Points(lo).z
                                     End Select
                                     ' Only Simple is checked for duplicates. Detail receives
                                     ' exactly the lines added to Simple, so the two lists stay in
@@ -271,7 +271,7 @@ Namespace App.Geometry
 
 
             ' Half the wall thickness is applied on each side of the flashing line.
-            Dim sw# = FileFormat.WebWallSettings.ATU / 2
+            Dim sw# = FileFormat.WebWallSettings.UpperLength / 2
 
 
             FillSliceGrid(ProcPoint3D, startPt, endPt, SuihanFlg, sw, sw, ProcPolyPM, ProcPolyInvPM, sliceCount, sliceX, sliceY, sliceZ, 0)
@@ -321,7 +321,7 @@ Namespace App.Geometry
                 ReDim slopePoly.Solids(I1).Points(CInt(sliceX(I1, 0)))
                 For I2 = 1 To CInt(sliceX(I1, 0))
                     slopePoly.Solids(I1).Points(I2) =
-                        New FileFormat.Polygon3DArrayxStructure.Polygon3DPoint With {.X4 = sliceX(I1, I2), .Y4 = sliceY(I1, I2), .Z4 = sliceZ(I1, I2)}
+                        New FileFormat.Polygon3DArrayxStructure.Polygon3DPoint With {.x = sliceX(I1, I2), .y = sliceY(I1, I2), .z = sliceZ(I1, I2)}
                 Next
             Next I1
 
@@ -336,9 +336,9 @@ Namespace App.Geometry
                 For I1 = 1 To ProcPoint3D.Count
                     slopePoly.Solids(slopePoly.SolidNum).Points(I1) =
                         New FileFormat.Polygon3DArrayxStructure.Polygon3DPoint With {
-                            .X4 = ProcPoint3D(I1 - 1).x,
-                            .Y4 = ProcPoint3D(I1 - 1).y,
-                            .Z4 = ProcPoint3D(I1 - 1).z}
+                            .x = ProcPoint3D(I1 - 1).x,
+                            .y = ProcPoint3D(I1 - 1).y,
+                            .z = ProcPoint3D(I1 - 1).z}
                 Next
             End If
 
@@ -365,7 +365,7 @@ Namespace App.Geometry
                 ReDim hollowPoly.Solids(I1).Points(CInt(hollowX(I1, 0)))
                 For I2 = 1 To CInt(hollowX(I1, 0))
                     hollowPoly.Solids(I1).Points(I2) =
-                        New FileFormat.Polygon3DArrayxStructure.Polygon3DPoint With {.X4 = hollowX(I1, I2), .Y4 = hollowY(I1, I2), .Z4 = hollowZ(I1, I2)}
+                        New FileFormat.Polygon3DArrayxStructure.Polygon3DPoint With {.x = hollowX(I1, I2), .y = hollowY(I1, I2), .z = hollowZ(I1, I2)}
                 Next
             Next I1
 
@@ -378,9 +378,9 @@ Namespace App.Geometry
                 For I1 = 1 To ProcPoint3D.Count
                     hollowPoly.Solids(hollowPoly.SolidNum).Points(I1) =
                         New FileFormat.Polygon3DArrayxStructure.Polygon3DPoint With {
-                            .X4 = ProcPoint3D(I1 - 1).x,
-                            .Y4 = ProcPoint3D(I1 - 1).y,
-                            .Z4 = ProcPoint3D(I1 - 1).z}
+                            .x = ProcPoint3D(I1 - 1).x,
+                            .y = ProcPoint3D(I1 - 1).y,
+                            .z = ProcPoint3D(I1 - 1).z}
                 Next
             End If
 
@@ -413,7 +413,7 @@ Namespace App.Geometry
                     ReDim sidePolys(I1).Solids(I2).Points(CInt(sideX(I1, 0)))
                     For I3 = 1 To CInt(sideX(I1, 0))
                         sidePolys(I1).Solids(I2).Points(I3) =
-                            New FileFormat.Polygon3DArrayxStructure.Polygon3DPoint With {.X4 = sideX(I1, I3), .Y4 = sideY(I1, I3), .Z4 = sideZ(I1, I3)}
+                            New FileFormat.Polygon3DArrayxStructure.Polygon3DPoint With {.x = sideX(I1, I3), .y = sideY(I1, I3), .z = sideZ(I1, I3)}
                     Next
                 Next
             Next
@@ -438,7 +438,7 @@ Namespace App.Geometry
                 ReDim bottomPoly.Solids(I1).Points(CInt(bottomX(I1, 0)))
                 For I2 = 1 To CInt(bottomX(I1, 0))
                     bottomPoly.Solids(I1).Points(I2) =
-                        New FileFormat.Polygon3DArrayxStructure.Polygon3DPoint With {.X4 = bottomX(I1, I2), .Y4 = bottomY(I1, I2), .Z4 = bottomZ(I1, I2)}
+                        New FileFormat.Polygon3DArrayxStructure.Polygon3DPoint With {.x = bottomX(I1, I2), .y = bottomY(I1, I2), .z = bottomZ(I1, I2)}
                 Next
             Next I1
 

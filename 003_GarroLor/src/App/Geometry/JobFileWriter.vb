@@ -1053,10 +1053,10 @@ Module JobFileWriter
         PutValue(fileNo, record.LeftStiffener.NUM, position)
         PutString(fileNo, 1, record.LeftStiffener.TYPS, position)
         PutValue(fileNo, record.LeftStiffener.PIT, position)
-        PutString(fileNo, 10, record.CenterStiffener.KEI, position)
-        PutValue(fileNo, record.CenterStiffener.NUM, position)
-        PutString(fileNo, 1, record.CenterStiffener.TYPS, position)
-        PutValue(fileNo, record.CenterStiffener.PIT, position)
+        PutString(fileNo, 10, record.CSTP.KEI, position)
+        PutValue(fileNo, record.CSTP.NUM, position)
+        PutString(fileNo, 1, record.CSTP.TYPS, position)
+        PutValue(fileNo, record.CSTP.PIT, position)
         PutString(fileNo, 10, record.RightStiffener.KEI, position)
         PutValue(fileNo, record.RightStiffener.NUM, position)
         PutString(fileNo, 1, record.RightStiffener.TYPS, position)
@@ -1311,10 +1311,10 @@ Module JobFileWriter
             GarroLor.BasicTool.GaugeProgress.GaugePercent(percents(index), captions(index))
 
             PutString(fileNo, 32, GarroLor.JobData.SSSSTA(i).Fugo, position)
-            PutString(fileNo, 1, GarroLor.JobData.SSSSTA(i).SYU, position)
+            PutString(fileNo, 1, GarroLor.JobData.SSSSTA(i).SteelKind, position)
             PutValue(fileNo, GarroLor.JobData.SSSSTA(i).ATU, position)
-            PutValue(fileNo, GarroLor.JobData.SSSSTA(i).JYU, position)
-            PutString(fileNo, 1, GarroLor.JobData.SSSSTA(i).HTyp, position)
+            PutValue(fileNo, GarroLor.JobData.SSSSTA(i).LowerLength, position)
+            PutString(fileNo, 1, GarroLor.JobData.SSSSTA(i).HeadType, position)
             PutString(fileNo, 1, GarroLor.JobData.SSSSTA(i).HOKO, position)
             PutString(fileNo, 3, GarroLor.JobData.SSSSTA(i).MEUTEK.KEI1, position)
             PutString(fileNo, 3, GarroLor.JobData.SSSSTA(i).MEUTEK.KEI2, position)
@@ -1325,15 +1325,15 @@ Module JobFileWriter
             PutString(fileNo, 3, GarroLor.JobData.SSSSTA(i).MCUTEK.KEI1, position)
             PutString(fileNo, 3, GarroLor.JobData.SSSSTA(i).MCUTEK.KEI2, position)
             PutValue(fileNo, GarroLor.JobData.SSSSTA(i).MCUTEK.PIT, position)
-            PutString(fileNo, 3, GarroLor.JobData.SSSSTA(i).MCDTEK.KEI1, position)
-            PutString(fileNo, 3, GarroLor.JobData.SSSSTA(i).MCDTEK.KEI2, position)
-            PutValue(fileNo, GarroLor.JobData.SSSSTA(i).MCDTEK.PIT, position)
+            PutString(fileNo, 3, GarroLor.JobData.SSSSTA(i).CenterLowerPlate.KEI1, position)
+            PutString(fileNo, 3, GarroLor.JobData.SSSSTA(i).CenterLowerPlate.KEI2, position)
+            PutValue(fileNo, GarroLor.JobData.SSSSTA(i).CenterLowerPlate.PIT, position)
             PutString(fileNo, 3, GarroLor.JobData.SSSSTA(i).MAXUTEK.KEI1, position)
             PutString(fileNo, 3, GarroLor.JobData.SSSSTA(i).MAXUTEK.KEI2, position)
             PutValue(fileNo, GarroLor.JobData.SSSSTA(i).MAXUTEK.PIT, position)
-            PutString(fileNo, 3, GarroLor.JobData.SSSSTA(i).MAXDTEK.KEI1, position)
-            PutString(fileNo, 3, GarroLor.JobData.SSSSTA(i).MAXDTEK.KEI2, position)
-            PutValue(fileNo, GarroLor.JobData.SSSSTA(i).MAXDTEK.PIT, position)
+            PutString(fileNo, 3, GarroLor.JobData.SSSSTA(i).MaxLowerPlate.KEI1, position)
+            PutString(fileNo, 3, GarroLor.JobData.SSSSTA(i).MaxLowerPlate.KEI2, position)
+            PutValue(fileNo, GarroLor.JobData.SSSSTA(i).MaxLowerPlate.PIT, position)
             PutString(fileNo, 3, GarroLor.JobData.SSSSTA(i).SEUTEK.KEI1, position)
             PutString(fileNo, 3, GarroLor.JobData.SSSSTA(i).SEUTEK.KEI2, position)
             PutValue(fileNo, GarroLor.JobData.SSSSTA(i).SEUTEK.PIT, position)
@@ -1343,18 +1343,18 @@ Module JobFileWriter
             PutString(fileNo, 3, GarroLor.JobData.SSSSTA(i).SCUTEK.KEI1, position)
             PutString(fileNo, 3, GarroLor.JobData.SSSSTA(i).SCUTEK.KEI2, position)
             PutValue(fileNo, GarroLor.JobData.SSSSTA(i).SCUTEK.PIT, position)
-            PutString(fileNo, 3, GarroLor.JobData.SSSSTA(i).SCDTEK.KEI1, position)
-            PutString(fileNo, 3, GarroLor.JobData.SSSSTA(i).SCDTEK.KEI2, position)
-            PutValue(fileNo, GarroLor.JobData.SSSSTA(i).SCDTEK.PIT, position)
+            PutString(fileNo, 3, GarroLor.JobData.SSSSTA(i).SideCenterLowerPlate.KEI1, position)
+            PutString(fileNo, 3, GarroLor.JobData.SSSSTA(i).SideCenterLowerPlate.KEI2, position)
+            PutValue(fileNo, GarroLor.JobData.SSSSTA(i).SideCenterLowerPlate.PIT, position)
             PutString(fileNo, 3, GarroLor.JobData.SSSSTA(i).SAYUTEK.KEI1, position)
             PutString(fileNo, 3, GarroLor.JobData.SSSSTA(i).SAYUTEK.KEI2, position)
             PutValue(fileNo, GarroLor.JobData.SSSSTA(i).SAYUTEK.PIT, position)
-            PutString(fileNo, 3, GarroLor.JobData.SSSSTA(i).SAYDTEK.KEI1, position)
-            PutString(fileNo, 3, GarroLor.JobData.SSSSTA(i).SAYDTEK.KEI2, position)
-            PutValue(fileNo, GarroLor.JobData.SSSSTA(i).SAYDTEK.PIT, position)
+            PutString(fileNo, 3, GarroLor.JobData.SSSSTA(i).SideAuxLowerPlate.KEI1, position)
+            PutString(fileNo, 3, GarroLor.JobData.SSSSTA(i).SideAuxLowerPlate.KEI2, position)
+            PutValue(fileNo, GarroLor.JobData.SSSSTA(i).SideAuxLowerPlate.PIT, position)
             PutValue(fileNo, GarroLor.JobData.SSSSTA(i).HN1ATU, position)
             PutValue(fileNo, GarroLor.JobData.SSSSTA(i).HN1LNG, position)
-            PutValue(fileNo, GarroLor.JobData.SSSSTA(i).HN2ATU, position)
+            PutValue(fileNo, GarroLor.JobData.SSSSTA(i).Haunch2UpperLength, position)
             PutValue(fileNo, GarroLor.JobData.SSSSTA(i).HN2LNG, position)
             PutValue(fileNo, GarroLor.JobData.SSSSTA(i).ActiveFlag, position)
 
@@ -1459,9 +1459,9 @@ Module JobFileWriter
                 PutValue(fileNo, GarroLor.JobData.FootingHais(i).Fks.RW, position)
                 PutValue(fileNo, GarroLor.JobData.FootingHais(i).Fks.UW, position)
 
-                PutValue(fileNo, GarroLor.JobData.FootingHais(i).Kbr.Com, position)
-                PutValue(fileNo, GarroLor.JobData.FootingHais(i).Kbr.Top, position)
-                PutValue(fileNo, GarroLor.JobData.FootingHais(i).Kbr.Btm, position)
+                PutValue(fileNo, GarroLor.JobData.FootingHais(i).Cover.Com, position)
+                PutValue(fileNo, GarroLor.JobData.FootingHais(i).Cover.Top, position)
+                PutValue(fileNo, GarroLor.JobData.FootingHais(i).Cover.Btm, position)
 
                 ' The material block is the concrete grade (15 characters), a key count, and then
                 ' that many pairs of a 10-character key and a 15-character rebar grade. The same
@@ -1688,31 +1688,31 @@ Module JobFileWriter
                 PutValue(fileNo, GarroLor.JobData.FChai(i).Offset.X, position)
                 PutValue(fileNo, GarroLor.JobData.FChai(i).Offset.Y, position)
 
-                PutValue(fileNo, GarroLor.JobData.FChai(i).Fks.LW, position)
-                PutValue(fileNo, GarroLor.JobData.FChai(i).Fks.DW, position)
-                PutValue(fileNo, GarroLor.JobData.FChai(i).Fks.RW, position)
-                PutValue(fileNo, GarroLor.JobData.FChai(i).Fks.UW, position)
-                PutValue(fileNo, GarroLor.JobData.FChai(i).Fks.MW, position)
+                PutValue(fileNo, GarroLor.JobData.FChai(i).Thickness.LW, position)
+                PutValue(fileNo, GarroLor.JobData.FChai(i).Thickness.DW, position)
+                PutValue(fileNo, GarroLor.JobData.FChai(i).Thickness.RW, position)
+                PutValue(fileNo, GarroLor.JobData.FChai(i).Thickness.UW, position)
+                PutValue(fileNo, GarroLor.JobData.FChai(i).Thickness.MW, position)
 
-                PutString(fileNo, 10, GarroLor.JobData.FChai(i).Fks.TekM1.KEI, position)
-                PutValue(fileNo, GarroLor.JobData.FChai(i).Fks.TekM1.NUM, position)
-                PutValue(fileNo, GarroLor.JobData.FChai(i).Fks.TekM1.LENG, position)
+                PutString(fileNo, 10, GarroLor.JobData.FChai(i).Thickness.TekM1.KEI, position)
+                PutValue(fileNo, GarroLor.JobData.FChai(i).Thickness.TekM1.NUM, position)
+                PutValue(fileNo, GarroLor.JobData.FChai(i).Thickness.TekM1.LENG, position)
 
-                PutString(fileNo, 10, GarroLor.JobData.FChai(i).Fks.TekM2.KEI, position)
-                PutValue(fileNo, GarroLor.JobData.FChai(i).Fks.TekM2.NUM, position)
-                PutValue(fileNo, GarroLor.JobData.FChai(i).Fks.TekM2.LENG, position)
+                PutString(fileNo, 10, GarroLor.JobData.FChai(i).Thickness.TekM2.KEI, position)
+                PutValue(fileNo, GarroLor.JobData.FChai(i).Thickness.TekM2.NUM, position)
+                PutValue(fileNo, GarroLor.JobData.FChai(i).Thickness.TekM2.LENG, position)
 
-                PutString(fileNo, 10, GarroLor.JobData.FChai(i).Fks.TekM3.KEI, position)
-                PutValue(fileNo, GarroLor.JobData.FChai(i).Fks.TekM3.NUM, position)
-                PutValue(fileNo, GarroLor.JobData.FChai(i).Fks.TekM3.LENG, position)
+                PutString(fileNo, 10, GarroLor.JobData.FChai(i).Thickness.TekM3.KEI, position)
+                PutValue(fileNo, GarroLor.JobData.FChai(i).Thickness.TekM3.NUM, position)
+                PutValue(fileNo, GarroLor.JobData.FChai(i).Thickness.TekM3.LENG, position)
 
-                PutString(fileNo, 10, GarroLor.JobData.FChai(i).Fks.TekS1.KEI, position)
-                PutValue(fileNo, GarroLor.JobData.FChai(i).Fks.TekS1.NUM, position)
-                PutValue(fileNo, GarroLor.JobData.FChai(i).Fks.TekS1.LENG, position)
+                PutString(fileNo, 10, GarroLor.JobData.FChai(i).Thickness.TekS1.KEI, position)
+                PutValue(fileNo, GarroLor.JobData.FChai(i).Thickness.TekS1.NUM, position)
+                PutValue(fileNo, GarroLor.JobData.FChai(i).Thickness.TekS1.LENG, position)
 
-                PutString(fileNo, 10, GarroLor.JobData.FChai(i).Fks.TekS2.KEI, position)
-                PutValue(fileNo, GarroLor.JobData.FChai(i).Fks.TekS2.NUM, position)
-                PutValue(fileNo, GarroLor.JobData.FChai(i).Fks.TekS2.LENG, position)
+                PutString(fileNo, 10, GarroLor.JobData.FChai(i).Thickness.TekS2.KEI, position)
+                PutValue(fileNo, GarroLor.JobData.FChai(i).Thickness.TekS2.NUM, position)
+                PutValue(fileNo, GarroLor.JobData.FChai(i).Thickness.TekS2.LENG, position)
 
                 PutValue(fileNo, GarroLor.JobData.FChai(i).Kbr.L, position)
                 PutValue(fileNo, GarroLor.JobData.FChai(i).Kbr.D, position)
@@ -1848,19 +1848,19 @@ Module JobFileWriter
                             key = GarroLor.FileFormat.ColumnCoreSettings.THABA.KEI
                         Case 13
                             kind = 2
-                            key = GarroLor.JobData.CChai(i).Fks.TekM1.KEI
+                            key = GarroLor.JobData.CChai(i).Thickness.TekM1.KEI
                         Case 14
                             kind = 2
-                            key = GarroLor.JobData.CChai(i).Fks.TekM2.KEI
+                            key = GarroLor.JobData.CChai(i).Thickness.TekM2.KEI
                         Case 15
                             kind = 2
-                            key = GarroLor.JobData.CChai(i).Fks.TekM3.KEI
+                            key = GarroLor.JobData.CChai(i).Thickness.TekM3.KEI
                         Case 16
                             kind = 2
-                            key = GarroLor.JobData.CChai(i).Fks.TekS1.KEI
+                            key = GarroLor.JobData.CChai(i).Thickness.TekS1.KEI
                         Case 17
                             kind = 2
-                            key = GarroLor.JobData.CChai(i).Fks.TekS2.KEI
+                            key = GarroLor.JobData.CChai(i).Thickness.TekS2.KEI
                     End Select
                     If key <> "" Then
                         If keys.Contains(key) = False Then
@@ -1875,7 +1875,7 @@ Module JobFileWriter
                     End If
                 Next
 
-                PutInt32(fileNo, GarroLor.JobData.CChai(i).GID, position)
+                PutInt32(fileNo, GarroLor.JobData.CChai(i).GroupId3, position)
                 ' The top node ID is written before the bottom node ID, and the grid indices below
                 ' follow the same order.
                 PutInt32(fileNo, GarroLor.JobData.CChai(i).TNodeID, position)
@@ -1902,31 +1902,31 @@ Module JobFileWriter
                 PutValue(fileNo, GarroLor.JobData.CChai(i).OffsetRC.BY, position)
                 PutValue(fileNo, GarroLor.JobData.CChai(i).OffsetRC.BZ, position)
 
-                PutValue(fileNo, GarroLor.JobData.CChai(i).Fks.LW, position)
-                PutValue(fileNo, GarroLor.JobData.CChai(i).Fks.DW, position)
-                PutValue(fileNo, GarroLor.JobData.CChai(i).Fks.RW, position)
-                PutValue(fileNo, GarroLor.JobData.CChai(i).Fks.UW, position)
-                PutValue(fileNo, GarroLor.JobData.CChai(i).Fks.MW, position)
+                PutValue(fileNo, GarroLor.JobData.CChai(i).Thickness.LW, position)
+                PutValue(fileNo, GarroLor.JobData.CChai(i).Thickness.DW, position)
+                PutValue(fileNo, GarroLor.JobData.CChai(i).Thickness.RW, position)
+                PutValue(fileNo, GarroLor.JobData.CChai(i).Thickness.UW, position)
+                PutValue(fileNo, GarroLor.JobData.CChai(i).Thickness.MW, position)
 
-                PutString(fileNo, 10, GarroLor.JobData.CChai(i).Fks.TekM1.KEI, position)
-                PutValue(fileNo, GarroLor.JobData.CChai(i).Fks.TekM1.NUM, position)
-                PutValue(fileNo, GarroLor.JobData.CChai(i).Fks.TekM1.LENG, position)
+                PutString(fileNo, 10, GarroLor.JobData.CChai(i).Thickness.TekM1.KEI, position)
+                PutValue(fileNo, GarroLor.JobData.CChai(i).Thickness.TekM1.NUM, position)
+                PutValue(fileNo, GarroLor.JobData.CChai(i).Thickness.TekM1.LENG, position)
 
-                PutString(fileNo, 10, GarroLor.JobData.CChai(i).Fks.TekM2.KEI, position)
-                PutValue(fileNo, GarroLor.JobData.CChai(i).Fks.TekM2.NUM, position)
-                PutValue(fileNo, GarroLor.JobData.CChai(i).Fks.TekM2.LENG, position)
+                PutString(fileNo, 10, GarroLor.JobData.CChai(i).Thickness.TekM2.KEI, position)
+                PutValue(fileNo, GarroLor.JobData.CChai(i).Thickness.TekM2.NUM, position)
+                PutValue(fileNo, GarroLor.JobData.CChai(i).Thickness.TekM2.LENG, position)
 
-                PutString(fileNo, 10, GarroLor.JobData.CChai(i).Fks.TekM3.KEI, position)
-                PutValue(fileNo, GarroLor.JobData.CChai(i).Fks.TekM3.NUM, position)
-                PutValue(fileNo, GarroLor.JobData.CChai(i).Fks.TekM3.LENG, position)
+                PutString(fileNo, 10, GarroLor.JobData.CChai(i).Thickness.TekM3.KEI, position)
+                PutValue(fileNo, GarroLor.JobData.CChai(i).Thickness.TekM3.NUM, position)
+                PutValue(fileNo, GarroLor.JobData.CChai(i).Thickness.TekM3.LENG, position)
 
-                PutString(fileNo, 10, GarroLor.JobData.CChai(i).Fks.TekS1.KEI, position)
-                PutValue(fileNo, GarroLor.JobData.CChai(i).Fks.TekS1.NUM, position)
-                PutValue(fileNo, GarroLor.JobData.CChai(i).Fks.TekS1.LENG, position)
+                PutString(fileNo, 10, GarroLor.JobData.CChai(i).Thickness.TekS1.KEI, position)
+                PutValue(fileNo, GarroLor.JobData.CChai(i).Thickness.TekS1.NUM, position)
+                PutValue(fileNo, GarroLor.JobData.CChai(i).Thickness.TekS1.LENG, position)
 
-                PutString(fileNo, 10, GarroLor.JobData.CChai(i).Fks.TekS2.KEI, position)
-                PutValue(fileNo, GarroLor.JobData.CChai(i).Fks.TekS2.NUM, position)
-                PutValue(fileNo, GarroLor.JobData.CChai(i).Fks.TekS2.LENG, position)
+                PutString(fileNo, 10, GarroLor.JobData.CChai(i).Thickness.TekS2.KEI, position)
+                PutValue(fileNo, GarroLor.JobData.CChai(i).Thickness.TekS2.NUM, position)
+                PutValue(fileNo, GarroLor.JobData.CChai(i).Thickness.TekS2.LENG, position)
 
                 PutValue(fileNo, GarroLor.JobData.CChai(i).Kbr.L, position)
                 PutValue(fileNo, GarroLor.JobData.CChai(i).Kbr.D, position)
@@ -1934,27 +1934,27 @@ Module JobFileWriter
                 PutValue(fileNo, GarroLor.JobData.CChai(i).Kbr.U, position)
                 PutValue(fileNo, GarroLor.JobData.CChai(i).Kbr.M, position)
 
-                PutValue(fileNo, GarroLor.JobData.CChai(i).Teichaku.Top.KEI, position)
-                PutValue(fileNo, GarroLor.JobData.CChai(i).Teichaku.Top.EN, position)
-                PutValue(fileNo, GarroLor.JobData.CChai(i).Teichaku.Top.U1, position)
-                PutValue(fileNo, GarroLor.JobData.CChai(i).Teichaku.Top.U2, position)
-                PutValue(fileNo, GarroLor.JobData.CChai(i).Teichaku.Top.D1, position)
-                PutValue(fileNo, GarroLor.JobData.CChai(i).Teichaku.Top.D2, position)
-                PutValue(fileNo, GarroLor.JobData.CChai(i).Teichaku.Top.L1, position)
-                PutValue(fileNo, GarroLor.JobData.CChai(i).Teichaku.Top.L2, position)
-                PutValue(fileNo, GarroLor.JobData.CChai(i).Teichaku.Top.R1, position)
-                PutValue(fileNo, GarroLor.JobData.CChai(i).Teichaku.Top.R2, position)
+                PutValue(fileNo, GarroLor.JobData.CChai(i).Teichaku.Top.Kind3, position)
+                PutValue(fileNo, GarroLor.JobData.CChai(i).Teichaku.Top.Number, position)
+                PutValue(fileNo, GarroLor.JobData.CChai(i).Teichaku.Top.UpFirst, position)
+                PutValue(fileNo, GarroLor.JobData.CChai(i).Teichaku.Top.UpSecond, position)
+                PutValue(fileNo, GarroLor.JobData.CChai(i).Teichaku.Top.DownFirst, position)
+                PutValue(fileNo, GarroLor.JobData.CChai(i).Teichaku.Top.DownSecond, position)
+                PutValue(fileNo, GarroLor.JobData.CChai(i).Teichaku.Top.LeftFirst, position)
+                PutValue(fileNo, GarroLor.JobData.CChai(i).Teichaku.Top.LeftSecond, position)
+                PutValue(fileNo, GarroLor.JobData.CChai(i).Teichaku.Top.RightFirst, position)
+                PutValue(fileNo, GarroLor.JobData.CChai(i).Teichaku.Top.RightSecond, position)
 
-                PutValue(fileNo, GarroLor.JobData.CChai(i).Teichaku.Btm.KEI, position)
-                PutValue(fileNo, GarroLor.JobData.CChai(i).Teichaku.Btm.EN, position)
-                PutValue(fileNo, GarroLor.JobData.CChai(i).Teichaku.Btm.U1, position)
-                PutValue(fileNo, GarroLor.JobData.CChai(i).Teichaku.Btm.U2, position)
-                PutValue(fileNo, GarroLor.JobData.CChai(i).Teichaku.Btm.D1, position)
-                PutValue(fileNo, GarroLor.JobData.CChai(i).Teichaku.Btm.D2, position)
-                PutValue(fileNo, GarroLor.JobData.CChai(i).Teichaku.Btm.L1, position)
-                PutValue(fileNo, GarroLor.JobData.CChai(i).Teichaku.Btm.L2, position)
-                PutValue(fileNo, GarroLor.JobData.CChai(i).Teichaku.Btm.R1, position)
-                PutValue(fileNo, GarroLor.JobData.CChai(i).Teichaku.Btm.R2, position)
+                PutValue(fileNo, GarroLor.JobData.CChai(i).Teichaku.Bottom.Kind3, position)
+                PutValue(fileNo, GarroLor.JobData.CChai(i).Teichaku.Bottom.Number, position)
+                PutValue(fileNo, GarroLor.JobData.CChai(i).Teichaku.Bottom.UpFirst, position)
+                PutValue(fileNo, GarroLor.JobData.CChai(i).Teichaku.Bottom.UpSecond, position)
+                PutValue(fileNo, GarroLor.JobData.CChai(i).Teichaku.Bottom.DownFirst, position)
+                PutValue(fileNo, GarroLor.JobData.CChai(i).Teichaku.Bottom.DownSecond, position)
+                PutValue(fileNo, GarroLor.JobData.CChai(i).Teichaku.Bottom.LeftFirst, position)
+                PutValue(fileNo, GarroLor.JobData.CChai(i).Teichaku.Bottom.LeftSecond, position)
+                PutValue(fileNo, GarroLor.JobData.CChai(i).Teichaku.Bottom.RightFirst, position)
+                PutValue(fileNo, GarroLor.JobData.CChai(i).Teichaku.Bottom.RightSecond, position)
 
                 PutString(fileNo, 15, concrete, position)
                 PutValue(fileNo, keys.Length - 1, position)
@@ -2201,7 +2201,7 @@ Module JobFileWriter
                             key = GarroLor.FileFormat.GirderGroupSettings.LeftStiffener.KEI
                         Case 8
                             kind = 1
-                            key = GarroLor.FileFormat.GirderGroupSettings.CenterStiffener.KEI
+                            key = GarroLor.FileFormat.GirderGroupSettings.CSTP.KEI
                         Case 9
                             kind = 1
                             key = GarroLor.FileFormat.GirderGroupSettings.RightStiffener.KEI
@@ -2210,28 +2210,28 @@ Module JobFileWriter
                             key = GarroLor.FileFormat.GirderGroupSettings.HARK
                         Case 11
                             kind = 2
-                            key = GarroLor.JobData.GGhai(i).Fks.TekM1.KEI
+                            key = GarroLor.JobData.GGhai(i).Thickness.TekM1.KEI
                         Case 12
                             kind = 2
-                            key = GarroLor.JobData.GGhai(i).Fks.TekM2.KEI
+                            key = GarroLor.JobData.GGhai(i).Thickness.TekM2.KEI
                         Case 13
                             kind = 2
-                            key = GarroLor.JobData.GGhai(i).Fks.TekM3.KEI
+                            key = GarroLor.JobData.GGhai(i).Thickness.TekM3.KEI
                         Case 14
                             kind = 2
-                            key = GarroLor.JobData.GGhai(i).Fks.TekS1.KEI
+                            key = GarroLor.JobData.GGhai(i).Thickness.TekS1.KEI
                         Case 15
                             kind = 2
-                            key = GarroLor.JobData.GGhai(i).Fks.TekS2.KEI
+                            key = GarroLor.JobData.GGhai(i).Thickness.TekS2.KEI
                         Case 16
                             kind = 2
-                            key = GarroLor.JobData.GGhai(i).Fks.TekH.KEI
+                            key = GarroLor.JobData.GGhai(i).Thickness.TekH.KEI
                     End Select
                     If key <> "" Then
                         If keys.Contains(key) = False Then
                             ' The member's Ho value is passed as the fourth lookup argument;
                             ' columns pass 0 there.
-                            material = GarroLor.JobData.GetMateRebar(nodeRecords(GarroLor.JobData.GGhai(i).SNodeID).Z, fcKind, kind, GarroLor.JobData.GGhai(i).Ho, key)
+                            material = GarroLor.JobData.GetMateRebar(nodeRecords(GarroLor.JobData.GGhai(i).SNodeID).Z, fcKind, kind, GarroLor.JobData.GGhai(i).Correction, key)
                             ReDim Preserve keys(keys.Length)
                             keys(keys.Length - 1) = key
                             ReDim Preserve materials(materials.Length)
@@ -2252,7 +2252,7 @@ Module JobFileWriter
                     attachName = GarroLor.SetDataClass.GetHorizontalPlaneZname(GarroLor.JobData.GGhai(i).ATT.HVID)
                 End If
 
-                PutInt32(fileNo, GarroLor.JobData.GGhai(i).GID, position)
+                PutInt32(fileNo, GarroLor.JobData.GGhai(i).GroupId6, position)
                 PutInt32(fileNo, GarroLor.JobData.GGhai(i).SNodeID, position)
                 PutInt32(fileNo, GarroLor.JobData.GGhai(i).ENodeID, position)
 
@@ -2265,7 +2265,7 @@ Module JobFileWriter
                 PutValue(fileNo, nodeRecords(GarroLor.JobData.GGhai(i).ENodeID).Z, position)
 
                 ' Ho is written again here, after both nodes' grid indices.
-                PutValue(fileNo, GarroLor.JobData.GGhai(i).Ho, position)
+                PutValue(fileNo, GarroLor.JobData.GGhai(i).Correction, position)
 
                 PutString(fileNo, 32, GarroLor.JobData.GGhai(i).Fugo, position)
                 PutString(fileNo, 32, GarroLor.JobData.GGhai(i).GUID, position)
@@ -2276,8 +2276,8 @@ Module JobFileWriter
                 PutString(fileNo, 1, GarroLor.JobData.GGhai(i).OutIn.S, position)
                 PutString(fileNo, 1, GarroLor.JobData.GGhai(i).OutIn.E, position)
 
-                PutValue(fileNo, GarroLor.JobData.GGhai(i).SUIHEIRC.S, position)
-                PutValue(fileNo, GarroLor.JobData.GGhai(i).SUIHEIRC.E, position)
+                PutValue(fileNo, GarroLor.JobData.GGhai(i).RcSlope.S, position)
+                PutValue(fileNo, GarroLor.JobData.GGhai(i).RcSlope.E, position)
                 PutValue(fileNo, GarroLor.JobData.GGhai(i).DeLengRC, position)
 
                 PutValue(fileNo, GarroLor.JobData.GGhai(i).OffsetRC.SX, position)
@@ -2290,34 +2290,34 @@ Module JobFileWriter
                 PutValue(fileNo, GarroLor.JobData.GGhai(i).Cutoff.S, position)
                 PutValue(fileNo, GarroLor.JobData.GGhai(i).Cutoff.E, position)
 
-                PutValue(fileNo, GarroLor.JobData.GGhai(i).Fks.LW, position)
-                PutValue(fileNo, GarroLor.JobData.GGhai(i).Fks.DW, position)
-                PutValue(fileNo, GarroLor.JobData.GGhai(i).Fks.RW, position)
-                PutValue(fileNo, GarroLor.JobData.GGhai(i).Fks.UW, position)
+                PutValue(fileNo, GarroLor.JobData.GGhai(i).Thickness.LW, position)
+                PutValue(fileNo, GarroLor.JobData.GGhai(i).Thickness.DW, position)
+                PutValue(fileNo, GarroLor.JobData.GGhai(i).Thickness.RW, position)
+                PutValue(fileNo, GarroLor.JobData.GGhai(i).Thickness.UW, position)
 
-                PutString(fileNo, 10, GarroLor.JobData.GGhai(i).Fks.TekM1.KEI, position)
-                PutValue(fileNo, GarroLor.JobData.GGhai(i).Fks.TekM1.NUM, position)
-                PutValue(fileNo, GarroLor.JobData.GGhai(i).Fks.TekM1.LENG, position)
+                PutString(fileNo, 10, GarroLor.JobData.GGhai(i).Thickness.TekM1.KEI, position)
+                PutValue(fileNo, GarroLor.JobData.GGhai(i).Thickness.TekM1.NUM, position)
+                PutValue(fileNo, GarroLor.JobData.GGhai(i).Thickness.TekM1.LENG, position)
 
-                PutString(fileNo, 10, GarroLor.JobData.GGhai(i).Fks.TekM2.KEI, position)
-                PutValue(fileNo, GarroLor.JobData.GGhai(i).Fks.TekM2.NUM, position)
-                PutValue(fileNo, GarroLor.JobData.GGhai(i).Fks.TekM2.LENG, position)
+                PutString(fileNo, 10, GarroLor.JobData.GGhai(i).Thickness.TekM2.KEI, position)
+                PutValue(fileNo, GarroLor.JobData.GGhai(i).Thickness.TekM2.NUM, position)
+                PutValue(fileNo, GarroLor.JobData.GGhai(i).Thickness.TekM2.LENG, position)
 
-                PutString(fileNo, 10, GarroLor.JobData.GGhai(i).Fks.TekM3.KEI, position)
-                PutValue(fileNo, GarroLor.JobData.GGhai(i).Fks.TekM3.NUM, position)
-                PutValue(fileNo, GarroLor.JobData.GGhai(i).Fks.TekM3.LENG, position)
+                PutString(fileNo, 10, GarroLor.JobData.GGhai(i).Thickness.TekM3.KEI, position)
+                PutValue(fileNo, GarroLor.JobData.GGhai(i).Thickness.TekM3.NUM, position)
+                PutValue(fileNo, GarroLor.JobData.GGhai(i).Thickness.TekM3.LENG, position)
 
-                PutString(fileNo, 10, GarroLor.JobData.GGhai(i).Fks.TekS1.KEI, position)
-                PutValue(fileNo, GarroLor.JobData.GGhai(i).Fks.TekS1.NUM, position)
-                PutValue(fileNo, GarroLor.JobData.GGhai(i).Fks.TekS1.LENG, position)
+                PutString(fileNo, 10, GarroLor.JobData.GGhai(i).Thickness.TekS1.KEI, position)
+                PutValue(fileNo, GarroLor.JobData.GGhai(i).Thickness.TekS1.NUM, position)
+                PutValue(fileNo, GarroLor.JobData.GGhai(i).Thickness.TekS1.LENG, position)
 
-                PutString(fileNo, 10, GarroLor.JobData.GGhai(i).Fks.TekS2.KEI, position)
-                PutValue(fileNo, GarroLor.JobData.GGhai(i).Fks.TekS2.NUM, position)
-                PutValue(fileNo, GarroLor.JobData.GGhai(i).Fks.TekS2.LENG, position)
+                PutString(fileNo, 10, GarroLor.JobData.GGhai(i).Thickness.TekS2.KEI, position)
+                PutValue(fileNo, GarroLor.JobData.GGhai(i).Thickness.TekS2.NUM, position)
+                PutValue(fileNo, GarroLor.JobData.GGhai(i).Thickness.TekS2.LENG, position)
 
-                PutString(fileNo, 10, GarroLor.JobData.GGhai(i).Fks.TekH.KEI, position)
-                PutValue(fileNo, GarroLor.JobData.GGhai(i).Fks.TekH.NUM, position)
-                PutValue(fileNo, GarroLor.JobData.GGhai(i).Fks.TekH.LENG, position)
+                PutString(fileNo, 10, GarroLor.JobData.GGhai(i).Thickness.TekH.KEI, position)
+                PutValue(fileNo, GarroLor.JobData.GGhai(i).Thickness.TekH.NUM, position)
+                PutValue(fileNo, GarroLor.JobData.GGhai(i).Thickness.TekH.LENG, position)
 
                 PutValue(fileNo, GarroLor.JobData.GGhai(i).Kbr.L, position)
                 PutValue(fileNo, GarroLor.JobData.GGhai(i).Kbr.D, position)
@@ -2352,7 +2352,7 @@ Module JobFileWriter
                 Next
 
                 ' These fields come after the variable-length material list.
-                PutString(fileNo, 1, GarroLor.JobData.GGhai(i).OsaeS, position)
+                PutString(fileNo, 1, GarroLor.JobData.GGhai(i).SideHold, position)
                 PutValue(fileNo, GarroLor.JobData.GGhai(i).SUIHEIS.S, position)
                 PutValue(fileNo, GarroLor.JobData.GGhai(i).SUIHEIS.E, position)
                 PutValue(fileNo, GarroLor.JobData.GGhai(i).DeLengS, position)
@@ -2470,7 +2470,7 @@ Module JobFileWriter
                             key = GarroLor.FileFormat.GirderGroupSettings.LeftStiffener.KEI
                         Case 8
                             kind = 1
-                            key = GarroLor.FileFormat.GirderGroupSettings.CenterStiffener.KEI
+                            key = GarroLor.FileFormat.GirderGroupSettings.CSTP.KEI
                         Case 9
                             kind = 1
                             key = GarroLor.FileFormat.GirderGroupSettings.RightStiffener.KEI
@@ -2680,16 +2680,16 @@ Module JobFileWriter
                 Next
 
                 Dim attachName As String = ""
-                If GarroLor.JobData.WWhai(i).ATT.Flag = 1 Then
-                    attachName = GarroLor.SetDataClass.GetVerticalPlaneXYname(GarroLor.JobData.WWhai(i).ATT.HVID)
+                If GarroLor.JobData.WWhai(i).Attribute.Flag = 1 Then
+                    attachName = GarroLor.SetDataClass.GetVerticalPlaneXYname(GarroLor.JobData.WWhai(i).Attribute.HVID)
                 End If
-                If GarroLor.JobData.WWhai(i).ATT.Flag = 2 Then
-                    attachName = GarroLor.SetDataClass.GetHorizontalPlaneZname(GarroLor.JobData.WWhai(i).ATT.HVID)
+                If GarroLor.JobData.WWhai(i).Attribute.Flag = 2 Then
+                    attachName = GarroLor.SetDataClass.GetHorizontalPlaneZname(GarroLor.JobData.WWhai(i).Attribute.HVID)
                 End If
 
                 ' Each plane ID is written as Int32, followed by its grid Z index as Short: bottom
                 ' first, then top.
-                PutInt32(fileNo, GarroLor.JobData.WWhai(i).GID, position)
+                PutInt32(fileNo, GarroLor.JobData.WWhai(i).GroupId11, position)
 
                 PutInt32(fileNo, GarroLor.JobData.WWhai(i).BHID, position)
 
@@ -2730,8 +2730,8 @@ Module JobFileWriter
                 PutValue(fileNo, GarroLor.JobData.WWhai(i).Slit.OpenSflag, position)
                 PutValue(fileNo, GarroLor.JobData.WWhai(i).Slit.OpenEflag, position)
 
-                PutValue(fileNo, GarroLor.JobData.WWhai(i).Fks.LW, position)
-                PutValue(fileNo, GarroLor.JobData.WWhai(i).Fks.RW, position)
+                PutValue(fileNo, GarroLor.JobData.WWhai(i).Thickness.LW, position)
+                PutValue(fileNo, GarroLor.JobData.WWhai(i).Thickness.RW, position)
 
                 PutString(fileNo, 15, concrete, position)
                 PutValue(fileNo, keys.Length - 1, position)
@@ -2745,17 +2745,17 @@ Module JobFileWriter
                 PutInt32(fileNo, GarroLor.JobData.WWhai(i).Open.Length - 1, position)
 
                 For openNo As Integer = 1 To GarroLor.JobData.WWhai(i).Open.Length - 1
-                    PutInt32(fileNo, GarroLor.JobData.WWhai(i).Open(openNo).GID, position)
+                    PutInt32(fileNo, GarroLor.JobData.WWhai(i).Open(openNo).GroupId10, position)
                     PutString(fileNo, 32, GarroLor.JobData.WWhai(i).Open(openNo).Fugo, position)
                     PutString(fileNo, 32, GarroLor.JobData.WWhai(i).Open(openNo).GUID, position)
-                    PutString(fileNo, 1, GarroLor.JobData.WWhai(i).Open(openNo).SYU, position)
-                    PutValue(fileNo, GarroLor.JobData.WWhai(i).Open(openNo).KTYP, position)
-                    PutValue(fileNo, GarroLor.JobData.WWhai(i).Open(openNo).XLL, position)
-                    PutValue(fileNo, GarroLor.JobData.WWhai(i).Open(openNo).YLL, position)
-                    PutString(fileNo, 1, GarroLor.JobData.WWhai(i).Open(openNo).XIT, position)
-                    PutString(fileNo, 1, GarroLor.JobData.WWhai(i).Open(openNo).YIT, position)
-                    PutValue(fileNo, GarroLor.JobData.WWhai(i).Open(openNo).WWW, position)
-                    PutValue(fileNo, GarroLor.JobData.WWhai(i).Open(openNo).HHH, position)
+                    PutString(fileNo, 1, GarroLor.JobData.WWhai(i).Open(openNo).Type4, position)
+                    PutValue(fileNo, GarroLor.JobData.WWhai(i).Open(openNo).Category, position)
+                    PutValue(fileNo, GarroLor.JobData.WWhai(i).Open(openNo).StartX, position)
+                    PutValue(fileNo, GarroLor.JobData.WWhai(i).Open(openNo).StartY, position)
+                    PutString(fileNo, 1, GarroLor.JobData.WWhai(i).Open(openNo).StartXMode, position)
+                    PutString(fileNo, 1, GarroLor.JobData.WWhai(i).Open(openNo).StartYMode, position)
+                    PutValue(fileNo, GarroLor.JobData.WWhai(i).Open(openNo).Width9, position)
+                    PutValue(fileNo, GarroLor.JobData.WWhai(i).Open(openNo).Height11, position)
                     PutValue(fileNo, GarroLor.JobData.WWhai(i).Open(openNo).OpenTTEK.NUM, position)
                     PutString(fileNo, 3, GarroLor.JobData.WWhai(i).Open(openNo).OpenTTEK.KEI, position)
                     PutValue(fileNo, GarroLor.JobData.WWhai(i).Open(openNo).OpenTTEK.Length, position)
@@ -2900,7 +2900,7 @@ Module JobFileWriter
                     Next
                 Next
 
-                PutInt32(fileNo, GarroLor.JobData.XWhai(i).GID, position)
+                PutInt32(fileNo, GarroLor.JobData.XWhai(i).GroupId13, position)
 
                 PutInt32(fileNo, GarroLor.JobData.XWhai(i).BHID, position)
 
@@ -2927,8 +2927,8 @@ Module JobFileWriter
                     PutValue(fileNo, GarroLor.JobData.XWhai(i).Point(corner).AutoFlag, position)
                 Next
 
-                PutValue(fileNo, GarroLor.JobData.XWhai(i).Fks.LW, position)
-                PutValue(fileNo, GarroLor.JobData.XWhai(i).Fks.RW, position)
+                PutValue(fileNo, GarroLor.JobData.XWhai(i).Thickness.LW, position)
+                PutValue(fileNo, GarroLor.JobData.XWhai(i).Thickness.RW, position)
 
                 PutString(fileNo, 15, concrete, position)
                 PutValue(fileNo, keys.Length - 1, position)
@@ -2941,17 +2941,17 @@ Module JobFileWriter
                 PutInt32(fileNo, GarroLor.JobData.XWhai(i).Open.Length - 1, position)
 
                 For openNo As Integer = 1 To GarroLor.JobData.XWhai(i).Open.Length - 1
-                    PutInt32(fileNo, GarroLor.JobData.XWhai(i).Open(openNo).GID, position)
+                    PutInt32(fileNo, GarroLor.JobData.XWhai(i).Open(openNo).GroupId12, position)
                     PutString(fileNo, 32, GarroLor.JobData.XWhai(i).Open(openNo).Fugo, position)
                     PutString(fileNo, 32, GarroLor.JobData.XWhai(i).Open(openNo).GUID, position)
-                    PutString(fileNo, 1, GarroLor.JobData.XWhai(i).Open(openNo).SYU, position)
-                    PutValue(fileNo, GarroLor.JobData.XWhai(i).Open(openNo).KTYP, position)
-                    PutValue(fileNo, GarroLor.JobData.XWhai(i).Open(openNo).XLL, position)
-                    PutValue(fileNo, GarroLor.JobData.XWhai(i).Open(openNo).YLL, position)
-                    PutString(fileNo, 1, GarroLor.JobData.XWhai(i).Open(openNo).XIT, position)
-                    PutString(fileNo, 1, GarroLor.JobData.XWhai(i).Open(openNo).YIT, position)
-                    PutValue(fileNo, GarroLor.JobData.XWhai(i).Open(openNo).WWW, position)
-                    PutValue(fileNo, GarroLor.JobData.XWhai(i).Open(openNo).HHH, position)
+                    PutString(fileNo, 1, GarroLor.JobData.XWhai(i).Open(openNo).Type5, position)
+                    PutValue(fileNo, GarroLor.JobData.XWhai(i).Open(openNo).Category, position)
+                    PutValue(fileNo, GarroLor.JobData.XWhai(i).Open(openNo).StartX, position)
+                    PutValue(fileNo, GarroLor.JobData.XWhai(i).Open(openNo).StartY, position)
+                    PutString(fileNo, 1, GarroLor.JobData.XWhai(i).Open(openNo).StartXMode, position)
+                    PutString(fileNo, 1, GarroLor.JobData.XWhai(i).Open(openNo).StartYMode, position)
+                    PutValue(fileNo, GarroLor.JobData.XWhai(i).Open(openNo).Width10, position)
+                    PutValue(fileNo, GarroLor.JobData.XWhai(i).Open(openNo).Height12, position)
                     PutValue(fileNo, GarroLor.JobData.XWhai(i).Open(openNo).OpenTTEK.NUM, position)
                     PutString(fileNo, 3, GarroLor.JobData.XWhai(i).Open(openNo).OpenTTEK.KEI, position)
                     PutValue(fileNo, GarroLor.JobData.XWhai(i).Open(openNo).OpenTTEK.Length, position)
@@ -3001,11 +3001,11 @@ Module JobFileWriter
             If result <> 0 Then
 
                 Dim attachName As String = ""
-                If GarroLor.JobData.BRAThai(i).ATT.Flag = 1 Then
-                    attachName = GarroLor.SetDataClass.GetVerticalPlaneXYname(GarroLor.JobData.BRAThai(i).ATT.HVID)
+                If GarroLor.JobData.BRAThai(i).Attribute.Flag = 1 Then
+                    attachName = GarroLor.SetDataClass.GetVerticalPlaneXYname(GarroLor.JobData.BRAThai(i).Attribute.HVID)
                 End If
-                If GarroLor.JobData.BRAThai(i).ATT.Flag = 2 Then
-                    attachName = GarroLor.SetDataClass.GetHorizontalPlaneZname(GarroLor.JobData.BRAThai(i).ATT.HVID)
+                If GarroLor.JobData.BRAThai(i).Attribute.Flag = 2 Then
+                    attachName = GarroLor.SetDataClass.GetHorizontalPlaneZname(GarroLor.JobData.BRAThai(i).Attribute.HVID)
                 End If
 
                 PutInt32(fileNo, GarroLor.JobData.BRAThai(i).GID, position)
@@ -3101,17 +3101,17 @@ Module JobFileWriter
                         Case 6
                             key = GarroLor.FileFormat.SlabLayoutSettings.MCUTEK.KEI2
                         Case 7
-                            key = GarroLor.FileFormat.SlabLayoutSettings.MCDTEK.KEI1
+                            key = GarroLor.FileFormat.SlabLayoutSettings.CenterLowerPlate.KEI1
                         Case 8
-                            key = GarroLor.FileFormat.SlabLayoutSettings.MCDTEK.KEI2
+                            key = GarroLor.FileFormat.SlabLayoutSettings.CenterLowerPlate.KEI2
                         Case 9
                             key = GarroLor.FileFormat.SlabLayoutSettings.MAXUTEK.KEI1
                         Case 10
                             key = GarroLor.FileFormat.SlabLayoutSettings.MAXUTEK.KEI2
                         Case 11
-                            key = GarroLor.FileFormat.SlabLayoutSettings.MAXDTEK.KEI1
+                            key = GarroLor.FileFormat.SlabLayoutSettings.MaxLowerPlate.KEI1
                         Case 12
-                            key = GarroLor.FileFormat.SlabLayoutSettings.MAXDTEK.KEI2
+                            key = GarroLor.FileFormat.SlabLayoutSettings.MaxLowerPlate.KEI2
                         Case 13
                             key = GarroLor.FileFormat.SlabLayoutSettings.SEUTEK.KEI1
                         Case 14
@@ -3125,17 +3125,17 @@ Module JobFileWriter
                         Case 18
                             key = GarroLor.FileFormat.SlabLayoutSettings.SCUTEK.KEI2
                         Case 19
-                            key = GarroLor.FileFormat.SlabLayoutSettings.SCDTEK.KEI1
+                            key = GarroLor.FileFormat.SlabLayoutSettings.SideCenterLowerPlate.KEI1
                         Case 20
-                            key = GarroLor.FileFormat.SlabLayoutSettings.SCDTEK.KEI2
+                            key = GarroLor.FileFormat.SlabLayoutSettings.SideCenterLowerPlate.KEI2
                         Case 21
                             key = GarroLor.FileFormat.SlabLayoutSettings.SAYUTEK.KEI1
                         Case 22
                             key = GarroLor.FileFormat.SlabLayoutSettings.SAYUTEK.KEI2
                         Case 23
-                            key = GarroLor.FileFormat.SlabLayoutSettings.SAYDTEK.KEI1
+                            key = GarroLor.FileFormat.SlabLayoutSettings.SideAuxLowerPlate.KEI1
                         Case 24
-                            key = GarroLor.FileFormat.SlabLayoutSettings.SAYDTEK.KEI2
+                            key = GarroLor.FileFormat.SlabLayoutSettings.SideAuxLowerPlate.KEI2
                     End Select
                     If key <> "" Then
                         If keys.Contains(key) = False Then
@@ -3234,7 +3234,7 @@ Module JobFileWriter
             PutInt32(fileNo, GarroLor.JobData.PolygonArray(i).StaRec, position)
             PutValue(fileNo, GarroLor.JobData.PolygonArray(i).Buzai1, position)
             PutValue(fileNo, GarroLor.JobData.PolygonArray(i).Buzai2, position)
-            PutValue(fileNo, GarroLor.JobData.PolygonArray(i).FgoID, position)
+            PutValue(fileNo, GarroLor.JobData.PolygonArray(i).JointId, position)
             PutString(fileNo, 32, GarroLor.JobData.PolygonArray(i).FgoName, position)
             PutString(fileNo, 32, GarroLor.JobData.PolygonArray(i).GUID, position)
 

@@ -199,10 +199,10 @@ Namespace App.Geometry
                     For I As Integer = 1 To Half
                         Dim End1 As Integer = I + 1
                         If I = Half Then End1 = 1
-                        Dim Ex1 As Double = Poly3DArray.Solids(1).Points(I).X4
-                        Dim Ey1 As Double = Poly3DArray.Solids(1).Points(I).Y4
-                        Dim Ex2 As Double = Poly3DArray.Solids(1).Points(End1).X4
-                        Dim Ey2 As Double = Poly3DArray.Solids(1).Points(End1).Y4
+                        Dim Ex1 As Double = Poly3DArray.Solids(1).Points(I).x
+                        Dim Ey1 As Double = Poly3DArray.Solids(1).Points(I).y
+                        Dim Ex2 As Double = Poly3DArray.Solids(1).Points(End1).x
+                        Dim Ey2 As Double = Poly3DArray.Solids(1).Points(End1).y
                         newPloyData.Simple.AddLine(Ex1, Ey1, Ex2, Ey2)
                     Next I
 
@@ -235,7 +235,7 @@ Namespace App.Geometry
                         ' puts the corners 300 either side of the centre, giving a 600 by 600
                         ' square.
                         Dim Kiso As Double = Poly3DArray.Solids(I).PointFlag
-                        Dim Pk1 As New Point2D(Poly3DArray.Solids(I).Points(1).X4, Poly3DArray.Solids(I).Points(1).Y4)
+                        Dim Pk1 As New Point2D(Poly3DArray.Solids(I).Points(1).x, Poly3DArray.Solids(I).Points(1).y)
 
                         Dim P1 As New Point2D(Pk1.X - Kiso, Pk1.Y - Kiso)
                         Dim P2 As New Point2D(Pk1.X + Kiso, Pk1.Y - Kiso)
@@ -251,10 +251,10 @@ Namespace App.Geometry
 
                     For I As Integer = 1 To Poly3DArray.SolidNum
                         Dim KisoBox(8) As Point3D
-                        Dim Point1 As New Point3D(Poly3DArray.Solids(I).Points(1).X4, Poly3DArray.Solids(I).Points(1).Y4,
-                                                  Poly3DArray.Solids(I).Points(1).Z4)
-                        Dim Point2 As New Point3D(Poly3DArray.Solids(I).Points(2).X4, Poly3DArray.Solids(I).Points(2).Y4,
-                                                  Poly3DArray.Solids(I).Points(2).Z4)
+                        Dim Point1 As New Point3D(Poly3DArray.Solids(I).Points(1).x, Poly3DArray.Solids(I).Points(1).y,
+                                                  Poly3DArray.Solids(I).Points(1).z)
+                        Dim Point2 As New Point3D(Poly3DArray.Solids(I).Points(2).x, Poly3DArray.Solids(I).Points(2).y,
+                                                  Poly3DArray.Solids(I).Points(2).z)
                         Dim F As Double = Poly3DArray.Solids(I).PointFlag
 
                         ' Each pile is drawn from the box SetCylinderBox builds around its axis
@@ -269,10 +269,10 @@ Namespace App.Geometry
             '断面詳細
             For I As Integer = 1 To Poly3DArray.SolidNum
                 Dim KisoBox(8) As Point3D
-                Dim Point1 As New Point3D(Poly3DArray.Solids(I).Points(1).X4, Poly3DArray.Solids(I).Points(1).Y4,
-                        Poly3DArray.Solids(I).Points(1).Z4)
-                Dim Point2 As New Point3D(Poly3DArray.Solids(I).Points(2).X4, Poly3DArray.Solids(I).Points(2).Y4,
-                        Poly3DArray.Solids(I).Points(2).Z4)
+                Dim Point1 As New Point3D(Poly3DArray.Solids(I).Points(1).x, Poly3DArray.Solids(I).Points(1).y,
+                        Poly3DArray.Solids(I).Points(1).z)
+                Dim Point2 As New Point3D(Poly3DArray.Solids(I).Points(2).x, Poly3DArray.Solids(I).Points(2).y,
+                        Poly3DArray.Solids(I).Points(2).z)
                 Dim F As Double = Poly3DArray.Solids(I).PointFlag
 
                 CalcSub.SetCylinderBox(Point1, Point2, F, KisoBox)
@@ -444,9 +444,9 @@ Namespace App.Geometry
                 ReDim Hai.Solids(SolidCnt).Points(Px(SolidCnt, 0))
                 For PointCnt As Integer = 0 To Px(SolidCnt, 0)
                     Hai.Solids(SolidCnt).Points(PointCnt) = New FileFormat.Polygon3DArrayxStructure.Polygon3DPoint With {
-                            .X4 = Px(SolidCnt, PointCnt),
-                            .Y4 = Py(SolidCnt, PointCnt),
-                            .Z4 = Pz(SolidCnt, PointCnt)
+                            .x = Px(SolidCnt, PointCnt),
+                            .y = Py(SolidCnt, PointCnt),
+                            .z = Pz(SolidCnt, PointCnt)
                         }
                 Next
             Next
@@ -469,9 +469,9 @@ Namespace App.Geometry
 
                 For PointCnt As Integer = 0 To Hx(SolidCnt, 0)
                     HaiAndYaku.Solids(SolidCnt).Points(PointCnt) = New FileFormat.Polygon3DArrayxStructure.Polygon3DPoint With {
-                            .X4 = Hx(SolidCnt, PointCnt),
-                            .Y4 = Hy(SolidCnt, PointCnt),
-                            .Z4 = Hz(SolidCnt, PointCnt)
+                            .x = Hx(SolidCnt, PointCnt),
+                            .y = Hy(SolidCnt, PointCnt),
+                            .z = Hz(SolidCnt, PointCnt)
                         }
                 Next
             Next
@@ -495,9 +495,9 @@ Namespace App.Geometry
 
                 For PointCnt As Integer = 0 To kPx1(SolidCnt, 0)
                     Yaku.Solids(SolidCnt).Points(PointCnt) = New FileFormat.Polygon3DArrayxStructure.Polygon3DPoint With {
-                            .X4 = kPx1(SolidCnt, PointCnt),
-                            .Y4 = kPy1(SolidCnt, PointCnt),
-                            .Z4 = kPz1(SolidCnt, PointCnt)
+                            .x = kPx1(SolidCnt, PointCnt),
+                            .y = kPy1(SolidCnt, PointCnt),
+                            .z = kPz1(SolidCnt, PointCnt)
                         }
                 Next
             Next
@@ -521,9 +521,9 @@ Namespace App.Geometry
 
                 For PointCnt As Integer = 0 To kPx2(SolidCnt, 0)
                     W.Solids(SolidCnt).Points(PointCnt) = New FileFormat.Polygon3DArrayxStructure.Polygon3DPoint With {
-                            .X4 = kPx2(SolidCnt, PointCnt),
-                            .Y4 = kPy2(SolidCnt, PointCnt),
-                            .Z4 = kPz2(SolidCnt, PointCnt)
+                            .x = kPx2(SolidCnt, PointCnt),
+                            .y = kPy2(SolidCnt, PointCnt),
+                            .z = kPz2(SolidCnt, PointCnt)
                         }
                 Next
             Next
@@ -551,9 +551,9 @@ Namespace App.Geometry
 
                 For PointCnt As Integer = 1 To 4
                     WKAll.Solids(SolidCnt).Points(PointCnt) = New FileFormat.Polygon3DArrayxStructure.Polygon3DPoint With {
-                            .X4 = PxC(SolidCnt, PointCnt),
-                            .Y4 = PyC(SolidCnt, PointCnt),
-                            .Z4 = PzC(SolidCnt, PointCnt)
+                            .x = PxC(SolidCnt, PointCnt),
+                            .y = PyC(SolidCnt, PointCnt),
+                            .z = PzC(SolidCnt, PointCnt)
                         }
                 Next
             Next

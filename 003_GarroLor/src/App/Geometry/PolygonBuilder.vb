@@ -205,7 +205,7 @@ Namespace App.Geometry
                                     newIndex += 1
                                     ReDim Preserve connects(newIndex)
                                     connects(newIndex) = New FileFormat.Polygon3DArrayxStructure.Polygon3DConnect With {
-                                        .BuildingId = 0,
+                                        .BUI = 0,
                                         .ConnectHaiRec = lowerRec
                                     }
                                 End If
@@ -219,7 +219,7 @@ Namespace App.Geometry
                                     newIndex += 1
                                     ReDim Preserve connects(newIndex)
                                     connects(newIndex) = New FileFormat.Polygon3DArrayxStructure.Polygon3DConnect With {
-                                        .BuildingId = 1,
+                                        .BUI = 1,
                                         .ConnectHaiRec = upperRec
                                     }
                                 End If
@@ -300,9 +300,9 @@ Namespace App.Geometry
                                                 polygon.Solids(solidIdx).Points(pointIdx) = New FileFormat.Polygon3DArrayxStructure.Polygon3DPoint
                                             Else
                                                 polygon.Solids(solidIdx).Points(pointIdx) = New FileFormat.Polygon3DArrayxStructure.Polygon3DPoint With {
-                                                    .X4 = solidX(solidIdx, pointIdx),
-                                                    .Y4 = solidY(solidIdx, pointIdx),
-                                                    .Z4 = solidZ(solidIdx, pointIdx)
+                                                    .x = solidX(solidIdx, pointIdx),
+                                                    .y = solidY(solidIdx, pointIdx),
+                                                    .z = solidZ(solidIdx, pointIdx)
                                                 }
                                             End If
                                         Next pointIdx
@@ -316,7 +316,7 @@ Namespace App.Geometry
                                         For idx As Integer = 1 To UBound(connects)
                                             connectIndex += 1
                                             polygon.Connect(connectIndex) = New FileFormat.Polygon3DArrayxStructure.Polygon3DConnect With {
-                                                .BuildingId = connects(idx).BuildingId,
+                                                .BUI = connects(idx).BUI,
                                                 .ConnectHaiRec = connects(idx).ConnectHaiRec
                                             }
                                         Next idx
@@ -325,7 +325,7 @@ Namespace App.Geometry
                                         For idx As Integer = 1 To UBound(girderConnects)
                                             connectIndex += 1
                                             polygon.Connect(connectIndex) = New FileFormat.Polygon3DArrayxStructure.Polygon3DConnect With {
-                                                .BuildingId = girderConnects(idx).BuildingId,
+                                                .BUI = girderConnects(idx).BUI,
                                                 .ConnectHaiRec = girderConnects(idx).ConnectHaiRec
                                             }
                                         Next idx
@@ -543,7 +543,7 @@ Namespace App.Geometry
                         Dim offsetStart As Double, offsetEnd As Double
                         ' Typ 0 reads the girder section from GGGSTA, and any other Typ reads it
                         ' from CGGSTA. Both start from the LShape thicknesses.
-                        If Poly3D.ColumnLinkGrid(col, row, floor).GirderInfo(girderIdx).Typ = 0 Then
+                        If Poly3D.ColumnLinkGrid(col, row, floor).GirderInfo(girderIdx).Kind = 0 Then
                             FileFormat.GirderGroupSettings = JobData.GGGSTA(Poly3D.ColumnLinkGrid(col, row, floor).GirderInfo(girderIdx).GGGStaIndex).Clone()
                             flange = FileFormat.GirderGroupSettings.LShape.TF
                             web = FileFormat.GirderGroupSettings.LShape.TW
@@ -606,7 +606,7 @@ Namespace App.Geometry
                                     ' Tkai.
                                     If Poly3D.GirderGrid(nearX, nearY, floor, direction) IsNot Nothing AndAlso Poly3D.GirderGrid(nearX, nearY, floor, direction).HaiFile = "GGGHAI" Then
                                         For staIdx As Integer = 1 To UBound(JobData.GGGSTA)
-                                            If JobData.GGGSTA(staIdx).ST <> 1 AndAlso JobData.GGGSTA(staIdx).Fugo = JobData.GGhai(Poly3D.GirderGrid(nearX, nearY, floor, direction).HaiIndex).Fugo AndAlso (JobData.GGGSTA(staIdx).Bkai <= floor And floor <= JobData.GGGSTA(staIdx).Tkai) Then
+                                            If JobData.GGGSTA(staIdx).StageNumber <> 1 AndAlso JobData.GGGSTA(staIdx).Fugo = JobData.GGhai(Poly3D.GirderGrid(nearX, nearY, floor, direction).HaiIndex).Fugo AndAlso (JobData.GGGSTA(staIdx).BlockNumber <= floor And floor <= JobData.GGGSTA(staIdx).SegmentNumber) Then
                                                 flange = FileFormat.GirderGroupSettings.RShape.TF
                                                 web = FileFormat.GirderGroupSettings.RShape.TW
                                                 Exit For
@@ -661,7 +661,7 @@ Namespace App.Geometry
                                 ' BuildingId is 1 in mode 2 and 2 in mode 1. ConnectHaiRec is the
                                 ' girder's polygon record.
                                 connects(newIndex) = New FileFormat.Polygon3DArrayxStructure.Polygon3DConnect With {
-                                    .BuildingId = CInt(IIf(mode = 2, 1, 2)),
+                                    .BUI = CInt(IIf(mode = 2, 1, 2)),
                                     .ConnectHaiRec = recIndex
                                 }
                             End If
@@ -858,28 +858,28 @@ Namespace App.Geometry
                 If sign < 0 And (side = 2 Or side = 4) Then Return result
                 If sign > 0 And (side = 1 Or side = 3) Then Return result
                 If sign < 0 Then
-                    FileFormat.GirderGroupSettings.LLLS = 0.0
+                    FileFormat.GirderGroupSettings.LeftLengthS = 0.0
                     FileFormat.GirderGroupHatch.Joint.SL = 0.0
                 End If
                 If sign > 0 Then
-                    FileFormat.GirderGroupSettings.RLLS = 0.0
+                    FileFormat.GirderGroupSettings.RightLengthS = 0.0
                     FileFormat.GirderGroupHatch.Joint.EL = 0.0
                 End If
             ElseIf FileFormat.GirderGroupHatch.DeLengS < 0 Then
                 If side = 2 Or side = 4 Then Return result
-                FileFormat.GirderGroupSettings.LLLS = 0.0
+                FileFormat.GirderGroupSettings.LeftLengthS = 0.0
                 FileFormat.GirderGroupHatch.Joint.SL = 0.0
             End If
 
             '１節点目の切り取りを行う時(適用節点)
-            If FileFormat.GirderGroupSettings.LLLS = 0 And FileFormat.GirderGroupHatch.Joint.SF = 1 Then
+            If FileFormat.GirderGroupSettings.LeftLengthS = 0 And FileFormat.GirderGroupHatch.Joint.SF = 1 Then
                 ' When no cut length is set and the joint flag is on, the joint length is used as
                 ' the cut length.
-                FileFormat.GirderGroupSettings.LLLS = FileFormat.GirderGroupHatch.Joint.SL
+                FileFormat.GirderGroupSettings.LeftLengthS = FileFormat.GirderGroupHatch.Joint.SL
             End If
             '２節点目の切り取りを行う時(適用節点)
-            If FileFormat.GirderGroupSettings.RLLS = 0 And FileFormat.GirderGroupHatch.Joint.EF = 1 Then
-                FileFormat.GirderGroupSettings.RLLS = FileFormat.GirderGroupHatch.Joint.EL
+            If FileFormat.GirderGroupSettings.RightLengthS = 0 And FileFormat.GirderGroupHatch.Joint.EF = 1 Then
+                FileFormat.GirderGroupSettings.RightLengthS = FileFormat.GirderGroupHatch.Joint.EL
             End If
 
             ' Each trimmed segment occupies a block of 3 solid rows in the girder polygon, so the
@@ -891,38 +891,38 @@ Namespace App.Geometry
             Dim startIndex As Integer = lastIndex
             ' When DeLengS is shorter than the cut length on its end, the start joint is dropped
             ' and both indices stay at 1.
-            If FileFormat.GirderGroupHatch.DeLengS > 0 And sign > 0 And Math.Abs(FileFormat.GirderGroupHatch.DeLengS) < FileFormat.GirderGroupSettings.LLLS Then
+            If FileFormat.GirderGroupHatch.DeLengS > 0 And sign > 0 And Math.Abs(FileFormat.GirderGroupHatch.DeLengS) < FileFormat.GirderGroupSettings.LeftLengthS Then
                 FileFormat.GirderGroupHatch.Joint.SF = 0
                 FileFormat.GirderGroupHatch.Joint.SL = 0.0
-            ElseIf (FileFormat.GirderGroupHatch.DeLengS > 0 And sign < 0 Or FileFormat.GirderGroupHatch.DeLengS < 0) And Math.Abs(FileFormat.GirderGroupHatch.DeLengS) < FileFormat.GirderGroupSettings.RLLS Then
+            ElseIf (FileFormat.GirderGroupHatch.DeLengS > 0 And sign < 0 Or FileFormat.GirderGroupHatch.DeLengS < 0) And Math.Abs(FileFormat.GirderGroupHatch.DeLengS) < FileFormat.GirderGroupSettings.RightLengthS Then
                 FileFormat.GirderGroupHatch.Joint.SF = 0
                 FileFormat.GirderGroupHatch.Joint.SL = 0.0
             Else
-                If FileFormat.GirderGroupHatch.Joint.SF = 1 And FileFormat.GirderGroupHatch.Joint.SL > 0 And FileFormat.GirderGroupHatch.Joint.SL > FileFormat.GirderGroupSettings.LLLS Then
+                If FileFormat.GirderGroupHatch.Joint.SF = 1 And FileFormat.GirderGroupHatch.Joint.SL > 0 And FileFormat.GirderGroupHatch.Joint.SL > FileFormat.GirderGroupSettings.LeftLengthS Then
                     lastIndex += 3
                     startIndex = lastIndex
                 End If
-                If FileFormat.GirderGroupHatch.Joint.EF = 1 And FileFormat.GirderGroupHatch.Joint.EL > 0 And FileFormat.GirderGroupHatch.Joint.EL > FileFormat.GirderGroupSettings.RLLS Then
+                If FileFormat.GirderGroupHatch.Joint.EF = 1 And FileFormat.GirderGroupHatch.Joint.EL > 0 And FileFormat.GirderGroupHatch.Joint.EL > FileFormat.GirderGroupSettings.RightLengthS Then
                     lastIndex += 3
                     endIndex = lastIndex
                 End If
                 ' When DeLengS is 0, these indices are later replaced by the cut and cross rows
                 ' found below. They only take effect when DeLengS is nonzero.
                 If FileFormat.GirderGroupHatch.DeLengS = 0 Then
-                    If FileFormat.GirderGroupSettings.LLLS > 0 Then
+                    If FileFormat.GirderGroupSettings.LeftLengthS > 0 Then
                         lastIndex += 3
                         startIndex = lastIndex
                     End If
-                    If FileFormat.GirderGroupSettings.RLLS > 0 Then
+                    If FileFormat.GirderGroupSettings.RightLengthS > 0 Then
                         lastIndex += 3
                         endIndex = lastIndex
                     End If
                 Else
-                    If FileFormat.GirderGroupHatch.DeLengS > 0 And sign > 0 And FileFormat.GirderGroupSettings.LLLS > 0 And Math.Abs(FileFormat.GirderGroupHatch.DeLengS) > FileFormat.GirderGroupSettings.LLLS Then
+                    If FileFormat.GirderGroupHatch.DeLengS > 0 And sign > 0 And FileFormat.GirderGroupSettings.LeftLengthS > 0 And Math.Abs(FileFormat.GirderGroupHatch.DeLengS) > FileFormat.GirderGroupSettings.LeftLengthS Then
                         lastIndex += 3
                         startIndex = lastIndex
                     End If
-                    If (FileFormat.GirderGroupHatch.DeLengS > 0 And sign < 0 Or FileFormat.GirderGroupHatch.DeLengS < 0) And FileFormat.GirderGroupSettings.RLLS > 0 And Math.Abs(FileFormat.GirderGroupHatch.DeLengS) > FileFormat.GirderGroupSettings.RLLS Then
+                    If (FileFormat.GirderGroupHatch.DeLengS > 0 And sign < 0 Or FileFormat.GirderGroupHatch.DeLengS < 0) And FileFormat.GirderGroupSettings.RightLengthS > 0 And Math.Abs(FileFormat.GirderGroupHatch.DeLengS) > FileFormat.GirderGroupSettings.RightLengthS Then
                         lastIndex += 3
                         endIndex = lastIndex
                     End If
@@ -1054,9 +1054,9 @@ Namespace App.Geometry
                         coordY(solidIdx, pointIdx) = polygon.Solids(solidIdx).PointFlag
                         coordZ(solidIdx, pointIdx) = CDbl(polygon.Solids(solidIdx).PointNot)
                     Else
-                        coordX(solidIdx, pointIdx) = polygon.Solids(solidIdx).Points(pointIdx).X4
-                        coordY(solidIdx, pointIdx) = polygon.Solids(solidIdx).Points(pointIdx).Y4
-                        coordZ(solidIdx, pointIdx) = polygon.Solids(solidIdx).Points(pointIdx).Z4
+                        coordX(solidIdx, pointIdx) = polygon.Solids(solidIdx).Points(pointIdx).x
+                        coordY(solidIdx, pointIdx) = polygon.Solids(solidIdx).Points(pointIdx).y
+                        coordZ(solidIdx, pointIdx) = polygon.Solids(solidIdx).Points(pointIdx).z
                     End If
                 Next pointIdx
             Next solidIdx

@@ -87,9 +87,9 @@ Namespace App.Geometry
                         Solid2Dpiv(i, 0) = CCHpis.Solids(i).PointFlag
 
                         For j = 1 To UBound(CCHpis.Solids(i).Points)
-                            Solid2Ds(i, j) = CCHpis.Solids(i).Points(j).X4
-                            Solid2Dpiv(i, j) = CCHpis.Solids(i).Points(j).Y4
-                            Solid2Dzoku(i, j) = CCHpis.Solids(i).Points(j).Z4
+                            Solid2Ds(i, j) = CCHpis.Solids(i).Points(j).x
+                            Solid2Dpiv(i, j) = CCHpis.Solids(i).Points(j).y
+                            Solid2Dzoku(i, j) = CCHpis.Solids(i).Points(j).z
                         Next j
                     Next i
 
@@ -123,9 +123,9 @@ Namespace App.Geometry
                             Dim Solid1 As New Polygon3DArrayxStructure.Polygon3DSolid(8)
                             For j = 1 To 8
 
-                                Solid1.Points(j).X4 = SolidPx(i, j)
-                                Solid1.Points(j).Y4 = SolidPy(i, j)
-                                Solid1.Points(j).Z4 = SolidPz(i, j)
+                                Solid1.Points(j).x = SolidPx(i, j)
+                                Solid1.Points(j).y = SolidPy(i, j)
+                                Solid1.Points(j).z = SolidPz(i, j)
 
                             Next j
 
@@ -157,9 +157,9 @@ Namespace App.Geometry
                             Dim Solid1 As New Polygon3DArrayxStructure.Polygon3DSolid(8)
                             For j = 1 To 8
 
-                                Solid1.Points(j).X4 = Solid2Ds(i, j)
-                                Solid1.Points(j).Y4 = Solid2Dpiv(i, j)
-                                Solid1.Points(j).Z4 = Solid2Dzoku(i, j)
+                                Solid1.Points(j).x = Solid2Ds(i, j)
+                                Solid1.Points(j).y = Solid2Dpiv(i, j)
+                                Solid1.Points(j).z = Solid2Dzoku(i, j)
                             Next j
                             DrawSolidEdges(flname, Solid1, PDAD.Detail)
                         End If
@@ -209,8 +209,8 @@ Namespace App.Geometry
             For i As Integer = 1 To CCHpis.SolidNum
                 '円柱体内部に必要な直方体を算出する
                 Dim wksolid(8) As Point3D
-                Dim NS As Point3D = New Point3D(CCHpis.Solids(i).Points(1).X4, CCHpis.Solids(i).Points(1).Y4, CCHpis.Solids(i).Points(1).Z4)
-                Dim NE As Point3D = New Point3D(CCHpis.Solids(i).Points(2).X4, CCHpis.Solids(i).Points(2).Y4, CCHpis.Solids(i).Points(2).Z4)
+                Dim NS As Point3D = New Point3D(CCHpis.Solids(i).Points(1).x, CCHpis.Solids(i).Points(1).y, CCHpis.Solids(i).Points(1).z)
+                Dim NE As Point3D = New Point3D(CCHpis.Solids(i).Points(2).x, CCHpis.Solids(i).Points(2).y, CCHpis.Solids(i).Points(2).z)
                 ' PointFlag is the radius, and points 1 and 2 are the axis ends.
                 Dim pryday As Double = CCHpis.Solids(i).PointFlag
                 SetCylinderBox(NS, NE,
@@ -301,38 +301,38 @@ Namespace App.Geometry
                 Solid1(1) = New Polygon3DArrayxStructure.Polygon3DSolid(4) With {.PointNum = -1, .PointFlag = ColumnCoreSettings.DY / 2}
                 With Solid1(1)
                     With .Points(1)
-                        .X4 = KEINODS.X : .Y4 = KEINODS.Y : .Z4 = KEINODS.Z
+                        .x = KEINODS.X : .y = KEINODS.Y : .z = KEINODS.Z
                     End With
                     With .Points(2)
-                        .X4 = KEINODE.X : .Y4 = KEINODE.Y : .Z4 = KEINODE.Z
+                        .x = KEINODE.X : .y = KEINODE.Y : .z = KEINODE.Z
                     End With
                     With .Points(3)
-                        .X4 = 0 : .Y4 = 0 : .Z4 = 1
+                        .x = 0 : .y = 0 : .z = 1
                     End With
                     With .Points(4)
-                        .X4 = 0 : .Y4 = 0 : .Z4 = 1
+                        .x = 0 : .y = 0 : .z = 1
                     End With
                 End With
 
-                If ColumnCoreHatch.Fks.MW > 0 Then
+                If ColumnCoreHatch.Thickness.MW > 0 Then
 
                     ' Buzai2 is the outer diameter with cover. DY = 600 and MW = 50 give 700, with
                     ' a solid radius of 350.
-                    CCHpisBase.Buzai2 = ColumnCoreSettings.DY + ColumnCoreHatch.Fks.MW * 2
+                    CCHpisBase.Buzai2 = ColumnCoreSettings.DY + ColumnCoreHatch.Thickness.MW * 2
                     ReDim Preserve Solid2(UBound(Solid2) + 1)
-                    Solid2(1) = New Polygon3DArrayxStructure.Polygon3DSolid(4) With {.PointNum = -1, .PointFlag = ColumnCoreSettings.DY / 2 + ColumnCoreHatch.Fks.MW}
+                    Solid2(1) = New Polygon3DArrayxStructure.Polygon3DSolid(4) With {.PointNum = -1, .PointFlag = ColumnCoreSettings.DY / 2 + ColumnCoreHatch.Thickness.MW}
                     With Solid2(1)
                         With .Points(1)
-                            .X4 = KEINODS.X : .Y4 = KEINODS.Y : .Z4 = KEINODS.Z
+                            .x = KEINODS.X : .y = KEINODS.Y : .z = KEINODS.Z
                         End With
                         With .Points(2)
-                            .X4 = KEINODE.X : .Y4 = KEINODE.Y : .Z4 = KEINODE.Z
+                            .x = KEINODE.X : .y = KEINODE.Y : .z = KEINODE.Z
                         End With
                         With .Points(3)
-                            .X4 = 0 : .Y4 = 0 : .Z4 = 1
+                            .x = 0 : .y = 0 : .z = 1
                         End With
                         With .Points(4)
-                            .X4 = 0 : .Y4 = 0 : .Z4 = 1
+                            .x = 0 : .y = 0 : .z = 1
                         End With
                     End With
                 End If
@@ -415,7 +415,7 @@ Namespace App.Geometry
 
 
                 '鉄筋の内側にコンクリートがある場合
-                If ColumnCoreHatch.Fks.LW > 0 Or ColumnCoreHatch.Fks.DW > 0 Or ColumnCoreHatch.Fks.RW > 0 Or ColumnCoreHatch.Fks.UW > 0 Then
+                If ColumnCoreHatch.Thickness.LW > 0 Or ColumnCoreHatch.Thickness.DW > 0 Or ColumnCoreHatch.Thickness.RW > 0 Or ColumnCoreHatch.Thickness.UW > 0 Then
                     Dim WorkPoly3DK(8) As Point3D
                     For i = 0 To 8
                         WorkPoly3DK(i) = New Point3D(WorkPoly3D0(i).X, WorkPoly3D0(i).Y, WorkPoly3D0(i).Z)
@@ -426,58 +426,58 @@ Namespace App.Geometry
                     ' never changes the direction a later side uses. Corners 1–4 are bottom and
                     ' 5–8 are top, the same order as the frame. Corners shared by two sides (for
                     ' example corner 1, by LW and DW) get both moves.
-                    If ColumnCoreHatch.Fks.LW > 0 Then
+                    If ColumnCoreHatch.Thickness.LW > 0 Then
                         CalcMove3D(WorkPoly3DK(1), WorkPoly3D0(2), WorkPoly3D0(1),
-                                   ColumnCoreHatch.Fks.LW, WorkPoly3DK(1))
+                                   ColumnCoreHatch.Thickness.LW, WorkPoly3DK(1))
 
                         CalcMove3D(WorkPoly3DK(4), WorkPoly3D0(2), WorkPoly3D0(1),
-                                   ColumnCoreHatch.Fks.LW, WorkPoly3DK(4))
+                                   ColumnCoreHatch.Thickness.LW, WorkPoly3DK(4))
 
                         CalcMove3D(WorkPoly3DK(5), WorkPoly3D0(6), WorkPoly3D0(5),
-                                   ColumnCoreHatch.Fks.LW, WorkPoly3DK(5))
+                                   ColumnCoreHatch.Thickness.LW, WorkPoly3DK(5))
 
                         CalcMove3D(WorkPoly3DK(8), WorkPoly3D0(6), WorkPoly3D0(5),
-                                   ColumnCoreHatch.Fks.LW, WorkPoly3DK(8))
+                                   ColumnCoreHatch.Thickness.LW, WorkPoly3DK(8))
                     End If
 
-                    If ColumnCoreHatch.Fks.DW > 0 Then
+                    If ColumnCoreHatch.Thickness.DW > 0 Then
                         CalcMove3D(WorkPoly3DK(1), WorkPoly3D0(4), WorkPoly3D0(1),
-                                   ColumnCoreHatch.Fks.DW, WorkPoly3DK(1))
+                                   ColumnCoreHatch.Thickness.DW, WorkPoly3DK(1))
                         CalcMove3D(WorkPoly3DK(2), WorkPoly3D0(4), WorkPoly3D0(1),
-                                   ColumnCoreHatch.Fks.DW, WorkPoly3DK(2))
+                                   ColumnCoreHatch.Thickness.DW, WorkPoly3DK(2))
 
                         CalcMove3D(WorkPoly3DK(5), WorkPoly3D0(8), WorkPoly3D0(5),
-                                   ColumnCoreHatch.Fks.DW, WorkPoly3DK(5))
+                                   ColumnCoreHatch.Thickness.DW, WorkPoly3DK(5))
                         CalcMove3D(WorkPoly3DK(6), WorkPoly3D0(8), WorkPoly3D0(5),
-                                   ColumnCoreHatch.Fks.DW, WorkPoly3DK(6))
+                                   ColumnCoreHatch.Thickness.DW, WorkPoly3DK(6))
                     End If
 
-                    If ColumnCoreHatch.Fks.RW > 0 Then
+                    If ColumnCoreHatch.Thickness.RW > 0 Then
                         CalcMove3D(WorkPoly3DK(2), WorkPoly3D0(1), WorkPoly3D0(2),
-                                   ColumnCoreHatch.Fks.RW, WorkPoly3DK(2))
+                                   ColumnCoreHatch.Thickness.RW, WorkPoly3DK(2))
 
                         CalcMove3D(WorkPoly3DK(3), WorkPoly3D0(1), WorkPoly3D0(2),
-                                   ColumnCoreHatch.Fks.RW, WorkPoly3DK(3))
+                                   ColumnCoreHatch.Thickness.RW, WorkPoly3DK(3))
 
                         CalcMove3D(WorkPoly3DK(6), WorkPoly3D0(5), WorkPoly3D0(6),
-                                   ColumnCoreHatch.Fks.RW, WorkPoly3DK(6))
+                                   ColumnCoreHatch.Thickness.RW, WorkPoly3DK(6))
 
                         CalcMove3D(WorkPoly3DK(7), WorkPoly3D0(5), WorkPoly3D0(6),
-                                   ColumnCoreHatch.Fks.RW, WorkPoly3DK(7))
+                                   ColumnCoreHatch.Thickness.RW, WorkPoly3DK(7))
                     End If
 
-                    If ColumnCoreHatch.Fks.UW > 0 Then
+                    If ColumnCoreHatch.Thickness.UW > 0 Then
                         CalcMove3D(WorkPoly3DK(4), WorkPoly3D0(1), WorkPoly3D0(4),
-                                   ColumnCoreHatch.Fks.UW, WorkPoly3DK(4))
+                                   ColumnCoreHatch.Thickness.UW, WorkPoly3DK(4))
 
                         CalcMove3D(WorkPoly3DK(3), WorkPoly3D0(1), WorkPoly3D0(4),
-                                   ColumnCoreHatch.Fks.UW, WorkPoly3DK(3))
+                                   ColumnCoreHatch.Thickness.UW, WorkPoly3DK(3))
 
                         CalcMove3D(WorkPoly3DK(8), WorkPoly3D0(5), WorkPoly3D0(8),
-                                   ColumnCoreHatch.Fks.UW, WorkPoly3DK(8))
+                                   ColumnCoreHatch.Thickness.UW, WorkPoly3DK(8))
 
                         CalcMove3D(WorkPoly3DK(7), WorkPoly3D0(5), WorkPoly3D0(8),
-                                   ColumnCoreHatch.Fks.UW, WorkPoly3DK(7))
+                                   ColumnCoreHatch.Thickness.UW, WorkPoly3DK(7))
                     End If
 
                     ' The cover moves run along edges that may be tilted, so the moved corners are
@@ -515,7 +515,7 @@ Namespace App.Geometry
                     ReDim .Solids(i2).Points(UBound(Solid1(i2).Points))
                     For j2 = 0 To UBound(Solid1(i2).Points)
                         .Solids(i2).Points(j2) =
-                                New Polygon3DArrayxStructure.Polygon3DPoint With {.X4 = Solid1(i2).Points(j2).X4, .Y4 = Solid1(i2).Points(j2).Y4, .Z4 = Solid1(i2).Points(j2).Z4}
+                                New Polygon3DArrayxStructure.Polygon3DPoint With {.x = Solid1(i2).Points(j2).x, .y = Solid1(i2).Points(j2).y, .z = Solid1(i2).Points(j2).z}
                     Next j2
                 Next i2
 
@@ -540,7 +540,7 @@ Namespace App.Geometry
                     ReDim .Solids(i3).Points(UBound(Solid2(i3).Points))
                     For j3 = 0 To UBound(Solid2(i3).Points)
                         .Solids(i3).Points(j3) =
-                                New Polygon3DArrayxStructure.Polygon3DPoint With {.X4 = Solid2(i3).Points(j3).X4, .Y4 = Solid2(i3).Points(j3).Y4, .Z4 = Solid2(i3).Points(j3).Z4}
+                                New Polygon3DArrayxStructure.Polygon3DPoint With {.x = Solid2(i3).Points(j3).x, .y = Solid2(i3).Points(j3).y, .z = Solid2(i3).Points(j3).z}
                     Next j3
                 Next i3
             End With

@@ -170,17 +170,17 @@ TTend:
                 ' CInt rounds to even, so an odd PointNum does not split into exact halves.
                 Dim halfCnt As Integer = CInt(typ(i).PointNum / 2)
                 For z As Integer = 1 To halfCnt
-                    Dim typx As Double = typ(i).Points(z).X4 : Dim typy As Double = typ(i).Points(z).Y4 : Dim typz As Double = typ(i).Points(z).Z4
+                    Dim typx As Double = typ(i).Points(z).x : Dim typy As Double = typ(i).Points(z).y : Dim typz As Double = typ(i).Points(z).z
                     ' The move through CalcMove3D is applied only while buhpat is still set, that
                     ' is, when the joint cut was made and no third segment replaced tNew.
                     If buhpat Then
-                        Call CoordTool.CalcMove3D(typ(i).Points(z).X4, typ(i).Points(z).Y4, typ(i).Points(z).Z4,
+                        Call CoordTool.CalcMove3D(typ(i).Points(z).x, typ(i).Points(z).y, typ(i).Points(z).z,
                                 p3m.x, p3m.y, p3m.z,
                                 p2m.x, p2m.y, p2m.z, 1, typx, typy, typz)
                     End If
-                    typ(cut1).Points(z + halfCnt).X4 = typx
-                    typ(cut1).Points(z + halfCnt).Y4 = typy
-                    typ(cut1).Points(z + halfCnt).Z4 = typz
+                    typ(cut1).Points(z + halfCnt).x = typx
+                    typ(cut1).Points(z + halfCnt).y = typy
+                    typ(cut1).Points(z + halfCnt).z = typz
                 Next
                 cut1 += 1
             Next
@@ -202,9 +202,9 @@ TTend:
             ReDim mainSolids.Solids(pmi).Points(UBound(typ(pmi).Points))
             For pni As Integer = 0 To UBound(typ(pmi).Points)
                 mainSolids.Solids(pmi).Points(pni) = New Polygon3DArrayxStructure.Polygon3DPoint
-                mainSolids.Solids(pmi).Points(pni).X4 = typ(pmi).Points(pni).X4
-                mainSolids.Solids(pmi).Points(pni).Y4 = typ(pmi).Points(pni).Y4
-                mainSolids.Solids(pmi).Points(pni).Z4 = typ(pmi).Points(pni).Z4
+                mainSolids.Solids(pmi).Points(pni).x = typ(pmi).Points(pni).x
+                mainSolids.Solids(pmi).Points(pni).y = typ(pmi).Points(pni).y
+                mainSolids.Solids(pmi).Points(pni).z = typ(pmi).Points(pni).z
             Next
         Next
         'JNThid
@@ -234,9 +234,9 @@ TTend:
                 ReDim criticalSolidsA.Solids(pmi).Points(UBound(typkei(pmi).Points))
                 For pni As Integer = 0 To UBound(typkei(pmi).Points)
                     criticalSolidsA.Solids(pmi).Points(pni) = New Polygon3DArrayxStructure.Polygon3DPoint
-                    criticalSolidsA.Solids(pmi).Points(pni).X4 = typkei(pmi).Points(pni).X4
-                    criticalSolidsA.Solids(pmi).Points(pni).Y4 = typkei(pmi).Points(pni).Y4
-                    criticalSolidsA.Solids(pmi).Points(pni).Z4 = typkei(pmi).Points(pni).Z4
+                    criticalSolidsA.Solids(pmi).Points(pni).x = typkei(pmi).Points(pni).x
+                    criticalSolidsA.Solids(pmi).Points(pni).y = typkei(pmi).Points(pni).y
+                    criticalSolidsA.Solids(pmi).Points(pni).z = typkei(pmi).Points(pni).z
                 Next
             Next
             criticalSolidsB.Buzai1 = shid_TFx1 : criticalSolidsB.Buzai2 = shid_TFx2 '2次は一次にもどす
@@ -252,9 +252,9 @@ TTend:
                 ReDim criticalSolidsB.Solids(pmi).Points(UBound(typjs(pmi).Points))
                 For pni As Integer = 0 To UBound(typjs(pmi).Points)
                     criticalSolidsB.Solids(pmi).Points(pni) = New Polygon3DArrayxStructure.Polygon3DPoint
-                    criticalSolidsB.Solids(pmi).Points(pni).X4 = typjs(pmi).Points(pni).X4
-                    criticalSolidsB.Solids(pmi).Points(pni).Y4 = typjs(pmi).Points(pni).Y4
-                    criticalSolidsB.Solids(pmi).Points(pni).Z4 = typjs(pmi).Points(pni).Z4
+                    criticalSolidsB.Solids(pmi).Points(pni).x = typjs(pmi).Points(pni).x
+                    criticalSolidsB.Solids(pmi).Points(pni).y = typjs(pmi).Points(pni).y
+                    criticalSolidsB.Solids(pmi).Points(pni).z = typjs(pmi).Points(pni).z
                 Next
             Next
         End If
@@ -274,7 +274,7 @@ TTend:
             For hi As Integer = 1 To UBound(typ)
                 typhidx(hi, 0) = typ(hi).PointNum : typhidx2(hi, 0) = typ(hi).PointFlag : typhidxz(hi, 0) = typ(hi).PointNot
                 For pi As Integer = 1 To UBound(typ(hi).Points)
-                    typhidx(hi, pi) = typ(hi).Points(pi).X4 : typhidx2(hi, pi) = typ(hi).Points(pi).Y4 : typhidxz(hi, pi) = typ(hi).Points(pi).Z4
+                    typhidx(hi, pi) = typ(hi).Points(pi).x : typhidx2(hi, pi) = typ(hi).Points(pi).y : typhidxz(hi, pi) = typ(hi).Points(pi).z
                 Next
             Next
             ' Other kinds leave typhid and typms at their placeholder, so both outputs get
@@ -296,9 +296,9 @@ TTend:
                 ReDim hiddenSolids.Solids(pmi).Points(UBound(typhid(pmi).Points))
                 For pni As Integer = 0 To UBound(typhid(pmi).Points)
                     hiddenSolids.Solids(pmi).Points(pni) = New Polygon3DArrayxStructure.Polygon3DPoint
-                    hiddenSolids.Solids(pmi).Points(pni).X4 = typhid(pmi).Points(pni).X4
-                    hiddenSolids.Solids(pmi).Points(pni).Y4 = typhid(pmi).Points(pni).Y4
-                    hiddenSolids.Solids(pmi).Points(pni).Z4 = typhid(pmi).Points(pni).Z4
+                    hiddenSolids.Solids(pmi).Points(pni).x = typhid(pmi).Points(pni).x
+                    hiddenSolids.Solids(pmi).Points(pni).y = typhid(pmi).Points(pni).y
+                    hiddenSolids.Solids(pmi).Points(pni).z = typhid(pmi).Points(pni).z
                 Next
             Next
             maskSolids.Buzai1 = shid_TFx1 : maskSolids.Buzai2 = shid_TFx2
@@ -314,9 +314,9 @@ TTend:
                 ReDim maskSolids.Solids(pmi).Points(UBound(typms(pmi).Points))
                 For pni As Integer = 0 To UBound(typms(pmi).Points)
                     maskSolids.Solids(pmi).Points(pni) = New Polygon3DArrayxStructure.Polygon3DPoint
-                    maskSolids.Solids(pmi).Points(pni).X4 = typms(pmi).Points(pni).X4
-                    maskSolids.Solids(pmi).Points(pni).Y4 = typms(pmi).Points(pni).Y4
-                    maskSolids.Solids(pmi).Points(pni).Z4 = typms(pmi).Points(pni).Z4
+                    maskSolids.Solids(pmi).Points(pni).x = typms(pmi).Points(pni).x
+                    maskSolids.Solids(pmi).Points(pni).y = typms(pmi).Points(pni).y
+                    maskSolids.Solids(pmi).Points(pni).z = typms(pmi).Points(pni).z
                 Next
             Next
         End If

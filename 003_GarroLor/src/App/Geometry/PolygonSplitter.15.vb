@@ -50,9 +50,9 @@ Partial Friend Class PolygonSplitter
                     ' Loads the record whose GroupId7 matches this polygon's HaiRec into the
                     ' shared FileFormat.KobanHatch. The node IDs, Fugo, AutoFlags and Sigu used
                     ' below all come from it.
-                    For i As Integer = 1 To UBound(Poly3D.AllData.KobHais)
-                        If Poly3D.AllData.KobHais(i).GroupId7 = BaseHaiPoly.HaiRec Then
-                            FileFormat.KobanHatch = SetDataClass.SetKOBAhai(Poly3D.AllData.KobHais(i))
+                    For i As Integer = 1 To UBound(Poly3D.AllData.KOBAhai)
+                        If Poly3D.AllData.KOBAhai(i).GID = BaseHaiPoly.HaiRec Then
+                            FileFormat.KobanHatch = SetDataClass.SetKOBAhai(Poly3D.AllData.KOBAhai(i))
                             Exit For
                         End If
                     Next

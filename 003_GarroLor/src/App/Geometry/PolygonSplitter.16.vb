@@ -55,9 +55,9 @@ Partial Friend Class PolygonSplitter
 
                     ' This finds the KobHais record whose GroupId7 matches poly.HaiRec. If none
                     ' matches, FileFormat.KobanHatch keeps the value it held before this call.
-                    For k As Integer = 1 To UBound(Poly3D.AllData.KobHais)
-                        If Poly3D.AllData.KobHais(k).GroupId7 = poly.HaiRec Then
-                            FileFormat.KobanHatch = SetDataClass.SetKOBAhai(Poly3D.AllData.KobHais(k))
+                    For k As Integer = 1 To UBound(Poly3D.AllData.KOBAhai)
+                        If Poly3D.AllData.KOBAhai(k).GID = poly.HaiRec Then
+                            FileFormat.KobanHatch = SetDataClass.SetKOBAhai(Poly3D.AllData.KOBAhai(k))
                             Exit For
                         End If
                     Next
@@ -182,7 +182,7 @@ Partial Friend Class PolygonSplitter
                                                                 Dim boxZ(0, 0) As Double
                                                                 ' boxX/Y/Z come back as (piece, corner 1-8), and
                                                                 ' every piece is tested.
-                                                                CalcSub.GetShariBoxCoordinate(Poly3D.AllData.KobHais, Poly3D.AllData.PolygonArray(startConnects(no)), boxX, boxY, boxZ)
+                                                                CalcSub.GetShariBoxCoordinate(Poly3D.AllData.KOBAhai, Poly3D.AllData.PolygonArray(startConnects(no)), boxX, boxY, boxZ)
                                                                 FileFormat.KobanHatch = SetDataClass.SetKOBAhai(savedKoban)
                                                                 FileFormat.GirderGroupSettings = SetDataClass.SetGGGsta(savedGroup)
 
@@ -341,7 +341,7 @@ Partial Friend Class PolygonSplitter
                                                                 Dim boxX(0, 0) As Double
                                                                 Dim boxY(0, 0) As Double
                                                                 Dim boxZ(0, 0) As Double
-                                                                CalcSub.GetShariBoxCoordinate(Poly3D.AllData.KobHais, Poly3D.AllData.PolygonArray(endConnects(no)), boxX, boxY, boxZ)
+                                                                CalcSub.GetShariBoxCoordinate(Poly3D.AllData.KOBAhai, Poly3D.AllData.PolygonArray(endConnects(no)), boxX, boxY, boxZ)
                                                                 FileFormat.KobanHatch = SetDataClass.SetKOBAhai(savedKoban)
                                                                 FileFormat.GirderGroupSettings = SetDataClass.SetGGGsta(savedGroup)
 

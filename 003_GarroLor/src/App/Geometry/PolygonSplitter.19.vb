@@ -148,7 +148,7 @@ Partial Class PolygonSplitter
                                     If AllData.PolygonArray(UnderB(c1)).HaiFile = "GGGHAI" Then
                                         GetShariBoxCoordinate(AllData.GGhai, AllData.PolygonArray(UnderB(c1)), KukanS1, Sb1, Sd1)
                                     ElseIf AllData.PolygonArray(UnderB(c1)).HaiFile = "KOBAHAI" Then
-                                        GetShariBoxCoordinate(AllData.KobHais, AllData.PolygonArray(UnderB(c1)), KukanS1, Sb1, Sd1)
+                                        GetShariBoxCoordinate(AllData.KOBAhai, AllData.PolygonArray(UnderB(c1)), KukanS1, Sb1, Sd1)
                                     End If
                                     Dim WHAIt2 As Double = wHAIt
                                     For c2 = 1 To UBound(KukanS1, 1)
@@ -307,7 +307,7 @@ Partial Class PolygonSplitter
                                     If AllData.PolygonArray(UnderT(c1)).HaiFile = "GGGHAI" Then
                                         GetShariBoxCoordinate(AllData.GGhai, AllData.PolygonArray(UnderT(c1)), WKukanS1, WSb1, WSd1)
                                     ElseIf AllData.PolygonArray(UnderT(c1)).HaiFile = "KOBAHAI" Then
-                                        GetShariBoxCoordinate(AllData.KobHais, AllData.PolygonArray(UnderT(c1)), WKukanS1, WSb1, WSd1)
+                                        GetShariBoxCoordinate(AllData.KOBAhai, AllData.PolygonArray(UnderT(c1)), WKukanS1, WSb1, WSd1)
                                     End If
                                     ' A member whose end heights differ by more than Tolerance
                                     ' counts as sloped and is left out of the level candidates.

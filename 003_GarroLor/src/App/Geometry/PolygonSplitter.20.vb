@@ -293,7 +293,7 @@ Partial Friend Class PolygonSplitter
                                             ' skipped.
                                             Dim hatchIndex As Integer = 0
                                             For cj = 1 To UBound(Poly3D.AllData.GGhai)
-                                                If Poly3D.AllData.GGhai(cj).GID = Poly3D.AllData.PolygonArray(connIndex).HaiRec Then
+                                                If Poly3D.AllData.GGhai(cj).GroupId6 = Poly3D.AllData.PolygonArray(connIndex).HaiRec Then
                                                     hatchIndex = cj
                                                     Exit For
                                                 End If
@@ -1566,7 +1566,7 @@ Partial Friend Class PolygonSplitter
                                                 ' FileFormat.GirderGroupHatch keeps the record of
                                                 ' the last beam handled in the connection loop.
                                                 For cj = 1 To UBound(JobData.GGhai)
-                                                    If JobData.GGhai(cj).GID = Poly3D.AllData.PolygonArray(girderIndex).HaiRec Then
+                                                    If JobData.GGhai(cj).GroupId6 = Poly3D.AllData.PolygonArray(girderIndex).HaiRec Then
                                                         FileFormat.GirderGroupHatch = JobData.GGhai(cj).Clone
                                                         Exit For
                                                     End If

@@ -47,7 +47,7 @@ Partial Friend Class PolygonSplitter
                     SteelArray.Solids(i).Points(j) = New FileFormat.Polygon3DArrayxStructure.Polygon3DPoint
                 Else
                     SteelArray.Solids(i).Points(j) = New FileFormat.Polygon3DArrayxStructure.Polygon3DPoint _
-                               With {.X4 = XVal(i, j), .Y4 = YVal(i, j), .Z4 = ZVal(i, j)}
+                               With {.x = XVal(i, j), .y = YVal(i, j), .z = ZVal(i, j)}
                 End If
             Next j
         Next i
@@ -774,9 +774,9 @@ Partial Friend Class PolygonSplitter
                     YVal(SolidNo, PointNo) = Poly.Solids(SolidNo).PointFlag
                     ZVal(SolidNo, PointNo) = CDbl(Poly.Solids(SolidNo).PointNot)
                 Else
-                    XVal(SolidNo, PointNo) = Poly.Solids(SolidNo).Points(PointNo).X4
-                    YVal(SolidNo, PointNo) = Poly.Solids(SolidNo).Points(PointNo).Y4
-                    ZVal(SolidNo, PointNo) = Poly.Solids(SolidNo).Points(PointNo).Z4
+                    XVal(SolidNo, PointNo) = Poly.Solids(SolidNo).Points(PointNo).x
+                    YVal(SolidNo, PointNo) = Poly.Solids(SolidNo).Points(PointNo).y
+                    ZVal(SolidNo, PointNo) = Poly.Solids(SolidNo).Points(PointNo).z
                 End If
             Next PointNo
         Next SolidNo

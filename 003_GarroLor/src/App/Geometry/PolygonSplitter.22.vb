@@ -64,25 +64,25 @@ Partial Friend Class PolygonSplitter
             ' direction keeps sides 1 and 3, a positive one keeps sides 2 and 4.
             If (direction < 0 And (side = 2 Or side = 4)) Or (direction > 0 And (side = 1 Or side = 3)) Then Exit Sub
             If direction < 0 Then
-                FileFormat.GirderGroupSettings.LLLS = 0
+                FileFormat.GirderGroupSettings.LeftLengthS = 0
                 FileFormat.GirderGroupHatch.Joint.SL = 0
             End If
             If direction > 0 Then
-                FileFormat.GirderGroupSettings.RLLS = 0
+                FileFormat.GirderGroupSettings.RightLengthS = 0
                 FileFormat.GirderGroupHatch.Joint.EL = 0
             End If
         ElseIf FileFormat.GirderGroupHatch.DeLengS < 0 Then
             If side = 2 Or side = 4 Then Exit Sub
-            FileFormat.GirderGroupSettings.LLLS = 0
+            FileFormat.GirderGroupSettings.LeftLengthS = 0
             FileFormat.GirderGroupHatch.Joint.SL = 0
         End If
         ' This fallback runs after the clearing above, so a cleared start joint also leaves LLLS
         ' at 0.
-        If FileFormat.GirderGroupSettings.LLLS = 0 And FileFormat.GirderGroupHatch.Joint.SF = 1 Then
-            FileFormat.GirderGroupSettings.LLLS = FileFormat.GirderGroupHatch.Joint.SL
+        If FileFormat.GirderGroupSettings.LeftLengthS = 0 And FileFormat.GirderGroupHatch.Joint.SF = 1 Then
+            FileFormat.GirderGroupSettings.LeftLengthS = FileFormat.GirderGroupHatch.Joint.SL
         End If
-        If FileFormat.GirderGroupSettings.RLLS = 0 And FileFormat.GirderGroupHatch.Joint.EF = 1 Then
-            FileFormat.GirderGroupSettings.RLLS = FileFormat.GirderGroupHatch.Joint.EL
+        If FileFormat.GirderGroupSettings.RightLengthS = 0 And FileFormat.GirderGroupHatch.Joint.EF = 1 Then
+            FileFormat.GirderGroupSettings.RightLengthS = FileFormat.GirderGroupHatch.Joint.EL
         End If
         ' count walks the source rows block by block: a "B" shape takes 4 rows, "P" takes 2, and
         ' any other shape takes 3. leftIndex and rightIndex keep the running count right after
@@ -92,16 +92,16 @@ Partial Friend Class PolygonSplitter
         rightIndex = count
         ' When |DeLengS| is shorter than the lap on the active end, no block is counted and both
         ' indices stay 1.
-        If FileFormat.GirderGroupHatch.DeLengS > 0 And direction > 0 And Math.Abs(FileFormat.GirderGroupHatch.DeLengS) < FileFormat.GirderGroupSettings.LLLS Then
+        If FileFormat.GirderGroupHatch.DeLengS > 0 And direction > 0 And Math.Abs(FileFormat.GirderGroupHatch.DeLengS) < FileFormat.GirderGroupSettings.LeftLengthS Then
             FileFormat.GirderGroupHatch.Joint.SF = 0
             FileFormat.GirderGroupHatch.Joint.SF = 0
             FileFormat.GirderGroupHatch.Joint.SL = 0
-        ElseIf ((FileFormat.GirderGroupHatch.DeLengS > 0 And direction < 0) Or FileFormat.GirderGroupHatch.DeLengS < 0) And Math.Abs(FileFormat.GirderGroupHatch.DeLengS) < FileFormat.GirderGroupSettings.RLLS Then
+        ElseIf ((FileFormat.GirderGroupHatch.DeLengS > 0 And direction < 0) Or FileFormat.GirderGroupHatch.DeLengS < 0) And Math.Abs(FileFormat.GirderGroupHatch.DeLengS) < FileFormat.GirderGroupSettings.RightLengthS Then
             FileFormat.GirderGroupHatch.Joint.SF = 0
             FileFormat.GirderGroupHatch.Joint.SF = 0
             FileFormat.GirderGroupHatch.Joint.SL = 0
         Else
-            If FileFormat.GirderGroupHatch.Joint.SF = 1 And FileFormat.GirderGroupHatch.Joint.SL > 0 And FileFormat.GirderGroupHatch.Joint.SL > FileFormat.GirderGroupSettings.LLLS Then
+            If FileFormat.GirderGroupHatch.Joint.SF = 1 And FileFormat.GirderGroupHatch.Joint.SL > 0 And FileFormat.GirderGroupHatch.Joint.SL > FileFormat.GirderGroupSettings.LeftLengthS Then
                 shape1 = RemoveSpaces(FileFormat.GirderGroupSettings.CShape.KEI)
                 If shape1 = "B" Then
                     count += 4
@@ -112,7 +112,7 @@ Partial Friend Class PolygonSplitter
                 End If
                 leftIndex = count
             End If
-            If FileFormat.GirderGroupHatch.Joint.EF = 1 And FileFormat.GirderGroupHatch.Joint.EL > 0 And FileFormat.GirderGroupHatch.Joint.EL > FileFormat.GirderGroupSettings.RLLS Then
+            If FileFormat.GirderGroupHatch.Joint.EF = 1 And FileFormat.GirderGroupHatch.Joint.EL > 0 And FileFormat.GirderGroupHatch.Joint.EL > FileFormat.GirderGroupSettings.RightLengthS Then
                 shape2 = RemoveSpaces(FileFormat.GirderGroupSettings.CShape.KEI)
                 If shape2 = "B" Then
                     count += 4
@@ -124,7 +124,7 @@ Partial Friend Class PolygonSplitter
                 rightIndex = count
             End If
             If FileFormat.GirderGroupHatch.DeLengS = 0 Then
-                If FileFormat.GirderGroupSettings.LLLS > 0 Then
+                If FileFormat.GirderGroupSettings.LeftLengthS > 0 Then
                     shape3 = RemoveSpaces(FileFormat.GirderGroupSettings.CShape.KEI)
                     If shape3 = "B" Then
                         count += 4
@@ -135,7 +135,7 @@ Partial Friend Class PolygonSplitter
                     End If
                     leftIndex = count
                 End If
-                If FileFormat.GirderGroupSettings.RLLS > 0 Then
+                If FileFormat.GirderGroupSettings.RightLengthS > 0 Then
                     shape4 = RemoveSpaces(FileFormat.GirderGroupSettings.CShape.KEI)
                     If shape4 = "B" Then
                         count += 4
@@ -147,7 +147,7 @@ Partial Friend Class PolygonSplitter
                     rightIndex = count
                 End If
             Else
-                If FileFormat.GirderGroupHatch.DeLengS > 0 And direction > 0 And FileFormat.GirderGroupSettings.LLLS > 0 And Math.Abs(FileFormat.GirderGroupHatch.DeLengS) > FileFormat.GirderGroupSettings.LLLS Then
+                If FileFormat.GirderGroupHatch.DeLengS > 0 And direction > 0 And FileFormat.GirderGroupSettings.LeftLengthS > 0 And Math.Abs(FileFormat.GirderGroupHatch.DeLengS) > FileFormat.GirderGroupSettings.LeftLengthS Then
                     shape5 = RemoveSpaces(FileFormat.GirderGroupSettings.CShape.KEI)
                     If shape5 = "B" Then
                         count += 4
@@ -158,7 +158,7 @@ Partial Friend Class PolygonSplitter
                     End If
                     leftIndex = count
                 End If
-                If ((FileFormat.GirderGroupHatch.DeLengS > 0 And direction < 0) Or FileFormat.GirderGroupHatch.DeLengS < 0) And FileFormat.GirderGroupSettings.RLLS > 0 And Math.Abs(FileFormat.GirderGroupHatch.DeLengS) > FileFormat.GirderGroupSettings.RLLS Then
+                If ((FileFormat.GirderGroupHatch.DeLengS > 0 And direction < 0) Or FileFormat.GirderGroupHatch.DeLengS < 0) And FileFormat.GirderGroupSettings.RightLengthS > 0 And Math.Abs(FileFormat.GirderGroupHatch.DeLengS) > FileFormat.GirderGroupSettings.RightLengthS Then
                     shape6 = RemoveSpaces(FileFormat.GirderGroupSettings.CShape.KEI)
                     If shape6 = "B" Then
                         count += 4
@@ -470,7 +470,7 @@ Partial Friend Class PolygonSplitter
                     ' Ho = 0 is tested as a run along X: same Y as the column, with X inside the
                     ' span. Any other Ho is tested as a run along Y. Node coordinates are
                     ' integers, so these equality tests are exact.
-                    If Poly3D.AllData.GGhai(girder).Ho = 0 Then
+                    If Poly3D.AllData.GGhai(girder).Correction = 0 Then
                         If startY = baseY And baseX >= Math.Min(startX, endX) And baseX <= Math.Max(startX, endX) Then connected = True
                     ElseIf startX = baseX And baseY >= Math.Min(startY, endY) And baseY <= Math.Max(startY, endY) Then
                         connected = True
@@ -479,7 +479,7 @@ Partial Friend Class PolygonSplitter
             End If
             If connected Then
                 For polygon As Integer = 1 To UBound(Poly3D.AllData.PolygonArray)
-                    If Poly3D.AllData.PolygonArray(polygon).HaiFile = "GGGHAI" And Poly3D.AllData.PolygonArray(polygon).HaiRec = Poly3D.AllData.GGhai(girder).GID Then
+                    If Poly3D.AllData.PolygonArray(polygon).HaiFile = "GGGHAI" And Poly3D.AllData.PolygonArray(polygon).HaiRec = Poly3D.AllData.GGhai(girder).GroupId6 Then
                         ' The mean Z of corners 3, 4, 7 and 8 of the first solid.
                         height = (Poly3D.AllData.PolygonArray(polygon).Solids(1).Points(3).z + Poly3D.AllData.PolygonArray(polygon).Solids(1).Points(4).z + Poly3D.AllData.PolygonArray(polygon).Solids(1).Points(7).z + Poly3D.AllData.PolygonArray(polygon).Solids(1).Points(8).z) / 4
                         If height < minHeight Then minHeight = height
@@ -674,8 +674,8 @@ Partial Friend Class PolygonSplitter
         End If
 
         If UBound(sections, 1) = 2 Then
-            If FileFormat.GirderGroupSettings.LLLRC > 0 Then leftCount = 2
-            If FileFormat.GirderGroupSettings.RLLRC > 0 Then rightCount = 2
+            If FileFormat.GirderGroupSettings.LeftLengthRc > 0 Then leftCount = 2
+            If FileFormat.GirderGroupSettings.RightLengthRc > 0 Then rightCount = 2
         End If
     End Sub
 
@@ -688,8 +688,8 @@ Partial Friend Class PolygonSplitter
         Dim jointEndLength As Double
 
         deltaLength = FileFormat.GirderGroupHatch.DeLengS
-        leftLength = FileFormat.GirderGroupSettings.LLLS
-        rightLength = FileFormat.GirderGroupSettings.RLLS
+        leftLength = FileFormat.GirderGroupSettings.LeftLengthS
+        rightLength = FileFormat.GirderGroupSettings.RightLengthS
         jointStartLength = FileFormat.GirderGroupHatch.Joint.SL
         jointEndLength = FileFormat.GirderGroupHatch.Joint.EL
 

@@ -162,7 +162,7 @@ Namespace App.Geometry
 														' to the column polygon's HaiRec and copied into the
 														' shared ColumnCoreHatch. Its node IDs and Fugo are
 														' read from there.
-														If GarroLor.Poly3D.AllData.CChai(cc).GID = GarroLor.Poly3D.AllData.PolygonArray(columnId).HaiRec Then
+														If GarroLor.Poly3D.AllData.CChai(cc).GroupId3 = GarroLor.Poly3D.AllData.PolygonArray(columnId).HaiRec Then
 															GarroLor.FileFormat.ColumnCoreHatch = GarroLor.SetDataClass.SetCCChai(GarroLor.Poly3D.AllData.CChai(cc))
 															Exit For
 														End If

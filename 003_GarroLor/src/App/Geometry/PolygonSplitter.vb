@@ -408,7 +408,7 @@ Namespace App.Geometry
                         If connects(connectIndex) Is Nothing Then
                             Poly3D.AllData.PolygonArray(targets(index)).Connect(connectIndex) = New Polygon3DArrayxStructure.Polygon3DConnect()
                         Else
-                            Poly3D.AllData.PolygonArray(targets(index)).Connect(connectIndex) = New Polygon3DArrayxStructure.Polygon3DConnect(connects(connectIndex).BuildingId, connects(connectIndex).ConnectHaiRec)
+                            Poly3D.AllData.PolygonArray(targets(index)).Connect(connectIndex) = New Polygon3DArrayxStructure.Polygon3DConnect(connects(connectIndex).BUI, connects(connectIndex).ConnectHaiRec)
                             ' sourceIndices holds the same PolygonArray positions as targets did
                             ' before any entries were appended.
                             For sourceIndex As Integer = 1 To UBound(sourceIndices)

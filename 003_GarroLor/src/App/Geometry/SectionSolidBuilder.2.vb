@@ -35,8 +35,8 @@ Partial Friend Class SectionSolidBuilder
         lineEnd.z = nodeEnd.z + GarroLor.FileFormat.KobanHatch.OffsetRC.EZ
 
         ' Both ends are lowered by the same e1, after the per-end offsets.
-        lineStart.z -= GarroLor.FileFormat.GirderGroupSettings.LKbr.e1
-        lineEnd.z -= GarroLor.FileFormat.GirderGroupSettings.LKbr.e1
+        lineStart.z -= GarroLor.FileFormat.GirderGroupSettings.LeftBracing.e1
+        lineEnd.z -= GarroLor.FileFormat.GirderGroupSettings.LeftBracing.e1
         cutStart = New GarroLor.CoordTool.Point3D(lineStart)
         cutEnd = New GarroLor.CoordTool.Point3D(lineEnd)
 
@@ -126,9 +126,9 @@ Partial Friend Class SectionSolidBuilder
             ' Points are copied from index 0, while solids start at 1.
             For pointIdx = 0 To UBound(solids(solidIdx).Points)
                 polygon.Solids(solidIdx).Points(pointIdx) = New GarroLor.FileFormat.Polygon3DArrayxStructure.Polygon3DPoint
-                polygon.Solids(solidIdx).Points(pointIdx).X4 = solids(solidIdx).Points(pointIdx).X4
-                polygon.Solids(solidIdx).Points(pointIdx).Y4 = solids(solidIdx).Points(pointIdx).Y4
-                polygon.Solids(solidIdx).Points(pointIdx).Z4 = solids(solidIdx).Points(pointIdx).Z4
+                polygon.Solids(solidIdx).Points(pointIdx).x = solids(solidIdx).Points(pointIdx).x
+                polygon.Solids(solidIdx).Points(pointIdx).y = solids(solidIdx).Points(pointIdx).y
+                polygon.Solids(solidIdx).Points(pointIdx).z = solids(solidIdx).Points(pointIdx).z
             Next pointIdx
         Next solidIdx
 
@@ -149,7 +149,7 @@ Partial Friend Class SectionSolidBuilder
 
         For connectIdx = 1 To UBound(connects)
             polygon.Connect(connectIdx) = New GarroLor.FileFormat.Polygon3DArrayxStructure.Polygon3DConnect
-            polygon.Connect(connectIdx).BuildingId = connects(connectIdx).BuildingId
+            polygon.Connect(connectIdx).BUI = connects(connectIdx).BUI
             polygon.Connect(connectIdx).ConnectHaiRec = connects(connectIdx).ConnectHaiRec
         Next connectIdx
 
@@ -195,7 +195,7 @@ Partial Friend Class SectionSolidBuilder
             zz = 0
 
             For YH = 1 To UBound(connects)
-                If connects(YH).BuildingId = endSide Then
+                If connects(YH).BUI = endSide Then
                     zz = zz + 1
                     hitRecs(zz) = GarroLor.Poly3D.AllData.PolygonArray(connects(YH).ConnectHaiRec).HaiRec
                 End If
@@ -251,12 +251,12 @@ Partial Friend Class SectionSolidBuilder
                         If GarroLor.Poly3D.AllData.PolygonArray(dd).Solids(pp).PointNum = -1 Then
 
                             jhi = GarroLor.Poly3D.AllData.PolygonArray(dd).Solids(pp).PointFlag
-                            Dim jhi1 As New GarroLor.CoordTool.Point3D(GarroLor.Poly3D.AllData.PolygonArray(dd).Solids(pp).Points(1).X4, _
-                                                                    GarroLor.Poly3D.AllData.PolygonArray(dd).Solids(pp).Points(1).Y4, _
-                                                                    GarroLor.Poly3D.AllData.PolygonArray(dd).Solids(pp).Points(1).Z4)
-                            Dim jhi2 As New GarroLor.CoordTool.Point3D(GarroLor.Poly3D.AllData.PolygonArray(dd).Solids(pp).Points(2).X4, _
-                                                                    GarroLor.Poly3D.AllData.PolygonArray(dd).Solids(pp).Points(2).Y4, _
-                                                                    GarroLor.Poly3D.AllData.PolygonArray(dd).Solids(pp).Points(2).Z4)
+                            Dim jhi1 As New GarroLor.CoordTool.Point3D(GarroLor.Poly3D.AllData.PolygonArray(dd).Solids(pp).Points(1).x, _
+                                                                    GarroLor.Poly3D.AllData.PolygonArray(dd).Solids(pp).Points(1).y, _
+                                                                    GarroLor.Poly3D.AllData.PolygonArray(dd).Solids(pp).Points(1).z)
+                            Dim jhi2 As New GarroLor.CoordTool.Point3D(GarroLor.Poly3D.AllData.PolygonArray(dd).Solids(pp).Points(2).x, _
+                                                                    GarroLor.Poly3D.AllData.PolygonArray(dd).Solids(pp).Points(2).y, _
+                                                                    GarroLor.Poly3D.AllData.PolygonArray(dd).Solids(pp).Points(2).z)
 
                             rand(1) = New GarroLor.CoordTool.Point3D(jhi1.x - jhi, jhi1.y - jhi, jhi1.z)
                             rand(2) = New GarroLor.CoordTool.Point3D(jhi1.x + jhi, jhi1.y - jhi, jhi1.z)
@@ -280,9 +280,9 @@ Partial Friend Class SectionSolidBuilder
                             ' Other solids must hold their box corners as points 1 to 8 in this
                             ' order; index 0 is not read.
                             For vv = 1 To 8 Step 1
-                                rand(vv) = New GarroLor.CoordTool.Point3D(GarroLor.Poly3D.AllData.PolygonArray(dd).Solids(pp).Points(vv).X4, _
-                                                                         GarroLor.Poly3D.AllData.PolygonArray(dd).Solids(pp).Points(vv).Y4, _
-                                                                         GarroLor.Poly3D.AllData.PolygonArray(dd).Solids(pp).Points(vv).Z4)
+                                rand(vv) = New GarroLor.CoordTool.Point3D(GarroLor.Poly3D.AllData.PolygonArray(dd).Solids(pp).Points(vv).x, _
+                                                                         GarroLor.Poly3D.AllData.PolygonArray(dd).Solids(pp).Points(vv).y, _
+                                                                         GarroLor.Poly3D.AllData.PolygonArray(dd).Solids(pp).Points(vv).z)
 
                             Next vv
                         End If
@@ -413,17 +413,17 @@ Partial Friend Class SectionSolidBuilder
 
             SENTAKU = GarroLor.CoordTool.PointPointDist3D(cutStart, cutEnd)
 
-            If GarroLor.FileFormat.GirderGroupSettings.LLLS > 0 And _
-                GarroLor.FileFormat.GirderGroupSettings.RLLS > 0 Then
+            If GarroLor.FileFormat.GirderGroupSettings.LeftLengthS > 0 And _
+                GarroLor.FileFormat.GirderGroupSettings.RightLengthS > 0 Then
                 ' When the two configured lengths together reach the cut length (within 0.00001),
                 ' they are rescaled in their own ratio and each is shortened by 2. For example,
                 ' LLLS 600 and RLLS 400 with a length of 900 give 540 and 360, stored as 538 and
                 ' 358. These are shared settings, so the new values stay for later members.
-                If GarroLor.FileFormat.GirderGroupSettings.LLLS + GarroLor.FileFormat.GirderGroupSettings.RLLS - SENTAKU > -0.00001 Then
+                If GarroLor.FileFormat.GirderGroupSettings.LeftLengthS + GarroLor.FileFormat.GirderGroupSettings.RightLengthS - SENTAKU > -0.00001 Then
                     Dim LRRR As Double
-                    LRRR = SENTAKU * GarroLor.FileFormat.GirderGroupSettings.LLLS / (GarroLor.FileFormat.GirderGroupSettings.LLLS + GarroLor.FileFormat.GirderGroupSettings.RLLS)
-                    GarroLor.FileFormat.GirderGroupSettings.LLLS = LRRR - 2
-                    GarroLor.FileFormat.GirderGroupSettings.RLLS = SENTAKU - LRRR - 2
+                    LRRR = SENTAKU * GarroLor.FileFormat.GirderGroupSettings.LeftLengthS / (GarroLor.FileFormat.GirderGroupSettings.LeftLengthS + GarroLor.FileFormat.GirderGroupSettings.RightLengthS)
+                    GarroLor.FileFormat.GirderGroupSettings.LeftLengthS = LRRR - 2
+                    GarroLor.FileFormat.GirderGroupSettings.RightLengthS = SENTAKU - LRRR - 2
 
                 End If
             End If
@@ -465,7 +465,7 @@ Partial Friend Class SectionSolidBuilder
                 For YYYY = 1 To UBound(solids)
                     If solids(YYYY).PointNum > 0 Then
                         For hhhh = 1 To solids(YYYY).PointNum
-                            solids(YYYY).Points(hhhh).Z4 += ddddd
+                            solids(YYYY).Points(hhhh).z += ddddd
                         Next hhhh
                     End If
                 Next YYYY
@@ -498,9 +498,9 @@ Partial Friend Class SectionSolidBuilder
 
                 For pp = 0 To UBound(solids(zzz).Points)
                     polygon.Solids(zzz).Points(pp) = New GarroLor.FileFormat.Polygon3DArrayxStructure.Polygon3DPoint
-                    polygon.Solids(zzz).Points(pp).X4 = solids(zzz).Points(pp).X4
-                    polygon.Solids(zzz).Points(pp).Y4 = solids(zzz).Points(pp).Y4
-                    polygon.Solids(zzz).Points(pp).Z4 = solids(zzz).Points(pp).Z4
+                    polygon.Solids(zzz).Points(pp).x = solids(zzz).Points(pp).x
+                    polygon.Solids(zzz).Points(pp).y = solids(zzz).Points(pp).y
+                    polygon.Solids(zzz).Points(pp).z = solids(zzz).Points(pp).z
                 Next pp
             Next zzz
 

@@ -25,11 +25,11 @@ Partial Friend Class SectionSolidBuilder
         ' When TypeRC is exactly "A", no end part is built, even if LLLRC or RLLRC is greater than
         ' 0. The comparison is case-sensitive.
         If GarroLor.FileFormat.GirderGroupSettings.TypeRC <> "A" Then
-            If GarroLor.FileFormat.GirderGroupSettings.LLLRC > 0 Then
+            If GarroLor.FileFormat.GirderGroupSettings.LeftLengthRc > 0 Then
                 Kaisu += 1
                 Plane(Kaisu) = 2
             End If
-            If GarroLor.FileFormat.GirderGroupSettings.RLLRC > 0 Then
+            If GarroLor.FileFormat.GirderGroupSettings.RightLengthRc > 0 Then
                 Kaisu += 1
                 Plane(Kaisu) = 3
             End If
@@ -44,8 +44,8 @@ Partial Friend Class SectionSolidBuilder
         ' middle part. With CDD = 600, the axis moves to -300 and the corners at ±300 span 0 to
         ' -600 below the given line. Everything after this, including the planes used to cut the
         ' ends, uses the shifted points.
-        Call GarroLor.CalcSub.TransformPointOffset(startPoint.x, startPoint.y, startPoint.z, 0, -GarroLor.FileFormat.GirderGroupSettings.CDD / 2, VecR.x, VecR.y, VecR.z, VecU.x, VecU.y, VecU.z, startPoint.x, startPoint.y, startPoint.z)
-        Call GarroLor.CalcSub.TransformPointOffset(endPoint.x, endPoint.y, endPoint.z, 0, -GarroLor.FileFormat.GirderGroupSettings.CDD / 2, VecR.x, VecR.y, VecR.z, VecU.x, VecU.y, VecU.z, endPoint.x, endPoint.y, endPoint.z)
+        Call GarroLor.CalcSub.TransformPointOffset(startPoint.x, startPoint.y, startPoint.z, 0, -GarroLor.FileFormat.GirderGroupSettings.CenterDeckDepth / 2, VecR.x, VecR.y, VecR.z, VecU.x, VecU.y, VecU.z, startPoint.x, startPoint.y, startPoint.z)
+        Call GarroLor.CalcSub.TransformPointOffset(endPoint.x, endPoint.y, endPoint.z, 0, -GarroLor.FileFormat.GirderGroupSettings.CenterDeckDepth / 2, VecR.x, VecR.y, VecR.z, VecU.x, VecU.y, VecU.z, endPoint.x, endPoint.y, endPoint.z)
 
         ' Index 0 is never filled. Corners 1-4 form the start face and 5-8 the end face.
         Dim Point(8) As Point3D
@@ -67,21 +67,21 @@ Partial Friend Class SectionSolidBuilder
 
             Select Case i
                 Case 1
-                    If GarroLor.FileFormat.GirderGroupSettings.LLLRC > 0 Then
+                    If GarroLor.FileFormat.GirderGroupSettings.LeftLengthRc > 0 Then
                         ' The middle part is trimmed by the end lengths. With a run of 6000, LLLRC
                         ' = 500 and RLLRC = 400, it spans 500 to 5600, which is 5100 long. This
                         ' trim depends only on LLLRC and RLLRC, not on TypeRC.
-                        Call CalcMove3D(startPoint, startPoint, endPoint, GarroLor.FileFormat.GirderGroupSettings.LLLRC, tempPN)
+                        Call CalcMove3D(startPoint, startPoint, endPoint, GarroLor.FileFormat.GirderGroupSettings.LeftLengthRc, tempPN)
                         tempP = New Point3D(tempPN)
                     End If
-                    If GarroLor.FileFormat.GirderGroupSettings.RLLRC > 0 Then
-                        Call CalcMove3D(endPoint, endPoint, startPoint, GarroLor.FileFormat.GirderGroupSettings.RLLRC, tempPN)
+                    If GarroLor.FileFormat.GirderGroupSettings.RightLengthRc > 0 Then
+                        Call CalcMove3D(endPoint, endPoint, startPoint, GarroLor.FileFormat.GirderGroupSettings.RightLengthRc, tempPN)
                         tempPm = New Point3D(tempPN)
                     End If
 
                     ' The middle part is CBB wide, centred on the axis, and CDD deep.
-                    L = GarroLor.FileFormat.GirderGroupSettings.CBB / 2 : L1 = L
-                    W = GarroLor.FileFormat.GirderGroupSettings.CDD / 2 : W1 = W
+                    L = GarroLor.FileFormat.GirderGroupSettings.CenterBottomWidth / 2 : L1 = L
+                    W = GarroLor.FileFormat.GirderGroupSettings.CenterDeckDepth / 2 : W1 = W
 
                     Samekata = 2
 
@@ -94,11 +94,11 @@ Partial Friend Class SectionSolidBuilder
                     tempP.y = startPoint.y
                     tempP.z = startPoint.z
 
-                    L = GarroLor.FileFormat.GirderGroupSettings.LBB / 2 : L1 = GarroLor.FileFormat.GirderGroupSettings.LBB / 2
+                    L = GarroLor.FileFormat.GirderGroupSettings.LeftBottomWidth / 2 : L1 = GarroLor.FileFormat.GirderGroupSettings.LeftBottomWidth / 2
                     ' The top stays flush with the middle part at +CDD/2, while the bottom goes
                     ' down to a total depth of LDD. With CDD = 600 and LDD = 900: W = 300 and W1 =
                     ' 600, which is 0 to -900 below the given line.
-                    W = GarroLor.FileFormat.GirderGroupSettings.CDD / 2 : W1 = GarroLor.FileFormat.GirderGroupSettings.LDD - W
+                    W = GarroLor.FileFormat.GirderGroupSettings.CenterDeckDepth / 2 : W1 = GarroLor.FileFormat.GirderGroupSettings.LeftDeckDepth - W
 
                     Samekata = 1
                 Case 3
@@ -110,9 +110,9 @@ Partial Friend Class SectionSolidBuilder
                     tempPm.y = endPoint.y
                     tempPm.z = endPoint.z
 
-                    L = GarroLor.FileFormat.GirderGroupSettings.RBB / 2 : L1 = GarroLor.FileFormat.GirderGroupSettings.RBB / 2
+                    L = GarroLor.FileFormat.GirderGroupSettings.RightBottomWidth / 2 : L1 = GarroLor.FileFormat.GirderGroupSettings.RightBottomWidth / 2
                     ' Same rule as the left part, using RDD for the total depth.
-                    W = GarroLor.FileFormat.GirderGroupSettings.CDD / 2 : W1 = GarroLor.FileFormat.GirderGroupSettings.RDD - W
+                    W = GarroLor.FileFormat.GirderGroupSettings.CenterDeckDepth / 2 : W1 = GarroLor.FileFormat.GirderGroupSettings.RightDeckDepth - W
 
                     Samekata = 3
             End Select
@@ -152,15 +152,15 @@ Partial Friend Class SectionSolidBuilder
                 Call GarroLor.CalcSub.ProjectPointsToPlane(Point, New Plane3D(1, 0, 0, -endPoint.x), 1)
             End If
             If GarroLor.FileFormat.GirderGroupSettings.TypeRC.StartsWith("D") Then
-                If i = 2 And GarroLor.FileFormat.GirderGroupSettings.LLLRC > 0 Then
+                If i = 2 And GarroLor.FileFormat.GirderGroupSettings.LeftLengthRc > 0 Then
                     For i1 As Integer = 5 To 8
-                        Call CalcMove3D(Point(i1 - 4), Point(i1 - 4), Point(i1), GarroLor.FileFormat.GirderGroupSettings.LLLRC, tempPN)
+                        Call CalcMove3D(Point(i1 - 4), Point(i1 - 4), Point(i1), GarroLor.FileFormat.GirderGroupSettings.LeftLengthRc, tempPN)
                         Point(i1).x = tempPN.x : Point(i1).y = tempPN.y : Point(i1).z = tempPN.z
                     Next
                 End If
-                If i = 3 And GarroLor.FileFormat.GirderGroupSettings.RLLRC > 0 Then
+                If i = 3 And GarroLor.FileFormat.GirderGroupSettings.RightLengthRc > 0 Then
                     For i1 As Integer = 5 To 8
-                        Call CalcMove3D(Point(i1), Point(i1), Point(i1 - 4), GarroLor.FileFormat.GirderGroupSettings.RLLRC, tempPN)
+                        Call CalcMove3D(Point(i1), Point(i1), Point(i1 - 4), GarroLor.FileFormat.GirderGroupSettings.RightLengthRc, tempPN)
                         Point(i1 - 4).x = tempPN.x : Point(i1 - 4).y = tempPN.y : Point(i1 - 4).z = tempPN.z
                     Next
                 End If
@@ -315,11 +315,11 @@ Partial Friend Class SectionSolidBuilder
         Plane(Kaisu) = 1
 
         If GarroLor.FileFormat.GirderGroupSettings.TypeRC <> "A" Then
-            If GarroLor.FileFormat.GirderGroupSettings.LLLRC > 0 Then
+            If GarroLor.FileFormat.GirderGroupSettings.LeftLengthRc > 0 Then
                 Kaisu += 1
                 Plane(Kaisu) = 2
             End If
-            If GarroLor.FileFormat.GirderGroupSettings.RLLRC > 0 Then
+            If GarroLor.FileFormat.GirderGroupSettings.RightLengthRc > 0 Then
                 Kaisu += 1
                 Plane(Kaisu) = 3
             End If
@@ -330,8 +330,8 @@ Partial Friend Class SectionSolidBuilder
         Dim VecU As Vector3D = New Vector3D()
 
         Call GarroLor.CalcSub.ComputeAlignedFrame(startPoint, endPoint, VecDir, VecR, VecU)
-        Call GarroLor.CalcSub.TransformPointReversed(startPoint.x, startPoint.y, startPoint.z, 0, -GarroLor.FileFormat.GirderGroupSettings.CDD / 2, VecDir.x, VecDir.y, VecDir.z, VecU.x, VecU.y, VecU.z, startPoint.x, startPoint.y, startPoint.z)
-        Call GarroLor.CalcSub.TransformPointReversed(endPoint.x, endPoint.y, endPoint.z, 0, -GarroLor.FileFormat.GirderGroupSettings.CDD / 2, VecDir.x, VecDir.y, VecDir.z, VecU.x, VecU.y, VecU.z, endPoint.x, endPoint.y, endPoint.z)
+        Call GarroLor.CalcSub.TransformPointReversed(startPoint.x, startPoint.y, startPoint.z, 0, -GarroLor.FileFormat.GirderGroupSettings.CenterDeckDepth / 2, VecDir.x, VecDir.y, VecDir.z, VecU.x, VecU.y, VecU.z, startPoint.x, startPoint.y, startPoint.z)
+        Call GarroLor.CalcSub.TransformPointReversed(endPoint.x, endPoint.y, endPoint.z, 0, -GarroLor.FileFormat.GirderGroupSettings.CenterDeckDepth / 2, VecDir.x, VecDir.y, VecDir.z, VecU.x, VecU.y, VecU.z, endPoint.x, endPoint.y, endPoint.z)
 
         Dim Point(8) As Point3D
         For cnt As Integer = 0 To 8
@@ -352,17 +352,17 @@ Partial Friend Class SectionSolidBuilder
 
             Select Case i
                 Case 1
-                    If GarroLor.FileFormat.GirderGroupSettings.LLLRC > 0 Then
-                        Call CalcMove3D(startPoint, startPoint, endPoint, GarroLor.FileFormat.GirderGroupSettings.LLLRC, tempPN)
+                    If GarroLor.FileFormat.GirderGroupSettings.LeftLengthRc > 0 Then
+                        Call CalcMove3D(startPoint, startPoint, endPoint, GarroLor.FileFormat.GirderGroupSettings.LeftLengthRc, tempPN)
                         tempP = New Point3D(tempPN)
                     End If
-                    If GarroLor.FileFormat.GirderGroupSettings.RLLRC > 0 Then
-                        Call CalcMove3D(endPoint, endPoint, startPoint, GarroLor.FileFormat.GirderGroupSettings.RLLRC, tempPN)
+                    If GarroLor.FileFormat.GirderGroupSettings.RightLengthRc > 0 Then
+                        Call CalcMove3D(endPoint, endPoint, startPoint, GarroLor.FileFormat.GirderGroupSettings.RightLengthRc, tempPN)
                         tempPm = New Point3D(tempPN)
                     End If
 
-                    L = GarroLor.FileFormat.GirderGroupSettings.CBB / 2 : L1 = L
-                    W = GarroLor.FileFormat.GirderGroupSettings.CDD / 2 : W1 = W
+                    L = GarroLor.FileFormat.GirderGroupSettings.CenterBottomWidth / 2 : L1 = L
+                    W = GarroLor.FileFormat.GirderGroupSettings.CenterDeckDepth / 2 : W1 = W
 
                     Samekata = 2
 
@@ -375,8 +375,8 @@ Partial Friend Class SectionSolidBuilder
                     tempP.y = startPoint.y
                     tempP.z = startPoint.z
 
-                    L = GarroLor.FileFormat.GirderGroupSettings.LBB / 2 : L1 = GarroLor.FileFormat.GirderGroupSettings.LBB / 2
-                    W = GarroLor.FileFormat.GirderGroupSettings.CDD / 2 : W1 = GarroLor.FileFormat.GirderGroupSettings.LDD - W
+                    L = GarroLor.FileFormat.GirderGroupSettings.LeftBottomWidth / 2 : L1 = GarroLor.FileFormat.GirderGroupSettings.LeftBottomWidth / 2
+                    W = GarroLor.FileFormat.GirderGroupSettings.CenterDeckDepth / 2 : W1 = GarroLor.FileFormat.GirderGroupSettings.LeftDeckDepth - W
 
                     Samekata = 1
                 Case 3
@@ -388,8 +388,8 @@ Partial Friend Class SectionSolidBuilder
                     tempPm.y = endPoint.y
                     tempPm.z = endPoint.z
 
-                    L = GarroLor.FileFormat.GirderGroupSettings.RBB / 2 : L1 = GarroLor.FileFormat.GirderGroupSettings.RBB / 2
-                    W = GarroLor.FileFormat.GirderGroupSettings.CDD / 2 : W1 = GarroLor.FileFormat.GirderGroupSettings.RDD - W
+                    L = GarroLor.FileFormat.GirderGroupSettings.RightBottomWidth / 2 : L1 = GarroLor.FileFormat.GirderGroupSettings.RightBottomWidth / 2
+                    W = GarroLor.FileFormat.GirderGroupSettings.CenterDeckDepth / 2 : W1 = GarroLor.FileFormat.GirderGroupSettings.RightDeckDepth - W
 
                     Samekata = 3
             End Select
@@ -426,15 +426,15 @@ Partial Friend Class SectionSolidBuilder
                 Call GarroLor.CalcSub.ProjectPointsToPlane(Point, New Plane3D(0, 1, 0, -endPoint.y), 1)
             End If
             If GarroLor.FileFormat.GirderGroupSettings.TypeRC.StartsWith("D") Then
-                If i = 2 And GarroLor.FileFormat.GirderGroupSettings.LLLRC > 0 Then
+                If i = 2 And GarroLor.FileFormat.GirderGroupSettings.LeftLengthRc > 0 Then
                     For i1 As Integer = 5 To 8
-                        Call CalcMove3D(Point(i1 - 4), Point(i1 - 4), Point(i1), GarroLor.FileFormat.GirderGroupSettings.LLLRC, tempPN)
+                        Call CalcMove3D(Point(i1 - 4), Point(i1 - 4), Point(i1), GarroLor.FileFormat.GirderGroupSettings.LeftLengthRc, tempPN)
                         Point(i1).x = tempPN.x : Point(i1).y = tempPN.y : Point(i1).z = tempPN.z
                     Next
                 End If
-                If i = 3 And GarroLor.FileFormat.GirderGroupSettings.RLLRC > 0 Then
+                If i = 3 And GarroLor.FileFormat.GirderGroupSettings.RightLengthRc > 0 Then
                     For i1 As Integer = 5 To 8
-                        Call CalcMove3D(Point(i1), Point(i1), Point(i1 - 4), GarroLor.FileFormat.GirderGroupSettings.RLLRC, tempPN)
+                        Call CalcMove3D(Point(i1), Point(i1), Point(i1 - 4), GarroLor.FileFormat.GirderGroupSettings.RightLengthRc, tempPN)
                         Point(i1 - 4).x = tempPN.x : Point(i1 - 4).y = tempPN.y : Point(i1 - 4).z = tempPN.z
                     Next
                 End If

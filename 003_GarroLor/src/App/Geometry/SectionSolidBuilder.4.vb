@@ -34,11 +34,11 @@ Partial Class SectionSolidBuilder
             ' Both ends get the same two offsets, CKbr.e2 and minus half of CShape.HH, along v and
             ' w. The segment therefore keeps its direction and the frame still fits it. For
             ' example, HH = 600 shifts both ends by 300.
-            GarroLor.CalcSub.TransformPointOffset(c.x, c.y, c.z, GarroLor.FileFormat.GirderGroupSettings.CKbr.e2, -GarroLor.FileFormat.GirderGroupSettings.CShape.HH / 2,
+            GarroLor.CalcSub.TransformPointOffset(c.x, c.y, c.z, GarroLor.FileFormat.GirderGroupSettings.CenterBracing.e2, -GarroLor.FileFormat.GirderGroupSettings.CShape.HH / 2,
                                 v.x, v.y, v.z, w.x, w.y, w.z,
                                 c.x, c.y, c.z)
 
-            GarroLor.CalcSub.TransformPointOffset(d.x, d.y, d.z, GarroLor.FileFormat.GirderGroupSettings.CKbr.e2, -GarroLor.FileFormat.GirderGroupSettings.CShape.HH / 2,
+            GarroLor.CalcSub.TransformPointOffset(d.x, d.y, d.z, GarroLor.FileFormat.GirderGroupSettings.CenterBracing.e2, -GarroLor.FileFormat.GirderGroupSettings.CShape.HH / 2,
                                 v.x, v.y, v.z, w.x, w.y, w.z,
                                 d.x, d.y, d.z)
 
@@ -51,13 +51,13 @@ Partial Class SectionSolidBuilder
 
             g = 0
             h = 0
-            If GarroLor.FileFormat.GirderGroupSettings.LLLS > 0 Then
+            If GarroLor.FileFormat.GirderGroupSettings.LeftLengthS > 0 Then
                 i = i + 1
                 x(i) = 2
                 g = 2
             End If
 
-            If GarroLor.FileFormat.GirderGroupSettings.RLLS > 0 Then
+            If GarroLor.FileFormat.GirderGroupSettings.RightLengthS > 0 Then
                 i = i + 1
                 x(i) = 3
                 h = 3
@@ -94,8 +94,8 @@ Partial Class SectionSolidBuilder
                         ' The main member's start is moved LLLS from c toward d, leaving that
                         ' length to the left extension. For example, a 5000 span with LLLS = 500
                         ' starts the main member 500 in.
-                        If GarroLor.FileFormat.GirderGroupSettings.LLLS > 0 Then
-                            kyori = GarroLor.FileFormat.GirderGroupSettings.LLLS
+                        If GarroLor.FileFormat.GirderGroupSettings.LeftLengthS > 0 Then
+                            kyori = GarroLor.FileFormat.GirderGroupSettings.LeftLengthS
                             GarroLor.CoordTool.CalcMove3D(j, k, l,
                                                          j, k, l,
                                                          m, n, o,
@@ -103,8 +103,8 @@ Partial Class SectionSolidBuilder
                         End If
                         ' The end is moved RLLS back from d toward c, using the original c as the
                         ' direction, so this does not depend on the left move.
-                        If GarroLor.FileFormat.GirderGroupSettings.RLLS > 0 Then
-                            kyori = GarroLor.FileFormat.GirderGroupSettings.RLLS
+                        If GarroLor.FileFormat.GirderGroupSettings.RightLengthS > 0 Then
+                            kyori = GarroLor.FileFormat.GirderGroupSettings.RightLengthS
                             GarroLor.CoordTool.CalcMove3D(m, n, o,
                                                          m, n, o,
                                                          j, k, l,
@@ -312,7 +312,7 @@ Partial Class SectionSolidBuilder
                                         GarroLor.CoordTool.CalcMove3D(e(sts2).Points(i2 - 4).x, e(sts2).Points(i2 - 4).y, e(sts2).Points(i2 - 4).z,
                                                                   e(sts2).Points(i2 - 4).x, e(sts2).Points(i2 - 4).y, e(sts2).Points(i2 - 4).z,
                                                                   e(sts2).Points(i2).x, e(sts2).Points(i2).y, e(sts2).Points(i2).z,
-                                                                  GarroLor.FileFormat.GirderGroupSettings.LLLS, e(sts2).Points(i2).x, e(sts2).Points(i2).y, e(sts2).Points(i2).z)
+                                                                  GarroLor.FileFormat.GirderGroupSettings.LeftLengthS, e(sts2).Points(i2).x, e(sts2).Points(i2).y, e(sts2).Points(i2).z)
                                     Next
 
                                 Else
@@ -418,7 +418,7 @@ Partial Class SectionSolidBuilder
                                         GarroLor.CoordTool.CalcMove3D(e(sts2).Points(i2 + 4).x, e(sts2).Points(i2 + 4).y, e(sts2).Points(i2 + 4).z,
                                                                 e(sts2).Points(i2 + 4).x, e(sts2).Points(i2 + 4).y, e(sts2).Points(i2 + 4).z,
                                                                 e(sts2).Points(i2).x, e(sts2).Points(i2).y, e(sts2).Points(i2).z,
-                                                                GarroLor.FileFormat.GirderGroupSettings.RLLS, e(sts2).Points(i2).x, e(sts2).Points(i2).y, e(sts2).Points(i2).z)
+                                                                GarroLor.FileFormat.GirderGroupSettings.RightLengthS, e(sts2).Points(i2).x, e(sts2).Points(i2).y, e(sts2).Points(i2).z)
                                     Next
 
                                 Else

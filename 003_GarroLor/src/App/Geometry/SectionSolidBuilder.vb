@@ -74,7 +74,7 @@ Namespace App.Geometry
 
                                         ' ST of 2 skips the centre-line and core solids, and ST of
                                         ' 1 skips the beam solids. Any other value builds both.
-                                        If (GirderGroupSettings.ST <> 2) Then
+                                        If (GirderGroupSettings.StageNumber <> 2) Then
                                             Dim P3DArraySrc As New Polygon3DArrayxStructure
                                             Dim P3DArraySrc2 As New Polygon3DArrayxStructure
 
@@ -86,8 +86,8 @@ Namespace App.Geometry
                                                 .StaRec = iStaRec
                                                 .JointId = 2501
                                                 .FgoName = sFgoName
-                                                .Buzai1 = GirderGroupSettings.CBB
-                                                .Buzai2 = GirderGroupSettings.CDD
+                                                .Buzai1 = GirderGroupSettings.CenterBottomWidth
+                                                .Buzai2 = GirderGroupSettings.CenterDeckDepth
                                                 .GUID = KobanHatch.GUID
                                                 .ShapeType = KOBAMENTypeNUM.KOBAMENType_NAZO
                                                 .FloorFrom = strKaisou1
@@ -103,8 +103,8 @@ Namespace App.Geometry
                                                 .FgoName = sFgoName
                                                 ' The core solid is the section widened by LW and RW
                                                 ' and deepened by DW and UW.
-                                                .Buzai1 = GirderGroupSettings.CBB + KobanHatch.Fks.LW + KobanHatch.Fks.RW
-                                                .Buzai2 = GirderGroupSettings.CDD + KobanHatch.Fks.DW + KobanHatch.Fks.UW
+                                                .Buzai1 = GirderGroupSettings.CenterBottomWidth + KobanHatch.Fks.LW + KobanHatch.Fks.RW
+                                                .Buzai2 = GirderGroupSettings.CenterDeckDepth + KobanHatch.Fks.DW + KobanHatch.Fks.UW
                                                 .GUID = KobanHatch.GUID
                                                 .ShapeType = KOBAMENTypeNUM.KOBAMENType_NAZO
                                                 .FloorFrom = strKaisou1
@@ -133,7 +133,7 @@ Namespace App.Geometry
                                                 End If
                                             End If
                                         End If
-                                        If (GirderGroupSettings.ST <> 1) Then
+                                        If (GirderGroupSettings.StageNumber <> 1) Then
                                             Dim P3DArray As New Polygon3DArrayxStructure
 
                                             With P3DArray
@@ -316,9 +316,9 @@ Namespace App.Geometry
                     For iii = 0 To UBound(iPolArray1(ii).Points)
                         PolygonArrayCenterLine.Solids(ii).Points(iii) = New Polygon3DArrayxStructure.Polygon3DPoint
 
-                        PolygonArrayCenterLine.Solids(ii).Points(iii).X4 = iPolArray1(ii).Points(iii).X4
-                        PolygonArrayCenterLine.Solids(ii).Points(iii).Y4 = iPolArray1(ii).Points(iii).Y4
-                        PolygonArrayCenterLine.Solids(ii).Points(iii).Z4 = iPolArray1(ii).Points(iii).Z4
+                        PolygonArrayCenterLine.Solids(ii).Points(iii).x = iPolArray1(ii).Points(iii).x
+                        PolygonArrayCenterLine.Solids(ii).Points(iii).y = iPolArray1(ii).Points(iii).y
+                        PolygonArrayCenterLine.Solids(ii).Points(iii).z = iPolArray1(ii).Points(iii).z
                     Next iii
                 Next ii
 
@@ -340,7 +340,7 @@ Namespace App.Geometry
                 For iii = 1 To UBound(Connect)
                     PolygonArrayCenterLine.Connect(iii) = New Polygon3DArrayxStructure.Polygon3DConnect
 
-                    PolygonArrayCenterLine.Connect(iii).BuildingId = Connect(iii).BuildingId
+                    PolygonArrayCenterLine.Connect(iii).BUI = Connect(iii).BUI
                     PolygonArrayCenterLine.Connect(iii).ConnectHaiRec = Connect(iii).ConnectHaiRec
 
                 Next iii
@@ -378,7 +378,7 @@ Namespace App.Geometry
                         For ii = 1 To UBound(Connect)
                             ' BuildingId 1 marks members met at the start and 2 at the end,
                             ' matching iFlg.
-                            If Connect(ii).BuildingId = iFlg Then
+                            If Connect(ii).BUI = iFlg Then
                                 iConnectCNT = iConnectCNT + 1
                                 ' Connect holds indexes into AllData.PolygonArray. What is
                                 ' collected is that record's HaiRec, which SearchPolyData maps
@@ -439,12 +439,12 @@ Namespace App.Geometry
                                         ir = AllData.PolygonArray(ConnectHaiRecNum).Solids(ij).PointFlag
 
 
-                                        Dim SearchPoint5 As New Point3D(AllData.PolygonArray(ConnectHaiRecNum).Solids(ij).Points(1).X4,
-                                                                       AllData.PolygonArray(ConnectHaiRecNum).Solids(ij).Points(1).Y4,
-                                                                       AllData.PolygonArray(ConnectHaiRecNum).Solids(ij).Points(1).Z4)
-                                        Dim SearchPoint7 As New Point3D(AllData.PolygonArray(ConnectHaiRecNum).Solids(ij).Points(2).X4,
-                                                                       AllData.PolygonArray(ConnectHaiRecNum).Solids(ij).Points(2).Y4,
-                                                                       AllData.PolygonArray(ConnectHaiRecNum).Solids(ij).Points(2).Z4)
+                                        Dim SearchPoint5 As New Point3D(AllData.PolygonArray(ConnectHaiRecNum).Solids(ij).Points(1).x,
+                                                                       AllData.PolygonArray(ConnectHaiRecNum).Solids(ij).Points(1).y,
+                                                                       AllData.PolygonArray(ConnectHaiRecNum).Solids(ij).Points(1).z)
+                                        Dim SearchPoint7 As New Point3D(AllData.PolygonArray(ConnectHaiRecNum).Solids(ij).Points(2).x,
+                                                                       AllData.PolygonArray(ConnectHaiRecNum).Solids(ij).Points(2).y,
+                                                                       AllData.PolygonArray(ConnectHaiRecNum).Solids(ij).Points(2).z)
 
                                         SearchPoint(1) = New Point3D(SearchPoint5.x - ir, SearchPoint5.y - ir, SearchPoint5.z)
                                         SearchPoint(2) = New Point3D(SearchPoint5.x + ir, SearchPoint5.y - ir, SearchPoint5.z)
@@ -464,9 +464,9 @@ Namespace App.Geometry
                                         ' Points(8).
                                         For AAA = 1 To 8
 
-                                            SearchPoint(AAA) = New Point3D(AllData.PolygonArray(ConnectHaiRecNum).Solids(ij).Points(AAA).X4,
-                                                                         AllData.PolygonArray(ConnectHaiRecNum).Solids(ij).Points(AAA).Y4,
-                                                                         AllData.PolygonArray(ConnectHaiRecNum).Solids(ij).Points(AAA).Z4)
+                                            SearchPoint(AAA) = New Point3D(AllData.PolygonArray(ConnectHaiRecNum).Solids(ij).Points(AAA).x,
+                                                                         AllData.PolygonArray(ConnectHaiRecNum).Solids(ij).Points(AAA).y,
+                                                                         AllData.PolygonArray(ConnectHaiRecNum).Solids(ij).Points(AAA).z)
                                         Next AAA
                                     End If
 
@@ -599,17 +599,17 @@ Namespace App.Geometry
                         ' When TypeRC is not "A", a zero end length defaults to a quarter of the
                         ' span, e.g. 6000 gives 1500 per side. These are written back to
                         ' GirderGroupSettings, not to a local.
-                        If GirderGroupSettings.LLLRC = 0 Then GirderGroupSettings.LLLRC = iAngle / 4
-                        If GirderGroupSettings.RLLRC = 0 Then GirderGroupSettings.RLLRC = iAngle / 4
+                        If GirderGroupSettings.LeftLengthRc = 0 Then GirderGroupSettings.LeftLengthRc = iAngle / 4
+                        If GirderGroupSettings.RightLengthRc = 0 Then GirderGroupSettings.RightLengthRc = iAngle / 4
                     End If
                     ' When both end lengths are set and together reach the span, they are shared
                     ' pro rata and each is cut by 0.01. E.g. span 6000 with 4000 and 4000 gives a
                     ' = 3000, so 2999.99 each.
-                    If ((GirderGroupSettings.LLLRC > 0) And (GirderGroupSettings.RLLRC > 0) And ((GirderGroupSettings.LLLRC + GirderGroupSettings.RLLRC) - iAngle > -0.00001)) Then
+                    If ((GirderGroupSettings.LeftLengthRc > 0) And (GirderGroupSettings.RightLengthRc > 0) And ((GirderGroupSettings.LeftLengthRc + GirderGroupSettings.RightLengthRc) - iAngle > -0.00001)) Then
                         '両側に梁があって長さが余る場合は勝手に積上
-                        Dim a As Double = iAngle * GirderGroupSettings.LLLRC / (GirderGroupSettings.LLLRC + GirderGroupSettings.RLLRC)
-                        GirderGroupSettings.LLLRC = a - 0.01
-                        GirderGroupSettings.RLLRC = iAngle - a - 0.01
+                        Dim a As Double = iAngle * GirderGroupSettings.LeftLengthRc / (GirderGroupSettings.LeftLengthRc + GirderGroupSettings.RightLengthRc)
+                        GirderGroupSettings.LeftLengthRc = a - 0.01
+                        GirderGroupSettings.RightLengthRc = iAngle - a - 0.01
                     End If
 
                     Call CalcMove3D(STopBase, ETopBase, STopBase, StartPosOffset, retPoint)
@@ -634,30 +634,30 @@ Namespace App.Geometry
                     End If
 
                     '底に合わせる
-                    Call RotateSolidPoints(New Point3D(StartRCPoint.x, StartRCPoint.y, StartRCPoint.z - GirderGroupSettings.CDD / 2),
-                                           New Point3D(EndRCPoint.x, EndRCPoint.y, EndRCPoint.z - GirderGroupSettings.CDD / 2),
+                    Call RotateSolidPoints(New Point3D(StartRCPoint.x, StartRCPoint.y, StartRCPoint.z - GirderGroupSettings.CenterDeckDepth / 2),
+                                           New Point3D(EndRCPoint.x, EndRCPoint.y, EndRCPoint.z - GirderGroupSettings.CenterDeckDepth / 2),
                                            iPolArray1)
-                    Call RotateSolidPoints(New Point3D(StartRCPoint.x, StartRCPoint.y, StartRCPoint.z - GirderGroupSettings.CDD / 2),
-                                           New Point3D(EndRCPoint.x, EndRCPoint.y, EndRCPoint.z - GirderGroupSettings.CDD / 2),
+                    Call RotateSolidPoints(New Point3D(StartRCPoint.x, StartRCPoint.y, StartRCPoint.z - GirderGroupSettings.CenterDeckDepth / 2),
+                                           New Point3D(EndRCPoint.x, EndRCPoint.y, EndRCPoint.z - GirderGroupSettings.CenterDeckDepth / 2),
                                            iPolArray2)
 
                     ' For a member angle of ±90 or ±270, every point is raised by (CDD - CBB) / 2,
                     ' e.g. CDD 600 and CBB 300 give 150. Point 0 of each solid is not shifted.
                     If (Math.Abs(KobanHatch.Angle) = 90 Or Math.Abs(KobanHatch.Angle) = 270) Then
 
-                        Dim KC As Double = (GirderGroupSettings.CDD - GirderGroupSettings.CBB) / 2
+                        Dim KC As Double = (GirderGroupSettings.CenterDeckDepth - GirderGroupSettings.CenterBottomWidth) / 2
 
                         For ii = 1 To UBound(iPolArray1)
                             If iPolArray1(ii).PointNum > 0 Then
                                 For iii = 1 To iPolArray1(ii).PointNum
-                                    iPolArray1(ii).Points(iii).Z4 += KC
+                                    iPolArray1(ii).Points(iii).z += KC
                                 Next
                             End If
                         Next
                         For ii = 1 To UBound(iPolArray2)
                             If iPolArray2(ii).PointNum > 0 Then
                                 For iii = 1 To iPolArray2(ii).PointNum
-                                    iPolArray2(ii).Points(iii).Z4 += KC
+                                    iPolArray2(ii).Points(iii).z += KC
                                 Next
                             End If
                         Next
@@ -690,9 +690,9 @@ Namespace App.Geometry
                         For ii = 0 To UBound(iPolArray1(i).Points)
                             PolygonArrayCenterLine.Solids(i).Points(ii) = New Polygon3DArrayxStructure.Polygon3DPoint
 
-                            PolygonArrayCenterLine.Solids(i).Points(ii).X4 = iPolArray1(i).Points(ii).X4
-                            PolygonArrayCenterLine.Solids(i).Points(ii).Y4 = iPolArray1(i).Points(ii).Y4
-                            PolygonArrayCenterLine.Solids(i).Points(ii).Z4 = iPolArray1(i).Points(ii).Z4
+                            PolygonArrayCenterLine.Solids(i).Points(ii).x = iPolArray1(i).Points(ii).x
+                            PolygonArrayCenterLine.Solids(i).Points(ii).y = iPolArray1(i).Points(ii).y
+                            PolygonArrayCenterLine.Solids(i).Points(ii).z = iPolArray1(i).Points(ii).z
                         Next ii
                     Next i
 
@@ -719,9 +719,9 @@ Namespace App.Geometry
                         For ii = 0 To UBound(iPolArray2(i).Points)
                             PolygonArrayCoreLine.Solids(i).Points(ii) = New Polygon3DArrayxStructure.Polygon3DPoint
 
-                            PolygonArrayCoreLine.Solids(i).Points(ii).X4 = iPolArray2(i).Points(ii).X4
-                            PolygonArrayCoreLine.Solids(i).Points(ii).Y4 = iPolArray2(i).Points(ii).Y4
-                            PolygonArrayCoreLine.Solids(i).Points(ii).Z4 = iPolArray2(i).Points(ii).Z4
+                            PolygonArrayCoreLine.Solids(i).Points(ii).x = iPolArray2(i).Points(ii).x
+                            PolygonArrayCoreLine.Solids(i).Points(ii).y = iPolArray2(i).Points(ii).y
+                            PolygonArrayCoreLine.Solids(i).Points(ii).z = iPolArray2(i).Points(ii).z
                         Next ii
                     Next i
 

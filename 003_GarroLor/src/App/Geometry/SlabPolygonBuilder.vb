@@ -336,7 +336,7 @@ Namespace App.Geometry
 
                                     ' For 3102 and 3202 members, ST = 3 excludes the member; 2402
                                     ' and 2502 members are never excluded on ST.
-                                    If FileFormat.GirderGroupSettings.ST = 3 Then Continue For
+                                    If FileFormat.GirderGroupSettings.StageNumber = 3 Then Continue For
 
                                 Case 3202
                                     Select Case Poly3D.AllData.PolygonArray(i).StaFile
@@ -346,7 +346,7 @@ Namespace App.Geometry
                                             FileFormat.GirderGroupSettings = SetDataClass.SetBBBsta(JobData.CBBSTA(Poly3D.AllData.PolygonArray(i).StaRec))
                                     End Select
 
-                                    If FileFormat.GirderGroupSettings.ST = 3 Then Continue For
+                                    If FileFormat.GirderGroupSettings.StageNumber = 3 Then Continue For
                             End Select
 
                             ' Only members whose floor range FloorFrom..FloorTo includes targetKai
@@ -891,10 +891,10 @@ Namespace App.Geometry
                             End If
 
                             Dim sx As Double, sy As Double, ex As Double, ey As Double
-                            sx = .Points(Nss).X4
-                            sy = .Points(Nss).Y4
-                            ex = .Points(Nse).X4
-                            ey = .Points(Nse).Y4
+                            sx = .Points(Nss).x
+                            sy = .Points(Nss).y
+                            ex = .Points(Nse).x
+                            ey = .Points(Nse).y
 
                             ' An edge already in Simple is not drawn again and is removed after
                             ' the loop, so an edge met a second time disappears from the plan.
@@ -1289,7 +1289,7 @@ Namespace App.Geometry
                         outData1.Solids(sn).Points = New FileFormat.Polygon3DArrayxStructure.Polygon3DPoint(CInt(solidX(sn, 0))) {}
                         ' Point 0 carries the point count in X4, copied from column 0.
                         For pt As Integer = 0 To CInt(solidX(sn, 0))
-                            outData1.Solids(sn).Points(pt) = New FileFormat.Polygon3DArrayxStructure.Polygon3DPoint With {.X4 = solidX(sn, pt), .Y4 = solidY(sn, pt), .Z4 = solidZ(sn, pt)}
+                            outData1.Solids(sn).Points(pt) = New FileFormat.Polygon3DArrayxStructure.Polygon3DPoint With {.x = solidX(sn, pt), .y = solidY(sn, pt), .z = solidZ(sn, pt)}
                         Next
                     Next
 
@@ -1297,14 +1297,14 @@ Namespace App.Geometry
                     outData1.Solids(UBound(solidX, 1) + 1) = New FileFormat.Polygon3DArrayxStructure.Polygon3DSolid With {.PointNum = UBound(lowerLine, 1), .PointFlag = 0, .PointNot = True}
                     outData1.Solids(UBound(solidX, 1) + 1).Points = New FileFormat.Polygon3DArrayxStructure.Polygon3DPoint(UBound(lowerLine, 1)) {}
                     For pt As Integer = 1 To UBound(lowerLine, 1)
-                        outData1.Solids(UBound(solidX, 1) + 1).Points(pt) = New FileFormat.Polygon3DArrayxStructure.Polygon3DPoint With {.X4 = lowerLine(pt).x, .Y4 = lowerLine(pt).y, .Z4 = lowerLine(pt).z}
+                        outData1.Solids(UBound(solidX, 1) + 1).Points(pt) = New FileFormat.Polygon3DArrayxStructure.Polygon3DPoint With {.x = lowerLine(pt).x, .y = lowerLine(pt).y, .z = lowerLine(pt).z}
                     Next
 
                     '上側外形線
                     outData1.Solids(UBound(solidX, 1) + 2) = New FileFormat.Polygon3DArrayxStructure.Polygon3DSolid With {.PointNum = UBound(upperLine, 1), .PointFlag = 0, .PointNot = True}
                     outData1.Solids(UBound(solidX, 1) + 2).Points = New FileFormat.Polygon3DArrayxStructure.Polygon3DPoint(UBound(upperLine, 1)) {}
                     For pt As Integer = 1 To UBound(upperLine, 1)
-                        outData1.Solids(UBound(solidX, 1) + 2).Points(pt) = New FileFormat.Polygon3DArrayxStructure.Polygon3DPoint With {.X4 = upperLine(pt).x, .Y4 = upperLine(pt).y, .Z4 = upperLine(pt).z}
+                        outData1.Solids(UBound(solidX, 1) + 2).Points(pt) = New FileFormat.Polygon3DArrayxStructure.Polygon3DPoint With {.x = upperLine(pt).x, .y = upperLine(pt).y, .z = upperLine(pt).z}
                     Next
 
                     If FileFormat.SLABH.Fks.DW > 0 Or FileFormat.SLABH.Fks.UW > 0 Then
@@ -1316,7 +1316,7 @@ Namespace App.Geometry
                             outData2.Solids(sn) = New FileFormat.Polygon3DArrayxStructure.Polygon3DSolid With {.PointNum = CInt(finishX(sn, 0)), .PointFlag = 0, .PointNot = False}
                             outData2.Solids(sn).Points = New FileFormat.Polygon3DArrayxStructure.Polygon3DPoint(CInt(finishX(sn, 0))) {}
                             For pt As Integer = 0 To CInt(finishX(sn, 0))
-                                outData2.Solids(sn).Points(pt) = New FileFormat.Polygon3DArrayxStructure.Polygon3DPoint With {.X4 = finishX(sn, pt), .Y4 = finishY(sn, pt), .Z4 = finishZ(sn, pt)}
+                                outData2.Solids(sn).Points(pt) = New FileFormat.Polygon3DArrayxStructure.Polygon3DPoint With {.x = finishX(sn, pt), .y = finishY(sn, pt), .z = finishZ(sn, pt)}
                             Next
                         Next
                     End If

@@ -153,9 +153,9 @@ Partial Friend Class SolidBuilder
                     ReDim poly.Solids(SolIdx).Points(UBound(Solids(SolIdx).Points, 1))
                     For PtIdx As Integer = 0 To UBound(Solids(SolIdx).Points, 1)
                         poly.Solids(SolIdx).Points(PtIdx) = New Polygon3DArrayxStructure.Polygon3DPoint With {
-                            .X4 = Solids(SolIdx).Points(PtIdx).X4,
-                            .Y4 = Solids(SolIdx).Points(PtIdx).Y4,
-                            .Z4 = Solids(SolIdx).Points(PtIdx).Z4}
+                            .x = Solids(SolIdx).Points(PtIdx).x,
+                            .y = Solids(SolIdx).Points(PtIdx).y,
+                            .z = Solids(SolIdx).Points(PtIdx).z}
                     Next
                 Next
             End If

@@ -38,9 +38,9 @@ Partial Friend Class SolidBuilder2
 			zTbl(i, 0) = CInt(IIf(oArray3D(i).PointNot, -1, 0))
 			' A face with more than 8 points would overrun the 8 coordinate columns.
 			For ii As Integer = 1 To UBound(oArray3D(i).Points)
-				xTbl(i, ii) = oArray3D(i).Points(ii).X4
-				yTbl(i, ii) = oArray3D(i).Points(ii).Y4
-				zTbl(i, ii) = oArray3D(i).Points(ii).Z4
+				xTbl(i, ii) = oArray3D(i).Points(ii).x
+				yTbl(i, ii) = oArray3D(i).Points(ii).y
+				zTbl(i, ii) = oArray3D(i).Points(ii).z
 			Next ii
 		Next i
 
@@ -61,9 +61,9 @@ Partial Friend Class SolidBuilder2
 						xTbl(ix, ii) = x
 						yTbl(ix, ii) = y
 						zTbl(ix, ii) = z
-						oArray3D(ix).Points(ii).X4 = xTbl(ix, ii)
-						oArray3D(ix).Points(ii).Y4 = yTbl(ix, ii)
-						oArray3D(ix).Points(ii).Z4 = zTbl(ix, ii)
+						oArray3D(ix).Points(ii).x = xTbl(ix, ii)
+						oArray3D(ix).Points(ii).y = yTbl(ix, ii)
+						oArray3D(ix).Points(ii).z = zTbl(ix, ii)
 					End If
 					'接合指定により上弦ずらし
 					If GGGHAI.Joint.EF = 1 And GGGHAI.Joint.EL > 0 Then
@@ -74,9 +74,9 @@ Partial Friend Class SolidBuilder2
 						xTbl(ix, iii) = x
 						yTbl(ix, iii) = y
 						zTbl(ix, iii) = z
-						oArray3D(ix).Points(iii).X4 = xTbl(ix, iii)
-						oArray3D(ix).Points(iii).Y4 = yTbl(ix, iii)
-						oArray3D(ix).Points(iii).Z4 = zTbl(ix, iii)
+						oArray3D(ix).Points(iii).x = xTbl(ix, iii)
+						oArray3D(ix).Points(iii).y = yTbl(ix, iii)
+						oArray3D(ix).Points(iii).z = zTbl(ix, iii)
 					End If
 				Next ii
 			End If
@@ -178,9 +178,9 @@ Partial Friend Class SolidBuilder2
 			ReDim nArray1(ii).Points(FacX1(ii, 0))
 			For iii As Integer = 1 To FacX1(ii, 0)
 				nArray1(ii).Points(iii) = New FileFormat.Polygon3DArrayxStructure.Polygon3DPoint With {
-				.X4 = FacX1(ii, iii),
-				.Y4 = FacY1(ii, iii),
-				.Z4 = FacZ1(ii, iii)
+				.x = FacX1(ii, iii),
+				.y = FacY1(ii, iii),
+				.z = FacZ1(ii, iii)
 			}
 			Next iii
 		Next ii
@@ -195,9 +195,9 @@ Partial Friend Class SolidBuilder2
 			ReDim nArray2(ii).Points(4)
 			For iii As Integer = 1 To 4
 				nArray2(ii).Points(iii) = New FileFormat.Polygon3DArrayxStructure.Polygon3DPoint With {
-				.X4 = FacX2(ii, iii),
-				.Y4 = FacY2(ii, iii),
-				.Z4 = FacZ2(ii, iii)
+				.x = FacX2(ii, iii),
+				.y = FacY2(ii, iii),
+				.z = FacZ2(ii, iii)
 			}
 			Next iii
 		Next ii

@@ -127,8 +127,8 @@ Partial Friend Class SolidBuilder2
                                     Dim W3, E3 As CoordTool.Point3D
                                     Dim R As Double
                                     R = Poly3D.AllData.PolygonArray(k3o).Solids(z).PointFlag
-                                    W3 = New CoordTool.Point3D(Poly3D.AllData.PolygonArray(k3o).Solids(z).Points(1).X4, Poly3D.AllData.PolygonArray(k3o).Solids(z).Points(1).Y4, Poly3D.AllData.PolygonArray(k3o).Solids(z).Points(1).Z4)
-                                    E3 = New CoordTool.Point3D(Poly3D.AllData.PolygonArray(k3o).Solids(z).Points(2).X4, Poly3D.AllData.PolygonArray(k3o).Solids(z).Points(2).Y4, Poly3D.AllData.PolygonArray(k3o).Solids(z).Points(2).Z4)
+                                    W3 = New CoordTool.Point3D(Poly3D.AllData.PolygonArray(k3o).Solids(z).Points(1).x, Poly3D.AllData.PolygonArray(k3o).Solids(z).Points(1).y, Poly3D.AllData.PolygonArray(k3o).Solids(z).Points(1).z)
+                                    E3 = New CoordTool.Point3D(Poly3D.AllData.PolygonArray(k3o).Solids(z).Points(2).x, Poly3D.AllData.PolygonArray(k3o).Solids(z).Points(2).y, Poly3D.AllData.PolygonArray(k3o).Solids(z).Points(2).z)
                                     PolySolid(1) = New CoordTool.Point3D(W3.x - R, W3.y - R, W3.z)
                                     PolySolid(2) = New CoordTool.Point3D(W3.x + R, W3.y - R, W3.z)
                                     PolySolid(3) = New CoordTool.Point3D(W3.x + R, W3.y + R, W3.z)
@@ -143,7 +143,7 @@ Partial Friend Class SolidBuilder2
                                     Next
                                 Else
                                     For SLJ = 1 To 8
-                                        PolySolid(SLJ) = New CoordTool.Point3D(Poly3D.AllData.PolygonArray(k3o).Solids(z).Points(SLJ).X4, Poly3D.AllData.PolygonArray(k3o).Solids(z).Points(SLJ).Y4, Poly3D.AllData.PolygonArray(k3o).Solids(z).Points(SLJ).Z4)
+                                        PolySolid(SLJ) = New CoordTool.Point3D(Poly3D.AllData.PolygonArray(k3o).Solids(z).Points(SLJ).x, Poly3D.AllData.PolygonArray(k3o).Solids(z).Points(SLJ).y, Poly3D.AllData.PolygonArray(k3o).Solids(z).Points(SLJ).z)
                                     Next
                                 End If
                                 ' Each pass takes one side face of the box: corners 1-2-6-5,
@@ -429,9 +429,9 @@ Partial Friend Class SolidBuilder2
                     ReDim g.Solids([SET]).Points(UBound(KCPARy([SET]).Points))
                     For SLI = 0 To UBound(KCPARy([SET]).Points)
                         g.Solids([SET]).Points(SLI) = New FileFormat.Polygon3DArrayxStructure.Polygon3DPoint With {
-                            .X4 = KCPARy([SET]).Points(SLI).X4,
-                            .Y4 = KCPARy([SET]).Points(SLI).Y4,
-                            .Z4 = KCPARy([SET]).Points(SLI).Z4
+                            .x = KCPARy([SET]).Points(SLI).x,
+                            .y = KCPARy([SET]).Points(SLI).y,
+                            .z = KCPARy([SET]).Points(SLI).z
                         }
                     Next
 
@@ -456,9 +456,9 @@ Partial Friend Class SolidBuilder2
                     ReDim h.Solids([SET]).Points(UBound(HCPARy([SET]).Points))
                     For SLI = 0 To UBound(HCPARy([SET]).Points)
                         h.Solids([SET]).Points(SLI) = New FileFormat.Polygon3DArrayxStructure.Polygon3DPoint With {
-                            .X4 = HCPARy([SET]).Points(SLI).X4,
-                            .Y4 = HCPARy([SET]).Points(SLI).Y4,
-                            .Z4 = HCPARy([SET]).Points(SLI).Z4
+                            .x = HCPARy([SET]).Points(SLI).x,
+                            .y = HCPARy([SET]).Points(SLI).y,
+                            .z = HCPARy([SET]).Points(SLI).z
                         }
                     Next
                 Next

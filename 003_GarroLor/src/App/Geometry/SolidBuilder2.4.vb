@@ -452,9 +452,9 @@ ContinuePtn:
                                                                         .PointNot = BodySolids(j0).PointNot}
             ReDim BodyPoly.Solids(j0).Points(UBound(BodySolids(j0).Points))
             For i0 As Integer = 1 To UBound(BodySolids(j0).Points)
-                BodyPoly.Solids(j0).Points(i0) = New Polygon3DArrayxStructure.Polygon3DPoint With {.X4 = BodySolids(j0).Points(i0).X4,
-                                                                                       .Y4 = BodySolids(j0).Points(i0).Y4,
-                                                                                       .Z4 = BodySolids(j0).Points(i0).Z4}
+                BodyPoly.Solids(j0).Points(i0) = New Polygon3DArrayxStructure.Polygon3DPoint With {.x = BodySolids(j0).Points(i0).x,
+                                                                                       .y = BodySolids(j0).Points(i0).y,
+                                                                                       .z = BodySolids(j0).Points(i0).z}
             Next
         Next
         ' Joint outputs share the body's section sizes and axis endpoints.
@@ -472,9 +472,9 @@ ContinuePtn:
                                                                         .PointNot = JointSolidsA(j0).PointNot}
             ReDim JointPolyA.Solids(j0).Points(UBound(JointSolidsA(j0).Points))
             For i0 As Integer = 1 To UBound(JointSolidsA(j0).Points)
-                JointPolyA.Solids(j0).Points(i0) = New Polygon3DArrayxStructure.Polygon3DPoint With {.X4 = JointSolidsA(j0).Points(i0).X4,
-                                                                                       .Y4 = JointSolidsA(j0).Points(i0).Y4,
-                                                                                       .Z4 = JointSolidsA(j0).Points(i0).Z4}
+                JointPolyA.Solids(j0).Points(i0) = New Polygon3DArrayxStructure.Polygon3DPoint With {.x = JointSolidsA(j0).Points(i0).x,
+                                                                                       .y = JointSolidsA(j0).Points(i0).y,
+                                                                                       .z = JointSolidsA(j0).Points(i0).z}
             Next
         Next
 
@@ -492,9 +492,9 @@ ContinuePtn:
                                                                         .PointNot = JointSolidsB(j0).PointNot}
             ReDim JointPolyB.Solids(j0).Points(UBound(JointSolidsB(j0).Points))
             For i0 As Integer = 1 To UBound(JointSolidsB(j0).Points)
-                JointPolyB.Solids(j0).Points(i0) = New Polygon3DArrayxStructure.Polygon3DPoint With {.X4 = JointSolidsB(j0).Points(i0).X4,
-                                                                                       .Y4 = JointSolidsB(j0).Points(i0).Y4,
-                                                                                       .Z4 = JointSolidsB(j0).Points(i0).Z4}
+                JointPolyB.Solids(j0).Points(i0) = New Polygon3DArrayxStructure.Polygon3DPoint With {.x = JointSolidsB(j0).Points(i0).x,
+                                                                                       .y = JointSolidsB(j0).Points(i0).y,
+                                                                                       .z = JointSolidsB(j0).Points(i0).z}
             Next
         Next
 ' Target of both early exits; reaching it that way leaves all three outputs untouched.

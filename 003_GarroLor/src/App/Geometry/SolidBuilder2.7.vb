@@ -299,15 +299,15 @@ Partial Friend Class SolidBuilder2
 					If ShapeName <> "P" Then
 						' Only a body whose corners 4 and 8 differ in height is re-cut here; a
 						' level body is left as built.
-						If Not solids(jts).Points(4).Z4 = solids(jts).Points(8).Z4 Then
+						If Not solids(jts).Points(4).z = solids(jts).Points(8).z Then
 							Dim baseZ As Double
 							If frame.Joint.SL > 0 And shape.LeftLengthS < frame.Joint.SL Then
-								baseZ = solids(jts).Points(4).Z4
+								baseZ = solids(jts).Points(4).z
 								' Cut point: Joint.SL measured in plan from the member start, held
 								' at the height of corner 4 of the middle body solid.
-								CoordTool.CalcMove3D(startX, startY, baseZ, solids(jts).Points(4).X4, solids(jts).Points(4).Y4, baseZ, solids(jts).Points(8).X4, solids(jts).Points(8).Y4, baseZ, frame.Joint.SL, moveX, moveY, moveZ)
-								CoordTool.CalcMove3D(moveX, moveY, moveZ, solids(jts).Points(4).X4, solids(jts).Points(4).Y4, solids(jts).Points(4).Z4, solids(jts).Points(3).X4, solids(jts).Points(3).Y4, solids(jts).Points(3).Z4, 1000, p2X, p2Y, p2Z)
-								CoordTool.CalcMove3D(moveX, moveY, moveZ, solids(jts).Points(4).X4, solids(jts).Points(4).Y4, solids(jts).Points(4).Z4, solids(jts).Points(1).X4, solids(jts).Points(1).Y4, solids(jts).Points(1).Z4, 1000, p3X, p3Y, p3Z)
+								CoordTool.CalcMove3D(startX, startY, baseZ, solids(jts).Points(4).x, solids(jts).Points(4).y, baseZ, solids(jts).Points(8).x, solids(jts).Points(8).y, baseZ, frame.Joint.SL, moveX, moveY, moveZ)
+								CoordTool.CalcMove3D(moveX, moveY, moveZ, solids(jts).Points(4).x, solids(jts).Points(4).y, solids(jts).Points(4).z, solids(jts).Points(3).x, solids(jts).Points(3).y, solids(jts).Points(3).z, 1000, p2X, p2Y, p2Z)
+								CoordTool.CalcMove3D(moveX, moveY, moveZ, solids(jts).Points(4).x, solids(jts).Points(4).y, solids(jts).Points(4).z, solids(jts).Points(1).x, solids(jts).Points(1).y, solids(jts).Points(1).z, 1000, p3X, p3Y, p3Z)
 								' The plane passes through the cut point and two points 1000 along
 								' the face edges 4 to 3 and 4 to 1, so it lies parallel to the
 								' start face of the middle solid. The 1000 only has to be nonzero
@@ -319,11 +319,11 @@ Partial Friend Class SolidBuilder2
 								' with no intersection (-1) keeps its corner.
 								For solidIdx As Integer = lastIndex - 2 To lastIndex
 									For k As Integer = 1 To 4
-										Dim tk As Integer = CoordTool.CalcCrossLinePlane(solids(solidIdx).Points(k).X4, solids(solidIdx).Points(k).Y4, solids(solidIdx).Points(k).Z4, solids(solidIdx).Points(k + 4).X4, solids(solidIdx).Points(k + 4).Y4, solids(solidIdx).Points(k + 4).Z4, planeA, planeB, planeC, planeD, crossX, crossY, baseZ)
+										Dim tk As Integer = CoordTool.CalcCrossLinePlane(solids(solidIdx).Points(k).x, solids(solidIdx).Points(k).y, solids(solidIdx).Points(k).z, solids(solidIdx).Points(k + 4).x, solids(solidIdx).Points(k + 4).y, solids(solidIdx).Points(k + 4).z, planeA, planeB, planeC, planeD, crossX, crossY, baseZ)
 										If tk <> -1 Then
-											solids(solidIdx).Points(k).X4 = crossX
-											solids(solidIdx).Points(k).Y4 = crossY
-											solids(solidIdx).Points(k).Z4 = baseZ
+											solids(solidIdx).Points(k).x = crossX
+											solids(solidIdx).Points(k).y = crossY
+											solids(solidIdx).Points(k).z = baseZ
 										End If
 									Next
 								Next
@@ -332,19 +332,19 @@ Partial Friend Class SolidBuilder2
 							' Mirror of the start cut: Joint.EL is measured from the member end
 							' and applied to end face corners 5 to 8.
 							If frame.Joint.EL > 0 And shape.RightLengthS < frame.Joint.EL Then
-								baseZ = solids(jts).Points(8).Z4
-								CoordTool.CalcMove3D(endX, endY, baseZ, solids(jts).Points(8).X4, solids(jts).Points(8).Y4, baseZ, solids(jts).Points(4).X4, solids(jts).Points(4).Y4, baseZ, frame.Joint.EL, moveX, moveY, moveZ)
-								CoordTool.CalcMove3D(moveX, moveY, moveZ, solids(jts).Points(8).X4, solids(jts).Points(8).Y4, solids(jts).Points(8).Z4, solids(jts).Points(7).X4, solids(jts).Points(7).Y4, solids(jts).Points(7).Z4, 1000, p2X, p2Y, p2Z)
-								CoordTool.CalcMove3D(moveX, moveY, moveZ, solids(jts).Points(8).X4, solids(jts).Points(8).Y4, solids(jts).Points(8).Z4, solids(jts).Points(5).X4, solids(jts).Points(5).Y4, solids(jts).Points(5).Z4, 1000, p3X, p3Y, p3Z)
+								baseZ = solids(jts).Points(8).z
+								CoordTool.CalcMove3D(endX, endY, baseZ, solids(jts).Points(8).x, solids(jts).Points(8).y, baseZ, solids(jts).Points(4).x, solids(jts).Points(4).y, baseZ, frame.Joint.EL, moveX, moveY, moveZ)
+								CoordTool.CalcMove3D(moveX, moveY, moveZ, solids(jts).Points(8).x, solids(jts).Points(8).y, solids(jts).Points(8).z, solids(jts).Points(7).x, solids(jts).Points(7).y, solids(jts).Points(7).z, 1000, p2X, p2Y, p2Z)
+								CoordTool.CalcMove3D(moveX, moveY, moveZ, solids(jts).Points(8).x, solids(jts).Points(8).y, solids(jts).Points(8).z, solids(jts).Points(5).x, solids(jts).Points(5).y, solids(jts).Points(5).z, 1000, p3X, p3Y, p3Z)
 								CoordTool.CalcMartinNewell(moveX, moveY, moveZ, p2X, p2Y, p2Z, p3X, p3Y, p3Z, planeA, planeB, planeC, planeD)
 
 								For solidIdx As Integer = lastIndex - 2 To lastIndex
 									For k As Integer = 5 To 8
-										Dim tk As Integer = CoordTool.CalcCrossLinePlane(solids(solidIdx).Points(k).X4, solids(solidIdx).Points(k).Y4, solids(solidIdx).Points(k).Z4, solids(solidIdx).Points(k - 4).X4, solids(solidIdx).Points(k - 4).Y4, solids(solidIdx).Points(k - 4).Z4, planeA, planeB, planeC, planeD, crossX, crossY, baseZ)
+										Dim tk As Integer = CoordTool.CalcCrossLinePlane(solids(solidIdx).Points(k).x, solids(solidIdx).Points(k).y, solids(solidIdx).Points(k).z, solids(solidIdx).Points(k - 4).x, solids(solidIdx).Points(k - 4).y, solids(solidIdx).Points(k - 4).z, planeA, planeB, planeC, planeD, crossX, crossY, baseZ)
 										If tk <> -1 Then
-											solids(solidIdx).Points(k).X4 = crossX
-											solids(solidIdx).Points(k).Y4 = crossY
-											solids(solidIdx).Points(k).Z4 = baseZ
+											solids(solidIdx).Points(k).x = crossX
+											solids(solidIdx).Points(k).y = crossY
+											solids(solidIdx).Points(k).z = baseZ
 										End If
 									Next
 								Next
@@ -406,8 +406,8 @@ Partial Friend Class SolidBuilder2
 					' H1 is the height of the section being met and H2 the height of the current
 					' one, both read on their first solid. For example H1 = 600 and H2 = 800 give
 					' H3 = 200.
-					Dim H1 As Double = Math.Abs(solids(kstr).Points(3).Z4 - solids(kstr).Points(1).Z4)
-					Dim H2 As Double = Math.Abs(solids(renumber).Points(3).Z4 - solids(renumber).Points(1).Z4)
+					Dim H1 As Double = Math.Abs(solids(kstr).Points(3).z - solids(kstr).Points(1).z)
+					Dim H2 As Double = Math.Abs(solids(renumber).Points(3).z - solids(renumber).Points(1).z)
 					Dim H3 As Double = H2 - H1
 
 
@@ -424,12 +424,12 @@ Partial Friend Class SolidBuilder2
 							' Joint.SL longer, when it gets the difference.
 							If shape.TypeS = "D" Then
 								For i As Integer = 5 To 8
-									Dim ax1 As Double = solids(j1).Points(i - 4).X4
-									Dim ay1 As Double = solids(j1).Points(i - 4).Y4
-									Dim az1 As Double = solids(j1).Points(i - 4).Z4
-									Dim ax2 As Double = solids(j1).Points(i).X4
-									Dim ay2 As Double = solids(j1).Points(i).Y4
-									Dim az2 As Double = solids(j1).Points(i).Z4
+									Dim ax1 As Double = solids(j1).Points(i - 4).x
+									Dim ay1 As Double = solids(j1).Points(i - 4).y
+									Dim az1 As Double = solids(j1).Points(i - 4).z
+									Dim ax2 As Double = solids(j1).Points(i).x
+									Dim ay2 As Double = solids(j1).Points(i).y
+									Dim az2 As Double = solids(j1).Points(i).z
 
 									If keys(i1) = 2 Then
 										If frame.Joint.SL > 0 Then
@@ -449,23 +449,23 @@ Partial Friend Class SolidBuilder2
 										End If
 									End If
 									CoordTool.CalcMove3D(ax1, ay1, az1, ax1, ay1, az1, ax2, ay2, az2, angle, newX, newY, newZ)
-									solids(j1).Points(i).X4 = newX
-									solids(j1).Points(i).Y4 = newY
-									solids(j1).Points(i).Z4 = newZ
+									solids(j1).Points(i).x = newX
+									solids(j1).Points(i).y = newY
+									solids(j1).Points(i).z = newZ
 								Next
 							Else
 								' For other types the far face is copied from the near face of the
 								' matching solid, so the sections meet without a gap. A two-point
 								' "P" section only has its second point joined to the first.
 								If PointCnt = 2 Then
-									solids(j1).Points(2).X4 = solids(k1).Points(1).X4
-									solids(j1).Points(2).Y4 = solids(k1).Points(1).Y4
-									solids(j1).Points(2).Z4 = solids(k1).Points(1).Z4
+									solids(j1).Points(2).x = solids(k1).Points(1).x
+									solids(j1).Points(2).y = solids(k1).Points(1).y
+									solids(j1).Points(2).z = solids(k1).Points(1).z
 								Else
 									For i As Integer = 5 To 8
-										solids(j1).Points(i).X4 = solids(k1).Points(i - 4).X4
-										solids(j1).Points(i).Y4 = solids(k1).Points(i - 4).Y4
-										solids(j1).Points(i).Z4 = solids(k1).Points(i - 4).Z4
+										solids(j1).Points(i).x = solids(k1).Points(i - 4).x
+										solids(j1).Points(i).y = solids(k1).Points(i - 4).y
+										solids(j1).Points(i).z = solids(k1).Points(i - 4).z
 									Next
 								End If
 								' In three-solid sections the first two solids have two corners
@@ -475,16 +475,16 @@ Partial Friend Class SolidBuilder2
 									Select Case J
 										Case 0
 
-											CoordTool.CalcMove3D(solids(j1).Points(6).X4, solids(j1).Points(6).Y4, solids(j1).Points(6).Z4, solids(j1).Points(6).X4, solids(j1).Points(6).Y4, solids(j1).Points(6).Z4, solids(j1).Points(7).X4, solids(j1).Points(7).Y4, solids(j1).Points(7).Z4, H2, solids(j1).Points(7).X4, solids(j1).Points(7).Y4, solids(j1).Points(7).Z4)
-											CoordTool.CalcMove3D(solids(j1).Points(5).X4, solids(j1).Points(5).Y4, solids(j1).Points(5).Z4, solids(j1).Points(5).X4, solids(j1).Points(5).Y4, solids(j1).Points(5).Z4, solids(j1).Points(8).X4, solids(j1).Points(8).Y4, solids(j1).Points(8).Z4, H2, solids(j1).Points(8).X4, solids(j1).Points(8).Y4, solids(j1).Points(8).Z4)
+											CoordTool.CalcMove3D(solids(j1).Points(6).x, solids(j1).Points(6).y, solids(j1).Points(6).z, solids(j1).Points(6).x, solids(j1).Points(6).y, solids(j1).Points(6).z, solids(j1).Points(7).x, solids(j1).Points(7).y, solids(j1).Points(7).z, H2, solids(j1).Points(7).x, solids(j1).Points(7).y, solids(j1).Points(7).z)
+											CoordTool.CalcMove3D(solids(j1).Points(5).x, solids(j1).Points(5).y, solids(j1).Points(5).z, solids(j1).Points(5).x, solids(j1).Points(5).y, solids(j1).Points(5).z, solids(j1).Points(8).x, solids(j1).Points(8).y, solids(j1).Points(8).z, H2, solids(j1).Points(8).x, solids(j1).Points(8).y, solids(j1).Points(8).z)
 										Case 1
-											CoordTool.CalcMove3D(solids(j1).Points(8).X4, solids(j1).Points(8).Y4, solids(j1).Points(8).Z4, solids(j1).Points(8).X4, solids(j1).Points(8).Y4, solids(j1).Points(8).Z4, solids(j1).Points(5).X4, solids(j1).Points(5).Y4, solids(j1).Points(5).Z4, H2, solids(j1).Points(5).X4, solids(j1).Points(5).Y4, solids(j1).Points(5).Z4)
-											CoordTool.CalcMove3D(solids(j1).Points(7).X4, solids(j1).Points(7).Y4, solids(j1).Points(7).Z4, solids(j1).Points(7).X4, solids(j1).Points(7).Y4, solids(j1).Points(7).Z4, solids(j1).Points(6).X4, solids(j1).Points(6).Y4, solids(j1).Points(6).Z4, H2, solids(j1).Points(6).X4, solids(j1).Points(6).Y4, solids(j1).Points(6).Z4)
+											CoordTool.CalcMove3D(solids(j1).Points(8).x, solids(j1).Points(8).y, solids(j1).Points(8).z, solids(j1).Points(8).x, solids(j1).Points(8).y, solids(j1).Points(8).z, solids(j1).Points(5).x, solids(j1).Points(5).y, solids(j1).Points(5).z, H2, solids(j1).Points(5).x, solids(j1).Points(5).y, solids(j1).Points(5).z)
+											CoordTool.CalcMove3D(solids(j1).Points(7).x, solids(j1).Points(7).y, solids(j1).Points(7).z, solids(j1).Points(7).x, solids(j1).Points(7).y, solids(j1).Points(7).z, solids(j1).Points(6).x, solids(j1).Points(6).y, solids(j1).Points(6).z, H2, solids(j1).Points(6).x, solids(j1).Points(6).y, solids(j1).Points(6).z)
 										Case 2
-											CoordTool.CalcMove3D(solids(j1).Points(5).X4, solids(j1).Points(5).Y4, solids(j1).Points(5).Z4, solids(j1).Points(5).X4, solids(j1).Points(5).Y4, solids(j1).Points(5).Z4, solids(j1).Points(8).X4, solids(j1).Points(8).Y4, solids(j1).Points(8).Z4, H3, solids(j1).Points(5).X4, solids(j1).Points(5).Y4, solids(j1).Points(5).Z4)
-											CoordTool.CalcMove3D(solids(j1).Points(6).X4, solids(j1).Points(6).Y4, solids(j1).Points(6).Z4, solids(j1).Points(6).X4, solids(j1).Points(6).Y4, solids(j1).Points(6).Z4, solids(j1).Points(7).X4, solids(j1).Points(7).Y4, solids(j1).Points(7).Z4, H3, solids(j1).Points(6).X4, solids(j1).Points(6).Y4, solids(j1).Points(6).Z4)
-											CoordTool.CalcMove3D(solids(j1).Points(7).X4, solids(j1).Points(7).Y4, solids(j1).Points(7).Z4, solids(j1).Points(7).X4, solids(j1).Points(7).Y4, solids(j1).Points(7).Z4, solids(j1).Points(6).X4, solids(j1).Points(6).Y4, solids(j1).Points(6).Z4, H3, solids(j1).Points(7).X4, solids(j1).Points(7).Y4, solids(j1).Points(7).Z4)
-											CoordTool.CalcMove3D(solids(j1).Points(8).X4, solids(j1).Points(8).Y4, solids(j1).Points(8).Z4, solids(j1).Points(8).X4, solids(j1).Points(8).Y4, solids(j1).Points(8).Z4, solids(j1).Points(5).X4, solids(j1).Points(5).Y4, solids(j1).Points(5).Z4, H3, solids(j1).Points(8).X4, solids(j1).Points(8).Y4, solids(j1).Points(8).Z4)
+											CoordTool.CalcMove3D(solids(j1).Points(5).x, solids(j1).Points(5).y, solids(j1).Points(5).z, solids(j1).Points(5).x, solids(j1).Points(5).y, solids(j1).Points(5).z, solids(j1).Points(8).x, solids(j1).Points(8).y, solids(j1).Points(8).z, H3, solids(j1).Points(5).x, solids(j1).Points(5).y, solids(j1).Points(5).z)
+											CoordTool.CalcMove3D(solids(j1).Points(6).x, solids(j1).Points(6).y, solids(j1).Points(6).z, solids(j1).Points(6).x, solids(j1).Points(6).y, solids(j1).Points(6).z, solids(j1).Points(7).x, solids(j1).Points(7).y, solids(j1).Points(7).z, H3, solids(j1).Points(6).x, solids(j1).Points(6).y, solids(j1).Points(6).z)
+											CoordTool.CalcMove3D(solids(j1).Points(7).x, solids(j1).Points(7).y, solids(j1).Points(7).z, solids(j1).Points(7).x, solids(j1).Points(7).y, solids(j1).Points(7).z, solids(j1).Points(6).x, solids(j1).Points(6).y, solids(j1).Points(6).z, H3, solids(j1).Points(7).x, solids(j1).Points(7).y, solids(j1).Points(7).z)
+											CoordTool.CalcMove3D(solids(j1).Points(8).x, solids(j1).Points(8).y, solids(j1).Points(8).z, solids(j1).Points(8).x, solids(j1).Points(8).y, solids(j1).Points(8).z, solids(j1).Points(5).x, solids(j1).Points(5).y, solids(j1).Points(5).z, H3, solids(j1).Points(8).x, solids(j1).Points(8).y, solids(j1).Points(8).z)
 									End Select
 
 								End If
@@ -494,12 +494,12 @@ Partial Friend Class SolidBuilder2
 							' is set from the far face.
 							If shape.TypeS = "D" Then
 								For i As Integer = 1 To 4
-									Dim ax1 As Double = solids(j1).Points(i + 4).X4
-									Dim ay1 As Double = solids(j1).Points(i + 4).Y4
-									Dim az1 As Double = solids(j1).Points(i + 4).Z4
-									Dim ax2 As Double = solids(j1).Points(i).X4
-									Dim ay2 As Double = solids(j1).Points(i).Y4
-									Dim az2 As Double = solids(j1).Points(i).Z4
+									Dim ax1 As Double = solids(j1).Points(i + 4).x
+									Dim ay1 As Double = solids(j1).Points(i + 4).y
+									Dim az1 As Double = solids(j1).Points(i + 4).z
+									Dim ax2 As Double = solids(j1).Points(i).x
+									Dim ay2 As Double = solids(j1).Points(i).y
+									Dim az2 As Double = solids(j1).Points(i).z
 
 									If keys(i1) = 3 Then
 										If frame.Joint.EL > 0 Then
@@ -519,36 +519,36 @@ Partial Friend Class SolidBuilder2
 										End If
 									End If
 									CoordTool.CalcMove3D(ax1, ay1, az1, ax1, ay1, az1, ax2, ay2, az2, angle, newX, newY, newZ)
-									solids(j1).Points(i).X4 = newX
-									solids(j1).Points(i).Y4 = newY
-									solids(j1).Points(i).Z4 = newZ
+									solids(j1).Points(i).x = newX
+									solids(j1).Points(i).y = newY
+									solids(j1).Points(i).z = newZ
 								Next
 							Else
 								If PointCnt = 2 Then
-									solids(j1).Points(1).X4 = solids(k1).Points(2).X4
-									solids(j1).Points(1).Y4 = solids(k1).Points(2).Y4
-									solids(j1).Points(1).Z4 = solids(k1).Points(2).Z4
+									solids(j1).Points(1).x = solids(k1).Points(2).x
+									solids(j1).Points(1).y = solids(k1).Points(2).y
+									solids(j1).Points(1).z = solids(k1).Points(2).z
 								Else
 									For i As Integer = 1 To 4
-										solids(j1).Points(i).X4 = solids(k1).Points(i + 4).X4
-										solids(j1).Points(i).Y4 = solids(k1).Points(i + 4).Y4
-										solids(j1).Points(i).Z4 = solids(k1).Points(i + 4).Z4
+										solids(j1).Points(i).x = solids(k1).Points(i + 4).x
+										solids(j1).Points(i).y = solids(k1).Points(i + 4).y
+										solids(j1).Points(i).z = solids(k1).Points(i + 4).z
 									Next
 								End If
 
 								If PointCnt = 3 Then
 									Select Case J
 										Case 0
-											CoordTool.CalcMove3D(solids(j1).Points(2).X4, solids(j1).Points(2).Y4, solids(j1).Points(2).Z4, solids(j1).Points(2).X4, solids(j1).Points(2).Y4, solids(j1).Points(2).Z4, solids(j1).Points(3).X4, solids(j1).Points(3).Y4, solids(j1).Points(3).Z4, H2, solids(j1).Points(3).X4, solids(j1).Points(3).Y4, solids(j1).Points(3).Z4)
-											CoordTool.CalcMove3D(solids(j1).Points(1).X4, solids(j1).Points(1).Y4, solids(j1).Points(1).Z4, solids(j1).Points(1).X4, solids(j1).Points(1).Y4, solids(j1).Points(1).Z4, solids(j1).Points(4).X4, solids(j1).Points(4).Y4, solids(j1).Points(4).Z4, H2, solids(j1).Points(4).X4, solids(j1).Points(4).Y4, solids(j1).Points(4).Z4)
+											CoordTool.CalcMove3D(solids(j1).Points(2).x, solids(j1).Points(2).y, solids(j1).Points(2).z, solids(j1).Points(2).x, solids(j1).Points(2).y, solids(j1).Points(2).z, solids(j1).Points(3).x, solids(j1).Points(3).y, solids(j1).Points(3).z, H2, solids(j1).Points(3).x, solids(j1).Points(3).y, solids(j1).Points(3).z)
+											CoordTool.CalcMove3D(solids(j1).Points(1).x, solids(j1).Points(1).y, solids(j1).Points(1).z, solids(j1).Points(1).x, solids(j1).Points(1).y, solids(j1).Points(1).z, solids(j1).Points(4).x, solids(j1).Points(4).y, solids(j1).Points(4).z, H2, solids(j1).Points(4).x, solids(j1).Points(4).y, solids(j1).Points(4).z)
 										Case 1
-											CoordTool.CalcMove3D(solids(j1).Points(4).X4, solids(j1).Points(4).Y4, solids(j1).Points(4).Z4, solids(j1).Points(4).X4, solids(j1).Points(4).Y4, solids(j1).Points(4).Z4, solids(j1).Points(1).X4, solids(j1).Points(1).Y4, solids(j1).Points(1).Z4, H2, solids(j1).Points(1).X4, solids(j1).Points(1).Y4, solids(j1).Points(1).Z4)
-											CoordTool.CalcMove3D(solids(j1).Points(3).X4, solids(j1).Points(3).Y4, solids(j1).Points(3).Z4, solids(j1).Points(3).X4, solids(j1).Points(3).Y4, solids(j1).Points(3).Z4, solids(j1).Points(2).X4, solids(j1).Points(2).Y4, solids(j1).Points(2).Z4, H2, solids(j1).Points(2).X4, solids(j1).Points(2).Y4, solids(j1).Points(2).Z4)
+											CoordTool.CalcMove3D(solids(j1).Points(4).x, solids(j1).Points(4).y, solids(j1).Points(4).z, solids(j1).Points(4).x, solids(j1).Points(4).y, solids(j1).Points(4).z, solids(j1).Points(1).x, solids(j1).Points(1).y, solids(j1).Points(1).z, H2, solids(j1).Points(1).x, solids(j1).Points(1).y, solids(j1).Points(1).z)
+											CoordTool.CalcMove3D(solids(j1).Points(3).x, solids(j1).Points(3).y, solids(j1).Points(3).z, solids(j1).Points(3).x, solids(j1).Points(3).y, solids(j1).Points(3).z, solids(j1).Points(2).x, solids(j1).Points(2).y, solids(j1).Points(2).z, H2, solids(j1).Points(2).x, solids(j1).Points(2).y, solids(j1).Points(2).z)
 										Case 2
-											CoordTool.CalcMove3D(solids(j1).Points(1).X4, solids(j1).Points(1).Y4, solids(j1).Points(1).Z4, solids(j1).Points(1).X4, solids(j1).Points(1).Y4, solids(j1).Points(1).Z4, solids(j1).Points(4).X4, solids(j1).Points(4).Y4, solids(j1).Points(4).Z4, H3, solids(j1).Points(1).X4, solids(j1).Points(1).Y4, solids(j1).Points(1).Z4)
-											CoordTool.CalcMove3D(solids(j1).Points(2).X4, solids(j1).Points(2).Y4, solids(j1).Points(2).Z4, solids(j1).Points(2).X4, solids(j1).Points(2).Y4, solids(j1).Points(2).Z4, solids(j1).Points(3).X4, solids(j1).Points(3).Y4, solids(j1).Points(3).Z4, H3, solids(j1).Points(2).X4, solids(j1).Points(2).Y4, solids(j1).Points(2).Z4)
-											CoordTool.CalcMove3D(solids(j1).Points(3).X4, solids(j1).Points(3).Y4, solids(j1).Points(3).Z4, solids(j1).Points(3).X4, solids(j1).Points(3).Y4, solids(j1).Points(3).Z4, solids(j1).Points(2).X4, solids(j1).Points(2).Y4, solids(j1).Points(2).Z4, H3, solids(j1).Points(3).X4, solids(j1).Points(3).Y4, solids(j1).Points(3).Z4)
-											CoordTool.CalcMove3D(solids(j1).Points(4).X4, solids(j1).Points(4).Y4, solids(j1).Points(4).Z4, solids(j1).Points(4).X4, solids(j1).Points(4).Y4, solids(j1).Points(4).Z4, solids(j1).Points(1).X4, solids(j1).Points(1).Y4, solids(j1).Points(1).Z4, H3, solids(j1).Points(4).X4, solids(j1).Points(4).Y4, solids(j1).Points(4).Z4)
+											CoordTool.CalcMove3D(solids(j1).Points(1).x, solids(j1).Points(1).y, solids(j1).Points(1).z, solids(j1).Points(1).x, solids(j1).Points(1).y, solids(j1).Points(1).z, solids(j1).Points(4).x, solids(j1).Points(4).y, solids(j1).Points(4).z, H3, solids(j1).Points(1).x, solids(j1).Points(1).y, solids(j1).Points(1).z)
+											CoordTool.CalcMove3D(solids(j1).Points(2).x, solids(j1).Points(2).y, solids(j1).Points(2).z, solids(j1).Points(2).x, solids(j1).Points(2).y, solids(j1).Points(2).z, solids(j1).Points(3).x, solids(j1).Points(3).y, solids(j1).Points(3).z, H3, solids(j1).Points(2).x, solids(j1).Points(2).y, solids(j1).Points(2).z)
+											CoordTool.CalcMove3D(solids(j1).Points(3).x, solids(j1).Points(3).y, solids(j1).Points(3).z, solids(j1).Points(3).x, solids(j1).Points(3).y, solids(j1).Points(3).z, solids(j1).Points(2).x, solids(j1).Points(2).y, solids(j1).Points(2).z, H3, solids(j1).Points(3).x, solids(j1).Points(3).y, solids(j1).Points(3).z)
+											CoordTool.CalcMove3D(solids(j1).Points(4).x, solids(j1).Points(4).y, solids(j1).Points(4).z, solids(j1).Points(4).x, solids(j1).Points(4).y, solids(j1).Points(4).z, solids(j1).Points(1).x, solids(j1).Points(1).y, solids(j1).Points(1).z, H3, solids(j1).Points(4).x, solids(j1).Points(4).y, solids(j1).Points(4).z)
 									End Select
 
 								End If
@@ -601,15 +601,15 @@ Partial Friend Class SolidBuilder2
 
 						Case 3
 							For i As Integer = 5 To 8
-								solids(k).Points(i).X4 = solids(k - 3).Points(i).X4
-								solids(k).Points(i).Y4 = solids(k - 3).Points(i).Y4
-								solids(k).Points(i).Z4 = solids(k - 3).Points(i).Z4
+								solids(k).Points(i).x = solids(k - 3).Points(i).x
+								solids(k).Points(i).y = solids(k - 3).Points(i).y
+								solids(k).Points(i).z = solids(k - 3).Points(i).z
 							Next
 						Case 4
 							For i As Integer = 1 To 4
-								solids(k).Points(i).X4 = solids(k - 3).Points(i).X4
-								solids(k).Points(i).Y4 = solids(k - 3).Points(i).Y4
-								solids(k).Points(i).Z4 = solids(k - 3).Points(i).Z4
+								solids(k).Points(i).x = solids(k - 3).Points(i).x
+								solids(k).Points(i).y = solids(k - 3).Points(i).y
+								solids(k).Points(i).z = solids(k - 3).Points(i).z
 							Next
 					End Select
 				Next
@@ -621,7 +621,7 @@ Partial Friend Class SolidBuilder2
 					tempPolygon(k) = New Polygon3DSolid With {.PointNum = solids(k).PointNum, .PointFlag = solids(k).PointFlag, .PointNot = solids(k).PointNot}
 					ReDim tempPolygon(k).Points(UBound(solids(k).Points))
 					For j As Integer = 1 To UBound(solids(k).Points)
-						tempPolygon(k).Points(j) = New Polygon3DPoint With {.X4 = solids(k).Points(j).X4, .Y4 = solids(k).Points(j).Y4, .Z4 = solids(k).Points(j).Z4}
+						tempPolygon(k).Points(j) = New Polygon3DPoint With {.x = solids(k).Points(j).x, .y = solids(k).Points(j).y, .z = solids(k).Points(j).z}
 					Next
 				Next
 
@@ -635,7 +635,7 @@ Partial Friend Class SolidBuilder2
 					solids(k) = New Polygon3DSolid With {.PointNum = tempPolygon(k).PointNum, .PointFlag = tempPolygon(k).PointFlag, .PointNot = tempPolygon(k).PointNot}
 					ReDim solids(k).Points(UBound(tempPolygon(k).Points))
 					For j As Integer = 1 To UBound(tempPolygon(k).Points)
-						solids(k).Points(j) = New Polygon3DPoint With {.X4 = tempPolygon(k + 3).Points(j).X4, .Y4 = tempPolygon(k + 3).Points(j).Y4, .Z4 = tempPolygon(k + 3).Points(j).Z4}
+						solids(k).Points(j) = New Polygon3DPoint With {.x = tempPolygon(k + 3).Points(j).x, .y = tempPolygon(k + 3).Points(j).y, .z = tempPolygon(k + 3).Points(j).z}
 					Next
 				Next
 			End If

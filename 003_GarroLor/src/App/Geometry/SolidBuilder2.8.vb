@@ -262,18 +262,18 @@ Partial Friend Class SolidBuilder2
                 ' The trim runs only when points 4 and 8 differ in Z, so a level main section
                 ' keeps its ends. Index X - 1 assumes the last section added three solids at X - 2
                 ' to X.
-                If kei <> "P" AndAlso A(N0).Points(4).Z4 <> A(N0).Points(8).Z4 Then
+                If kei <> "P" AndAlso A(N0).Points(4).z <> A(N0).Points(8).z Then
                     Dim zz As Double
 
                     If C.Joint.SL > 0 And D.LeftLengthS < C.Joint.SL Then
-                        zz = A(N0).Points(4).Z4
+                        zz = A(N0).Points(4).z
                         ' The cut plane passes through a point found by moving Joint.SL
                         ' horizontally along the 4 to 8 edge at the height of point 4. It spans
                         ' the directions 4 to 3 and 4 to 1, and the 1000 is only the length used
                         ' to place the two spanning points.
-                        CoordTool.CalcMove3D(xS, yS, zz, A(N0).Points(4).X4, A(N0).Points(4).Y4, zz, A(N0).Points(8).X4, A(N0).Points(8).Y4, zz, C.Joint.SL, pxx1, pyy1, pzz1)
-                        CoordTool.CalcMove3D(pxx1, pyy1, pzz1, A(N0).Points(4).X4, A(N0).Points(4).Y4, A(N0).Points(4).Z4, A(N0).Points(3).X4, A(N0).Points(3).Y4, A(N0).Points(3).Z4, 1000, pxx2, pyy2, pzz2)
-                        CoordTool.CalcMove3D(pxx1, pyy1, pzz1, A(N0).Points(4).X4, A(N0).Points(4).Y4, A(N0).Points(4).Z4, A(N0).Points(1).X4, A(N0).Points(1).Y4, A(N0).Points(1).Z4, 1000, pxx3, pyy3, pzz3)
+                        CoordTool.CalcMove3D(xS, yS, zz, A(N0).Points(4).x, A(N0).Points(4).y, zz, A(N0).Points(8).x, A(N0).Points(8).y, zz, C.Joint.SL, pxx1, pyy1, pzz1)
+                        CoordTool.CalcMove3D(pxx1, pyy1, pzz1, A(N0).Points(4).x, A(N0).Points(4).y, A(N0).Points(4).z, A(N0).Points(3).x, A(N0).Points(3).y, A(N0).Points(3).z, 1000, pxx2, pyy2, pzz2)
+                        CoordTool.CalcMove3D(pxx1, pyy1, pzz1, A(N0).Points(4).x, A(N0).Points(4).y, A(N0).Points(4).z, A(N0).Points(1).x, A(N0).Points(1).y, A(N0).Points(1).z, 1000, pxx3, pyy3, pzz3)
                         Call CoordTool.CalcMartinNewell(pxx1, pyy1, pzz1, pxx2, pyy2, pzz2, pxx3, pyy3, pzz3, PxZZc1, PyZZc1, PzZZc1, KCZZc1)
 
                         For wwh As Integer = X - 2 To X '2015.7.16
@@ -281,30 +281,30 @@ Partial Friend Class SolidBuilder2
                                 ' Each start vertex slides along its own edge toward the matching
                                 ' end vertex until it meets the plane. A return of -1 means no
                                 ' crossing, and the vertex stays where it was.
-                                If CoordTool.CalcCrossLinePlane(A(wwh).Points(wwj).X4, A(wwh).Points(wwj).Y4, A(wwh).Points(wwj).Z4, A(wwh).Points(wwj + 4).X4, A(wwh).Points(wwj + 4).Y4, A(wwh).Points(wwj + 4).Z4, PxZZc1, PyZZc1, PzZZc1, KCZZc1, crsX, crsY, zz) <> -1 Then
-                                    A(wwh).Points(wwj).X4 = crsX
-                                    A(wwh).Points(wwj).Y4 = crsY
-                                    A(wwh).Points(wwj).Z4 = zz
+                                If CoordTool.CalcCrossLinePlane(A(wwh).Points(wwj).x, A(wwh).Points(wwj).y, A(wwh).Points(wwj).z, A(wwh).Points(wwj + 4).x, A(wwh).Points(wwj + 4).y, A(wwh).Points(wwj + 4).z, PxZZc1, PyZZc1, PzZZc1, KCZZc1, crsX, crsY, zz) <> -1 Then
+                                    A(wwh).Points(wwj).x = crsX
+                                    A(wwh).Points(wwj).y = crsY
+                                    A(wwh).Points(wwj).z = zz
                                 End If
                             Next
                         Next
                     End If
                     If C.Joint.EL > 0 And D.RightLengthS < C.Joint.EL Then
-                        zz = A(N0).Points(8).Z4
+                        zz = A(N0).Points(8).z
 
                         ' This mirrors the start trim with points 8, 7 and 5 and distance
                         ' Joint.EL, and slides vertices 5 to 8 back toward 1 to 4.
-                        CoordTool.CalcMove3D(xE, yE, zz, A(N0).Points(8).X4, A(N0).Points(8).Y4, zz, A(N0).Points(4).X4, A(N0).Points(4).Y4, zz, C.Joint.EL, pxx1, pyy1, pzz1)
-                        CoordTool.CalcMove3D(pxx1, pyy1, pzz1, A(N0).Points(8).X4, A(N0).Points(8).Y4, A(N0).Points(8).Z4, A(N0).Points(7).X4, A(N0).Points(7).Y4, A(N0).Points(7).Z4, 1000, pxx2, pyy2, pzz2)
-                        CoordTool.CalcMove3D(pxx1, pyy1, pzz1, A(N0).Points(8).X4, A(N0).Points(8).Y4, A(N0).Points(8).Z4, A(N0).Points(5).X4, A(N0).Points(5).Y4, A(N0).Points(5).Z4, 1000, pxx3, pyy3, pzz3)
+                        CoordTool.CalcMove3D(xE, yE, zz, A(N0).Points(8).x, A(N0).Points(8).y, zz, A(N0).Points(4).x, A(N0).Points(4).y, zz, C.Joint.EL, pxx1, pyy1, pzz1)
+                        CoordTool.CalcMove3D(pxx1, pyy1, pzz1, A(N0).Points(8).x, A(N0).Points(8).y, A(N0).Points(8).z, A(N0).Points(7).x, A(N0).Points(7).y, A(N0).Points(7).z, 1000, pxx2, pyy2, pzz2)
+                        CoordTool.CalcMove3D(pxx1, pyy1, pzz1, A(N0).Points(8).x, A(N0).Points(8).y, A(N0).Points(8).z, A(N0).Points(5).x, A(N0).Points(5).y, A(N0).Points(5).z, 1000, pxx3, pyy3, pzz3)
                         Call CoordTool.CalcMartinNewell(pxx1, pyy1, pzz1, pxx2, pyy2, pzz2, pxx3, pyy3, pzz3, PxZZc1, PyZZc1, PzZZc1, KCZZc1)
 
                         For wwh As Integer = X - 2 To X '2015.7.16
                             For wwj As Integer = 5 To 8 ' 20070620
-                                If CoordTool.CalcCrossLinePlane(A(wwh).Points(wwj).X4, A(wwh).Points(wwj).Y4, A(wwh).Points(wwj).Z4, A(wwh).Points(wwj - 4).X4, A(wwh).Points(wwj - 4).Y4, A(wwh).Points(wwj - 4).Z4, PxZZc1, PyZZc1, PzZZc1, KCZZc1, crsX, crsY, zz) <> -1 Then
-                                    A(wwh).Points(wwj).X4 = crsX
-                                    A(wwh).Points(wwj).Y4 = crsY
-                                    A(wwh).Points(wwj).Z4 = zz
+                                If CoordTool.CalcCrossLinePlane(A(wwh).Points(wwj).x, A(wwh).Points(wwj).y, A(wwh).Points(wwj).z, A(wwh).Points(wwj - 4).x, A(wwh).Points(wwj - 4).y, A(wwh).Points(wwj - 4).z, PxZZc1, PyZZc1, PzZZc1, KCZZc1, crsX, crsY, zz) <> -1 Then
+                                    A(wwh).Points(wwj).x = crsX
+                                    A(wwh).Points(wwj).y = crsY
+                                    A(wwh).Points(wwj).z = zz
                                 End If
                             Next
                         Next
@@ -370,8 +370,8 @@ Partial Friend Class SolidBuilder2
 
                 ' Ush is the height of the source section and Ueh the height of the section being
                 ' joined. Example: 600 and 800 give Fch = 200.
-                Ush = Math.Abs(A(X1).Points(3).Z4 - A(X1).Points(1).Z4)
-                Ueh = Math.Abs(A(N).Points(3).Z4 - A(N).Points(1).Z4)
+                Ush = Math.Abs(A(X1).Points(3).z - A(X1).Points(1).z)
+                Ueh = Math.Abs(A(N).Points(3).z - A(N).Points(1).z)
                 '   2006.6.14
                 Dim Fch As Double
                 Fch = Ueh - Ush
@@ -389,12 +389,12 @@ Partial Friend Class SolidBuilder2
                         If D.TypeS = "D" Then '2014/9/2
                             '仮対応　GRとして配置した場合、BとPは、最低限の機能ではないために表示崩れが起きる可能性がある
                             For WH As Integer = 5 To 8
-                                Dim px1 As Double = A(MN).Points(WH - 4).X4
-                                Dim py1 As Double = A(MN).Points(WH - 4).Y4
-                                Dim pz1 As Double = A(MN).Points(WH - 4).Z4
-                                Dim px2 As Double = A(MN).Points(WH).X4
-                                Dim py2 As Double = A(MN).Points(WH).Y4
-                                Dim pz2 As Double = A(MN).Points(WH).Z4
+                                Dim px1 As Double = A(MN).Points(WH - 4).x
+                                Dim py1 As Double = A(MN).Points(WH - 4).y
+                                Dim pz1 As Double = A(MN).Points(WH - 4).z
+                                Dim px2 As Double = A(MN).Points(WH).x
+                                Dim py2 As Double = A(MN).Points(WH).y
+                                Dim pz2 As Double = A(MN).Points(WH).z
                                 If CKKS(i) = 2 Then
                                     If C.Joint.SL > 0 Then
                                         ' 2006.6.14
@@ -416,24 +416,24 @@ Partial Friend Class SolidBuilder2
 
                                 CoordTool.CalcMove3D(px1, py1, pz1, px1, py1, pz1, px2, py2, pz2, KA, pxx4, pyy4, pzz4)
 
-                                A(MN).Points(WH).X4 = pxx4
-                                A(MN).Points(WH).Y4 = pyy4
-                                A(MN).Points(WH).Z4 = pzz4
+                                A(MN).Points(WH).x = pxx4
+                                A(MN).Points(WH).y = pyy4
+                                A(MN).Points(WH).z = pzz4
                             Next
                         Else
                             If S = 2 Then
                                 Dim WH As Integer = 2
-                                A(MN).Points(WH).X4 = A(MLL).Points(WH - 1).X4
-                                A(MN).Points(WH).Y4 = A(MLL).Points(WH - 1).Y4
-                                A(MN).Points(WH).Z4 = A(MLL).Points(WH - 1).Z4
+                                A(MN).Points(WH).x = A(MLL).Points(WH - 1).x
+                                A(MN).Points(WH).y = A(MLL).Points(WH - 1).y
+                                A(MN).Points(WH).z = A(MLL).Points(WH - 1).z
                             Else
                                 ' The start-side section's end face (points 5 to 8) is set onto
                                 ' the source's start face (points 1 to 4), so the two solids meet
                                 ' without a gap.
                                 For WH As Integer = 5 To 8
-                                    A(MN).Points(WH).X4 = A(MLL).Points(WH - 4).X4
-                                    A(MN).Points(WH).Y4 = A(MLL).Points(WH - 4).Y4
-                                    A(MN).Points(WH).Z4 = A(MLL).Points(WH - 4).Z4
+                                    A(MN).Points(WH).x = A(MLL).Points(WH - 4).x
+                                    A(MN).Points(WH).y = A(MLL).Points(WH - 4).y
+                                    A(MN).Points(WH).z = A(MLL).Points(WH - 4).z
                                 Next
                             End If
 
@@ -441,19 +441,19 @@ Partial Friend Class SolidBuilder2
                                 Select Case ML  ' 2006.6.14
                                     Case 0
                                         '面が開始面のとき始点４頂点(5-8)の移動
-                                        CoordTool.CalcMove3D(A(MN).Points(6).X4, A(MN).Points(6).Y4, A(MN).Points(6).Z4, A(MN).Points(6).X4, A(MN).Points(6).Y4, A(MN).Points(6).Z4, A(MN).Points(7).X4, A(MN).Points(7).Y4, A(MN).Points(7).Z4, Ueh, A(MN).Points(7).X4, A(MN).Points(7).Y4, A(MN).Points(7).Z4)
-                                        CoordTool.CalcMove3D(A(MN).Points(5).X4, A(MN).Points(5).Y4, A(MN).Points(5).Z4, A(MN).Points(5).X4, A(MN).Points(5).Y4, A(MN).Points(5).Z4, A(MN).Points(8).X4, A(MN).Points(8).Y4, A(MN).Points(8).Z4, Ueh, A(MN).Points(8).X4, A(MN).Points(8).Y4, A(MN).Points(8).Z4)
+                                        CoordTool.CalcMove3D(A(MN).Points(6).x, A(MN).Points(6).y, A(MN).Points(6).z, A(MN).Points(6).x, A(MN).Points(6).y, A(MN).Points(6).z, A(MN).Points(7).x, A(MN).Points(7).y, A(MN).Points(7).z, Ueh, A(MN).Points(7).x, A(MN).Points(7).y, A(MN).Points(7).z)
+                                        CoordTool.CalcMove3D(A(MN).Points(5).x, A(MN).Points(5).y, A(MN).Points(5).z, A(MN).Points(5).x, A(MN).Points(5).y, A(MN).Points(5).z, A(MN).Points(8).x, A(MN).Points(8).y, A(MN).Points(8).z, Ueh, A(MN).Points(8).x, A(MN).Points(8).y, A(MN).Points(8).z)
 
                                     Case 1
                                         '頂点または面を逆順にする場合の頂点移動
-                                        CoordTool.CalcMove3D(A(MN).Points(8).X4, A(MN).Points(8).Y4, A(MN).Points(8).Z4, A(MN).Points(8).X4, A(MN).Points(8).Y4, A(MN).Points(8).Z4, A(MN).Points(5).X4, A(MN).Points(5).Y4, A(MN).Points(5).Z4, Ueh, A(MN).Points(5).X4, A(MN).Points(5).Y4, A(MN).Points(5).Z4)
-                                        CoordTool.CalcMove3D(A(MN).Points(7).X4, A(MN).Points(7).Y4, A(MN).Points(7).Z4, A(MN).Points(7).X4, A(MN).Points(7).Y4, A(MN).Points(7).Z4, A(MN).Points(6).X4, A(MN).Points(6).Y4, A(MN).Points(6).Z4, Ueh, A(MN).Points(6).X4, A(MN).Points(6).Y4, A(MN).Points(6).Z4)
+                                        CoordTool.CalcMove3D(A(MN).Points(8).x, A(MN).Points(8).y, A(MN).Points(8).z, A(MN).Points(8).x, A(MN).Points(8).y, A(MN).Points(8).z, A(MN).Points(5).x, A(MN).Points(5).y, A(MN).Points(5).z, Ueh, A(MN).Points(5).x, A(MN).Points(5).y, A(MN).Points(5).z)
+                                        CoordTool.CalcMove3D(A(MN).Points(7).x, A(MN).Points(7).y, A(MN).Points(7).z, A(MN).Points(7).x, A(MN).Points(7).y, A(MN).Points(7).z, A(MN).Points(6).x, A(MN).Points(6).y, A(MN).Points(6).z, Ueh, A(MN).Points(6).x, A(MN).Points(6).y, A(MN).Points(6).z)
 
                                     Case 2
-                                        CoordTool.CalcMove3D(A(MN).Points(5).X4, A(MN).Points(5).Y4, A(MN).Points(5).Z4, A(MN).Points(5).X4, A(MN).Points(5).Y4, A(MN).Points(5).Z4, A(MN).Points(8).X4, A(MN).Points(8).Y4, A(MN).Points(8).Z4, Fch, A(MN).Points(5).X4, A(MN).Points(5).Y4, A(MN).Points(5).Z4)
-                                        CoordTool.CalcMove3D(A(MN).Points(6).X4, A(MN).Points(6).Y4, A(MN).Points(6).Z4, A(MN).Points(6).X4, A(MN).Points(6).Y4, A(MN).Points(6).Z4, A(MN).Points(7).X4, A(MN).Points(7).Y4, A(MN).Points(7).Z4, Fch, A(MN).Points(6).X4, A(MN).Points(6).Y4, A(MN).Points(6).Z4)
-                                        CoordTool.CalcMove3D(A(MN).Points(7).X4, A(MN).Points(7).Y4, A(MN).Points(7).Z4, A(MN).Points(7).X4, A(MN).Points(7).Y4, A(MN).Points(7).Z4, A(MN).Points(6).X4, A(MN).Points(6).Y4, A(MN).Points(6).Z4, Fch, A(MN).Points(7).X4, A(MN).Points(7).Y4, A(MN).Points(7).Z4)
-                                        CoordTool.CalcMove3D(A(MN).Points(8).X4, A(MN).Points(8).Y4, A(MN).Points(8).Z4, A(MN).Points(8).X4, A(MN).Points(8).Y4, A(MN).Points(8).Z4, A(MN).Points(5).X4, A(MN).Points(5).Y4, A(MN).Points(5).Z4, Fch, A(MN).Points(8).X4, A(MN).Points(8).Y4, A(MN).Points(8).Z4)
+                                        CoordTool.CalcMove3D(A(MN).Points(5).x, A(MN).Points(5).y, A(MN).Points(5).z, A(MN).Points(5).x, A(MN).Points(5).y, A(MN).Points(5).z, A(MN).Points(8).x, A(MN).Points(8).y, A(MN).Points(8).z, Fch, A(MN).Points(5).x, A(MN).Points(5).y, A(MN).Points(5).z)
+                                        CoordTool.CalcMove3D(A(MN).Points(6).x, A(MN).Points(6).y, A(MN).Points(6).z, A(MN).Points(6).x, A(MN).Points(6).y, A(MN).Points(6).z, A(MN).Points(7).x, A(MN).Points(7).y, A(MN).Points(7).z, Fch, A(MN).Points(6).x, A(MN).Points(6).y, A(MN).Points(6).z)
+                                        CoordTool.CalcMove3D(A(MN).Points(7).x, A(MN).Points(7).y, A(MN).Points(7).z, A(MN).Points(7).x, A(MN).Points(7).y, A(MN).Points(7).z, A(MN).Points(6).x, A(MN).Points(6).y, A(MN).Points(6).z, Fch, A(MN).Points(7).x, A(MN).Points(7).y, A(MN).Points(7).z)
+                                        CoordTool.CalcMove3D(A(MN).Points(8).x, A(MN).Points(8).y, A(MN).Points(8).z, A(MN).Points(8).x, A(MN).Points(8).y, A(MN).Points(8).z, A(MN).Points(5).x, A(MN).Points(5).y, A(MN).Points(5).z, Fch, A(MN).Points(8).x, A(MN).Points(8).y, A(MN).Points(8).z)
                                 End Select
                             End If
                         End If
@@ -461,12 +461,12 @@ Partial Friend Class SolidBuilder2
                         If D.TypeS = "D" Then '2014/9/2
                             ' 2006.6.14
                             For WH As Integer = 1 To 4
-                                Dim px1 As Double = A(MN).Points(WH + 4).X4
-                                Dim py1 As Double = A(MN).Points(WH + 4).Y4
-                                Dim pz1 As Double = A(MN).Points(WH + 4).Z4
-                                Dim px2 As Double = A(MN).Points(WH).X4
-                                Dim py2 As Double = A(MN).Points(WH).Y4
-                                Dim pz2 As Double = A(MN).Points(WH).Z4
+                                Dim px1 As Double = A(MN).Points(WH + 4).x
+                                Dim py1 As Double = A(MN).Points(WH + 4).y
+                                Dim pz1 As Double = A(MN).Points(WH + 4).z
+                                Dim px2 As Double = A(MN).Points(WH).x
+                                Dim py2 As Double = A(MN).Points(WH).y
+                                Dim pz2 As Double = A(MN).Points(WH).z
                                 If CKKS(i) = 3 Then ' 2007.10.31
                                     If C.Joint.EL > 0 Then
                                         ' 2006.6.14
@@ -488,39 +488,39 @@ Partial Friend Class SolidBuilder2
 
                                 CoordTool.CalcMove3D(px1, py1, pz1, px1, py1, pz1, px2, py2, pz2, KA, pxx6, pyy6, pzz6)
 
-                                A(MN).Points(WH).X4 = pxx6
-                                A(MN).Points(WH).Y4 = pyy6
-                                A(MN).Points(WH).Z4 = pzz6
+                                A(MN).Points(WH).x = pxx6
+                                A(MN).Points(WH).y = pyy6
+                                A(MN).Points(WH).z = pzz6
                             Next
                         Else
                             If S = 2 Then
                                 Dim WH As Integer = 1
-                                A(MN).Points(WH).X4 = A(MLL).Points(WH + 1).X4
-                                A(MN).Points(WH).Y4 = A(MLL).Points(WH + 1).Y4
-                                A(MN).Points(WH).Z4 = A(MLL).Points(WH + 1).Z4
+                                A(MN).Points(WH).x = A(MLL).Points(WH + 1).x
+                                A(MN).Points(WH).y = A(MLL).Points(WH + 1).y
+                                A(MN).Points(WH).z = A(MLL).Points(WH + 1).z
                             Else
                                 ' The end-side mirror copies points 5 to 8 of the source into
                                 ' points 1 to 4 of the section being joined.
                                 For WH As Integer = 1 To 4
-                                    A(MN).Points(WH).X4 = A(MLL).Points(WH + 4).X4
-                                    A(MN).Points(WH).Y4 = A(MLL).Points(WH + 4).Y4
-                                    A(MN).Points(WH).Z4 = A(MLL).Points(WH + 4).Z4
+                                    A(MN).Points(WH).x = A(MLL).Points(WH + 4).x
+                                    A(MN).Points(WH).y = A(MLL).Points(WH + 4).y
+                                    A(MN).Points(WH).z = A(MLL).Points(WH + 4).z
                                 Next
                             End If
                             '
                             If S = 3 Then
                                 Select Case ML
                                     Case 0
-                                        CoordTool.CalcMove3D(A(MN).Points(2).X4, A(MN).Points(2).Y4, A(MN).Points(2).Z4, A(MN).Points(2).X4, A(MN).Points(2).Y4, A(MN).Points(2).Z4, A(MN).Points(3).X4, A(MN).Points(3).Y4, A(MN).Points(3).Z4, Ueh, A(MN).Points(3).X4, A(MN).Points(3).Y4, A(MN).Points(3).Z4)
-                                        CoordTool.CalcMove3D(A(MN).Points(1).X4, A(MN).Points(1).Y4, A(MN).Points(1).Z4, A(MN).Points(1).X4, A(MN).Points(1).Y4, A(MN).Points(1).Z4, A(MN).Points(4).X4, A(MN).Points(4).Y4, A(MN).Points(4).Z4, Ueh, A(MN).Points(4).X4, A(MN).Points(4).Y4, A(MN).Points(4).Z4)
+                                        CoordTool.CalcMove3D(A(MN).Points(2).x, A(MN).Points(2).y, A(MN).Points(2).z, A(MN).Points(2).x, A(MN).Points(2).y, A(MN).Points(2).z, A(MN).Points(3).x, A(MN).Points(3).y, A(MN).Points(3).z, Ueh, A(MN).Points(3).x, A(MN).Points(3).y, A(MN).Points(3).z)
+                                        CoordTool.CalcMove3D(A(MN).Points(1).x, A(MN).Points(1).y, A(MN).Points(1).z, A(MN).Points(1).x, A(MN).Points(1).y, A(MN).Points(1).z, A(MN).Points(4).x, A(MN).Points(4).y, A(MN).Points(4).z, Ueh, A(MN).Points(4).x, A(MN).Points(4).y, A(MN).Points(4).z)
                                     Case 1
-                                        CoordTool.CalcMove3D(A(MN).Points(4).X4, A(MN).Points(4).Y4, A(MN).Points(4).Z4, A(MN).Points(4).X4, A(MN).Points(4).Y4, A(MN).Points(4).Z4, A(MN).Points(1).X4, A(MN).Points(1).Y4, A(MN).Points(1).Z4, Ueh, A(MN).Points(1).X4, A(MN).Points(1).Y4, A(MN).Points(1).Z4)
-                                        CoordTool.CalcMove3D(A(MN).Points(3).X4, A(MN).Points(3).Y4, A(MN).Points(3).Z4, A(MN).Points(3).X4, A(MN).Points(3).Y4, A(MN).Points(3).Z4, A(MN).Points(2).X4, A(MN).Points(2).Y4, A(MN).Points(2).Z4, Ueh, A(MN).Points(2).X4, A(MN).Points(2).Y4, A(MN).Points(2).Z4)
+                                        CoordTool.CalcMove3D(A(MN).Points(4).x, A(MN).Points(4).y, A(MN).Points(4).z, A(MN).Points(4).x, A(MN).Points(4).y, A(MN).Points(4).z, A(MN).Points(1).x, A(MN).Points(1).y, A(MN).Points(1).z, Ueh, A(MN).Points(1).x, A(MN).Points(1).y, A(MN).Points(1).z)
+                                        CoordTool.CalcMove3D(A(MN).Points(3).x, A(MN).Points(3).y, A(MN).Points(3).z, A(MN).Points(3).x, A(MN).Points(3).y, A(MN).Points(3).z, A(MN).Points(2).x, A(MN).Points(2).y, A(MN).Points(2).z, Ueh, A(MN).Points(2).x, A(MN).Points(2).y, A(MN).Points(2).z)
                                     Case 2
-                                        CoordTool.CalcMove3D(A(MN).Points(1).X4, A(MN).Points(1).Y4, A(MN).Points(1).Z4, A(MN).Points(1).X4, A(MN).Points(1).Y4, A(MN).Points(1).Z4, A(MN).Points(4).X4, A(MN).Points(4).Y4, A(MN).Points(4).Z4, Fch, A(MN).Points(1).X4, A(MN).Points(1).Y4, A(MN).Points(1).Z4)
-                                        CoordTool.CalcMove3D(A(MN).Points(2).X4, A(MN).Points(2).Y4, A(MN).Points(2).Z4, A(MN).Points(2).X4, A(MN).Points(2).Y4, A(MN).Points(2).Z4, A(MN).Points(3).X4, A(MN).Points(3).Y4, A(MN).Points(3).Z4, Fch, A(MN).Points(2).X4, A(MN).Points(2).Y4, A(MN).Points(2).Z4)
-                                        CoordTool.CalcMove3D(A(MN).Points(3).X4, A(MN).Points(3).Y4, A(MN).Points(3).Z4, A(MN).Points(3).X4, A(MN).Points(3).Y4, A(MN).Points(3).Z4, A(MN).Points(2).X4, A(MN).Points(2).Y4, A(MN).Points(2).Z4, Fch, A(MN).Points(3).X4, A(MN).Points(3).Y4, A(MN).Points(3).Z4)
-                                        CoordTool.CalcMove3D(A(MN).Points(4).X4, A(MN).Points(4).Y4, A(MN).Points(4).Z4, A(MN).Points(4).X4, A(MN).Points(4).Y4, A(MN).Points(4).Z4, A(MN).Points(1).X4, A(MN).Points(1).Y4, A(MN).Points(1).Z4, Fch, A(MN).Points(4).X4, A(MN).Points(4).Y4, A(MN).Points(4).Z4)
+                                        CoordTool.CalcMove3D(A(MN).Points(1).x, A(MN).Points(1).y, A(MN).Points(1).z, A(MN).Points(1).x, A(MN).Points(1).y, A(MN).Points(1).z, A(MN).Points(4).x, A(MN).Points(4).y, A(MN).Points(4).z, Fch, A(MN).Points(1).x, A(MN).Points(1).y, A(MN).Points(1).z)
+                                        CoordTool.CalcMove3D(A(MN).Points(2).x, A(MN).Points(2).y, A(MN).Points(2).z, A(MN).Points(2).x, A(MN).Points(2).y, A(MN).Points(2).z, A(MN).Points(3).x, A(MN).Points(3).y, A(MN).Points(3).z, Fch, A(MN).Points(2).x, A(MN).Points(2).y, A(MN).Points(2).z)
+                                        CoordTool.CalcMove3D(A(MN).Points(3).x, A(MN).Points(3).y, A(MN).Points(3).z, A(MN).Points(3).x, A(MN).Points(3).y, A(MN).Points(3).z, A(MN).Points(2).x, A(MN).Points(2).y, A(MN).Points(2).z, Fch, A(MN).Points(3).x, A(MN).Points(3).y, A(MN).Points(3).z)
+                                        CoordTool.CalcMove3D(A(MN).Points(4).x, A(MN).Points(4).y, A(MN).Points(4).z, A(MN).Points(4).x, A(MN).Points(4).y, A(MN).Points(4).z, A(MN).Points(1).x, A(MN).Points(1).y, A(MN).Points(1).z, Fch, A(MN).Points(4).x, A(MN).Points(4).y, A(MN).Points(4).z)
                                 End Select
                             End If
                         End If
@@ -560,16 +560,16 @@ Partial Friend Class SolidBuilder2
                         Case 3
                             For j As Integer = 5 To 8
                                 ''立方体の始点面をコピー
-                                A(SN).Points(j).X4 = A(SN - 3).Points(j).X4
-                                A(SN).Points(j).Y4 = A(SN - 3).Points(j).Y4
-                                A(SN).Points(j).Z4 = A(SN - 3).Points(j).Z4  '2005.9.30
+                                A(SN).Points(j).x = A(SN - 3).Points(j).x
+                                A(SN).Points(j).y = A(SN - 3).Points(j).y
+                                A(SN).Points(j).z = A(SN - 3).Points(j).z  '2005.9.30
                             Next
                         Case 4
                             For j As Integer = 1 To 4
                                 ''立方体の始点面をコピー
-                                A(SN).Points(j).X4 = A(SN - 3).Points(j).X4
-                                A(SN).Points(j).Y4 = A(SN - 3).Points(j).Y4
-                                A(SN).Points(j).Z4 = A(SN - 3).Points(j).Z4  '2005.9.30
+                                A(SN).Points(j).x = A(SN - 3).Points(j).x
+                                A(SN).Points(j).y = A(SN - 3).Points(j).y
+                                A(SN).Points(j).z = A(SN - 3).Points(j).z  '2005.9.30
                             Next
                     End Select
                 Next
@@ -584,7 +584,7 @@ Partial Friend Class SolidBuilder2
                         .PointNot = A(SN).PointNot}
                     ReDim B(SN).Points(UBound(A(SN).Points))
                     For Y As Integer = 1 To UBound(A(SN).Points)
-                        B(SN).Points(Y) = New FileFormat.Polygon3DArrayxStructure.Polygon3DPoint With {.X4 = A(SN).Points(Y).X4, .Y4 = A(SN).Points(Y).Y4, .Z4 = A(SN).Points(Y).Z4}
+                        B(SN).Points(Y) = New FileFormat.Polygon3DArrayxStructure.Polygon3DPoint With {.x = A(SN).Points(Y).x, .y = A(SN).Points(Y).y, .z = A(SN).Points(Y).z}
                     Next
                 Next
 
@@ -600,7 +600,7 @@ Partial Friend Class SolidBuilder2
                         ' Points come from B(SN + 3), the haunch solids 4 to 6, while PointNum,
                         ' PointFlag and PointNot come from B(SN). A ends holding only indices 1 to
                         ' 3, and index 0 stays unused.
-                        A(SN).Points(Y) = New FileFormat.Polygon3DArrayxStructure.Polygon3DPoint With {.X4 = B(SN + 3).Points(Y).X4, .Y4 = B(SN + 3).Points(Y).Y4, .Z4 = B(SN + 3).Points(Y).Z4}
+                        A(SN).Points(Y) = New FileFormat.Polygon3DArrayxStructure.Polygon3DPoint With {.x = B(SN + 3).Points(Y).x, .y = B(SN + 3).Points(Y).y, .z = B(SN + 3).Points(Y).z}
                     Next
                 Next
             End If

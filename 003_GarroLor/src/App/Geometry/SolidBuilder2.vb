@@ -59,7 +59,7 @@ Partial Friend Class SolidBuilder2
                         If staRec <> 0 Then
                             ' ST picks the output. A value of 2 gives the finish only, 1 gives the
                             ' girder only, and any other value gives both.
-                            If FileFormat.GirderGroupSettings.ST <> 2 Then
+                            If FileFormat.GirderGroupSettings.StageNumber <> 2 Then
                                 Dim girderPoly As New FileFormat.Polygon3DArrayxStructure
 
                                 girderPoly.LineID = 2402
@@ -69,8 +69,8 @@ Partial Friend Class SolidBuilder2
                                 girderPoly.StaRec = staRec
                                 girderPoly.JointId = 2401
                                 girderPoly.FgoName = memberCode
-                                girderPoly.Buzai1 = FileFormat.GirderGroupSettings.CBB
-                                girderPoly.Buzai2 = FileFormat.GirderGroupSettings.CDD
+                                girderPoly.Buzai1 = FileFormat.GirderGroupSettings.CenterBottomWidth
+                                girderPoly.Buzai2 = FileFormat.GirderGroupSettings.CenterDeckDepth
                                 girderPoly.GUID = FileFormat.GirderGroupHatch.GUID
                                 girderPoly.ShapeType = 0
                                 girderPoly.FloorFrom = startZ
@@ -89,8 +89,8 @@ Partial Friend Class SolidBuilder2
                                 ' The sleeve section is the girder section grown by the finish
                                 ' thickness on each side. For example, a CBB of 300 with an LW and
                                 ' RW of 20 each gives 340.
-                                sleevePoly.Buzai1 = FileFormat.GirderGroupSettings.CBB + FileFormat.GirderGroupHatch.Thickness.LW + FileFormat.GirderGroupHatch.Thickness.RW
-                                sleevePoly.Buzai2 = FileFormat.GirderGroupSettings.CDD + FileFormat.GirderGroupHatch.Thickness.DW + FileFormat.GirderGroupHatch.Thickness.UW
+                                sleevePoly.Buzai1 = FileFormat.GirderGroupSettings.CenterBottomWidth + FileFormat.GirderGroupHatch.Thickness.LW + FileFormat.GirderGroupHatch.Thickness.RW
+                                sleevePoly.Buzai2 = FileFormat.GirderGroupSettings.CenterDeckDepth + FileFormat.GirderGroupHatch.Thickness.DW + FileFormat.GirderGroupHatch.Thickness.UW
                                 sleevePoly.GUID = FileFormat.GirderGroupHatch.GUID
                                 sleevePoly.ShapeType = 0
                                 sleevePoly.FloorFrom = startZ
@@ -124,7 +124,7 @@ Partial Friend Class SolidBuilder2
                             End If
 
                             '天井仕上
-                            If FileFormat.GirderGroupSettings.ST <> 1 Then
+                            If FileFormat.GirderGroupSettings.StageNumber <> 1 Then
                                 Dim finishPoly As New FileFormat.Polygon3DArrayxStructure
 
                                 finishPoly.LineID = 3102

@@ -154,8 +154,8 @@ Namespace App.Geometry
 
                     Dim DATA6(8) As Point3D 'ボックス形状を作成
                     '円柱の上面・下面中心座標を作成
-                    Dim ptBottom As New Point3D(column1.Solids(ii).Points(1).X4, column1.Solids(ii).Points(1).Y4, column1.Solids(ii).Points(1).Z4)
-                    Dim ptTop As New Point3D(column1.Solids(ii).Points(2).X4, column1.Solids(ii).Points(2).Y4, column1.Solids(ii).Points(2).Z4)
+                    Dim ptBottom As New Point3D(column1.Solids(ii).Points(1).x, column1.Solids(ii).Points(1).y, column1.Solids(ii).Points(1).z)
+                    Dim ptTop As New Point3D(column1.Solids(ii).Points(2).x, column1.Solids(ii).Points(2).y, column1.Solids(ii).Points(2).z)
                     ' For cylinders PointFlag holds the radius.
                     Dim kei As Double = column1.Solids(ii).PointFlag
                     CalcSub.SetCylinderBox(ptBottom, ptTop, kei, DATA6)
@@ -310,7 +310,7 @@ Namespace App.Geometry
                         Dim z2 As Double = NODE2B.PosiZ + GirderGroupHatch.OffsetRC.EZ
                         ' The girder's plan line must pass within CBB/2 of the column's offset
                         ' point.
-                        If Math.Abs(LinePointDist(x, y, x2, y2, bb3Dd.x, bb3Dd.y)) <= GirderGroupSettings.CBB / 2 Then
+                        If Math.Abs(LinePointDist(x, y, x2, y2, bb3Dd.x, bb3Dd.y)) <= GirderGroupSettings.CenterBottomWidth / 2 Then
                             'D点までの当該線分の距離がCBB/2以下である
                             If Math.Abs(z - z2) < 0.00001 Then '-A
                                 '高低差のない線分
@@ -340,15 +340,15 @@ Namespace App.Geometry
                         End If
 
                         '端点A付近にある場合
-                        If Math.Abs(x - bb3Dd.x) <= GirderGroupSettings.CBB / 2 Then
-                            If Math.Abs(y - bb3Dd.y) <= GirderGroupSettings.CBB / 2 Then
+                        If Math.Abs(x - bb3Dd.x) <= GirderGroupSettings.CenterBottomWidth / 2 Then
+                            If Math.Abs(y - bb3Dd.y) <= GirderGroupSettings.CenterBottomWidth / 2 Then
                                 If BoxCheck2 < z Then BoxCheck2 = z
                                 BoxCheck1 = True
                             End If
                         End If
                         '端点B付近にある場合
-                        If Math.Abs(x2 - bb3Dd.x) <= GirderGroupSettings.CBB / 2 Then
-                            If Math.Abs(y2 - bb3Dd.y) <= GirderGroupSettings.CBB / 2 Then
+                        If Math.Abs(x2 - bb3Dd.x) <= GirderGroupSettings.CenterBottomWidth / 2 Then
+                            If Math.Abs(y2 - bb3Dd.y) <= GirderGroupSettings.CenterBottomWidth / 2 Then
                                 If BoxCheck2 < z2 Then BoxCheck2 = z2
                                 BoxCheck1 = True
                             End If
@@ -374,18 +374,18 @@ LINE_EXIT:
                     ' DY is the diameter here, so the radius is half of it. For example, DY 600
                     ' gives a radius of 300.
                     DATA4(1).PointFlag = NodeNameSettings.DY / 2 '円柱の内外寸法
-                    DATA4(1).Points(1).X4 = bb3Dd.x   '始点
-                    DATA4(1).Points(1).Y4 = bb3Dd.y
-                    DATA4(1).Points(1).Z4 = bb3Dd.z
-                    DATA4(1).Points(2).X4 = cc3Dd.x   '終点
-                    DATA4(1).Points(2).Y4 = cc3Dd.y
-                    DATA4(1).Points(2).Z4 = cc3Dd.z
-                    DATA4(1).Points(3).X4 = 0   '始点-終点方向ベクトル
-                    DATA4(1).Points(3).Y4 = 0
-                    DATA4(1).Points(3).Z4 = 1
-                    DATA4(1).Points(4).X4 = 0   '基本方向ベクトル原則上向き表示
-                    DATA4(1).Points(4).Y4 = 0
-                    DATA4(1).Points(4).Z4 = 1
+                    DATA4(1).Points(1).x = bb3Dd.x   '始点
+                    DATA4(1).Points(1).y = bb3Dd.y
+                    DATA4(1).Points(1).z = bb3Dd.z
+                    DATA4(1).Points(2).x = cc3Dd.x   '終点
+                    DATA4(1).Points(2).y = cc3Dd.y
+                    DATA4(1).Points(2).z = cc3Dd.z
+                    DATA4(1).Points(3).x = 0   '始点-終点方向ベクトル
+                    DATA4(1).Points(3).y = 0
+                    DATA4(1).Points(3).z = 1
+                    DATA4(1).Points(4).x = 0   '基本方向ベクトル原則上向き表示
+                    DATA4(1).Points(4).y = 0
+                    DATA4(1).Points(4).z = 1
                     If NodeNameHatch.Fks.MW > 0 Then
                         ' The outer diameter grows by MW on both sides. For example, DY 600 and MW
                         ' 50 give 700 and a radius of 350. This replaces the rectangular height
@@ -395,18 +395,18 @@ LINE_EXIT:
                         DATA5(1) = New Polygon3DArrayxStructure.Polygon3DSolid(4)
                         DATA5(1).PointNum = -1 '水平面に垂直な円柱断面の場合は-1にする
                         DATA5(1).PointFlag = NodeNameSettings.DY / 2 + NodeNameHatch.Fks.MW '円柱の内外寸法
-                        DATA5(1).Points(1).X4 = bb3Dd.x   '始点
-                        DATA5(1).Points(1).Y4 = bb3Dd.y
-                        DATA5(1).Points(1).Z4 = bb3Dd.z
-                        DATA5(1).Points(2).X4 = cc3Dd.x   '終点
-                        DATA5(1).Points(2).Y4 = cc3Dd.y
-                        DATA5(1).Points(2).Z4 = cc3Dd.z
-                        DATA5(1).Points(3).X4 = 0   '始点-終点方向ベクトル
-                        DATA5(1).Points(3).Y4 = 0
-                        DATA5(1).Points(3).Z4 = 1
-                        DATA5(1).Points(4).X4 = 0   '基本方向ベクトル原則上向き表示
-                        DATA5(1).Points(4).Y4 = 0
-                        DATA5(1).Points(4).Z4 = 1
+                        DATA5(1).Points(1).x = bb3Dd.x   '始点
+                        DATA5(1).Points(1).y = bb3Dd.y
+                        DATA5(1).Points(1).z = bb3Dd.z
+                        DATA5(1).Points(2).x = cc3Dd.x   '終点
+                        DATA5(1).Points(2).y = cc3Dd.y
+                        DATA5(1).Points(2).z = cc3Dd.z
+                        DATA5(1).Points(3).x = 0   '始点-終点方向ベクトル
+                        DATA5(1).Points(3).y = 0
+                        DATA5(1).Points(3).z = 1
+                        DATA5(1).Points(4).x = 0   '基本方向ベクトル原則上向き表示
+                        DATA5(1).Points(4).y = 0
+                        DATA5(1).Points(4).z = 1
                     End If
                 Else
                     '3次元断面とみなす
@@ -532,7 +532,7 @@ LINE_EXIT:
                     pa1.Solids(ii) = New Polygon3DArrayxStructure.Polygon3DSolid With {.PointNum = DATA4(ii).PointNum, .PointFlag = DATA4(ii).PointFlag, .PointNot = DATA4(ii).PointNot}
                     ReDim pa1.Solids(ii).Points(UBound(DATA4(ii).Points))
                     For jj = 0 To UBound(DATA4(ii).Points)
-                        pa1.Solids(ii).Points(jj) = New Polygon3DArrayxStructure.Polygon3DPoint With {.X4 = DATA4(ii).Points(jj).X4, .Y4 = DATA4(ii).Points(jj).Y4, .Z4 = DATA4(ii).Points(jj).Z4}
+                        pa1.Solids(ii).Points(jj) = New Polygon3DArrayxStructure.Polygon3DPoint With {.x = DATA4(ii).Points(jj).x, .y = DATA4(ii).Points(jj).y, .z = DATA4(ii).Points(jj).z}
                     Next
                 Next
 
@@ -548,7 +548,7 @@ LINE_EXIT:
                     pa2.Solids(ii) = New Polygon3DArrayxStructure.Polygon3DSolid With {.PointNum = DATA5(ii).PointNum, .PointFlag = DATA5(ii).PointFlag, .PointNot = DATA5(ii).PointNot}
                     ReDim pa2.Solids(ii).Points(UBound(DATA5(ii).Points))
                     For jj = 0 To UBound(DATA5(ii).Points)
-                        pa2.Solids(ii).Points(jj) = New Polygon3DArrayxStructure.Polygon3DPoint With {.X4 = DATA5(ii).Points(jj).X4, .Y4 = DATA5(ii).Points(jj).Y4, .Z4 = DATA5(ii).Points(jj).Z4}
+                        pa2.Solids(ii).Points(jj) = New Polygon3DArrayxStructure.Polygon3DPoint With {.x = DATA5(ii).Points(jj).x, .y = DATA5(ii).Points(jj).y, .z = DATA5(ii).Points(jj).z}
                     Next
                 Next
             End If
