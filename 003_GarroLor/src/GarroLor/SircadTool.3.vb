@@ -399,10 +399,10 @@ Partial Public Class SircadTool
         End Select
         ' For unlisted names this skips the search, and ScadLayerList is never touched.
         If LayerIndex > 0 Then
-            ' Find stops at the first match. If the list holds two definitions with the same Layer
+            ' Find stops at the first match. If the list holds two definitions with the same ID
             ' value, the later one is never returned. When nothing matches, the element type's
             ' default is returned.
-            ReturnScadLayer = ScadLayerList.Find(Function(p) p.Layer = LayerIndex)
+            ReturnScadLayer = ScadLayerList.Find(Function(p) p.ID = LayerIndex)
         End If
         Return ReturnScadLayer
     End Function

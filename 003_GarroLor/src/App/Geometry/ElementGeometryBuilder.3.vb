@@ -166,7 +166,7 @@ Partial Friend Class ElementGeometryBuilder
 
         Dim I2 As Integer
         ' Open(0) is never read, so openings are taken from index 1.
-        For I2 = 1 To GarroLor.FileFormat.WwhFile.Open.Count - 1
+        For I2 = 1 To GarroLor.FileFormat.WebWallHatch.Open.Count - 1
 
             Dim PAQ, DMA As GarroLor.CoordTool.Point3D
             Dim QX, QZ As GarroLor.CoordTool.Vector3D
@@ -178,10 +178,10 @@ Partial Friend Class ElementGeometryBuilder
             ' face corners (P8). With one mode "F", the anchor is the mixed corner P7A or P7B, and
             ' each edge vector comes from the face its mode selects.
             Dim KXIT, KYT As String
-            KXIT = GarroLor.FileFormat.WwhFile.Open(I2).StartXMode
-            KYT = GarroLor.FileFormat.WwhFile.Open(I2).StartYMode
+            KXIT = GarroLor.FileFormat.WebWallHatch.Open(I2).StartXMode
+            KYT = GarroLor.FileFormat.WebWallHatch.Open(I2).StartYMode
             Dim NKTYP As Integer
-            NKTYP = GarroLor.FileFormat.WwhFile.Open(I2).Category
+            NKTYP = GarroLor.FileFormat.WebWallHatch.Open(I2).Category
 
             Dim DZAX, DZAZ As Double
 
@@ -209,8 +209,8 @@ Partial Friend Class ElementGeometryBuilder
                     End If
                     ' QX and QZ run from the anchor along its two face edges, so StartX and StartY
                     ' are distances along them.
-                    DZAX = GarroLor.FileFormat.WwhFile.Open(I2).StartX
-                    DZAZ = GarroLor.FileFormat.WwhFile.Open(I2).StartY
+                    DZAX = GarroLor.FileFormat.WebWallHatch.Open(I2).StartX
+                    DZAZ = GarroLor.FileFormat.WebWallHatch.Open(I2).StartY
                 Case 12
                     If KXIT = "F" And KYT = "F" Then
                         PAQ = New GarroLor.CoordTool.Point3D(P9(4))
@@ -229,10 +229,10 @@ Partial Friend Class ElementGeometryBuilder
                         GarroLor.CoordTool.KeiVec(P8(4).x, P8(4).y, P8(4).z, P8(3).x, P8(3).y, P8(3).z, QX.x, QX.y, QX.z)
                         GarroLor.CoordTool.KeiVec(P8(4).x, P8(4).y, P8(4).z, P8(1).x, P8(1).y, P8(1).z, QZ.x, QZ.y, QZ.z)
                     End If
-                    DZAX = GarroLor.FileFormat.WwhFile.Open(I2).StartX
+                    DZAX = GarroLor.FileFormat.WebWallHatch.Open(I2).StartX
                     ' The anchor here is corner 4, and QX points from corner 4 to corner 3. For
                     ' example, StartY 500 with Height11 2000 gives DZAZ 2500.
-                    DZAZ = GarroLor.FileFormat.WwhFile.Open(I2).StartY + GarroLor.FileFormat.WwhFile.Open(I2).Height11
+                    DZAZ = GarroLor.FileFormat.WebWallHatch.Open(I2).StartY + GarroLor.FileFormat.WebWallHatch.Open(I2).Height11
                 Case 13
                     If KXIT = "F" And KYT = "F" Then
                         PAQ = New GarroLor.CoordTool.Point3D(P9(1))
@@ -251,10 +251,10 @@ Partial Friend Class ElementGeometryBuilder
                         GarroLor.CoordTool.KeiVec(P8(1).x, P8(1).y, P8(1).z, P8(2).x, P8(2).y, P8(2).z, QX.x, QX.y, QX.z)
                         GarroLor.CoordTool.KeiVec(P8(1).x, P8(1).y, P8(1).z, P8(4).x, P8(4).y, P8(4).z, QZ.x, QZ.y, QZ.z)
                     End If
-                    DZAX = GarroLor.FileFormat.WwhFile.Open(I2).StartX
+                    DZAX = GarroLor.FileFormat.WebWallHatch.Open(I2).StartX
                     ' The start is the opening's vertical middle. For example, StartY 1500 with
                     ' Height11 1000 gives DZAZ 1000.
-                    DZAZ = GarroLor.FileFormat.WwhFile.Open(I2).StartY - GarroLor.FileFormat.WwhFile.Open(I2).Height11 / 2
+                    DZAZ = GarroLor.FileFormat.WebWallHatch.Open(I2).StartY - GarroLor.FileFormat.WebWallHatch.Open(I2).Height11 / 2
                 Case 21
                     If KXIT = "F" And KYT = "F" Then
                         PAQ = New GarroLor.CoordTool.Point3D(P9(2))
@@ -275,8 +275,8 @@ Partial Friend Class ElementGeometryBuilder
                     End If
                     ' QX runs from corner 2 back toward corner 1, so the offset includes the
                     ' width. For example, StartX 300 with Width9 900 gives DZAX 1200.
-                    DZAX = GarroLor.FileFormat.WwhFile.Open(I2).StartX + GarroLor.FileFormat.WwhFile.Open(I2).Width9
-                    DZAZ = GarroLor.FileFormat.WwhFile.Open(I2).StartY
+                    DZAX = GarroLor.FileFormat.WebWallHatch.Open(I2).StartX + GarroLor.FileFormat.WebWallHatch.Open(I2).Width9
+                    DZAZ = GarroLor.FileFormat.WebWallHatch.Open(I2).StartY
                 Case 22
                     If KXIT = "F" And KYT = "F" Then
                         PAQ = New GarroLor.CoordTool.Point3D(P9(3))
@@ -295,8 +295,8 @@ Partial Friend Class ElementGeometryBuilder
                         GarroLor.CoordTool.KeiVec(P8(3).x, P8(3).y, P8(3).z, P8(4).x, P8(4).y, P8(4).z, QX.x, QX.y, QX.z)
                         GarroLor.CoordTool.KeiVec(P8(3).x, P8(3).y, P8(3).z, P8(2).x, P8(2).y, P8(2).z, QZ.x, QZ.y, QZ.z)
                     End If
-                    DZAX = GarroLor.FileFormat.WwhFile.Open(I2).StartX + GarroLor.FileFormat.WwhFile.Open(I2).Width9
-                    DZAZ = GarroLor.FileFormat.WwhFile.Open(I2).StartY + GarroLor.FileFormat.WwhFile.Open(I2).Height11
+                    DZAX = GarroLor.FileFormat.WebWallHatch.Open(I2).StartX + GarroLor.FileFormat.WebWallHatch.Open(I2).Width9
+                    DZAZ = GarroLor.FileFormat.WebWallHatch.Open(I2).StartY + GarroLor.FileFormat.WebWallHatch.Open(I2).Height11
                 Case 23
                     If KXIT = "F" And KYT = "F" Then
                         PAQ = New GarroLor.CoordTool.Point3D(P9(2))
@@ -315,8 +315,8 @@ Partial Friend Class ElementGeometryBuilder
                         GarroLor.CoordTool.KeiVec(P8(2).x, P8(2).y, P8(2).z, P8(1).x, P8(1).y, P8(1).z, QX.x, QX.y, QX.z)
                         GarroLor.CoordTool.KeiVec(P8(2).x, P8(2).y, P8(2).z, P8(3).x, P8(3).y, P8(3).z, QZ.x, QZ.y, QZ.z)
                     End If
-                    DZAX = GarroLor.FileFormat.WwhFile.Open(I2).StartX + GarroLor.FileFormat.WwhFile.Open(I2).Width9
-                    DZAZ = GarroLor.FileFormat.WwhFile.Open(I2).StartY - GarroLor.FileFormat.WwhFile.Open(I2).Height11 / 2
+                    DZAX = GarroLor.FileFormat.WebWallHatch.Open(I2).StartX + GarroLor.FileFormat.WebWallHatch.Open(I2).Width9
+                    DZAZ = GarroLor.FileFormat.WebWallHatch.Open(I2).StartY - GarroLor.FileFormat.WebWallHatch.Open(I2).Height11 / 2
                 Case 31
                     If KXIT = "F" And KYT = "F" Then
                         PAQ = New GarroLor.CoordTool.Point3D(P9(1))
@@ -337,8 +337,8 @@ Partial Friend Class ElementGeometryBuilder
                     End If
                     ' The start is the opening's horizontal middle. For example, StartX 1000 with
                     ' Width9 800 gives DZAX 600.
-                    DZAX = GarroLor.FileFormat.WwhFile.Open(I2).StartX - GarroLor.FileFormat.WwhFile.Open(I2).Width9 / 2
-                    DZAZ = GarroLor.FileFormat.WwhFile.Open(I2).StartY
+                    DZAX = GarroLor.FileFormat.WebWallHatch.Open(I2).StartX - GarroLor.FileFormat.WebWallHatch.Open(I2).Width9 / 2
+                    DZAZ = GarroLor.FileFormat.WebWallHatch.Open(I2).StartY
                 Case 32
                     If KXIT = "F" And KYT = "F" Then
                         PAQ = New GarroLor.CoordTool.Point3D(P9(4))
@@ -357,8 +357,8 @@ Partial Friend Class ElementGeometryBuilder
                         GarroLor.CoordTool.KeiVec(P8(4).x, P8(4).y, P8(4).z, P8(3).x, P8(3).y, P8(3).z, QX.x, QX.y, QX.z)
                         GarroLor.CoordTool.KeiVec(P8(4).x, P8(4).y, P8(4).z, P8(1).x, P8(1).y, P8(1).z, QZ.x, QZ.y, QZ.z)
                     End If
-                    DZAX = GarroLor.FileFormat.WwhFile.Open(I2).StartX - GarroLor.FileFormat.WwhFile.Open(I2).Width9 / 2
-                    DZAZ = GarroLor.FileFormat.WwhFile.Open(I2).StartY + GarroLor.FileFormat.WwhFile.Open(I2).Height11
+                    DZAX = GarroLor.FileFormat.WebWallHatch.Open(I2).StartX - GarroLor.FileFormat.WebWallHatch.Open(I2).Width9 / 2
+                    DZAZ = GarroLor.FileFormat.WebWallHatch.Open(I2).StartY + GarroLor.FileFormat.WebWallHatch.Open(I2).Height11
                 Case 33
                     If KXIT = "F" And KYT = "F" Then
                         PAQ = New GarroLor.CoordTool.Point3D(P9(1))
@@ -377,8 +377,8 @@ Partial Friend Class ElementGeometryBuilder
                         GarroLor.CoordTool.KeiVec(P8(1).x, P8(1).y, P8(1).z, P8(2).x, P8(2).y, P8(2).z, QX.x, QX.y, QX.z)
                         GarroLor.CoordTool.KeiVec(P8(1).x, P8(1).y, P8(1).z, P8(4).x, P8(4).y, P8(4).z, QZ.x, QZ.y, QZ.z)
                     End If
-                    DZAX = GarroLor.FileFormat.WwhFile.Open(I2).StartX - GarroLor.FileFormat.WwhFile.Open(I2).Width9 / 2
-                    DZAZ = GarroLor.FileFormat.WwhFile.Open(I2).StartY - GarroLor.FileFormat.WwhFile.Open(I2).Height11 / 2
+                    DZAX = GarroLor.FileFormat.WebWallHatch.Open(I2).StartX - GarroLor.FileFormat.WebWallHatch.Open(I2).Width9 / 2
+                    DZAZ = GarroLor.FileFormat.WebWallHatch.Open(I2).StartY - GarroLor.FileFormat.WebWallHatch.Open(I2).Height11 / 2
                 ' Any other category leaves PAQ, QX and QZ as freshly created points, and the
                 ' opening is still written below.
                 Case Else
@@ -393,8 +393,8 @@ Partial Friend Class ElementGeometryBuilder
 
             Dim NMM(4) As GarroLor.CoordTool.Point3D
             ' From here on DZAX and DZAZ hold the opening size rather than its offsets.
-            DZAX = GarroLor.FileFormat.WwhFile.Open(I2).Width9
-            DZAZ = GarroLor.FileFormat.WwhFile.Open(I2).Height11
+            DZAX = GarroLor.FileFormat.WebWallHatch.Open(I2).Width9
+            DZAZ = GarroLor.FileFormat.WebWallHatch.Open(I2).Height11
 
             ' The corners go around the rectangle in order 1, 2, 3, 4. Corner 2 is the base moved
             ' by the width, corner 3 is corner 2 moved by the height, and corner 4 is corner 1
@@ -404,12 +404,12 @@ Partial Friend Class ElementGeometryBuilder
             GarroLor.CoordTool.CalcMove3D(NMM(2), P6, P7, DZAZ, NMM(3))
             GarroLor.CoordTool.CalcMove3D(NMM(1), P6, P7, DZAZ, NMM(4))
             NPGA = NPGA + 1
-            F(NPGA) = GarroLor.FileFormat.WwhFile.Open(I2).Fugo
-            KUBUN(NPGA) = GarroLor.FileFormat.WwhFile.Open(I2).GroupId10
-            GUID(NPGA) = GarroLor.FileFormat.WwhFile.Open(I2).GUID
+            F(NPGA) = GarroLor.FileFormat.WebWallHatch.Open(I2).Fugo
+            KUBUN(NPGA) = GarroLor.FileFormat.WebWallHatch.Open(I2).GroupId10
+            GUID(NPGA) = GarroLor.FileFormat.WebWallHatch.Open(I2).GUID
             ' Column 0 holds 8 in PX and the group id in PY. The box corners fill columns 1 to 8.
             PX(NPGA, 0) = 8
-            PY(NPGA, 0) = GarroLor.FileFormat.WwhFile.Open(I2).GroupId10
+            PY(NPGA, 0) = GarroLor.FileFormat.WebWallHatch.Open(I2).GroupId10
 
             Dim I5 As Integer
             For I5 = 1 To 4

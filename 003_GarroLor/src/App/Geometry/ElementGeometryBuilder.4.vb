@@ -137,7 +137,7 @@ Partial Friend Class ElementGeometryBuilder
         Next
 
         ' Registry entries are read from index 1 to Count - 1; entry 0 is not read here.
-        For i1 As Integer = 1 To FileRegistry.Open.Count - 1
+        For i1 As Integer = 1 To CrossWallHatch.Open.Count - 1
             Dim c0 As New Point3D
             Dim b0 As New Point3D
             Dim w3 As New Point3D
@@ -149,8 +149,8 @@ Partial Friend Class ElementGeometryBuilder
 
             '材端条件が固定の場合は取り直して
             Dim kiten, xit, yit As String
-            xit = FileRegistry.Open(i1).StartXMode
-            yit = FileRegistry.Open(i1).StartYMode
+            xit = CrossWallHatch.Open(i1).StartXMode
+            yit = CrossWallHatch.Open(i1).StartYMode
 
             kiten = "F"
 
@@ -161,7 +161,7 @@ Partial Friend Class ElementGeometryBuilder
             ' and 3 is StartX - Width10 / 2. The units digit picks Y the same way from StartY and
             ' Height12. Any other value leaves w3 at its default point, vx and vy unset, and dX
             ' and dY at zero, yet a row is still written.
-            Select Case FileRegistry.Open(i1).Category
+            Select Case CrossWallHatch.Open(i1).Category
                 Case 11
                     If xit = "F" And yit = "F" Then
                         w3 = New Point3D(p2(1))
@@ -180,8 +180,8 @@ Partial Friend Class ElementGeometryBuilder
                         KeiVec(p1(1).x, p1(1).y, p1(1).z, p1(2).x, p1(2).y, p1(2).z, vx.x, vx.y, vx.z)
                         KeiVec(p1(1).x, p1(1).y, p1(1).z, p1(4).x, p1(4).y, p1(4).z, vy.x, vy.y, vy.z)
                     End If
-                    dX = FileRegistry.Open(i1).StartX
-                    dY = FileRegistry.Open(i1).StartY
+                    dX = CrossWallHatch.Open(i1).StartX
+                    dY = CrossWallHatch.Open(i1).StartY
                 ' Units digit 2 starts from corner 4. Its X direction runs toward corner 3, and
                 ' its Y direction toward corner 1.
                 Case 12
@@ -202,8 +202,8 @@ Partial Friend Class ElementGeometryBuilder
                         KeiVec(p1(4).x, p1(4).y, p1(4).z, p1(3).x, p1(3).y, p1(3).z, vx.x, vx.y, vx.z)
                         KeiVec(p1(4).x, p1(4).y, p1(4).z, p1(1).x, p1(1).y, p1(1).z, vy.x, vy.y, vy.z)
                     End If
-                    dX = FileRegistry.Open(i1).StartX
-                    dY = FileRegistry.Open(i1).StartY + FileRegistry.Open(i1).Height12
+                    dX = CrossWallHatch.Open(i1).StartX
+                    dY = CrossWallHatch.Open(i1).StartY + CrossWallHatch.Open(i1).Height12
                 Case 13
                     If xit = "F" And yit = "F" Then
                         w3 = New Point3D(p2(1))
@@ -222,8 +222,8 @@ Partial Friend Class ElementGeometryBuilder
                         KeiVec(p1(1).x, p1(1).y, p1(1).z, p1(2).x, p1(2).y, p1(2).z, vx.x, vx.y, vx.z)
                         KeiVec(p1(1).x, p1(1).y, p1(1).z, p1(4).x, p1(4).y, p1(4).z, vy.x, vy.y, vy.z)
                     End If
-                    dX = FileRegistry.Open(i1).StartX
-                    dY = FileRegistry.Open(i1).StartY - FileRegistry.Open(i1).Height12 / 2.0
+                    dX = CrossWallHatch.Open(i1).StartX
+                    dY = CrossWallHatch.Open(i1).StartY - CrossWallHatch.Open(i1).Height12 / 2.0
                 Case 21
                     If xit = "F" And yit = "F" Then
                         w3 = New Point3D(p2(2))
@@ -243,8 +243,8 @@ Partial Friend Class ElementGeometryBuilder
                         KeiVec(p1(2).x, p1(2).y, p1(2).z, p1(3).x, p1(3).y, p1(3).z, vy.x, vy.y, vy.z)
                     End If
                     ' For StartX = 100 and Width10 = 800, dX = 900.
-                    dX = FileRegistry.Open(i1).StartX + FileRegistry.Open(i1).Width10
-                    dY = FileRegistry.Open(i1).StartY
+                    dX = CrossWallHatch.Open(i1).StartX + CrossWallHatch.Open(i1).Width10
+                    dY = CrossWallHatch.Open(i1).StartY
                 ' Category 22 starts from corner 3. X runs toward corner 4 and Y toward corner 2.
                 Case 22
                     If xit = "F" And yit = "F" Then
@@ -264,8 +264,8 @@ Partial Friend Class ElementGeometryBuilder
                         KeiVec(p1(3).x, p1(3).y, p1(3).z, p1(4).x, p1(4).y, p1(4).z, vx.x, vx.y, vx.z)
                         KeiVec(p1(3).x, p1(3).y, p1(3).z, p1(2).x, p1(2).y, p1(2).z, vy.x, vy.y, vy.z)
                     End If
-                    dX = FileRegistry.Open(i1).StartX + FileRegistry.Open(i1).Width10
-                    dY = FileRegistry.Open(i1).StartY + FileRegistry.Open(i1).Height12
+                    dX = CrossWallHatch.Open(i1).StartX + CrossWallHatch.Open(i1).Width10
+                    dY = CrossWallHatch.Open(i1).StartY + CrossWallHatch.Open(i1).Height12
                 Case 23
                     If xit = "F" And yit = "F" Then
                         w3 = New Point3D(p2(2))
@@ -284,8 +284,8 @@ Partial Friend Class ElementGeometryBuilder
                         KeiVec(p1(2).x, p1(2).y, p1(2).z, p1(1).x, p1(1).y, p1(1).z, vx.x, vx.y, vx.z)
                         KeiVec(p1(2).x, p1(2).y, p1(2).z, p1(3).x, p1(3).y, p1(3).z, vy.x, vy.y, vy.z)
                     End If
-                    dX = FileRegistry.Open(i1).StartX + FileRegistry.Open(i1).Width10
-                    dY = FileRegistry.Open(i1).StartY - FileRegistry.Open(i1).Height12 / 2.0
+                    dX = CrossWallHatch.Open(i1).StartX + CrossWallHatch.Open(i1).Width10
+                    dY = CrossWallHatch.Open(i1).StartY - CrossWallHatch.Open(i1).Height12 / 2.0
                 Case 31
                     If xit = "F" And yit = "F" Then
                         w3 = New Point3D(p2(1))
@@ -306,8 +306,8 @@ Partial Friend Class ElementGeometryBuilder
                     End If
                     ' For StartX = 100 and Width10 = 800, dX = 100 - 400 = -300, which moves back
                     ' against vx.
-                    dX = FileRegistry.Open(i1).StartX - FileRegistry.Open(i1).Width10 / 2.0
-                    dY = FileRegistry.Open(i1).StartY
+                    dX = CrossWallHatch.Open(i1).StartX - CrossWallHatch.Open(i1).Width10 / 2.0
+                    dY = CrossWallHatch.Open(i1).StartY
                 Case 32
                     If xit = "F" And yit = "F" Then
                         w3 = New Point3D(p2(4))
@@ -326,8 +326,8 @@ Partial Friend Class ElementGeometryBuilder
                         KeiVec(p1(4).x, p1(4).y, p1(4).z, p1(3).x, p1(3).y, p1(3).z, vx.x, vx.y, vx.z)
                         KeiVec(p1(4).x, p1(4).y, p1(4).z, p1(1).x, p1(1).y, p1(1).z, vy.x, vy.y, vy.z)
                     End If
-                    dX = FileRegistry.Open(i1).StartX - FileRegistry.Open(i1).Width10 / 2.0
-                    dY = FileRegistry.Open(i1).StartY + FileRegistry.Open(i1).Height12
+                    dX = CrossWallHatch.Open(i1).StartX - CrossWallHatch.Open(i1).Width10 / 2.0
+                    dY = CrossWallHatch.Open(i1).StartY + CrossWallHatch.Open(i1).Height12
                 Case 33
                     If xit = "F" And yit = "F" Then
                         w3 = New Point3D(p2(1))
@@ -346,8 +346,8 @@ Partial Friend Class ElementGeometryBuilder
                         KeiVec(p1(1).x, p1(1).y, p1(1).z, p1(2).x, p1(2).y, p1(2).z, vx.x, vx.y, vx.z)
                         KeiVec(p1(1).x, p1(1).y, p1(1).z, p1(4).x, p1(4).y, p1(4).z, vy.x, vy.y, vy.z)
                     End If
-                    dX = FileRegistry.Open(i1).StartX - FileRegistry.Open(i1).Width10 / 2.0
-                    dY = FileRegistry.Open(i1).StartY - FileRegistry.Open(i1).Height12 / 2.0
+                    dX = CrossWallHatch.Open(i1).StartX - CrossWallHatch.Open(i1).Width10 / 2.0
+                    dY = CrossWallHatch.Open(i1).StartY - CrossWallHatch.Open(i1).Height12 / 2.0
             End Select
             c0 = New Point3D
 
@@ -359,8 +359,8 @@ Partial Friend Class ElementGeometryBuilder
 
             Dim corners(4) As Point3D
             ' dX and dY are reused here as the opening's size, replacing the offsets just applied.
-            dX = FileRegistry.Open(i1).Width10
-            dY = FileRegistry.Open(i1).Height12
+            dX = CrossWallHatch.Open(i1).Width10
+            dY = CrossWallHatch.Open(i1).Height12
 
             corners(1) = New Point3D(b0)
             ' Width runs along the axis from u1 to u2, and height along w1 to w2. Corners
@@ -371,13 +371,13 @@ Partial Friend Class ElementGeometryBuilder
 
 
             elementCount = elementCount + 1
-            symbols(elementCount) = FileRegistry.Open(i1).Fugo
-            groupIds(elementCount) = FileRegistry.Open(i1).GroupId12
-            guids(elementCount) = FileRegistry.Open(i1).GUID
+            symbols(elementCount) = CrossWallHatch.Open(i1).Fugo
+            groupIds(elementCount) = CrossWallHatch.Open(i1).GroupId12
+            guids(elementCount) = CrossWallHatch.Open(i1).GUID
             ' Column 0 is a header: coordX holds the point count, 8, and coordY holds the group
             ' id. coordZ at column 0 is not written.
             coordX(elementCount, 0) = 8
-            coordY(elementCount, 0) = FileRegistry.Open(i1).GroupId12
+            coordY(elementCount, 0) = CrossWallHatch.Open(i1).GroupId12
             For j1 As Integer = 1 To 4
                 ' Corner j is written twice: column j gets the move along the vector from the
                 ' origin to direction by frontDistance. Column j + 4 gets the reverse vector by

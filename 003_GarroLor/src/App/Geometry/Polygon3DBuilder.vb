@@ -42,7 +42,7 @@ Namespace App.Geometry
             Dim DataMax As Integer = Poly3D.CalcData.FFhai.Length - 1
             Dim X As Integer, Y As Integer, Z1 As Integer
 
-            If Poly3D.MemberFlags.FFFMode Then
+            If Poly3D.MemberFlags.HasFoundation Then
                 ' Index 0 stays unused. PolyCnt is raised before each store, so the entries run
                 ' from 1 to PolyCnt.
                 ReDim FFFPoly(MaxPolySize)
@@ -51,7 +51,7 @@ Namespace App.Geometry
                 For DataCnt As Integer = 1 To Poly3D.CalcData.FFhai.Length - 1
                     If Poly3D.GaugeEnabled Then
                         BasicTool.GaugeProgress.GaugePercent(CInt(DataCnt / DataMax * 100),
-                                                   Poly3D.MemberFlags.TitleName(Poly3D.MemberFlags.LoadFilePtr))
+                                                   Poly3D.MemberFlags.ItemNames(Poly3D.MemberFlags.FoundationIndex))
                     End If
 
                     ' FrameFormHatch is read by CreateShapeData and its helpers, so it must hold
@@ -177,7 +177,7 @@ Namespace App.Geometry
                 ReDim Preserve FFFPoly(PolyCnt)
                 ' Merging happens here, so the returned array has already been added to the model.
                 Poly3D.MergePolygonsIntoModel(FFFPoly)
-                If Poly3D.GaugeEnabled Then BasicTool.GaugeProgress.GaugePercent(100, Poly3D.MemberFlags.TitleName(Poly3D.MemberFlags.LoadFilePtr))
+                If Poly3D.GaugeEnabled Then BasicTool.GaugeProgress.GaugePercent(100, Poly3D.MemberFlags.ItemNames(Poly3D.MemberFlags.FoundationIndex))
             End If
 
             Return FFFPoly

@@ -57,7 +57,7 @@ Namespace App.Geometry
                         If Poly3D.GaugeEnabled Then
                             ' CInt rounds .5 to the even neighbour. The call after the loop forces
                             ' 100.
-                            BasicTool.GaugeProgress.GaugePercent(CInt(cellCount / cellTotal * 100), Poly3D.MemberFlags.Messages(Poly3D.MemberFlags.MessageIndex))
+                            BasicTool.GaugeProgress.GaugePercent(CInt(cellCount / cellTotal * 100), Poly3D.MemberFlags.ItemNames(Poly3D.MemberFlags.JointPlateIndex))
                         End If
 
                         ' On floor 1 both indices are 1, so the lower column lookup reads the same
@@ -356,7 +356,7 @@ Namespace App.Geometry
             End If
             ' Reports 100 at the end, whatever the rounding of the last step gave.
             If Poly3D.GaugeEnabled Then
-                BasicTool.GaugeProgress.GaugePercent(100, Poly3D.MemberFlags.Messages(Poly3D.MemberFlags.MessageIndex))
+                BasicTool.GaugeProgress.GaugePercent(100, Poly3D.MemberFlags.ItemNames(Poly3D.MemberFlags.JointPlateIndex))
             End If
 
             Return polygons

@@ -3,7 +3,7 @@ Imports SCLib4
 Namespace App.Geometry
 Partial Friend Class PolygonBuilder2
     ''' <summary>
-    ''' Places anchors 1 to pointCount for the pattern in BearingParameters.Pat, then builds each
+    ''' Places anchors 1 to pointCount for the pattern in BasePlateSettings.Pat, then builds each
     ''' anchor's nodes at baseZ. pointCount must cover every anchor the pattern writes, or the
     ''' anchor arrays are indexed past their end. Any index the pattern does not reach stays at (0,
     ''' 0), as does every anchor for an unmatched pattern.
@@ -13,15 +13,15 @@ Partial Friend Class PolygonBuilder2
         Dim startX, startY, endX, endY As Double
         Dim q1X, q1Y, q2X, q2Y, q3X, q3Y, q4X, q4Y As Double
         Dim r1X, r1Y, r2X, r2Y As Double
-        Dim anchorDiameter As Double = GarroLor.FileFormat.BearingParameters.ANKDD
+        Dim anchorDiameter As Double = GarroLor.FileFormat.BasePlateSettings.ANKDD
         Dim anchorCount1, anchorCount2 As Integer
-        Dim anchorLength As Double = GarroLor.FileFormat.BearingParameters.ANKLL
-        Dim edge1 As Double = GarroLor.FileFormat.BearingParameters.ANKE1
-        Dim edge2 As Double = GarroLor.FileFormat.BearingParameters.ANKE2
-        anchorCount1 = GarroLor.FileFormat.BearingParameters.ANKN1
-        anchorCount2 = GarroLor.FileFormat.BearingParameters.ANKN2
-        Dim pitch1 As Double = GarroLor.FileFormat.BearingParameters.ANKL1
-        Dim pitch2 As Double = GarroLor.FileFormat.BearingParameters.ANKL2
+        Dim anchorLength As Double = GarroLor.FileFormat.BasePlateSettings.ANKLL
+        Dim edge1 As Double = GarroLor.FileFormat.BasePlateSettings.ANKE1
+        Dim edge2 As Double = GarroLor.FileFormat.BasePlateSettings.ANKE2
+        anchorCount1 = GarroLor.FileFormat.BasePlateSettings.ANKN1
+        anchorCount2 = GarroLor.FileFormat.BasePlateSettings.ANKN2
+        Dim pitch1 As Double = GarroLor.FileFormat.BasePlateSettings.ANKL1
+        Dim pitch2 As Double = GarroLor.FileFormat.BasePlateSettings.ANKL2
         ' ReDim without Preserve hands the caller new zeroed arrays of (pointCount + 1) by 5,
         ' discarding whatever was passed in.
         ReDim nodeX(pointCount, 4)
@@ -37,13 +37,13 @@ Partial Friend Class PolygonBuilder2
         Dim centerX, centerY As Double
         ' The pattern must match exactly after RemoveSpaces. "LX" and "LY" are separate cases from
         ' "L".
-        Select Case RemoveSpaces(GarroLor.FileFormat.BearingParameters.Pat)
+        Select Case RemoveSpaces(GarroLor.FileFormat.BasePlateSettings.Pat)
             Case "H"
                 ' Only types 1 and 2 use p1 to p4, and they read them from this block, so it must
                 ' stay ahead of the Select below. p1 and p3 lie pitch1 either side of the midpoint
                 ' of corners 1-2; p2 and p4 do the same for corners 4-3. Any type other than 1, 2
                 ' or 3 builds these points but places no anchors.
-                If Val(GarroLor.FileFormat.BearingParameters.Type) <> 3.0 Then
+                If Val(GarroLor.FileFormat.BasePlateSettings.Type) <> 3.0 Then
                     midX1 = (plateX(1, 1) + plateX(1, 2)) / 2.0
                     midY1 = (plateY(1, 1) + plateY(1, 2)) / 2.0
                     midX2 = (plateX(1, 4) + plateX(1, 3)) / 2.0
@@ -53,7 +53,7 @@ Partial Friend Class PolygonBuilder2
                     GarroLor.CoordTool.CalcMove(midX1, midY1, plateX(1, 1), plateY(1, 1), plateX(1, 2), plateY(1, 2), pitch1, p3X, p3Y)
                     GarroLor.CoordTool.CalcMove(midX2, midY2, plateX(1, 4), plateY(1, 4), plateX(1, 3), plateY(1, 3), pitch1, p4X, p4Y)
                 End If
-                Select Case Val(GarroLor.FileFormat.BearingParameters.Type)
+                Select Case Val(GarroLor.FileFormat.BasePlateSettings.Type)
                     Case 1.0
                         ' mid1 and mid2 are reused here as the midpoints of sides 1-4 and 2-3. The
                         ' two anchors lie where lines p1-p2 and p3-p4 cross the line mid1-mid2.
@@ -138,7 +138,7 @@ Partial Friend Class PolygonBuilder2
             Case "B"
                 ' Val returns 0 for text without a leading number, so any Type other than 1 takes
                 ' the Else path.
-                If Val(GarroLor.FileFormat.BearingParameters.Type) = 1.0 Then
+                If Val(GarroLor.FileFormat.BasePlateSettings.Type) = 1.0 Then
                     ' These are the midpoints of sides 1-2, 3-4, 4-1 and 2-3. Each anchor is moved
                     ' edge2 toward the midpoint opposite it.
                     midX1 = (plateX(1, 1) + plateX(1, 2)) / 2.0
@@ -292,7 +292,7 @@ Partial Friend Class PolygonBuilder2
                 GarroLor.CoordTool.CalcMove(p2X, p2Y, p2X, p2Y, p1X, p1Y, pitch2, anchorX(5), anchorY(5))
                 GarroLor.CoordTool.CalcMove(p4X, p4Y, p4X, p4Y, p3X, p3Y, pitch2, anchorX(6), anchorY(6))
             Case "LX"
-                If GarroLor.FileFormat.CcsFormat.BracketData.FX < 0.0 Then
+                If GarroLor.FileFormat.ColumnCoreSettings.BracketData.FX < 0.0 Then
                     ' For LX the measured plate side replaces the anchorLength read from ANKLL.
                     ' The sign of FX picks the side: corners 2-3 when FX < 0, otherwise corners
                     ' 1-5.
@@ -325,8 +325,8 @@ Partial Friend Class PolygonBuilder2
                 GarroLor.CoordTool.CalcMove(r1X, r1Y, flangeX(row, 4), flangeY(row, 4), flangeX(row, 1), flangeY(row, 1), pitch2 + extraLength, anchorX(5), anchorY(5))
                 GarroLor.CoordTool.CalcMove(r2X, r2Y, flangeX(row, 4), flangeY(row, 4), flangeX(row, 1), flangeY(row, 1), pitch2 + extraLength, anchorX(6), anchorY(6))
             Case "LY"
-                If GarroLor.FileFormat.CcsFormat.BracketData.FY < 0.0 Then
-                    If GarroLor.FileFormat.CcsFormat.BracketData.FX < 0.0 Then
+                If GarroLor.FileFormat.ColumnCoreSettings.BracketData.FY < 0.0 Then
+                    If GarroLor.FileFormat.ColumnCoreSettings.BracketData.FX < 0.0 Then
                         cornerIndex = 3
                     Else
                         cornerIndex = 5

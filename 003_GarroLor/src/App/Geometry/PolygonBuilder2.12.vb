@@ -15,8 +15,8 @@ Partial Friend Class PolygonBuilder2
         ' at height CenterZ. The points are spaced 45 degrees apart on a circle around the centre,
         ' and the corners are where neighbouring right-angle lines cross. Column 0 of the row is
         ' not written.
-        Dim ANKE1 As Double = GarroLor.FileFormat.BearingParameters.ANKE1
-        Dim ANKE2 As Double = GarroLor.FileFormat.BearingParameters.ANKE2
+        Dim ANKE1 As Double = GarroLor.FileFormat.BasePlateSettings.ANKE1
+        Dim ANKE2 As Double = GarroLor.FileFormat.BasePlateSettings.ANKE2
         Dim X1 As Double
         Dim Y1 As Double
         Dim X2 As Double
@@ -29,7 +29,7 @@ Partial Friend Class PolygonBuilder2
 
         ' For any Type other than 1 or 2, X1 and Y1 stay 0. The circle radius then becomes the
         ' distance from the centre to the origin.
-        Select Case CInt(GarroLor.FileFormat.BearingParameters.Type)
+        Select Case CInt(GarroLor.FileFormat.BasePlateSettings.Type)
             Case 1
                 X1 = CenterX + Radius + ANKE1
                 Y1 = CenterY
@@ -67,7 +67,7 @@ Partial Friend Class PolygonBuilder2
         Loop
 
         ' X2 and Y2 are read only here, and only Type 1 sets them.
-        If CInt(GarroLor.FileFormat.BearingParameters.Type) = 1 Then
+        If CInt(GarroLor.FileFormat.BasePlateSettings.Type) = 1 Then
             dev = Math.Sqrt((X2 - CenterX) * (X2 - CenterX) + (Y2 - CenterY) * (Y2 - CenterY))
             Count = 8
             Kaku = (360 / Count) * Math.PI / 180
@@ -141,13 +141,13 @@ Partial Friend Class PolygonBuilder2
                              ByRef HX As Double(,), ByRef HY As Double(,), ByRef HZ As Double(,))
 
         'アンカボルト出寸法情報の取得
-        Dim ANKE1 As Double = GarroLor.FileFormat.BearingParameters.ANKE1
-        Dim ANKE2 As Double = GarroLor.FileFormat.BearingParameters.ANKE2
-        Dim ANKL1 As Double = GarroLor.FileFormat.BearingParameters.ANKL1
-        Dim ANKL2 As Double = GarroLor.FileFormat.BearingParameters.ANKL2
+        Dim ANKE1 As Double = GarroLor.FileFormat.BasePlateSettings.ANKE1
+        Dim ANKE2 As Double = GarroLor.FileFormat.BasePlateSettings.ANKE2
+        Dim ANKL1 As Double = GarroLor.FileFormat.BasePlateSettings.ANKL1
+        Dim ANKL2 As Double = GarroLor.FileFormat.BasePlateSettings.ANKL2
         ' Spaces are removed so a padded code still matches. Only the four H codes take the first
         ' branch; every other code falls to the FY and FX branches.
-        Dim Kei As String = SCLib4.RemoveSpaces(GarroLor.FileFormat.CcsFormat.BXShape.KEI)
+        Dim Kei As String = SCLib4.RemoveSpaces(GarroLor.FileFormat.ColumnCoreSettings.BXShape.KEI)
 
         Dim Kno As Integer
         Dim Ps As Integer
@@ -174,8 +174,8 @@ Partial Friend Class PolygonBuilder2
         Dim N As Integer = 1
         Do
             If Kei = "H" OrElse Kei = "BH" OrElse Kei = "HY" OrElse Kei = "SH" Then
-                If GarroLor.FileFormat.CcsFormat.BracketData.FX < 0 Then
-                    If GarroLor.FileFormat.CcsFormat.BracketData.FY < 0 Then
+                If GarroLor.FileFormat.ColumnCoreSettings.BracketData.FX < 0 Then
+                    If GarroLor.FileFormat.ColumnCoreSettings.BracketData.FY < 0 Then
                         Select Case N
                             Case 1
                                 Kno = 4
@@ -243,7 +243,7 @@ Partial Friend Class PolygonBuilder2
                         S2 = 3
                         S3 = 4
                     End If
-                ElseIf GarroLor.FileFormat.CcsFormat.BracketData.FY < 0 Then
+                ElseIf GarroLor.FileFormat.ColumnCoreSettings.BracketData.FY < 0 Then
                     Select Case N
                         Case 1
                             Kno = 4
@@ -308,8 +308,8 @@ Partial Friend Class PolygonBuilder2
                     S2 = 5
                     S3 = 4
                 End If
-            ElseIf GarroLor.FileFormat.CcsFormat.BracketData.FY < 0 Then
-                If GarroLor.FileFormat.CcsFormat.BracketData.FX < 0 Then
+            ElseIf GarroLor.FileFormat.ColumnCoreSettings.BracketData.FY < 0 Then
+                If GarroLor.FileFormat.ColumnCoreSettings.BracketData.FX < 0 Then
                     Select Case N
                         Case 1
                             Kno = 1
@@ -374,7 +374,7 @@ Partial Friend Class PolygonBuilder2
                     S2 = 4
                     S3 = 3
                 End If
-            ElseIf GarroLor.FileFormat.CcsFormat.BracketData.FX < 0 Then
+            ElseIf GarroLor.FileFormat.ColumnCoreSettings.BracketData.FX < 0 Then
                 Select Case N
                     Case 1
                         Kno = 4
@@ -490,10 +490,10 @@ Partial Friend Class PolygonBuilder2
                              ByRef HX As Double(,), ByRef HY As Double(,), ByRef HZ As Double(,))
 
         'アンカボルト出寸法情報の取得
-        Dim ANKE1 As Double = GarroLor.FileFormat.BearingParameters.ANKE1
-        Dim ANKE2 As Double = GarroLor.FileFormat.BearingParameters.ANKE2
-        Dim ANKL1 As Double = GarroLor.FileFormat.BearingParameters.ANKL1
-        Dim ANKL2 As Double = GarroLor.FileFormat.BearingParameters.ANKL2
+        Dim ANKE1 As Double = GarroLor.FileFormat.BasePlateSettings.ANKE1
+        Dim ANKE2 As Double = GarroLor.FileFormat.BasePlateSettings.ANKE2
+        Dim ANKL1 As Double = GarroLor.FileFormat.BasePlateSettings.ANKL1
+        Dim ANKL2 As Double = GarroLor.FileFormat.BasePlateSettings.ANKL2
 
         Dim Kno As Integer
         Dim Ps As Integer
@@ -518,8 +518,8 @@ Partial Friend Class PolygonBuilder2
         ' pieces 1 to 3.
         Dim N As Integer = 1
         Do
-            If GarroLor.FileFormat.CcsFormat.BracketData.FX < 0 Then
-                If GarroLor.FileFormat.CcsFormat.BracketData.FY < 0 Then
+            If GarroLor.FileFormat.ColumnCoreSettings.BracketData.FX < 0 Then
+                If GarroLor.FileFormat.ColumnCoreSettings.BracketData.FY < 0 Then
                     Select Case N
                         Case 1
                             Kno = 3
@@ -584,7 +584,7 @@ Partial Friend Class PolygonBuilder2
                     S2 = 1
                     S3 = 5
                 End If
-            ElseIf GarroLor.FileFormat.CcsFormat.BracketData.FY < 0 Then
+            ElseIf GarroLor.FileFormat.ColumnCoreSettings.BracketData.FY < 0 Then
                 Select Case N
                     Case 1
                         Kno = 3
@@ -691,10 +691,10 @@ Partial Friend Class PolygonBuilder2
                              ByRef HX As Double(,), ByRef HY As Double(,), ByRef HZ As Double(,))
 
         'アンカボルト出寸法情報の取得
-        Dim ANKE1 As Double = GarroLor.FileFormat.BearingParameters.ANKE1
-        Dim ANKE2 As Double = GarroLor.FileFormat.BearingParameters.ANKE2
-        Dim ANKL1 As Double = GarroLor.FileFormat.BearingParameters.ANKL1
-        Dim ANKL2 As Double = GarroLor.FileFormat.BearingParameters.ANKL2
+        Dim ANKE1 As Double = GarroLor.FileFormat.BasePlateSettings.ANKE1
+        Dim ANKE2 As Double = GarroLor.FileFormat.BasePlateSettings.ANKE2
+        Dim ANKL1 As Double = GarroLor.FileFormat.BasePlateSettings.ANKL1
+        Dim ANKL2 As Double = GarroLor.FileFormat.BasePlateSettings.ANKL2
 
         Dim Kno As Integer
         Dim Ps As Integer
@@ -718,8 +718,8 @@ Partial Friend Class PolygonBuilder2
         ' Same steps as the second variant, but the tables read pieces 1, 3 and 4.
         Dim N As Integer = 1
         Do
-            If GarroLor.FileFormat.CcsFormat.BracketData.FX < 0 Then
-                If GarroLor.FileFormat.CcsFormat.BracketData.FY < 0 Then
+            If GarroLor.FileFormat.ColumnCoreSettings.BracketData.FX < 0 Then
+                If GarroLor.FileFormat.ColumnCoreSettings.BracketData.FY < 0 Then
                     Select Case N
                         Case 1
                             Kno = 3
@@ -784,7 +784,7 @@ Partial Friend Class PolygonBuilder2
                     S2 = 3
                     S3 = 4
                 End If
-            ElseIf GarroLor.FileFormat.CcsFormat.BracketData.FY < 0 Then
+            ElseIf GarroLor.FileFormat.ColumnCoreSettings.BracketData.FY < 0 Then
                 Select Case N
                     Case 1
                         Kno = 3
@@ -889,8 +889,8 @@ Partial Friend Class PolygonBuilder2
                              ByRef HX As Double(,), ByRef HY As Double(,), ByRef HZ As Double(,))
 
         'アンカボルト寸法情報の取得
-        Dim ANKDD As Double = GarroLor.FileFormat.BearingParameters.ANKDD
-        Dim ANKLL As Double = GarroLor.FileFormat.BearingParameters.ANKLL
+        Dim ANKDD As Double = GarroLor.FileFormat.BasePlateSettings.ANKDD
+        Dim ANKLL As Double = GarroLor.FileFormat.BasePlateSettings.ANKLL
         Dim X1 As Double
         Dim Y1 As Double
         Dim Z1 As Double

@@ -85,32 +85,32 @@ Namespace App.Geometry
                 If iti = 0 Then
                     If KBND = 0 Then
                         If ZKWD = "X" Then
-                            t1w1 = t1w1 + FileFormat.CcsFormat.TXShape.TF
+                            t1w1 = t1w1 + FileFormat.ColumnCoreSettings.TXShape.TF
                         End If
                         If ZKWD = "Y" Then
-                            t1w1 = t1w1 + FileFormat.CcsFormat.TYShape.TF
+                            t1w1 = t1w1 + FileFormat.ColumnCoreSettings.TYShape.TF
                         End If
                     Else
                         If ZKWD = "X" Then
-                            t1w1 = t1w1 + FileFormat.CcsFormat.TXShape.TW
+                            t1w1 = t1w1 + FileFormat.ColumnCoreSettings.TXShape.TW
                         End If
                         If ZKWD = "Y" Then
-                            t1w1 = t1w1 + FileFormat.CcsFormat.TYShape.TW
+                            t1w1 = t1w1 + FileFormat.ColumnCoreSettings.TYShape.TW
                         End If
                     End If
                 ElseIf KBND = 0 Then
                     If ZKWD = "X" Then
-                        t1w1 = t1w1 + FileFormat.CcsFormat.BXShape.TF
+                        t1w1 = t1w1 + FileFormat.ColumnCoreSettings.BXShape.TF
                     End If
                     If ZKWD = "Y" Then
-                        t1w1 = t1w1 + FileFormat.CcsFormat.BYShape.TF
+                        t1w1 = t1w1 + FileFormat.ColumnCoreSettings.BYShape.TF
                     End If
                 Else
                     If ZKWD = "X" Then
-                        t1w1 = t1w1 + FileFormat.CcsFormat.BXShape.TW
+                        t1w1 = t1w1 + FileFormat.ColumnCoreSettings.BXShape.TW
                     End If
                     If ZKWD = "Y" Then
-                        t1w1 = t1w1 + FileFormat.CcsFormat.BYShape.TW
+                        t1w1 = t1w1 + FileFormat.ColumnCoreSettings.BYShape.TW
                     End If
                 End If
 
@@ -130,17 +130,17 @@ Namespace App.Geometry
                 If KBND = 4 Then
                     If iti = 0 Then
                         If ZKWD = "X" Then
-                            hw = FileFormat.CcsFormat.TXShape.HH - FileFormat.CcsFormat.TXShape.TF * 2.0
+                            hw = FileFormat.ColumnCoreSettings.TXShape.HH - FileFormat.ColumnCoreSettings.TXShape.TF * 2.0
                         End If
                         If ZKWD = "Y" Then
-                            hw = FileFormat.CcsFormat.TYShape.HH - FileFormat.CcsFormat.TYShape.TF * 2.0
+                            hw = FileFormat.ColumnCoreSettings.TYShape.HH - FileFormat.ColumnCoreSettings.TYShape.TF * 2.0
                         End If
                     Else
                         If ZKWD = "X" Then
-                            hw = FileFormat.CcsFormat.BXShape.HH - FileFormat.CcsFormat.BXShape.TF * 2.0
+                            hw = FileFormat.ColumnCoreSettings.BXShape.HH - FileFormat.ColumnCoreSettings.BXShape.TF * 2.0
                         End If
                         If ZKWD = "Y" Then
-                            hw = FileFormat.CcsFormat.BYShape.HH - FileFormat.CcsFormat.BYShape.TF * 2.0
+                            hw = FileFormat.ColumnCoreSettings.BYShape.HH - FileFormat.ColumnCoreSettings.BYShape.TF * 2.0
                         End If
                     End If
                     av = kankaku - tw22
@@ -641,7 +641,7 @@ Namespace App.Geometry
         Private Shared Function GetKeijyoFlag() As Integer
 
             Dim avv As Integer = 0
-            If FileFormat.CcsFormat.KEIJYO = "0" Then
+            If FileFormat.ColumnCoreSettings.KEIJYO = "0" Then
                 avv = 1
             Else
                 avv = 0
@@ -665,7 +665,7 @@ Namespace App.Geometry
             Dim tw22n As String = "C"
             Call GetSignMarks(0, s1, tw21, s2, s3, tw22n, s4)
 
-            Select Case RemoveSpaces(FileFormat.CcsFormat.TPat)
+            Select Case RemoveSpaces(FileFormat.ColumnCoreSettings.TPat)
                 Case "H"
                     GetJointTypeCode = 101
                 Case "B"
@@ -675,7 +675,7 @@ Namespace App.Geometry
                 Case "T"
                     ' For T, H-family sections (H, BH, HY, SH) are decided by tw22n alone, and all
                     ' other sections by tw21 alone.
-                    Select Case RemoveSpaces(FileFormat.CcsFormat.TXShape.KEI)
+                    Select Case RemoveSpaces(FileFormat.ColumnCoreSettings.TXShape.KEI)
                         Case "H", "BH", "HY", "SH"
                             If tw22n = "-" Then
                                 GetJointTypeCode = 111
@@ -691,7 +691,7 @@ Namespace App.Geometry
                     End Select
 
                 Case "L"
-                    Select Case RemoveSpaces(FileFormat.CcsFormat.TXShape.KEI)
+                    Select Case RemoveSpaces(FileFormat.ColumnCoreSettings.TXShape.KEI)
                         Case "H", "BH", "HY", "SH"
                             ' The codes do not follow mark order. For the H family, mixed marks
                             ' give 123 when only tw21 is "-" and 122 when only tw22n is "-". Other

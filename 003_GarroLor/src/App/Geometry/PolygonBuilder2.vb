@@ -16,7 +16,7 @@ Partial Friend Class PolygonBuilder2
         Dim nCount As Integer = GarroLor.Poly3D.CalcData.FChai.Length - 1
         Dim pFCH, nFCH As GarroLor.FileFormat.KEINODExStructure
         Dim pX, pY, pZ, nX, nY, nZ As Integer
-        If GarroLor.Poly3D.MemberFlags.acz = False Then Return p
+        If GarroLor.Poly3D.MemberFlags.HasFoundationColumn = False Then Return p
         ReDim p(pMax)
         ' The data arrays are 1-based and index 0 is skipped.
         For i = 1 To GarroLor.Poly3D.CalcData.FChai.Length - 1
@@ -24,7 +24,7 @@ Partial Friend Class PolygonBuilder2
                 ' nCount equals the last index, so the last record reports 100. CType rounds, so i
                 ' = 1 with nCount = 3 gives 33. When there are no records the loop never runs, so
                 ' no zero count is divided.
-                GarroLor.BasicTool.GaugeProgress.GaugePercent(CType(i / nCount * 100, Integer), GarroLor.Poly3D.MemberFlags.adk(GarroLor.Poly3D.MemberFlags.adn))
+                GarroLor.BasicTool.GaugeProgress.GaugePercent(CType(i / nCount * 100, Integer), GarroLor.Poly3D.MemberFlags.ItemNames(GarroLor.Poly3D.MemberFlags.FoundationColumnIndex))
             End If
             ' This record is placed in shared FileFormat state. Every field read below for this
             ' record comes from there, so this step must come first.
@@ -121,7 +121,7 @@ Partial Friend Class PolygonBuilder2
         ReDim Preserve p(pNo)
         GarroLor.Poly3D.MergePolygonsIntoModel(p)
         If GarroLor.Poly3D.GaugeEnabled = True Then
-            GarroLor.BasicTool.GaugeProgress.GaugePercent(100, GarroLor.Poly3D.MemberFlags.adk(GarroLor.Poly3D.MemberFlags.adn))
+            GarroLor.BasicTool.GaugeProgress.GaugePercent(100, GarroLor.Poly3D.MemberFlags.ItemNames(GarroLor.Poly3D.MemberFlags.FoundationColumnIndex))
         End If
         Return p
     End Function
@@ -139,11 +139,11 @@ Partial Friend Class PolygonBuilder2
         Dim pCCH, nCCH As GarroLor.FileFormat.KEINODExStructure
         Dim pX, pY, pZ, nX, nY, nZ As Integer
         ' Returns Nothing when the adb flag is off.
-        If GarroLor.Poly3D.MemberFlags.adb = False Then Return p
+        If GarroLor.Poly3D.MemberFlags.HasColumn = False Then Return p
         ReDim p(pMax)
         For i = 1 To GarroLor.Poly3D.CalcData.CChai.Length - 1
             If GarroLor.Poly3D.GaugeEnabled = True Then
-                GarroLor.BasicTool.GaugeProgress.GaugePercent(CType(i / nCount * 100, Integer), GarroLor.Poly3D.MemberFlags.adk(GarroLor.Poly3D.MemberFlags.adp))
+                GarroLor.BasicTool.GaugeProgress.GaugePercent(CType(i / nCount * 100, Integer), GarroLor.Poly3D.MemberFlags.ItemNames(GarroLor.Poly3D.MemberFlags.ColumnIndex))
             End If
             GarroLor.FileFormat.ColumnCoreHatch = GarroLor.SetDataClass.SetCCChai(GarroLor.Poly3D.CalcData.CChai(i))
             pCCH = GarroLor.CalcSub.GetPolyNode(GarroLor.FileFormat.ColumnCoreHatch.BNodeID)
@@ -334,7 +334,7 @@ Partial Friend Class PolygonBuilder2
         ReDim Preserve p(pNo)
         GarroLor.Poly3D.MergePolygonsIntoModel(p)
         If GarroLor.Poly3D.GaugeEnabled = True Then
-            GarroLor.BasicTool.GaugeProgress.GaugePercent(100, GarroLor.Poly3D.MemberFlags.adk(GarroLor.Poly3D.MemberFlags.adp))
+            GarroLor.BasicTool.GaugeProgress.GaugePercent(100, GarroLor.Poly3D.MemberFlags.ItemNames(GarroLor.Poly3D.MemberFlags.ColumnIndex))
         End If
         Return p
     End Function
@@ -350,11 +350,11 @@ Partial Friend Class PolygonBuilder2
         Dim nCount As Integer = GarroLor.Poly3D.CalcData.PPhai.Length - 1
         Dim pPPH, nPPH As GarroLor.FileFormat.KEINODExStructure
         Dim pX, pY, pZ, nX, nY, nZ As Integer
-        If GarroLor.Poly3D.MemberFlags.adc = False Then Return p
+        If GarroLor.Poly3D.MemberFlags.HasPost = False Then Return p
         ReDim p(pMax)
         For i = 1 To GarroLor.Poly3D.CalcData.PPhai.Length - 1
             If GarroLor.Poly3D.GaugeEnabled = True Then
-                GarroLor.BasicTool.GaugeProgress.GaugePercent(CType(i / nCount * 100, Integer), GarroLor.Poly3D.MemberFlags.adk(GarroLor.Poly3D.MemberFlags.adq))
+                GarroLor.BasicTool.GaugeProgress.GaugePercent(CType(i / nCount * 100, Integer), GarroLor.Poly3D.MemberFlags.ItemNames(GarroLor.Poly3D.MemberFlags.PostIndex))
             End If
             GarroLor.FileFormat.PilePlanHatch = GarroLor.SetDataClass.SetPPPhai(GarroLor.Poly3D.CalcData.PPhai(i))
             pPPH = GarroLor.CalcSub.GetPolyNode(GarroLor.FileFormat.PilePlanHatch.BNodeID)
@@ -456,7 +456,7 @@ Partial Friend Class PolygonBuilder2
         ReDim Preserve p(pNo)
         GarroLor.Poly3D.MergePolygonsIntoModel(p)
         If GarroLor.Poly3D.GaugeEnabled = True Then
-            GarroLor.BasicTool.GaugeProgress.GaugePercent(100, GarroLor.Poly3D.MemberFlags.adk(GarroLor.Poly3D.MemberFlags.adq))
+            GarroLor.BasicTool.GaugeProgress.GaugePercent(100, GarroLor.Poly3D.MemberFlags.ItemNames(GarroLor.Poly3D.MemberFlags.PostIndex))
         End If
         Return p
     End Function

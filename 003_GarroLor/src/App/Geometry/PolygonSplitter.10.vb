@@ -39,7 +39,7 @@ Partial Friend Class PolygonSplitter
         Dim crossY As Double
         Dim crossZ As Double
 
-        If Poly3D.MemberFlags.adj(6) = True Then '接合部調整
+        If Poly3D.MemberFlags.ConnectFlags(6) = True Then '接合部調整
 
             ' This needs Poly3D.PolygonCount of at least 1 for result(1) to exist. Slot 0 is never
             ' filled, and at most one panel is added per call.

@@ -26,7 +26,7 @@ Partial Friend Class PolygonSplitter
         Dim nePolys() As Polygon3DArrayxStructure = Nothing
         Dim neNum As Integer = 0
         ' With the flag off, nePolys stays Nothing and MergePolygonsIntoModel is not called.
-        If GarroLor.Poly3D.MemberFlags.adj(8) = True Then
+        If GarroLor.Poly3D.MemberFlags.ConnectFlags(8) = True Then
             ' Sized by PolygonCount, but this call fills at most two slots: d, then wpoly.
             ReDim nePolys(GarroLor.Poly3D.PolygonCount)
             Dim hantei As Boolean = False

@@ -18,7 +18,7 @@ Partial Friend Class PolygonSplitter
         Dim adjusted() As GarroLor.FileFormat.Polygon3DArrayxStructure = Nothing
         ' When adj(10) is not set, nothing is computed or merged, and the function returns
         ' Nothing.
-        If GarroLor.Poly3D.MemberFlags.adj(10) = True Then
+        If GarroLor.Poly3D.MemberFlags.ConnectFlags(10) = True Then
             ' The array has PolygonCount + 1 slots and is filled from index 1, so index 0 always
             ' stays Nothing.
             adjusted = New GarroLor.FileFormat.Polygon3DArrayxStructure(GarroLor.Poly3D.PolygonCount) {}

@@ -83,7 +83,7 @@ Partial Friend Class PolygonSplitter
         Dim crossY As Double
         Dim crossZ As Double
         Dim cornerIndex As Integer
-        If Poly3D.MemberFlags.adj(11) Then
+        If Poly3D.MemberFlags.ConnectFlags(11) Then
             ' The polygon count is an upper bound. At most two entries are filled, from slot 1.
             ReDim result(Poly3D.PolygonCount)
             startAdjusted = False

@@ -13,7 +13,7 @@ Friend Partial Class PolygonSplitter
         ' This is the slack added to each side of a face's X/Y box when accepting a crossing.
         Dim tolerance As Double = 0.1
         ' All work, including the merge, depends on adj(11).
-        If Poly3D.MemberFlags.adj(11) Then
+        If Poly3D.MemberFlags.ConnectFlags(11) Then
             ' The array is sized to PolygonCount, but at most two slots are filled, starting at
             ' index 1.
             ReDim result(Poly3D.PolygonCount)

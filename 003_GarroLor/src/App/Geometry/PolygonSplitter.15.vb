@@ -20,7 +20,7 @@ Partial Friend Class PolygonSplitter
         ' line crosses it.
         Dim TmpControl As Double = 0.1
 
-        If Poly3D.MemberFlags.adj(12) Then
+        If Poly3D.MemberFlags.ConnectFlags(12) Then
             ' Sized to PolygonCount as an upper bound and trimmed after the checks. Index 0 is
             ' never filled.
             ReDim CopyPoly3DData(Poly3D.PolygonCount)

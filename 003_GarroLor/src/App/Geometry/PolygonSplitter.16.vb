@@ -32,7 +32,7 @@ Partial Friend Class PolygonSplitter
         ' face hit.
         Dim tolerance As Double = 0.1
 
-        If Poly3D.MemberFlags.adj(12) Then
+        If Poly3D.MemberFlags.ConnectFlags(12) Then
             ReDim result(Poly3D.PolygonCount)
             Dim startCut As Boolean = False
             Dim endCut As Boolean = False

@@ -19,7 +19,7 @@ Namespace App.Geometry
             Dim ret() As FileFormat.Polygon3DArrayxStructure = Nothing
             Dim polyCount As Integer = 0
 
-            If Poly3D.MemberFlags.adj(12) Then
+            If Poly3D.MemberFlags.ConnectFlags(12) Then
                 ' PolygonCount is only an upper bound. The array is cut back to polyCount at
                 ' Exit_Function, and this function fills at most index 1.
                 ReDim ret(Poly3D.PolygonCount)

@@ -26,7 +26,7 @@ Namespace App.Geometry
             Dim num As Integer = 0
 
             ' With adj(13) off, nothing is merged and Nothing is returned.
-            If Poly3D.MemberFlags.adj(13) Then
+            If Poly3D.MemberFlags.ConnectFlags(13) Then
                 ' At most one face is added, at index 1. Slot 0 stays unused, and the trim at the
                 ' end cuts the array to 0 To num.
                 ReDim tmpr3D(0 To Poly3D.PolygonCount)

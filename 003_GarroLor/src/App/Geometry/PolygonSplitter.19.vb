@@ -30,7 +30,7 @@ Partial Class PolygonSplitter
         Dim rad As Double, ccx As Double, ccy As Double
         Dim SCN As Integer
         Pass = False
-        If MemberFlags.adj(14) Then
+        If MemberFlags.ConnectFlags(14) Then
             ' PolygonCount is only an upper bound here; the array is trimmed to the real count at
             ' LN_EXIT.
             ReDim oc(PolygonCount)

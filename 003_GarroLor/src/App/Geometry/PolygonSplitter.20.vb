@@ -34,7 +34,7 @@ Partial Friend Class PolygonSplitter
 
         ' With flag 17 off, result stays Nothing, the model is not touched, and Nothing is
         ' returned.
-        If Poly3D.MemberFlags.adj(17) Then
+        If Poly3D.MemberFlags.ConnectFlags(17) Then
             ' Sized to the polygon count, with slot 0 left unused; entries are appended from slot
             ' 1. One call appends at most seven: the column, the base and main columns, and up to
             ' four beams.

@@ -14,7 +14,7 @@ Namespace App.Geometry
             Dim count As Integer = 0
 
             ' With this flag off nothing is touched or merged and Nothing is returned.
-            If Poly3D.MemberFlags.adj(4) Then
+            If Poly3D.MemberFlags.ConnectFlags(4) Then
                 ' Slots start at 1, and slot 0 stays unused. At most three slots are filled: the
                 ' adjusted 2002 copy, the member and its pair. The array is trimmed to count at
                 ' the end.

@@ -44,7 +44,7 @@ Partial Friend Class PolygonSplitter
         Dim resultCount As Integer = 0
 
         ' When this flag is off, nothing is clipped or merged and result stays Nothing.
-        If Poly3D.MemberFlags.adj(2) Then
+        If Poly3D.MemberFlags.ConnectFlags(2) Then
             ' Slot 0 is never filled, because resultCount is raised before each store. At most
             ' three polygons are added, so PolygonCount + 1 slots leave room to spare; the ReDim
             ' further down trims the array.

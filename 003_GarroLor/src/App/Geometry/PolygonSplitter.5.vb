@@ -21,7 +21,7 @@ Partial Class PolygonSplitter
         Dim i As Integer
         Dim j As Integer
         '
-        If Not Poly3D.MemberFlags.adj(3) Then Return PolyWork
+        If Not Poly3D.MemberFlags.ConnectFlags(3) Then Return PolyWork
         ' Sized as an upper bound only. It is trimmed to HaneNum at ExitLabel.
         ReDim PolyWork(Poly3D.PolygonCount)
         '

@@ -21,7 +21,7 @@ Namespace App.Geometry
             Dim aPx21 As Double, aPx22 As Double, aPx23 As Double
 
             'RC
-            If Poly3D.MemberFlags.adj(5) Then
+            If Poly3D.MemberFlags.ConnectFlags(5) Then
 
                 '------------------------------------------------------------------------------------
                 '配列の再定義

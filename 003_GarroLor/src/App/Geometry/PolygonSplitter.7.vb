@@ -46,7 +46,7 @@ Partial Friend Class PolygonSplitter
         count = 0
 
         ' Without adj(5) nothing is changed or merged, and the function returns Nothing.
-        If Poly3D.MemberFlags.adj(5) Then
+        If Poly3D.MemberFlags.ConnectFlags(5) Then
             'オフセットした場合
 
             ReDim result(Poly3D.PolygonCount)

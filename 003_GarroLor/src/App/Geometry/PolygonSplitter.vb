@@ -110,7 +110,7 @@ Namespace App.Geometry
                             ' classified this same polygon under the same kind. CInt rounds halves
                             ' to even: 1 of 8 gives 12.5, which shows as 12, and 3 of 8 gives
                             ' 37.5, which shows as 38.
-                            GaugeProgress.GaugePercent(CInt(doneCounts(kind) / totalCounts(kind) * 100), Poly3D.MemberFlags.Captions(Poly3D.MemberFlags.CaptionIndex(kind)))
+                            GaugeProgress.GaugePercent(CInt(doneCounts(kind) / totalCounts(kind) * 100), Poly3D.MemberFlags.ItemNames(Poly3D.MemberFlags.ConnectIndexes(kind)))
                         End If
                     End If
                     Select Case Poly3D.AllData.PolygonArray(targets(index)).HaiFile
@@ -138,7 +138,7 @@ Namespace App.Geometry
                         If kind > 0 Then
                             doneCounts(kind) += 1
                             If Poly3D.GaugeEnabled Then
-                                GaugeProgress.GaugePercent(CInt(doneCounts(kind) / totalCounts(kind) * 100), Poly3D.MemberFlags.Captions(Poly3D.MemberFlags.CaptionIndex(kind)))
+                                GaugeProgress.GaugePercent(CInt(doneCounts(kind) / totalCounts(kind) * 100), Poly3D.MemberFlags.ItemNames(Poly3D.MemberFlags.ConnectIndexes(kind)))
                             End If
                         End If
                         If Poly3D.AllData.PolygonArray(targets(index)).HaiFile = "FCCHAI" Then
@@ -169,7 +169,7 @@ Namespace App.Geometry
                             If Poly3D.GaugeEnabled Then
                                 ' The first girder pass fills the lower half of the gauge: 3 of 6
                                 ' polygons done shows 25.
-                                GaugeProgress.GaugePercent(CInt(doneCounts(kind) / totalCounts(kind) * 50), Poly3D.MemberFlags.Captions(Poly3D.MemberFlags.CaptionIndex(kind)))
+                                GaugeProgress.GaugePercent(CInt(doneCounts(kind) / totalCounts(kind) * 50), Poly3D.MemberFlags.ItemNames(Poly3D.MemberFlags.ConnectIndexes(kind)))
                             End If
                         End If
                         If Poly3D.AllData.PolygonArray(targets(index)).HaiFile = "GGGHAI" Then
@@ -193,7 +193,7 @@ Namespace App.Geometry
                         If kind > 0 Then
                             doneCounts(kind) += 1
                             If Poly3D.GaugeEnabled Then
-                                GaugeProgress.GaugePercent(50 + CInt(doneCounts(kind) / totalCounts(kind) * 50), Poly3D.MemberFlags.Captions(Poly3D.MemberFlags.CaptionIndex(kind)))
+                                GaugeProgress.GaugePercent(50 + CInt(doneCounts(kind) / totalCounts(kind) * 50), Poly3D.MemberFlags.ItemNames(Poly3D.MemberFlags.ConnectIndexes(kind)))
                             End If
                         End If
                         If Poly3D.AllData.PolygonArray(targets(index)).HaiFile = "GGGHAI" Then
@@ -218,7 +218,7 @@ Namespace App.Geometry
                         If kind > 0 Then
                             doneCounts(kind) += 1
                             If Poly3D.GaugeEnabled Then
-                                GaugeProgress.GaugePercent(CInt(doneCounts(kind) / totalCounts(kind) * 50), Poly3D.MemberFlags.Captions(Poly3D.MemberFlags.CaptionIndex(kind)))
+                                GaugeProgress.GaugePercent(CInt(doneCounts(kind) / totalCounts(kind) * 50), Poly3D.MemberFlags.ItemNames(Poly3D.MemberFlags.ConnectIndexes(kind)))
                             End If
                         End If
                         ' Totals counted every WWWHAI polygon, but only LineID 2602 is processed
@@ -240,7 +240,7 @@ Namespace App.Geometry
                         If kind > 0 Then
                             doneCounts(kind) += 1
                             If Poly3D.GaugeEnabled Then
-                                GaugeProgress.GaugePercent(CInt(doneCounts(kind) / totalCounts(kind) * 50), Poly3D.MemberFlags.Captions(Poly3D.MemberFlags.CaptionIndex(kind)))
+                                GaugeProgress.GaugePercent(CInt(doneCounts(kind) / totalCounts(kind) * 50), Poly3D.MemberFlags.ItemNames(Poly3D.MemberFlags.ConnectIndexes(kind)))
                             End If
                         End If
                         If Poly3D.AllData.PolygonArray(targets(index)).HaiFile = "XWWHAI" AndAlso Poly3D.AllData.PolygonArray(targets(index)).LineID = 2602 Then
@@ -262,7 +262,7 @@ Namespace App.Geometry
                                 ' doneCounts for kinds 11 and 12 start at 0 here, so this pass
                                 ' fills the upper half of the gauge. For example, 1 of 4 polygons
                                 ' done gives 50 + CInt(12.5) = 62.
-                                GaugeProgress.GaugePercent(50 + CInt(doneCounts(kind) / totalCounts(kind) * 50), Poly3D.MemberFlags.Captions(Poly3D.MemberFlags.CaptionIndex(kind)))
+                                GaugeProgress.GaugePercent(50 + CInt(doneCounts(kind) / totalCounts(kind) * 50), Poly3D.MemberFlags.ItemNames(Poly3D.MemberFlags.ConnectIndexes(kind)))
                             End If
                         End If
                         If Poly3D.AllData.PolygonArray(targets(index)).HaiFile = "KOBAHAI" Then
@@ -294,7 +294,7 @@ Namespace App.Geometry
                         If kind > 0 Then
                             doneCounts(kind) += 1
                             If Poly3D.GaugeEnabled Then
-                                GaugeProgress.GaugePercent(CInt(doneCounts(kind) / totalCounts(kind) * 50), Poly3D.MemberFlags.Captions(Poly3D.MemberFlags.CaptionIndex(kind)))
+                                GaugeProgress.GaugePercent(CInt(doneCounts(kind) / totalCounts(kind) * 50), Poly3D.MemberFlags.ItemNames(Poly3D.MemberFlags.ConnectIndexes(kind)))
                             End If
                         End If
                         If Poly3D.AllData.PolygonArray(targets(index)).HaiFile = "PPPHAI" Then
@@ -325,7 +325,7 @@ Namespace App.Geometry
                             If kind > 0 Then
                                 doneCounts(kind) += 1
                                 If Poly3D.GaugeEnabled Then
-                                    GaugeProgress.GaugePercent(CInt(doneCounts(kind) / totalCounts(kind) * 100), Poly3D.MemberFlags.Captions(Poly3D.MemberFlags.CaptionIndex(kind)))
+                                    GaugeProgress.GaugePercent(CInt(doneCounts(kind) / totalCounts(kind) * 100), Poly3D.MemberFlags.ItemNames(Poly3D.MemberFlags.ConnectIndexes(kind)))
                                 End If
                             End If
                             If Poly3D.AllData.PolygonArray(targets(index)).HaiFile = "CCCHAI" AndAlso Poly3D.AllData.PolygonArray(targets(index)).LineID = 3601 Then
@@ -348,13 +348,13 @@ Namespace App.Geometry
         ''' </summary>
         Private Shared Sub ConnectPolygons(polygons As List(Of Polygon3DArrayxStructure), sourceIndices As Integer(), ByRef targets As Integer())
             Dim total As Integer = Poly3D.PolygonCount
-            If Poly3D.MemberFlags.Enabled(0) Then
+            If Poly3D.MemberFlags.ConnectFlags(0) Then
                 ' Progress is measured against PolygonCount rather than the number of targets, so
                 ' the loop alone can stop short. For example, 50 targets out of 200 polygons end
                 ' at 25%. The call after the loop sets the gauge to 100.
                 For index As Integer = 1 To UBound(targets)
                     If Poly3D.GaugeEnabled Then
-                        GaugeProgress.GaugePercent(CInt(index / total * 100), Poly3D.MemberFlags.Captions(Poly3D.MemberFlags.CaptionIndex(0)))
+                        GaugeProgress.GaugePercent(CInt(index / total * 100), Poly3D.MemberFlags.ItemNames(Poly3D.MemberFlags.ConnectIndexes(0)))
                     End If
                     ' If lineId matches no case, or a 2602 polygon belongs to neither WWWHAI nor
                     ' XWWHAI, connects stays a one-element array holding Nothing. That polygon
@@ -421,7 +421,7 @@ Namespace App.Geometry
                     Next
                 Next
                 If Poly3D.GaugeEnabled Then
-                    GaugeProgress.GaugePercent(100, Poly3D.MemberFlags.Captions(Poly3D.MemberFlags.CaptionIndex(0)))
+                    GaugeProgress.GaugePercent(100, Poly3D.MemberFlags.ItemNames(Poly3D.MemberFlags.ConnectIndexes(0)))
                 End If
             End If
         End Sub

@@ -60,8 +60,8 @@ Namespace App.Geometry
 
                 ' The two points are offset in the member frame before anything else. Every piece
                 ' below, including the end pieces, starts from these offset points.
-                CalcSub.TransformPointReversed(inputPoint1.x, inputPoint1.y, inputPoint1.z, CKbr.e2, -CShape.HH / 2.0R, v3d.x, v3d.y, v3d.z, v3dHei.x, v3dHei.y, v3dHei.z, inputPoint1.x, inputPoint1.y, inputPoint1.z)
-                CalcSub.TransformPointReversed(inputPoint2.x, inputPoint2.y, inputPoint2.z, CKbr.e2, -CShape.HH / 2.0R, v3d.x, v3d.y, v3d.z, v3dHei.x, v3dHei.y, v3dHei.z, inputPoint2.x, inputPoint2.y, inputPoint2.z)
+                CalcSub.TransformPointReversed(inputPoint1.x, inputPoint1.y, inputPoint1.z, FileFormat.GirderGroupSettings.CenterBracing.e2, -FileFormat.GirderGroupSettings.CShape.HH / 2.0R, v3d.x, v3d.y, v3d.z, v3dHei.x, v3dHei.y, v3dHei.z, inputPoint1.x, inputPoint1.y, inputPoint1.z)
+                CalcSub.TransformPointReversed(inputPoint2.x, inputPoint2.y, inputPoint2.z, FileFormat.GirderGroupSettings.CenterBracing.e2, -FileFormat.GirderGroupSettings.CShape.HH / 2.0R, v3d.x, v3d.y, v3d.z, v3dHei.x, v3dHei.y, v3dHei.z, inputPoint2.x, inputPoint2.y, inputPoint2.z)
 
 
                 ' na lists the pieces in build order: 1 is the centre, 2 is the left end, 3 is the
@@ -75,14 +75,14 @@ Namespace App.Geometry
                 n_start1 = 0
                 n_start2 = 0
 
-                If LLLS > 0 Then
+                If FileFormat.GirderGroupSettings.LeftLengthS > 0 Then
                     n_max = n_max + 1
                     na(n_max) = 2
                     ' n_start1 and n_start2 stay 0 when that end piece is absent. No na entry is
                     ' ever 0, so the pin-offset steps then never run.
                     n_start1 = 2
                 End If
-                If RLLS > 0 Then
+                If FileFormat.GirderGroupSettings.RightLengthS > 0 Then
                     n_max = n_max + 1
                     na(n_max) = 3
                     n_start2 = 3
@@ -113,7 +113,7 @@ Namespace App.Geometry
                     Select Case na(n)
 
                         Case 1
-                            strC = SCLib4.RemoveSpaces(CShape.KEI)
+                            strC = SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.CShape.KEI)
 
                             If n_max = 1 Then
                                 nLRNext = 3
@@ -124,33 +124,33 @@ Namespace App.Geometry
                             ' A dummy centre takes the left piece's section so that its solids can
                             ' still be built. They are hidden after the loop.
                             If strC = "DM" Then
-                                strC = SCLib4.RemoveSpaces(LShape.KEI)
+                                strC = SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.LShape.KEI)
                             End If
 
                             'CALC左軸：下方向に材端位置をずらす 2006/01/30
-                            If LLLS > 0 Then
-                                aL = LLLS
+                            If FileFormat.GirderGroupSettings.LeftLengthS > 0 Then
+                                aL = FileFormat.GirderGroupSettings.LeftLengthS
                                 ' The centre is shortened by the end lengths. Each end moves
                                 ' toward the other, so with a length of 1000, LLLS = 200 and RLLS
                                 ' = 100, the centre spans 200 to 900.
                                 CoordTool.CalcMove3D(aX1, aY1, aZ1, aX1, aY1, aZ1, aX2, aY2, aZ2, aL, p1.x, p1.y, p1.z)
                             End If
 
-                            If RLLS > 0 Then
-                                aL = RLLS
+                            If FileFormat.GirderGroupSettings.RightLengthS > 0 Then
+                                aL = FileFormat.GirderGroupSettings.RightLengthS
                                 CoordTool.CalcMove3D(aX2, aY2, aZ2, aX2, aY2, aZ2, aX1, aY1, aZ1, aL, p2.x, p2.y, p2.z)
                             End If
 
 
                         Case 2
-                            strC = SCLib4.RemoveSpaces(LShape.KEI)
+                            strC = SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.LShape.KEI)
                             ' nNext is never changed in this method, so nBefore and nLRBefore
                             ' always come out as 1.
                             nBefore = nNext + 1
                             nLRNext = 1
 
                         Case 3
-                            strC = SCLib4.RemoveSpaces(RShape.KEI)
+                            strC = SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.RShape.KEI)
                             nLRBefore = nNext + 1
                             nLRNext = 2
                     End Select
@@ -339,7 +339,7 @@ Namespace App.Geometry
                                         Dim rCalcL1Y As Double
                                         Dim rCalcL1Z As Double
                                         '寸法変更
-                                        aL = LLLS
+                                        aL = FileFormat.GirderGroupSettings.LeftLengthS
                                         CoordTool.CalcMove3D(s1X, s1Y, s1Z, s1X, s1Y, s1Z, e1X, e1Y, e1Z, aL, rCalcL1X, rCalcL1Y, rCalcL1Z)
 
                                         '復元
@@ -410,7 +410,7 @@ Namespace App.Geometry
                                         Dim rCalcR1Y As Double
                                         Dim rCalcR1Z As Double
                                         '寸法変更
-                                        aL = RLLS
+                                        aL = FileFormat.GirderGroupSettings.RightLengthS
 
                                         '新規：2006/01/27
                                         CoordTool.CalcMove3D(s1X, s1Y, s1Z, s1X, s1Y, s1Z, e1X, e1Y, e1Z, aL, rCalcR1X, rCalcR1Y, rCalcR1Z)
@@ -487,7 +487,7 @@ Namespace App.Geometry
                 ' the width matching, which read its solids.
                 For n = 1 To n_max
                     If na(n) = 1 Then
-                        If SCLib4.RemoveSpaces(CShape.KEI) = "DM" Then
+                        If SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.CShape.KEI) = "DM" Then
                             Dim n_s1 As Integer
                             Dim n_s2 As Integer
                             ' The centre is always na(1), so this marks solids 1 to 3 as not

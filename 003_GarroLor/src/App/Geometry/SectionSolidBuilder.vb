@@ -32,7 +32,7 @@ Namespace App.Geometry
 
             Dim strKaisou1, strKaiso2 As Integer
 
-            If (MemberFlags.adi = True) Then
+            If (MemberFlags.HasBeam = True) Then
 
                 ReDim PolygonArray(KOBAINum)
 
@@ -41,7 +41,7 @@ Namespace App.Geometry
                 For I = 1 To CalcData.KOBAhai.Length - 1
 
                     If GaugeEnabled Then
-                        Call GaugeProgress.GaugePercent(CInt(I / KOBAIMax * 100), MemberFlags.adk(MemberFlags.adv))
+                        Call GaugeProgress.GaugePercent(CInt(I / KOBAIMax * 100), MemberFlags.ItemNames(MemberFlags.BeamIndex))
                     End If
 
                     ' KobanHatch is shared state that AddLineSolids and BuildBeamSolids read. It
@@ -177,7 +177,7 @@ Namespace App.Geometry
 
                 ' The gauge reaches 100 only after the merge, not when the loop ends.
                 If GaugeEnabled Then
-                    Call GaugeProgress.GaugePercent(100, MemberFlags.adk(MemberFlags.adv))
+                    Call GaugeProgress.GaugePercent(100, MemberFlags.ItemNames(MemberFlags.BeamIndex))
                 End If
 
             End If

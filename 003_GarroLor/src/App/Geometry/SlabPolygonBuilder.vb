@@ -40,7 +40,7 @@ Namespace App.Geometry
             Dim errFlag As Boolean = False
 
             Dim polygon() As FileFormat.Polygon3DArrayxStructure
-            If Poly3D.MemberFlags.IsRunning Then
+            If Poly3D.MemberFlags.HasSlab Then
 
                 ReDim polygon(solidMax)
 
@@ -48,7 +48,7 @@ Namespace App.Geometry
 
                     If Poly3D.GaugeEnabled Then
                         ' Example: record 5 with plhrec1 = 20 shows 25%.
-                        BasicTool.GaugeProgress.GaugePercent((Rlin / plhrec1) * 100, Poly3D.MemberFlags.StatusMessageStart(Poly3D.MemberFlags.StartNum))
+                        BasicTool.GaugeProgress.GaugePercent((Rlin / plhrec1) * 100, Poly3D.MemberFlags.ItemNames(Poly3D.MemberFlags.SlabIndex))
                     End If
 
                     'スラブ配置
@@ -200,7 +200,7 @@ Namespace App.Geometry
                 Poly3D.MergePolygonsIntoModel(polygon)
 
                 If Poly3D.GaugeEnabled Then
-                    BasicTool.GaugeProgress.GaugePercent(100, Poly3D.MemberFlags.StatusMessageStart(Poly3D.MemberFlags.StartNum))
+                    BasicTool.GaugeProgress.GaugePercent(100, Poly3D.MemberFlags.ItemNames(Poly3D.MemberFlags.SlabIndex))
                 End If
 
             End If

@@ -24,12 +24,12 @@ Partial Friend Class SolidBuilder
         ' P1 is halved so the section is centred on the member line in the second coordinate. For
         ' example, P1 = 600 gives B1 = 300, and with P4 = 19 the strips span -300..-281 and
         ' 281..300.
-        Dim B1 As Double = Shape.P1 / 2.0#
-        Dim B2 As Double = Shape.P2 / 2.0# '1線断面の場合を含めるため寸法を2で割る
-        Dim b_L As Double = Shape.P3
+        Dim B1 As Double = FileFormat.BRACS.Shape.P1 / 2.0#
+        Dim B2 As Double = FileFormat.BRACS.Shape.P2 / 2.0# '1線断面の場合を含めるため寸法を2で割る
+        Dim b_L As Double = FileFormat.BRACS.Shape.P3
         ' 2 × P4 must not exceed P1. Otherwise B1 - P4 falls below -B1 + P4, and the stiffening
         ' plate's corner order flips so that it overlaps both strips.
-        Dim b_R As Double = Shape.P4
+        Dim b_R As Double = FileFormat.BRACS.Shape.P4
 
         ' Slots 1–4 hold the corners at A0 and slots 5–8 those at A1. Slot 0 is created but never
         ' written in this method. Every pass rewrites all eight corner slots, so no earlier
@@ -166,15 +166,15 @@ Partial Friend Class SolidBuilder
 
         KeiVec(A0.x, A0.y, A0.z, A1.x, A1.y, A1.z, kk, kb, kj)
 
-        Dim B1 As Double = Shape.P1 / 2.0#
+        Dim B1 As Double = FileFormat.BRACS.Shape.P1 / 2.0#
         ' Unlike the symmetric builder, P2 is not halved here. Each side of the first-coordinate
         ' zero line gets the full P2, so the overall width is 2 × P2. For example, P2 = 150 gives
         ' spans of -150..0 and 0..150.
-        Dim B2 As Double = Shape.P2
-        Dim b_L As Double = Shape.P3
+        Dim B2 As Double = FileFormat.BRACS.Shape.P2
+        Dim b_L As Double = FileFormat.BRACS.Shape.P3
         ' 2 × P4 must not exceed P1, or the middle plates built from B1 - P4 and -B1 + P4 turn
         ' inside out and overlap the strips.
-        Dim b_R As Double = Shape.P4
+        Dim b_R As Double = FileFormat.BRACS.Shape.P4
 
         Dim t(8) As CoordTool.Point3D
         For i = 0 To 8

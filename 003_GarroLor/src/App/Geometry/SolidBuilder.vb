@@ -23,7 +23,7 @@ Partial Friend Class SolidBuilder
         omaxcnt = Poly3D.CalcData.BRAThai.Length - 1
         ' When MemberFlags.IsActive is False, the function returns Nothing rather than an empty
         ' array, and no progress is shown.
-        If Not Poly3D.MemberFlags.IsActive Then Exit Function
+        If Not Poly3D.MemberFlags.HasBrace Then Exit Function
         ' Slots 1 to Count hold results and slot 0 stays empty. Capacity starts at 1000 and grows
         ' in steps of 1000.
         ReDim Polygon3DArray(Dn)
@@ -32,7 +32,7 @@ Partial Friend Class SolidBuilder
             If Poly3D.GaugeEnabled Then
                 ' Percent is i over the last index, rounded by CInt to the nearest even value on a
                 ' half. With 8 braces, i = 1 gives 12.5, which is reported as 12.
-                Call BasicTool.GaugeProgress.GaugePercent(CInt(i / omaxcnt * 100), Poly3D.MemberFlags.LineName(Poly3D.MemberFlags.LineNameIndex))
+                Call BasicTool.GaugeProgress.GaugePercent(CInt(i / omaxcnt * 100), Poly3D.MemberFlags.ItemNames(Poly3D.MemberFlags.BraceIndex))
             End If
             ' The lines below read FileFormat.BRATH, so this shared record must be set before the
             ' node lookups.
@@ -95,7 +95,7 @@ NEXTiLp:
         ' The model is updated before the gauge is set to 100 and before the array is returned.
         Poly3D.MergePolygonsIntoModel(Polygon3DArray)
         If Poly3D.GaugeEnabled Then
-            Call BasicTool.GaugeProgress.GaugePercent(100, Poly3D.MemberFlags.LineName(Poly3D.MemberFlags.LineNameIndex))
+            Call BasicTool.GaugeProgress.GaugePercent(100, Poly3D.MemberFlags.ItemNames(Poly3D.MemberFlags.BraceIndex))
         End If
 
         BuildPolygonArray = Polygon3DArray

@@ -74,7 +74,7 @@ Partial Friend Class SolidBuilder2
                     ' 100 times rather than 400.
                     If Progress.LastPercent <> CInt(Progress.CompletedCount / Progress.TotalCount * 100) Then
                         SyncLock SyncRoot
-                            GarroLor.BasicTool.GaugeProgress.GaugePercent(CInt(Progress.CompletedCount / Progress.TotalCount * 100), GarroLor.Poly3D.MemberFlags.Item(GarroLor.Poly3D.MemberFlags.Index))
+                            GarroLor.BasicTool.GaugeProgress.GaugePercent(CInt(Progress.CompletedCount / Progress.TotalCount * 100), GarroLor.Poly3D.MemberFlags.ItemNames(GarroLor.Poly3D.MemberFlags.GirderIndex))
                         End SyncLock
                     End If
                     Progress.LastPercent = CInt(Progress.CompletedCount / Progress.TotalCount * 100)

@@ -3,7 +3,7 @@ Imports SCLib4
 
 Namespace App.Geometry
 Partial Friend Class SolidBuilder2
-    Private Shared ThreadData() As MultiThreadData
+    Private Shared MultiData() As MultiThreadData
 
     ''' <summary>
     ''' Builds the girder, sleeve ceiling, ceiling finish and frame solids for every girder record,
@@ -20,7 +20,7 @@ Partial Friend Class SolidBuilder2
         Dim lastIndex As Integer = Poly3D.CalcData.GGhai.Length - 1
         Dim lastPercent As Integer = 0
 
-        If Poly3D.MemberFlags.GirderEnabled = False Then Return Nothing
+        If Poly3D.MemberFlags.HasGirder = False Then Return Nothing
 
         ReDim polygons(polygonMax)
 
@@ -29,7 +29,7 @@ Partial Friend Class SolidBuilder2
                 ' The gauge is only redrawn when the rounded percent changes. With 400 records
                 ' that is at most about 101 calls instead of 400.
                 If lastPercent <> CInt(index / lastIndex * 100) Then
-                    BasicTool.GaugeProgress.GaugePercent(CInt(index / lastIndex * 100), Poly3D.MemberFlags.StepNames(Poly3D.MemberFlags.StepIndex))
+                    BasicTool.GaugeProgress.GaugePercent(CInt(index / lastIndex * 100), Poly3D.MemberFlags.ItemNames(Poly3D.MemberFlags.GirderIndex))
                 End If
                 lastPercent = CInt(index / lastIndex * 100)
             End If
@@ -213,7 +213,7 @@ Partial Friend Class SolidBuilder2
         Poly3D.MergePolygonsIntoModel(polygons)
 
         If Poly3D.GaugeEnabled = True Then
-            BasicTool.GaugeProgress.GaugePercent(100, Poly3D.MemberFlags.StepNames(Poly3D.MemberFlags.StepIndex))
+            BasicTool.GaugeProgress.GaugePercent(100, Poly3D.MemberFlags.ItemNames(Poly3D.MemberFlags.GirderIndex))
         End If
         Return polygons
     End Function
@@ -240,7 +240,7 @@ Partial Friend Class SolidBuilder2
         worker = New PolygonWorker(worker)
         worker.Progress = progress
 
-        If Poly3D.MemberFlags.GirderEnabled = False Then Return Nothing
+        If Poly3D.MemberFlags.HasGirder = False Then Return Nothing
         ' UBound 0 means only the unused slot 0 exists. Returning here also keeps threadCount from
         ' being 0 in the division below.
         If UBound(Poly3D.CalcData.GGhai) = 0 Then Return Nothing
@@ -256,42 +256,42 @@ Partial Friend Class SolidBuilder2
         ' 1-3, 4-6, 7-9 and 10-12, clamped to 10.
         chunkSize = CInt(UBound(Poly3D.CalcData.GGhai) / threadCount + 0.5)
 
-        ReDim ThreadData(threadCount)
+        ReDim MultiData(threadCount)
 
         indexOffset = 0
         For threadIndex As Integer = 1 To threadCount
-            ThreadData(threadIndex).IndexStart = indexOffset + 1
-            ThreadData(threadIndex).IndexEnd = indexOffset + chunkSize
+            MultiData(threadIndex).IndexStart = indexOffset + 1
+            MultiData(threadIndex).IndexEnd = indexOffset + chunkSize
             indexOffset += chunkSize
 
             ' A range that starts past the last record ends up with both IndexStart and IndexEnd
             ' set to 0. For example, 9 records on 4 threads give a fourth range of 10-12, which
             ' becomes 0-0.
-            If ThreadData(threadIndex).IndexStart > UBound(Poly3D.CalcData.GGhai) Then
-                ThreadData(threadIndex).IndexStart = 0
+            If MultiData(threadIndex).IndexStart > UBound(Poly3D.CalcData.GGhai) Then
+                MultiData(threadIndex).IndexStart = 0
             End If
 
-            If ThreadData(threadIndex).IndexStart > 0 And ThreadData(threadIndex).IndexEnd > UBound(Poly3D.CalcData.GGhai) Then
-                ThreadData(threadIndex).IndexEnd = UBound(Poly3D.CalcData.GGhai)
+            If MultiData(threadIndex).IndexStart > 0 And MultiData(threadIndex).IndexEnd > UBound(Poly3D.CalcData.GGhai) Then
+                MultiData(threadIndex).IndexEnd = UBound(Poly3D.CalcData.GGhai)
             End If
 
-            If ThreadData(threadIndex).IndexEnd > UBound(Poly3D.CalcData.GGhai) Then
-                ThreadData(threadIndex).IndexEnd = 0
+            If MultiData(threadIndex).IndexEnd > UBound(Poly3D.CalcData.GGhai) Then
+                MultiData(threadIndex).IndexEnd = 0
             End If
 
             ' Each thread gets a clone of the whole record set, not just its own range, so memory
             ' grows with threads times records.
-            ReDim ThreadData(threadIndex).GGhai(UBound(Poly3D.CalcData.GGhai))
+            ReDim MultiData(threadIndex).GGhai(UBound(Poly3D.CalcData.GGhai))
             For dataIndex As Integer = 1 To UBound(Poly3D.CalcData.GGhai)
-                ThreadData(threadIndex).GGhai(dataIndex) = Poly3D.CalcData.GGhai(dataIndex).Clone
+                MultiData(threadIndex).GGhai(dataIndex) = Poly3D.CalcData.GGhai(dataIndex).Clone
             Next
 
-            ThreadData(threadIndex).AllData = Poly3D.AllData.Clone
+            MultiData(threadIndex).AllData = Poly3D.AllData.Clone
 
-            ThreadData(threadIndex).PolyNo = 0
+            MultiData(threadIndex).PolyNo = 0
             ' Each thread's output buffer starts empty with room for 1000 polygons.
-            ThreadData(threadIndex).PolyMax = 1000
-            ReDim ThreadData(threadIndex).PolyData(ThreadData(threadIndex).PolyMax)
+            MultiData(threadIndex).PolyMax = 1000
+            ReDim MultiData(threadIndex).PolyData(MultiData(threadIndex).PolyMax)
 
 
         Next
@@ -307,13 +307,13 @@ Partial Friend Class SolidBuilder2
         ' Ranges ascend with the thread index, so joining the results in thread order puts earlier
         ' records first.
         For threadIndex As Integer = 1 To threadCount
-            For dataIndex As Integer = 1 To ThreadData(threadIndex).PolyNo
+            For dataIndex As Integer = 1 To MultiData(threadIndex).PolyNo
                 polygonCount += 1
                 If polygonCount > polygonMax Then
                     polygonMax += 1000
                     ReDim Preserve polygons(polygonMax)
                 End If
-                polygons(polygonCount) = ThreadData(threadIndex).PolyData(dataIndex).Clone
+                polygons(polygonCount) = MultiData(threadIndex).PolyData(dataIndex).Clone
             Next
         Next
 
@@ -322,7 +322,7 @@ Partial Friend Class SolidBuilder2
         Poly3D.MergePolygonsIntoModel(polygons)
 
         If Poly3D.GaugeEnabled = True Then
-            BasicTool.GaugeProgress.GaugePercent(100, Poly3D.MemberFlags.StepNames(Poly3D.MemberFlags.StepIndex))
+            BasicTool.GaugeProgress.GaugePercent(100, Poly3D.MemberFlags.ItemNames(Poly3D.MemberFlags.GirderIndex))
         End If
         Return polygons
     End Function

@@ -19,7 +19,7 @@ Namespace App.Geometry
             Dim max As Integer = Poly3D.CalcData.NNhai.Length - 1
 
             ' When this flag is off, Nothing is returned and nothing is merged into the model.
-            If (Poly3D.MemberFlags.ada) Then
+            If (Poly3D.MemberFlags.HasBaseWrap) Then
                 ReDim ret(step1)
 
                 Dim ii2 As Integer
@@ -30,7 +30,7 @@ Namespace App.Geometry
                     If Poly3D.GaugeEnabled Then
                         ' The percentage uses the record count minus one, so the last record
                         ' reaches 100.
-                        GarroLor.BasicTool.GaugeProgress.GaugePercent(CInt(ii2 / max * 100), Poly3D.MemberFlags.adk(Poly3D.MemberFlags.ado))
+                        GarroLor.BasicTool.GaugeProgress.GaugePercent(CInt(ii2 / max * 100), Poly3D.MemberFlags.ItemNames(Poly3D.MemberFlags.BaseWrapIndex))
                     End If
 
                     ' NodeNameHatch is shared state read inside CreateCHAI_subFunc, so it must be
@@ -130,7 +130,7 @@ Namespace App.Geometry
                 '----------------------------------------------------------------------
                 If Poly3D.GaugeEnabled Then
                     '　100％出力
-                    GarroLor.BasicTool.GaugeProgress.GaugePercent(100, Poly3D.MemberFlags.adk(Poly3D.MemberFlags.ado))
+                    GarroLor.BasicTool.GaugeProgress.GaugePercent(100, Poly3D.MemberFlags.ItemNames(Poly3D.MemberFlags.BaseWrapIndex))
                 End If
             End If
 
