@@ -230,10 +230,10 @@ namespace BeamExport
             string concreteGrade = GarroLor.JobData.GetMateFC(floorIndex, 18);
             member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bww(), concreteGrade, DiffCommon.EnumIfcKind.stringKind, paramType, DiffTool.EnumKind.no, false, false, true));
             paramType = DiffCommon.EnumParamType.断面寸法;
-            member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bwx(), (int)slabData.JYU, DiffCommon.EnumIfcKind.intKind, paramType, DiffTool.EnumKind.no, false, false, true));
+            member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bwx(), (int)slabData.LowerLength, DiffCommon.EnumIfcKind.intKind, paramType, DiffTool.EnumKind.no, false, false, true));
             member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bwy(), (int)slabData.HN1LNG, DiffCommon.EnumIfcKind.intKind, paramType, DiffTool.EnumKind.no, false, false, true));
             paramType = DiffCommon.EnumParamType.配筋情報;
-            member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bwz(), slabData.HTyp, DiffCommon.EnumIfcKind.stringKind, paramType, DiffTool.EnumKind.no, false, false, true));
+            member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bwz(), slabData.HeadType, DiffCommon.EnumIfcKind.stringKind, paramType, DiffTool.EnumKind.no, false, false, true));
             // Bar counts and sizes are stored as text. ParseDigitChars reduces them to integers
             // and yields 0 when nothing parses. Pitches are passed through unchanged as doubles.
             member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bxa(), ParseDigitChars(slabData.MEUTEK.KEI1), DiffCommon.EnumIfcKind.intKind, paramType, DiffTool.EnumKind.no, false, false, true));
@@ -245,24 +245,24 @@ namespace BeamExport
             member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bxg(), ParseDigitChars(slabData.MCUTEK.KEI1), DiffCommon.EnumIfcKind.intKind, paramType, DiffTool.EnumKind.no, false, false, true));
             member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bxh(), ParseDigitChars(slabData.MCUTEK.KEI2), DiffCommon.EnumIfcKind.intKind, paramType, DiffTool.EnumKind.no, false, false, true));
             member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bxi(), slab.MCUTEK.PIT, DiffCommon.EnumIfcKind.doubleKind, paramType, DiffTool.EnumKind.no, false, false, true));
-            member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bxj(), ParseDigitChars(slabData.MCDTEK.KEI1), DiffCommon.EnumIfcKind.intKind, paramType, DiffTool.EnumKind.no, false, false, true));
-            member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bxk(), ParseDigitChars(slabData.MCDTEK.KEI2), DiffCommon.EnumIfcKind.intKind, paramType, DiffTool.EnumKind.no, false, false, true));
-            member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bxl(), slab.MCDTEK.PIT, DiffCommon.EnumIfcKind.doubleKind, paramType, DiffTool.EnumKind.no, false, false, true));
+            member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bxj(), ParseDigitChars(slabData.CenterLowerPlate.KEI1), DiffCommon.EnumIfcKind.intKind, paramType, DiffTool.EnumKind.no, false, false, true));
+            member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bxk(), ParseDigitChars(slabData.CenterLowerPlate.KEI2), DiffCommon.EnumIfcKind.intKind, paramType, DiffTool.EnumKind.no, false, false, true));
+            member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bxl(), slab.CenterLowerPlate.PIT, DiffCommon.EnumIfcKind.doubleKind, paramType, DiffTool.EnumKind.no, false, false, true));
             member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bxm(), ParseDigitChars(slabData.MAXUTEK.KEI1), DiffCommon.EnumIfcKind.intKind, paramType, DiffTool.EnumKind.no, false, false, true));
             member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bxn(), ParseDigitChars(slabData.MAXUTEK.KEI2), DiffCommon.EnumIfcKind.intKind, paramType, DiffTool.EnumKind.no, false, false, true));
             member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bxo(), slab.MAXUTEK.PIT, DiffCommon.EnumIfcKind.doubleKind, paramType, DiffTool.EnumKind.no, false, false, true));
-            member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bxp(), ParseDigitChars(slabData.MAXDTEK.KEI1), DiffCommon.EnumIfcKind.intKind, paramType, DiffTool.EnumKind.no, false, false, true));
-            member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bxq(), ParseDigitChars(slabData.MAXDTEK.KEI2), DiffCommon.EnumIfcKind.intKind, paramType, DiffTool.EnumKind.no, false, false, true));
-            member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bxr(), slab.MAXDTEK.PIT, DiffCommon.EnumIfcKind.doubleKind, paramType, DiffTool.EnumKind.no, false, false, true));
+            member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bxp(), ParseDigitChars(slabData.MaxLowerPlate.KEI1), DiffCommon.EnumIfcKind.intKind, paramType, DiffTool.EnumKind.no, false, false, true));
+            member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bxq(), ParseDigitChars(slabData.MaxLowerPlate.KEI2), DiffCommon.EnumIfcKind.intKind, paramType, DiffTool.EnumKind.no, false, false, true));
+            member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bxr(), slab.MaxLowerPlate.PIT, DiffCommon.EnumIfcKind.doubleKind, paramType, DiffTool.EnumKind.no, false, false, true));
             // HOKO selects which reinforcement sets fill the second group of entries. The two
             // listed values pick the M sets, which repeats the group above. Any other value picks
             // the S sets.
             GarroLor.FileFormat.SSSSTAxStructure.SSSSTAxTEKIN topEnd = (slab.HOKO == bym()) || (slab.HOKO == ұ()) ? slabData.MEUTEK : slabData.SEUTEK;
             GarroLor.FileFormat.SSSSTAxStructure.SSSSTAxTEKIN bottomEnd = (slab.HOKO == bym()) || (slab.HOKO == ұ()) ? slabData.MEDTEK : slabData.SEDTEK;
             GarroLor.FileFormat.SSSSTAxStructure.SSSSTAxTEKIN topCenter = (slab.HOKO == bym()) || (slab.HOKO == ұ()) ? slabData.MCUTEK : slabData.SCUTEK;
-            GarroLor.FileFormat.SSSSTAxStructure.SSSSTAxTEKIN bottomCenter = (slab.HOKO == bym()) || (slab.HOKO == ұ()) ? slabData.MCDTEK : slabData.SCDTEK;
+            GarroLor.FileFormat.SSSSTAxStructure.SSSSTAxTEKIN bottomCenter = (slab.HOKO == bym()) || (slab.HOKO == ұ()) ? slabData.CenterLowerPlate : slabData.SideCenterLowerPlate;
             GarroLor.FileFormat.SSSSTAxStructure.SSSSTAxTEKIN topMax = (slab.HOKO == bym()) || (slab.HOKO == ұ()) ? slabData.MAXUTEK : slabData.SAYUTEK;
-            GarroLor.FileFormat.SSSSTAxStructure.SSSSTAxTEKIN bottomMax = (slab.HOKO == bym()) || (slab.HOKO == ұ()) ? slabData.MAXDTEK : slabData.SAYDTEK;
+            GarroLor.FileFormat.SSSSTAxStructure.SSSSTAxTEKIN bottomMax = (slab.HOKO == bym()) || (slab.HOKO == ұ()) ? slabData.MaxLowerPlate : slabData.SideAuxLowerPlate;
             member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bxs(), ParseDigitChars(topEnd.KEI1), DiffCommon.EnumIfcKind.intKind, paramType, DiffTool.EnumKind.no, false, false, true));
             member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bxt(), ParseDigitChars(topEnd.KEI2), DiffCommon.EnumIfcKind.intKind, paramType, DiffTool.EnumKind.no, false, false, true));
             member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bxu(), topEnd.PIT, DiffCommon.EnumIfcKind.doubleKind, paramType, DiffTool.EnumKind.no, false, false, true));

@@ -546,11 +546,11 @@ namespace BeamExport
 
             //部材かぶり
             param = DiffCommon.EnumParamType.部材のかぶり;
-            prop = new ParamEntry("COV_COM", (int)ha.Kbr.Com, DiffCommon.EnumIfcKind.intKind, param, kind);
+            prop = new ParamEntry("COV_COM", (int)ha.Cover.Com, DiffCommon.EnumIfcKind.intKind, param, kind);
             de.ParameterList.Add(prop);
-            prop = new ParamEntry("COV_TOP", (int)ha.Kbr.Top, DiffCommon.EnumIfcKind.intKind, param, kind);
+            prop = new ParamEntry("COV_TOP", (int)ha.Cover.Top, DiffCommon.EnumIfcKind.intKind, param, kind);
             de.ParameterList.Add(prop);
-            prop = new ParamEntry("COV_BTM", (int)ha.Kbr.Btm, DiffCommon.EnumIfcKind.intKind, param, kind);
+            prop = new ParamEntry("COV_BTM", (int)ha.Cover.Btm, DiffCommon.EnumIfcKind.intKind, param, kind);
             de.ParameterList.Add(prop);
 
             //部材その他パラメータ

@@ -140,8 +140,8 @@ namespace BeamExport
                 // back to the building standard. The bottom-end block repeats this with BSiguHoop
                 // and BHOOP.
                 member.ParameterList.Add(new ParamEntry(StringTable.Fragment146(), section.TSiguHoop.KEI.Trim() != "" ? section.TSiguHoop.KEI : section.THOOP.KEI, EnumIfcKind.stringKind, paramType, kind));
-                member.ParameterList.Add(new ParamEntry(StringTable.Fragment147(), section.TSiguHoop.Mate.Trim() != "" ? section.TSiguHoop.Mate : JobData.BLDSTD.Rebar.SiguHoop.Mate, EnumIfcKind.stringKind, paramType, kind));
-                member.ParameterList.Add(new ParamEntry(StringTable.Fragment148(), section.TSiguHoop.PIT != 0 ? section.TSiguHoop.PIT : JobData.BLDSTD.Rebar.SiguHoop.Pitch, EnumIfcKind.doubleKind, paramType, kind));
+                member.ParameterList.Add(new ParamEntry(StringTable.Fragment147(), section.TSiguHoop.Mate.Trim() != "" ? section.TSiguHoop.Mate : JobData.BuildSettings.Rebar.SiguHoop.Mate, EnumIfcKind.stringKind, paramType, kind));
+                member.ParameterList.Add(new ParamEntry(StringTable.Fragment148(), section.TSiguHoop.PIT != 0 ? section.TSiguHoop.PIT : JobData.BuildSettings.Rebar.SiguHoop.Pitch, EnumIfcKind.doubleKind, paramType, kind));
                 member.ParameterList.Add(new ParamEntry(StringTable.Fragment149(), section.TSiguHoop.XNUM != 0 ? section.TSiguHoop.XNUM : section.THOOP.XNUM, EnumIfcKind.intKind, paramType, kind));
                 member.ParameterList.Add(new ParamEntry(StringTable.Fragment150(), section.TSiguHoop.YNUM != 0 ? section.TSiguHoop.YNUM : section.THOOP.YNUM, EnumIfcKind.intKind, paramType, kind));
                 member.ParameterList.Add(new ParamEntry(StringTable.Fragment151(), section.BKIN.FKEI, EnumIfcKind.stringKind, paramType, kind));
@@ -178,8 +178,8 @@ namespace BeamExport
                 member.ParameterList.Add(new ParamEntry(StringTable.Fragment176(), JobFileHelper.GetRebarSpec(axisIndex, rebarType, rebarKind, 0, section.BHABA.KEI), EnumIfcKind.stringKind, paramType, kind));
                 member.ParameterList.Add(new ParamEntry(StringTable.Fragment177(), section.BHABA.PIT, EnumIfcKind.doubleKind, paramType, kind));
                 member.ParameterList.Add(new ParamEntry(StringTable.Fragment178(), section.BSiguHoop.KEI.Trim() != "" ? section.BSiguHoop.KEI : section.BHOOP.KEI, EnumIfcKind.stringKind, paramType, kind));
-                member.ParameterList.Add(new ParamEntry(StringTable.Fragment179(), section.BSiguHoop.Mate.Trim() != "" ? section.BSiguHoop.Mate : JobData.BLDSTD.Rebar.SiguHoop.Mate, EnumIfcKind.stringKind, paramType, kind));
-                member.ParameterList.Add(new ParamEntry(StringTable.Fragment180(), section.BSiguHoop.PIT != 0 ? section.BSiguHoop.PIT : JobData.BLDSTD.Rebar.SiguHoop.Pitch, EnumIfcKind.doubleKind, paramType, kind));
+                member.ParameterList.Add(new ParamEntry(StringTable.Fragment179(), section.BSiguHoop.Mate.Trim() != "" ? section.BSiguHoop.Mate : JobData.BuildSettings.Rebar.SiguHoop.Mate, EnumIfcKind.stringKind, paramType, kind));
+                member.ParameterList.Add(new ParamEntry(StringTable.Fragment180(), section.BSiguHoop.PIT != 0 ? section.BSiguHoop.PIT : JobData.BuildSettings.Rebar.SiguHoop.Pitch, EnumIfcKind.doubleKind, paramType, kind));
                 member.ParameterList.Add(new ParamEntry(StringTable.Fragment181(), section.BSiguHoop.XNUM != 0 ? section.BSiguHoop.XNUM : section.BHOOP.XNUM, EnumIfcKind.intKind, paramType, kind));
                 member.ParameterList.Add(new ParamEntry(StringTable.Fragment182(), section.BSiguHoop.YNUM != 0 ? section.BSiguHoop.YNUM : section.BHOOP.YNUM, EnumIfcKind.intKind, paramType, kind));
                 // Strength comes from the floor and fcType worked out at the start, not from the

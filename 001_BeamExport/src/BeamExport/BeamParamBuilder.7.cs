@@ -254,11 +254,11 @@ namespace BeamExport
                     oci = EnumOCI.no;
                     break;
             }
-            BeamParamBuilder.SwapByOci<double>(oci, ref section.RBB, ref section.LBB);
-            BeamParamBuilder.SwapByOci<double>(oci, ref section.RDD, ref section.LDD);
-            BeamParamBuilder.SwapByOci<double>(oci, ref section.RLLRC, ref section.LLLRC);
+            BeamParamBuilder.SwapByOci<double>(oci, ref section.RightBottomWidth, ref section.LeftBottomWidth);
+            BeamParamBuilder.SwapByOci<double>(oci, ref section.RightDeckDepth, ref section.LeftDeckDepth);
+            BeamParamBuilder.SwapByOci<double>(oci, ref section.RightLengthRc, ref section.LeftLengthRc);
             BeamParamBuilder.SwapMainTek(oci, ref section.RTEK, ref section.LTEK);
-            BeamParamBuilder.SwapStp(oci, ref section.RSTP, ref section.LSTP);
+            BeamParamBuilder.SwapStp(oci, ref section.RightStiffener, ref section.LeftStiffener);
             BeamParamBuilder.SwapByOci<double>(oci, ref section.SCUTOFF, ref section.ECUTOFF);
 
             return oci;
@@ -275,8 +275,8 @@ namespace BeamExport
             startTop = 1;
             endBottom = 1;
             endTop = 1;
-            double leftDepth = section.LDD;
-            double rightDepth = section.RDD;
+            double leftDepth = section.LeftDeckDepth;
+            double rightDepth = section.RightDeckDepth;
             int count = polygon.Connect.Count<Polygon3DArrayxStructure.Polygon3DConnect>();
             // Starts at 1, so Connect[0] is never examined. Each connection is tried on its own.
             // If a lookup or calculation throws, only that connection is skipped and the flags set
@@ -307,9 +307,9 @@ namespace BeamExport
                         int staRec = GarroLor.JobData.PolygonArray[connectHaiRec].StaRec;
                         // Picks the section table from StaFile. Any StaFile that matches none of
                         // the listed values falls through to CFBSTA.
-                        GGGSTAxStructure otherSection = (staFile == StringTable.е()) ? GarroLor.JobData.GGGSTA[staRec] : ((staFile == StringTable.з()) ? GarroLor.JobData.CGGSTA[staRec] : ((staFile == StringTable.д()) ? GarroLor.JobData.FGGSTA[staRec] : ((staFile == StringTable.ж()) ? GarroLor.JobData.CFGSTA[staRec] : ((staFile == StringTable.л()) ? GarroLor.JobData.BBBSTA[staRec] : ((staFile == StringTable.н()) ? GarroLor.JobData.CBBSTA[staRec] : ((staFile == StringTable.к()) ? GarroLor.JobData.FBBSTA[staRec] : GarroLor.JobData.CFBSTA[staRec]))))));
-                        double otherLeftDepth = otherSection.LDD;
-                        double otherRightDepth = otherSection.RDD;
+                        GGGSTAxStructure otherSection = (staFile == StringTable.е()) ? GarroLor.JobData.GGGSTA[staRec] : ((staFile == StringTable.з()) ? GarroLor.JobData.CGGSTA[staRec] : ((staFile == StringTable.д()) ? GarroLor.JobData.FGGSTA[staRec] : ((staFile == StringTable.ж()) ? GarroLor.JobData.CFGSTA[staRec] : ((staFile == StringTable.л()) ? GarroLor.JobData.BBBSTA[staRec] : ((staFile == StringTable.н()) ? GarroLor.JobData.CBBSTA[staRec] : ((staFile == StringTable.к()) ? GarroLor.JobData.FBBSTA[staRec] : GarroLor.JobData.BeamStartsCF[staRec]))))));
+                        double otherLeftDepth = otherSection.LeftDeckDepth;
+                        double otherRightDepth = otherSection.RightDeckDepth;
                         double startDistance = ownStart.ToPlanar().DistanceTo(DiffTool.SbimExtensions.GetStartPoint(GarroLor.JobData.PolygonArray[connectHaiRec]).ToPlanar());
                         double endDistance = ownEnd.ToPlanar().DistanceTo(DiffTool.SbimExtensions.GetEndPoint(GarroLor.JobData.PolygonArray[connectHaiRec]).ToPlanar());
                         // Orients the other beam to run the same way as this one. If its start is
@@ -457,11 +457,11 @@ namespace BeamExport
                 // their lengths LLLS and RLLS are positive. With no left part, the start comes
                 // from the centre part's solid, and likewise for the end with no right part.
                 List<int> parts = new List<int>() { 1 };
-                if (section.LLLS > 0.0)
+                if (section.LeftLengthS > 0.0)
                 {
                     parts.Add(2);
                 }
-                if (section.RLLS > 0.0)
+                if (section.RightLengthS > 0.0)
                 {
                     parts.Add(3);
                 }

@@ -84,7 +84,7 @@ namespace BeamExport
                 // right shapes and lengths that the fill step then tests.
                 ResolveOci(ref v.GggstRecord, j, k);
                 ApplyEdgeLengths(f, ref v.GggstRecord);
-                if (v.GggstRecord.LLLS <= 0.0 && v.GggstRecord.RLLS <= 0.0)
+                if (v.GggstRecord.LeftLengthS <= 0.0 && v.GggstRecord.RightLengthS <= 0.0)
                 {
                     v.GggstRecord.LShape = v.GggstRecord.CShape.Clone();
                     v.GggstRecord.RShape = v.GggstRecord.RShape.Clone();
@@ -92,15 +92,15 @@ namespace BeamExport
                 // When only one haunch length is set, the other side takes the same length and the
                 // centre shape. For example, LLLS = 300 and RLLS = 0 give RLLS = 300 and RShape =
                 // a copy of CShape.
-                if (v.GggstRecord.LLLS > 0.0 && v.GggstRecord.RLLS <= 0.0)
+                if (v.GggstRecord.LeftLengthS > 0.0 && v.GggstRecord.RightLengthS <= 0.0)
                 {
                     v.GggstRecord.RShape = v.GggstRecord.CShape.Clone();
-                    v.GggstRecord.RLLS = v.GggstRecord.LLLS;
+                    v.GggstRecord.RightLengthS = v.GggstRecord.LeftLengthS;
                 }
-                else if (v.GggstRecord.LLLS <= 0.0 && v.GggstRecord.RLLS > 0.0)
+                else if (v.GggstRecord.LeftLengthS <= 0.0 && v.GggstRecord.RightLengthS > 0.0)
                 {
                     v.GggstRecord.LShape = v.GggstRecord.CShape.Clone();
-                    v.GggstRecord.LLLS = v.GggstRecord.RLLS;
+                    v.GggstRecord.LeftLengthS = v.GggstRecord.RightLengthS;
                 }
             }
             // A KEI of "ー" is resolved to "上" or "下" from l and m. With l == 1, "右上" gives "下" and
@@ -195,7 +195,7 @@ namespace BeamExport
                         double pinAki = DiffContext.CurrentParams.PinAki;
                         if (x)
                         {
-                            pinAki -= GarroLor.JobData.BLDSTD.Kutai.PinAki;
+                            pinAki -= GarroLor.JobData.BuildSettings.Kutai.PinAki;
                         }
                         // o and p choose which ends are pulled inward along the member by pinAki.
                         // For example, start (0,0,0), end (6000,0,0) and pinAki 50 move the start
@@ -335,9 +335,9 @@ namespace BeamExport
                 enumOCI = ((g == "OCI" && h == "OS2") ? EnumOCI.OCI : ((g == "OS2" && h == "OCI") ? EnumOCI.OS2 : ((g == "OS2" && h == "OS2") ? EnumOCI.OS3 : ((g == "OCI" && h == "OCI") ? EnumOCI.OS : EnumOCI.OCI))));
             }
             SwapShape(enumOCI, ref f.RShape, ref f.LShape);
-            SwapByOci(enumOCI, ref f.RKbr.e1, ref f.LKbr.e1);
-            SwapByOci(enumOCI, ref f.RKbr.e2, ref f.LKbr.e2);
-            SwapByOci(enumOCI, ref f.RLLS, ref f.LLLS);
+            SwapByOci(enumOCI, ref f.RightBracing.e1, ref f.LeftBracing.e1);
+            SwapByOci(enumOCI, ref f.RightBracing.e2, ref f.LeftBracing.e2);
+            SwapByOci(enumOCI, ref f.RightLengthS, ref f.LeftLengthS);
             return enumOCI;
         }
 
@@ -379,13 +379,13 @@ namespace BeamExport
                     ScanSolidFlags(f, 8, ref flag, ref flag2, ref num, ref num2);
                     break;
             }
-            if (g.LLLS <= 0.0 & flag && list.Contains(g.LShape.KEI))
+            if (g.LeftLengthS <= 0.0 & flag && list.Contains(g.LShape.KEI))
             {
-                g.LLLS = MeasureSolidSpan(f, num);
+                g.LeftLengthS = MeasureSolidSpan(f, num);
             }
-            if (g.RLLS <= 0.0 & flag2 && list.Contains(g.RShape.KEI))
+            if (g.RightLengthS <= 0.0 & flag2 && list.Contains(g.RShape.KEI))
             {
-                g.RLLS = MeasureSolidSpan(f, num2);
+                g.RightLengthS = MeasureSolidSpan(f, num2);
             }
         }
 

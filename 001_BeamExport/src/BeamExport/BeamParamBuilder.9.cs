@@ -16,9 +16,9 @@ namespace BeamExport
 
             var startPoint = g.GetStartPoint();
             var endPoint = g.GetEndPoint();
-            // A value of f.ATU below Tolerance rejects the wall outright, and nothing is added to
+            // A value of f.UpperLength below Tolerance rejects the wall outright, and nothing is added to
             // h.
-            if (f.ATU < Tolerance) return false;
+            if (f.UpperLength < Tolerance) return false;
             // Ends must not be empty here, because Min throws on an empty sequence and this line
             // runs before the count check. The lowest Item3 is later used as a 1-based index into
             // Floors, so it must be at least 1.
@@ -176,7 +176,7 @@ namespace BeamExport
                     paramType = EnumParamType.配筋情報;
                     // The rebar type entry is written for every wall kind before the branch. Its
                     // value selects the direct-input layout below.
-                    h.ParameterList.Add(new ParamEntry(StringTable.RebarTypeLabel(), f.HTyp, EnumIfcKind.stringKind, paramType, EnumKind.no, false, false, true));
+                    h.ParameterList.Add(new ParamEntry(StringTable.RebarTypeLabel(), f.HeadType, EnumIfcKind.stringKind, paramType, EnumKind.no, false, false, true));
 
                     // Members of kind 壁 get the layouts keyed on HTyp. All other kinds use the
                     // per-type T/Y field groups in the else branch.
@@ -186,7 +186,7 @@ namespace BeamExport
                         // In direct input each of the three rebar types, and each side, reads the
                         // same KEI1, KEI2 and PIT from its source group, so the three entries per
                         // side carry identical values.
-                        if (f.HTyp == StringTable.DirectInputType())
+                        if (f.HeadType == StringTable.DirectInputType())
                         {
                             // 種類
                             h.ParameterList.Add(new ParamEntry(StringTable.KindLabel(), "", EnumIfcKind.stringKind, paramType, EnumKind.no, false, false, true));
@@ -279,7 +279,7 @@ namespace BeamExport
                         else // 各柱が鉄筋基準記号での入力値
                         {
                             // 準耐の場所
-                            h.ParameterList.Add(new ParamEntry(StringTable.JuntaiLocationLabel(), (int)f.JYU, EnumIfcKind.intKind, paramType, EnumKind.no, false, false, true));
+                            h.ParameterList.Add(new ParamEntry(StringTable.JuntaiLocationLabel(), (int)f.LowerLength, EnumIfcKind.intKind, paramType, EnumKind.no, false, false, true));
 
                             // 配筋記号
                             h.ParameterList.Add(new ParamEntry(StringTable.BarMarkLabel(), f.OIB, EnumIfcKind.stringKind, paramType, EnumKind.no, false, false, true));
@@ -311,7 +311,7 @@ namespace BeamExport
                     {
                         // Non-wall members export SYU as the kind, then read diameters and pitches
                         // from separate numbered fields per type and side.
-                        h.ParameterList.Add(new ParamEntry(StringTable.KindLabel(), f.SYU, EnumIfcKind.stringKind, paramType, EnumKind.no, false, false, true)); //横筋間隔
+                        h.ParameterList.Add(new ParamEntry(StringTable.KindLabel(), f.SteelKind, EnumIfcKind.stringKind, paramType, EnumKind.no, false, false, true)); //横筋間隔
 
                         //上
                         h.ParameterList.Add(new ParamEntry(StringTable.Rebar1VerticalLabel(), ParseDigitChars(f.T1ITEK.KEI1), EnumIfcKind.intKind, paramType, EnumKind.no, false, false, true));//.第1種鉄筋太さ(縦)

@@ -47,7 +47,7 @@ namespace BeamExport {
                 return false;
             }
             // DBからRead関数を呼び出して、JobData上のデータを作成
-            GarroLor.DB db = new GarroLor.DB(tempFile, "");
+            GarroLor.Database db = new GarroLor.Database(tempFile, "");
             // グループ接合部材料
             GarroLor.FileFormat.MateFcCtrlxStructure[] mateFcs = new GarroLor.FileFormat.MateFcCtrlxStructure[0];
             // Defaults are written back only when the file holds no joint materials. Existing
@@ -75,7 +75,7 @@ namespace BeamExport {
             // persisted.
             GarroLor.Poly3D.MakePolygon(null, tempFile, true, null,
                 ref polyNodes);
-            new GarroLor.DB(tempFile, "").
+            new GarroLor.Database(tempFile, "").
                 WritePolygon3DArray(GarroLor.JobData.PolygonArray);
             return true;
         }
@@ -85,7 +85,7 @@ namespace BeamExport {
                 GarroLor.Detail3D.MakeDetail3D("", true, 0);
                 // This copies the job file in CurrentParams.anu over the shared temp file before
                 // writing, so the detail data goes into a fresh copy, not the copy loaded earlier.
-                GarroLor.DB db = new GarroLor.DB(CopyToTempJobFile(DiffContext.CurrentParams.anu), "");
+                GarroLor.Database db = new GarroLor.Database(CopyToTempJobFile(DiffContext.CurrentParams.anu), "");
                 db.WriteDetail3DArray(0, GarroLor.JobData.DetailArray);
             }
         }
@@ -105,7 +105,7 @@ namespace BeamExport {
             int id,
             out int fl, out int hid, out int vid, out DiffCommon.Vector3 pos) {
             var targetNodeID = id;
-            // Find returns null when no node has this ID, and targetNode.VID1 in the lambdas below
+            // Find returns null when no node has this ID, and targetNode.VerticalLinkId1 in the lambdas below
             // would then throw. Plane lookups that miss only yield -1 through the
             // null-conditional.
             var targetNode = GarroLor.JobData.KeiNode
@@ -116,13 +116,13 @@ namespace BeamExport {
             // two VIDs may match, and the first plane found wins.
             var targetVer1 = relay_ib.Where(
                 f => f.Syu == 1).ToList()
-                .Find(f => f.VID == targetNode.VID1 ||
-                f.VID == targetNode.VID2);
+                .Find(f => f.VID == targetNode.VerticalLinkId1 ||
+                f.VID == targetNode.VerticalLinkId2);
             fl = targetVer1?.Tno ?? -1;
             var targetVer2 = relay_ib.Where(
                 f => f.Syu == 2).ToList()
-                .Find(f => f.VID == targetNode.VID1 ||
-                f.VID == targetNode.VID2);
+                .Find(f => f.VID == targetNode.VerticalLinkId1 ||
+                f.VID == targetNode.VerticalLinkId2);
             hid = targetVer2?.Tno ?? -1;
             var targetHor = GarroLor.JobData.HorizontalPlane
                 .Remove0().ToList().Find(f => f.HID == targetNode.HID);
@@ -243,7 +243,7 @@ namespace BeamExport {
                 var end = en.Pos() + gg.OffsetRC.PosE();
                 List<DiffCommon.Vector3> all_tub_pos, all_b_pos;
                 List<int> all_tub_id, all_b_id;
-                SearchConnectedMembers(ggg, gg.GID, 0, sn, start,
+                SearchConnectedMembers(ggg, gg.GroupId6, 0, sn, start,
                     out all_b_id, out all_tub_id, out all_tub_pos, out all_b_pos);
                 // Index 0 of the combined lists is skipped; only entries from index 1 on are
                 // tested against the beam line. The out arguments here bind tub positions to
@@ -259,7 +259,7 @@ namespace BeamExport {
                     if (0 <= degree && degree <= 45) { macI = 1; break; }
                     if (135 <= degree && degree <= 180) { macI = 1; break; }
                 }
-                SearchConnectedMembers(ggg, gg.GID, 1, en, end,
+                SearchConnectedMembers(ggg, gg.GroupId6, 1, en, end,
                     out all_b_id, out all_tub_id, out all_tub_pos, out all_b_pos);
                 // The end side is measured against the same start-to-end beam line as the start
                 // side, so both ends share one reference direction.

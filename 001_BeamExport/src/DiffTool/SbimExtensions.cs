@@ -253,9 +253,9 @@ namespace DiffTool
         /// treated as RC.
         /// </summary>
         public static bool IsRC(this GGGSTAxStructure sta)
-            => sta.ST == 1 || sta.ST == 3 || sta.ST == 0;
+            => sta.StageNumber == 1 || sta.StageNumber == 3 || sta.StageNumber == 0;
         public static bool IsS(this GGGSTAxStructure sta)
-            => sta.ST == 2 || sta.ST == 3;
+            => sta.StageNumber == 2 || sta.StageNumber == 3;
 
         public static bool IsSRC(this GGGSTAxStructure sta)
             => sta.IsRC() && sta.IsS();
