@@ -1335,7 +1335,7 @@ Partial Public Class Database
                 count = count + 1
             End If
 
-            ' Stirrup data is read from LeftStiffener, CenterStiffener and RightStiffener but
+            ' Stirrup data is read from LeftStiffener, CSTP and RightStiffener but
             ' recorded under the LSTP_, CSTP_ and RSTP_ column names. Four members per end (KEI,
             ' NUM, TYPS, PIT) give up to 12 entries.
             If oldBeam.LeftStiffener.KEI <> newBeam.LeftStiffener.KEI Then

@@ -1416,7 +1416,7 @@ Partial Public Class FileFormat
                 z = 0
             End Sub
             ''' <summary>
-            ''' Stores the arguments as X4, Y4, Z4 in that order, with no checking of range or
+            ''' Stores the arguments as x, y, z in that order, with no checking of range or
             ''' value.
             ''' </summary>
             Public Sub New(ByVal px As Double, ByVal py As Double, ByVal pz As Double)

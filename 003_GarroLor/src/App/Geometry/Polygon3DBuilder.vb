@@ -32,7 +32,7 @@ Namespace App.Geometry
         Private Shared SectionValid As Boolean
 
         ''' <summary>
-        ''' When FFFMode is on, builds and merges polygons for every FFF record; otherwise it
+        ''' When HasFoundation is on, builds and merges polygons for every FFF record; otherwise it
         ''' returns Nothing and merges nothing.
         ''' </summary>
         Friend Shared Function BuildPolygonArray() As FileFormat.Polygon3DArrayxStructure()

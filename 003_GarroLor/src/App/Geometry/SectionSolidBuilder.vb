@@ -12,7 +12,7 @@ Namespace App.Geometry
         '''  構面交点をSoild（立体）に変換
         ''' </summary>
         Friend Shared Function BuildSolids() As Polygon3DArrayxStructure()
-            ' Slot 0 is never filled; results start at index 1. When MemberFlags.adi is False,
+            ' Slot 0 is never filled; results start at index 1. When MemberFlags.HasBeam is False,
             ' Nothing is returned.
             Dim PolygonArray() As Polygon3DArrayxStructure = Nothing
 

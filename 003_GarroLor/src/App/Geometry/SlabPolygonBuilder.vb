@@ -21,7 +21,7 @@ Namespace App.Geometry
         ''' <remarks></remarks>
         Friend Shared Function BuildSlabPolygons() As FileFormat.Polygon3DArrayxStructure()
 
-            ' Returns Nothing when MemberFlags.IsRunning is off. Otherwise it returns the built
+            ' Returns Nothing when MemberFlags.HasSlab is off. Otherwise it returns the built
             ' solids, which are also merged into the model. Index 0 of the result is never filled.
             BuildSlabPolygons = Nothing
 

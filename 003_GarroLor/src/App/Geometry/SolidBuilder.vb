@@ -21,7 +21,7 @@ Partial Friend Class SolidBuilder
         Dim omaxcnt As Integer
         ' Index 0 of BRAThai is not read; braces run from 1 to Length - 1.
         omaxcnt = Poly3D.CalcData.BRAThai.Length - 1
-        ' When MemberFlags.IsActive is False, the function returns Nothing rather than an empty
+        ' When MemberFlags.HasBrace is False, the function returns Nothing rather than an empty
         ' array, and no progress is shown.
         If Not Poly3D.MemberFlags.HasBrace Then Exit Function
         ' Slots 1 to Count hold results and slot 0 stays empty. Capacity starts at 1000 and grows
