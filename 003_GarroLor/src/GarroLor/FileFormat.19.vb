@@ -483,7 +483,7 @@ Partial Public Class FileFormat
         ''' </summary>
         Public OpenNum As Integer = 0 'Layer1
         ''' <summary>
-        ''' This is one slot that starts as Nothing. It is not pre-filled the way OverlapItems is.
+        ''' This is one slot that starts as Nothing. It is not pre-filled the way DupFFF is.
         ''' </summary>
         Public Open(0) As EstmConcOpenxStructure 'Layer2
         Public Volume As Double = 0R 'Layer1
@@ -492,7 +492,7 @@ Partial Public Class FileFormat
         Public Fc As String = ""
 
         ''' <summary>
-        ''' The copy includes the Open elements, Volume_ with its OverlapItems, Offset and Katawaku.
+        ''' The copy includes the Open elements, Volume_ with its DupFFF, Offset and Katawaku.
         ''' All of their types must be serializable.
         ''' </summary>
         Public Function Clone() As EstmConcxStructure
@@ -520,14 +520,14 @@ Partial Public Class FileFormat
             Public Han As Double = 0R
             Public DeltCFT As Double = 0R
             ''' <summary>
-            ''' DupFFFNum is stored separately from OverlapItems. Nothing here keeps the two in
+            ''' DupFFFNum is stored separately from DupFFF. Nothing here keeps the two in
             ''' step.
             ''' </summary>
             Public DupFFFNum As Integer = 0 'Layer2
             Public DupFFF(0) As EstmConcDupFxStructure 'Layer2
             Public DeltFGG As Double = 0R
             ''' <summary>
-            ''' Filling index 0 here means OverlapItems(0) is not Nothing on a newly constructed
+            ''' Filling index 0 here means DupFFF(0) is not Nothing on a newly constructed
             ''' object. A BinaryFormatter copy does not run this constructor, but it keeps whatever
             ''' element was stored.
             ''' </summary>

@@ -38,7 +38,7 @@ Partial Public Class FileFormat
 
             ''' <summary>
             ''' Each of the four cover sets is its own CoverDistance instance, so editing
-            ''' GirderStirrupX leaves GirderStirrupY and the flange sets unchanged.
+            ''' GStpX leaves GStpY and the flange sets unchanged.
             ''' </summary>
             Public GStpX As New CoverDistance
             Public GStpY As New CoverDistance
@@ -211,7 +211,7 @@ Partial Public Class FileFormat
     Public Class MATESTDxStructure
         ''' <summary>
         ''' Each Grade field gets its own ConcreteStrength instance, so changing one grade's
-        ''' Strength never alters another. All start at 24 with an empty StrengthType.
+        ''' Fc never alters another. All start at 24 with an empty FcShu.
         ''' </summary>
         Public Grade01 As New ConcreteStrength With {.FcShu = "", .Fc = 24}
         Public Grade02 As New ConcreteStrength With {.FcShu = "", .Fc = 24}

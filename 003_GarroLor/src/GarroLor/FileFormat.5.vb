@@ -523,7 +523,7 @@ Partial Public Class FileFormat
             Public TekS1 As New FUKASIxSURYO
             Public TekS2 As New FUKASIxSURYO
             ''' <summary>
-            ''' Only this record's rebar quantities include Height6, in addition to the five entries
+            ''' Only this record's rebar quantities include TekH, in addition to the five entries
             ''' shared with the column and footing records.
             ''' </summary>
             Public TekH As New FUKASIxSURYO

@@ -638,7 +638,7 @@ Partial Public Class FileFormat
     <Serializable()> Partial Public Class KOBTHAIxStructure
 
         ''' <summary>
-        ''' StartX, StartY, EndX and EndY are Integer, while StartXPosition, STYP, ENXP and ENYP are
+        ''' STX, STY, ENX and ENY are Integer, while STXP, STYP, ENXP and ENYP are
         ''' Double. Under Option Strict Off, a fractional value stored in an Integer field is
         ''' rounded to even, so 2.5 becomes 2 and 3.5 becomes 4.
         ''' </summary>

@@ -1323,7 +1323,7 @@ Partial Public Class FileFormat
         ''' </summary>
         Public Solids() As Polygon3DSolid = {New Polygon3DSolid} '! 立体定義（１２個）
         ''' <summary>
-        ''' Starts with one element holding BuildingId 0 and ConnectHaiRec 0, so index 0 can be read
+        ''' Starts with one element holding BUI 0 and ConnectHaiRec 0, so index 0 can be read
         ''' on a new record without a null check.
         ''' </summary>
         Public Connect() As Polygon3DConnect = {New Polygon3DConnect}
@@ -1482,7 +1482,7 @@ Partial Public Class FileFormat
         ''' <remarks></remarks>
         Public StartX As Integer = 0
         ''' <summary>
-        ''' StartY and StartZ complete the start point described for StartX and follow the same
+        ''' StartY and STZ complete the start point described for StartX and follow the same
         ''' BzType &gt; 5 rule. They are Integer, so only whole numbers are stored, while StPos,
         ''' EdPos and the vectors hold Doubles.
         ''' </summary>

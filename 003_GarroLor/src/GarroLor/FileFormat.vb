@@ -504,10 +504,10 @@ Partial Public Class FileFormat
 
         ''' <summary>
         ''' The object initializers below override the nested classes' own constructor defaults.
-        ''' BearingCapacity becomes 1 instead of 0, the SiguHoop material becomes "SD295" instead of
+        ''' Chihanryoku becomes 1 instead of 0, the SiguHoop material becomes "SD295" instead of
         ''' "", and both MinKei values become 16 instead of 0. A bare nested instance therefore does
-        ''' not carry the building defaults. The girder and beam Nige values are mirrored: Upper1 to
-        ''' Upper3 equal Lower1 to Lower3.
+        ''' not carry the building defaults. The girder and beam Nige values are mirrored: U1 to
+        ''' U3 equal D1 to D3.
         ''' </summary>
         Public Sub New()
             Kutai = New BLDSTDxKUTAI With {

@@ -117,7 +117,7 @@ Partial Public Class FileFormat
             End Sub
         End Class
         ''' <summary>
-        ''' Label, NUM, TYPS and Pitch5 start empty or zero, and nothing in this class fills them.
+        ''' KEI, NUM, TYPS and PIT start empty or zero, and nothing in this class fills them.
         ''' </summary>
         <Serializable()> _
         Public Class GirderStirrupSet

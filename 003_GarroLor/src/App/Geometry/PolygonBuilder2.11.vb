@@ -292,7 +292,7 @@ Partial Friend Class PolygonBuilder2
                 GarroLor.CoordTool.CalcMove(p2X, p2Y, p2X, p2Y, p1X, p1Y, pitch2, anchorX(5), anchorY(5))
                 GarroLor.CoordTool.CalcMove(p4X, p4Y, p4X, p4Y, p3X, p3Y, pitch2, anchorX(6), anchorY(6))
             Case "LX"
-                If GarroLor.FileFormat.ColumnCoreSettings.BracketData.FX < 0.0 Then
+                If GarroLor.FileFormat.ColumnCoreSettings.BKbr.FX < 0.0 Then
                     ' For LX the measured plate side replaces the anchorLength read from ANKLL.
                     ' The sign of FX picks the side: corners 2-3 when FX < 0, otherwise corners
                     ' 1-5.
@@ -325,8 +325,8 @@ Partial Friend Class PolygonBuilder2
                 GarroLor.CoordTool.CalcMove(r1X, r1Y, flangeX(row, 4), flangeY(row, 4), flangeX(row, 1), flangeY(row, 1), pitch2 + extraLength, anchorX(5), anchorY(5))
                 GarroLor.CoordTool.CalcMove(r2X, r2Y, flangeX(row, 4), flangeY(row, 4), flangeX(row, 1), flangeY(row, 1), pitch2 + extraLength, anchorX(6), anchorY(6))
             Case "LY"
-                If GarroLor.FileFormat.ColumnCoreSettings.BracketData.FY < 0.0 Then
-                    If GarroLor.FileFormat.ColumnCoreSettings.BracketData.FX < 0.0 Then
+                If GarroLor.FileFormat.ColumnCoreSettings.BKbr.FY < 0.0 Then
+                    If GarroLor.FileFormat.ColumnCoreSettings.BKbr.FX < 0.0 Then
                         cornerIndex = 3
                     Else
                         cornerIndex = 5

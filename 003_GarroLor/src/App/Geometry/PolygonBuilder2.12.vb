@@ -174,8 +174,8 @@ Partial Friend Class PolygonBuilder2
         Dim N As Integer = 1
         Do
             If Kei = "H" OrElse Kei = "BH" OrElse Kei = "HY" OrElse Kei = "SH" Then
-                If GarroLor.FileFormat.ColumnCoreSettings.BracketData.FX < 0 Then
-                    If GarroLor.FileFormat.ColumnCoreSettings.BracketData.FY < 0 Then
+                If GarroLor.FileFormat.ColumnCoreSettings.BKbr.FX < 0 Then
+                    If GarroLor.FileFormat.ColumnCoreSettings.BKbr.FY < 0 Then
                         Select Case N
                             Case 1
                                 Kno = 4
@@ -243,7 +243,7 @@ Partial Friend Class PolygonBuilder2
                         S2 = 3
                         S3 = 4
                     End If
-                ElseIf GarroLor.FileFormat.ColumnCoreSettings.BracketData.FY < 0 Then
+                ElseIf GarroLor.FileFormat.ColumnCoreSettings.BKbr.FY < 0 Then
                     Select Case N
                         Case 1
                             Kno = 4
@@ -308,8 +308,8 @@ Partial Friend Class PolygonBuilder2
                     S2 = 5
                     S3 = 4
                 End If
-            ElseIf GarroLor.FileFormat.ColumnCoreSettings.BracketData.FY < 0 Then
-                If GarroLor.FileFormat.ColumnCoreSettings.BracketData.FX < 0 Then
+            ElseIf GarroLor.FileFormat.ColumnCoreSettings.BKbr.FY < 0 Then
+                If GarroLor.FileFormat.ColumnCoreSettings.BKbr.FX < 0 Then
                     Select Case N
                         Case 1
                             Kno = 1
@@ -374,7 +374,7 @@ Partial Friend Class PolygonBuilder2
                     S2 = 4
                     S3 = 3
                 End If
-            ElseIf GarroLor.FileFormat.ColumnCoreSettings.BracketData.FX < 0 Then
+            ElseIf GarroLor.FileFormat.ColumnCoreSettings.BKbr.FX < 0 Then
                 Select Case N
                     Case 1
                         Kno = 4
@@ -518,8 +518,8 @@ Partial Friend Class PolygonBuilder2
         ' pieces 1 to 3.
         Dim N As Integer = 1
         Do
-            If GarroLor.FileFormat.ColumnCoreSettings.BracketData.FX < 0 Then
-                If GarroLor.FileFormat.ColumnCoreSettings.BracketData.FY < 0 Then
+            If GarroLor.FileFormat.ColumnCoreSettings.BKbr.FX < 0 Then
+                If GarroLor.FileFormat.ColumnCoreSettings.BKbr.FY < 0 Then
                     Select Case N
                         Case 1
                             Kno = 3
@@ -584,7 +584,7 @@ Partial Friend Class PolygonBuilder2
                     S2 = 1
                     S3 = 5
                 End If
-            ElseIf GarroLor.FileFormat.ColumnCoreSettings.BracketData.FY < 0 Then
+            ElseIf GarroLor.FileFormat.ColumnCoreSettings.BKbr.FY < 0 Then
                 Select Case N
                     Case 1
                         Kno = 3
@@ -718,8 +718,8 @@ Partial Friend Class PolygonBuilder2
         ' Same steps as the second variant, but the tables read pieces 1, 3 and 4.
         Dim N As Integer = 1
         Do
-            If GarroLor.FileFormat.ColumnCoreSettings.BracketData.FX < 0 Then
-                If GarroLor.FileFormat.ColumnCoreSettings.BracketData.FY < 0 Then
+            If GarroLor.FileFormat.ColumnCoreSettings.BKbr.FX < 0 Then
+                If GarroLor.FileFormat.ColumnCoreSettings.BKbr.FY < 0 Then
                     Select Case N
                         Case 1
                             Kno = 3
@@ -784,7 +784,7 @@ Partial Friend Class PolygonBuilder2
                     S2 = 3
                     S3 = 4
                 End If
-            ElseIf GarroLor.FileFormat.ColumnCoreSettings.BracketData.FY < 0 Then
+            ElseIf GarroLor.FileFormat.ColumnCoreSettings.BKbr.FY < 0 Then
                 Select Case N
                     Case 1
                         Kno = 3
