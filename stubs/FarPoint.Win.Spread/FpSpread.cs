@@ -17,58 +17,31 @@ namespace FarPoint.Win.Spread
 {
     public class CellClickEventArgs : EventArgs
     {
-        internal CellClickEventArgs(int row, int column, bool columnHeader, bool rowHeader, MouseButtons button)
+        internal CellClickEventArgs(int column, bool columnHeader, bool rowHeader)
         {
-            Row = row;
             Column = column;
             ColumnHeader = columnHeader;
             RowHeader = rowHeader;
-            Button = button;
         }
 
-        /// <summary>The row of the sheet, or of the column header when ColumnHeader is set.</summary>
-        public int Row { get; }
         public int Column { get; }
         public bool ColumnHeader { get; }
         public bool RowHeader { get; }
-        public MouseButtons Button { get; }
     }
 
     public delegate void LeaveCellEventHandler(object sender, LeaveCellEventArgs e);
 
     public class LeaveCellEventArgs : EventArgs
     {
-        internal LeaveCellEventArgs(int row, int column, int newRow, int newColumn)
-        {
-            Row = row;
-            Column = column;
-            NewRow = newRow;
-            NewColumn = newColumn;
-        }
+        internal LeaveCellEventArgs(int newRow) { NewRow = newRow; }
 
-        public int Row { get; }
-        public int Column { get; }
+        /// <summary>The row the user moved the active cell to.</summary>
         public int NewRow { get; }
-        public int NewColumn { get; }
     }
 
-    public class EnterCellEventArgs : EventArgs
-    {
-        public int Row { get; }
-        public int Column { get; }
-    }
+    public class EnterCellEventArgs : EventArgs { }
 
-    public class EditorNotifyEventArgs : EventArgs
-    {
-        internal EditorNotifyEventArgs(int row, int column)
-        {
-            Row = row;
-            Column = column;
-        }
-
-        public int Row { get; }
-        public int Column { get; }
-    }
+    public class EditorNotifyEventArgs : EventArgs { }
 
     public class SubEditorOpeningEventArgs : CancelEventArgs { }
 
@@ -138,7 +111,9 @@ namespace FarPoint.Win.Spread
             grid.CellBeginEdit += OnCellBeginEdit;
             grid.CellFormatting += OnCellFormatting;
             grid.CellPainting += OnCellPainting;
-            grid.CellMouseClick += OnCellMouseClick;
+            grid.CellMouseClick += (o, e) => { if (e.RowIndex >= 0 && e.ColumnIndex >= 0) OnCellMouseClick(o, e); };
+            grid.ColumnHeaderMouseClick += OnCellMouseClick;
+            grid.RowHeaderMouseClick += OnCellMouseClick;
             grid.CurrentCellChanged += OnCurrentCellChanged;
             grid.ColumnWidthChanged += OnColumnWidthChanged;
             grid.CellToolTipTextNeeded += OnCellToolTipTextNeeded;
@@ -232,7 +207,7 @@ namespace FarPoint.Win.Spread
 
         /// <summary>Sets the grid from the sheet without raising the control's events, then puts
         /// the grid's current cell back on the sheet's active cell.</summary>
-        void Sync(Action action)
+        internal void Sync(Action action)
         {
             var was = syncing;
             syncing = true;
@@ -240,6 +215,7 @@ namespace FarPoint.Win.Spread
             {
                 action();
                 var s = ActiveSheet;
+                if (s == null) return;
                 int r = s.ActiveRowIndex, c = s.ActiveColumnIndex;
                 if (r >= 0 && r < grid.RowCount && c >= 0 && c < grid.ColumnCount && grid.Rows[r].Visible
                     && grid.CurrentCellAddress != new Point(c, r))
@@ -346,8 +322,8 @@ namespace FarPoint.Win.Spread
         static DataGridViewContentAlignment Alignment(CellHorizontalAlignment h, CellVerticalAlignment v, bool number)
         {
             var column = h == CellHorizontalAlignment.Center ? 1 : h == CellHorizontalAlignment.Right || h == CellHorizontalAlignment.General && number ? 2 : 0;
-            var row = v == CellVerticalAlignment.Top ? 0 : v == CellVerticalAlignment.Bottom ? 2 : 1;
-            // TopLeft = 1, TopCenter = 2, TopRight = 4, MiddleLeft = 16 ... BottomRight = 1024.
+            var row = v == CellVerticalAlignment.Bottom ? 2 : 1;
+            // MiddleLeft = 16, MiddleCenter = 32, MiddleRight = 64, BottomLeft = 256 ... BottomRight = 1024.
             return (DataGridViewContentAlignment)(1 << (row * 4 + column));
         }
 
@@ -355,7 +331,7 @@ namespace FarPoint.Win.Spread
         {
             var flags = TextFormatFlags.WordBreak;
             flags |= h == CellHorizontalAlignment.Center ? TextFormatFlags.HorizontalCenter : h == CellHorizontalAlignment.Right || h == CellHorizontalAlignment.General && number ? TextFormatFlags.Right : TextFormatFlags.Left;
-            flags |= v == CellVerticalAlignment.Top ? TextFormatFlags.Top : v == CellVerticalAlignment.Bottom ? TextFormatFlags.Bottom : TextFormatFlags.VerticalCenter;
+            flags |= v == CellVerticalAlignment.Bottom ? TextFormatFlags.Bottom : TextFormatFlags.VerticalCenter;
             return flags;
         }
 
@@ -392,7 +368,7 @@ namespace FarPoint.Win.Spread
             {
                 var span = s.Data.SpanAt(e.RowIndex, e.ColumnIndex);
                 if (span == null) return;
-                var selected = (e.State & DataGridViewElementStates.Selected) != 0;
+                var selected = grid.Rows[span.Item1].Cells[span.Item2].Selected;
                 var back = s.Data.BackColorAt(span.Item1, span.Item2);
                 var fore = s.Data.ForeColorAt(span.Item1, span.Item2);
                 PaintBlock(e.Graphics, e.CellBounds, SpanBlock(e.CellBounds, e.ColumnIndex, span, e.RowIndex), s.Data, span.Item1, span.Item2,
@@ -438,14 +414,13 @@ namespace FarPoint.Win.Spread
             var s = ActiveSheet;
             if (s == null || e.ColumnIndex >= s.ColumnCount || e.RowIndex >= s.RowCount) return;
             if (e.Button == MouseButtons.Right && e.RowIndex < 0 && e.ColumnIndex >= 0 && ShowFilterMenu(s, e.ColumnIndex)) return;
-            var row = e.RowIndex >= 0 ? e.RowIndex : Math.Min(s.ColumnHeader.RowCount - 1, e.Y / HeaderRowHeight);
-            CellClick?.Invoke(this, new CellClickEventArgs(row, e.ColumnIndex, e.RowIndex < 0, e.ColumnIndex < 0, e.Button));
+            CellClick?.Invoke(this, new CellClickEventArgs(e.ColumnIndex, e.RowIndex < 0, e.ColumnIndex < 0));
             if (e.Button == MouseButtons.Left && e.RowIndex >= 0 && e.ColumnIndex >= 0
                 && s.Data.TypeAt(e.RowIndex, e.ColumnIndex) is CheckBoxCellType && !s.Data.LockedAt(e.RowIndex, e.ColumnIndex))
             {
                 var cell = s.Cells[e.RowIndex, e.ColumnIndex];
                 cell.Value = !(cell.Value is bool b && b);
-                ButtonClicked?.Invoke(this, new EditorNotifyEventArgs(e.RowIndex, e.ColumnIndex));
+                ButtonClicked?.Invoke(this, new EditorNotifyEventArgs());
             }
         }
 
@@ -468,9 +443,8 @@ namespace FarPoint.Win.Spread
             var s = ActiveSheet;
             var p = grid.CurrentCellAddress;
             if (syncing || s == null || p.X < 0 || p.Y < 0 || (p.Y == s.ActiveRowIndex && p.X == s.ActiveColumnIndex)) return;
-            var args = new LeaveCellEventArgs(s.ActiveRowIndex, s.ActiveColumnIndex, p.Y, p.X);
             s.MoveActiveCell(p.Y, p.X);
-            LeaveCell?.Invoke(this, args);
+            LeaveCell?.Invoke(this, new LeaveCellEventArgs(p.Y));
         }
 
         void OnColumnWidthChanged(object sender, DataGridViewColumnEventArgs e)
@@ -515,5 +489,11 @@ namespace FarPoint.Win.Spread
 
         protected override bool ProcessCmdKey(ref Message msg, Keys keyData) =>
             owner.RunInputMap(keyData) || base.ProcessCmdKey(ref msg, keyData);
+
+        // Making the window moves the grid's current cell to the first cell: that is no move of the
+        // user's, so the sheet's active cell is put back and LeaveCell is not raised.
+        protected override void OnHandleCreated(EventArgs e) => owner.Sync(() => base.OnHandleCreated(e));
+
+        protected override void OnBindingContextChanged(EventArgs e) => owner.Sync(() => base.OnBindingContextChanged(e));
     }
 }

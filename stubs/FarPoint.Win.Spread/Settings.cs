@@ -17,7 +17,7 @@ namespace FarPoint.Win
     public class ComplexBorderSide
     {
         public ComplexBorderSide(ComplexBorderSideStyle style) { Style = style; }
-        public ComplexBorderSideStyle Style { get; }
+        internal ComplexBorderSideStyle Style { get; }
     }
 
     /// <summary>A cell border: the four sides (left, top, right, bottom), a fifth side and two flags as given.</summary>
@@ -29,8 +29,8 @@ namespace FarPoint.Win
             Sides = new[] { left, top, right, bottom, fifth };
             Flags = new[] { flag1, flag2 };
         }
-        public ComplexBorderSide[] Sides { get; }
-        public bool[] Flags { get; }
+        internal ComplexBorderSide[] Sides { get; }
+        internal bool[] Flags { get; }
     }
 }
 
@@ -48,7 +48,7 @@ namespace FarPoint.Win.Spread
 {
     public enum CellHorizontalAlignment { General, Left, Center, Right }
 
-    public enum CellVerticalAlignment { General, Top, Center, Bottom }
+    public enum CellVerticalAlignment { General, Center, Bottom }
 
     /// <summary>RowMode selects whole rows on the screen; Normal selects single cells.</summary>
     public enum OperationMode { Normal, RowMode }
@@ -98,7 +98,7 @@ namespace FarPoint.Win.Spread
     public class FpScrollBarButtonCollection
     {
         public FpScrollBarButtonCollection(string buttons) { Buttons = buttons; }
-        public string Buttons { get; }
+        internal string Buttons { get; }
     }
 
     public class SpreadScrollBar
@@ -111,7 +111,7 @@ namespace FarPoint.Win.Spread
     public class SpreadSkin
     {
         internal SpreadSkin(string name) { Name = name; }
-        public string Name { get; }
+        internal string Name { get; }
     }
 
     public static class DefaultSpreadSkins

@@ -71,16 +71,22 @@ namespace FarPoint.Win.Spread
     public class SheetArea
     {
         static readonly BaseCellType General = new GeneralCellType();
+        static readonly AxisInfo Unset = new AxisInfo();
         internal readonly SheetView Sheet;
         internal readonly Axis RowAxis, ColumnAxis;
         internal readonly Dictionary<(int, int), CellInfo> Infos = new Dictionary<(int, int), CellInfo>();
+        /// <summary>The cells that were given a span at some time, so painting need not look at all.</summary>
+        internal readonly HashSet<(int, int)> SpanKeys = new HashSet<(int, int)>();
+        readonly bool ownColumns;
         bool visible = true;
 
-        internal SheetArea(SheetView sheet, Axis rows, Axis columns)
+        /// <summary>A header over the data's columns takes their widths and labels, not their looks.</summary>
+        internal SheetArea(SheetView sheet, Axis rows, Axis columns, bool ownColumns)
         {
             Sheet = sheet;
             RowAxis = rows;
             ColumnAxis = columns;
+            this.ownColumns = ownColumns;
             Cells = new CellCollection(this);
             Columns = new ColumnCollection(this);
             Rows = new RowCollection(this);
@@ -88,7 +94,7 @@ namespace FarPoint.Win.Spread
 
         public CellCollection Cells { get; }
         public ColumnCollection Columns { get; }
-        public RowCollection Rows { get; }
+        internal RowCollection Rows { get; }
         public CellStyle DefaultStyle { get; } = new CellStyle();
 
         public int RowCount
@@ -97,7 +103,7 @@ namespace FarPoint.Win.Spread
             set { RowAxis.Count = value; Sheet.Trim(); }
         }
 
-        public int ColumnCount
+        internal int ColumnCount
         {
             get => ColumnAxis.Count;
             set { ColumnAxis.Count = value; Sheet.Trim(); }
@@ -126,37 +132,39 @@ namespace FarPoint.Win.Spread
             }
         }
 
+        AxisInfo ColumnStyle(int column) => ownColumns ? ColumnAxis.Find(column) : Unset;
+
         // What a cell shows: its own setting, else its column's, else the area's default.
         internal BaseCellType TypeAt(int row, int column) =>
-            Find(row, column)?.CellType ?? ColumnAxis.Find(column).CellType ?? DefaultStyle.CellType ?? General;
+            Find(row, column)?.CellType ?? ColumnStyle(column).CellType ?? DefaultStyle.CellType ?? General;
 
-        internal bool LockedAt(int row, int column) => Find(row, column)?.Locked ?? ColumnAxis.Find(column).Locked ?? false;
+        internal bool LockedAt(int row, int column) => Find(row, column)?.Locked ?? ColumnStyle(column).Locked ?? false;
 
         internal string TextAt(int row, int column) => TypeAt(row, column).Format(Find(row, column)?.Value);
 
         internal Color BackColorAt(int row, int column)
         {
             var own = Find(row, column)?.BackColor ?? Color.Empty;
-            return own.IsEmpty ? ColumnAxis.Find(column).BackColor : own;
+            return own.IsEmpty ? ColumnStyle(column).BackColor : own;
         }
 
         internal Color ForeColorAt(int row, int column)
         {
             var own = Find(row, column)?.ForeColor ?? Color.Empty;
-            return own.IsEmpty ? ColumnAxis.Find(column).ForeColor : own;
+            return own.IsEmpty ? ColumnStyle(column).ForeColor : own;
         }
 
         internal CellHorizontalAlignment HorizontalAt(int row, int column)
         {
             var a = Find(row, column)?.HorizontalAlignment ?? CellHorizontalAlignment.General;
-            if (a == CellHorizontalAlignment.General) a = ColumnAxis.Find(column).HorizontalAlignment;
+            if (a == CellHorizontalAlignment.General) a = ColumnStyle(column).HorizontalAlignment;
             return a == CellHorizontalAlignment.General ? DefaultStyle.HorizontalAlignment : a;
         }
 
         internal CellVerticalAlignment VerticalAt(int row, int column)
         {
             var a = Find(row, column)?.VerticalAlignment ?? CellVerticalAlignment.General;
-            if (a == CellVerticalAlignment.General) a = ColumnAxis.Find(column).VerticalAlignment;
+            if (a == CellVerticalAlignment.General) a = ColumnStyle(column).VerticalAlignment;
             return a == CellVerticalAlignment.General ? DefaultStyle.VerticalAlignment : a;
         }
 
@@ -166,12 +174,12 @@ namespace FarPoint.Win.Spread
         /// or null when the cell stands alone.</summary>
         internal Tuple<int, int, int, int> SpanAt(int row, int column)
         {
-            foreach (var p in Infos)
+            foreach (var (r, c) in SpanKeys)
             {
-                var (r, c) = p.Key;
-                if ((p.Value.RowSpan > 1 || p.Value.ColumnSpan > 1) && r <= row && row < r + p.Value.RowSpan && c <= column && column < c + p.Value.ColumnSpan)
+                var i = Find(r, c);
+                if (i != null && (i.RowSpan > 1 || i.ColumnSpan > 1) && r <= row && row < r + i.RowSpan && c <= column && column < c + i.ColumnSpan)
                 {
-                    return Tuple.Create(r, c, p.Value.RowSpan, p.Value.ColumnSpan);
+                    return Tuple.Create(r, c, i.RowSpan, i.ColumnSpan);
                 }
             }
             return null;
@@ -222,8 +230,8 @@ namespace FarPoint.Win.Spread
         public object Tag { get => Info?.Tag; set => Set(i => i.Tag = value); }
         public CellHorizontalAlignment HorizontalAlignment { get => Info?.HorizontalAlignment ?? 0; set => Set(i => i.HorizontalAlignment = value); }
         public CellVerticalAlignment VerticalAlignment { get => Info?.VerticalAlignment ?? 0; set => Set(i => i.VerticalAlignment = value); }
-        public int RowSpan { get => Info?.RowSpan ?? 1; set => Set(i => i.RowSpan = value); }
-        public int ColumnSpan { get => Info?.ColumnSpan ?? 1; set => Set(i => i.ColumnSpan = value); }
+        public int RowSpan { get => Info?.RowSpan ?? 1; set => Set(i => { i.RowSpan = value; area.SpanKeys.Add((row, column)); }); }
+        public int ColumnSpan { get => Info?.ColumnSpan ?? 1; set => Set(i => { i.ColumnSpan = value; area.SpanKeys.Add((row, column)); }); }
         public Font Font { get => Info?.Font; set => Set(i => i.Font = value); }
         public IFormatProvider ParseFormatInfo { get => Info?.ParseFormatInfo; set => Set(i => i.ParseFormatInfo = value); }
         public string ParseFormatString { get => Info?.ParseFormatString; set => Set(i => i.ParseFormatString = value); }
@@ -363,11 +371,11 @@ namespace FarPoint.Win.Spread
         {
             var rows = new Axis(0);
             var columns = new Axis(0);
-            data = new SheetArea(this, rows, columns);
-            ColumnHeader = new SheetArea(this, new Axis(1), columns);
-            RowHeader = new SheetArea(this, rows, new Axis(1));
-            ColumnFooter = new SheetArea(this, new Axis(1), columns);
-            FilterBar = new SheetArea(this, new Axis(1), columns);
+            data = new SheetArea(this, rows, columns, true);
+            ColumnHeader = new SheetArea(this, new Axis(1), columns, false);
+            RowHeader = new SheetArea(this, rows, new Axis(1), true);
+            ColumnFooter = new SheetArea(this, new Axis(1), columns, false);
+            FilterBar = new SheetArea(this, new Axis(1), columns, false);
             ColumnFooterSheetCornerStyle = new CellStyle();
             FilterBarHeaderStyle = new CellStyle();
             SheetCornerStyle = new CellStyle();
@@ -440,6 +448,8 @@ namespace FarPoint.Win.Spread
                     data.Infos.Remove(b);
                     if (cellB != null) data.Infos[a] = cellB;
                     if (cellA != null) data.Infos[b] = cellA;
+                    data.SpanKeys.Add(a);
+                    data.SpanKeys.Add(b);
                 }
             }
             Changed(Change.Cells);
