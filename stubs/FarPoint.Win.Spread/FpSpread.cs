@@ -217,7 +217,9 @@ namespace FarPoint.Win.Spread
                 var s = ActiveSheet;
                 if (s == null) return;
                 int r = s.ActiveRowIndex, c = s.ActiveColumnIndex;
-                if (r >= 0 && r < grid.RowCount && c >= 0 && c < grid.ColumnCount && grid.Rows[r].Visible
+                // Mono's grid fails to move its current cell while it has no size; making the
+                // window (see SheetGrid) puts the active cell on it later.
+                if (grid.Width > 0 && grid.Height > 0 && r >= 0 && r < grid.RowCount && c >= 0 && c < grid.ColumnCount && grid.Rows[r].Visible
                     && grid.CurrentCellAddress != new Point(c, r))
                 {
                     grid.CurrentCell = grid[c, r];
