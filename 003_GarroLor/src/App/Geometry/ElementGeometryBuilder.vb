@@ -48,7 +48,7 @@ Namespace App.Geometry
                 If misc Then
                     FileFormat.CrossWallHatch = SetDataClass.SetXWWhai(Poly3D.CalcData.XWhai(index))
                     With FileFormat.CrossWallHatch
-                        gid = .GID : fugo = .WFugo : guid = .GUID : openCount = UBound(.Open)
+                        gid = .GroupId13 : fugo = .WFugo : guid = .GUID : openCount = UBound(.Open)
                         leftWidth = .Thickness.LW : rightWidth = .Thickness.RW
                         ReDim nodeIds(.Corner), offsets(.Corner)
                         For i As Integer = 1 To .Corner
@@ -59,7 +59,7 @@ Namespace App.Geometry
                 Else
                     FileFormat.WebWallHatch = SetDataClass.SetWWWhai(Poly3D.CalcData.WWhai(index))
                     With FileFormat.WebWallHatch
-                        gid = .GID : fugo = .WFugo : guid = .GUID : openCount = UBound(.Open)
+                        gid = .GroupId11 : fugo = .WFugo : guid = .GUID : openCount = UBound(.Open)
                         leftWidth = .Thickness.LW : rightWidth = .Thickness.RW
                         ReDim nodeIds(.Corner), offsets(.Corner)
                         For i As Integer = 1 To .Corner
@@ -100,11 +100,11 @@ Namespace App.Geometry
 
                 Dim body As New FileFormat.Polygon3DArrayxStructure With {
                         .LineID = 2602, .HaiFile = wallFile, .HaiRec = gid, .StaFile = staFile, .StaRec = staRec,
-                        .JointId = 2601, .FgoName = memberCode, .Buzai1 = FileFormat.WebWallSettings.ATU,
+                        .JointId = 2601, .FgoName = memberCode, .Buzai1 = FileFormat.WebWallSettings.UpperLength,
                         .GUID = guid, .FloorFrom = floorFrom, .FloorTo = floorTo}
                 Dim frame As New FileFormat.Polygon3DArrayxStructure With {
                         .LineID = 2605, .HaiFile = wallFile, .HaiRec = gid, .StaFile = staFile, .StaRec = staRec,
-                        .JointId = 2601, .FgoName = memberCode, .Buzai1 = FileFormat.WebWallSettings.ATU + leftWidth + rightWidth,
+                        .JointId = 2601, .FgoName = memberCode, .Buzai1 = FileFormat.WebWallSettings.UpperLength + leftWidth + rightWidth,
                         .GUID = guid, .FloorFrom = floorFrom, .FloorTo = floorTo}
                 ' One slot per opening; TryBuildSolids sets the mark, record and GUID of each.
                 Dim openings(openCount) As FileFormat.Polygon3DArrayxStructure
