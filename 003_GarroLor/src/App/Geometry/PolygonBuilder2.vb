@@ -16,7 +16,7 @@ Partial Friend Class PolygonBuilder2
         Dim nCount As Integer = GarroLor.Poly3D.CalcData.FChai.Length - 1
         Dim pFCH, nFCH As GarroLor.FileFormat.KEINODExStructure
         Dim pX, pY, pZ, nX, nY, nZ As Integer
-        If GarroLor.Poly3D.MemberFlags.acz = False Then Return p
+        If GarroLor.Poly3D.MemberFlags.HasFoundationColumn = False Then Return p
         ReDim p(pMax)
         ' The data arrays are 1-based and index 0 is skipped.
         For i = 1 To GarroLor.Poly3D.CalcData.FChai.Length - 1
@@ -24,7 +24,7 @@ Partial Friend Class PolygonBuilder2
                 ' nCount equals the last index, so the last record reports 100. CType rounds, so i
                 ' = 1 with nCount = 3 gives 33. When there are no records the loop never runs, so
                 ' no zero count is divided.
-                GarroLor.BasicTool.GaugeProgress.GaugePercent(CType(i / nCount * 100, Integer), GarroLor.Poly3D.MemberFlags.adk(GarroLor.Poly3D.MemberFlags.adn))
+                GarroLor.BasicTool.GaugeProgress.GaugePercent(CType(i / nCount * 100, Integer), GarroLor.Poly3D.MemberFlags.ItemNames(GarroLor.Poly3D.MemberFlags.FoundationColumnIndex))
             End If
             ' This record is placed in shared FileFormat state. Every field read below for this
             ' record comes from there, so this step must come first.
@@ -86,8 +86,8 @@ Partial Friend Class PolygonBuilder2
                         .StaRec = pStaID,
                         .JointId = 2101,
                         .FgoName = pFugo,
-                        .Buzai1 = GarroLor.FileFormat.ColumnCoreSettings.DX + GarroLor.FileFormat.FoundationCoreHatch.Fks.LW + GarroLor.FileFormat.FoundationCoreHatch.Fks.RW,
-                        .Buzai2 = GarroLor.FileFormat.ColumnCoreSettings.DY + GarroLor.FileFormat.FoundationCoreHatch.Fks.DW + GarroLor.FileFormat.FoundationCoreHatch.Fks.UW,
+                        .Buzai1 = GarroLor.FileFormat.ColumnCoreSettings.DX + GarroLor.FileFormat.FoundationCoreHatch.Thickness.LW + GarroLor.FileFormat.FoundationCoreHatch.Thickness.RW,
+                        .Buzai2 = GarroLor.FileFormat.ColumnCoreSettings.DY + GarroLor.FileFormat.FoundationCoreHatch.Thickness.DW + GarroLor.FileFormat.FoundationCoreHatch.Thickness.UW,
                         .GUID = GarroLor.FileFormat.FoundationCoreHatch.GUID,
                         .ShapeType = GetKeijyoFlag(),
                         .FloorFrom = pZ,
@@ -121,7 +121,7 @@ Partial Friend Class PolygonBuilder2
         ReDim Preserve p(pNo)
         GarroLor.Poly3D.MergePolygonsIntoModel(p)
         If GarroLor.Poly3D.GaugeEnabled = True Then
-            GarroLor.BasicTool.GaugeProgress.GaugePercent(100, GarroLor.Poly3D.MemberFlags.adk(GarroLor.Poly3D.MemberFlags.adn))
+            GarroLor.BasicTool.GaugeProgress.GaugePercent(100, GarroLor.Poly3D.MemberFlags.ItemNames(GarroLor.Poly3D.MemberFlags.FoundationColumnIndex))
         End If
         Return p
     End Function
@@ -139,11 +139,11 @@ Partial Friend Class PolygonBuilder2
         Dim pCCH, nCCH As GarroLor.FileFormat.KEINODExStructure
         Dim pX, pY, pZ, nX, nY, nZ As Integer
         ' Returns Nothing when the adb flag is off.
-        If GarroLor.Poly3D.MemberFlags.adb = False Then Return p
+        If GarroLor.Poly3D.MemberFlags.HasColumn = False Then Return p
         ReDim p(pMax)
         For i = 1 To GarroLor.Poly3D.CalcData.CChai.Length - 1
             If GarroLor.Poly3D.GaugeEnabled = True Then
-                GarroLor.BasicTool.GaugeProgress.GaugePercent(CType(i / nCount * 100, Integer), GarroLor.Poly3D.MemberFlags.adk(GarroLor.Poly3D.MemberFlags.adp))
+                GarroLor.BasicTool.GaugeProgress.GaugePercent(CType(i / nCount * 100, Integer), GarroLor.Poly3D.MemberFlags.ItemNames(GarroLor.Poly3D.MemberFlags.ColumnIndex))
             End If
             GarroLor.FileFormat.ColumnCoreHatch = GarroLor.SetDataClass.SetCCChai(GarroLor.Poly3D.CalcData.CChai(i))
             pCCH = GarroLor.CalcSub.GetPolyNode(GarroLor.FileFormat.ColumnCoreHatch.BNodeID)
@@ -175,7 +175,7 @@ Partial Friend Class PolygonBuilder2
                 Dim chaiSolid As New GarroLor.FileFormat.Polygon3DArrayxStructure With {
                         .LineID = 2302,
                         .HaiFile = "CCCHAI",
-                        .HaiRec = GarroLor.FileFormat.ColumnCoreHatch.GID,
+                        .HaiRec = GarroLor.FileFormat.ColumnCoreHatch.GroupId3,
                         .StaFile = "CCCSTA",
                         .StaRec = pStaID,
                         .JointId = 2301,
@@ -189,13 +189,13 @@ Partial Friend Class PolygonBuilder2
                 Dim chaiWaku As New GarroLor.FileFormat.Polygon3DArrayxStructure With {
                         .LineID = 2305,
                         .HaiFile = "CCCHAI",
-                        .HaiRec = GarroLor.FileFormat.ColumnCoreHatch.GID,
+                        .HaiRec = GarroLor.FileFormat.ColumnCoreHatch.GroupId3,
                         .StaFile = "CCCSTA",
                         .StaRec = pStaID,
                         .JointId = 2301,
                         .FgoName = pFugo,
-                        .Buzai1 = GarroLor.FileFormat.ColumnCoreSettings.DX + GarroLor.FileFormat.ColumnCoreHatch.Fks.LW + GarroLor.FileFormat.ColumnCoreHatch.Fks.RW,
-                        .Buzai2 = GarroLor.FileFormat.ColumnCoreSettings.DY + GarroLor.FileFormat.ColumnCoreHatch.Fks.DW + GarroLor.FileFormat.ColumnCoreHatch.Fks.UW,
+                        .Buzai1 = GarroLor.FileFormat.ColumnCoreSettings.DX + GarroLor.FileFormat.ColumnCoreHatch.Thickness.LW + GarroLor.FileFormat.ColumnCoreHatch.Thickness.RW,
+                        .Buzai2 = GarroLor.FileFormat.ColumnCoreSettings.DY + GarroLor.FileFormat.ColumnCoreHatch.Thickness.DW + GarroLor.FileFormat.ColumnCoreHatch.Thickness.UW,
                         .GUID = GarroLor.FileFormat.ColumnCoreHatch.GUID,
                         .ShapeType = GetKeijyoFlag(),
                         .FloorFrom = pZ,
@@ -232,7 +232,7 @@ Partial Friend Class PolygonBuilder2
                 Dim chaiCBP2E As New GarroLor.FileFormat.Polygon3DArrayxStructure With {
                         .LineID = 3002,
                         .HaiFile = "CCCHAI",
-                        .HaiRec = GarroLor.FileFormat.ColumnCoreHatch.GID,
+                        .HaiRec = GarroLor.FileFormat.ColumnCoreHatch.GroupId3,
                         .StaFile = "CCCSTA",
                         .StaRec = pStaID,
                         .JointId = 3001,
@@ -244,7 +244,7 @@ Partial Friend Class PolygonBuilder2
                 Dim chaiCJJ2E As New GarroLor.FileFormat.Polygon3DArrayxStructure With {
                         .LineID = 3501,
                         .HaiFile = "CCCHAI",
-                        .HaiRec = GarroLor.FileFormat.ColumnCoreHatch.GID,
+                        .HaiRec = GarroLor.FileFormat.ColumnCoreHatch.GroupId3,
                         .StaFile = "CJJSTA",
                         .StaRec = cjjPos,
                         .JointId = 3001,
@@ -255,7 +255,7 @@ Partial Friend Class PolygonBuilder2
                 Dim chaiCJJ1E As New GarroLor.FileFormat.Polygon3DArrayxStructure With {
                         .LineID = 3551,
                         .HaiFile = "CCCHAI",
-                        .HaiRec = GarroLor.FileFormat.ColumnCoreHatch.GID,
+                        .HaiRec = GarroLor.FileFormat.ColumnCoreHatch.GroupId3,
                         .StaFile = "CJJSTA",
                         .StaRec = cjjPos,
                         .JointId = 3001,
@@ -266,7 +266,7 @@ Partial Friend Class PolygonBuilder2
                 Dim chaiBPL2E As New GarroLor.FileFormat.Polygon3DArrayxStructure With {
                         .LineID = 3401,
                         .HaiFile = "BPLHAI",
-                        .HaiRec = GarroLor.FileFormat.ColumnCoreHatch.GID,
+                        .HaiRec = GarroLor.FileFormat.ColumnCoreHatch.GroupId3,
                         .StaFile = bplFile,
                         .StaRec = bplStaID,
                         .JointId = 3001,
@@ -277,7 +277,7 @@ Partial Friend Class PolygonBuilder2
                 Dim chaiBPL1E As New GarroLor.FileFormat.Polygon3DArrayxStructure With {
                         .LineID = 3403,
                         .HaiFile = "BPLHAI",
-                        .HaiRec = GarroLor.FileFormat.ColumnCoreHatch.GID,
+                        .HaiRec = GarroLor.FileFormat.ColumnCoreHatch.GroupId3,
                         .StaFile = bplFile,
                         .StaRec = bplStaID,
                         .JointId = 3001,
@@ -334,7 +334,7 @@ Partial Friend Class PolygonBuilder2
         ReDim Preserve p(pNo)
         GarroLor.Poly3D.MergePolygonsIntoModel(p)
         If GarroLor.Poly3D.GaugeEnabled = True Then
-            GarroLor.BasicTool.GaugeProgress.GaugePercent(100, GarroLor.Poly3D.MemberFlags.adk(GarroLor.Poly3D.MemberFlags.adp))
+            GarroLor.BasicTool.GaugeProgress.GaugePercent(100, GarroLor.Poly3D.MemberFlags.ItemNames(GarroLor.Poly3D.MemberFlags.ColumnIndex))
         End If
         Return p
     End Function
@@ -350,11 +350,11 @@ Partial Friend Class PolygonBuilder2
         Dim nCount As Integer = GarroLor.Poly3D.CalcData.PPhai.Length - 1
         Dim pPPH, nPPH As GarroLor.FileFormat.KEINODExStructure
         Dim pX, pY, pZ, nX, nY, nZ As Integer
-        If GarroLor.Poly3D.MemberFlags.adc = False Then Return p
+        If GarroLor.Poly3D.MemberFlags.HasPost = False Then Return p
         ReDim p(pMax)
         For i = 1 To GarroLor.Poly3D.CalcData.PPhai.Length - 1
             If GarroLor.Poly3D.GaugeEnabled = True Then
-                GarroLor.BasicTool.GaugeProgress.GaugePercent(CType(i / nCount * 100, Integer), GarroLor.Poly3D.MemberFlags.adk(GarroLor.Poly3D.MemberFlags.adq))
+                GarroLor.BasicTool.GaugeProgress.GaugePercent(CType(i / nCount * 100, Integer), GarroLor.Poly3D.MemberFlags.ItemNames(GarroLor.Poly3D.MemberFlags.PostIndex))
             End If
             GarroLor.FileFormat.PilePlanHatch = GarroLor.SetDataClass.SetPPPhai(GarroLor.Poly3D.CalcData.PPhai(i))
             pPPH = GarroLor.CalcSub.GetPolyNode(GarroLor.FileFormat.PilePlanHatch.BNodeID)
@@ -456,7 +456,7 @@ Partial Friend Class PolygonBuilder2
         ReDim Preserve p(pNo)
         GarroLor.Poly3D.MergePolygonsIntoModel(p)
         If GarroLor.Poly3D.GaugeEnabled = True Then
-            GarroLor.BasicTool.GaugeProgress.GaugePercent(100, GarroLor.Poly3D.MemberFlags.adk(GarroLor.Poly3D.MemberFlags.adq))
+            GarroLor.BasicTool.GaugeProgress.GaugePercent(100, GarroLor.Poly3D.MemberFlags.ItemNames(GarroLor.Poly3D.MemberFlags.PostIndex))
         End If
         Return p
     End Function

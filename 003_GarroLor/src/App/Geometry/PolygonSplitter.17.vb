@@ -19,7 +19,7 @@ Namespace App.Geometry
             Dim ret() As FileFormat.Polygon3DArrayxStructure = Nothing
             Dim polyCount As Integer = 0
 
-            If Poly3D.MemberFlags.adj(12) Then
+            If Poly3D.MemberFlags.ConnectFlags(12) Then
                 ' PolygonCount is only an upper bound. The array is cut back to polyCount at
                 ' Exit_Function, and this function fills at most index 1.
                 ReDim ret(Poly3D.PolygonCount)
@@ -173,7 +173,7 @@ Namespace App.Geometry
                             Select Case Poly3D.AllData.PolygonArray(tuchiHoriID).LineID
                                 Case 3002
                                     For k As Integer = 1 To UBound(Poly3D.AllData.CChai)
-                                        If Poly3D.AllData.CChai(k).GID = Poly3D.AllData.PolygonArray(tuchiHoriID).HaiRec Then
+                                        If Poly3D.AllData.CChai(k).GroupId3 = Poly3D.AllData.PolygonArray(tuchiHoriID).HaiRec Then
 
                                             FileFormat.ColumnCoreHatch = SetDataClass.SetCCChai(Poly3D.AllData.CChai(k))
 

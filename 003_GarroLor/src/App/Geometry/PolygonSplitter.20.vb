@@ -34,7 +34,7 @@ Partial Friend Class PolygonSplitter
 
         ' With flag 17 off, result stays Nothing, the model is not touched, and Nothing is
         ' returned.
-        If Poly3D.MemberFlags.adj(17) Then
+        If Poly3D.MemberFlags.ConnectFlags(17) Then
             ' Sized to the polygon count, with slot 0 left unused; entries are appended from slot
             ' 1. One call appends at most seven: the column, the base and main columns, and up to
             ' four beams.
@@ -293,7 +293,7 @@ Partial Friend Class PolygonSplitter
                                             ' skipped.
                                             Dim hatchIndex As Integer = 0
                                             For cj = 1 To UBound(Poly3D.AllData.GGhai)
-                                                If Poly3D.AllData.GGhai(cj).GID = Poly3D.AllData.PolygonArray(connIndex).HaiRec Then
+                                                If Poly3D.AllData.GGhai(cj).GroupId6 = Poly3D.AllData.PolygonArray(connIndex).HaiRec Then
                                                     hatchIndex = cj
                                                     Exit For
                                                 End If
@@ -1566,7 +1566,7 @@ Partial Friend Class PolygonSplitter
                                                 ' FileFormat.GirderGroupHatch keeps the record of
                                                 ' the last beam handled in the connection loop.
                                                 For cj = 1 To UBound(JobData.GGhai)
-                                                    If JobData.GGhai(cj).GID = Poly3D.AllData.PolygonArray(girderIndex).HaiRec Then
+                                                    If JobData.GGhai(cj).GroupId6 = Poly3D.AllData.PolygonArray(girderIndex).HaiRec Then
                                                         FileFormat.GirderGroupHatch = JobData.GGhai(cj).Clone
                                                         Exit For
                                                     End If

@@ -46,7 +46,7 @@ Partial Friend Class PolygonSplitter
         count = 0
 
         ' Without adj(5) nothing is changed or merged, and the function returns Nothing.
-        If Poly3D.MemberFlags.adj(5) Then
+        If Poly3D.MemberFlags.ConnectFlags(5) Then
             'オフセットした場合
 
             ReDim result(Poly3D.PolygonCount)
@@ -113,14 +113,14 @@ Partial Friend Class PolygonSplitter
                     ' When no GID matches, that field keeps whatever it held before, and every
                     ' later step reads from it.
                     For gh As Integer = 1 To UBound(Poly3D.AllData.GGhai, 1) Step 1
-                        If Poly3D.AllData.GGhai(gh).GID = polygon.HaiRec Then
+                        If Poly3D.AllData.GGhai(gh).GroupId6 = polygon.HaiRec Then
                             FileFormat.GirderGroupHatch = SetDataClass.SetGGGhai(Poly3D.AllData.GGhai(gh))
                             Exit For
                         End If
                     Next gh
 
                     '相手部材のポインタをセット
-                    partnerIndex = SetDataClass.SearchPolyData(New Integer() {0, 2405}, FileFormat.GirderGroupHatch.GID, Poly3D.AllData.PolygonArray)
+                    partnerIndex = SetDataClass.SearchPolyData(New Integer() {0, 2405}, FileFormat.GirderGroupHatch.GroupId6, Poly3D.AllData.PolygonArray)
 
                     partner = Nothing
 
