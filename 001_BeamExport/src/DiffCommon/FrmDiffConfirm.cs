@@ -322,8 +322,8 @@ namespace DiffCommon
         }
 
         /// <summary>
-        /// ApplyConfirmResults runs before DialogResult is set, because setting DialogResult closes a
-        /// modal form. If the commit throws, the dialog stays open.
+        /// ApplyConfirmResults runs before DialogResult is set, because setting DialogResult closes
+        /// a modal form. If the commit throws, the dialog stays open.
         /// </summary>
         void ClickButtonSaiYu(object sender, EventArgs e)
         {
