@@ -1,7 +1,7 @@
 using DiffCommon;
 using DiffTool;
 using GarroLor;
-using GarroLor.FileFormat;
+using static GarroLor.FileFormat;
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -136,14 +136,14 @@ namespace BeamExport
                 }
             }
             DiffCommon.EnumParamType paramType = DiffCommon.EnumParamType.部材の符号;
-            // The slab's floor is the lowest awn among its ends. It is used 1-based, so
-            // CurrentGrid.avs[floorIndex - 1] must exist. An empty Ends list makes Min throw.
-            int floorIndex = member.Ends.Min((DiffBuilder.MemberEnd e) => (int)e.awn);
+            // The slab's floor is the lowest floor index among its ends. It is used 1-based, so
+            // CurrentGrid.Floors[floorIndex - 1] must exist. An empty Ends list makes Min throw.
+            int floorIndex = member.Ends.Min((DiffBuilder.MemberEnd e) => e.AxisIndices.Item3);
             member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.LoadText_18506_6(), BuildLabel(slab.Fugo, floorIndex, false, DiffTool.EnumOCI.no), DiffCommon.EnumIfcKind.stringKind, paramType, DiffTool.EnumKind.no, false, false, false));
             member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.Ί(), slab.Fugo, DiffCommon.EnumIfcKind.stringKind, paramType, DiffTool.EnumKind.no, true, false, false));
             // The floor name comes from the grid entry of that floor. The fifth flag is set true
             // here, as on the mark and on the fixed entries at the end.
-            member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.Ό(), DiffBuilder.CurrentGrid.avs[floorIndex - 1].Item1, DiffCommon.EnumIfcKind.stringKind, paramType, DiffTool.EnumKind.no, true, false, false));
+            member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.Ό(), DiffBuilder.CurrentGrid.Floors[floorIndex - 1].Item1, DiffCommon.EnumIfcKind.stringKind, paramType, DiffTool.EnumKind.no, true, false, false));
             if (!isSloped)
             {
                 List<Vector3> @add = new List<Vector3>();
@@ -176,7 +176,7 @@ namespace BeamExport
                 paramType = DiffCommon.EnumParamType.部材のレベル;
                 // The level is reported relative to the floor height held in Item2. For example, a
                 // top at 3500 on a floor at 3000 gives 500.
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bwv(), topLevel - DiffBuilder.CurrentGrid.avs[floorIndex - 1].Item2, DiffCommon.EnumIfcKind.doubleKind, paramType, DiffTool.EnumKind.no, false, false, true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bwv(), topLevel - DiffBuilder.CurrentGrid.Floors[floorIndex - 1].Item2, DiffCommon.EnumIfcKind.doubleKind, paramType, DiffTool.EnumKind.no, false, false, true));
             }
             else
             {
@@ -220,7 +220,7 @@ namespace BeamExport
                 // For sloped slabs, the reported level is the top minus the floor height minus
                 // that vertical depth. For example, 3500 - 3000 - 201.0 gives 299.0. Flat slabs
                 // report the top level without this subtraction.
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bwv(), topLevel - DiffBuilder.CurrentGrid.avs[floorIndex - 1].Item2 - slopedThickness, DiffCommon.EnumIfcKind.doubleKind, paramType, DiffTool.EnumKind.no, false, false, true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bwv(), topLevel - DiffBuilder.CurrentGrid.Floors[floorIndex - 1].Item2 - slopedThickness, DiffCommon.EnumIfcKind.doubleKind, paramType, DiffTool.EnumKind.no, false, false, true));
                 paramType = DiffCommon.EnumParamType.断面寸法;
                 member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bwu(), thickness, DiffCommon.EnumIfcKind.doubleKind, paramType, DiffTool.EnumKind.no, false, false, true));
             }
@@ -230,10 +230,10 @@ namespace BeamExport
             string concreteGrade = GarroLor.JobData.GetMateFC(floorIndex, 18);
             member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bww(), concreteGrade, DiffCommon.EnumIfcKind.stringKind, paramType, DiffTool.EnumKind.no, false, false, true));
             paramType = DiffCommon.EnumParamType.断面寸法;
-            member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bwx(), (int)slabData.JYU, DiffCommon.EnumIfcKind.intKind, paramType, DiffTool.EnumKind.no, false, false, true));
+            member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bwx(), (int)slabData.LowerLength, DiffCommon.EnumIfcKind.intKind, paramType, DiffTool.EnumKind.no, false, false, true));
             member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bwy(), (int)slabData.HN1LNG, DiffCommon.EnumIfcKind.intKind, paramType, DiffTool.EnumKind.no, false, false, true));
             paramType = DiffCommon.EnumParamType.配筋情報;
-            member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bwz(), slabData.HTyp, DiffCommon.EnumIfcKind.stringKind, paramType, DiffTool.EnumKind.no, false, false, true));
+            member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bwz(), slabData.HeadType, DiffCommon.EnumIfcKind.stringKind, paramType, DiffTool.EnumKind.no, false, false, true));
             // Bar counts and sizes are stored as text. ParseDigitChars reduces them to integers
             // and yields 0 when nothing parses. Pitches are passed through unchanged as doubles.
             member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bxa(), ParseDigitChars(slabData.MEUTEK.KEI1), DiffCommon.EnumIfcKind.intKind, paramType, DiffTool.EnumKind.no, false, false, true));
@@ -245,24 +245,24 @@ namespace BeamExport
             member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bxg(), ParseDigitChars(slabData.MCUTEK.KEI1), DiffCommon.EnumIfcKind.intKind, paramType, DiffTool.EnumKind.no, false, false, true));
             member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bxh(), ParseDigitChars(slabData.MCUTEK.KEI2), DiffCommon.EnumIfcKind.intKind, paramType, DiffTool.EnumKind.no, false, false, true));
             member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bxi(), slab.MCUTEK.PIT, DiffCommon.EnumIfcKind.doubleKind, paramType, DiffTool.EnumKind.no, false, false, true));
-            member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bxj(), ParseDigitChars(slabData.MCDTEK.KEI1), DiffCommon.EnumIfcKind.intKind, paramType, DiffTool.EnumKind.no, false, false, true));
-            member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bxk(), ParseDigitChars(slabData.MCDTEK.KEI2), DiffCommon.EnumIfcKind.intKind, paramType, DiffTool.EnumKind.no, false, false, true));
-            member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bxl(), slab.MCDTEK.PIT, DiffCommon.EnumIfcKind.doubleKind, paramType, DiffTool.EnumKind.no, false, false, true));
+            member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bxj(), ParseDigitChars(slabData.CenterLowerPlate.KEI1), DiffCommon.EnumIfcKind.intKind, paramType, DiffTool.EnumKind.no, false, false, true));
+            member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bxk(), ParseDigitChars(slabData.CenterLowerPlate.KEI2), DiffCommon.EnumIfcKind.intKind, paramType, DiffTool.EnumKind.no, false, false, true));
+            member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bxl(), slab.CenterLowerPlate.PIT, DiffCommon.EnumIfcKind.doubleKind, paramType, DiffTool.EnumKind.no, false, false, true));
             member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bxm(), ParseDigitChars(slabData.MAXUTEK.KEI1), DiffCommon.EnumIfcKind.intKind, paramType, DiffTool.EnumKind.no, false, false, true));
             member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bxn(), ParseDigitChars(slabData.MAXUTEK.KEI2), DiffCommon.EnumIfcKind.intKind, paramType, DiffTool.EnumKind.no, false, false, true));
             member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bxo(), slab.MAXUTEK.PIT, DiffCommon.EnumIfcKind.doubleKind, paramType, DiffTool.EnumKind.no, false, false, true));
-            member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bxp(), ParseDigitChars(slabData.MAXDTEK.KEI1), DiffCommon.EnumIfcKind.intKind, paramType, DiffTool.EnumKind.no, false, false, true));
-            member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bxq(), ParseDigitChars(slabData.MAXDTEK.KEI2), DiffCommon.EnumIfcKind.intKind, paramType, DiffTool.EnumKind.no, false, false, true));
-            member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bxr(), slab.MAXDTEK.PIT, DiffCommon.EnumIfcKind.doubleKind, paramType, DiffTool.EnumKind.no, false, false, true));
+            member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bxp(), ParseDigitChars(slabData.MaxLowerPlate.KEI1), DiffCommon.EnumIfcKind.intKind, paramType, DiffTool.EnumKind.no, false, false, true));
+            member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bxq(), ParseDigitChars(slabData.MaxLowerPlate.KEI2), DiffCommon.EnumIfcKind.intKind, paramType, DiffTool.EnumKind.no, false, false, true));
+            member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bxr(), slab.MaxLowerPlate.PIT, DiffCommon.EnumIfcKind.doubleKind, paramType, DiffTool.EnumKind.no, false, false, true));
             // HOKO selects which reinforcement sets fill the second group of entries. The two
             // listed values pick the M sets, which repeats the group above. Any other value picks
             // the S sets.
             GarroLor.FileFormat.SSSSTAxStructure.SSSSTAxTEKIN topEnd = (slab.HOKO == bym()) || (slab.HOKO == ұ()) ? slabData.MEUTEK : slabData.SEUTEK;
             GarroLor.FileFormat.SSSSTAxStructure.SSSSTAxTEKIN bottomEnd = (slab.HOKO == bym()) || (slab.HOKO == ұ()) ? slabData.MEDTEK : slabData.SEDTEK;
             GarroLor.FileFormat.SSSSTAxStructure.SSSSTAxTEKIN topCenter = (slab.HOKO == bym()) || (slab.HOKO == ұ()) ? slabData.MCUTEK : slabData.SCUTEK;
-            GarroLor.FileFormat.SSSSTAxStructure.SSSSTAxTEKIN bottomCenter = (slab.HOKO == bym()) || (slab.HOKO == ұ()) ? slabData.MCDTEK : slabData.SCDTEK;
+            GarroLor.FileFormat.SSSSTAxStructure.SSSSTAxTEKIN bottomCenter = (slab.HOKO == bym()) || (slab.HOKO == ұ()) ? slabData.CenterLowerPlate : slabData.SideCenterLowerPlate;
             GarroLor.FileFormat.SSSSTAxStructure.SSSSTAxTEKIN topMax = (slab.HOKO == bym()) || (slab.HOKO == ұ()) ? slabData.MAXUTEK : slabData.SAYUTEK;
-            GarroLor.FileFormat.SSSSTAxStructure.SSSSTAxTEKIN bottomMax = (slab.HOKO == bym()) || (slab.HOKO == ұ()) ? slabData.MAXDTEK : slabData.SAYDTEK;
+            GarroLor.FileFormat.SSSSTAxStructure.SSSSTAxTEKIN bottomMax = (slab.HOKO == bym()) || (slab.HOKO == ұ()) ? slabData.MaxLowerPlate : slabData.SideAuxLowerPlate;
             member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bxs(), ParseDigitChars(topEnd.KEI1), DiffCommon.EnumIfcKind.intKind, paramType, DiffTool.EnumKind.no, false, false, true));
             member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bxt(), ParseDigitChars(topEnd.KEI2), DiffCommon.EnumIfcKind.intKind, paramType, DiffTool.EnumKind.no, false, false, true));
             member.ParameterList.Add(new BeamParamBuilder.ParamEntry(StringTable.bxu(), topEnd.PIT, DiffCommon.EnumIfcKind.doubleKind, paramType, DiffTool.EnumKind.no, false, false, true));
@@ -302,9 +302,9 @@ namespace BeamExport
             list.Add(new BeamParamBuilder.ParamEntry(StringTable.Ί(), slab.ID, DiffCommon.EnumIfcKind.stringKind, paramType, DiffTool.EnumKind.no, true, false, false));
             list.Add(new BeamParamBuilder.ParamEntry(StringTable.Ό(), slab.FloorName, DiffCommon.EnumIfcKind.stringKind, paramType, DiffTool.EnumKind.no, true, false, false));
             paramType = DiffCommon.EnumParamType.部材のXY座標;
-            // Each slab point is converted with ToXYZ, giving the same xyzKind outline form as the
-            // other side.
-            list.Add(new BeamParamBuilder.ParamEntry(StringTable.bwr(), slab.Positions.Select((SlabPoint p) => p.ToXYZ()).ToList<Vector3>(), DiffCommon.EnumIfcKind.xyzKind, paramType, DiffTool.EnumKind.no, false, false, true));
+            // Each slab point is taken in plan, giving the same xyzKind outline form as the other
+            // side.
+            list.Add(new BeamParamBuilder.ParamEntry(StringTable.bwr(), slab.Positions.Select(new Func<SlabPoint, Vector3>(BeamParamBuilder.DelegateCache.Instance.RoundedSlabPoint)).ToList<Vector3>(), DiffCommon.EnumIfcKind.xyzKind, paramType, DiffTool.EnumKind.no, false, false, true));
             list.Add(new BeamParamBuilder.ParamEntry(StringTable.bws(), StringTable.bwt(), DiffCommon.EnumIfcKind.stringKind, paramType, DiffTool.EnumKind.no, false, false, true));
             paramType = DiffCommon.EnumParamType.断面寸法;
             list.Add(new BeamParamBuilder.ParamEntry(StringTable.bwu(), slab.Thickness, DiffCommon.EnumIfcKind.doubleKind, paramType, DiffTool.EnumKind.no, false, false, true));

@@ -1,6 +1,6 @@
 using DiffCommon;
 using DiffTool;
-using GarroLor.FileFormat;
+using static GarroLor.FileFormat;
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -16,13 +16,13 @@ namespace BeamExport
 
             var startPoint = g.GetStartPoint();
             var endPoint = g.GetEndPoint();
-            // A value of f.ATU below Tolerance rejects the wall outright, and nothing is added to
+            // A value of f.UpperLength below Tolerance rejects the wall outright, and nothing is added to
             // h.
-            if (f.ATU < Tolerance) return false;
+            if (f.UpperLength < Tolerance) return false;
             // Ends must not be empty here, because Min throws on an empty sequence and this line
             // runs before the count check. The lowest Item3 is later used as a 1-based index into
             // Floors, so it must be at least 1.
-            var baseFloor = h.Ends.Min(e => e.Item3);
+            var baseFloor = h.Ends.Min(e => e.AxisIndices.Item3);
             // Only members with exactly four end entries are treated as walls. Any other count
             // returns false with h left unchanged.
             if (h.Ends.Count != 4) return false;
@@ -41,11 +41,11 @@ namespace BeamExport
                     // Remove0 is applied before taking Z extremes, so entries it drops cannot pull
                     // the top or bottom toward zero. Both values stay in the model's raw units,
                     // which the divisions by 1000 below treat as millimetres.
-                    var topZ = g.Solids[n].Points.Remove0().Max(o => o.Z);
-                    var bottomZ = g.Solids[n].Points.Remove0().Min(o => o.Z);
+                    var topZ = g.Solids[n].Points.Remove0().Max(o => o.z);
+                    var bottomZ = g.Solids[n].Points.Remove0().Min(o => o.z);
                     // Null entries become the origin instead of being dropped, so every index
                     // keeps its slot. The fixed indices up to 11 below require at least 12 points.
-                    var points = g.Solids[n].Points.Select(o => o != null ? new Vector3(o.X, o.Y, o.Z) : new Vector3(0d, 0d, 0d)).ToList();
+                    var points = g.Solids[n].Points.Select(o => o != null ? new Vector3(o.x, o.y, o.z) : new Vector3(0d, 0d, 0d)).ToList();
                     // Folding angles above 180 maps opposite directions of the same wall line onto
                     // one value. For example, 270 becomes 90, so both orientations choose the same
                     // swap set.
@@ -137,7 +137,7 @@ namespace BeamExport
                     EnumParamType paramType = EnumParamType.部材の符号;
                     // The floor used for the mark and floor name is the lowest positive Item3. It
                     // throws if no end has a positive value. It is a 1-based index into Floors.
-                    var floorIndex = h.Ends.Where(o => o.Item3 > 0).Min(o => o.Item3);
+                    var floorIndex = h.Ends.Where(o => o.AxisIndices.Item3 > 0).Min(o => o.AxisIndices.Item3);
                     // The label entry combines the mark with the floor index, so identical marks
                     // on different floors stay distinct.
                     h.ParameterList.Add(new ParamEntry(StringTable.LoadText_18506_6(), BuildLabel(f.Fugo, floorIndex, false, EnumOCI.no), EnumIfcKind.stringKind, paramType, EnumKind.no, false, false, true));
@@ -176,7 +176,7 @@ namespace BeamExport
                     paramType = EnumParamType.配筋情報;
                     // The rebar type entry is written for every wall kind before the branch. Its
                     // value selects the direct-input layout below.
-                    h.ParameterList.Add(new ParamEntry(StringTable.RebarTypeLabel(), f.HTyp, EnumIfcKind.stringKind, paramType, EnumKind.no, false, false, true));
+                    h.ParameterList.Add(new ParamEntry(StringTable.RebarTypeLabel(), f.HeadType, EnumIfcKind.stringKind, paramType, EnumKind.no, false, false, true));
 
                     // Members of kind 壁 get the layouts keyed on HTyp. All other kinds use the
                     // per-type T/Y field groups in the else branch.
@@ -186,7 +186,7 @@ namespace BeamExport
                         // In direct input each of the three rebar types, and each side, reads the
                         // same KEI1, KEI2 and PIT from its source group, so the three entries per
                         // side carry identical values.
-                        if (f.HTyp == StringTable.DirectInputType())
+                        if (f.HeadType == StringTable.DirectInputType())
                         {
                             // 種類
                             h.ParameterList.Add(new ParamEntry(StringTable.KindLabel(), "", EnumIfcKind.stringKind, paramType, EnumKind.no, false, false, true));
@@ -279,7 +279,7 @@ namespace BeamExport
                         else // 各柱が鉄筋基準記号での入力値
                         {
                             // 準耐の場所
-                            h.ParameterList.Add(new ParamEntry(StringTable.JuntaiLocationLabel(), (int)f.JYU, EnumIfcKind.intKind, paramType, EnumKind.no, false, false, true));
+                            h.ParameterList.Add(new ParamEntry(StringTable.JuntaiLocationLabel(), (int)f.LowerLength, EnumIfcKind.intKind, paramType, EnumKind.no, false, false, true));
 
                             // 配筋記号
                             h.ParameterList.Add(new ParamEntry(StringTable.BarMarkLabel(), f.OIB, EnumIfcKind.stringKind, paramType, EnumKind.no, false, false, true));
@@ -311,7 +311,7 @@ namespace BeamExport
                     {
                         // Non-wall members export SYU as the kind, then read diameters and pitches
                         // from separate numbered fields per type and side.
-                        h.ParameterList.Add(new ParamEntry(StringTable.KindLabel(), f.SYU, EnumIfcKind.stringKind, paramType, EnumKind.no, false, false, true)); //横筋間隔
+                        h.ParameterList.Add(new ParamEntry(StringTable.KindLabel(), f.SteelKind, EnumIfcKind.stringKind, paramType, EnumKind.no, false, false, true)); //横筋間隔
 
                         //上
                         h.ParameterList.Add(new ParamEntry(StringTable.Rebar1VerticalLabel(), ParseDigitChars(f.T1ITEK.KEI1), EnumIfcKind.intKind, paramType, EnumKind.no, false, false, true));//.第1種鉄筋太さ(縦)

@@ -59,8 +59,8 @@ namespace BeamExport {
             var levelTo = ParseComboIndex(f.RightComboBottom.Text);
             DiffContext.CurrentParams = new DiffContext.DiffParameters {
                 ProjectName = f.PathTextBox.Text,
-                IncludeFrame = f.DefaultModeRadio.Checked,
-                IncludeOther = f.ExtraOptionCheck.Checked,
+                IsAllRange = f.DefaultModeRadio.Checked,
+                IncludeSameLevel = f.ExtraOptionCheck.Checked,
                 XRange = (Math.Min(row, rowTo), Math.Max(row, rowTo)),
                 YRange = (Math.Min(col, colTo), Math.Max(col, colTo)),
                 ZRange = (Math.Min(level, levelTo), Math.Max(level, levelTo)),
@@ -166,7 +166,7 @@ namespace BeamExport {
                 DiffBuilder.ApplyGridOffsets(new Vector3((double) f.MinValueSpin.Value,
                     (double) f.MaxValueSpin.Value, 0));
 
-                var list3 = DiffBuilder.CurrentGrid.Sections.Select(s => (s.Item1, s.Item2)).ToList();
+                var list3 = DiffBuilder.CurrentGrid.Floors.Select(s => (s.Item1, s.Item2)).ToList();
                 var list1 = DataRegistry.profileNameAttributes.Values.Select(a => (a.name, a.doubleValue)).ToList();
 
                 if (list3.Count != list1.Count) {
@@ -229,8 +229,8 @@ namespace BeamExport {
             f.OptionCenterLeftCheck.Enabled = JobData.GGGSTA.Length >= 2 || JobData.CGGSTA.Length >= 2 || JobData.FGGSTA.Length >= 2 ||
                            JobData.CFGSTA.Length >= 2;
             f.OptionMiddleLeftCheck.Enabled = JobData.BBBSTA.Length >= 2 || JobData.CBBSTA.Length >= 2 || JobData.FBBSTA.Length >= 2
-                           || JobData.CFBSTA.Length >= 2;
-            f.OptionMiddleCenterCheck.Enabled = JobData.WWWSTA.Length >= 2
+                           || JobData.BeamStartsCF.Length >= 2;
+            f.OptionMiddleCenterCheck.Enabled = JobData.WebWallStarts.Length >= 2
                            || JobData.OWWSTA.Length >= 2;
             f.OptionBottomLeftCheck.Enabled = JobData.BRACSTA.Length >= 2;
             f.OptionMiddleRightCheck.Enabled = JobData.SSSSTA.Length >= 2;
@@ -341,17 +341,17 @@ namespace BeamExport {
 
 
         /// <summary>
-        /// Always returns true; CompareAttributeLists does not affect the result.
+        /// Always returns true; MatchLevels does not affect the result.
         /// </summary>
         internal static bool SyncAttributeLists(FrmConfInitial f) {
             var ret = true;
 
             DiffBuilder.ApplyGridOffsets(new Vector3((double) f.MinValueSpin.Value, (double) f.MaxValueSpin.Value,
                 0));
-            var list3 = DiffBuilder.CurrentGrid.Sections.Select(s => (s.Item1, s.Item2)).ToList();
+            var list3 = DiffBuilder.CurrentGrid.Floors.Select(s => (s.Item1, s.Item2)).ToList();
             var list1 = DataRegistry.profileNameAttributes.Values.Select(a => (a.name, a.doubleValue)).ToList();
 
-            SpreadHelpers.CompareAttributeLists(list3, list1);
+            SpreadHelpers.MatchLevels(list3, list1);
             return ret;
         }
 

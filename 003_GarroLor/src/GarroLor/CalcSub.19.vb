@@ -74,8 +74,8 @@ Partial Public Class CalcSub
                 End Select
                 ' For these two LineIDs the shared FileFormat.GirderGroupSettings is overwritten
                 ' with the member's STA record before the state check. Anything that reads it
-                ' after this call sees the last member loaded. An SRC member (ST 3) is skipped here,
-                ' as its RC polygon (2402, 2502) stands for it.
+                ' after this call sees the last member loaded. An SRC member (StageNumber 3) is
+                ' skipped here, as its RC polygon (2402, 2502) stands for it.
                 Select Case Poly3D.AllData.PolygonArray(polyIdx).LineID
                     Case CadLineID.SharID
                         Select Case Poly3D.AllData.PolygonArray(polyIdx).StaFile
@@ -84,7 +84,7 @@ Partial Public Class CalcSub
                             Case "CGGSTA"
                                 FileFormat.GirderGroupSettings = SetDataClass.SetGGGsta(JobData.CGGSTA(Poly3D.AllData.PolygonArray(polyIdx).StaRec))
                         End Select
-                        If FileFormat.GirderGroupSettings.ST = 3 Then Continue For
+                        If FileFormat.GirderGroupSettings.StageNumber = 3 Then Continue For
                     Case CadLineID.SkobID
                         Select Case Poly3D.AllData.PolygonArray(polyIdx).StaFile
                             Case "BBBSTA"
@@ -92,7 +92,7 @@ Partial Public Class CalcSub
                             Case "CBBSTA"
                                 FileFormat.GirderGroupSettings = SetDataClass.SetBBBsta(JobData.CBBSTA(Poly3D.AllData.PolygonArray(polyIdx).StaRec))
                         End Select
-                        If FileFormat.GirderGroupSettings.ST = 3 Then Continue For
+                        If FileFormat.GirderGroupSettings.StageNumber = 3 Then Continue For
                 End Select
                 ' The member's floor range must include the solid's FloorFrom, inclusive at both
                 ' ends.
@@ -460,7 +460,7 @@ Partial Public Class CalcSub
         For polyIdx As Integer = 1 To Poly3D.PolygonCount
             If Poly3D.AllData.PolygonArray(polyIdx).HaiRec = startHaiRec Then
                 For conIdx As Integer = 1 To UBound(Poly3D.AllData.PolygonArray(polyIdx).Connect)
-                    If Poly3D.AllData.PolygonArray(polyIdx).Connect(conIdx).BuildingId = buildingId Then
+                    If Poly3D.AllData.PolygonArray(polyIdx).Connect(conIdx).BUI = buildingId Then
                         Dim conPoly As Integer = Poly3D.AllData.PolygonArray(polyIdx).Connect(conIdx).ConnectHaiRec
                         ' A ConnectHaiRec past the end of PolygonArray is skipped instead of being
                         ' indexed.

@@ -55,21 +55,21 @@ Partial Public Class CalcSub
                 Next
             Case "GGGHAI"
                 For i = 1 To UBound(Poly3D.AllData.GGhai)
-                    If Poly3D.AllData.GGhai(i).GID = GID Then
+                    If Poly3D.AllData.GGhai(i).GroupId6 = GID Then
                         ii = i
                         Exit For
                     End If
                 Next
             Case "WWWHAI"
                 For i = 1 To UBound(Poly3D.AllData.WWhai)
-                    If Poly3D.AllData.WWhai(i).GID = GID Then
+                    If Poly3D.AllData.WWhai(i).GroupId11 = GID Then
                         ii = i
                         Exit For
                     End If
                 Next
             Case "XWWHAI"
                 For i = 1 To UBound(Poly3D.AllData.XWhai)
-                    If Poly3D.AllData.XWhai(i).GID = GID Then
+                    If Poly3D.AllData.XWhai(i).GroupId13 = GID Then
                         ii = i
                         Exit For
                     End If
