@@ -281,7 +281,11 @@ namespace System.Data.SQLite
             _inner = inner;
         }
 
-        public bool HasRows => _inner.HasRows;
+        private bool _done;
+
+        // Once Read has passed the last row there are no rows left: the callers loop on Read and
+        // stop when HasRows turns False.
+        public bool HasRows => !_done && _inner.HasRows;
 
         public int FieldCount => _inner.FieldCount;
 
@@ -291,7 +295,8 @@ namespace System.Data.SQLite
 
         public bool Read()
         {
-            return SQLiteException.Run(() => _inner.Read());
+            _done = !SQLiteException.Run(() => _inner.Read());
+            return !_done;
         }
 
         public string GetName(int i)
