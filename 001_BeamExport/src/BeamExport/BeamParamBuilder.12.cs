@@ -635,7 +635,7 @@ namespace BeamExport
 
                     //レベル
                     param = DiffCommon.EnumParamType.部材のレベル;
-                    prop = new ParamEntry("LEVEL", haiSet.Level.KLVL + haiSet.Offset.Z, DiffCommon.EnumIfcKind.doubleKind, param, kind);
+                    prop = new ParamEntry("LEVEL", haiSet.Level.LevelValue + haiSet.Offset.Z, DiffCommon.EnumIfcKind.doubleKind, param, kind);
                     de.ParameterList.Add(prop);
 
 

@@ -739,7 +739,7 @@ namespace BeamExport {
 		private sealed class GjtstFugoMatcher {
 			public GGGSTAxStructure GggstRecord;
 			internal bool MatchesGjtstFugo(GJTSTAxStructure f) {
-				return f.Fugo == this.GggstRecord.JGFugo;
+				return f.Fugo == this.GggstRecord.JointGroupMark;
 			}
 		}
 	}

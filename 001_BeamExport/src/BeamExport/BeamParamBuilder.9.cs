@@ -213,25 +213,25 @@ namespace BeamExport
                             h.ParameterList.Add(new ParamEntry(StringTable.Rebar3PitchLabel(), f.TOTEK.PIT, EnumIfcKind.doubleKind, paramType, EnumKind.no, false, false, true));
 
                             // 左の柱第１種鉄筋太さ(縦)
-                            h.ParameterList.Add(new ParamEntry(StringTable.LeftRebar1VerticalLabel(), ParseDigitChars(f.YOTEK.KEI1), EnumIfcKind.intKind, paramType, EnumKind.no, false, false, true));
+                            h.ParameterList.Add(new ParamEntry(StringTable.LeftRebar1VerticalLabel(), ParseDigitChars(f.BottomOuterPlate.KEI1), EnumIfcKind.intKind, paramType, EnumKind.no, false, false, true));
                             // 左の柱第１種鉄筋太さ(横)
-                            h.ParameterList.Add(new ParamEntry(StringTable.LeftRebar1HorizontalLabel(), ParseDigitChars(f.YOTEK.KEI2), EnumIfcKind.intKind, paramType, EnumKind.no, false, false, true));
+                            h.ParameterList.Add(new ParamEntry(StringTable.LeftRebar1HorizontalLabel(), ParseDigitChars(f.BottomOuterPlate.KEI2), EnumIfcKind.intKind, paramType, EnumKind.no, false, false, true));
                             // 左の柱第１種鉄筋間隔
-                            h.ParameterList.Add(new ParamEntry(StringTable.LeftRebar1PitchLabel(), f.YOTEK.PIT, EnumIfcKind.doubleKind, paramType, EnumKind.no, false, false, true));
+                            h.ParameterList.Add(new ParamEntry(StringTable.LeftRebar1PitchLabel(), f.BottomOuterPlate.PIT, EnumIfcKind.doubleKind, paramType, EnumKind.no, false, false, true));
 
                             // 左の柱第２種鉄筋太さ(縦)
-                            h.ParameterList.Add(new ParamEntry(StringTable.LeftRebar2VerticalLabel(), ParseDigitChars(f.YOTEK.KEI1), EnumIfcKind.intKind, paramType, EnumKind.no, false, false, true));
+                            h.ParameterList.Add(new ParamEntry(StringTable.LeftRebar2VerticalLabel(), ParseDigitChars(f.BottomOuterPlate.KEI1), EnumIfcKind.intKind, paramType, EnumKind.no, false, false, true));
                             // 左の柱第２種鉄筋太さ(横)
-                            h.ParameterList.Add(new ParamEntry(StringTable.LeftRebar2HorizontalLabel(), ParseDigitChars(f.YOTEK.KEI2), EnumIfcKind.intKind, paramType, EnumKind.no, false, false, true));
+                            h.ParameterList.Add(new ParamEntry(StringTable.LeftRebar2HorizontalLabel(), ParseDigitChars(f.BottomOuterPlate.KEI2), EnumIfcKind.intKind, paramType, EnumKind.no, false, false, true));
                             // 左の柱第２種鉄筋間隔
-                            h.ParameterList.Add(new ParamEntry(StringTable.LeftRebar2PitchLabel(), f.YOTEK.PIT, EnumIfcKind.doubleKind, paramType, EnumKind.no, false, false, true));
+                            h.ParameterList.Add(new ParamEntry(StringTable.LeftRebar2PitchLabel(), f.BottomOuterPlate.PIT, EnumIfcKind.doubleKind, paramType, EnumKind.no, false, false, true));
 
                             // 左の柱第３種鉄筋太さ(縦)
-                            h.ParameterList.Add(new ParamEntry(StringTable.LeftRebar3VerticalLabel(), ParseDigitChars(f.YOTEK.KEI1), EnumIfcKind.intKind, paramType, EnumKind.no, false, false, true));
+                            h.ParameterList.Add(new ParamEntry(StringTable.LeftRebar3VerticalLabel(), ParseDigitChars(f.BottomOuterPlate.KEI1), EnumIfcKind.intKind, paramType, EnumKind.no, false, false, true));
                             // 左の柱第３種鉄筋太さ(横)
-                            h.ParameterList.Add(new ParamEntry(StringTable.LeftRebar3HorizontalLabel(), ParseDigitChars(f.YOTEK.KEI2), EnumIfcKind.intKind, paramType, EnumKind.no, false, false, true));
+                            h.ParameterList.Add(new ParamEntry(StringTable.LeftRebar3HorizontalLabel(), ParseDigitChars(f.BottomOuterPlate.KEI2), EnumIfcKind.intKind, paramType, EnumKind.no, false, false, true));
                             // 左の柱第３種鉄筋間隔
-                            h.ParameterList.Add(new ParamEntry(StringTable.LeftRebar3PitchLabel(), f.YOTEK.PIT, EnumIfcKind.doubleKind, paramType, EnumKind.no, false, false, true));
+                            h.ParameterList.Add(new ParamEntry(StringTable.LeftRebar3PitchLabel(), f.BottomOuterPlate.PIT, EnumIfcKind.doubleKind, paramType, EnumKind.no, false, false, true));
 
                             // 上の柱第１種鉄筋太さ(横)
                             h.ParameterList.Add(new ParamEntry(StringTable.TopRebar1VerticalLabel(), ParseDigitChars(f.TITEK.KEI1), EnumIfcKind.intKind, paramType, EnumKind.no, false, false, true));
@@ -255,25 +255,25 @@ namespace BeamExport
                             h.ParameterList.Add(new ParamEntry(StringTable.TopRebar3PitchLabel(), f.TITEK.PIT, EnumIfcKind.doubleKind, paramType, EnumKind.no, false, false, true));
 
                             // 右の柱第１種鉄筋太さ(横)
-                            h.ParameterList.Add(new ParamEntry(StringTable.RightRebar1VerticalLabel(), ParseDigitChars(f.YITEK.KEI1), EnumIfcKind.intKind, paramType, EnumKind.no, false, false, true));
+                            h.ParameterList.Add(new ParamEntry(StringTable.RightRebar1VerticalLabel(), ParseDigitChars(f.BottomInnerPlate.KEI1), EnumIfcKind.intKind, paramType, EnumKind.no, false, false, true));
                             // 右の柱第１種鉄筋太さ(横)
-                            h.ParameterList.Add(new ParamEntry(StringTable.RightRebar1HorizontalLabel(), ParseDigitChars(f.YITEK.KEI2), EnumIfcKind.intKind, paramType, EnumKind.no, false, false, true));
+                            h.ParameterList.Add(new ParamEntry(StringTable.RightRebar1HorizontalLabel(), ParseDigitChars(f.BottomInnerPlate.KEI2), EnumIfcKind.intKind, paramType, EnumKind.no, false, false, true));
                             // 右の柱第１種鉄筋間隔
-                            h.ParameterList.Add(new ParamEntry(StringTable.RightRebar1PitchLabel(), f.YITEK.PIT, EnumIfcKind.doubleKind, paramType, EnumKind.no, false, false, true));
+                            h.ParameterList.Add(new ParamEntry(StringTable.RightRebar1PitchLabel(), f.BottomInnerPlate.PIT, EnumIfcKind.doubleKind, paramType, EnumKind.no, false, false, true));
 
                             // 右の柱第２種鉄筋太さ(横)
-                            h.ParameterList.Add(new ParamEntry(StringTable.RightRebar2VerticalLabel(), ParseDigitChars(f.YITEK.KEI1), EnumIfcKind.intKind, paramType, EnumKind.no, false, false, true));
+                            h.ParameterList.Add(new ParamEntry(StringTable.RightRebar2VerticalLabel(), ParseDigitChars(f.BottomInnerPlate.KEI1), EnumIfcKind.intKind, paramType, EnumKind.no, false, false, true));
                             // 右の柱第２種鉄筋太さ(横)
-                            h.ParameterList.Add(new ParamEntry(StringTable.RightRebar2HorizontalLabel(), ParseDigitChars(f.YITEK.KEI2), EnumIfcKind.intKind, paramType, EnumKind.no, false, false, true));
+                            h.ParameterList.Add(new ParamEntry(StringTable.RightRebar2HorizontalLabel(), ParseDigitChars(f.BottomInnerPlate.KEI2), EnumIfcKind.intKind, paramType, EnumKind.no, false, false, true));
                             // 右の柱第２種鉄筋間隔
-                            h.ParameterList.Add(new ParamEntry(StringTable.RightRebar2PitchLabel(), f.YITEK.PIT, EnumIfcKind.doubleKind, paramType, EnumKind.no, false, false, true));
+                            h.ParameterList.Add(new ParamEntry(StringTable.RightRebar2PitchLabel(), f.BottomInnerPlate.PIT, EnumIfcKind.doubleKind, paramType, EnumKind.no, false, false, true));
 
                             // 右の柱第３種鉄筋太さ(横)
-                            h.ParameterList.Add(new ParamEntry(StringTable.RightRebar3VerticalLabel(), ParseDigitChars(f.YITEK.KEI1), EnumIfcKind.intKind, paramType, EnumKind.no, false, false, true));
+                            h.ParameterList.Add(new ParamEntry(StringTable.RightRebar3VerticalLabel(), ParseDigitChars(f.BottomInnerPlate.KEI1), EnumIfcKind.intKind, paramType, EnumKind.no, false, false, true));
                             // 右の柱第３種鉄筋太さ(横)
-                            h.ParameterList.Add(new ParamEntry(StringTable.RightRebar3HorizontalLabel(), ParseDigitChars(f.YITEK.KEI2), EnumIfcKind.intKind, paramType, EnumKind.no, false, false, true));
+                            h.ParameterList.Add(new ParamEntry(StringTable.RightRebar3HorizontalLabel(), ParseDigitChars(f.BottomInnerPlate.KEI2), EnumIfcKind.intKind, paramType, EnumKind.no, false, false, true));
                             // 右の柱第３種鉄筋間隔
-                            h.ParameterList.Add(new ParamEntry(StringTable.RightRebar3PitchLabel(), f.YITEK.PIT, EnumIfcKind.doubleKind, paramType, EnumKind.no, false, false, true));
+                            h.ParameterList.Add(new ParamEntry(StringTable.RightRebar3PitchLabel(), f.BottomInnerPlate.PIT, EnumIfcKind.doubleKind, paramType, EnumKind.no, false, false, true));
 
                         }
                         else // 各柱が鉄筋基準記号での入力値
@@ -282,7 +282,7 @@ namespace BeamExport
                             h.ParameterList.Add(new ParamEntry(StringTable.JuntaiLocationLabel(), (int)f.LowerLength, EnumIfcKind.intKind, paramType, EnumKind.no, false, false, true));
 
                             // 配筋記号
-                            h.ParameterList.Add(new ParamEntry(StringTable.BarMarkLabel(), f.OIB, EnumIfcKind.stringKind, paramType, EnumKind.no, false, false, true));
+                            h.ParameterList.Add(new ParamEntry(StringTable.BarMarkLabel(), f.Position, EnumIfcKind.stringKind, paramType, EnumKind.no, false, false, true));
 
                             //上
                             h.ParameterList.Add(new ParamEntry(StringTable.TopVerticalCountLabel(), ParseDigitChars(f.TOTEK.KEI1), EnumIfcKind.intKind, paramType, EnumKind.no, false, false, true)); //縦本数
@@ -290,9 +290,9 @@ namespace BeamExport
                             h.ParameterList.Add(new ParamEntry(StringTable.TopPitchLabel(), f.TOTEK.PIT, EnumIfcKind.doubleKind, paramType, EnumKind.no, false, false, true)); //ピッチ
 
                             //左
-                            h.ParameterList.Add(new ParamEntry(StringTable.LeftVerticalCountLabel(), ParseDigitChars(f.YOTEK.KEI1), EnumIfcKind.intKind, paramType, EnumKind.no, false, false, true)); //縦本数
-                            h.ParameterList.Add(new ParamEntry(StringTable.LeftHorizontalCountLabel(), ParseDigitChars(f.YOTEK.KEI2), EnumIfcKind.intKind, paramType, EnumKind.no, false, false, true)); //横本数
-                            h.ParameterList.Add(new ParamEntry(StringTable.LeftPitchLabel(), f.YOTEK.PIT, EnumIfcKind.doubleKind, paramType, EnumKind.no, false, false, true)); //ピッチ
+                            h.ParameterList.Add(new ParamEntry(StringTable.LeftVerticalCountLabel(), ParseDigitChars(f.BottomOuterPlate.KEI1), EnumIfcKind.intKind, paramType, EnumKind.no, false, false, true)); //縦本数
+                            h.ParameterList.Add(new ParamEntry(StringTable.LeftHorizontalCountLabel(), ParseDigitChars(f.BottomOuterPlate.KEI2), EnumIfcKind.intKind, paramType, EnumKind.no, false, false, true)); //横本数
+                            h.ParameterList.Add(new ParamEntry(StringTable.LeftPitchLabel(), f.BottomOuterPlate.PIT, EnumIfcKind.doubleKind, paramType, EnumKind.no, false, false, true)); //ピッチ
 
                             //筋交い
                             h.ParameterList.Add(new ParamEntry(StringTable.BraceKindLabel(), f.OpenTTEK.NUM, EnumIfcKind.intKind, paramType, EnumKind.no, false, false, true)); //種類

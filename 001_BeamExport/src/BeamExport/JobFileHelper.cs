@@ -127,7 +127,7 @@ namespace BeamExport {
                 f.VID == targetNode.VerticalLinkId2);
             hid = targetVer2?.Tno ?? -1;
             var targetHor = GarroLor.JobData.HorizontalPlane
-                .Remove0().ToList().Find(f => f.HID == targetNode.HID);
+                .Remove0().ToList().Find(f => f.HID == targetNode.HorizontalLinkId);
             vid = targetHor?.Zno ?? -1;
             pos = targetNode.Pos();
         }
