@@ -281,7 +281,11 @@ namespace System.Data.SQLite
             _inner = inner;
         }
 
-        public bool HasRows => _inner.HasRows;
+        private bool _past;
+
+        /// <summary>False once Read has gone past the last row: the callers read in a loop that
+        /// ends on HasRows.</summary>
+        public bool HasRows => !_past && _inner.HasRows;
 
         public int FieldCount => _inner.FieldCount;
 
@@ -291,7 +295,8 @@ namespace System.Data.SQLite
 
         public bool Read()
         {
-            return SQLiteException.Run(() => _inner.Read());
+            _past = !SQLiteException.Run(() => _inner.Read());
+            return !_past;
         }
 
         public string GetName(int i)
