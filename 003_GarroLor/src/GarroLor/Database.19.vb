@@ -96,7 +96,7 @@ Partial Public Class Database
 
         End If
 
-        WriteCCCSTA = InsertRecords("", wdata)
+        WriteCCCSTA = InsertRecords("CCCSTA", wdata)
 
         If WriteCCCSTA = 0 Then
             UpdateJobInfo()     '2018/06/24
