@@ -281,11 +281,11 @@ namespace System.Data.SQLite
             _inner = inner;
         }
 
-        private bool _done;
+        private bool _past;
 
-        // Once Read has passed the last row there are no rows left: the callers loop on Read and
-        // stop when HasRows turns False.
-        public bool HasRows => !_done && _inner.HasRows;
+        /// <summary>False once Read has gone past the last row: the callers read in a loop that
+        /// ends on HasRows.</summary>
+        public bool HasRows => !_past && _inner.HasRows;
 
         public int FieldCount => _inner.FieldCount;
 
@@ -295,8 +295,8 @@ namespace System.Data.SQLite
 
         public bool Read()
         {
-            _done = !SQLiteException.Run(() => _inner.Read());
-            return !_done;
+            _past = !SQLiteException.Run(() => _inner.Read());
+            return !_past;
         }
 
         public string GetName(int i)
