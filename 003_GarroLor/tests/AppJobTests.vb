@@ -8,7 +8,7 @@ Imports System.Text
 Public Class AppJobTests
     Implements IDisposable
 
-    Private Shared ReadOnly Bin As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "bin"))
+    Private Shared ReadOnly Bin As String = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(GetType(AppJobTests).Assembly.Location), "..", "..", "..", "bin"))
 
     ' The folder each test runs in.
     Private ReadOnly Dir As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))).FullName
@@ -41,7 +41,7 @@ Public Class AppJobTests
     End Sub
 
     Private Sub RunChild(ByVal args As String, ByVal answer As String)
-        Run(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "GarroLor.Tests.exe"), args, Dir, answer)
+        Run(Path.Combine(Path.GetDirectoryName(GetType(AppJobTests).Assembly.Location), "GarroLor.Tests.exe"), args, Dir, answer)
     End Sub
 
     <Fact>
