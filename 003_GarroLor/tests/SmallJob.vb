@@ -7,7 +7,8 @@ Imports GarroLor.FileFormat
 ''' on 2FL, in the order (X1,Y1) (X2,Y1) (X2,Y2) (X1,Y2)). The sections are those the program
 ''' writes for a new job (DefaultDataSet.SetNewJobDefaultSTA: column C0 1000 x 1000, girder FG0
 ''' 350 wide, 700 deep). Four columns C0 (GID 1–4) stand from 1FL to 2FL on each node, four
-''' girders FG0 (GID 5–8) run round 2FL: 5–6, 6–7, 7–8, 8–5.
+''' girders FG0 (GID 5–8) run round 2FL: 5–6, 6–7, 7–8, 8–5. BasicTool.JobFile is left naming the file,
+''' as the new-job defaults and MakePolygon write to it.
 ''' </summary>
 Public Module SmallJob
     Public Sub Write(path As String)
