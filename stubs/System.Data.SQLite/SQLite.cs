@@ -275,13 +275,16 @@ namespace System.Data.SQLite
     public class SQLiteDataReader
     {
         private readonly SqliteDataReader _inner;
+        private bool _past;
 
         internal SQLiteDataReader(SqliteDataReader inner)
         {
             _inner = inner;
         }
 
-        public bool HasRows => _inner.HasRows;
+        /// <summary>False when there are no rows, and once Read has gone past the last one: the callers call
+        /// Read and then leave their loop on HasRows.</summary>
+        public bool HasRows => _inner.HasRows && !_past;
 
         public int FieldCount => _inner.FieldCount;
 
@@ -291,7 +294,8 @@ namespace System.Data.SQLite
 
         public bool Read()
         {
-            return SQLiteException.Run(() => _inner.Read());
+            _past = !SQLiteException.Run(() => _inner.Read());
+            return !_past;
         }
 
         public string GetName(int i)
