@@ -92,11 +92,11 @@ Partial Public Class Database
         If HistoryFlag = True Then
             '履歴テーブルにレコード更新
 
-            SaveCccstaHistory("", wdata)
+            SaveCccstaHistory("CCCSTA", wdata)
 
         End If
 
-        WriteCCCSTA = InsertRecords("", wdata)
+        WriteCCCSTA = InsertRecords("CCCSTA", wdata)
 
         If WriteCCCSTA = 0 Then
             UpdateJobInfo()     '2018/06/24

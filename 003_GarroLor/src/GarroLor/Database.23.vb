@@ -10,8 +10,8 @@ Partial Public Class Database
 
 
     Public Function WritePPPSTA(wdata() As FileFormat.CCCSTAxStructure, Optional ByVal HistoryFlag As Boolean = False) As Integer
-        If HistoryFlag Then SaveCccstaHistory("", wdata)
-        Dim RetStatus As Integer = InsertRecords("", wdata)
+        If HistoryFlag Then SaveCccstaHistory("PPPSTA", wdata)
+        Dim RetStatus As Integer = InsertRecords("PPPSTA", wdata)
         If RetStatus <> 0 Then
         Else
             UpdateJobInfo()

@@ -162,9 +162,9 @@ Partial Public Class Database
 
     Public Function WriteGGGSTA(Flag As Integer, wdata() As FileFormat.GGGSTAxStructure, Optional HistoryFlag As Boolean = False) As Integer
         If HistoryFlag Then
-            SaveStructuresWithHistory("", wdata)
+            SaveStructuresWithHistory("GGGSTA", wdata)
         End If
-        Return InsertStructures(Flag, "", wdata)
+        Return InsertStructures(Flag, "GGGSTA", wdata)
     End Function
 
     Public Function ReadGGGSTA(Flag As Integer, ByRef rdata() As FileFormat.GGGSTAxStructure, Optional whereinfo As String = "SELECT * FROM GGGSTA") As Integer
@@ -172,7 +172,7 @@ Partial Public Class Database
     End Function
 
     Public Function WriteBBBSTA(Flag As Integer, wdata() As FileFormat.GGGSTAxStructure) As Integer
-        Return InsertStructures(Flag, "", wdata)
+        Return InsertStructures(Flag, "BBBSTA", wdata)
     End Function
 
     Public Function ReadBBBSTA(Flag As Integer, ByRef rdata() As FileFormat.GGGSTAxStructure, Optional whereinfo As String = "SELECT * FROM BBBSTA") As Integer
