@@ -1,14 +1,18 @@
 Imports System.Data.SQLite
 Imports System.IO
 Imports System.Text
+Imports GarroLor
 
-' Each job of App.exe, started as the README starts it: MONO_IOMAP=all mono App.exe <code>:<payload>, in a folder
-' of its own that is also its HOME (the settings XML goes under HOME/.config). Where a job opens a window, it runs
-' instead inside this test assembly started as an exe (Child.Main), which answers the window through its controls.
+' A job database written and read through GarroLor's Database code, and each job of App.exe started as the README
+' starts it: MONO_IOMAP=all mono App.exe <code>:<payload>, in a folder of its own that is also its HOME (the settings
+' XML goes under HOME/.config). Where a job opens a window, it runs instead inside this test assembly started as an
+' exe (Child.Main), which answers the window through its controls.
 Public Class AppJobTests
     Implements IDisposable
 
-    Private Shared ReadOnly Bin As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "bin"))
+    ' This assembly's folder (tests/bin) and the program's (bin).
+    Private Shared ReadOnly Here As String = Path.GetDirectoryName(GetType(AppJobTests).Assembly.Location)
+    Private Shared ReadOnly Bin As String = Path.GetFullPath(Path.Combine(Here, "..", "..", "..", "bin"))
 
     ' The folder each test runs in.
     Private ReadOnly Dir As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))).FullName
@@ -25,6 +29,7 @@ Public Class AppJobTests
         info.RedirectStandardOutput = True
         info.RedirectStandardError = True
         info.EnvironmentVariables("HOME") = dir
+        info.EnvironmentVariables("TMPDIR") = Path.Combine(dir, "temp")
         info.EnvironmentVariables.Remove("XDG_CONFIG_HOME")
         info.EnvironmentVariables("MONO_IOMAP") = "all"
         If answer IsNot Nothing Then info.EnvironmentVariables("CHILD_ANSWER") = answer
@@ -41,7 +46,7 @@ Public Class AppJobTests
     End Sub
 
     Private Sub RunChild(ByVal args As String, ByVal answer As String)
-        Run(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "GarroLor.Tests.exe"), args, Dir, answer)
+        Run(Path.Combine(Here, "GarroLor.Tests.exe"), args, Dir, answer)
     End Sub
 
     <Fact>
@@ -72,14 +77,14 @@ Public Class AppJobTests
         RunApp("S3:job.sirDB/.\\tmp\\")
         Assert.Equal({"OK"}, File.ReadAllLines(Path.Combine(Dir, "tmp", "ReadResult")))
         ' The copy now opens without a password; the job itself still does not.
-        Assert.Equal(42L, ReadWithoutPassword(Path.Combine(Dir, "tmp", "Temp.db")))
-        Assert.Throws(Of SQLiteException)(Function() ReadWithoutPassword(job))
+        Assert.Equal(42L, ReadWithoutPassword(Path.Combine(Dir, "tmp", "Temp.db"), "SELECT V FROM T"))
+        Assert.Throws(Of SQLiteException)(Function() ReadWithoutPassword(job, "SELECT V FROM T"))
     End Sub
 
-    Private Shared Function ReadWithoutPassword(ByVal file As String) As Object
+    Private Shared Function ReadWithoutPassword(ByVal file As String, ByVal sql As String) As Object
         Using cn As New SQLiteConnection("data source=" & file)
             cn.Open()
-            Return New SQLiteCommand(cn) With {.CommandText = "SELECT V FROM T"}.ExecuteScalar()
+            Return New SQLiteCommand(cn) With {.CommandText = sql}.ExecuteScalar()
         End Using
     End Function
 
