@@ -275,16 +275,17 @@ namespace System.Data.SQLite
     public class SQLiteDataReader
     {
         private readonly SqliteDataReader _inner;
-        private bool _past;
 
         internal SQLiteDataReader(SqliteDataReader inner)
         {
             _inner = inner;
         }
 
-        /// <summary>False when there are no rows, and once Read has gone past the last one: the callers call
-        /// Read and then leave their loop on HasRows.</summary>
-        public bool HasRows => _inner.HasRows && !_past;
+        private bool _past;
+
+        /// <summary>False once Read has gone past the last row: the callers read in a loop that
+        /// ends on HasRows.</summary>
+        public bool HasRows => !_past && _inner.HasRows;
 
         public int FieldCount => _inner.FieldCount;
 
