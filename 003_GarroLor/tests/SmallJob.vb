@@ -7,11 +7,12 @@ Imports GarroLor.FileFormat
 ''' on 2FL, in the order (X1,Y1) (X2,Y1) (X2,Y2) (X1,Y2)). The sections are those the program
 ''' writes for a new job (DefaultDataSet.SetNewJobDefaultSTA: column C0 1000 x 1000, girder FG0
 ''' 350 wide, 700 deep). Four columns C0 (GID 1–4) stand from 1FL to 2FL on each node, four
-''' girders FG0 (GID 5–8) run round 2FL: 5–6, 6–7, 7–8, 8–5. BasicTool.JobFile is left naming the file,
+''' girders FG0 (GID 5–8) run round 2FL: 5–6, 6–7, 7–8, 8–5; girderFugo gives them another section
+''' (whose definition the caller writes). BasicTool.JobFile is left naming the file,
 ''' as the new-job defaults and MakePolygon write to it.
 ''' </summary>
 Public Module SmallJob
-    Public Sub Write(path As String)
+    Public Sub Write(path As String, Optional girderFugo As String = "FG0")
         If IO.File.Exists(path) Then IO.File.Delete(path)
         BasicTool.JobFile = path
         Dim db As New Database(path, "")
@@ -49,7 +50,7 @@ Public Module SmallJob
         Dim girders(4) As GGGHAIxStructure
         For n As Integer = 1 To 4
             cols(n) = New CCCHAIxStructure With {.GroupId3 = n, .BNodeID = n, .TNodeID = n + 4, .Fugo = "C0"}
-            girders(n) = New GGGHAIxStructure With {.GroupId6 = n + 4, .SNodeID = n + 4, .ENodeID = n Mod 4 + 5, .Fugo = "FG0"}
+            girders(n) = New GGGHAIxStructure With {.GroupId6 = n + 4, .SNodeID = n + 4, .ENodeID = n Mod 4 + 5, .Fugo = girderFugo}
         Next
         db.WriteCCCHAI(cols)
         db.WriteGGGHAI(girders)

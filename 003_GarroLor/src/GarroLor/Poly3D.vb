@@ -1195,6 +1195,7 @@ Partial Public Class Poly3D
                     End If
                 End If
             Next
+            SetColumnLinkGrid()
 
             '20150813
             JobData.ConvertCJTSTA2CJJSTA()
@@ -1631,6 +1632,62 @@ NextI:
         End If
         Return DA
     End Function
+
+    ''' <summary>
+    ''' This fills ColumnLinkGrid and SectionGrid, which the joint plate builder reads, over the
+    ''' cells of NodeGrid. ColumnLinkGrid(x, y, z) holds the column whose base node is at (x, y, z),
+    ''' with its CCCSTA, BPLSTA and JointStarts indexes, and, through SetCCChai, every girder that
+    ''' ends at the node there. SectionGrid(x, y, z) holds the SignPoints entry for the column
+    ''' pattern at that node: the top end (TPat) of the column below it, else the base end (BPat)
+    ''' of the column above. DiaphragmPresent is set when any node has a girder linked.
+    ''' </summary>
+    Private Shared Sub SetColumnLinkGrid()
+        Dim NodeIndex(UBound(NodeGrid, 1), UBound(NodeGrid, 2), UBound(NodeGrid, 3)) As Integer
+        ReDim ColumnLinkGrid(UBound(NodeGrid, 1), UBound(NodeGrid, 2), UBound(NodeGrid, 3))
+        ReDim SectionGrid(UBound(NodeGrid, 1), UBound(NodeGrid, 2), UBound(NodeGrid, 3))
+        DiaphragmPresent = False
+        For k As Integer = 1 To UBound(JobData.KeiNode)
+            Dim id As Integer = JobData.KeiNode(k).ID
+            If id <= UBound(PolyNodes) AndAlso Not PolyNodes(id) Is Nothing Then
+                NodeIndex(PolyNodes(id).X, PolyNodes(id).Y, PolyNodes(id).Z) = k
+            End If
+        Next
+        For x As Integer = 0 To UBound(NodeGrid, 1)
+            For y As Integer = 0 To UBound(NodeGrid, 2)
+                For z As Integer = 0 To UBound(NodeGrid, 3)
+                    ColumnLinkGrid(x, y, z) = New ColumnLink
+                    SectionGrid(x, y, z) = New FileFormat.SCCSIGPxStructure
+                Next
+            Next
+        Next
+        For i As Integer = 1 To UBound(AllData.CChai)
+            Dim b As PolyNodeClass = PolyNodes(AllData.CChai(i).BNodeID)
+            Dim t As PolyNodeClass = PolyNodes(AllData.CChai(i).TNodeID)
+            Dim sta As Integer = SetDataClass.SetCCCstaData(b.Z, AllData.CChai(i).Fugo)
+            If sta = 0 Then Continue For
+            Dim StaFile As String = ""
+            Dim bpl As Integer = SetDataClass.SetBPLstaData(b.Z, AllData.CChai(i).Fugo, StaFile)
+            With ColumnLinkGrid(b.X, b.Y, b.Z)
+                .CCCHaiGID = AllData.CChai(i).GroupId3
+                .CCCStaIndex = sta
+                If StaFile = SetDataClass.StaFileBPL Then .BPltStaIndex = bpl
+                For j As Integer = 1 To UBound(JobData.JointStarts)
+                    If JobData.JointStarts(j).Fugo = JobData.CCCSTA(sta).JCFugo Then .CCJStaIndex = j : Exit For
+                Next
+            End With
+            For j As Integer = 1 To UBound(JobData.SignPoints)
+                If JobData.SignPoints(j).Pat = SCLib4.RemoveSpaces(JobData.CCCSTA(sta).TPat) Then SectionGrid(t.X, t.Y, t.Z) = JobData.SignPoints(j)
+                If JobData.SignPoints(j).Pat = SCLib4.RemoveSpaces(JobData.CCCSTA(sta).BPat) AndAlso SectionGrid(b.X, b.Y, b.Z).Pat = "" Then SectionGrid(b.X, b.Y, b.Z) = JobData.SignPoints(j)
+            Next
+        Next
+        For x As Integer = 0 To UBound(NodeGrid, 1)
+            For y As Integer = 0 To UBound(NodeGrid, 2)
+                For z As Integer = 0 To UBound(NodeGrid, 3)
+                    If NodeIndex(x, y, z) <> 0 AndAlso SetCCChai(x, y, z, NodeIndex, ColumnLinkGrid(x, y, z)) = 1 Then DiaphragmPresent = True
+                Next
+            Next
+        Next
+    End Sub
 
     ''' <summary>
     ''' This appends to ncc.GirderInfo every CalcData girder whose start node (EndSide 1) or end

@@ -401,8 +401,9 @@ Partial Friend Class PolygonBuilder2
         ' face along edge 2-3, and corners 1, 4 and 8 give the face along edge 1-4.
         CoordTool.CalcMartinNewell(solids(planeIndex).Points(corner2).x, solids(planeIndex).Points(corner2).y, solids(planeIndex).Points(corner2).z, solids(planeIndex).Points(corner3).x, solids(planeIndex).Points(corner3).y, solids(planeIndex).Points(corner3).z, solids(planeIndex).Points(corner3 + 4).x, solids(planeIndex).Points(corner3 + 4).y, solids(planeIndex).Points(corner3 + 4).z, nx1, ny1, nz1, d1)
         CoordTool.CalcMartinNewell(solids(planeIndex).Points(corner1).x, solids(planeIndex).Points(corner1).y, solids(planeIndex).Points(corner1).z, solids(planeIndex).Points(corner4).x, solids(planeIndex).Points(corner4).y, solids(planeIndex).Points(corner4).z, solids(planeIndex).Points(corner4 + 4).x, solids(planeIndex).Points(corner4 + 4).y, solids(planeIndex).Points(corner4 + 4).z, nx2, ny2, nz2, d2)
-        ' Only plane 1 is used below. The swap makes "Y" cut with the edge 1-4 face; other values
-        ' keep the edge 2-3 face.
+        ' The target is cut at plane 1 and the new solid starts at plane 2, the cutting solid's
+        ' other face. The swap makes "Y" cut with the edge 1-4 face; other values keep the edge
+        ' 2-3 face.
         If FileFormat.ColumnCoreSettings.TOSI = "Y" Then
             SwapValue(nx1, nx2)
             SwapValue(ny1, ny2)
@@ -432,14 +433,13 @@ Partial Friend Class PolygonBuilder2
             solids(newIndex).Points(corner3 + offset).y = solids(targetIndex).Points(corner3 + offset).y
             solids(newIndex).Points(corner3 + offset).z = solids(targetIndex).Points(corner3 + offset).z
             ' Corners 1 and 2 of the new solid become the points where the target's edges 1-4 and
-            ' 2-3 meet the cutting plane. When the call returns -1, that corner is not written
-            ' here.
-            If CoordTool.CalcCrossLinePlane(solids(targetIndex).Points(corner1 + offset).x, solids(targetIndex).Points(corner1 + offset).y, solids(targetIndex).Points(corner1 + offset).z, solids(targetIndex).Points(corner4 + offset).x, solids(targetIndex).Points(corner4 + offset).y, solids(targetIndex).Points(corner4 + offset).z, nx1, ny1, nz1, d1, crossX, crossY, crossZ) <> -1 Then
+            ' 2-3 meet plane 2. When the call returns -1, that corner is not written here.
+            If CoordTool.CalcCrossLinePlane(solids(targetIndex).Points(corner1 + offset).x, solids(targetIndex).Points(corner1 + offset).y, solids(targetIndex).Points(corner1 + offset).z, solids(targetIndex).Points(corner4 + offset).x, solids(targetIndex).Points(corner4 + offset).y, solids(targetIndex).Points(corner4 + offset).z, nx2, ny2, nz2, d2, crossX, crossY, crossZ) <> -1 Then
                 solids(newIndex).Points(corner1 + offset).x = crossX
                 solids(newIndex).Points(corner1 + offset).y = crossY
                 solids(newIndex).Points(corner1 + offset).z = crossZ
             End If
-            If CoordTool.CalcCrossLinePlane(solids(targetIndex).Points(corner2 + offset).x, solids(targetIndex).Points(corner2 + offset).y, solids(targetIndex).Points(corner2 + offset).z, solids(targetIndex).Points(corner3 + offset).x, solids(targetIndex).Points(corner3 + offset).y, solids(targetIndex).Points(corner3 + offset).z, nx1, ny1, nz1, d1, crossX, crossY, crossZ) <> -1 Then
+            If CoordTool.CalcCrossLinePlane(solids(targetIndex).Points(corner2 + offset).x, solids(targetIndex).Points(corner2 + offset).y, solids(targetIndex).Points(corner2 + offset).z, solids(targetIndex).Points(corner3 + offset).x, solids(targetIndex).Points(corner3 + offset).y, solids(targetIndex).Points(corner3 + offset).z, nx2, ny2, nz2, d2, crossX, crossY, crossZ) <> -1 Then
                 solids(newIndex).Points(corner2 + offset).x = crossX
                 solids(newIndex).Points(corner2 + offset).y = crossY
                 solids(newIndex).Points(corner2 + offset).z = crossZ
