@@ -66,6 +66,35 @@ Public Class AppJobTests
     End Sub
 
     <Fact>
+    Public Sub JobTables_ReadBackAsWritten_AndKeyed()
+        Dim job As String = Path.Combine(Dir, "job.sirDB")
+        SmallJob.Write(job)
+        Assert.True(JobData.ReadAllJobData(job))
+        Assert.Equal({1, 1, 1}, {JobData.Nspx, JobData.Nspy, JobData.Nspz})
+        Assert.Equal({6000.0, 5000.0, 3500.0}, {JobData.SpanTX(1), JobData.SpanTY(1), JobData.SpanTZ(1)})
+        Assert.Equal("Y2", JobData.JikuName.Yname(2))
+        Assert.Equal({6000.0, 5000.0, 3500.0}, {JobData.KeiNode(7).PosiX, JobData.KeiNode(7).PosiY, JobData.KeiNode(7).PosiZ})
+        Assert.Equal({4, 8}, {UBound(JobData.CChai), JobData.CChai(4).TNodeID})
+        Assert.Equal({8, 5}, {JobData.GGhai(4).SNodeID, JobData.GGhai(4).ENodeID})
+        Assert.Equal(1000.0, JobData.CCCSTA(1).DX)
+        Assert.Equal("FG0", JobData.FGGSTA(1).Fugo)
+        Assert.Throws(Of SQLiteException)(Function() ReadWithoutPassword(job, "SELECT count(*) FROM sqlite_master"))
+    End Sub
+
+    <Fact>
+    Public Sub S2_Ok_WritesResultAndChoices()
+        SmallJob.Write(Path.Combine(Dir, "job.sirDB"))
+        RunChild("S2:out.txt/job.sirDB/1 2 3 4", "")
+        Dim lines As String() = File.ReadAllLines(Path.Combine(Dir, "out.txt"), Encoding.GetEncoding("shift_jis"))
+        Assert.Equal(45, lines.Length)
+        Assert.Equal("1", lines(0))
+        ' The axis pickers run over the whole grid (X1-X2, Y1-Y2, 1FL-2FL), and select all checks just the
+        ' members found in the job: 柱 (6) and 大梁 (8).
+        Assert.Equal("010101", String.Join("", lines, 2, 6))
+        Assert.Equal("0000010100000", String.Join("", lines, 8, 13))
+    End Sub
+
+    <Fact>
     Public Sub S3_TurnsKeyedCopyIntoPlainFile()
         Dim job As String = Path.Combine(Dir, "job.sirDB")
         Using cn As New SQLiteConnection("data source=" & job & ";password=YOUR_DB_PASSWORD")
