@@ -34,7 +34,8 @@ namespace BeamExport.Tests {
             info.EnvironmentVariables["MONO_IOMAP"] = "all";
             using (var p = Process.Start(info)) {
                 var errors = p.StandardError.ReadToEndAsync();
-                var output = p.StandardOutput.ReadToEnd() + errors.Result;
+                // Mono's WinForms may warn on stderr that X took no locale modifiers; that is no output of the program.
+                var output = p.StandardOutput.ReadToEnd() + errors.Result.Replace("Could not set X locale modifiers\n", "");
                 if (!p.WaitForExit(60000)) p.Kill();
                 Assert.Equal(0, p.ExitCode);
                 return output;

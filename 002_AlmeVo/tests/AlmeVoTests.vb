@@ -15,7 +15,8 @@ Public Class AlmeVoTests
         info.RedirectStandardError = True
         Using p As Process = Process.Start(info)
             Dim errors = p.StandardError.ReadToEndAsync()
-            output = p.StandardOutput.ReadToEnd() & errors.Result
+            ' Mono's WinForms may warn on stderr that X took no locale modifiers; that is no output of the program.
+            output = p.StandardOutput.ReadToEnd() & errors.Result.Replace("Could not set X locale modifiers" & vbLf, "")
             If Not p.WaitForExit(60000) Then p.Kill()
             Return p.ExitCode
         End Using
