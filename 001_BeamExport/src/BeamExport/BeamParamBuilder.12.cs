@@ -937,7 +937,7 @@ namespace BeamExport
                 case 21:
                 case 32:
                     //Z=0の中点
-                    Vector3 zero = new Vector3(0d, 0d, (pSolid[3].Z + pSolid[4].Z) / 2d);
+                    Vector3 zero = (pSolid[3] + pSolid[4]) / 2d;
 
                     center = (pSolid[1] + pSolid[2] + pSolid[5] + zero) / 4d;
 
