@@ -42,7 +42,7 @@ namespace BeamExport
                     // Checks run in this order, so a member flagged as more than one kind takes
                     // the first match; anything unmatched is treated as a slab.
                     var bzType = (clmSB.IsColumn ? DiffCommon.EnumBuzaiType.柱 :
-                                  clmSB.IsGirder ? DiffCommon.EnumBuzaiType.間柱 :
+                                  clmSB.IsGirder ? DiffCommon.EnumBuzaiType.梁 :
                                   clmSB.IsBeam ? DiffCommon.EnumBuzaiType.梁 :
                                   clmSB.IsWall ? DiffCommon.EnumBuzaiType.壁 :
                                   clmSB.IsFoundation ? DiffCommon.EnumBuzaiType.基礎 :
