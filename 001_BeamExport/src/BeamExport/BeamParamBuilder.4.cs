@@ -163,7 +163,6 @@ namespace BeamExport
 					List<double> list5 = comingXMatrix.Select(new Func<ValueTuple<List<ParamEntry>, Vector3>, double>(segment.DistanceToSirKui)).ToList<double>();
 					matcher.distMin = list5.Min();
 					int index = list5.FindIndex(new Predicate<double>(matcher.EqualsDistMin));
-					index = 0;
 					ValueTuple<List<ParamEntry>, Vector3> valueTuple = comingXMatrix[index];
 					list2.AddRange(BeamParamBuilder.BuildParamDiffs(segment.SirKuiPoint.Item1, valueTuple.Item1));
 					comingXMatrix.RemoveAt(index);
