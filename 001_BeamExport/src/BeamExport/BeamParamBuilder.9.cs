@@ -314,11 +314,11 @@ namespace BeamExport
                         h.ParameterList.Add(new ParamEntry(StringTable.KindLabel(), f.SteelKind, EnumIfcKind.stringKind, paramType, EnumKind.no, false, false, true)); //横筋間隔
 
                         //上
-                        h.ParameterList.Add(new ParamEntry(StringTable.Rebar1VerticalLabel(), ParseDigitChars(f.T1ITEK.KEI1), EnumIfcKind.intKind, paramType, EnumKind.no, false, false, true));//.第1種鉄筋太さ(縦)
-                        h.ParameterList.Add(new ParamEntry(StringTable.Rebar1HorizontalLabel(), ParseDigitChars(f.T1ITEK.KEI2), EnumIfcKind.intKind, paramType, EnumKind.no, false, false, true));//.第1種鉄筋太さ(横)
+                        h.ParameterList.Add(new ParamEntry(StringTable.Rebar1VerticalLabel(), ParseDigitChars(f.T1OTEK.KEI1), EnumIfcKind.intKind, paramType, EnumKind.no, false, false, true));//.第1種鉄筋太さ(縦)
+                        h.ParameterList.Add(new ParamEntry(StringTable.Rebar1HorizontalLabel(), ParseDigitChars(f.T1OTEK.KEI2), EnumIfcKind.intKind, paramType, EnumKind.no, false, false, true));//.第1種鉄筋太さ(横)
                         h.ParameterList.Add(new ParamEntry(StringTable.Rebar1PitchLabel(), f.T1OTEK.PIT, EnumIfcKind.doubleKind, paramType, EnumKind.no, false, false, true));//.第1種鉄筋間隔
-                        h.ParameterList.Add(new ParamEntry(StringTable.Rebar2VerticalLabel(), ParseDigitChars(f.T2ITEK.KEI1), EnumIfcKind.intKind, paramType, EnumKind.no, false, false, true));//.第2種鉄筋太さ(縦)
-                        h.ParameterList.Add(new ParamEntry(StringTable.Rebar2HorizontalLabel(), ParseDigitChars(f.T2ITEK.KEI2), EnumIfcKind.intKind, paramType, EnumKind.no, false, false, true));//.第2種鉄筋太さ(横)
+                        h.ParameterList.Add(new ParamEntry(StringTable.Rebar2VerticalLabel(), ParseDigitChars(f.T2OTEK.KEI1), EnumIfcKind.intKind, paramType, EnumKind.no, false, false, true));//.第2種鉄筋太さ(縦)
+                        h.ParameterList.Add(new ParamEntry(StringTable.Rebar2HorizontalLabel(), ParseDigitChars(f.T2OTEK.KEI2), EnumIfcKind.intKind, paramType, EnumKind.no, false, false, true));//.第2種鉄筋太さ(横)
                         h.ParameterList.Add(new ParamEntry(StringTable.Rebar2PitchLabel(), f.T2OTEK.PIT, EnumIfcKind.doubleKind, paramType, EnumKind.no, false, false, true));//.第2種鉄筋間隔
                         h.ParameterList.Add(new ParamEntry(StringTable.Rebar3VerticalLabel(), ParseDigitChars(f.T3OTEK.KEI1), EnumIfcKind.intKind, paramType, EnumKind.no, false, false, true));//.第3種鉄筋太さ(縦)
                         h.ParameterList.Add(new ParamEntry(StringTable.Rebar3HorizontalLabel(), ParseDigitChars(f.T3OTEK.KEI2), EnumIfcKind.intKind, paramType, EnumKind.no, false, false, true));//.第3種鉄筋太さ(横)
