@@ -165,16 +165,16 @@ namespace BeamExport {
             if (str == "") { return; }
             // 数値として除外すべき文字をスキャンし、文字ごとに振り分ける
             string strsuti = "";
-            // Characters are sorted one at a time, so numeric characters anywhere in the string go
-            // into strsuti, not just the leading ones. Their relative order is kept in both parts.
+            // Characters are sorted one at a time; only the leading numeric characters go into
+            // strsuti, and everything from the first other character on goes into mozi.
             for (int i = 0; i < str.Length; i++) {
                 var mojiMin = str.Substring(i, 1);
-                if (mojiMin == StringTable.Һ() || mojiMin == StringTable.ұ() ||
+                if (mozi == "" && (mojiMin == StringTable.Һ() || mojiMin == StringTable.ұ() ||
                     mojiMin == StringTable.һ() || mojiMin == StringTable.Ә() ||
                     mojiMin == StringTable.ә() || mojiMin == StringTable.Ө() ||
                     mojiMin == StringTable.ө() || mojiMin == StringTable.LoadText_784_2() ||
                     mojiMin == StringTable.LoadText_802_2() || mojiMin == StringTable.LoadText_1560_2() ||
-                    mojiMin == StringTable.р()) {
+                    mojiMin == StringTable.р())) {
                     strsuti += mojiMin;
                 } else {
                     mozi += mojiMin;
