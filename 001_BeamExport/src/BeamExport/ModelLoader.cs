@@ -1338,7 +1338,7 @@ namespace BeamExport
                             line = reader.ReadLine();
                             array = line.Split(',');
                             int.TryParse(array[0], out vertexCount);
-                            if (vertexCount > 2 && array.Length > 12)
+                            if (vertexCount > 2 && array.Length > vertexCount * 3)
                             {
                                 elevation = DataRegistry.profileNameAttributes[floorIndex].doubleValue;
                                 vertexList = new List<Vector3>();
