@@ -55,6 +55,7 @@ namespace BeamExport
                 // This overrides the pcid passed in. The returned value, not the argument, is the
                 // key actually used.
                 pcid = info.Item2;
+                io = new ProfileInfo(pcid);
             }
 
             // An existing key is never overwritten. The first registration under a pcid wins, and
@@ -852,7 +853,8 @@ namespace BeamExport
                 array1 = text1.Split(s);
 
                 // 図形タイプによって、最小長さが異なる
-                if (array0.Length >= 4 && array1.Length >= 4)
+                int minLength = (profileType == PROFILETYPE.CrossRoll || profileType == PROFILETYPE.XRollHURollT || profileType == PROFILETYPE.XRollHDRollT || profileType == PROFILETYPE.YRollHLRollT || profileType == PROFILETYPE.YRollHRRollT) ? 5 : 4;
+                if (array0.Length >= minLength && array1.Length >= minLength)
                 {
                     // Roll系の場合のみ末尾に模擬値がある
                     // H鋼
@@ -1305,9 +1307,9 @@ namespace BeamExport
         {
             string[] items = line.Split(',');
 
-            // The check only guarantees five fields. Field 5 and the fields after the coordinates
-            // are indexed without a length check.
-            if (items.Length > 4)
+            // The check only guarantees six fields. The fields after the coordinates are indexed
+            // without a length check.
+            if (items.Length > 5)
             {
                 // Resets the struct before parsing, so values from a previous line do not carry
                 // over.
@@ -1337,9 +1339,9 @@ namespace BeamExport
                 double x;
                 double y;
 
-                // i steps by 2 per pass, taking an X and a Y each time. So l counts values, not
-                // points. For example, l = 4 gives 2 points read from fields 6 to 9.
-                for (int i = 0; i < l; i++)
+                // i steps by 2 per pass, taking an X and a Y each time. So l counts points, not
+                // values. For example, l = 2 gives 2 points read from fields 6 to 9.
+                for (int i = 0; i < l * 2; i++)
                 {
                     // 座標X
                     double.TryParse(items[5 + i + 1], out x);
