@@ -223,7 +223,7 @@ namespace DiffCommon {
 
 
 
-      return start + mu * v.Normalized();
+      return start + mu * v;
     }
 
     internal static bool TryDistanceToLine(Vector3 point, Vector3 start, Vector3 end, ref double d, bool slineonly = false) {
@@ -495,18 +495,20 @@ namespace DiffCommon {
 
 
 
-      // The inverse is applied first and the translation is subtracted afterwards, not before.
+      // The translation is subtracted first and the inverse is applied afterwards.
       m = InvertMatrix3(m); //역행렬 호출하기.
 
-      rv.X = m[0, 0] * this.X + m[1, 0] * this.Y + m[2, 0] * this.Z;
+      Vector3 p = this - d;
 
-      rv.Y = m[0, 1] * this.X + m[1, 1] * this.Y + m[2, 1] * this.Z;
+      rv.X = m[0, 0] * p.X + m[1, 0] * p.Y + m[2, 0] * p.Z;
 
-      rv.Z = m[0, 2] * this.X + m[1, 2] * this.Y + m[2, 2] * this.Z;
+      rv.Y = m[0, 1] * p.X + m[1, 1] * p.Y + m[2, 1] * p.Z;
+
+      rv.Z = m[0, 2] * p.X + m[1, 2] * p.Y + m[2, 2] * p.Z;
 
 
 
-      return rv - d;//translation로 이동까지 해줌.
+      return rv;
 
 
 
