@@ -175,9 +175,10 @@ namespace DiffReport
             {
                 get
                 {
-                    // HasAngleChange is not part of this check, so an angle-only change does not
-                    // make IsChange true.
+                    // HasAngleChange is part of this check, so an angle-only change makes
+                    // IsChange true.
                     return this.HasSbChange || this.HasLengthChange || this.HasPositionChange ||
+                    this.HasAngleChange ||
                     this.HasRvtChange || this.HasCountChange || this.HasMaterialChange ||
                     this.HasNoteChange || this.HasStateChange;
                 }
