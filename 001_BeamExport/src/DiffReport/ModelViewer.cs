@@ -1110,7 +1110,7 @@ namespace DiffReport
                 f.DragStartX = (double)d.X;
                 f.DragStartY = (double)d.Y;
             }
-            else if (d.Button == MouseButtons.Right)
+            else if (d.Button == MouseButtons.Right || (d.Button == MouseButtons.Left && Control.ModifierKeys == Keys.Control))
             {
                 f.DragStartX = (double)d.X;
                 f.DragStartY = (double)d.Y;
