@@ -52,6 +52,7 @@ namespace DiffTool {
                     this.Progress.Value = progressBarValue + 1;
                     this.Progress.Value = progressBarValue;
                 } else {
+                    progressBarValue = this.Progress.Maximum;
                     this.Progress.Maximum += 1;
                     this.Progress.Value = progressBarValue + 1;
                     this.Progress.Value = progressBarValue;
