@@ -138,8 +138,8 @@ namespace DiffTool
 			this.type = _type;
 		}
 		/// <summary>
-		/// Copy with a new width (flange width) and height (depth). It also rewrites this
-		/// instance's own name to the generated text before copying that name over.
+		/// Copy with a new width (flange width) and height (depth). The generated name is given
+		/// to the copy; this instance keeps its own name.
 		/// </summary>
 		public ProfileInfo Duplicate(double width, double height)
 		{
@@ -161,22 +161,21 @@ namespace DiffTool
 			{
                 if (this.rootRadius1 == 0.0)
                 {
-                    this.name = string.Format(StringTable.bta(), height.ToString(StringTable.Һ()), width.ToString(StringTable.Һ()), this.thickness1.ToString(StringTable.btb()), this.thickness2.ToString(StringTable.btb()));
+                    profileInfo.name = string.Format(StringTable.bta(), height.ToString(StringTable.Һ()), width.ToString(StringTable.Һ()), this.thickness1.ToString(StringTable.btb()), this.thickness2.ToString(StringTable.btb()));
                 }
                 else
                 {
-                    this.name = string.Format(StringTable.btc(), height.ToString(StringTable.Һ()), width.ToString(StringTable.Һ()), this.thickness1.ToString(StringTable.btb()), this.thickness2.ToString(StringTable.btb()), this.rootRadius1.ToString(StringTable.btb()));
+                    profileInfo.name = string.Format(StringTable.btc(), height.ToString(StringTable.Һ()), width.ToString(StringTable.Һ()), this.thickness1.ToString(StringTable.btb()), this.thickness2.ToString(StringTable.btb()), this.rootRadius1.ToString(StringTable.btb()));
                 }
 			}
 			else if (this.rootRadius1 == 0.0)
 			{
-                this.name = string.Format(StringTable.btd(), height.ToString(StringTable.Һ()), width.ToString(StringTable.Һ()), this.thickness1.ToString(StringTable.btb()), this.thickness2.ToString(StringTable.btb()));
+                profileInfo.name = string.Format(StringTable.btd(), height.ToString(StringTable.Һ()), width.ToString(StringTable.Һ()), this.thickness1.ToString(StringTable.btb()), this.thickness2.ToString(StringTable.btb()));
 			}
 			else
 			{
-                this.name = string.Format(StringTable.bte(), height.ToString(StringTable.Һ()), width.ToString(StringTable.Һ()), this.thickness1.ToString(StringTable.btb()), this.thickness2.ToString(StringTable.btb()), this.rootRadius1.ToString(StringTable.btb()));
+                profileInfo.name = string.Format(StringTable.bte(), height.ToString(StringTable.Һ()), width.ToString(StringTable.Һ()), this.thickness1.ToString(StringTable.btb()), this.thickness2.ToString(StringTable.btb()), this.rootRadius1.ToString(StringTable.btb()));
 			}
-			profileInfo.name = this.name;
 			profileInfo.nameY = this.nameY;
 			profileInfo.profileType = this.profileType;
 			profileInfo.rootRadius1 = this.rootRadius1;
