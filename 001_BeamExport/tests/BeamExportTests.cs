@@ -141,6 +141,26 @@ namespace BeamExport.Tests {
             DiffContext.CurrentParams.XRange = (1, 1);
             Assert.False(BeamParamBuilder.AllPointsInBounds(new List<Vector3> { new Vector3(3000, 0, 0) }));
         }
+        [Fact]
+        public void CadExportProfileRows_CountPointsAndHaunchCopiesKeepTheSourceName() {
+            DataRegistry.wallAttributes = new Dictionary<int, Data.AttributeStruct>();
+            DataRegistry.profileInfos = new Dictionary<int, ProfileInfo>();
+            // A row of five fields has no coordinate count and is passed over.
+            ProfileLoader.ParseAttributeLine("8,R2,0,0,0", default(Data.AttributeStruct));
+            // The count is of points: two points, then the four core and four non-core values.
+            ProfileLoader.ParseAttributeLine("7,R1,0,0,0,2,1,2,3,4,10,20,30,40,50,60,70,80", default(Data.AttributeStruct));
+            var row = DataRegistry.wallAttributes.Single();
+            Assert.Equal(7, row.Key);
+            Assert.Equal(new[] { 1000.0, 3000.0 }, row.Value.coordsX);
+            Assert.Equal(new[] { 2000.0, 4000.0 }, row.Value.coordsY);
+            Assert.Equal((10.0, 40.0), (row.Value.coordsIsCore.maxX, row.Value.coordsIsCore.minY));
+            Assert.Equal((50.0, 80.0), (row.Value.coordsIsNotCore.maxX, row.Value.coordsIsNotCore.minY));
+            // A haunched beam's middle and end profiles are resized copies of the registered one.
+            var start = new ProfileInfo("H1");
+            start.Duplicate(100, 200);
+            start.Duplicate(150, 300);
+            Assert.Equal("H1", start.Name);
+        }
     }
 
     static class Child {
