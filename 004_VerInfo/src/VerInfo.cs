@@ -109,7 +109,7 @@ namespace VerInfo
 
         private void Image2_MouseLeftButtonUp(object sender, MouseButtonEventArgs e)
         {
-            Process.Start((string)TextBox3.Text);
+            Process.Start(TextBox3.Text);
         }
     }
 }
