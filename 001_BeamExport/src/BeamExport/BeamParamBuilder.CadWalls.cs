@@ -10,7 +10,7 @@ namespace BeamExport {
         /// and the branch taken after the int entry decides which reinforcement entries follow, so
         /// two walls can give lists of different length and layout.
         /// </summary>
-        internal static List<ParamEntry> BuildColumns(DiffTool.DataWall f) {
+        internal static List<ParamEntry> BuildWallParams(DiffTool.DataWall f) {
             var ml = new List<ParamEntry>();
             // mk sets the parameter group for every entry added until it is reassigned. The groups
             // are set in this order: 部材の符号, 部材のXY座標, 部材その他, 配筋情報, then 部材その他 again.

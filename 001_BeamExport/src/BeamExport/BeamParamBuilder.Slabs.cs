@@ -18,7 +18,7 @@ namespace BeamExport
         /// return value is always true. A slab thinner than Tolerance adds nothing and still
         /// returns true, so callers cannot tell a skipped slab from a built one.
         /// </summary>
-        internal static bool BuildBeamProperties(GarroLor.FileFormat.Polygon3DArrayxStructure polygons, GarroLor.FileFormat.SLBTHAIxStructure slabShape, GarroLor.FileFormat.SSSSTAxStructure slab, ref DiffBuilder.DiffMember member)
+        internal static bool AddSlabParameters(GarroLor.FileFormat.Polygon3DArrayxStructure polygons, GarroLor.FileFormat.SLBTHAIxStructure slabShape, GarroLor.FileFormat.SSSSTAxStructure slab, ref DiffBuilder.DiffMember member)
         {
             GarroLor.FileFormat.SSSSTAxStructure slabData = slab;
             double thickness = slabData.ATU;
@@ -291,7 +291,7 @@ namespace BeamExport
         }
         /// <summary>
         /// This builds the counterpart list for a DataSlab, with the same names, kinds and
-        /// parameter types in the same order as BuildBeamProperties. The two sides are meant to
+        /// parameter types in the same order as AddSlabParameters. The two sides are meant to
         /// line up entry by entry, so adding or reordering an entry must be done in both methods.
         /// </summary>
         internal static List<BeamParamBuilder.ParamEntry> BuildSlabProperties(DiffTool.DataSlab slab)

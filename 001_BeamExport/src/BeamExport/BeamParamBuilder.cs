@@ -110,7 +110,7 @@ namespace BeamExport
 						current3.endLow
 					};
 					string guid_ifc3 = current3.guid_ifc;
-					List<BeamParamBuilder.ParamEntry> pro = BeamParamBuilder.BuildColumns(current3);
+					List<BeamParamBuilder.ParamEntry> pro = BeamParamBuilder.BuildWallParams(current3);
 					list.Add(new BeamParamBuilder.ElementData2(EnumBuzaiType.壁, list4, typeName3, guid_ifc3, pro, current3.GUID, EnumKind.no));
 				}
 			}
