@@ -989,12 +989,12 @@ namespace DiffReport
         /// CenterX and CenterY are in pixels here, while the wheel and pan handlers store model
         /// coordinates in them.
         /// </summary>
-        internal static void OnPictureResize(object c, EventArgs d, PictureBox e, ModelViewer.ViewState f)
+        internal static void OnPictureResize(object sender, EventArgs e, PictureBox picture, ModelViewer.ViewState view)
         {
-            f.CenterX = e.ClientSize.Width / 2;
-            f.CenterY = e.ClientSize.Height / 2;
-            f.NeedsRedraw = true;
-            e.Invalidate();
+            view.CenterX = picture.ClientSize.Width / 2;
+            view.CenterY = picture.ClientSize.Height / 2;
+            view.NeedsRedraw = true;
+            picture.Invalidate();
         }
 
 
@@ -1003,54 +1003,54 @@ namespace DiffReport
         /// without refitting. A larger scale means more model units per pixel, so the picture
         /// shrinks.
         /// </summary>
-        internal static void OnZoomIn(object c, EventArgs d, PictureBox e, ModelViewer.ViewState f, ref ModelViewer.ViewBounds g)
+        internal static void OnZoomIn(object sender, EventArgs e, PictureBox picture, ModelViewer.ViewState view, ref ModelViewer.ViewBounds bounds)
         {
-            ModelViewer.ResetViewAngles(f.ViewAxis, ref f.RotationDegrees, out f.ElevationDegrees, out f.NeedsRedraw, out f.CenterX, out f.CenterY, e);
-            e.Refresh();
-            g.Scale += g.Scale / 100.0;
-            f.NeedsRedraw = false;
-            e.Refresh();
+            ModelViewer.ResetViewAngles(view.ViewAxis, ref view.RotationDegrees, out view.ElevationDegrees, out view.NeedsRedraw, out view.CenterX, out view.CenterY, picture);
+            picture.Refresh();
+            bounds.Scale += bounds.Scale / 100.0;
+            view.NeedsRedraw = false;
+            picture.Refresh();
         }
 
         /// <summary>
-        /// A left click without Ctrl selects a member (Ctrl with the left button is rotation). k
-        /// chooses between list i and list j. The member index is found by geometry, so the first
-        /// geometrically equal member is used. l decides whether to jump to the summary row,
+        /// A left click without Ctrl selects a member (Ctrl with the left button is rotation).
+        /// clickedSirbim chooses between sirbimMembers and acMembers. The member index is found by geometry, so the first
+        /// geometrically equal member is used. linkSelection decides whether to jump to the summary row,
         /// matched by code and floor, or to the detail change row, which must be visible.
         /// </summary>
-        internal static void OnMouseClickSelect(object c, MouseEventArgs d, PictureBox e, PictureBox f, ModelViewer.ViewState g, ModelViewer.ViewBounds h, System.Collections.Generic.List<ModelViewer.Element> i, System.Collections.Generic.List<ModelViewer.Element> j, bool k, bool l, FrmDiffConfirm m)
+        internal static void OnMouseClickSelect(object sender, MouseEventArgs e, PictureBox sirbimPicture, PictureBox acPicture, ModelViewer.ViewState view, ModelViewer.ViewBounds bounds, System.Collections.Generic.List<ModelViewer.Element> sirbimMembers, System.Collections.Generic.List<ModelViewer.Element> acMembers, bool clickedSirbim, bool linkSelection, FrmDiffConfirm form)
         {
             ModelViewer.ClickContext context = new ModelViewer.ClickContext();
-            context.clickSirFlg = k;
-            if (d.Button != MouseButtons.Left || Control.ModifierKeys == Keys.Control)
+            context.clickSirFlg = clickedSirbim;
+            if (e.Button != MouseButtons.Left || Control.ModifierKeys == Keys.Control)
             {
                 return;
             }
-            Vector3 ctrl = new Vector3((double)d.X, (double)d.Y, 0.0);
-            System.Collections.Generic.List<ModelViewer.Element> list = context.clickSirFlg ? i : j;
-            if (ModelViewer.HitTestElement(ctrl, list, out context.ClickedElement, g.ViewAxis, g.SelectedName, g.ViewMatrix, h))
+            Vector3 ctrl = new Vector3((double)e.X, (double)e.Y, 0.0);
+            System.Collections.Generic.List<ModelViewer.Element> list = context.clickSirFlg ? sirbimMembers : acMembers;
+            if (ModelViewer.HitTestElement(ctrl, list, out context.ClickedElement, view.ViewAxis, view.SelectedName, view.ViewMatrix, bounds))
             {
                 context.ClickPtIndex = list.FindIndex(context.MatchesClickedElement);
-                if (l)
+                if (linkSelection)
                 {
                     int richRow_Pre = DiffRecords.BuzaiRecords.FindIndex(context.MatchesSelectedPoint);
                     if (richRow_Pre != -1)
                     {
-                        SpreadHelpers.ShowSectionDetail(richRow_Pre, m.summarySheet, m.headerSheet);
-                        m.headerSpread.ActiveSheet.SetActiveCell(richRow_Pre, 0);
+                        SpreadHelpers.ShowSectionDetail(richRow_Pre, form.summarySheet, form.headerSheet);
+                        form.headerSpread.ActiveSheet.SetActiveCell(richRow_Pre, 0);
                     }
                 }
                 else
                 {
                     int richRow_Fin = DiffRecords.ChangeRecords.FindIndex(context.MatchesSelectedRow);
-                    if (richRow_Fin > -1 && m.detailSheet.Rows[richRow_Fin].Visible)
+                    if (richRow_Fin > -1 && form.detailSheet.Rows[richRow_Fin].Visible)
                     {
-                        SpreadHelpers.ShowChangeDetail(richRow_Fin, m.summarySheet, m.detailSheet);
-                        m.detailSheet.SetActiveCell(richRow_Fin, 0);
+                        SpreadHelpers.ShowChangeDetail(richRow_Fin, form.summarySheet, form.detailSheet);
+                        form.detailSheet.SetActiveCell(richRow_Fin, 0);
                     }
                 }
-                e.Refresh();
-                f.Refresh();
+                sirbimPicture.Refresh();
+                acPicture.Refresh();
             }
         }
         /// <summary>
@@ -1058,132 +1058,132 @@ namespace DiffReport
         /// cursor's pixel offset times the old scale / 10, so the zoom leans toward the cursor.
         /// Scrolling down enlarges Scale, which zooms out.
         /// </summary>
-        internal static void OnMouseWheelZoom(object c, MouseEventArgs d, ModelViewer.ViewState e, ModelViewer.DragState f, PictureBox g, ref ModelViewer.ViewBounds h)
+        internal static void OnMouseWheelZoom(object sender, MouseEventArgs e, ModelViewer.ViewState view, ModelViewer.DragState drag, PictureBox picture, ref ModelViewer.ViewBounds bounds)
         {
-            double acx = h.Scale;
-            // num and num2 are the pixel position of CenterX/CenterY, which holds the model-space
+            double oldScale = bounds.Scale;
+            // centerPixelX and centerPixelY are the pixel position of CenterX/CenterY, which holds the model-space
             // centre after a previous zoom or pan.
-            double num = (e.CenterX - h.MinX) / h.Scale;
-            double num2 = -(e.CenterY - h.MaxY) / h.Scale;
-            double num3 = f.CursorX - num;
-            double num4 = f.CursorY - num2;
+            double centerPixelX = (view.CenterX - bounds.MinX) / bounds.Scale;
+            double centerPixelY = -(view.CenterY - bounds.MaxY) / bounds.Scale;
+            double cursorOffsetX = drag.CursorX - centerPixelX;
+            double cursorOffsetY = drag.CursorY - centerPixelY;
 
-            if (d.Delta < 0)
+            if (e.Delta < 0)
             {
-                h.Scale += h.Scale / 10.0;
+                bounds.Scale += bounds.Scale / 10.0;
             }
-            else if (d.Delta >= 0)
+            else if (e.Delta >= 0)
             {
-                h.Scale -= h.Scale / 10.0;
+                bounds.Scale -= bounds.Scale / 10.0;
             }
-            e.ViewWidth = h.Scale * (double)g.ClientSize.Width;
-            e.ViewHeight = h.Scale * (double)g.ClientSize.Height;
-            double num6 = (h.MinX + h.MaxX) / 2.0;
-            double num7 = (h.MinY + h.MaxY) / 2.0;
-            h.MinX = num6 - e.ViewWidth / 2.0;
-            h.MaxX = num6 + e.ViewWidth / 2.0;
-            h.MinY = num7 - e.ViewHeight / 2.0;
-            h.MaxY = num7 + e.ViewHeight / 2.0;
-            if (d.Delta >= 0)
+            view.ViewWidth = bounds.Scale * (double)picture.ClientSize.Width;
+            view.ViewHeight = bounds.Scale * (double)picture.ClientSize.Height;
+            double midX = (bounds.MinX + bounds.MaxX) / 2.0;
+            double midY = (bounds.MinY + bounds.MaxY) / 2.0;
+            bounds.MinX = midX - view.ViewWidth / 2.0;
+            bounds.MaxX = midX + view.ViewWidth / 2.0;
+            bounds.MinY = midY - view.ViewHeight / 2.0;
+            bounds.MaxY = midY + view.ViewHeight / 2.0;
+            if (e.Delta >= 0)
             {
-                h.MinX += num3 * acx / 10.0;
-                h.MinY -= num4 * acx / 10.0;
-                h.MaxX += num3 * acx / 10.0;
-                h.MaxY -= num4 * acx / 10.0;
+                bounds.MinX += cursorOffsetX * oldScale / 10.0;
+                bounds.MinY -= cursorOffsetY * oldScale / 10.0;
+                bounds.MaxX += cursorOffsetX * oldScale / 10.0;
+                bounds.MaxY -= cursorOffsetY * oldScale / 10.0;
             }
-            else if (d.Delta < 0)
+            else if (e.Delta < 0)
             {
-                h.MinX -= num3 * acx / 10.0;
-                h.MinY += num4 * acx / 10.0;
-                h.MaxX -= num3 * acx / 10.0;
-                h.MaxY += num4 * acx / 10.0;
+                bounds.MinX -= cursorOffsetX * oldScale / 10.0;
+                bounds.MinY += cursorOffsetY * oldScale / 10.0;
+                bounds.MaxX -= cursorOffsetX * oldScale / 10.0;
+                bounds.MaxY += cursorOffsetY * oldScale / 10.0;
             }
-            e.CenterX = (h.MinX + h.MaxX) / 2.0;
-            e.CenterY = (h.MinY + h.MaxY) / 2.0;
-            e.NeedsRedraw = false;
-            g.Invalidate();
+            view.CenterX = (bounds.MinX + bounds.MaxX) / 2.0;
+            view.CenterY = (bounds.MinY + bounds.MaxY) / 2.0;
+            view.NeedsRedraw = false;
+            picture.Invalidate();
         }
-        internal static void OnMouseDownStart(object c, MouseEventArgs d, ModelViewer.ViewState e, ModelViewer.DragState f, PictureBox g)
+        internal static void OnMouseDownStart(object sender, MouseEventArgs e, ModelViewer.ViewState view, ModelViewer.DragState drag, PictureBox picture)
         {
-            if (d.Button == MouseButtons.Middle)
+            if (e.Button == MouseButtons.Middle)
             {
-                f.DragStartX = (double)d.X;
-                f.DragStartY = (double)d.Y;
+                drag.DragStartX = (double)e.X;
+                drag.DragStartY = (double)e.Y;
             }
-            else if (d.Button == MouseButtons.Right || (d.Button == MouseButtons.Left && Control.ModifierKeys == Keys.Control))
+            else if (e.Button == MouseButtons.Right || (e.Button == MouseButtons.Left && Control.ModifierKeys == Keys.Control))
             {
-                f.DragStartX = (double)d.X;
-                f.DragStartY = (double)d.Y;
-                e.LastRotation = (double)e.RotationDegrees;
-                e.LastElevation = e.ElevationDegrees;
+                drag.DragStartX = (double)e.X;
+                drag.DragStartY = (double)e.Y;
+                view.LastRotation = view.RotationDegrees;
+                view.LastElevation = view.ElevationDegrees;
             }
-            e.NeedsRedraw = false;
-            g.Invalidate();
+            view.NeedsRedraw = false;
+            picture.Invalidate();
         }
-        internal static void OnMouseMovePan(object c, MouseEventArgs d, ModelViewer.ViewState e, ModelViewer.DragState f, PictureBox g, ref ModelViewer.ViewBounds h)
+        internal static void OnMouseMovePan(object sender, MouseEventArgs e, ModelViewer.ViewState view, ModelViewer.DragState drag, PictureBox picture, ref ModelViewer.ViewBounds bounds)
         {
-            f.CursorX = (double)d.X;
-            f.CursorY = (double)d.Y;
-            if (d.Button == MouseButtons.Middle)
+            drag.CursorX = (double)e.X;
+            drag.CursorY = (double)e.Y;
+            if (e.Button == MouseButtons.Middle)
             {
                 // The threshold is far below one pixel, so any integer move passes; the offset in
                 // pixels is turned into model units by Scale, and the sign of X is negated so the
                 // model follows the mouse.
-                if (Math.Abs(f.DragStartX - (double)d.X) >= 0.003937007874015748 || Math.Abs(f.DragStartY - (double)d.Y) >= 0.003937007874015748)
+                if (Math.Abs(drag.DragStartX - (double)e.X) >= 0.003937007874015748 || Math.Abs(drag.DragStartY - (double)e.Y) >= 0.003937007874015748)
                 {
-                    double num = -((double)d.X - f.DragStartX);
-                    double num2 = (double)d.Y - f.DragStartY;
-                    double num3 = num * h.Scale;
-                    double num4 = num2 * h.Scale;
-                    h.MinX += num3;
-                    h.MinY += num4;
-                    h.MaxX += num3;
-                    h.MaxY += num4;
-                    e.CenterX = (h.MinX + h.MaxX) / 2.0;
-                    e.CenterY = (h.MinY + h.MaxY) / 2.0;
-                    e.NeedsRedraw = false;
-                    g.Invalidate();
+                    double deltaX = -((double)e.X - drag.DragStartX);
+                    double deltaY = (double)e.Y - drag.DragStartY;
+                    double shiftX = deltaX * bounds.Scale;
+                    double shiftY = deltaY * bounds.Scale;
+                    bounds.MinX += shiftX;
+                    bounds.MinY += shiftY;
+                    bounds.MaxX += shiftX;
+                    bounds.MaxY += shiftY;
+                    view.CenterX = (bounds.MinX + bounds.MaxX) / 2.0;
+                    view.CenterY = (bounds.MinY + bounds.MaxY) / 2.0;
+                    view.NeedsRedraw = false;
+                    picture.Invalidate();
                     // The drag start is reset after each step so the deltas stay incremental.
-                    f.DragStartX = (double)d.X;
-                    f.DragStartY = (double)d.Y;
+                    drag.DragStartX = (double)e.X;
+                    drag.DragStartY = (double)e.Y;
                 }
             }
 
             else
             {
-                if (d.Button == MouseButtons.Left && Control.ModifierKeys == Keys.Control)
+                if (e.Button == MouseButtons.Left && Control.ModifierKeys == Keys.Control)
                 {
                     // One pixel of drag equals one degree. Rotation is wrapped into 0..360, and
                     // elevation is wrapped only into -360..360 because ComputeViewMatrices folds
                     // it further.
-                    e.RotationDegrees -= d.X - (int)f.DragStartX;
-                    e.ElevationDegrees += d.Y - (int)f.DragStartY;
-                    while (e.RotationDegrees < 0.0)
+                    view.RotationDegrees -= e.X - (int)drag.DragStartX;
+                    view.ElevationDegrees += e.Y - (int)drag.DragStartY;
+                    while (view.RotationDegrees < 0.0)
                     {
-                        e.RotationDegrees += 360.0;
+                        view.RotationDegrees += 360.0;
                     }
-                    while (e.RotationDegrees > 360.0)
+                    while (view.RotationDegrees > 360.0)
                     {
-                        e.RotationDegrees -= 360.0;
+                        view.RotationDegrees -= 360.0;
                     }
-                    while (e.ElevationDegrees < -360)
+                    while (view.ElevationDegrees < -360)
                     {
-                        e.ElevationDegrees += 360;
+                        view.ElevationDegrees += 360;
                     }
-                    while (e.ElevationDegrees > 360)
+                    while (view.ElevationDegrees > 360)
                     {
-                        e.ElevationDegrees -= 360;
+                        view.ElevationDegrees -= 360;
                     }
                     // The repaint happens only after at least one degree of change, and the drag
                     // origin moves only then, so small moves build up.
-                    if (Math.Abs(e.LastRotation - (double)e.RotationDegrees) >= 1.0 | Math.Abs((double)((double)e.LastElevation - e.ElevationDegrees)) >= 1.0)
+                    if (Math.Abs(view.LastRotation - view.RotationDegrees) >= 1.0 | Math.Abs((double)view.LastElevation - view.ElevationDegrees) >= 1.0)
                     {
-                        e.NeedsRedraw = false;
-                        g.Invalidate();
-                        e.LastRotation = (double)e.RotationDegrees;
-                        e.LastElevation = e.ElevationDegrees;
-                        f.DragStartX = (double)d.X;
-                        f.DragStartY = (double)d.Y;
+                        view.NeedsRedraw = false;
+                        picture.Invalidate();
+                        view.LastRotation = view.RotationDegrees;
+                        view.LastElevation = view.ElevationDegrees;
+                        drag.DragStartX = (double)e.X;
+                        drag.DragStartY = (double)e.Y;
                     }
                 }
             }
