@@ -484,18 +484,18 @@ namespace DiffReport
             Vector3 right = new Vector3(num4, num5, num6);
             return (xyz + right) / 2.0;
         }
-        internal static bool MatchesViewFilter(ModelViewer.Element c, ModelViewer.DrawEnum d, string e)
+        internal static bool MatchesViewFilter(ModelViewer.Element element, ModelViewer.DrawEnum axis, string name)
         {
-            switch (d)
+            switch (axis)
             {
                 case ModelViewer.DrawEnum.全体:
                     return true;
                 case ModelViewer.DrawEnum.Z:
-                    return c.FloorName2 == e;
+                    return element.FloorName2 == name;
                 case ModelViewer.DrawEnum.X:
-                    return c.FramesX.Contains(e);
+                    return element.FramesX.Contains(name);
                 case ModelViewer.DrawEnum.Y:
-                    return c.FramesY.Contains(e);
+                    return element.FramesY.Contains(name);
                 default:
                     return true;
             }
@@ -503,31 +503,31 @@ namespace DiffReport
 
 
         /// <summary>
-        /// The output d is the min and e the max corner of the view-space XY box over every member,
+        /// The outputs minCorner and maxCorner are the corners of the view-space XY box over every member,
         /// checked or not, padded by 5000 model units each side. Z is padded too but plays no part
         /// afterwards.
         /// </summary>
-        internal static void ComputeBounds(System.Collections.Generic.List<ModelViewer.Element> c, out Vector3 d, out Vector3 e, double[,] f)
+        internal static void ComputeBounds(System.Collections.Generic.List<ModelViewer.Element> members, out Vector3 minCorner, out Vector3 maxCorner, double[,] matrix)
         {
             ModelViewer.PointTransform transform = new ModelViewer.PointTransform();
-            transform.Qmat = f;
+            transform.Qmat = matrix;
             List<Vector3> list = new List<Vector3>();
-            foreach (ModelViewer.Element ctrl in c)
+            foreach (ModelViewer.Element element in members)
             {
                 // This rebuilds the list for each member, so the cost is quadratic in the point
                 // count.
-                list = list.Concat((from k in ctrl.Points
+                list = list.Concat((from k in element.Points
                                     select transform.TransformPoint(k)).ToList<Vector3>()).ToList<Vector3>();
             }
 
             double max = list.Max((Vector3 k) => Accessors.Instance.GetXCoordinate(k));
             double max2 = list.Max((Vector3 k) => Accessors.Instance.GetYCoordinate(k));
-            e = new Vector3(max, max2, 0.0);
+            maxCorner = new Vector3(max, max2, 0.0);
             double min = list.Min((Vector3 k) => Accessors.Instance.GetXPosition(k));
             double min2 = list.Min((Vector3 k) => Accessors.Instance.GetYPosition(k));
-            d = new Vector3(min, min2, 0.0);
-            e += new Vector3(5000.0, 5000.0, 5000.0);
-            d -= new Vector3(5000.0, 5000.0, 5000.0);
+            minCorner = new Vector3(min, min2, 0.0);
+            maxCorner += new Vector3(5000.0, 5000.0, 5000.0);
+            minCorner -= new Vector3(5000.0, 5000.0, 5000.0);
         }
         internal static void ComputeViewMatrices(double c, int d, out double[,] e, out double[,] f, System.Collections.Generic.List<ModelViewer.Element> g, ModelViewer.DrawEnum h, string i)
         {
@@ -636,121 +636,121 @@ namespace DiffReport
             f = ModelViewer.InvertTransform(e);
         }
         /// <summary>
-        /// Fits the model box into the picture box when k is set. Scale is model units per pixel,
+        /// Fits the model box into the picture box when fit is set. Scale is model units per pixel,
         /// taken from the tighter axis with 20% margin and then 10% more. Example: a span of 10000
         /// x 5000 over 1000 x 500 px gives max(12, 12) = 12, then 13.2 units per pixel.
         /// </summary>
-        internal static void FitBoundsToView(Vector3 c, Vector3 d, ref double e, ref double f, ref double g, ref double h, int i, int j, bool k, ref ModelViewer.ViewBounds l)
+        internal static void FitBoundsToView(Vector3 max, Vector3 min, ref double centerX, ref double centerY, ref double viewWidth, ref double viewHeight, int width, int height, bool fit, ref ModelViewer.ViewBounds bounds)
         {
-            if (!k)
+            if (!fit)
             {
                 return;
             }
-            e = (d.X + c.X) / 2.0;
-            f = (d.Y + c.Y) / 2.0;
+            centerX = (min.X + max.X) / 2.0;
+            centerY = (min.Y + max.Y) / 2.0;
 
-            double num = c.X - d.X;
-            double num2 = c.Y - d.Y;
-            num *= 1.2;
-            num2 *= 1.2;
+            double spanX = max.X - min.X;
+            double spanY = max.Y - min.Y;
+            spanX *= 1.2;
+            spanY *= 1.2;
             // A degenerate box (a single point or a line) would give a zero scale and divide by
             // zero in ToScreenX, so a missing span is copied from the other axis or set to 100.
-            if (num == 0.0 & num2 == 0.0)
+            if (spanX == 0.0 & spanY == 0.0)
             {
-                num = 100.0;
-                num2 = 100.0;
+                spanX = 100.0;
+                spanY = 100.0;
             }
-            else if (num == 0.0)
+            else if (spanX == 0.0)
             {
-                num = num2;
+                spanX = spanY;
             }
-            else if (num2 == 0.0)
+            else if (spanY == 0.0)
             {
-                num2 = num;
+                spanY = spanX;
             }
-            g = num / (double)i;
-            h = num2 / (double)j;
-            l.Scale = Math.Max(g, h);
-            l.Scale += l.Scale / 10.0;
-            g = l.Scale * (double)i;
-            h = l.Scale * (double)j;
-            l.MinX = e - g / 2.0;
-            l.MaxX = e + g / 2.0;
-            l.MinY = f - h / 2.0;
-            l.MaxY = f + h / 2.0;
+            viewWidth = spanX / (double)width;
+            viewHeight = spanY / (double)height;
+            bounds.Scale = Math.Max(viewWidth, viewHeight);
+            bounds.Scale += bounds.Scale / 10.0;
+            viewWidth = bounds.Scale * (double)width;
+            viewHeight = bounds.Scale * (double)height;
+            bounds.MinX = centerX - viewWidth / 2.0;
+            bounds.MaxX = centerX + viewWidth / 2.0;
+            bounds.MinY = centerY - viewHeight / 2.0;
+            bounds.MaxY = centerY + viewHeight / 2.0;
         }
         /// <summary>
         /// Planes are drawn first, then lines, then points, so the translucent fills never cover
         /// the line and point members.
         /// </summary>
-        internal static void DrawElements(Graphics c, ModelViewer.ViewState d, double[,] e, ModelViewer.ViewBounds f, System.Collections.Generic.List<ModelViewer.Element> g)
+        internal static void DrawElements(Graphics graphics, ModelViewer.ViewState view, double[,] matrix, ModelViewer.ViewBounds bounds, System.Collections.Generic.List<ModelViewer.Element> members)
         {
-            foreach (ModelViewer.Element ctrl in from v in g
+            foreach (ModelViewer.Element plane in from v in members
                                                  where ModelViewer.Accessors.Instance.IsPlaneElement(v)
                                                  select v)
             {
-                ModelViewer.DrawPolygonElement(ctrl, c, f, d.ViewAxis, d.SelectedName, e);
+                ModelViewer.DrawPolygonElement(plane, graphics, bounds, view.ViewAxis, view.SelectedName, matrix);
             }
 
-            foreach (ModelViewer.Element ctrl2 in from v in g
+            foreach (ModelViewer.Element line in from v in members
                                                   where ModelViewer.Accessors.Instance.IsLineElement(v)
                                                   select v)
             {
-                ModelViewer.DrawLineMember(ctrl2, c, f, d.ViewAxis, d.SelectedName, e);
+                ModelViewer.DrawLineMember(line, graphics, bounds, view.ViewAxis, view.SelectedName, matrix);
             }
-            foreach (ModelViewer.Element ctrl3 in from v in g
+            foreach (ModelViewer.Element point in from v in members
                                                   where ModelViewer.Accessors.Instance.IsPointElement(v)
                                                   select v)
             {
-                ModelViewer.DrawPointElement(ctrl3, c, f, d.ViewAxis, d.SelectedName, e);
+                ModelViewer.DrawPointElement(point, graphics, bounds, view.ViewAxis, view.SelectedName, matrix);
             }
         }
         /// <summary>
         /// Draws only the first two screen points, so a line member needs at least two points or
         /// indexing throws.
         /// </summary>
-        internal static void DrawLineMember(ModelViewer.Element c, Graphics d, ModelViewer.ViewBounds e, ModelViewer.DrawEnum f, string g, double[,] h)
+        internal static void DrawLineMember(ModelViewer.Element element, Graphics graphics, ModelViewer.ViewBounds bounds, ModelViewer.DrawEnum axis, string name, double[,] matrix)
         {
-            if (!ModelViewer.IsVisibleInView(c, f, g))
+            if (!ModelViewer.IsVisibleInView(element, axis, name))
             {
                 return;
             }
             // The constructor width of 2 is overwritten by the Width = 1 initialiser; the base is
             // 1, plus 1 when ConnectionState is set and plus 2 when highlighted.
-            Pen pen = new Pen(c.IsHighlighted ? Color.Red : c.Color, 2f)
+            Pen pen = new Pen(element.IsHighlighted ? Color.Red : element.Color, 2f)
             {
                 DashStyle = DashStyle.Solid,
                 Width = 1f
             };
-            if (c.ConnectionState != EnumState.no)
+            if (element.ConnectionState != EnumState.no)
             {
                 pen.Width += 1f;
             }
-            if (c.IsHighlighted)
+            if (element.IsHighlighted)
             {
                 pen.Width += 2f;
             }
-            System.Collections.Generic.List<PointF> list = (from p in c.GetScreenPoints(h, e)
+            System.Collections.Generic.List<PointF> list = (from p in element.GetScreenPoints(matrix, bounds)
                                                             select ModelViewer.Accessors.Instance.ToPointFOne(p)).ToList<PointF>();
             checked
             {
-                d.DrawLine(pen, list[0], list[1]);
+                graphics.DrawLine(pen, list[0], list[1]);
             }
         }
-        internal static void DrawPolygonElement(ModelViewer.Element c, Graphics d, ModelViewer.ViewBounds e, ModelViewer.DrawEnum f, string g, double[,] h)
+        internal static void DrawPolygonElement(ModelViewer.Element element, Graphics graphics, ModelViewer.ViewBounds bounds, ModelViewer.DrawEnum axis, string name, double[,] matrix)
         {
-            if (!ModelViewer.IsVisibleInView(c, f, g))
+            if (!ModelViewer.IsVisibleInView(element, axis, name))
             {
                 return;
             }
             // Alpha 51 is about 20% opacity; the outline reuses the fill colour darkened to 75%.
-            SolidBrush solidBrush = new SolidBrush(Color.FromArgb(51, c.Color));
-            PointF[] array = (from v in c.GetScreenPoints(h, e)
+            SolidBrush solidBrush = new SolidBrush(Color.FromArgb(51, element.Color));
+            PointF[] array = (from v in element.GetScreenPoints(matrix, bounds)
                               select ModelViewer.Accessors.Instance.ToPointFTwo(v)).ToArray<PointF>();
-            d.FillPolygon(solidBrush, array, FillMode.Alternate);
+            graphics.FillPolygon(solidBrush, array, FillMode.Alternate);
             double num = 0.75;
             Color color = Color.FromArgb((int)solidBrush.Color.A, (int)((double)solidBrush.Color.R * num), (int)((double)solidBrush.Color.G * num), (int)((double)solidBrush.Color.B * num));
-            Pen pen = c.IsHighlighted ? new Pen(Color.Red, 10f) : new Pen(color, 1f);
+            Pen pen = element.IsHighlighted ? new Pen(Color.Red, 10f) : new Pen(color, 1f);
             int num2 = array.Count<PointF>() - 1;
             for (int i = 0; i <= num2; i++)
             {
@@ -764,21 +764,21 @@ namespace DiffReport
                 {
                     p2 = array[0];
                 }
-                d.DrawLine(pen, p, p2);
+                graphics.DrawLine(pen, p, p2);
             }
         }
-        internal static void DrawPointElement(ModelViewer.Element c, Graphics d, ModelViewer.ViewBounds e, ModelViewer.DrawEnum f, string g, double[,] h)
+        internal static void DrawPointElement(ModelViewer.Element element, Graphics graphics, ModelViewer.ViewBounds bounds, ModelViewer.DrawEnum axis, string name, double[,] matrix)
         {
-            if (!ModelViewer.IsVisibleInView(c, f, g))
+            if (!ModelViewer.IsVisibleInView(element, axis, name))
             {
                 return;
             }
-            SolidBrush solidBrush = new SolidBrush(c.IsHighlighted ? Color.Red : c.Color);
-            PointF p = (from v in c.GetScreenPoints(h, e)
+            SolidBrush solidBrush = new SolidBrush(element.IsHighlighted ? Color.Red : element.Color);
+            PointF p = (from v in element.GetScreenPoints(matrix, bounds)
                         select ModelViewer.Accessors.Instance.ToPointFThree(v)).First<PointF>();
             // The dot is 8 px, or 16 px when highlighted, centred on the first point.
-            int num = c.IsHighlighted ? 16 : 8;
-            d.FillEllipse(solidBrush, (int)(p.X - num / 2), (int)(p.Y - num / 2), num, num);
+            int num = element.IsHighlighted ? 16 : 8;
+            graphics.FillEllipse(solidBrush, (int)(p.X - num / 2), (int)(p.Y - num / 2), num, num);
         }
 
         /// <summary>
@@ -786,59 +786,59 @@ namespace DiffReport
         /// candidate within their radius (3 px and 8 px), while planes return the first containing
         /// polygon in list order. Only checked members in the current filter are eligible.
         /// </summary>
-        internal static bool HitTestElement(Vector3 c, System.Collections.Generic.List<ModelViewer.Element> d, out ModelViewer.Element e, ModelViewer.DrawEnum f, string g, double[,] h, ModelViewer.ViewBounds i)
+        internal static bool HitTestElement(Vector3 clickPoint, System.Collections.Generic.List<ModelViewer.Element> members, out ModelViewer.Element hit, ModelViewer.DrawEnum axis, string name, double[,] matrix, ModelViewer.ViewBounds bounds)
         {
             ModelViewer.SelectionFilters filters = new ModelViewer.SelectionFilters();
-            filters.SelFrmXYZ = f;
-            filters.Name2 = g;
-            e = null;
-            List<ModelViewer.Element> list = (from v in d
+            filters.SelFrmXYZ = axis;
+            filters.Name2 = name;
+            hit = null;
+            List<ModelViewer.Element> points = (from v in members
                                               where filters.IsPointInSelection(v)
                                               select v).ToList<ModelViewer.Element>();
             double num = double.MaxValue;
-            foreach (ModelViewer.Element ctrl in list)
+            foreach (ModelViewer.Element element in points)
             {
                 double num2;
-                if (ModelViewer.IsNearPoint(ctrl.GetScreenPoints(h, i)[0], c, out num2) && num2 < num)
+                if (ModelViewer.IsNearPoint(element.GetScreenPoints(matrix, bounds)[0], clickPoint, out num2) && num2 < num)
                 {
                     num = num2;
-                    e = ctrl;
+                    hit = element;
                 }
             }
             bool result;
-            if (e != null)
+            if (hit != null)
             {
                 result = true;
             }
             else
             {
-                List<ModelViewer.Element> list2 = (from v in d
+                List<ModelViewer.Element> lines = (from v in members
                                                    where filters.IsLineInSelection(v)
                                                    select v).ToList<ModelViewer.Element>();
                 num = double.MaxValue;
-                foreach (ModelViewer.Element ctrl2 in list2)
+                foreach (ModelViewer.Element line in lines)
                 {
-                    List<Vector3> list3 = ctrl2.GetScreenPoints(h, i);
+                    List<Vector3> ends = line.GetScreenPoints(matrix, bounds);
                     double num3;
-                    if (ModelViewer.IsNearSegment(list3[0], list3[1], c, out num3) && num3 < num)
+                    if (ModelViewer.IsNearSegment(ends[0], ends[1], clickPoint, out num3) && num3 < num)
                     {
                         num = num3;
-                        e = ctrl2;
+                        hit = line;
                     }
                 }
-                if (e != null)
+                if (hit != null)
                 {
                     result = true;
                 }
                 else
                 {
-                    foreach (ModelViewer.Element ctrl3 in (from v in d
+                    foreach (ModelViewer.Element plane in (from v in members
                                                            where filters.IsPlaneInSelection(v)
                                                            select v).ToList<ModelViewer.Element>())
                     {
-                        if (ModelViewer.IsInsidePolygon(ctrl3.GetScreenPoints(h, i).ToArray(), c))
+                        if (ModelViewer.IsInsidePolygon(plane.GetScreenPoints(matrix, bounds).ToArray(), clickPoint))
                         {
-                            e = ctrl3;
+                            hit = plane;
                             return true;
                         }
                     }
@@ -847,30 +847,30 @@ namespace DiffReport
             }
             return result;
         }
-        private static bool IsNearPoint(Vector3 c, Vector3 d, out double e)
+        private static bool IsNearPoint(Vector3 point, Vector3 clickPoint, out double distance)
         {
-            e = (c - d).Length();
-            return e < 3.0;
+            distance = (point - clickPoint).Length();
+            return distance < 3.0;
         }
-        private static bool IsNearSegment(Vector3 c, Vector3 d, Vector3 e, out double f)
+        private static bool IsNearSegment(Vector3 start, Vector3 end, Vector3 clickPoint, out double distance)
         {
             Vector3 xyz;
             double num;
             // The trailing false is passed through to TryProjectOnLine. The hit also requires the
-            // projection distance f to be under 8 px.
-            return Vector3.TryProjectOnLine(e, c, d, out f, out xyz, out num, false) && f < 8.0;
+            // projection distance to be under 8 px.
+            return Vector3.TryProjectOnLine(clickPoint, start, end, out distance, out xyz, out num, false) && distance < 8.0;
         }
-        private static bool IsInsidePolygon(Vector3[] c, Vector3 d)
+        private static bool IsInsidePolygon(Vector3[] polygon, Vector3 clickPoint)
         {
-            return ModelViewer.IsPointInPolygon(c, d.X, d.Y);
+            return ModelViewer.IsPointInPolygon(polygon, clickPoint.X, clickPoint.Y);
         }
         /// <summary>
         /// Draws the orientation glyph near the lower-left of the view: a grey square on the XY
-        /// plane and three labelled arrows. Sizes scale with picture width g (square = g/60 px,
-        /// arrows = g/30 px, arrowheads = g/200 px). The anchor point is 40 px in from MinX and
-        /// MinY, pulled back into model space with the inverse matrix f.
+        /// plane and three labelled arrows. Sizes scale with picture width (square = width/60 px,
+        /// arrows = width/30 px, arrowheads = width/200 px). The anchor point is 40 px in from MinX and
+        /// MinY, pulled back into model space with the inverse matrix.
         /// </summary>
-        internal static void DrawOrientationAxes(Graphics c, ModelViewer.ViewBounds d, double[,] e, double[,] f, int g)
+        internal static void DrawOrientationAxes(Graphics graphics, ModelViewer.ViewBounds bounds, double[,] matrix, double[,] inverse, int width)
         {
             double num = 0.0;
             double num2 = 0.0;
@@ -880,90 +880,90 @@ namespace DiffReport
             Pen pen = new Pen(black, 1f);
             Font font = new Font(StringTable.Fragment247(), 10f, GraphicsUnit.Pixel);
             SolidBrush solidBrush = new SolidBrush(black);
-            int num4 = g / 60;
-            int num5 = g / 200;
-            Vector3 xyz = ModelViewer.TransformPoint(new Vector3(d.MinX + 40.0 * d.Scale, d.MinY + 40.0 * d.Scale, 0.0), f);
+            int num4 = width / 60;
+            int num5 = width / 200;
+            Vector3 xyz = ModelViewer.TransformPoint(new Vector3(bounds.MinX + 40.0 * bounds.Scale, bounds.MinY + 40.0 * bounds.Scale, 0.0), inverse);
             double ho = xyz.X;
             double hp = xyz.Y;
             double hq = xyz.Z;
             Point[] array = new Point[4];
             Vector3 xyz2 = xyz;
-            Vector3 xyz3 = xyz2 + d.Scale * (double)num4 * new Vector3(1.0, 0.0, 0.0);
-            Vector3 right = ModelViewer.TransformPoint(xyz2, e);
-            double num6 = ModelViewer.ToScreenX(right.X, d);
-            double num7 = ModelViewer.ToScreenY(right.Y, d);
-            Vector3 right2 = ModelViewer.TransformPoint(xyz3, e);
-            double num8 = ModelViewer.ToScreenX(right2.X, d);
-            double num9 = ModelViewer.ToScreenY(right2.Y, d);
+            Vector3 xyz3 = xyz2 + bounds.Scale * (double)num4 * new Vector3(1.0, 0.0, 0.0);
+            Vector3 right = ModelViewer.TransformPoint(xyz2, matrix);
+            double num6 = ModelViewer.ToScreenX(right.X, bounds);
+            double num7 = ModelViewer.ToScreenY(right.Y, bounds);
+            Vector3 right2 = ModelViewer.TransformPoint(xyz3, matrix);
+            double num8 = ModelViewer.ToScreenX(right2.X, bounds);
+            double num9 = ModelViewer.ToScreenY(right2.Y, bounds);
             array[0].X = (int)num6;
             array[0].Y = (int)num7;
             array[1].X = (int)num8;
             array[1].Y = (int)num9;
-            double num10 = ho + d.Scale * (double)num4;
-            double num11 = hp + d.Scale * (double)num4;
+            double num10 = ho + bounds.Scale * (double)num4;
+            double num11 = hp + bounds.Scale * (double)num4;
             double num12 = hq;
             num = ho;
-            num2 = hp + d.Scale * (double)num4;
+            num2 = hp + bounds.Scale * (double)num4;
             num3 = hq;
-            Vector3 right3 = ModelViewer.TransformPoint(new Vector3(num10, num11, num12), e);
-            double num13 = ModelViewer.ToScreenX(right3.X, d);
-            double num14 = ModelViewer.ToScreenY(right3.Y, d);
-            Vector3 right4 = ModelViewer.TransformPoint(new Vector3(num, num2, num3), e);
-            double num15 = ModelViewer.ToScreenX(right4.X, d);
-            double num16 = ModelViewer.ToScreenY(right4.Y, d);
+            Vector3 right3 = ModelViewer.TransformPoint(new Vector3(num10, num11, num12), matrix);
+            double num13 = ModelViewer.ToScreenX(right3.X, bounds);
+            double num14 = ModelViewer.ToScreenY(right3.Y, bounds);
+            Vector3 right4 = ModelViewer.TransformPoint(new Vector3(num, num2, num3), matrix);
+            double num15 = ModelViewer.ToScreenX(right4.X, bounds);
+            double num16 = ModelViewer.ToScreenY(right4.Y, bounds);
             array[2].X = (int)num13;
             array[2].Y = (int)num14;
             array[3].X = (int)num15;
             array[3].Y = (int)num16;
             SolidBrush brush = new SolidBrush(lightSlateGray);
-            c.FillPolygon(brush, array, FillMode.Alternate);
-            num4 = g / 30;
-            xyz2 = new Vector3(ho + d.Scale * (double)num4, hp, hq);
+            graphics.FillPolygon(brush, array, FillMode.Alternate);
+            num4 = width / 30;
+            xyz2 = new Vector3(ho + bounds.Scale * (double)num4, hp, hq);
             xyz3 = new Vector3(ho, hp, hq);
-            Vector3 xyz4 = ModelViewer.TransformToScreen(xyz2, e, d);
-            Vector3 xyz5 = ModelViewer.TransformToScreen(xyz3, e, d);
+            Vector3 xyz4 = ModelViewer.TransformToScreen(xyz2, matrix, bounds);
+            Vector3 xyz5 = ModelViewer.TransformToScreen(xyz3, matrix, bounds);
             Vector3 right6;
             // An axis seen end-on collapses to a point, so its arrow and label are skipped.
             if ((xyz5 - xyz4).Length() > 0.01)
             {
-                c.DrawLine(pen, xyz4.ToPointF(), xyz5.ToPointF());
-                c.DrawString(StringTable.Ш(), font, solidBrush, xyz4.ToPointF());
-                right6 = ModelViewer.TransformToScreen(xyz2 + new Vector3(-d.Scale * (double)num5, -d.Scale * (double)num5, 0.0), e, d);
-                c.DrawLine(pen, xyz4.ToPointF(), right6.ToPointF());
-                right6 = ModelViewer.TransformToScreen(xyz2 + new Vector3(-d.Scale * (double)num5, d.Scale * (double)num5, 0.0), e, d);
-                c.DrawLine(pen, xyz4.ToPointF(), right6.ToPointF());
+                graphics.DrawLine(pen, xyz4.ToPointF(), xyz5.ToPointF());
+                graphics.DrawString(StringTable.Ш(), font, solidBrush, xyz4.ToPointF());
+                right6 = ModelViewer.TransformToScreen(xyz2 + new Vector3(-bounds.Scale * (double)num5, -bounds.Scale * (double)num5, 0.0), matrix, bounds);
+                graphics.DrawLine(pen, xyz4.ToPointF(), right6.ToPointF());
+                right6 = ModelViewer.TransformToScreen(xyz2 + new Vector3(-bounds.Scale * (double)num5, bounds.Scale * (double)num5, 0.0), matrix, bounds);
+                graphics.DrawLine(pen, xyz4.ToPointF(), right6.ToPointF());
             }
-            xyz2 = new Vector3(ho, hp + d.Scale * (double)num4, hq);
+            xyz2 = new Vector3(ho, hp + bounds.Scale * (double)num4, hq);
             xyz3 = new Vector3(ho, hp, hq);
-            xyz4 = ModelViewer.TransformToScreen(xyz2, e, d);
-            xyz5 = ModelViewer.TransformToScreen(xyz3, e, d);
+            xyz4 = ModelViewer.TransformToScreen(xyz2, matrix, bounds);
+            xyz5 = ModelViewer.TransformToScreen(xyz3, matrix, bounds);
             if ((xyz5 - xyz4).Length() > 0.01)
             {
-                c.DrawLine(pen, xyz4.ToPointF(), xyz5.ToPointF());
-                c.DrawString(StringTable.Ч(), font, solidBrush, xyz4.ToPointF());
-                right6 = ModelViewer.TransformToScreen(xyz2 + new Vector3(-d.Scale * (double)num5, -d.Scale * (double)num5, 0.0), e, d);
-                c.DrawLine(pen, xyz4.ToPointF(), right6.ToPointF());
-                right6 = ModelViewer.TransformToScreen(xyz2 + new Vector3(d.Scale * (double)num5, -d.Scale * (double)num5, 0.0), e, d);
-                c.DrawLine(pen, xyz4.ToPointF(), right6.ToPointF());
+                graphics.DrawLine(pen, xyz4.ToPointF(), xyz5.ToPointF());
+                graphics.DrawString(StringTable.Ч(), font, solidBrush, xyz4.ToPointF());
+                right6 = ModelViewer.TransformToScreen(xyz2 + new Vector3(-bounds.Scale * (double)num5, -bounds.Scale * (double)num5, 0.0), matrix, bounds);
+                graphics.DrawLine(pen, xyz4.ToPointF(), right6.ToPointF());
+                right6 = ModelViewer.TransformToScreen(xyz2 + new Vector3(bounds.Scale * (double)num5, -bounds.Scale * (double)num5, 0.0), matrix, bounds);
+                graphics.DrawLine(pen, xyz4.ToPointF(), right6.ToPointF());
             }
             xyz3 = new Vector3(ho, hp, hq);
-            xyz2 = xyz3 + new Vector3(0.0, 0.0, d.Scale * (double)num4);
-            xyz4 = ModelViewer.TransformToScreen(xyz2, e, d);
-            xyz5 = ModelViewer.TransformToScreen(xyz3, e, d);
+            xyz2 = xyz3 + new Vector3(0.0, 0.0, bounds.Scale * (double)num4);
+            xyz4 = ModelViewer.TransformToScreen(xyz2, matrix, bounds);
+            xyz5 = ModelViewer.TransformToScreen(xyz3, matrix, bounds);
             if ((xyz5 - xyz4).Length() > 0.01)
             {
-                c.DrawLine(pen, xyz4.ToPointF(), xyz5.ToPointF());
-                c.DrawString(StringTable.Fragment330(), font, solidBrush, xyz4.ToPointF());
-                right6 = ModelViewer.TransformToScreen(xyz2 + new Vector3(-d.Scale * (double)num5, 0.0, -d.Scale * (double)num5), e, d);
-                c.DrawLine(pen, xyz4.ToPointF(), right6.ToPointF());
-                right6 = ModelViewer.TransformToScreen(xyz2 + new Vector3(d.Scale * (double)num5, 0.0, -d.Scale * (double)num5), e, d);
-                c.DrawLine(pen, xyz4.ToPointF(), right6.ToPointF());
+                graphics.DrawLine(pen, xyz4.ToPointF(), xyz5.ToPointF());
+                graphics.DrawString(StringTable.Fragment330(), font, solidBrush, xyz4.ToPointF());
+                right6 = ModelViewer.TransformToScreen(xyz2 + new Vector3(-bounds.Scale * (double)num5, 0.0, -bounds.Scale * (double)num5), matrix, bounds);
+                graphics.DrawLine(pen, xyz4.ToPointF(), right6.ToPointF());
+                right6 = ModelViewer.TransformToScreen(xyz2 + new Vector3(bounds.Scale * (double)num5, 0.0, -bounds.Scale * (double)num5), matrix, bounds);
+                graphics.DrawLine(pen, xyz4.ToPointF(), right6.ToPointF());
             }
         }
-        internal static void DrawViewLabel(Graphics c, ModelViewer.DrawEnum d, string e, EnumDrawType f)
+        internal static void DrawViewLabel(Graphics graphics, ModelViewer.DrawEnum axis, string name, EnumDrawType drawType)
         {
             string text = "";
-            switch (d)
+            switch (axis)
             {
                 case ModelViewer.DrawEnum.全体:
                     text = StringTable.Fragment324();
@@ -971,18 +971,18 @@ namespace DiffReport
                 case ModelViewer.DrawEnum.X:
                     // X and Y frames share the same prefix and suffix; only the tree tells them
                     // apart.
-                    text = StringTable.Fragment325() + e + StringTable.Fragment326();
+                    text = StringTable.Fragment325() + name + StringTable.Fragment326();
                     break;
                 case ModelViewer.DrawEnum.Y:
-                    text = StringTable.Fragment325() + e + StringTable.Fragment326();
+                    text = StringTable.Fragment325() + name + StringTable.Fragment326();
                     break;
                 case ModelViewer.DrawEnum.Z:
-                    text = StringTable.Fragment327() + e + StringTable.Fragment328();
+                    text = StringTable.Fragment327() + name + StringTable.Fragment328();
                     break;
             }
             text += StringTable.Fragment329();
-            text += ExtEnumText.ToText(f);
-            c.DrawString(text, ModelViewer.LabelFont, ModelViewer.LabelBrush, new PointF(30f, 20f));
+            text += ExtEnumText.ToText(drawType);
+            graphics.DrawString(text, ModelViewer.LabelFont, ModelViewer.LabelBrush, new PointF(30f, 20f));
         }
 
         /// <summary>
@@ -1195,13 +1195,13 @@ namespace DiffReport
         /// during drawing are swallowed, including an empty filter result, and the paint then ends
         /// partly drawn.
         /// </summary>
-        internal static void RenderView(Graphics c, ModelViewer.ViewState d, System.Collections.Generic.List<ModelViewer.Element> e, PictureBox f, ref ModelViewer.ViewBounds g, EnumDrawType h)
+        internal static void RenderView(Graphics graphics, ModelViewer.ViewState view, System.Collections.Generic.List<ModelViewer.Element> members, PictureBox picture, ref ModelViewer.ViewBounds bounds, EnumDrawType drawType)
         {
-            c.PageUnit = GraphicsUnit.Pixel;
-            d.Canvas = c;
+            graphics.PageUnit = GraphicsUnit.Pixel;
+            view.Canvas = graphics;
             try
             {
-                ModelViewer.RenderViewCore(f, d, e, ref g, h, null, 0, 0);
+                ModelViewer.RenderViewCore(picture, view, members, ref bounds, drawType, null, 0, 0);
             }
             catch (Exception)
             {
@@ -1213,82 +1213,82 @@ namespace DiffReport
         /// in that order so members paint over the axis glyph. A zero width or height means "use
         /// the picture box client size"; a null Graphics means draw on the cached Canvas.
         /// </summary>
-        internal static void RenderViewCore(PictureBox c, ModelViewer.ViewState d, System.Collections.Generic.List<ModelViewer.Element> e, ref ModelViewer.ViewBounds f, EnumDrawType g, Graphics h = null, int i = 0, int j = 0)
+        internal static void RenderViewCore(PictureBox picture, ModelViewer.ViewState view, System.Collections.Generic.List<ModelViewer.Element> members, ref ModelViewer.ViewBounds bounds, EnumDrawType drawType, Graphics graphics = null, int width = 0, int height = 0)
         {
-            bool flag = h == null;
-            if (i == 0)
+            bool useCanvas = graphics == null;
+            if (width == 0)
             {
-                i = c.ClientSize.Width;
+                width = picture.ClientSize.Width;
             }
-            if (j == 0)
+            if (height == 0)
             {
-                j = c.ClientSize.Height;
+                height = picture.ClientSize.Height;
             }
-            if (flag)
+            if (useCanvas)
             {
-                h = d.Canvas;
+                graphics = view.Canvas;
             }
-            double[,] array;
-            double[,] f2;
-            ModelViewer.ComputeViewMatrices(d.RotationDegrees, d.ElevationDegrees, out array, out f2, e, d.ViewAxis, d.SelectedName);
-            d.ViewMatrix = array;
-            Vector3 d2;
-            Vector3 i2;
-            ModelViewer.ComputeBounds(e, out d2, out i2, array);
+            double[,] viewMatrix;
+            double[,] axisMatrix;
+            ModelViewer.ComputeViewMatrices(view.RotationDegrees, view.ElevationDegrees, out viewMatrix, out axisMatrix, members, view.ViewAxis, view.SelectedName);
+            view.ViewMatrix = viewMatrix;
+            Vector3 minPoint;
+            Vector3 maxPoint;
+            ModelViewer.ComputeBounds(members, out minPoint, out maxPoint, viewMatrix);
             // When NeedsRedraw is false the existing bounds are kept as they are, which is how
             // zoom and pan survive the next paint; handlers that change bounds set NeedsRedraw to
             // false before invalidating so this fit does not undo them.
-            ModelViewer.FitBoundsToView(i2, d2, ref d.CenterX, ref d.CenterY, ref d.ViewWidth, ref d.ViewHeight, i, j, d.NeedsRedraw, ref f);
-            ModelViewer.DrawOrientationAxes(h, f, array, f2, i);
-            ModelViewer.DrawViewLabel(h, d.ViewAxis, d.SelectedName, g);
-            ModelViewer.DrawElements(h, d, array, f, e);
-            h.DrawRectangle(ModelViewer.FramePen, new Rectangle(0, 0, i - 1, j - 1));
-            if (flag)
+            ModelViewer.FitBoundsToView(maxPoint, minPoint, ref view.CenterX, ref view.CenterY, ref view.ViewWidth, ref view.ViewHeight, width, height, view.NeedsRedraw, ref bounds);
+            ModelViewer.DrawOrientationAxes(graphics, bounds, viewMatrix, axisMatrix, width);
+            ModelViewer.DrawViewLabel(graphics, view.ViewAxis, view.SelectedName, drawType);
+            ModelViewer.DrawElements(graphics, view, viewMatrix, bounds, members);
+            graphics.DrawRectangle(ModelViewer.FramePen, new Rectangle(0, 0, width - 1, height - 1));
+            if (useCanvas)
             {
-                d.Canvas = h;
+                view.Canvas = graphics;
             }
         }
         /// <summary>
         /// Unchecked members are hidden in every view, and the same rule also controls hit testing;
         /// otherwise it matches MatchesViewFilter.
         /// </summary>
-        internal static bool IsVisibleInView(ModelViewer.Element c, ModelViewer.DrawEnum d, string e)
+        internal static bool IsVisibleInView(ModelViewer.Element element, ModelViewer.DrawEnum axis, string name)
         {
-            if (!c.IsChecked)
+            if (!element.IsChecked)
             {
                 return false;
             }
-            switch (d)
+            switch (axis)
             {
                 case ModelViewer.DrawEnum.全体:
                     return true;
                 case ModelViewer.DrawEnum.Z:
-                    return c.FloorName2 == e;
+                    return element.FloorName2 == name;
                 case ModelViewer.DrawEnum.X:
-                    return c.FramesX.Contains(e);
+                    return element.FramesX.Contains(name);
                 case ModelViewer.DrawEnum.Y:
-                    return c.FramesY.Contains(e);
+                    return element.FramesY.Contains(name);
                 default:
                     return true;
             }
         }
 
-        internal static void ResetViewAngles(ModelViewer.DrawEnum c, ref double d, out int e, out bool f, out double g, out double h, PictureBox i)
+        internal static void ResetViewAngles(ModelViewer.DrawEnum axis, ref double rotation, out int elevation, out bool needsRedraw, out double centerX, out double centerY, PictureBox picture)
         {
-            d = ModelViewer.GetViewAngle(c);
-            e = ModelViewer.GetViewTilt(c);
-            g = i.ClientSize.Width / 2;
-            h = i.ClientSize.Height / 2;
-            f = true;
+            rotation = ModelViewer.GetViewAngle(axis);
+            elevation = ModelViewer.GetViewTilt(axis);
+            centerX = picture.ClientSize.Width / 2;
+            centerY = picture.ClientSize.Height / 2;
+            needsRedraw = true;
         }
         /// <summary>
         /// The default views are: the whole model at 240 degrees with 30 degrees of tilt; X frames
         /// at 0 and Y frames at 90, both level; floors at 270 looking straight down with 90 degrees
         /// of tilt.
         /// </summary>
-        internal static double GetViewAngle(ModelViewer.DrawEnum c)
+        internal static double GetViewAngle(ModelViewer.DrawEnum axis)
         {
-            switch (c)
+            switch (axis)
             {
                 case ModelViewer.DrawEnum.全体:
                     return 240.0;
@@ -1302,9 +1302,9 @@ namespace DiffReport
                     return 240.0;
             }
         }
-        internal static int GetViewTilt(ModelViewer.DrawEnum ctrl)
+        internal static int GetViewTilt(ModelViewer.DrawEnum axis)
         {
-            switch (ctrl)
+            switch (axis)
             {
                 case ModelViewer.DrawEnum.全体:
                     return 30;
@@ -1318,50 +1318,50 @@ namespace DiffReport
             }
         }
 
-        internal static void ResetView(PictureBox c, ModelViewer.ViewState d)
+        internal static void ResetView(PictureBox picture, ModelViewer.ViewState view)
         {
-            ModelViewer.ResetViewAngles(d.ViewAxis, ref d.RotationDegrees, out d.ElevationDegrees, out d.NeedsRedraw, out d.CenterX, out d.CenterY, c);
-            c.Refresh();
+            ModelViewer.ResetViewAngles(view.ViewAxis, ref view.RotationDegrees, out view.ElevationDegrees, out view.NeedsRedraw, out view.CenterX, out view.CenterY, picture);
+            picture.Refresh();
         }
-        internal static void BuildFrameTree(TreeView c, System.Collections.Generic.List<string> d, System.Collections.Generic.List<string> e, System.Collections.Generic.List<string> f)
+        internal static void BuildFrameTree(TreeView tree, System.Collections.Generic.List<string> frameXNames, System.Collections.Generic.List<string> frameYNames, System.Collections.Generic.List<string> sourceNames)
         {
-            ModelViewer.NodeBuilder cb = new ModelViewer.NodeBuilder();
+            ModelViewer.NodeBuilder builder = new ModelViewer.NodeBuilder();
 
-            c.Nodes.Clear();
+            tree.Nodes.Clear();
 
-            TreeNode tnode = new TreeNode(StringTable.Fragment196());
+            TreeNode rootNode = new TreeNode(StringTable.Fragment196());
 
-            c.Nodes.Add(tnode);
+            tree.Nodes.Add(rootNode);
 
-            ModelViewer.BoldNode(c, tnode);
+            ModelViewer.BoldNode(tree, rootNode);
 
-            cb.nodeSou = new TreeNode(StringTable.Fragment199());
-            f.ForEach(new Action<string>(cb.AddSourceNode));
+            builder.nodeSou = new TreeNode(StringTable.Fragment199());
+            sourceNames.ForEach(new Action<string>(builder.AddSourceNode));
 
-            c.Nodes.Add(cb.nodeSou);
+            tree.Nodes.Add(builder.nodeSou);
 
-            cb.nodeFrameX = new TreeNode(StringTable.Fragment322());
+            builder.nodeFrameX = new TreeNode(StringTable.Fragment322());
 
-            d.ForEach(new Action<string>(cb.AddFrameXNode));
-            c.Nodes.Add(cb.nodeFrameX);
+            frameXNames.ForEach(new Action<string>(builder.AddFrameXNode));
+            tree.Nodes.Add(builder.nodeFrameX);
 
-            cb.nodeFrameY = new TreeNode(StringTable.Fragment323());
-            e.ForEach(new Action<string>(cb.AddFrameYNode));
+            builder.nodeFrameY = new TreeNode(StringTable.Fragment323());
+            frameYNames.ForEach(new Action<string>(builder.AddFrameYNode));
 
-            c.Nodes.Add(cb.nodeFrameY);
+            tree.Nodes.Add(builder.nodeFrameY);
 
-            c.SelectedNode = c.Nodes[0];
-            c.ExpandAll();
+            tree.SelectedNode = tree.Nodes[0];
+            tree.ExpandAll();
 
-            c.Nodes[0].EnsureVisible();
+            tree.Nodes[0].EnsureVisible();
         }
-        internal static void BoldNode(TreeView c, TreeNode d)
+        internal static void BoldNode(TreeView tree, TreeNode node)
         {
-            d.NodeFont = new Font(c.Font, FontStyle.Bold);
+            node.NodeFont = new Font(tree.Font, FontStyle.Bold);
 
             // Setting Text again makes the node re-measure its label for the bold font, so the
             // text is not clipped.
-            d.Text = d.Text;
+            node.Text = node.Text;
         }
 
         /// <summary>
@@ -1369,175 +1369,175 @@ namespace DiffReport
         /// selects floor, X frame or Y frame according to its parent's text, and its own text
         /// becomes the filter name. Both picture boxes are reset so the two views stay in step.
         /// </summary>
-        internal static void OnTreeNodeClick(TreeNodeMouseClickEventArgs c, ref ModelViewer.ViewState d, TreeView e, PictureBox f, PictureBox g)
+        internal static void OnTreeNodeClick(TreeNodeMouseClickEventArgs e, ref ModelViewer.ViewState view, TreeView tree, PictureBox sirbimPicture, PictureBox acPicture)
         {
-            if (c.Node.Text == null)
+            if (e.Node.Text == null)
             {
                 return;
             }
-            if (c.Node.Text == StringTable.Fragment199() || c.Node.Text == StringTable.Fragment322() || c.Node.Text == StringTable.Fragment323())
+            if (e.Node.Text == StringTable.Fragment199() || e.Node.Text == StringTable.Fragment322() || e.Node.Text == StringTable.Fragment323())
             {
                 return;
             }
 
             // Bold is cleared four levels deep, which covers this tree's depth.
-            foreach (TreeNode treeNode in e.Nodes)
+            foreach (TreeNode treeNode in tree.Nodes)
             {
-                treeNode.NodeFont = new Font(e.Font, FontStyle.Regular);
+                treeNode.NodeFont = new Font(tree.Font, FontStyle.Regular);
                 foreach (TreeNode treeNode2 in treeNode.Nodes)
                 {
-                    treeNode2.NodeFont = new Font(e.Font, FontStyle.Regular);
+                    treeNode2.NodeFont = new Font(tree.Font, FontStyle.Regular);
                     foreach (TreeNode treeNode3 in treeNode2.Nodes)
                     {
-                        treeNode3.NodeFont = new Font(e.Font, FontStyle.Regular);
+                        treeNode3.NodeFont = new Font(tree.Font, FontStyle.Regular);
                         foreach (object obj in treeNode3.Nodes)
                         {
                             TreeNode treeNode4 = (TreeNode)obj;
-                            treeNode4.NodeFont = new Font(e.Font, FontStyle.Regular);
+                            treeNode4.NodeFont = new Font(tree.Font, FontStyle.Regular);
                         }
                     }
                 }
             }
-            ModelViewer.BoldNode(e, c.Node);
-            if (c.Node.Text == StringTable.Fragment196())
+            ModelViewer.BoldNode(tree, e.Node);
+            if (e.Node.Text == StringTable.Fragment196())
             {
-                d.ViewAxis = ModelViewer.DrawEnum.全体;
+                view.ViewAxis = ModelViewer.DrawEnum.全体;
             }
             else
             {
-                string text = c.Node.Parent.Text;
+                string text = e.Node.Parent.Text;
                 if (text == StringTable.Fragment199())
                 {
-                    d.ViewAxis = ModelViewer.DrawEnum.Z;
+                    view.ViewAxis = ModelViewer.DrawEnum.Z;
                 }
                 else if (text == StringTable.Fragment322())
                 {
-                    d.ViewAxis = ModelViewer.DrawEnum.X;
+                    view.ViewAxis = ModelViewer.DrawEnum.X;
                 }
                 else if (text == StringTable.Fragment323())
                 {
-                    d.ViewAxis = ModelViewer.DrawEnum.Y;
+                    view.ViewAxis = ModelViewer.DrawEnum.Y;
                 }
-                d.SelectedName = c.Node.Text;
+                view.SelectedName = e.Node.Text;
             }
-            ModelViewer.ResetView(f, d);
-            ModelViewer.ResetView(g, d);
+            ModelViewer.ResetView(sirbimPicture, view);
+            ModelViewer.ResetView(acPicture, view);
         }
-        internal static void BuildElementTree(TreeView c, System.Collections.Generic.List<ModelViewer.Element> d, System.Collections.Generic.List<string> e)
+        internal static void BuildElementTree(TreeView tree, System.Collections.Generic.List<ModelViewer.Element> members, System.Collections.Generic.List<string> floorNames)
         {
-            c.Nodes.Clear();
-            TreeNode treeNode = new TreeNode(StringTable.Fragment206())
+            tree.Nodes.Clear();
+            TreeNode rootNode = new TreeNode(StringTable.Fragment206())
             {
                 Checked = true
             };
             // The root's type nodes use an empty floor name, which FloorFilter treats as "any
             // floor"; each floor node lists only the types present on that floor.
-            ModelViewer.AddBuzaiTypeNodes(treeNode, d, "");
-            c.Nodes.Add(treeNode);
-            foreach (string text in e)
+            ModelViewer.AddBuzaiTypeNodes(rootNode, members, "");
+            tree.Nodes.Add(rootNode);
+            foreach (string text in floorNames)
             {
-                TreeNode treeNode2 = new TreeNode(StringTable.Fragment320() + text + StringTable.Fragment321())
+                TreeNode floorNode = new TreeNode(StringTable.Fragment320() + text + StringTable.Fragment321())
                 {
                     Checked = true
                 };
-                ModelViewer.AddBuzaiTypeNodes(treeNode2, d, text);
-                c.Nodes.Add(treeNode2);
+                ModelViewer.AddBuzaiTypeNodes(floorNode, members, text);
+                tree.Nodes.Add(floorNode);
             }
-            c.SelectedNode = c.Nodes[0];
-            c.ExpandAll();
-            TreeNode nodes = c.Nodes[0];
+            tree.SelectedNode = tree.Nodes[0];
+            tree.ExpandAll();
+            TreeNode nodes = tree.Nodes[0];
             nodes.EnsureVisible();
         }
-        private static void AddBuzaiTypeNodes(TreeNode c, System.Collections.Generic.List<ModelViewer.Element> d, string e = "")
+        private static void AddBuzaiTypeNodes(TreeNode parent, System.Collections.Generic.List<ModelViewer.Element> members, string floorName = "")
         {
-            ModelViewer.FloorFilter cc = new ModelViewer.FloorFilter();
+            ModelViewer.FloorFilter filter = new ModelViewer.FloorFilter();
 
-            cc.floor_name = e;
+            filter.floor_name = floorName;
 
-            if (d.Any(cc.IsColumnOnFloor))
+            if (members.Any(filter.IsColumnOnFloor))
             {
                 TreeNode treeNode = new TreeNode(ExtEnumText.ToText(EnumBuzaiType.柱))
                 {
                     Checked = true
                 };
-                c.Nodes.Add(treeNode);
+                parent.Nodes.Add(treeNode);
             }
 
-            if (d.Any(cc.IsBeamOnFloor))
+            if (members.Any(filter.IsBeamOnFloor))
             {
                 TreeNode treeNode = new TreeNode(ExtEnumText.ToText(EnumBuzaiType.梁))
                 {
                     Checked = true
                 };
-                c.Nodes.Add(treeNode);
+                parent.Nodes.Add(treeNode);
             }
-            if (d.Any(cc.IsSubBeamOnFloor))
+            if (members.Any(filter.IsSubBeamOnFloor))
             {
                 TreeNode treeNode2 = new TreeNode(ExtEnumText.ToText(EnumBuzaiType.小梁))
                 {
                     Checked = true
                 };
-                c.Nodes.Add(treeNode2);
+                parent.Nodes.Add(treeNode2);
             }
-            if (d.Any(cc.IsBraceOnFloor))
+            if (members.Any(filter.IsBraceOnFloor))
             {
                 TreeNode treeNode3 = new TreeNode(ExtEnumText.ToText(EnumBuzaiType.ブレース))
                 {
                     Checked = true
                 };
-                c.Nodes.Add(treeNode3);
+                parent.Nodes.Add(treeNode3);
             }
-            if (d.Any(cc.IsWallOnFloor))
+            if (members.Any(filter.IsWallOnFloor))
             {
                 TreeNode treeNode4 = new TreeNode(ExtEnumText.ToText(EnumBuzaiType.壁))
                 {
                     Checked = true
                 };
-                c.Nodes.Add(treeNode4);
+                parent.Nodes.Add(treeNode4);
             }
-            if (d.Any(cc.IsSlabOnFloor))
+            if (members.Any(filter.IsSlabOnFloor))
             {
                 TreeNode treeNode5 = new TreeNode(ExtEnumText.ToText(EnumBuzaiType.スラブ))
                 {
                     Checked = true
                 };
-                c.Nodes.Add(treeNode5);
+                parent.Nodes.Add(treeNode5);
             }
 
-            if (d.Any(cc.IsFoundationOnFloor))
+            if (members.Any(filter.IsFoundationOnFloor))
             {
                 TreeNode treeNode6 = new TreeNode(ExtEnumText.ToText(EnumBuzaiType.基礎))
                 {
                     Checked = true
                 };
-                c.Nodes.Add(treeNode6);
+                parent.Nodes.Add(treeNode6);
             }
         }
-        internal static void SyncCheckedMembers(bool c, System.Collections.Generic.List<ModelViewer.Element> d, System.Collections.Generic.List<ModelViewer.Element> e)
+        internal static void SyncCheckedMembers(bool isChecked, System.Collections.Generic.List<ModelViewer.Element> sirbimMembers, System.Collections.Generic.List<ModelViewer.Element> acMembers)
         {
         }
-        internal static void ApplyElementCheck(string c, string d, bool e, System.Collections.Generic.List<ModelViewer.Element> f, System.Collections.Generic.List<ModelViewer.Element> g)
+        internal static void ApplyElementCheck(string floorName, string buzaiName, bool isChecked, System.Collections.Generic.List<ModelViewer.Element> sirbimMembers, System.Collections.Generic.List<ModelViewer.Element> acMembers)
         {
-            ModelViewer.CheckFilter cd = new ModelViewer.CheckFilter();
-            cd.buzai = d;
-            cd.FloorName = c;
-            cd.CheckFlg = e;
-            f.Where(new Func<ModelViewer.Element, bool>(cd.MatchesTypeAndFloor)).ToList<ModelViewer.Element>().ForEach(new Action<ModelViewer.Element>(cd.ApplyCheck));
-            g.Where(new Func<ModelViewer.Element, bool>(cd.MatchesTypeAndFloorAlt)).ToList<ModelViewer.Element>().ForEach(new Action<ModelViewer.Element>(cd.ApplyCheckAlt));
+            ModelViewer.CheckFilter filter = new ModelViewer.CheckFilter();
+            filter.buzai = buzaiName;
+            filter.FloorName = floorName;
+            filter.CheckFlg = isChecked;
+            sirbimMembers.Where(new Func<ModelViewer.Element, bool>(filter.MatchesTypeAndFloor)).ToList<ModelViewer.Element>().ForEach(new Action<ModelViewer.Element>(filter.ApplyCheck));
+            acMembers.Where(new Func<ModelViewer.Element, bool>(filter.MatchesTypeAndFloorAlt)).ToList<ModelViewer.Element>().ForEach(new Action<ModelViewer.Element>(filter.ApplyCheckAlt));
         }
         /// <summary>
         /// Floor node labels wrap the floor name in a prefix and suffix; these are stripped so the
         /// name matches FloorName2. Text without both is passed through unchanged, which means a
         /// root label matches no floor.
         /// </summary>
-        internal static void ApplyCheckForNodeText(string c, string d, bool e, System.Collections.Generic.List<ModelViewer.Element> f, System.Collections.Generic.List<ModelViewer.Element> g)
+        internal static void ApplyCheckForNodeText(string floorText, string buzaiName, bool isChecked, System.Collections.Generic.List<ModelViewer.Element> sirbimMembers, System.Collections.Generic.List<ModelViewer.Element> acMembers)
         {
-            if (c.StartsWith(StringTable.Fragment320()) && c.EndsWith(StringTable.Fragment321()))
+            if (floorText.StartsWith(StringTable.Fragment320()) && floorText.EndsWith(StringTable.Fragment321()))
             {
-                c = c.Remove(0, StringTable.Fragment320().Length);
-                c = c.Remove(c.Length - StringTable.Fragment321().Length);
+                floorText = floorText.Remove(0, StringTable.Fragment320().Length);
+                floorText = floorText.Remove(floorText.Length - StringTable.Fragment321().Length);
             }
-            ModelViewer.ApplyElementCheck(c, d, e, f, g);
+            ModelViewer.ApplyElementCheck(floorText, buzaiName, isChecked, sirbimMembers, acMembers);
         }
         internal static void SetChildrenChecked(TreeNode c)
         {
