@@ -230,16 +230,16 @@ namespace BeamExport {
 			/// Parameter-name tests compare with ordinal ==, so case and spacing must match the
 			/// StringTable text exactly.
 			/// </summary>
-			internal bool MatchesParamKindBeta(BeamParamBuilder.ParamEntry g) {
+			internal bool IsWidthParam(BeamParamBuilder.ParamEntry g) {
 				return g.ParamName == StringTable.Β();
 			}
-			internal bool MatchesParamKindAlpha(BeamParamBuilder.ParamEntry g) {
+			internal bool IsHeightParam(BeamParamBuilder.ParamEntry g) {
 				return g.ParamName == StringTable.Α();
 			}
-			internal bool MatchesParamKindGamma(BeamParamBuilder.ParamEntry g) {
+			internal bool IsMiddleWidthParam(BeamParamBuilder.ParamEntry g) {
 				return g.ParamName == StringTable.ΐ();
 			}
-			internal bool MatchesParamKindDelta(BeamParamBuilder.ParamEntry g) {
+			internal bool IsMiddleHeightParam(BeamParamBuilder.ParamEntry g) {
 				return g.ParamName == StringTable.Ώ();
 			}
 			internal string GetElementId(BeamParamBuilder.ElementData2 g) {
@@ -258,7 +258,7 @@ namespace BeamExport {
 			internal ValueTuple<BeamParamBuilder.ElementData2, List<BeamParamBuilder.ElementData2>> WrapWithEmptyList(BeamParamBuilder.ElementData2 g) {
 				return new ValueTuple<BeamParamBuilder.ElementData2, List<BeamParamBuilder.ElementData2>>(g, new List<BeamParamBuilder.ElementData2>());
 			}
-			internal bool MatchesParamKindEpsilon(BeamParamBuilder.ParamEntry g) {
+			internal bool IsPileCountParam(BeamParamBuilder.ParamEntry g) {
 				return g.ParamName == StringTable.Ύ();
 			}
 			internal string NameOfDistance(ValueTuple<string, double> g) {
@@ -292,10 +292,10 @@ namespace BeamExport {
 			internal bool IsChangedFlag(DiffReport.DiffRecords.BuzaiChange g) {
 				return g.State == EnumState.変更;
 			}
-			internal bool HasParamKindOne(DiffReport.DiffRecords.ParamEntry g) {
+			internal bool IsFloorNameParam(DiffReport.DiffRecords.ParamEntry g) {
 				return g.Name == StringTable.Ό();
 			}
-			internal bool HasParamKindTwo(DiffReport.DiffRecords.ParamEntry g) {
+			internal bool IsMarkParam(DiffReport.DiffRecords.ParamEntry g) {
 				return g.Name == StringTable.Ί();
 			}
 			internal bool IsSecondaryParam(DiffReport.DiffRecords.ParamEntry g) {
@@ -320,7 +320,7 @@ namespace BeamExport {
 			internal BeamParamBuilder.ElementData2[] ArrayIdentityAlt2(BeamParamBuilder.ElementData2[] g) {
 				return g;
 			}
-			internal bool IsParamKindZeta(BeamParamBuilder.ParamEntry g) {
+			internal bool IsMemberTypeParam(BeamParamBuilder.ParamEntry g) {
 				return g.ParamName == StringTable.Ή();
 			}
 			internal Vector3 IdentityXyzAlt(Vector3 g) {
@@ -435,25 +435,19 @@ namespace BeamExport {
 			internal ValueTuple<BeamParamBuilder.ParamEntry, int> PairParamWithIndex(BeamParamBuilder.ParamEntry g, int h) {
 				return new ValueTuple<BeamParamBuilder.ParamEntry, int>(g, h);
 			}
-			internal bool IsIndexedParamMatch(ValueTuple<BeamParamBuilder.ParamEntry, int> g) {
+			internal bool IsPileNumberEntry(ValueTuple<BeamParamBuilder.ParamEntry, int> g) {
 				return g.Item1.ParamName == StringTable.LoadText_9130_8();
 			}
-			internal bool MatchesParamKindIota(BeamParamBuilder.ParamEntry g) {
+			internal bool IsPlanXParam(BeamParamBuilder.ParamEntry g) {
 				return g.ParamName == StringTable.LoadText_14272_8();
 			}
-			internal bool MatchesParamKindKappa(BeamParamBuilder.ParamEntry g) {
+			internal bool IsPlanYParam(BeamParamBuilder.ParamEntry g) {
 				return g.ParamName == StringTable.LoadText_14114_8();
 			}
 			internal bool IsFoundationParam(BeamParamBuilder.ParamEntry g) {
 				return g.Kind == EnumKind.基礎;
 			}
-			internal bool IsFoundationParamAlt(BeamParamBuilder.ParamEntry g) {
-				return g.Kind == EnumKind.基礎;
-			}
 			internal bool IsPileParam(BeamParamBuilder.ParamEntry g) {
-				return g.Kind == EnumKind.杭;
-			}
-			internal bool IsPileParamAlt(BeamParamBuilder.ParamEntry g) {
 				return g.Kind == EnumKind.杭;
 			}
 			internal ValueTuple<EnumParamType, string, EnumKind> ParamKindTuple(BeamParamBuilder.ParamEntry g) {
@@ -644,7 +638,7 @@ namespace BeamExport {
 			internal bool MatchesBuzaiText(BeamParamBuilder.ElementData2[] f) {
 				// Compares with the Value of the first matching parameter of the group's first
 				// element; Find returns null when none matches, and reading .Value then throws.
-				return this.buzaiText == (string)f[0].Params.Find(((BeamParamBuilder.DelegateCache.ParamPredicateCache06 == null) ? (BeamParamBuilder.DelegateCache.ParamPredicateCache06 = new Predicate<BeamParamBuilder.ParamEntry>(BeamParamBuilder.DelegateCache.Instance.IsParamKindZeta)) : BeamParamBuilder.DelegateCache.ParamPredicateCache06)).Value;
+				return this.buzaiText == (string)f[0].Params.Find(((BeamParamBuilder.DelegateCache.ParamPredicateCache06 == null) ? (BeamParamBuilder.DelegateCache.ParamPredicateCache06 = new Predicate<BeamParamBuilder.ParamEntry>(BeamParamBuilder.DelegateCache.Instance.IsMemberTypeParam)) : BeamParamBuilder.DelegateCache.ParamPredicateCache06)).Value;
 			}
 		}
 		private sealed class PolygonArrayMatcher {

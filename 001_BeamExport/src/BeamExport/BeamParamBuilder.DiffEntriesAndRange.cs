@@ -123,11 +123,11 @@ namespace BeamExport
 		internal static List<ValueTuple<List<ParamEntry>, Vector3>> AllPointsInBounds(List<ParamEntry> uclList)
 		{
 			List<ValueTuple<List<ParamEntry>, Vector3>> list = new List<ValueTuple<List<ParamEntry>, Vector3>>();
-			List<ValueTuple<ParamEntry, int>> list2 = uclList.Select(new Func<ParamEntry, int, ValueTuple<ParamEntry, int>>(DelegateCache.Instance.PairParamWithIndex)).Where(new Func<ValueTuple<ParamEntry, int>, bool>(DelegateCache.Instance.IsIndexedParamMatch)).ToList<ValueTuple<ParamEntry, int>>();
+			List<ValueTuple<ParamEntry, int>> list2 = uclList.Select(new Func<ParamEntry, int, ValueTuple<ParamEntry, int>>(DelegateCache.Instance.PairParamWithIndex)).Where(new Func<ValueTuple<ParamEntry, int>, bool>(DelegateCache.Instance.IsPileNumberEntry)).ToList<ValueTuple<ParamEntry, int>>();
 			for (int i = 0; i < list2.Count; i++)
 			{
 				int begin = list2[i].Item2;
-				// Each group runs from one entry that passes the IsIndexedParamMatch filter up to
+				// Each group runs from one entry that passes the IsPileNumberEntry filter up to
 				// the next such entry, or to the end of the list for the last group. With filtered
 				// positions 0 and 4 in a list of 9 entries, the groups are entries 0..3 and 4..8.
 				// Entries before the first filtered position belong to no group.
@@ -136,7 +136,7 @@ namespace BeamExport
 				// The group's plan position is built from the values of two specific parameter
 				// kinds, with Z fixed at 0. Pile groups are therefore paired only by their plan
 				// distance.
-				Vector3 airXyz = new Vector3((double)valueUclList.Find(new Predicate<ParamEntry>(DelegateCache.Instance.MatchesParamKindIota)).Value, (double)valueUclList.Find(new Predicate<ParamEntry>(DelegateCache.Instance.MatchesParamKindKappa)).Value, 0.0);
+				Vector3 airXyz = new Vector3((double)valueUclList.Find(new Predicate<ParamEntry>(DelegateCache.Instance.IsPlanXParam)).Value, (double)valueUclList.Find(new Predicate<ParamEntry>(DelegateCache.Instance.IsPlanYParam)).Value, 0.0);
 				list.Add(new ValueTuple<List<ParamEntry>, Vector3>(valueUclList, airXyz));
 			}
 			return list;
@@ -145,10 +145,10 @@ namespace BeamExport
 		private static List<DiffRecords.ParamEntry> MatchItemPairs(List<ParamEntry> current, List<ParamEntry> coming)
 		{
 			List<ParamEntry> x = current.Where(new Func<ParamEntry, bool>(DelegateCache.Instance.IsFoundationParam)).ToList<ParamEntry>();
-			List<ParamEntry> y = coming.Where(new Func<ParamEntry, bool>(DelegateCache.Instance.IsFoundationParamAlt)).ToList<ParamEntry>();
+			List<ParamEntry> y = coming.Where(new Func<ParamEntry, bool>(DelegateCache.Instance.IsFoundationParam)).ToList<ParamEntry>();
 			List<DiffRecords.ParamEntry> list2 = BeamParamBuilder.BuildParamDiffs(x, y);
 			List<ParamEntry> x2 = current.Where(new Func<ParamEntry, bool>(DelegateCache.Instance.IsPileParam)).ToList<ParamEntry>();
-			List<ParamEntry> y2 = coming.Where(new Func<ParamEntry, bool>(DelegateCache.Instance.IsPileParamAlt)).ToList<ParamEntry>();
+			List<ParamEntry> y2 = coming.Where(new Func<ParamEntry, bool>(DelegateCache.Instance.IsPileParam)).ToList<ParamEntry>();
 			List<ValueTuple<List<ParamEntry>, Vector3>> list3 = BeamParamBuilder.AllPointsInBounds(x2);
 			List<ValueTuple<List<ParamEntry>, Vector3>> comingXMatrix = BeamParamBuilder.AllPointsInBounds(y2);
 			// This is the number of coming groups before any of them are removed by pairing below.

@@ -114,8 +114,8 @@ namespace BeamExport
 
                     DiffCommon.EnumState EnumState = DiffCommon.EnumState.変更;
                     // Missing before or after values become empty strings instead of null.
-                    string mae = (string)(information_2.Params.Find(DelegateCache.Instance.HasParamKindOne)?.Value ?? "");
-                    string ato = (string)(information_2.Params.Find(DelegateCache.Instance.HasParamKindTwo)?.Value ?? "");
+                    string mae = (string)(information_2.Params.Find(DelegateCache.Instance.IsFloorNameParam)?.Value ?? "");
+                    string ato = (string)(information_2.Params.Find(DelegateCache.Instance.IsMarkParam)?.Value ?? "");
 
                     // Only target parameters that hold a value are kept, and the record is added
                     // only if at least one of them differs.

@@ -256,8 +256,8 @@ namespace BeamExport
 
 		internal static double ComputeHalfMaxTolerance(BeamParamBuilder.ElementData2 data)
 		{
-			object obj = data.Params.Find(new Predicate<BeamParamBuilder.ParamEntry>(BeamParamBuilder.DelegateCache.Instance.MatchesParamKindBeta))?.Value;
-			object obj2 = data.Params.Find(new Predicate<BeamParamBuilder.ParamEntry>(BeamParamBuilder.DelegateCache.Instance.MatchesParamKindAlpha))?.Value;
+			object obj = data.Params.Find(new Predicate<BeamParamBuilder.ParamEntry>(BeamParamBuilder.DelegateCache.Instance.IsWidthParam))?.Value;
+			object obj2 = data.Params.Find(new Predicate<BeamParamBuilder.ParamEntry>(BeamParamBuilder.DelegateCache.Instance.IsHeightParam))?.Value;
 			double a = (obj == null) ? 0.0 : ((double)obj);
 			double num = (obj2 == null) ? 0.0 : ((double)obj2);
 			// A missing or null parameter counts as zero. The tolerance is half the larger of the
@@ -267,8 +267,8 @@ namespace BeamExport
 
 		internal static double ComputeHalfMaxTolerance2(BeamParamBuilder.ElementData2 data)
 		{
-			object obj = data.Params.Find(new Predicate<BeamParamBuilder.ParamEntry>(BeamParamBuilder.DelegateCache.Instance.MatchesParamKindGamma))?.Value;
-			object obj2 = data.Params.Find(new Predicate<BeamParamBuilder.ParamEntry>(BeamParamBuilder.DelegateCache.Instance.MatchesParamKindDelta))?.Value;
+			object obj = data.Params.Find(new Predicate<BeamParamBuilder.ParamEntry>(BeamParamBuilder.DelegateCache.Instance.IsMiddleWidthParam))?.Value;
+			object obj2 = data.Params.Find(new Predicate<BeamParamBuilder.ParamEntry>(BeamParamBuilder.DelegateCache.Instance.IsMiddleHeightParam))?.Value;
 			double a = (obj == null) ? 0.0 : ((double)obj);
 			double num = (obj2 == null) ? 0.0 : ((double)obj2);
 			return Math.Max(a, num) / 2.0;
@@ -334,7 +334,7 @@ namespace BeamExport
 			{
 				// In a pile-only group the first element is the pile itself, so the count is set
 				// to 0 when that pile has the parameter.
-				BeamParamBuilder.ParamEntry entry = list3[0].Params.Find(new Predicate<BeamParamBuilder.ParamEntry>(BeamParamBuilder.DelegateCache.Instance.MatchesParamKindEpsilon));
+				BeamParamBuilder.ParamEntry entry = list3[0].Params.Find(new Predicate<BeamParamBuilder.ParamEntry>(BeamParamBuilder.DelegateCache.Instance.IsPileCountParam));
 				if (entry != null)
 				{
 					entry.Value = global::System.Linq.Enumerable.Count<BeamParamBuilder.ElementData2>(list3) - 1;
