@@ -15,7 +15,7 @@ namespace BeamExport
 		{
 			EnumBuzaiType eBuzaiType = EnumBuzaiType.基礎;
 			List<DiffBuilder.DiffMember> list = DiffBuilder.MemberList.Where(new Func<DiffBuilder.DiffMember, bool>(DelegateCache.Instance.IsKisPolygon)).ToList<DiffBuilder.DiffMember>();
-			List<ElementData2[]> list2 = BeamParamBuilder.CachedSets.ExtraGroups.Select(new Func<ElementData2[], ElementData2[]>(DelegateCache.Instance.ArrayIdentityAlt3)).ToList<ElementData2[]>();
+			List<ElementData2[]> list2 = BeamParamBuilder.CachedSets.FoundationGroups.Select(new Func<ElementData2[], ElementData2[]>(DelegateCache.Instance.ArrayIdentityAlt3)).ToList<ElementData2[]>();
 			// When foundation comparison is off, the old groups are only added to the viewer and
 			// no change records are produced.
 			if (!(DiffContext.CurrentParams.IncludeFoundation))
@@ -41,7 +41,7 @@ namespace BeamExport
 				{
 					if (BeamParamBuilder.IsWithinMember(eBuzaiType, context.SbRecord.Ends, true))
 					{
-						List<DiffRecords.ParamEntry> parameterList = BeamParamBuilder.GroupPairsByTolerance(list4, true);
+						List<DiffRecords.ParamEntry> parameterList = BeamParamBuilder.ToDiffParams(list4, true);
 						int rowNumber = JobData.PolygonArray.ToList<Polygon3DArrayxStructure>().FindIndex(new Predicate<Polygon3DArrayxStructure>(context.MatchesPolygonGuid));
 						List<int> rowNumberList = new List<int>
 						{
@@ -92,7 +92,7 @@ namespace BeamExport
 							}
 							else
 							{
-								List<DiffRecords.ParamEntry> parameterList3 = BeamParamBuilder.GroupPairsByTolerance(uclList, false);
+								List<DiffRecords.ParamEntry> parameterList3 = BeamParamBuilder.ToDiffParams(uclList, false);
 								BeamParamBuilder.AddDeletedEntry(polyIndex, eBuzaiType, fgo, parameterList3, axisNameList);
 							}
 						}
@@ -114,13 +114,13 @@ namespace BeamExport
 				{
 					List<ParamEntry> ucl = BeamParamBuilder.ConcatLists(array2.Select(new Func<ElementData2, List<ParamEntry>>(DelegateCache.Instance.GetParamsAlt3)).ToArray<List<ParamEntry>>());
 					List<string> axisNameList2 = array2.Select(new Func<ElementData2, string>(DelegateCache.Instance.GetNameAlt3)).ToList<string>();
-					List<DiffRecords.ParamEntry> parameterList4 = BeamParamBuilder.GroupPairsByTolerance(ucl, false);
+					List<DiffRecords.ParamEntry> parameterList4 = BeamParamBuilder.ToDiffParams(ucl, false);
 					BeamParamBuilder.AddDeletedEntry(polyIndex2, eBuzaiType, text, parameterList4, axisNameList2);
 				}
 			}
 		}
 
-		internal static List<ValueTuple<List<ParamEntry>, Vector3>> AllPointsInBounds(List<ParamEntry> uclList)
+		internal static List<ValueTuple<List<ParamEntry>, Vector3>> GroupByPileNumber(List<ParamEntry> uclList)
 		{
 			List<ValueTuple<List<ParamEntry>, Vector3>> list = new List<ValueTuple<List<ParamEntry>, Vector3>>();
 			List<ValueTuple<ParamEntry, int>> list2 = uclList.Select(new Func<ParamEntry, int, ValueTuple<ParamEntry, int>>(DelegateCache.Instance.PairParamWithIndex)).Where(new Func<ValueTuple<ParamEntry, int>, bool>(DelegateCache.Instance.IsPileNumberEntry)).ToList<ValueTuple<ParamEntry, int>>();
@@ -149,8 +149,8 @@ namespace BeamExport
 			List<DiffRecords.ParamEntry> list2 = BeamParamBuilder.BuildParamDiffs(x, y);
 			List<ParamEntry> x2 = current.Where(new Func<ParamEntry, bool>(DelegateCache.Instance.IsPileParam)).ToList<ParamEntry>();
 			List<ParamEntry> y2 = coming.Where(new Func<ParamEntry, bool>(DelegateCache.Instance.IsPileParam)).ToList<ParamEntry>();
-			List<ValueTuple<List<ParamEntry>, Vector3>> list3 = BeamParamBuilder.AllPointsInBounds(x2);
-			List<ValueTuple<List<ParamEntry>, Vector3>> comingXMatrix = BeamParamBuilder.AllPointsInBounds(y2);
+			List<ValueTuple<List<ParamEntry>, Vector3>> list3 = BeamParamBuilder.GroupByPileNumber(x2);
+			List<ValueTuple<List<ParamEntry>, Vector3>> comingXMatrix = BeamParamBuilder.GroupByPileNumber(y2);
 			// This is the number of coming groups before any of them are removed by pairing below.
 			int num = comingXMatrix.Count<ValueTuple<List<ParamEntry>, Vector3>>();
 			foreach (ValueTuple<List<ParamEntry>, Vector3> sirKui in list3)
@@ -172,11 +172,11 @@ namespace BeamExport
 			// entries.
 			foreach (ValueTuple<List<ParamEntry>, Vector3> valueTuple2 in comingXMatrix)
 			{
-				list2.AddRange(BeamParamBuilder.GroupPairsByTolerance(valueTuple2.Item1, false));
+				list2.AddRange(BeamParamBuilder.ToDiffParams(valueTuple2.Item1, false));
 			}
 			for (int i = num; i < list3.Count; i++)
 			{
-				list2.AddRange(BeamParamBuilder.GroupPairsByTolerance(list3[i].Item1, true));
+				list2.AddRange(BeamParamBuilder.ToDiffParams(list3[i].Item1, true));
 			}
 			return list2;
 		}
@@ -214,14 +214,14 @@ namespace BeamExport
 		}
 
 		/// <summary>
-		/// When b is true, each entry goes into the current-value slot with no values array, which
-		/// is how added members are recorded. When b is false, each entry goes into the
+		/// When asAdded is true, each entry goes into the current-value slot with no values array, which
+		/// is how added members are recorded. When asAdded is false, each entry goes into the
 		/// values-array slot with no current value, which is how deleted members are recorded.
 		/// </summary>
-		private static List<DiffRecords.ParamEntry> GroupPairsByTolerance(List<ParamEntry> uclList, bool b)
+		private static List<DiffRecords.ParamEntry> ToDiffParams(List<ParamEntry> uclList, bool asAdded)
 		{
 			List<DiffRecords.ParamEntry> list = new List<DiffRecords.ParamEntry>();
-			if (b)
+			if (asAdded)
 			{
 				foreach (ParamEntry item in uclList)
 				{

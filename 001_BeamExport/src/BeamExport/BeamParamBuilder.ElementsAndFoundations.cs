@@ -140,33 +140,33 @@ namespace BeamExport
         /// </summary>
         internal class ElementSet
         {
-            internal List<ElementData2[]> PrimaryGroups;
-            internal List<ElementData2[]> SecondaryGroups;
-            internal List<ElementData2[]> TertiaryGroups;
+            internal List<ElementData2[]> ColumnGroups;
+            internal List<ElementData2[]> BeamGroups;
+            internal List<ElementData2[]> SmallBeamGroups;
 
-            internal List<ElementData2> PrimaryItems;
-            internal List<ElementData2> SecondaryItems;
+            internal List<ElementData2> BraceItems;
+            internal List<ElementData2> WallItems;
 
-            internal List<ElementData2> TertiaryItems;
+            internal List<ElementData2> SlabItems;
 
             /// <summary>
             /// 変更あり
             /// </summary>
-            internal List<ElementData2[]> ExtraGroups;
+            internal List<ElementData2[]> FoundationGroups;
 
 
             internal ElementSet()
             {
-                PrimaryGroups = new List<ElementData2[]>();
-                SecondaryGroups = new List<ElementData2[]>();
-                TertiaryGroups = new List<ElementData2[]>();
+                ColumnGroups = new List<ElementData2[]>();
+                BeamGroups = new List<ElementData2[]>();
+                SmallBeamGroups = new List<ElementData2[]>();
 
-                PrimaryItems = new List<ElementData2>();
-                SecondaryItems = new List<ElementData2>();
+                BraceItems = new List<ElementData2>();
+                WallItems = new List<ElementData2>();
 
-                TertiaryItems = new List<ElementData2>();
+                SlabItems = new List<ElementData2>();
 
-                ExtraGroups = new List<ElementData2[]>();
+                FoundationGroups = new List<ElementData2[]>();
 
             }
         }

@@ -146,9 +146,9 @@ namespace BeamExport
             // primary groups, and everything else the tertiary groups. Copies are taken so Remove
             // below does not alter the cache.
             var srcShijisAll = (etype == DiffCommon.EnumBuzaiType.梁) ?
-                CachedSets.SecondaryGroups.Select(a => a).ToList() :
-                (etype == DiffCommon.EnumBuzaiType.柱) ? CachedSets.PrimaryGroups.Select(a => a).ToList() :
-                CachedSets.TertiaryGroups.Select(a => a).ToList();
+                CachedSets.BeamGroups.Select(a => a).ToList() :
+                (etype == DiffCommon.EnumBuzaiType.柱) ? CachedSets.ColumnGroups.Select(a => a).ToList() :
+                CachedSets.SmallBeamGroups.Select(a => a).ToList();
 
             var shijisAll = srcShijisAll;
             // The primary groups hold several column kinds, so columns are narrowed to those whose
@@ -187,7 +187,7 @@ namespace BeamExport
                     // この部材はダミー等不要部材のため、削除扱い
                     if (IsWithinMember(etype, clmSB[0].Ends, true))
                     {
-                        var shijiList = GroupPairsByTolerance(shijisBase, true);
+                        var shijiList = ToDiffParams(shijisBase, true);
                         List<string> sentakusList = null;
                         var toShikiIdxs = clmSB.Select(a => a.PolyIndex).ToList();
                         AddAddedEntry(shijiArea, etype, clmPol, shijiList, sentakusList, toShikiIdxs);
@@ -226,7 +226,7 @@ namespace BeamExport
                         else
                         {
                             // 指示情報
-                            var nullShijis = GroupPairsByTolerance(clmsb2, false);
+                            var nullShijis = ToDiffParams(clmsb2, false);
 
                             // 差分対象部材リストに登録
                             AddDeletedEntry(shijiIdx, etype, clmPol, nullShijis, sentakus);
@@ -249,7 +249,7 @@ namespace BeamExport
                 if (AllPointsInBounds(shiji[0].Points))
                 {
                     // 指示情報
-                    var ptsAll = GroupPairsByTolerance(ConcatLists(shiji.Select(a => a.Params).ToArray()), false);
+                    var ptsAll = ToDiffParams(ConcatLists(shiji.Select(a => a.Params).ToArray()), false);
                     var sentakusList = shiji.Select(a => a.Note).ToList();
 
                     AddDeletedEntry(shijiIdx, etype, clmName, ptsAll, sentakusList);
@@ -271,9 +271,9 @@ namespace BeamExport
             };
             var srcShijisAll = ustatus switch
             {
-                DiffCommon.EnumBuzaiType.スラブ => CachedSets.TertiaryItems.Select(a => a).ToList(),
-                DiffCommon.EnumBuzaiType.壁 => CachedSets.SecondaryItems.Select(a => a).ToList(),
-                DiffCommon.EnumBuzaiType.ブレース => CachedSets.PrimaryItems.Select(a => a).ToList(),
+                DiffCommon.EnumBuzaiType.スラブ => CachedSets.SlabItems.Select(a => a).ToList(),
+                DiffCommon.EnumBuzaiType.壁 => CachedSets.WallItems.Select(a => a).ToList(),
+                DiffCommon.EnumBuzaiType.ブレース => CachedSets.BraceItems.Select(a => a).ToList(),
                 _ => new List<ElementData2>(),
             };
             var shijisAll = srcShijisAll;
@@ -320,7 +320,7 @@ namespace BeamExport
                     }
                     if (IsWithinMember(ustatus, clmSB.Ends, sentakus1))
                     {
-                        var shijiList = GroupPairsByTolerance(shijisBase, true);
+                        var shijiList = ToDiffParams(shijisBase, true);
                         List<string> sentakusList = null;
                         AddAddedEntry(shijiArea, ustatus, clmPol, shijiList, sentakusList, new List<int>() { clmSB.PolyIndex });
                     }
@@ -393,7 +393,7 @@ namespace BeamExport
                         else
                         {
                             // 指示情報
-                            var nullShijis = GroupPairsByTolerance(clmsb2, false);
+                            var nullShijis = ToDiffParams(clmsb2, false);
 
                             // 差分対象部材リストに登録
                             AddDeletedEntry(shijiIdx, ustatus, clmPol, nullShijis, sentakus);
@@ -418,7 +418,7 @@ namespace BeamExport
                 if (AllPointsInBounds(shiji.Points))
                 {
                     // 指示情報
-                    var ptsAll = GroupPairsByTolerance(shiji.Params, false);
+                    var ptsAll = ToDiffParams(shiji.Params, false);
                     var sentakusList = new List<string>() { shiji.Note };
 
                     AddDeletedEntry(shijiIdx, ustatus, clmName, ptsAll, sentakusList);

@@ -15,22 +15,20 @@ namespace BeamExport
 		/// </summary>
 		internal static bool GroupPairs()
 		{
-			bool result;
 			BeamParamBuilder.CachedSets = new BeamParamBuilder.ElementSet();
-			List<BeamParamBuilder.ElementData2> list = BeamParamBuilder.BuildElementList();
-			List<BeamParamBuilder.ElementData2> list2 = list.Where(new Func<BeamParamBuilder.ElementData2, bool>(BeamParamBuilder.DelegateCache.Instance.IsColumn)).ToList<BeamParamBuilder.ElementData2>();
-			List<BeamParamBuilder.ElementData2> list3 = list.Where(new Func<BeamParamBuilder.ElementData2, bool>(BeamParamBuilder.DelegateCache.Instance.IsBeam)).ToList<BeamParamBuilder.ElementData2>();
-			List<BeamParamBuilder.ElementData2> list4 = list.Where(new Func<BeamParamBuilder.ElementData2, bool>(BeamParamBuilder.DelegateCache.Instance.IsSmallBeam)).ToList<BeamParamBuilder.ElementData2>();
-			BeamParamBuilder.CachedSets.PrimaryGroups = BeamParamBuilder.GroupPairsByTolerance(list2, false);
-			BeamParamBuilder.CachedSets.SecondaryGroups = BeamParamBuilder.GroupPairsByTolerance(list3, true);
-			BeamParamBuilder.CachedSets.TertiaryGroups = BeamParamBuilder.GroupPairsByTolerance(list4, true);
-			BeamParamBuilder.CachedSets.PrimaryItems = list.Where(new Func<BeamParamBuilder.ElementData2, bool>(BeamParamBuilder.DelegateCache.Instance.IsBrace)).ToList<BeamParamBuilder.ElementData2>();
-			BeamParamBuilder.CachedSets.SecondaryItems = list.Where(new Func<BeamParamBuilder.ElementData2, bool>(BeamParamBuilder.DelegateCache.Instance.IsWall)).ToList<BeamParamBuilder.ElementData2>();
-			BeamParamBuilder.CachedSets.TertiaryItems = list.Where(new Func<BeamParamBuilder.ElementData2, bool>(BeamParamBuilder.DelegateCache.Instance.IsSlab)).ToList<BeamParamBuilder.ElementData2>();
-			List<BeamParamBuilder.ElementData2> list5 = list.Where(new Func<BeamParamBuilder.ElementData2, bool>(BeamParamBuilder.DelegateCache.Instance.IsFoundation)).ToList<BeamParamBuilder.ElementData2>();
-			BeamParamBuilder.CachedSets.ExtraGroups = BeamParamBuilder.AllPointsInBounds(list5);
-			result = true;
-			return result;
+			List<BeamParamBuilder.ElementData2> elements = BeamParamBuilder.BuildElementList();
+			List<BeamParamBuilder.ElementData2> columns = elements.Where(new Func<BeamParamBuilder.ElementData2, bool>(BeamParamBuilder.DelegateCache.Instance.IsColumn)).ToList<BeamParamBuilder.ElementData2>();
+			List<BeamParamBuilder.ElementData2> beams = elements.Where(new Func<BeamParamBuilder.ElementData2, bool>(BeamParamBuilder.DelegateCache.Instance.IsBeam)).ToList<BeamParamBuilder.ElementData2>();
+			List<BeamParamBuilder.ElementData2> smallBeams = elements.Where(new Func<BeamParamBuilder.ElementData2, bool>(BeamParamBuilder.DelegateCache.Instance.IsSmallBeam)).ToList<BeamParamBuilder.ElementData2>();
+			BeamParamBuilder.CachedSets.ColumnGroups = BeamParamBuilder.GroupPairsByTolerance(columns, false);
+			BeamParamBuilder.CachedSets.BeamGroups = BeamParamBuilder.GroupPairsByTolerance(beams, true);
+			BeamParamBuilder.CachedSets.SmallBeamGroups = BeamParamBuilder.GroupPairsByTolerance(smallBeams, true);
+			BeamParamBuilder.CachedSets.BraceItems = elements.Where(new Func<BeamParamBuilder.ElementData2, bool>(BeamParamBuilder.DelegateCache.Instance.IsBrace)).ToList<BeamParamBuilder.ElementData2>();
+			BeamParamBuilder.CachedSets.WallItems = elements.Where(new Func<BeamParamBuilder.ElementData2, bool>(BeamParamBuilder.DelegateCache.Instance.IsWall)).ToList<BeamParamBuilder.ElementData2>();
+			BeamParamBuilder.CachedSets.SlabItems = elements.Where(new Func<BeamParamBuilder.ElementData2, bool>(BeamParamBuilder.DelegateCache.Instance.IsSlab)).ToList<BeamParamBuilder.ElementData2>();
+			List<BeamParamBuilder.ElementData2> foundations = elements.Where(new Func<BeamParamBuilder.ElementData2, bool>(BeamParamBuilder.DelegateCache.Instance.IsFoundation)).ToList<BeamParamBuilder.ElementData2>();
+			BeamParamBuilder.CachedSets.FoundationGroups = BeamParamBuilder.GroupFoundationsWithPiles(foundations);
+			return true;
 		}
 
 		/// <summary>
@@ -256,46 +254,46 @@ namespace BeamExport
 
 		internal static double ComputeHalfMaxTolerance(BeamParamBuilder.ElementData2 data)
 		{
-			object obj = data.Params.Find(new Predicate<BeamParamBuilder.ParamEntry>(BeamParamBuilder.DelegateCache.Instance.IsWidthParam))?.Value;
-			object obj2 = data.Params.Find(new Predicate<BeamParamBuilder.ParamEntry>(BeamParamBuilder.DelegateCache.Instance.IsHeightParam))?.Value;
-			double a = (obj == null) ? 0.0 : ((double)obj);
-			double num = (obj2 == null) ? 0.0 : ((double)obj2);
+			object width = data.Params.Find(new Predicate<BeamParamBuilder.ParamEntry>(BeamParamBuilder.DelegateCache.Instance.IsWidthParam))?.Value;
+			object height = data.Params.Find(new Predicate<BeamParamBuilder.ParamEntry>(BeamParamBuilder.DelegateCache.Instance.IsHeightParam))?.Value;
+			double widthValue = (width == null) ? 0.0 : ((double)width);
+			double heightValue = (height == null) ? 0.0 : ((double)height);
 			// A missing or null parameter counts as zero. The tolerance is half the larger of the
 			// two values, so 600 and 400 give 300, the distance allowed at each end.
-			return Math.Max(a, num) / 2.0;
+			return Math.Max(widthValue, heightValue) / 2.0;
 		}
 
 		internal static double ComputeHalfMaxTolerance2(BeamParamBuilder.ElementData2 data)
 		{
-			object obj = data.Params.Find(new Predicate<BeamParamBuilder.ParamEntry>(BeamParamBuilder.DelegateCache.Instance.IsMiddleWidthParam))?.Value;
-			object obj2 = data.Params.Find(new Predicate<BeamParamBuilder.ParamEntry>(BeamParamBuilder.DelegateCache.Instance.IsMiddleHeightParam))?.Value;
-			double a = (obj == null) ? 0.0 : ((double)obj);
-			double num = (obj2 == null) ? 0.0 : ((double)obj2);
-			return Math.Max(a, num) / 2.0;
+			object middleWidth = data.Params.Find(new Predicate<BeamParamBuilder.ParamEntry>(BeamParamBuilder.DelegateCache.Instance.IsMiddleWidthParam))?.Value;
+			object middleHeight = data.Params.Find(new Predicate<BeamParamBuilder.ParamEntry>(BeamParamBuilder.DelegateCache.Instance.IsMiddleHeightParam))?.Value;
+			double widthValue = (middleWidth == null) ? 0.0 : ((double)middleWidth);
+			double heightValue = (middleHeight == null) ? 0.0 : ((double)middleHeight);
+			return Math.Max(widthValue, heightValue) / 2.0;
 		}
 
 		/// <summary>
 		/// Groups foundation objects by element ID, attaching piles to the foundation they belong
 		/// to.
 		/// </summary>
-		private static List<BeamParamBuilder.ElementData2[]> AllPointsInBounds(List<BeamParamBuilder.ElementData2> tmp)
+		private static List<BeamParamBuilder.ElementData2[]> GroupFoundationsWithPiles(List<BeamParamBuilder.ElementData2> elements)
 		{
 			BeamParamBuilder.ClosestPairBuilder csst = new BeamParamBuilder.ClosestPairBuilder();
 			csst.GroupResults = new List<BeamParamBuilder.ElementData2[]>();
-			foreach (string guid in tmp.Select(new Func<BeamParamBuilder.ElementData2, string>(BeamParamBuilder.DelegateCache.Instance.GetElementId)).Distinct<string>().ToList<string>())
+			foreach (string guid in elements.Select(new Func<BeamParamBuilder.ElementData2, string>(BeamParamBuilder.DelegateCache.Instance.GetElementId)).Distinct<string>().ToList<string>())
 			{
 				BeamParamBuilder.ElementGuidFinder cscr = new BeamParamBuilder.ElementGuidFinder();
 				cscr.Guid = guid;
-				List<BeamParamBuilder.ElementData2> source = tmp.Where(new Func<BeamParamBuilder.ElementData2, bool>(cscr.MatchesGuidAlt)).ToList<BeamParamBuilder.ElementData2>();
-				List<BeamParamBuilder.ElementData2> list = source.Where(new Func<BeamParamBuilder.ElementData2, bool>(BeamParamBuilder.DelegateCache.Instance.IsFoundationKind)).ToList<BeamParamBuilder.ElementData2>();
-				List<BeamParamBuilder.ElementData2> src = source.Where(new Func<BeamParamBuilder.ElementData2, bool>(BeamParamBuilder.DelegateCache.Instance.IsPileKind)).ToList<BeamParamBuilder.ElementData2>();
-				if (list.Count == 1)
+				List<BeamParamBuilder.ElementData2> source = elements.Where(new Func<BeamParamBuilder.ElementData2, bool>(cscr.MatchesGuidAlt)).ToList<BeamParamBuilder.ElementData2>();
+				List<BeamParamBuilder.ElementData2> foundations = source.Where(new Func<BeamParamBuilder.ElementData2, bool>(BeamParamBuilder.DelegateCache.Instance.IsFoundationKind)).ToList<BeamParamBuilder.ElementData2>();
+				List<BeamParamBuilder.ElementData2> piles = source.Where(new Func<BeamParamBuilder.ElementData2, bool>(BeamParamBuilder.DelegateCache.Instance.IsPileKind)).ToList<BeamParamBuilder.ElementData2>();
+				if (foundations.Count == 1)
 				{
-					BeamParamBuilder.AddGroupWithKuis(list[0], src, ref csst);
+					BeamParamBuilder.AddGroupWithKuis(foundations[0], piles, ref csst);
 				}
-				else if (list.Count == 0)
+				else if (foundations.Count == 0)
 				{
-					foreach (BeamParamBuilder.ElementData2 item in src)
+					foreach (BeamParamBuilder.ElementData2 item in piles)
 					{
 						csst.GroupResults.Add(new BeamParamBuilder.ElementData2[]
 						{
@@ -307,8 +305,8 @@ namespace BeamExport
 				{
 					// Each foundation starts with an empty pile list that the nearest-distance
 					// loop below fills.
-					List<ValueTuple<BeamParamBuilder.ElementData2, List<BeamParamBuilder.ElementData2>>> tl = list.Select(new Func<BeamParamBuilder.ElementData2, ValueTuple<BeamParamBuilder.ElementData2, List<BeamParamBuilder.ElementData2>>>(BeamParamBuilder.DelegateCache.Instance.WrapWithEmptyList)).ToList<ValueTuple<BeamParamBuilder.ElementData2, List<BeamParamBuilder.ElementData2>>>();
-					foreach (BeamParamBuilder.ElementData2 data in src)
+					List<ValueTuple<BeamParamBuilder.ElementData2, List<BeamParamBuilder.ElementData2>>> foundationPiles = foundations.Select(new Func<BeamParamBuilder.ElementData2, ValueTuple<BeamParamBuilder.ElementData2, List<BeamParamBuilder.ElementData2>>>(BeamParamBuilder.DelegateCache.Instance.WrapWithEmptyList)).ToList<ValueTuple<BeamParamBuilder.ElementData2, List<BeamParamBuilder.ElementData2>>>();
+					foreach (BeamParamBuilder.ElementData2 data in piles)
 					{
 						BeamParamBuilder.CandidateItem csss = new BeamParamBuilder.CandidateItem();
 						csss.KuiElement = data;
@@ -316,12 +314,12 @@ namespace BeamExport
 						// Each pile joins the foundation whose distance from it is smallest. On a
 						// tie FindIndex picks the first such foundation in list order, so the
 						// earliest one wins.
-						List<double> list2 = tl.Select(new Func<ValueTuple<BeamParamBuilder.ElementData2, List<BeamParamBuilder.ElementData2>>, double>(csss.DistanceToKui)).ToList<double>();
-						cstt.minDist = list2.Min();
-						int index = list2.FindIndex(new Predicate<double>(cstt.EqualsMinDistance));
-						tl[index].Item2.Add(csss.KuiElement);
+						List<double> distances = foundationPiles.Select(new Func<ValueTuple<BeamParamBuilder.ElementData2, List<BeamParamBuilder.ElementData2>>, double>(csss.DistanceToKui)).ToList<double>();
+						cstt.minDist = distances.Min();
+						int index = distances.FindIndex(new Predicate<double>(cstt.EqualsMinDistance));
+						foundationPiles[index].Item2.Add(csss.KuiElement);
 					}
-					foreach (ValueTuple<BeamParamBuilder.ElementData2, List<BeamParamBuilder.ElementData2>> valueTuple in tl)
+					foreach (ValueTuple<BeamParamBuilder.ElementData2, List<BeamParamBuilder.ElementData2>> valueTuple in foundationPiles)
 					{
 						BeamParamBuilder.AddGroupWithKuis(valueTuple.Item1, valueTuple.Item2, ref csst);
 					}
@@ -330,14 +328,14 @@ namespace BeamExport
 			// After grouping, the first element of each group gets a count of the other elements
 			// in it, so a foundation with three piles records 3. A group whose first element has
 			// no matching parameter is left unchanged.
-			foreach (BeamParamBuilder.ElementData2[] list3 in csst.GroupResults)
+			foreach (BeamParamBuilder.ElementData2[] group in csst.GroupResults)
 			{
 				// In a pile-only group the first element is the pile itself, so the count is set
 				// to 0 when that pile has the parameter.
-				BeamParamBuilder.ParamEntry entry = list3[0].Params.Find(new Predicate<BeamParamBuilder.ParamEntry>(BeamParamBuilder.DelegateCache.Instance.IsPileCountParam));
+				BeamParamBuilder.ParamEntry entry = group[0].Params.Find(new Predicate<BeamParamBuilder.ParamEntry>(BeamParamBuilder.DelegateCache.Instance.IsPileCountParam));
 				if (entry != null)
 				{
-					entry.Value = global::System.Linq.Enumerable.Count<BeamParamBuilder.ElementData2>(list3) - 1;
+					entry.Value = global::System.Linq.Enumerable.Count<BeamParamBuilder.ElementData2>(group) - 1;
 				}
 			}
 			return csst.GroupResults;
