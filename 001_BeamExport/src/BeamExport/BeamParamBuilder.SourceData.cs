@@ -142,8 +142,8 @@ namespace BeamExport
         {
             var etype = ustatus.ToEnumBuzaiType();
             var clmPtsAll = (etype == DiffCommon.EnumBuzaiType.柱) ? DiffBuilder.CollectByBuzai(ustatus) : DiffBuilder.CollectByType(etype);
-            // Which cached group list feeds each kind: beams use the secondary groups, columns the
-            // primary groups, and everything else the tertiary groups. Copies are taken so Remove
+            // Which cached group list feeds each kind: beams use the beam groups, columns the
+            // column groups, and everything else the small-beam groups. Copies are taken so Remove
             // below does not alter the cache.
             var srcShijisAll = (etype == DiffCommon.EnumBuzaiType.梁) ?
                 CachedSets.BeamGroups.Select(a => a).ToList() :
@@ -151,7 +151,7 @@ namespace BeamExport
                 CachedSets.SmallBeamGroups.Select(a => a).ToList();
 
             var shijisAll = srcShijisAll;
-            // The primary groups hold several column kinds, so columns are narrowed to those whose
+            // The column groups hold several column kinds, so columns are narrowed to those whose
             // first entry's kind parameter matches this kind's text.
             if (etype == DiffCommon.EnumBuzaiType.柱)
             {
