@@ -11,139 +11,139 @@ namespace BeamExport
     {
         /// <summary>
         /// Builds the comparison parameters for one steel beam member and appends them to
-        /// h.ParameterList. It returns false without adding anything when the section shape stays
+        /// member.ParameterList. It returns false without adding anything when the section shape stays
         /// NoType, which happens whenever TypeS differs from StringTable.TypeSText(). Otherwise it
         /// returns true.
         /// </summary>
-        internal static bool AddMemberParameters(Polygon3DArrayxStructure f, GGGSTAxStructure g, ref DiffBuilder.DiffMember h, EnumBuzai i, string j, string k, int l, string m, bool n, int o, int p, double q, double r, double s, double t, double u)
+        internal static bool AddMemberParameters(Polygon3DArrayxStructure polygon, GGGSTAxStructure section, ref DiffBuilder.DiffMember member, EnumBuzai buzai, string startCode, string endCode, int l, string side, bool n, int pinStart, int pinEnd, double q, double r, double s, double t, double u)
         {
-            GjtstFugoMatcher v = new GjtstFugoMatcher();
-            v.GggstRecord = g;
+            GjtstFugoMatcher matcher = new GjtstFugoMatcher();
+            matcher.GggstRecord = section;
             // This is true for the foundation girder and foundation beam kinds, including
-            // cantilevered ones. Together with x, it suppresses the level text and changes the key
+            // cantilevered ones. Together with isBeam, it suppresses the level text and changes the key
             // built by BuildLabel.
-            bool flag = h.Buzai == EnumBuzai.基礎大梁 || h.Buzai == EnumBuzai.片持基礎大梁 || h.Buzai == EnumBuzai.基礎小梁 || h.Buzai == EnumBuzai.片持基礎小梁;
-            bool x = h.Buzai.IsBeam();
-            i.IsCanti();
+            bool isFoundationBeam = member.Buzai == EnumBuzai.基礎大梁 || member.Buzai == EnumBuzai.片持基礎大梁 || member.Buzai == EnumBuzai.基礎小梁 || member.Buzai == EnumBuzai.片持基礎小梁;
+            bool isBeam = member.Buzai.IsBeam();
+            buzai.IsCanti();
             // Non-positive section sizes are replaced with large placeholders: 9999 for height and
             // width, 99 for web and flange thickness. This applies to the left, right and centre
             // shapes, so later code never sees a zero or negative size.
-            if (v.GggstRecord.LShape.HH <= 0.0)
+            if (matcher.GggstRecord.LShape.HH <= 0.0)
             {
-                v.GggstRecord.LShape.HH = 9999.0;
+                matcher.GggstRecord.LShape.HH = 9999.0;
             }
-            if (v.GggstRecord.LShape.BB <= 0.0)
+            if (matcher.GggstRecord.LShape.BB <= 0.0)
             {
-                v.GggstRecord.LShape.BB = 9999.0;
+                matcher.GggstRecord.LShape.BB = 9999.0;
             }
-            if (v.GggstRecord.LShape.TW <= 0.0)
+            if (matcher.GggstRecord.LShape.TW <= 0.0)
             {
-                v.GggstRecord.LShape.TW = 99.0;
+                matcher.GggstRecord.LShape.TW = 99.0;
             }
-            if (v.GggstRecord.LShape.TF <= 0.0)
+            if (matcher.GggstRecord.LShape.TF <= 0.0)
             {
-                v.GggstRecord.LShape.TF = 99.0;
+                matcher.GggstRecord.LShape.TF = 99.0;
             }
-            if (v.GggstRecord.RShape.HH <= 0.0)
+            if (matcher.GggstRecord.RShape.HH <= 0.0)
             {
-                v.GggstRecord.RShape.HH = 9999.0;
+                matcher.GggstRecord.RShape.HH = 9999.0;
             }
-            if (v.GggstRecord.RShape.BB <= 0.0)
+            if (matcher.GggstRecord.RShape.BB <= 0.0)
             {
-                v.GggstRecord.RShape.BB = 9999.0;
+                matcher.GggstRecord.RShape.BB = 9999.0;
             }
-            if (v.GggstRecord.RShape.TW <= 0.0)
+            if (matcher.GggstRecord.RShape.TW <= 0.0)
             {
-                v.GggstRecord.RShape.TW = 99.0;
+                matcher.GggstRecord.RShape.TW = 99.0;
             }
-            if (v.GggstRecord.RShape.TF <= 0.0)
+            if (matcher.GggstRecord.RShape.TF <= 0.0)
             {
-                v.GggstRecord.RShape.TF = 99.0;
+                matcher.GggstRecord.RShape.TF = 99.0;
             }
-            if (v.GggstRecord.CShape.HH <= 0.0)
+            if (matcher.GggstRecord.CShape.HH <= 0.0)
             {
-                v.GggstRecord.CShape.HH = 9999.0;
+                matcher.GggstRecord.CShape.HH = 9999.0;
             }
-            if (v.GggstRecord.CShape.BB <= 0.0)
+            if (matcher.GggstRecord.CShape.BB <= 0.0)
             {
-                v.GggstRecord.CShape.BB = 9999.0;
+                matcher.GggstRecord.CShape.BB = 9999.0;
             }
-            if (v.GggstRecord.CShape.TW <= 0.0)
+            if (matcher.GggstRecord.CShape.TW <= 0.0)
             {
-                v.GggstRecord.CShape.TW = 99.0;
+                matcher.GggstRecord.CShape.TW = 99.0;
             }
-            if (v.GggstRecord.CShape.TF <= 0.0)
+            if (matcher.GggstRecord.CShape.TF <= 0.0)
             {
-                v.GggstRecord.CShape.TF = 99.0;
+                matcher.GggstRecord.CShape.TF = 99.0;
             }
             // OCI swapping and haunch filling apply only to records whose TypeS is not the S-type
             // text.
-            if (v.GggstRecord.TypeS != StringTable.TypeSText())
+            if (matcher.GggstRecord.TypeS != StringTable.TypeSText())
             {
                 // ResolveOci must run before ApplyEdgeLengths, because it may swap the left and
                 // right shapes and lengths that the fill step then tests.
-                ResolveOci(ref v.GggstRecord, j, k);
-                ApplyEdgeLengths(f, ref v.GggstRecord);
-                if (v.GggstRecord.LeftLengthS <= 0.0 && v.GggstRecord.RightLengthS <= 0.0)
+                ResolveOci(ref matcher.GggstRecord, startCode, endCode);
+                ApplyEdgeLengths(polygon, ref matcher.GggstRecord);
+                if (matcher.GggstRecord.LeftLengthS <= 0.0 && matcher.GggstRecord.RightLengthS <= 0.0)
                 {
-                    v.GggstRecord.LShape = v.GggstRecord.CShape.Clone();
-                    v.GggstRecord.RShape = v.GggstRecord.RShape.Clone();
+                    matcher.GggstRecord.LShape = matcher.GggstRecord.CShape.Clone();
+                    matcher.GggstRecord.RShape = matcher.GggstRecord.RShape.Clone();
                 }
                 // When only one haunch length is set, the other side takes the same length and the
                 // centre shape. For example, LLLS = 300 and RLLS = 0 give RLLS = 300 and RShape =
                 // a copy of CShape.
-                if (v.GggstRecord.LeftLengthS > 0.0 && v.GggstRecord.RightLengthS <= 0.0)
+                if (matcher.GggstRecord.LeftLengthS > 0.0 && matcher.GggstRecord.RightLengthS <= 0.0)
                 {
-                    v.GggstRecord.RShape = v.GggstRecord.CShape.Clone();
-                    v.GggstRecord.RightLengthS = v.GggstRecord.LeftLengthS;
+                    matcher.GggstRecord.RShape = matcher.GggstRecord.CShape.Clone();
+                    matcher.GggstRecord.RightLengthS = matcher.GggstRecord.LeftLengthS;
                 }
-                else if (v.GggstRecord.LeftLengthS <= 0.0 && v.GggstRecord.RightLengthS > 0.0)
+                else if (matcher.GggstRecord.LeftLengthS <= 0.0 && matcher.GggstRecord.RightLengthS > 0.0)
                 {
-                    v.GggstRecord.LShape = v.GggstRecord.CShape.Clone();
-                    v.GggstRecord.LeftLengthS = v.GggstRecord.RightLengthS;
+                    matcher.GggstRecord.LShape = matcher.GggstRecord.CShape.Clone();
+                    matcher.GggstRecord.LeftLengthS = matcher.GggstRecord.RightLengthS;
                 }
             }
-            // A KEI of "ー" is resolved to "上" or "下" from l and m. With l == 1, "右上" gives "下" and
+            // A KEI of "ー" is resolved to "上" or "下" from l and side. With l == 1, "右上" gives "下" and
             // anything else gives "上". With any other l the mapping is reversed. Every other KEI
             // passes through unchanged.
-            string y = v.GggstRecord.CShape.KEI;
+            string kei = matcher.GggstRecord.CShape.KEI;
             if (l == 1)
             {
-                if (m == "右上")
+                if (side == "右上")
                 {
-                    if (v.GggstRecord.CShape.KEI == "ー")
+                    if (matcher.GggstRecord.CShape.KEI == "ー")
                     {
-                        y = "下";
+                        kei = "下";
                     }
                 }
                 else
                 {
-                    if (v.GggstRecord.CShape.KEI == "ー")
+                    if (matcher.GggstRecord.CShape.KEI == "ー")
                     {
-                        y = "上";
+                        kei = "上";
                     }
                 }
             }
-            else if (m == "右上")
+            else if (side == "右上")
             {
-                if (v.GggstRecord.CShape.KEI == "ー")
+                if (matcher.GggstRecord.CShape.KEI == "ー")
                 {
-                    y = "上";
+                    kei = "上";
                 }
             }
             else
             {
-                if (v.GggstRecord.CShape.KEI == "ー")
+                if (matcher.GggstRecord.CShape.KEI == "ー")
                 {
-                    y = "下";
+                    kei = "下";
                 }
             }
             EnumTekkotsuShape enumTekkotsuShape = EnumTekkotsuShape.NoType;
             // The shape kind is chosen from the resolved KEI, not from the raw one, so "ー" ends up
             // as one of the two channel kinds.
-            if (v.GggstRecord.TypeS == StringTable.TypeSText())
+            if (matcher.GggstRecord.TypeS == StringTable.TypeSText())
             {
-                switch (y)
+                switch (kei)
                 {
                     case "上":
                         enumTekkotsuShape = EnumTekkotsuShape.Channel_R;
@@ -164,18 +164,18 @@ namespace BeamExport
                         break;
                 }
             }
-            Vector3 a = h.Ends[0].EndPoint;
-            Vector3 xYZ = h.Ends[1].EndPoint;
+            Vector3 start = member.Ends[0].EndPoint;
+            Vector3 end = member.Ends[1].EndPoint;
             // End points are snapped to solid face centroids only for members that are not IsBeam
-            // and not "C"/"C型". Other members keep the end points from h.Ends.
-            if (!x && y != "C" && y != "C型")
+            // and not "C"/"C型". Other members keep the end points from member.Ends.
+            if (!isBeam && kei != "C" && kei != "C型")
             {
-                FindEndPoints(f, a, xYZ, out a, out xYZ);
+                FindEndPoints(polygon, start, end, out start, out end);
             }
             // This gives the 0-based level index of the lower of the two ends (axis indices are
-            // 1-based). It is read only when neither x nor flag is set.
-            int num = Math.Min(h.Ends[0].AxisIndices.Item3, h.Ends[1].AxisIndices.Item3) - 1;
-            EnumKind da = EnumKind.S;
+            // 1-based). It is read only when neither isBeam nor isFoundationBeam is set.
+            int lowerLevel = Math.Min(member.Ends[0].AxisIndices.Item3, member.Ends[1].AxisIndices.Item3) - 1;
+            EnumKind kind = EnumKind.S;
             switch (enumTekkotsuShape)
             {
                 case EnumTekkotsuShape.H:
@@ -184,91 +184,91 @@ namespace BeamExport
                 case EnumTekkotsuShape.Channel_R:
                 case EnumTekkotsuShape.Channel_L:
                     {
-                        double hh = v.GggstRecord.CShape.HH;
-                        double bb = v.GggstRecord.CShape.BB;
-                        double ma = v.GggstRecord.CShape.TW;
-                        double tf = v.GggstRecord.CShape.TF;
-                        BeamParamBuilder.ElementSnapshot z;
-                        string p2 = BuildShapeText(hh, bb, ma, tf, enumTekkotsuShape, false, out z);
+                        double hh = matcher.GggstRecord.CShape.HH;
+                        double bb = matcher.GggstRecord.CShape.BB;
+                        double ma = matcher.GggstRecord.CShape.TW;
+                        double tf = matcher.GggstRecord.CShape.TF;
+                        BeamParamBuilder.ElementSnapshot snapshot;
+                        string p2 = BuildShapeText(hh, bb, ma, tf, enumTekkotsuShape, false, out snapshot);
                         // The pin clearance comes from the current comparison parameters. For
                         // IsBeam members, the building-standard PinAki is subtracted from it.
                         double pinAki = DiffContext.CurrentParams.PinAki;
-                        if (x)
+                        if (isBeam)
                         {
                             pinAki -= GarroLor.JobData.BuildSettings.Kutai.PinAki;
                         }
-                        // o and p choose which ends are pulled inward along the member by pinAki.
+                        // pinStart and pinEnd choose which ends are pulled inward along the member by pinAki.
                         // For example, start (0,0,0), end (6000,0,0) and pinAki 50 move the start
                         // to (50,0,0). The end step runs afterwards, toward the already-moved
                         // start, which is still the same direction along the line.
-                        if (o == 1)
+                        if (pinStart == 1)
                         {
-                            a += pinAki * (xYZ - a).Normalized();
+                            start += pinAki * (end - start).Normalized();
                         }
-                        if (p == 1)
+                        if (pinEnd == 1)
                         {
-                            xYZ += pinAki * (a - xYZ).Normalized();
+                            end += pinAki * (start - end).Normalized();
                         }
-                        EnumParamType k2 = EnumParamType.部材の符号;
-                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_BuzaiSign", z.Describe(), EnumIfcKind.stringKind, k2, da, modify: false, _IfcSort: false, editable: false));
-                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_BuzaiTypeText", p2, EnumIfcKind.stringKind, k2, da, modify: false, _IfcSort: false, editable: true));
+                        EnumParamType paramType = EnumParamType.部材の符号;
+                        member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_BuzaiSign", snapshot.Describe(), EnumIfcKind.stringKind, paramType, kind, modify: false, _IfcSort: false, editable: false));
+                        member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_BuzaiTypeText", p2, EnumIfcKind.stringKind, paramType, kind, modify: false, _IfcSort: false, editable: true));
                         // The key uses the smallest third axis index over all ends, which is
                         // 1-based and not reduced by one.
-                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_BuzaiKey", BuildLabel(v.GggstRecord.Fugo, System.Linq.Enumerable.Min(h.Ends, (DiffBuilder.MemberEnd aa) => aa.AxisIndices.Item3), x | flag, EnumOCI.no), EnumIfcKind.stringKind, k2, da, modify: false, _IfcSort: false, editable: true));
-                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_BuzaiTypeKey", "鍛", EnumIfcKind.stringKind, k2, da, modify: false, _IfcSort: false, editable: true));
-                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_BuzaiNumber", v.GggstRecord.Fugo, EnumIfcKind.stringKind, k2, da, modify: true, _IfcSort: false, editable: false));
-                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_BuzaiNumberText", x | flag ? "" : DiffBuilder.CurrentGrid.Floors[num].Item1, EnumIfcKind.stringKind, k2, da, modify: true, _IfcSort: false, editable: false));
-                        k2 = EnumParamType.部材のXY座標;
-                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_XYList", new List<Vector3>
+                        member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_BuzaiKey", BuildLabel(matcher.GggstRecord.Fugo, System.Linq.Enumerable.Min(member.Ends, (DiffBuilder.MemberEnd aa) => aa.AxisIndices.Item3), isBeam | isFoundationBeam, EnumOCI.no), EnumIfcKind.stringKind, paramType, kind, modify: false, _IfcSort: false, editable: true));
+                        member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_BuzaiTypeKey", "鍛", EnumIfcKind.stringKind, paramType, kind, modify: false, _IfcSort: false, editable: true));
+                        member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_BuzaiNumber", matcher.GggstRecord.Fugo, EnumIfcKind.stringKind, paramType, kind, modify: true, _IfcSort: false, editable: false));
+                        member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_BuzaiNumberText", isBeam | isFoundationBeam ? "" : DiffBuilder.CurrentGrid.Floors[lowerLevel].Item1, EnumIfcKind.stringKind, paramType, kind, modify: true, _IfcSort: false, editable: false));
+                        paramType = EnumParamType.部材のXY座標;
+                        member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_XYList", new List<Vector3>
         {
-            a.ToPlanar(),
-            xYZ.ToPlanar()
-        }, EnumIfcKind.xyzKind, k2, da, modify: false, _IfcSort: false, editable: true));
-                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_XStart", a.X, EnumIfcKind.doubleKind, k2, da, modify: false, _IfcSort: false, editable: false));
-                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_YStart", a.Y, EnumIfcKind.doubleKind, k2, da, modify: false, _IfcSort: false, editable: false));
-                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_XEnd", xYZ.X, EnumIfcKind.doubleKind, k2, da, modify: false, _IfcSort: false, editable: false));
-                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_YEnd", xYZ.Y, EnumIfcKind.doubleKind, k2, da, modify: false, _IfcSort: false, editable: false));
+            start.ToPlanar(),
+            end.ToPlanar()
+        }, EnumIfcKind.xyzKind, paramType, kind, modify: false, _IfcSort: false, editable: true));
+                        member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_XStart", start.X, EnumIfcKind.doubleKind, paramType, kind, modify: false, _IfcSort: false, editable: false));
+                        member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_YStart", start.Y, EnumIfcKind.doubleKind, paramType, kind, modify: false, _IfcSort: false, editable: false));
+                        member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_XEnd", end.X, EnumIfcKind.doubleKind, paramType, kind, modify: false, _IfcSort: false, editable: false));
+                        member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_YEnd", end.Y, EnumIfcKind.doubleKind, paramType, kind, modify: false, _IfcSort: false, editable: false));
                         // A member is flagged as rotated only when its end heights differ by more
                         // than Tolerance. The angle is measured between the plan projection of the
                         // member and the member itself. It is made negative when the member
                         // descends from start to end.
-                        if (Math.Abs(a.Z - xYZ.Z) > Tolerance)
+                        if (Math.Abs(start.Z - end.Z) > Tolerance)
                         {
-                            Vector3 xYZ2 = xYZ - a;
+                            Vector3 xYZ2 = end - start;
                             double v2 = xYZ2.ToPlanar().SignedAngleTo(xYZ2, true);
                             if (xYZ2.Z < 0.0)
                             {
                                 v2 = -v2;
                             }
-                            h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_IsRotate", 1, EnumIfcKind.intKind, k2, da, modify: false, _IfcSort: false, editable: true));
-                            h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_Rotate", v2, EnumIfcKind.doubleKind, k2, da, modify: false, _IfcSort: false, editable: true));
+                            member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_IsRotate", 1, EnumIfcKind.intKind, paramType, kind, modify: false, _IfcSort: false, editable: true));
+                            member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_Rotate", v2, EnumIfcKind.doubleKind, paramType, kind, modify: false, _IfcSort: false, editable: true));
                         }
                         else
                         {
-                            h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_IsRotate", 0, EnumIfcKind.intKind, k2, da, modify: false, _IfcSort: false, editable: true));
-                            h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_Rotate", 0.0, EnumIfcKind.doubleKind, k2, da, modify: false, _IfcSort: false, editable: true));
+                            member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_IsRotate", 0, EnumIfcKind.intKind, paramType, kind, modify: false, _IfcSort: false, editable: true));
+                            member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_Rotate", 0.0, EnumIfcKind.doubleKind, paramType, kind, modify: false, _IfcSort: false, editable: true));
                         }
-                        k2 = EnumParamType.部材のレベル;
+                        paramType = EnumParamType.部材のレベル;
                         // A level index equal to Levels.Count + 2 is written out as -1. Any other
                         // value is passed through as computed.
-                        int num2 = h.Ends[0].AxisIndices.Item3 - 1;
+                        int num2 = member.Ends[0].AxisIndices.Item3 - 1;
                         if (num2 == DiffBuilder.CurrentGrid.Floors.Count + 2)
                         {
                             num2 = -1;
                         }
-                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_LevelNumber", num2, EnumIfcKind.intKind, k2, da, modify: false, _IfcSort: false, editable: true));
+                        member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_LevelNumber", num2, EnumIfcKind.intKind, paramType, kind, modify: false, _IfcSort: false, editable: true));
                         // This is the start height relative to the elevation of end 0's level. It
                         // uses the start point after any snapping and pin shift.
-                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_Top", a.Z - DiffBuilder.CurrentGrid.Floors[h.Ends[0].AxisIndices.Item3 - 1].Item2, EnumIfcKind.doubleKind, k2, da, modify: false, _IfcSort: false, editable: true));
-                        k2 = EnumParamType.断面寸法;
-                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("B_KEI", v.GggstRecord.CShape.KEI, EnumIfcKind.stringKind, k2, da, modify: false, _IfcSort: false, editable: true));
+                        member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_Top", start.Z - DiffBuilder.CurrentGrid.Floors[member.Ends[0].AxisIndices.Item3 - 1].Item2, EnumIfcKind.doubleKind, paramType, kind, modify: false, _IfcSort: false, editable: true));
+                        paramType = EnumParamType.断面寸法;
+                        member.ParameterList.Add(new BeamParamBuilder.ParamEntry("B_KEI", matcher.GggstRecord.CShape.KEI, EnumIfcKind.stringKind, paramType, kind, modify: false, _IfcSort: false, editable: true));
                         // Width and flange thickness are reported as 0 only when KEI is exactly
                         // "C", not "C型".
-                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("BW", v.GggstRecord.CShape.KEI == "C" ? 0.0 : v.GggstRecord.CShape.BB, EnumIfcKind.doubleKind, k2, da, modify: false, _IfcSort: false, editable: true));
-                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("BSW", v.GggstRecord.CShape.KEI == "C" ? 0.0 : v.GggstRecord.CShape.TF, EnumIfcKind.doubleKind, k2, da, modify: false, _IfcSort: false, editable: true));
-                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("H", v.GggstRecord.CShape.HH, EnumIfcKind.doubleKind, k2, da, modify: false, _IfcSort: false, editable: true));
-                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("TW", v.GggstRecord.CShape.TW, EnumIfcKind.doubleKind, k2, da, modify: false, _IfcSort: false, editable: true));
-                        h.ParameterList.Add(new BeamParamBuilder.ParamEntry("RR", v.GggstRecord.CShape.RR, EnumIfcKind.doubleKind, k2, da, modify: false, _IfcSort: false, editable: true));
+                        member.ParameterList.Add(new BeamParamBuilder.ParamEntry("BW", matcher.GggstRecord.CShape.KEI == "C" ? 0.0 : matcher.GggstRecord.CShape.BB, EnumIfcKind.doubleKind, paramType, kind, modify: false, _IfcSort: false, editable: true));
+                        member.ParameterList.Add(new BeamParamBuilder.ParamEntry("BSW", matcher.GggstRecord.CShape.KEI == "C" ? 0.0 : matcher.GggstRecord.CShape.TF, EnumIfcKind.doubleKind, paramType, kind, modify: false, _IfcSort: false, editable: true));
+                        member.ParameterList.Add(new BeamParamBuilder.ParamEntry("H", matcher.GggstRecord.CShape.HH, EnumIfcKind.doubleKind, paramType, kind, modify: false, _IfcSort: false, editable: true));
+                        member.ParameterList.Add(new BeamParamBuilder.ParamEntry("TW", matcher.GggstRecord.CShape.TW, EnumIfcKind.doubleKind, paramType, kind, modify: false, _IfcSort: false, editable: true));
+                        member.ParameterList.Add(new BeamParamBuilder.ParamEntry("RR", matcher.GggstRecord.CShape.RR, EnumIfcKind.doubleKind, paramType, kind, modify: false, _IfcSort: false, editable: true));
                         break;
                     }
                 default:
@@ -276,49 +276,49 @@ namespace BeamExport
             }
             // The splice-joint record is the first one, after Remove0, that the matcher accepts
             // for this beam's record. When none matches, no joint parameters are added at all.
-            GJTSTAxStructure gJTSTAxStructure = GarroLor.JobData.GirderJointStarts.Remove0().ToList().Find(v.MatchesGjtstFugo);
+            GJTSTAxStructure gJTSTAxStructure = GarroLor.JobData.GirderJointStarts.Remove0().ToList().Find(matcher.MatchesGjtstFugo);
             EnumParamType k3;
             if (gJTSTAxStructure != null)
             {
                 k3 = EnumParamType.部材の継手;
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_TakabugawaKey", gJTSTAxStructure.Fugo, EnumIfcKind.stringKind, k3, da, modify: false, _IfcSort: false, editable: true));
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointBoltKei", gJTSTAxStructure.BoltKEI, EnumIfcKind.stringKind, k3, da, modify: false, _IfcSort: false, editable: true));
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointBoltMate", gJTSTAxStructure.BoltMate, EnumIfcKind.stringKind, k3, da, modify: false, _IfcSort: false, editable: true));
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_KutiSuuryou", gJTSTAxStructure.ShapeClearance, EnumIfcKind.doubleKind, k3, da, modify: false, _IfcSort: false, editable: true));
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeIsZig", gJTSTAxStructure.Flange.isZigzag, EnumIfcKind.intKind, k3, da, modify: false, _IfcSort: false, editable: true));
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeN_L", gJTSTAxStructure.Flange.nf, EnumIfcKind.intKind, k3, da, modify: false, _IfcSort: false, editable: true));
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeN_C", gJTSTAxStructure.Flange.mf, EnumIfcKind.intKind, k3, da, modify: false, _IfcSort: false, editable: true));
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeKubiLength", gJTSTAxStructure.Flange.KubiL, EnumIfcKind.doubleKind, k3, da, modify: false, _IfcSort: false, editable: true));
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeG1", gJTSTAxStructure.Flange.g1, EnumIfcKind.doubleKind, k3, da, modify: false, _IfcSort: false, editable: true));
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeG2", gJTSTAxStructure.Flange.g2, EnumIfcKind.doubleKind, k3, da, modify: false, _IfcSort: false, editable: true));
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePitch", gJTSTAxStructure.Flange.pitch, EnumIfcKind.doubleKind, k3, da, modify: false, _IfcSort: false, editable: true));
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeE", gJTSTAxStructure.Flange.e1, EnumIfcKind.doubleKind, k3, da, modify: false, _IfcSort: false, editable: true));
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_L_BTK", gJTSTAxStructure.Flange.OutsideThickness, EnumIfcKind.doubleKind, k3, da, modify: false, _IfcSort: false, editable: true));
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_L_BW", gJTSTAxStructure.Flange.OutsideWidth, EnumIfcKind.doubleKind, k3, da, modify: false, _IfcSort: false, editable: true));
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_L_BL", gJTSTAxStructure.Flange.OutsideLength, EnumIfcKind.doubleKind, k3, da, modify: false, _IfcSort: false, editable: true));
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_C_BTK", gJTSTAxStructure.Flange.InsideThickness, EnumIfcKind.doubleKind, k3, da, modify: false, _IfcSort: false, editable: true));
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_C_BW", gJTSTAxStructure.Flange.InsideWidth, EnumIfcKind.doubleKind, k3, da, modify: false, _IfcSort: false, editable: true));
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_C_BL", gJTSTAxStructure.Flange.InsideLength, EnumIfcKind.doubleKind, k3, da, modify: false, _IfcSort: false, editable: true));
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebN_L", gJTSTAxStructure.Web.mw, EnumIfcKind.intKind, k3, da, modify: false, _IfcSort: false, editable: true));
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebN_C", gJTSTAxStructure.Web.nw, EnumIfcKind.intKind, k3, da, modify: false, _IfcSort: false, editable: true));
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebKubiLength", gJTSTAxStructure.Web.KubiL, EnumIfcKind.doubleKind, k3, da, modify: false, _IfcSort: false, editable: true));
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebPC", gJTSTAxStructure.Web.pC, EnumIfcKind.doubleKind, k3, da, modify: false, _IfcSort: false, editable: true));
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebPL", gJTSTAxStructure.Web.pL, EnumIfcKind.doubleKind, k3, da, modify: false, _IfcSort: false, editable: true));
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebE", gJTSTAxStructure.Web.e1, EnumIfcKind.doubleKind, k3, da, modify: false, _IfcSort: false, editable: true));
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebPlateBTK", gJTSTAxStructure.Web.PlateThickness, EnumIfcKind.doubleKind, k3, da, modify: false, _IfcSort: false, editable: true));
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebPlateBW", gJTSTAxStructure.Web.PlateWidth, EnumIfcKind.doubleKind, k3, da, modify: false, _IfcSort: false, editable: true));
-                h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebPlateBL", gJTSTAxStructure.Web.PlateLength, EnumIfcKind.doubleKind, k3, da, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_TakabugawaKey", gJTSTAxStructure.Fugo, EnumIfcKind.stringKind, k3, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointBoltKei", gJTSTAxStructure.BoltKEI, EnumIfcKind.stringKind, k3, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointBoltMate", gJTSTAxStructure.BoltMate, EnumIfcKind.stringKind, k3, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_KutiSuuryou", gJTSTAxStructure.ShapeClearance, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeIsZig", gJTSTAxStructure.Flange.isZigzag, EnumIfcKind.intKind, k3, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeN_L", gJTSTAxStructure.Flange.nf, EnumIfcKind.intKind, k3, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeN_C", gJTSTAxStructure.Flange.mf, EnumIfcKind.intKind, k3, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeKubiLength", gJTSTAxStructure.Flange.KubiL, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeG1", gJTSTAxStructure.Flange.g1, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeG2", gJTSTAxStructure.Flange.g2, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePitch", gJTSTAxStructure.Flange.pitch, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeE", gJTSTAxStructure.Flange.e1, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_L_BTK", gJTSTAxStructure.Flange.OutsideThickness, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_L_BW", gJTSTAxStructure.Flange.OutsideWidth, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_L_BL", gJTSTAxStructure.Flange.OutsideLength, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_C_BTK", gJTSTAxStructure.Flange.InsideThickness, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_C_BW", gJTSTAxStructure.Flange.InsideWidth, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_C_BL", gJTSTAxStructure.Flange.InsideLength, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebN_L", gJTSTAxStructure.Web.mw, EnumIfcKind.intKind, k3, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebN_C", gJTSTAxStructure.Web.nw, EnumIfcKind.intKind, k3, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebKubiLength", gJTSTAxStructure.Web.KubiL, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebPC", gJTSTAxStructure.Web.pC, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebPL", gJTSTAxStructure.Web.pL, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebE", gJTSTAxStructure.Web.e1, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebPlateBTK", gJTSTAxStructure.Web.PlateThickness, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebPlateBW", gJTSTAxStructure.Web.PlateWidth, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebPlateBL", gJTSTAxStructure.Web.PlateLength, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
             }
             // The display and layer parameters below are added for every member that reaches this
             // point, whether or not a joint record was found.
             k3 = EnumParamType.部材その他;
-            h.ParameterList.Add(new BeamParamBuilder.ParamEntry("B_ShapeLayer", StringTable.LoadText_26_2(), EnumIfcKind.stringKind, k3, da, modify: true, _IfcSort: false, editable: false));
-            h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_黒丸", x ? "大梁" : StringTable.LoadText_4692_4(), EnumIfcKind.stringKind, k3, da, modify: true, _IfcSort: false, editable: false));
-            h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_KEY", h.Guid, EnumIfcKind.stringKind, k3, da, modify: true, _IfcSort: false, editable: false));
+            member.ParameterList.Add(new BeamParamBuilder.ParamEntry("B_ShapeLayer", StringTable.LoadText_26_2(), EnumIfcKind.stringKind, k3, kind, modify: true, _IfcSort: false, editable: false));
+            member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_黒丸", isBeam ? "大梁" : StringTable.LoadText_4692_4(), EnumIfcKind.stringKind, k3, kind, modify: true, _IfcSort: false, editable: false));
+            member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_KEY", member.Guid, EnumIfcKind.stringKind, k3, kind, modify: true, _IfcSort: false, editable: false));
             // Both display flags depend only on o, the start-side pin setting. They use
             // EnumKind.no rather than da.
-            h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_DiagZaiDisp", o == 0 ? StringTable.DispOffText() : StringTable.DispOnText(), EnumIfcKind.stringKind, k3, EnumKind.no, modify: true, _IfcSort: false, editable: false));
-            h.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_DiagZaiDisp2", o == 0 ? StringTable.DispOffText() : StringTable.DispOnText(), EnumIfcKind.stringKind, k3, EnumKind.no, modify: true, _IfcSort: false, editable: false));
+            member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_DiagZaiDisp", pinStart == 0 ? StringTable.DispOffText() : StringTable.DispOnText(), EnumIfcKind.stringKind, k3, EnumKind.no, modify: true, _IfcSort: false, editable: false));
+            member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_DiagZaiDisp2", pinStart == 0 ? StringTable.DispOffText() : StringTable.DispOnText(), EnumIfcKind.stringKind, k3, EnumKind.no, modify: true, _IfcSort: false, editable: false));
             return true;
         }
 
