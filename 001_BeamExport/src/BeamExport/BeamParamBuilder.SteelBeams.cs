@@ -323,21 +323,21 @@ namespace BeamExport
         }
 
         /// <summary>
-        /// This picks an OCI mode from the two end codes g and h, then swaps the right/left shapes,
+        /// This picks an OCI mode from the two end codes startCode and endCode, then swaps the right/left shapes,
         /// bracket offsets and haunch lengths according to that mode. Only records with TypeS "SRC"
-        /// use the g/h pair. All others, and any unmatched pair, get EnumOCI.OCI.
+        /// use the startCode/endCode pair. All others, and any unmatched pair, get EnumOCI.OCI.
         /// </summary>
-        internal static EnumOCI ResolveOci(ref GGGSTAxStructure f, string g, string h)
+        internal static EnumOCI ResolveOci(ref GGGSTAxStructure section, string startCode, string endCode)
         {
             EnumOCI enumOCI = EnumOCI.OCI;
-            if (f.TypeS == "SRC")
+            if (section.TypeS == "SRC")
             {
-                enumOCI = ((g == "OCI" && h == "OS2") ? EnumOCI.OCI : ((g == "OS2" && h == "OCI") ? EnumOCI.OS2 : ((g == "OS2" && h == "OS2") ? EnumOCI.OS3 : ((g == "OCI" && h == "OCI") ? EnumOCI.OS : EnumOCI.OCI))));
+                enumOCI = ((startCode == "OCI" && endCode == "OS2") ? EnumOCI.OCI : ((startCode == "OS2" && endCode == "OCI") ? EnumOCI.OS2 : ((startCode == "OS2" && endCode == "OS2") ? EnumOCI.OS3 : ((startCode == "OCI" && endCode == "OCI") ? EnumOCI.OS : EnumOCI.OCI))));
             }
-            SwapByOci(enumOCI, ref f.RShape, ref f.LShape);
-            SwapByOci(enumOCI, ref f.RightBracing.e1, ref f.LeftBracing.e1);
-            SwapByOci(enumOCI, ref f.RightBracing.e2, ref f.LeftBracing.e2);
-            SwapByOci(enumOCI, ref f.RightLengthS, ref f.LeftLengthS);
+            SwapByOci(enumOCI, ref section.RShape, ref section.LShape);
+            SwapByOci(enumOCI, ref section.RightBracing.e1, ref section.LeftBracing.e1);
+            SwapByOci(enumOCI, ref section.RightBracing.e2, ref section.LeftBracing.e2);
+            SwapByOci(enumOCI, ref section.RightLengthS, ref section.LeftLengthS);
             return enumOCI;
         }
 
@@ -359,12 +359,12 @@ namespace BeamExport
         /// list. Models with three or fewer solids, or a count other than 6 or 9, are left
         /// unchanged.
         /// </summary>
-        internal static void ApplyEdgeLengths(Polygon3DArrayxStructure f, ref GGGSTAxStructure g)
+        internal static void ApplyEdgeLengths(Polygon3DArrayxStructure polygon, ref GGGSTAxStructure section)
         {
-            bool flag = false;
-            bool flag2 = false;
-            int num = 0;
-            int num2 = 0;
+            bool hasLeft = false;
+            bool hasRight = false;
+            int leftIndex = 0;
+            int rightIndex = 0;
             List<string> list = new List<string>
     {
         "H",
@@ -373,31 +373,31 @@ namespace BeamExport
         "角鋼管",
         "○"
     };
-            if (f.SolidNum <= 3)
+            if (polygon.SolidNum <= 3)
             {
                 return;
             }
             // Only solids 2, 5 and 8 are scanned. If several are flagged for the same side, the
             // last one scanned sets that side's index.
-            switch (f.SolidNum)
+            switch (polygon.SolidNum)
             {
                 case 6:
-                    ScanSolidFlags(f, 2, ref flag, ref flag2, ref num, ref num2);
-                    ScanSolidFlags(f, 5, ref flag, ref flag2, ref num, ref num2);
+                    ScanSolidFlags(polygon, 2, ref hasLeft, ref hasRight, ref leftIndex, ref rightIndex);
+                    ScanSolidFlags(polygon, 5, ref hasLeft, ref hasRight, ref leftIndex, ref rightIndex);
                     break;
                 case 9:
-                    ScanSolidFlags(f, 2, ref flag, ref flag2, ref num, ref num2);
-                    ScanSolidFlags(f, 5, ref flag, ref flag2, ref num, ref num2);
-                    ScanSolidFlags(f, 8, ref flag, ref flag2, ref num, ref num2);
+                    ScanSolidFlags(polygon, 2, ref hasLeft, ref hasRight, ref leftIndex, ref rightIndex);
+                    ScanSolidFlags(polygon, 5, ref hasLeft, ref hasRight, ref leftIndex, ref rightIndex);
+                    ScanSolidFlags(polygon, 8, ref hasLeft, ref hasRight, ref leftIndex, ref rightIndex);
                     break;
             }
-            if (g.LeftLengthS <= 0.0 & flag && list.Contains(g.LShape.KEI))
+            if (section.LeftLengthS <= 0.0 & hasLeft && list.Contains(section.LShape.KEI))
             {
-                g.LeftLengthS = MeasureSolidSpan(f, num);
+                section.LeftLengthS = MeasureSolidSpan(polygon, leftIndex);
             }
-            if (g.RightLengthS <= 0.0 & flag2 && list.Contains(g.RShape.KEI))
+            if (section.RightLengthS <= 0.0 & hasRight && list.Contains(section.RShape.KEI))
             {
-                g.RightLengthS = MeasureSolidSpan(f, num2);
+                section.RightLengthS = MeasureSolidSpan(polygon, rightIndex);
             }
         }
 
@@ -406,32 +406,32 @@ namespace BeamExport
         /// one, and a trailing "右" marks it as the right one. Any other ending leaves the flags and
         /// indices untouched.
         /// </summary>
-        internal static void ScanSolidFlags(Polygon3DArrayxStructure f, int i, ref bool isLeft, ref bool isRight, ref int leftIndex, ref int rightIndex)
+        internal static void ScanSolidFlags(Polygon3DArrayxStructure polygon, int solid, ref bool isLeft, ref bool isRight, ref int leftIndex, ref int rightIndex)
         {
-            string obje = f.Solids[i].PointFlag.ToString();
+            string obje = polygon.Solids[solid].PointFlag.ToString();
             int num = obje.Length - 1;
             if (num == obje.LastIndexOf("左"))
             {
                 isLeft = true;
-                leftIndex = i;
+                leftIndex = solid;
             }
             else if (num != obje.LastIndexOf("中") && num == obje.LastIndexOf("右"))
             {
                 isRight = true;
-                rightIndex = i;
+                rightIndex = solid;
             }
         }
 
         /// <summary>
         /// This returns the distance between the midpoint of points 3 and 4 and the midpoint of
-        /// points 7 and 8 of solid i. Point indices are 1-based, so the solid needs at least eight
+        /// points 7 and 8 of the solid. Point indices are 1-based, so the solid needs at least eight
         /// points.
         /// </summary>
-        internal static double MeasureSolidSpan(Polygon3DArrayxStructure f, int i)
+        internal static double MeasureSolidSpan(Polygon3DArrayxStructure polygon, int solid)
         {
-            Vector3 a = (f.Solids[i].Points[3].ToXYZ() + f.Solids[i].Points[4].ToXYZ()) / 2.0;
-            Vector3 xYZ = (f.Solids[i].Points[7].ToXYZ() + f.Solids[i].Points[8].ToXYZ()) / 2.0;
-            return a.DistanceTo(xYZ);
+            Vector3 startMid = (polygon.Solids[solid].Points[3].ToXYZ() + polygon.Solids[solid].Points[4].ToXYZ()) / 2.0;
+            Vector3 endMid = (polygon.Solids[solid].Points[7].ToXYZ() + polygon.Solids[solid].Points[8].ToXYZ()) / 2.0;
+            return startMid.DistanceTo(endMid);
         }
 
         /// <summary>
@@ -440,7 +440,7 @@ namespace BeamExport
         /// the mean of points 5 onward. All comparisons are in plan, and each output keeps the Z of
         /// its input point.
         /// </summary>
-        internal static void FindEndPoints(Polygon3DArrayxStructure f, Vector3 a, Vector3 b, out Vector3 outa, out Vector3 outb)
+        internal static void FindEndPoints(Polygon3DArrayxStructure polygon, Vector3 a, Vector3 b, out Vector3 outa, out Vector3 outb)
         {
             // The best distances are shared by both loops, so a centroid from the second pass
             // replaces one from the first pass only when it is strictly nearer.
@@ -448,13 +448,13 @@ namespace BeamExport
             double num2 = double.MaxValue;
             Vector3 xYZ = a.Clone();
             Vector3 xYZ2 = b.Clone();
-            for (int i = 1; i <= f.SolidNum; i++)
+            for (int i = 1; i <= polygon.SolidNum; i++)
             {
                 Vector3 xYZ3 = new Vector3(0.0, 0.0, 0.0);
                 int num3 = 0;
-                for (int j = 1; j <= f.Solids[i].PointNum; j++)
+                for (int j = 1; j <= polygon.Solids[i].PointNum; j++)
                 {
-                    xYZ3 += f.Solids[i].Points[j].ToXYZ().ToPlanar();
+                    xYZ3 += polygon.Solids[i].Points[j].ToXYZ().ToPlanar();
                     num3++;
                     // Only the first four points form the first face, even if the solid has more
                     // points.
@@ -480,13 +480,13 @@ namespace BeamExport
             // outa is fixed from the first pass only. outb takes the result of both passes.
             outa = xYZ.Clone();
             outa.Z = a.Z;
-            for (int k = 1; k <= f.SolidNum; k++)
+            for (int k = 1; k <= polygon.SolidNum; k++)
             {
                 Vector3 xYZ4 = new Vector3(0.0, 0.0, 0.0);
                 int num5 = 0;
-                for (int l = 5; l <= f.Solids[k].PointNum; l++)
+                for (int l = 5; l <= polygon.Solids[k].PointNum; l++)
                 {
-                    xYZ4 += f.Solids[k].Points[l].ToXYZ().ToPlanar();
+                    xYZ4 += polygon.Solids[k].Points[l].ToXYZ().ToPlanar();
                     num5++;
                 }
                 xYZ4 /= (double)num5;
