@@ -122,26 +122,26 @@ namespace DiffReport
 
             internal EnumState ConnectionState;
 
-            internal Element(List<Vector3> c, EnumBuzaiType d, string e, string f, string g = "", List<string> h = null, List<string> i = null)
+            internal Element(List<Vector3> points, EnumBuzaiType type, string referenceId, string referenceCode, string floorName = "", List<string> framesX = null, List<string> framesY = null)
             {
-                this.Points = c;
-                this.FloorName2 = g;
-                this.FramesX = ((h == null) ? new List<string>() : h);
-                this.FramesY = ((i == null) ? new List<string>() : i);
-                this.Type = d;
+                this.Points = points;
+                this.FloorName2 = floorName;
+                this.FramesX = ((framesX == null) ? new List<string>() : framesX);
+                this.FramesY = ((framesY == null) ? new List<string>() : framesY);
+                this.Type = type;
                 this.UpdateColor();
                 this.IsHighlighted = false;
                 this.IsChecked = true;
-                this.ReferenceId = e;
-                this.ReferenceCode = f;
+                this.ReferenceId = referenceId;
+                this.ReferenceCode = referenceCode;
                 this.ConnectionState = EnumState.no;
             }
 
-            internal List<Vector3> GetScreenPoints(double[,] c, ModelViewer.ViewBounds d)
+            internal List<Vector3> GetScreenPoints(double[,] matrix, ModelViewer.ViewBounds bounds)
             {
                 ElementTransform transform = new ElementTransform();
-                transform.Qmat = c;
-                transform.selectBas = d;
+                transform.Qmat = matrix;
+                transform.selectBas = bounds;
                 return (from p in this.Points
                         select transform.ToViewPoint(p)).ToList<Vector3>();
             }
@@ -268,74 +268,74 @@ namespace DiffReport
         internal const double SegmentHitRadius = 8.0;
 
         /// <summary>
-        /// Moves the point (c, d) by distance i along the unit direction from (e, f) to (g, h).
+        /// Moves the point (x, y) by distance along the unit direction from (fromX, fromY) to (toX, toY).
         /// Axis-aligned cases avoid the square root; if both deltas are zero the direction becomes
         /// (0, -1).
         /// </summary>
-        internal static void OffsetPointAlongSegment(double c, double d, double e, double f, double g, double h, double i, ref double j, ref double k)
+        internal static void OffsetPointAlongSegment(double x, double y, double fromX, double fromY, double toX, double toY, double distance, ref double resultX, ref double resultY)
         {
-            double num = g - e;
-            double num2 = h - f;
-            double num5;
-            double num4;
-            double num3;
-            if (num == 0.0)
+            double dx = toX - fromX;
+            double dy = toY - fromY;
+            double length;
+            double unitY;
+            double unitX;
+            if (dx == 0.0)
             {
-                if (num2 > 0.0)
+                if (dy > 0.0)
                 {
-                    num3 = 0.0;
-                    num4 = 1.0;
+                    unitX = 0.0;
+                    unitY = 1.0;
                 }
                 else
                 {
-                    num3 = 0.0;
-                    num4 = -1.0;
+                    unitX = 0.0;
+                    unitY = -1.0;
                 }
             }
-            else if (num2 == 0.0)
+            else if (dy == 0.0)
             {
-                if (num > 0.0)
+                if (dx > 0.0)
                 {
-                    num3 = 1.0;
-                    num4 = 0.0;
+                    unitX = 1.0;
+                    unitY = 0.0;
                 }
                 else
                 {
-                    num3 = -1.0;
-                    num4 = 0.0;
+                    unitX = -1.0;
+                    unitY = 0.0;
                 }
             }
             else
             {
-                num5 = Math.Sqrt(num * num + num2 * num2);
+                length = Math.Sqrt(dx * dx + dy * dy);
 
-                num3 = num / num5;
-                num4 = num2 / num5;
+                unitX = dx / length;
+                unitY = dy / length;
             }
-            j = c + i * num3;
-            k = d + i * num4;
+            resultX = x + distance * unitX;
+            resultY = y + distance * unitY;
         }
         /// <summary>
         /// Inverts a rigid transform by transposing the 3x3 rotation and rotating the negated
         /// translation back. This is only correct for orthonormal rotations such as those from
         /// BuildViewMatrix.
         /// </summary>
-        internal static double[,] InvertTransform(double[,] c)
+        internal static double[,] InvertTransform(double[,] matrix)
         {
-            double[,] array = new double[5, 5];
-            array[1, 1] = c[1, 1];
-            array[1, 2] = c[2, 1];
-            array[1, 3] = c[3, 1];
-            array[2, 1] = c[1, 2];
-            array[2, 2] = c[2, 2];
-            array[2, 3] = c[3, 2];
-            array[3, 1] = c[1, 3];
-            array[3, 2] = c[2, 3];
-            array[3, 3] = c[3, 3];
-            array[1, 4] = -(c[1, 4] * array[1, 1] + c[2, 4] * array[1, 2] + c[3, 4] * array[1, 3]);
-            array[2, 4] = -(c[1, 4] * array[2, 1] + c[2, 4] * array[2, 2] + c[3, 4] * array[2, 3]);
-            array[3, 4] = -(c[1, 4] * array[3, 1] + c[2, 4] * array[3, 2] + c[3, 4] * array[3, 3]);
-            return array;
+            double[,] inverse = new double[5, 5];
+            inverse[1, 1] = matrix[1, 1];
+            inverse[1, 2] = matrix[2, 1];
+            inverse[1, 3] = matrix[3, 1];
+            inverse[2, 1] = matrix[1, 2];
+            inverse[2, 2] = matrix[2, 2];
+            inverse[2, 3] = matrix[3, 2];
+            inverse[3, 1] = matrix[1, 3];
+            inverse[3, 2] = matrix[2, 3];
+            inverse[3, 3] = matrix[3, 3];
+            inverse[1, 4] = -(matrix[1, 4] * inverse[1, 1] + matrix[2, 4] * inverse[1, 2] + matrix[3, 4] * inverse[1, 3]);
+            inverse[2, 4] = -(matrix[1, 4] * inverse[2, 1] + matrix[2, 4] * inverse[2, 2] + matrix[3, 4] * inverse[2, 3]);
+            inverse[3, 4] = -(matrix[1, 4] * inverse[3, 1] + matrix[2, 4] * inverse[3, 2] + matrix[3, 4] * inverse[3, 3]);
+            return inverse;
         }
         /// <summary>
         /// Builds a 1-based 4x4 rigid view transform (index 0 unused). Row 3 is the first vector
@@ -376,38 +376,38 @@ namespace DiffReport
             array[3, 4] = -(i * array[3, 1] + j * array[3, 2] + k * array[3, 3]);
             return array;
         }
-        internal static Vector3 TransformPoint(Vector3 c, double[,] d)
+        internal static Vector3 TransformPoint(Vector3 point, double[,] matrix)
         {
-            return new Vector3(c.X * d[1, 1] + c.Y * d[1, 2] + c.Z * d[1, 3] + d[1, 4], c.X * d[2, 1] + c.Y * d[2, 2] + c.Z * d[2, 3] + d[2, 4], c.X * d[3, 1] + c.Y * d[3, 2] + c.Z * d[3, 3] + d[3, 4]);
+            return new Vector3(point.X * matrix[1, 1] + point.Y * matrix[1, 2] + point.Z * matrix[1, 3] + matrix[1, 4], point.X * matrix[2, 1] + point.Y * matrix[2, 2] + point.Z * matrix[2, 3] + matrix[2, 4], point.X * matrix[3, 1] + point.Y * matrix[3, 2] + point.Z * matrix[3, 3] + matrix[3, 4]);
         }
-        internal static Vector3 TransformToScreen(Vector3 c, double[,] d, ModelViewer.ViewBounds e)
+        internal static Vector3 TransformToScreen(Vector3 point, double[,] matrix, ModelViewer.ViewBounds bounds)
         {
-            Vector3 xyz = ModelViewer.TransformPoint(c, d);
-            return new Vector3(ModelViewer.ToScreenX(xyz.X, e), ModelViewer.ToScreenY(xyz.Y, e), 0.0);
+            Vector3 viewPoint = ModelViewer.TransformPoint(point, matrix);
+            return new Vector3(ModelViewer.ToScreenX(viewPoint.X, bounds), ModelViewer.ToScreenY(viewPoint.Y, bounds), 0.0);
         }
         /// <summary>
         /// Screen Y grows downward, so Y maps from MaxY while X maps from MinX; ToWorldX and
         /// ToWorldY are the exact inverses.
         /// </summary>
-        internal static double ToScreenX(double c, ModelViewer.ViewBounds d)
+        internal static double ToScreenX(double value, ModelViewer.ViewBounds bounds)
         {
-            return (c - d.MinX) / d.Scale;
+            return (value - bounds.MinX) / bounds.Scale;
         }
-        internal static double ToScreenY(double c, ModelViewer.ViewBounds d)
+        internal static double ToScreenY(double value, ModelViewer.ViewBounds bounds)
         {
-            return (d.MaxY - c) / d.Scale;
+            return (bounds.MaxY - value) / bounds.Scale;
         }
-        internal static Vector3 ToScreenPoint(Vector3 c, ModelViewer.ViewBounds d)
+        internal static Vector3 ToScreenPoint(Vector3 point, ModelViewer.ViewBounds bounds)
         {
-            return new Vector3(ModelViewer.ToScreenX(c.X, d), ModelViewer.ToScreenY(c.Y, d), 0.0);
+            return new Vector3(ModelViewer.ToScreenX(point.X, bounds), ModelViewer.ToScreenY(point.Y, bounds), 0.0);
         }
-        internal static double ToWorldX(double c, ModelViewer.ViewBounds d)
+        internal static double ToWorldX(double value, ModelViewer.ViewBounds bounds)
         {
-            return d.MinX + c * d.Scale;
+            return bounds.MinX + value * bounds.Scale;
         }
-        internal static double ToWorldY(double c, ModelViewer.ViewBounds d)
+        internal static double ToWorldY(double value, ModelViewer.ViewBounds bounds)
         {
-            return d.MaxY - c * d.Scale;
+            return bounds.MaxY - value * bounds.Scale;
         }
         /// <summary>
         /// Winding test: sums the sign of the cross product of each edge with the vector to the
