@@ -356,26 +356,26 @@ namespace BeamExport {
         }
 
 
-        private static void FillComboBox(ComboBox f, string[] source, bool selectTop = true) {
-            f.Items.Clear();
-            f.Items.AddRange(source);
+        private static void FillComboBox(ComboBox comboBox, string[] source, bool selectTop = true) {
+            comboBox.Items.Clear();
+            comboBox.Items.AddRange(source);
             // Precondition: source must not be empty, since an empty list gives index -1 here only
             // by chance and 0 throws.
-            f.SelectedIndex = selectTop ? 0 : source.Count() - 1;
+            comboBox.SelectedIndex = selectTop ? 0 : source.Count() - 1;
         }
 
-        internal static void EnableEscapeToClose(Form f) {
-            f.KeyDown += OnFormKeyDown;
-            f.KeyPreview = true;
+        internal static void EnableEscapeToClose(Form form) {
+            form.KeyDown += OnFormKeyDown;
+            form.KeyPreview = true;
         }
 
         /// <summary>
         /// Escape disposes the form directly instead of closing it with a DialogResult.
         /// </summary>
-        static void OnFormKeyDown(object f, KeyEventArgs g) {
-            if (g.KeyCode == Keys.Escape) {
-                g.Handled = true;
-                ((Form)f).Dispose();
+        static void OnFormKeyDown(object sender, KeyEventArgs e) {
+            if (e.KeyCode == Keys.Escape) {
+                e.Handled = true;
+                ((Form)sender).Dispose();
             }
         }
 
@@ -413,15 +413,15 @@ namespace BeamExport {
         /// throw.
         /// </summary>
         internal static int ParseComboIndex(string comboName) {
-            var num = comboName.Remove(0, 1);
-            var index = num.IndexOf(StringTable.LoadText_398_2());
-            int.TryParse(num.Remove(index), out var val);
+            var rest = comboName.Remove(0, 1);
+            var index = rest.IndexOf(StringTable.LoadText_398_2());
+            int.TryParse(rest.Remove(index), out var val);
             return val;
         }
 
-        private static void AddIfEnabled(CheckBox checkBox, ref List<CheckBox> f) {
+        private static void AddIfEnabled(CheckBox checkBox, ref List<CheckBox> enabledBoxes) {
             if (checkBox.Enabled) {
-                f.Add(checkBox);
+                enabledBoxes.Add(checkBox);
             }
         }
 
