@@ -671,11 +671,11 @@ namespace BeamExport {
 			}
 			internal bool MatchesPolygonGuid(Polygon3DArrayxStructure f) {
 				// Accepts only polygons with the same GUID as the record's polygon entry and
-				// LineID 2052; PolyIndex must be a valid index into JobData.PolygonArray.
-				return f != null && f.GUID == JobData.PolygonArray[this.SbRecord.PolyIndex].GUID && f.LineID == 2052;
+				// LineID CadLineID.KuiID; PolyIndex must be a valid index into JobData.PolygonArray.
+				return f != null && f.GUID == JobData.PolygonArray[this.SbRecord.PolyIndex].GUID && f.LineID == CadLineID.KuiID;
 			}
 			internal bool MatchesPolygonGuidAlt(Polygon3DArrayxStructure f) {
-				return f != null && f.GUID == JobData.PolygonArray[this.SbRecord.PolyIndex].GUID && f.LineID == 2052;
+				return f != null && f.GUID == JobData.PolygonArray[this.SbRecord.PolyIndex].GUID && f.LineID == CadLineID.KuiID;
 			}
 		}
 		private sealed class SegmentContext {

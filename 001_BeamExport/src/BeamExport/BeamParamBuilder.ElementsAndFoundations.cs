@@ -322,7 +322,7 @@ namespace BeamExport
             //符号から、末尾の識別文字列を削除
             string symbol = SbimExtensions.GetGDLName(st).Replace(SbimExtensions.Isitu, "");
 
-            Polygon3DArrayxStructure solids = DiffBuilder.FindPolygon(de.Guid, 2052);
+            Polygon3DArrayxStructure solids = DiffBuilder.FindPolygon(de.Guid, CadLineID.KuiID);
 
             //削除するためのキー
             DiffTool.EnumKind kind = DiffTool.EnumKind.基礎;
