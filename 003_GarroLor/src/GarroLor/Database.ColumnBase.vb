@@ -323,11 +323,9 @@ Partial Public Class Database
             End With
 
         Catch exSql As SQLiteException
-            Dim sqlError As SQLiteException = exSql
-            ret = sqlError.ErrorCode
+            ret = exSql.ErrorCode
         Catch exGeneral As System.Exception
-            Dim generalError As System.Exception = exGeneral
-            _lastErrorMessage = generalError.Message
+            _lastErrorMessage = exGeneral.Message
             ret = 10000
         End Try
 

@@ -7,13 +7,10 @@ Partial Public Class Database
                                 ByVal TKSTD As FileFormat.MATETKSTDxStructure) As Integer
         ' Starting at 0 is what makes an unmatched Buzai report 0.
         Dim dbSTS As Integer = 0
-        ' swMaxSqlVal is only a copy of Buzai, so the Select and the bound @Buzai always see the
-        ' same value.
-        Dim swMaxSqlVal As Integer = Buzai
 
         ' Buzai values with no matching Case, such as 0 or 21, run no statement and the function
         ' still returns 0. A zero result therefore does not prove that any row was written.
-        Select Case swMaxSqlVal
+        Select Case Buzai
             Case -1
                 ' _command is a shared field reused for every row. The previous row's parameters
                 ' are removed here before the next six are added; without the Clear, the

@@ -38,10 +38,9 @@ Partial Public Class Database
 
         ' Despite its name, whereinfo is the complete SQL statement and is run as given. It must
         ' return rows whose column names match the cases below.
-        Dim sql As String = whereinfo
 
         Try
-            _command.CommandText = sql
+            _command.CommandText = whereinfo
             Dim dr As SQLiteDataReader = _command.ExecuteReader()
 
             'FCCHAIレコード毎にループ

@@ -34,9 +34,8 @@ Partial Public Class Database
         For i = 1 To Num
             rdatas(i) = New FileFormat.KOBTHAIxStructure
         Next
-        Dim commandtext As String = whereinfo
         Try
-            _command.CommandText = commandtext
+            _command.CommandText = whereinfo
             Dim r As SQLiteDataReader = Nothing
             r = _command.ExecuteReader()
             ' From here Num counts filled records, so after the loop it is one past the last one

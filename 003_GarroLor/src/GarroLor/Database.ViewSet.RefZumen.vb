@@ -55,11 +55,9 @@ NextField:
                 End If
             Next index
         Catch sqlEx As SQLiteException
-            Dim sqlError As SQLiteException = sqlEx
-            result = sqlError.ErrorCode
+            result = sqlEx.ErrorCode
         Catch ex As Exception
-            Dim failure As Exception = ex
-            _lastErrorMessage = failure.Message
+            _lastErrorMessage = ex.Message
             result = 10000
         End Try
         Return result
@@ -118,11 +116,9 @@ NextField:
                 result = LoadPointRecords(bzType, parentName & "Detail3DPlate", recId, tekId, solIds(index), plates(index).Points)
             Next index
         Catch sqlEx As SQLiteException
-            Dim sqlError As SQLiteException = sqlEx
-            result = sqlError.ErrorCode
+            result = sqlEx.ErrorCode
         Catch ex As Exception
-            Dim failure As Exception = ex
-            _lastErrorMessage = failure.Message
+            _lastErrorMessage = ex.Message
             result = 10000
         End Try
         Return result
@@ -172,11 +168,9 @@ NextField:
             If recordCount < 2 Then result = 10000
             reader.Close()
         Catch sqlEx As SQLiteException
-            Dim sqlError As SQLiteException = sqlEx
-            result = sqlError.ErrorCode
+            result = sqlEx.ErrorCode
         Catch ex As Exception
-            Dim failure As Exception = ex
-            _lastErrorMessage = failure.Message
+            _lastErrorMessage = ex.Message
             result = 10000
         End Try
         Return result
@@ -234,11 +228,9 @@ NextField:
             End With
 
         Catch sqlEx As SQLiteException
-            Dim sqlError As SQLiteException = sqlEx
-            result = sqlError.ErrorCode
+            result = sqlEx.ErrorCode
         Catch ex As Exception
-            Dim failure As Exception = ex
-            _lastErrorMessage = failure.Message
+            _lastErrorMessage = ex.Message
             result = 10000
         End Try
 
@@ -308,11 +300,9 @@ NextField:
             If recordCount < 2 Then result = 10000
             reader.Close()
         Catch sqlEx As SQLiteException
-            Dim sqlError As SQLiteException = sqlEx
-            result = sqlError.ErrorCode
+            result = sqlEx.ErrorCode
         Catch ex As Exception
-            Dim failure As Exception = ex
-            _lastErrorMessage = failure.Message
+            _lastErrorMessage = ex.Message
             result = 10000
         End Try
 
@@ -341,7 +331,6 @@ NextField:
             _command.CommandText = sql
             _command.ExecuteNonQuery()
         Catch ex As Exception
-            Dim failure As Exception = ex
             result = False
         End Try
         Return result
@@ -391,11 +380,9 @@ NextField:
                 Next index
             End With
         Catch sqlEx As SQLiteException
-            Dim sqlError As SQLiteException = sqlEx
-            result = sqlError.ErrorCode
+            result = sqlEx.ErrorCode
         Catch ex As Exception
-            Dim failure As Exception = ex
-            _lastErrorMessage = failure.Message
+            _lastErrorMessage = ex.Message
             result = 10000
         End Try
 
@@ -465,11 +452,9 @@ NextField:
             End If
 
         Catch sqlEx As SQLiteException
-            Dim sqlError As SQLiteException = sqlEx
-            result = sqlError.ErrorCode
+            result = sqlEx.ErrorCode
         Catch ex As Exception
-            Dim failure As Exception = ex
-            _lastErrorMessage = failure.Message
+            _lastErrorMessage = ex.Message
             result = 10000
         End Try
 

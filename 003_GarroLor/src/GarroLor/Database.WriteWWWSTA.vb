@@ -317,13 +317,12 @@ Partial Public Class Database
         Try
             Dim c As Integer
             Dim MaxID As Integer = 0
-            Dim kind As String = Tbl
             For c = 1 To UBound(wdata)
                 ' Only Flag 1 and 2 skip rows whose KIND differs from the table name; Flag 0
                 ' writes every row. MaxID counts only the rows that are written, so IDs stay
                 ' contiguous. Example: with KIND values WWW, OWW, WWW, WWW at indices 1 to 4 and
                 ' Flag 1, indices 1, 3 and 4 are stored with ID 1, 2 and 3.
-                If Flag > 0 And wdata(c).KIND <> kind Then
+                If Flag > 0 And wdata(c).KIND <> Tbl Then
                     Continue For
                 Else
                     MaxID = MaxID + 1
