@@ -251,7 +251,7 @@ Partial Public Class Database
             '変数をクリア
             _command.Parameters.Clear()
             'パラメータ設定
-            _command.Parameters.Add("@TblID", DbType.Int16).Value = CInt(TblID)
+            _command.Parameters.Add("@TblID", DbType.Int16).Value = TblID
             _command.Parameters.Add("@TitleFGG", DbType.String).Value = CStr(EstZumen.TitleFGG)
             _command.Parameters.Add("@TitleCFG", DbType.String).Value = CStr(EstZumen.TitleCFG)
             _command.Parameters.Add("@TitleGGG", DbType.String).Value = CStr(EstZumen.TitleGGG)
@@ -471,7 +471,7 @@ Partial Public Class Database
             '変数をクリア
             _command.Parameters.Clear()
             'パラメータ設定
-            _command.Parameters.Add("@TblID", DbType.Int16).Value = CInt(TblID)
+            _command.Parameters.Add("@TblID", DbType.Int16).Value = TblID
             _command.Parameters.Add("@Title", DbType.String).Value = CStr(EstZumen.Title)
             _command.Parameters.Add("@Scale", DbType.Double).Value = EstZumen.Scale
             _command.Parameters.Add("@WakuWidth1", DbType.Double).Value = EstZumen.WakuWidth1

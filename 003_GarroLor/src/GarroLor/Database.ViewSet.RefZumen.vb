@@ -15,7 +15,7 @@ Partial Public Class Database
         sql = "SELECT * FROM Detail3DSolid" & whereClause
         If recordCount < 1 Then Return 0
         ReDim solids(recordCount)
-        Dim solidIds(CInt(recordCount)) As Integer
+        Dim solidIds(recordCount) As Integer
         Dim reader As SQLiteDataReader
         For index = 1 To recordCount
             solids(index) = New FileFormat.Detail3DSolidxStructure
@@ -74,7 +74,7 @@ NextField:
         sql = "SELECT * FROM Detail3DPlate" & whereClause
         If recordCount < 1 Then Return 0
         ReDim plates(recordCount)
-        Dim solIds(CInt(recordCount)) As Integer
+        Dim solIds(recordCount) As Integer
         Dim reader As SQLiteDataReader
         For index = 1 To recordCount
             plates(index) = New FileFormat.Detail3DPlatexStructrue
