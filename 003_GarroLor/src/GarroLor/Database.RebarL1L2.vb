@@ -21,7 +21,7 @@ Partial Public Class Database
     'TblRebarL1L2寫入預設資料庫
     '=====================================================================================================
     Public Function WriteTblRebarL1L2All(ByVal wdata() As FileFormat.RebarL1L2CtrlxStructure) As Integer
-        Dim CSAY02 As String
+        Dim sql As String
         Dim rtn As Integer = 0
         If DBname = "" Or Not DBname.Contains(".sirSys") Then DBname = BasicTool.TableFile
         If AutoAccess Then Call Open()
@@ -32,16 +32,16 @@ Partial Public Class Database
             Return rtn
         End If
         '-------------------------------------------------------------------------------                                                       
-        CSAY02 = "INSERT INTO TblRebarL1L2Ctrl("
-        CSAY02 &= "TblID,"
-        CSAY02 &= "TableName,"
-        CSAY02 &= "UseFlag,"
-        CSAY02 &= "La2010)"
-        CSAY02 &= " VALUES (  "
-        CSAY02 &= "@TblID,"
-        CSAY02 &= "@TableName,"
-        CSAY02 &= "@UseFlag,"
-        CSAY02 &= "@La2010)"
+        sql = "INSERT INTO TblRebarL1L2Ctrl("
+        sql &= "TblID,"
+        sql &= "TableName,"
+        sql &= "UseFlag,"
+        sql &= "La2010)"
+        sql &= " VALUES (  "
+        sql &= "@TblID,"
+        sql &= "@TableName,"
+        sql &= "@UseFlag,"
+        sql &= "@La2010)"
         Try
             Dim Tbl As Integer
             For Tbl = 1 To UBound(wdata)
@@ -50,7 +50,7 @@ Partial Public Class Database
                 _command.Parameters.Add("@TableName", DbType.String).Value = wdata(Tbl).TableName
                 _command.Parameters.Add("@UseFlag", DbType.String).Value = wdata(Tbl).UseFlag
                 _command.Parameters.Add("@La2010", DbType.Int16).Value = wdata(Tbl).La2010
-                _command.CommandText = CSAY02
+                _command.CommandText = sql
                 rtn = _command.ExecuteNonQuery()
                 If rtn > 0 Then rtn = 0
                 rtn = SaveRebarTableRows(Tbl, wdata(Tbl).TblRebarL1L2)
@@ -71,7 +71,7 @@ Partial Public Class Database
         If DBname = "" Or Not DBname.Contains(".sirSys") Then DBname = BasicTool.TableFile
         If AutoAccess Then Call Open()
         Dim i, rn, rtn As Integer
-        Dim CSAY02 As String
+        Dim sql As String
         Dim DBcmr As SQLiteDataReader
         Dim wx As New FileFormat.RebarL1L2CtrlxStructure
         DefaultDataSet.FillRebarTable(wx)
@@ -88,9 +88,9 @@ Partial Public Class Database
         For i = 1 To rn
             rdata(i) = New FileFormat.RebarL1L2CtrlxStructure
         Next i
-        CSAY02 = "Select * FROM TblRebarL1L2Ctrl"
+        sql = "Select * FROM TblRebarL1L2Ctrl"
         Try
-            _command.CommandText = CSAY02
+            _command.CommandText = sql
             DBcmr = _command.ExecuteReader
             rn = 1
             While CBool(1)
@@ -132,7 +132,7 @@ Partial Public Class Database
         If DBname = "" Or Not DBname.Contains(".sirSys") Then DBname = BasicTool.TableFile
         If AutoAccess Then Call Open()
         Dim i, rn, rtn As Integer
-        Dim CSAY02 As String
+        Dim sql As String
         Dim DBcmr As SQLiteDataReader
         ReDim TblRebarL1L2Data(0)
         rn = GetRecordNumber("TblRebarL1L2Ctrl", "")
@@ -145,9 +145,9 @@ Partial Public Class Database
         For i = 1 To rn
             xx(i) = New FileFormat.RebarL1L2CtrlxStructure
         Next i
-        CSAY02 = "Select * FROM TblRebarL1L2Ctrl"
+        sql = "Select * FROM TblRebarL1L2Ctrl"
         Try
-            _command.CommandText = CSAY02
+            _command.CommandText = sql
             DBcmr = _command.ExecuteReader
             rn = 1
             While CBool(1)
@@ -196,7 +196,7 @@ Partial Public Class Database
     'Job file version
     '=====================================================================================================
     Public Function WriteRebarL1L2All(ByVal wdata() As FileFormat.RebarL1L2CtrlxStructure) As Integer
-        Dim CSAY02 As String
+        Dim sql As String
         Dim rtn As Integer = 0
         If AutoAccess Then Call Open()
         CreateRebarL1L2CtrlTable()
@@ -206,16 +206,16 @@ Partial Public Class Database
             Return rtn
         End If
         '-------------------------------------------------------------------------------                                                       
-        CSAY02 = "INSERT INTO RebarL1L2Ctrl("
-        CSAY02 &= "TblID,"
-        CSAY02 &= "TableName,"
-        CSAY02 &= "UseFlag,"
-        CSAY02 &= "La2010)"
-        CSAY02 &= " VALUES (  "
-        CSAY02 &= "@TblID,"
-        CSAY02 &= "@TableName,"
-        CSAY02 &= "@UseFlag,"
-        CSAY02 &= "@La2010)"
+        sql = "INSERT INTO RebarL1L2Ctrl("
+        sql &= "TblID,"
+        sql &= "TableName,"
+        sql &= "UseFlag,"
+        sql &= "La2010)"
+        sql &= " VALUES (  "
+        sql &= "@TblID,"
+        sql &= "@TableName,"
+        sql &= "@UseFlag,"
+        sql &= "@La2010)"
         Try
             Dim Tbl As Integer
             For Tbl = 1 To UBound(wdata)
@@ -224,7 +224,7 @@ Partial Public Class Database
                 _command.Parameters.Add("@TableName", DbType.String).Value = wdata(Tbl).TableName
                 _command.Parameters.Add("@UseFlag", DbType.String).Value = wdata(Tbl).UseFlag
                 _command.Parameters.Add("@La2010", DbType.Int16).Value = wdata(Tbl).La2010
-                _command.CommandText = CSAY02
+                _command.CommandText = sql
                 rtn = _command.ExecuteNonQuery()
                 If rtn > 0 Then rtn = 0
                 rtn = SaveRebarRows(Tbl, wdata(Tbl).TblRebarL1L2)
@@ -250,7 +250,7 @@ Partial Public Class Database
     Public Function ReadRebarL1L2All(ByRef rdata() As FileFormat.RebarL1L2CtrlxStructure) As Integer
         If AutoAccess Then Call Open()
         Dim i, rn, rtn As Integer
-        Dim CSAY02 As String
+        Dim sql As String
         Dim DBcmr As SQLiteDataReader
         Dim wx As New FileFormat.RebarL1L2CtrlxStructure
         DefaultDataSet.FillRebarTable(wx)
@@ -267,9 +267,9 @@ Partial Public Class Database
         For i = 1 To rn
             rdata(i) = New FileFormat.RebarL1L2CtrlxStructure
         Next i
-        CSAY02 = "Select * FROM RebarL1L2Ctrl"
+        sql = "Select * FROM RebarL1L2Ctrl"
         Try
-            _command.CommandText = CSAY02
+            _command.CommandText = sql
             DBcmr = _command.ExecuteReader
             rn = 1
             While CBool(1)
@@ -311,7 +311,7 @@ Partial Public Class Database
     Public Function ReadRebarL1L2(ByRef RebarL1L2Data() As FileFormat.RebarL1L2xStructure) As Integer
         If AutoAccess Then Call Open()
         Dim i, rn, rtn As Integer
-        Dim CSAY02 As String
+        Dim sql As String
         Dim DBcmr As SQLiteDataReader
         ReDim RebarL1L2Data(0)
         rn = GetRecordNumber("RebarL1L2Ctrl", "")
@@ -324,9 +324,9 @@ Partial Public Class Database
         For i = 1 To rn
             xx(i) = New FileFormat.RebarL1L2CtrlxStructure
         Next i
-        CSAY02 = "Select * FROM RebarL1L2Ctrl"
+        sql = "Select * FROM RebarL1L2Ctrl"
         Try
-            _command.CommandText = CSAY02
+            _command.CommandText = sql
             DBcmr = _command.ExecuteReader
             rn = 1
             While CBool(1)
@@ -372,15 +372,15 @@ Partial Public Class Database
 
 #Region "RebarL1L2 tables"
     Private Function CreateTblRebarL1L2CtrlTable() As Boolean
-        Dim CSAY01 As String
+        Dim sql As String
         Dim rtn As Boolean = True
-        CSAY01 = "CREATE TABLE  If Not EXISTS TblRebarL1L2Ctrl( "
-        CSAY01 &= "TblID Integer(4) Primary Key,"
-        CSAY01 &= "TableName TEXT(50) ,"
-        CSAY01 &= "UseFlag TEXT(1) ,"
-        CSAY01 &= "La2010 Integer(1) )"
+        sql = "CREATE TABLE  If Not EXISTS TblRebarL1L2Ctrl( "
+        sql &= "TblID Integer(4) Primary Key,"
+        sql &= "TableName TEXT(50) ,"
+        sql &= "UseFlag TEXT(1) ,"
+        sql &= "La2010 Integer(1) )"
         Try
-            _command.CommandText = CSAY01
+            _command.CommandText = sql
             If _command.ExecuteNonQuery() < 0 Then ClearTable("")
         Catch ex As Exception
             rtn = False
@@ -388,37 +388,37 @@ Partial Public Class Database
         Return rtn
     End Function
     Private Function CreateTblRebarL1L2Table() As Boolean
-        Dim CSAY01 As String
+        Dim sql As String
         Dim rtn As Boolean = True
-        CSAY01 = "CREATE TABLE  If Not EXISTS TblRebarL1L2( "
-        CSAY01 &= "TblID Integer(4),"
-        CSAY01 &= "ID Integer(4),"
-        CSAY01 &= "Fc1 REAL ,"
-        CSAY01 &= "Fc2 REAL ,"
-        CSAY01 &= "BarMate1 TEXT(8) ,"
-        CSAY01 &= "BarMate2 TEXT(8) ,"
-        CSAY01 &= "BarMate3 TEXT(8) ,"
-        CSAY01 &= "BarMate4 TEXT(8) ,"
-        CSAY01 &= "BarMate5 TEXT(8) ,"
-        CSAY01 &= "L1 Integer(3) ,"
-        CSAY01 &= "L2 Integer(3) ,"
-        CSAY01 &= "L3B Integer(3) ,"
-        CSAY01 &= "L3Sd Integer(3) ,"
-        CSAY01 &= "L3Sm REAL ,"
-        CSAY01 &= "L2V Integer(3) ,"
-        CSAY01 &= "L3Vd Integer(3) ,"
-        CSAY01 &= "L3Vm REAL ,"
-        CSAY01 &= "NL1 Integer(3) ,"
-        CSAY01 &= "NL2 Integer(3) ,"
-        CSAY01 &= "NL3B Integer(3) ,"
-        CSAY01 &= "NL3Sd Integer(3) ,"
-        CSAY01 &= "NL3Sm REAL ,"
-        CSAY01 &= "NL2V Integer(3) ,"
-        CSAY01 &= "NL3Vd Integer(3) ,"
-        CSAY01 &= "NL3Vm REAL ,"
-        CSAY01 &= "Primary Key(TblID,ID))"
+        sql = "CREATE TABLE  If Not EXISTS TblRebarL1L2( "
+        sql &= "TblID Integer(4),"
+        sql &= "ID Integer(4),"
+        sql &= "Fc1 REAL ,"
+        sql &= "Fc2 REAL ,"
+        sql &= "BarMate1 TEXT(8) ,"
+        sql &= "BarMate2 TEXT(8) ,"
+        sql &= "BarMate3 TEXT(8) ,"
+        sql &= "BarMate4 TEXT(8) ,"
+        sql &= "BarMate5 TEXT(8) ,"
+        sql &= "L1 Integer(3) ,"
+        sql &= "L2 Integer(3) ,"
+        sql &= "L3B Integer(3) ,"
+        sql &= "L3Sd Integer(3) ,"
+        sql &= "L3Sm REAL ,"
+        sql &= "L2V Integer(3) ,"
+        sql &= "L3Vd Integer(3) ,"
+        sql &= "L3Vm REAL ,"
+        sql &= "NL1 Integer(3) ,"
+        sql &= "NL2 Integer(3) ,"
+        sql &= "NL3B Integer(3) ,"
+        sql &= "NL3Sd Integer(3) ,"
+        sql &= "NL3Sm REAL ,"
+        sql &= "NL2V Integer(3) ,"
+        sql &= "NL3Vd Integer(3) ,"
+        sql &= "NL3Vm REAL ,"
+        sql &= "Primary Key(TblID,ID))"
         Try
-            _command.CommandText = CSAY01
+            _command.CommandText = sql
             If _command.ExecuteNonQuery() < 0 Then ClearTable("TblRebarL1L2")
         Catch ex As Exception
             rtn = False
@@ -426,15 +426,15 @@ Partial Public Class Database
         Return rtn
     End Function
     Private Function CreateRebarL1L2CtrlTable() As Boolean
-        Dim CSAY01 As String
+        Dim sql As String
         Dim rtn As Boolean = True
-        CSAY01 = "CREATE TABLE  If Not EXISTS RebarL1L2Ctrl( "
-        CSAY01 &= "TblID Integer(4) Primary Key,"
-        CSAY01 &= "TableName TEXT(50) ,"
-        CSAY01 &= "UseFlag TEXT(1) ,"
-        CSAY01 &= "La2010 Integer(1) )"
+        sql = "CREATE TABLE  If Not EXISTS RebarL1L2Ctrl( "
+        sql &= "TblID Integer(4) Primary Key,"
+        sql &= "TableName TEXT(50) ,"
+        sql &= "UseFlag TEXT(1) ,"
+        sql &= "La2010 Integer(1) )"
         Try
-            _command.CommandText = CSAY01
+            _command.CommandText = sql
             If _command.ExecuteNonQuery() < 0 Then ClearTable("RebarL1L2Ctrl")
         Catch ex As Exception
             rtn = False
@@ -442,37 +442,37 @@ Partial Public Class Database
         Return rtn
     End Function
     Private Function CreateRebarL1L2Table() As Boolean
-        Dim CSAY01 As String
+        Dim sql As String
         Dim rtn As Boolean = True
-        CSAY01 = "CREATE TABLE  If Not EXISTS RebarL1L2( "
-        CSAY01 &= "TblID Integer(4),"
-        CSAY01 &= "ID Integer(4),"
-        CSAY01 &= "Fc1 REAL ,"
-        CSAY01 &= "Fc2 REAL ,"
-        CSAY01 &= "BarMate1 TEXT(8) ,"
-        CSAY01 &= "BarMate2 TEXT(8) ,"
-        CSAY01 &= "BarMate3 TEXT(8) ,"
-        CSAY01 &= "BarMate4 TEXT(8) ,"
-        CSAY01 &= "BarMate5 TEXT(8) ,"
-        CSAY01 &= "L1 Integer(3) ,"
-        CSAY01 &= "L2 Integer(3) ,"
-        CSAY01 &= "L3B Integer(3) ,"
-        CSAY01 &= "L3Sd Integer(3) ,"
-        CSAY01 &= "L3Sm REAL ,"
-        CSAY01 &= "L2V Integer(3) ,"
-        CSAY01 &= "L3Vd Integer(3) ,"
-        CSAY01 &= "L3Vm REAL ,"
-        CSAY01 &= "NL1 Integer(3) ,"
-        CSAY01 &= "NL2 Integer(3) ,"
-        CSAY01 &= "NL3B Integer(3) ,"
-        CSAY01 &= "NL3Sd Integer(3) ,"
-        CSAY01 &= "NL3Sm REAL ,"
-        CSAY01 &= "NL2V Integer(3) ,"
-        CSAY01 &= "NL3Vd Integer(3) ,"
-        CSAY01 &= "NL3Vm REAL ,"
-        CSAY01 &= "Primary Key(TblID,ID))"
+        sql = "CREATE TABLE  If Not EXISTS RebarL1L2( "
+        sql &= "TblID Integer(4),"
+        sql &= "ID Integer(4),"
+        sql &= "Fc1 REAL ,"
+        sql &= "Fc2 REAL ,"
+        sql &= "BarMate1 TEXT(8) ,"
+        sql &= "BarMate2 TEXT(8) ,"
+        sql &= "BarMate3 TEXT(8) ,"
+        sql &= "BarMate4 TEXT(8) ,"
+        sql &= "BarMate5 TEXT(8) ,"
+        sql &= "L1 Integer(3) ,"
+        sql &= "L2 Integer(3) ,"
+        sql &= "L3B Integer(3) ,"
+        sql &= "L3Sd Integer(3) ,"
+        sql &= "L3Sm REAL ,"
+        sql &= "L2V Integer(3) ,"
+        sql &= "L3Vd Integer(3) ,"
+        sql &= "L3Vm REAL ,"
+        sql &= "NL1 Integer(3) ,"
+        sql &= "NL2 Integer(3) ,"
+        sql &= "NL3B Integer(3) ,"
+        sql &= "NL3Sd Integer(3) ,"
+        sql &= "NL3Sm REAL ,"
+        sql &= "NL2V Integer(3) ,"
+        sql &= "NL3Vd Integer(3) ,"
+        sql &= "NL3Vm REAL ,"
+        sql &= "Primary Key(TblID,ID))"
         Try
-            _command.CommandText = CSAY01
+            _command.CommandText = sql
             If _command.ExecuteNonQuery() < 0 Then ClearTable("RebarL1L2")
         Catch ex As Exception
             rtn = False
