@@ -10,7 +10,6 @@ Partial Public Class Database
         ' Reads EstmConcDupF rows into a 1-based array with slot 0 unused. Returns 0 on success,
         ' 10000 when no row was read or on a non-SQLite exception, and the SQLite ErrorCode on a
         ' SQLite exception.
-        Dim SQL1 As String
         Dim iRet As Integer = 0
         Dim I As Integer
         Dim num As Integer
@@ -33,10 +32,8 @@ Partial Public Class Database
             rdata(I) = New FileFormat.EstmConcDupFxStructure
         Next
 
-        SQL1 = selectSql
-
         Try
-            _command.CommandText = SQL1
+            _command.CommandText = selectSql
             Dim reader As SQLiteDataReader = _command.ExecuteReader()
             ' From here num becomes the 1-based index of the next row to fill.
             num = 1
@@ -97,57 +94,57 @@ Partial Public Class Database
 
         ' Creates the concrete quantity table. It returns False instead of throwing when the
         ' statement fails.
-        Dim SQL1 As String
+        Dim sql As String
         Dim bRet As Boolean = True
         Dim TableName As String = "EstmConc"
 
         ' IF NOT EXISTS keeps an existing table and its rows. SQLite ignores the length in type
         ' names such as INTEGER(8) and TEXT(32).
-        SQL1 = "CREATE TABLE  IF NOT EXISTS " & TableName & "( "
-        SQL1 = SQL1 + "ID INTEGER(8) Primary Key,"
-        SQL1 = SQL1 + "BuzaiType INTEGER(2) ,"
-        SQL1 = SQL1 + "Fugo TEXT(32) ,"
-        SQL1 = SQL1 + "Kai INTEGER(3) ,"
-        SQL1 = SQL1 + "X1 INTEGER(3) ,"
-        SQL1 = SQL1 + "Y1 INTEGER(3) ,"
-        SQL1 = SQL1 + "X2 INTEGER(3) ,"
-        SQL1 = SQL1 + "Y2 INTEGER(3) ,"
-        SQL1 = SQL1 + "Offset_X1 REAL ,"
-        SQL1 = SQL1 + "Offset_Y1 REAL ,"
-        SQL1 = SQL1 + "Offset_X2 REAL ,"
-        SQL1 = SQL1 + "Offset_Y2 REAL ,"
-        SQL1 = SQL1 + "BB REAL ,"
-        SQL1 = SQL1 + "DD REAL ,"
-        SQL1 = SQL1 + "HH1 REAL ,"
-        SQL1 = SQL1 + "HH2 REAL ,"
-        SQL1 = SQL1 + "Leng REAL ,"
-        SQL1 = SQL1 + "LengHan REAL ,"
-        SQL1 = SQL1 + "LengDeltGGG REAL ,"
-        SQL1 = SQL1 + "AREA REAL ,"
-        SQL1 = SQL1 + "Volume_Fks REAL ,"
-        SQL1 = SQL1 + "Volume_Han REAL ,"
-        SQL1 = SQL1 + "Volume_DeltCFT REAL ,"
-        SQL1 = SQL1 + "Volume_DupFFFNum INTEGER(3) ,"
-        SQL1 = SQL1 + "Volume_DeltFGG REAL ,"
-        SQL1 = SQL1 + "OpenArea REAL ,"
-        SQL1 = SQL1 + "OpenNum INTEGER(3) ,"
-        SQL1 = SQL1 + "Volume REAL ,"
-        SQL1 = SQL1 + "Katawaku_L REAL ,"
-        SQL1 = SQL1 + "Katawaku_H REAL ,"
-        SQL1 = SQL1 + "Katawaku_DeltFFFG REAL ,"
-        SQL1 = SQL1 + "Katawaku_DeltCCC REAL ,"
-        SQL1 = SQL1 + "Katawaku_GGGt1 REAL ,"
-        SQL1 = SQL1 + "Katawaku_GGGt2 REAL ,"
-        SQL1 = SQL1 + "Katawaku_DeltGGG REAL ,"
-        SQL1 = SQL1 + "Katawaku_GGGLD REAL ,"
-        SQL1 = SQL1 + "Katawaku_GGGLB REAL ,"
-        SQL1 = SQL1 + "Katawaku_Han REAL ,"
-        SQL1 = SQL1 + "KatawakuArea REAL ,"
-        SQL1 = SQL1 + "Fc TEXT(10) )"
+        sql = "CREATE TABLE  IF NOT EXISTS " & TableName & "( "
+        sql = sql + "ID INTEGER(8) Primary Key,"
+        sql = sql + "BuzaiType INTEGER(2) ,"
+        sql = sql + "Fugo TEXT(32) ,"
+        sql = sql + "Kai INTEGER(3) ,"
+        sql = sql + "X1 INTEGER(3) ,"
+        sql = sql + "Y1 INTEGER(3) ,"
+        sql = sql + "X2 INTEGER(3) ,"
+        sql = sql + "Y2 INTEGER(3) ,"
+        sql = sql + "Offset_X1 REAL ,"
+        sql = sql + "Offset_Y1 REAL ,"
+        sql = sql + "Offset_X2 REAL ,"
+        sql = sql + "Offset_Y2 REAL ,"
+        sql = sql + "BB REAL ,"
+        sql = sql + "DD REAL ,"
+        sql = sql + "HH1 REAL ,"
+        sql = sql + "HH2 REAL ,"
+        sql = sql + "Leng REAL ,"
+        sql = sql + "LengHan REAL ,"
+        sql = sql + "LengDeltGGG REAL ,"
+        sql = sql + "AREA REAL ,"
+        sql = sql + "Volume_Fks REAL ,"
+        sql = sql + "Volume_Han REAL ,"
+        sql = sql + "Volume_DeltCFT REAL ,"
+        sql = sql + "Volume_DupFFFNum INTEGER(3) ,"
+        sql = sql + "Volume_DeltFGG REAL ,"
+        sql = sql + "OpenArea REAL ,"
+        sql = sql + "OpenNum INTEGER(3) ,"
+        sql = sql + "Volume REAL ,"
+        sql = sql + "Katawaku_L REAL ,"
+        sql = sql + "Katawaku_H REAL ,"
+        sql = sql + "Katawaku_DeltFFFG REAL ,"
+        sql = sql + "Katawaku_DeltCCC REAL ,"
+        sql = sql + "Katawaku_GGGt1 REAL ,"
+        sql = sql + "Katawaku_GGGt2 REAL ,"
+        sql = sql + "Katawaku_DeltGGG REAL ,"
+        sql = sql + "Katawaku_GGGLD REAL ,"
+        sql = sql + "Katawaku_GGGLB REAL ,"
+        sql = sql + "Katawaku_Han REAL ,"
+        sql = sql + "KatawakuArea REAL ,"
+        sql = sql + "Fc TEXT(10) )"
 
 
         Try
-            _command.CommandText = SQL1
+            _command.CommandText = sql
             ' ClearTable runs only when ExecuteNonQuery reports a negative count.
             If (_command.ExecuteNonQuery() < 0) Then
                 ClearTable(TableName)
@@ -165,21 +162,21 @@ Partial Public Class Database
     ''' </summary>
     Private Function CreateEstmConcOpenTable() As Boolean
 
-        Dim SQL1 As String
+        Dim sql As String
         Dim bRet As Boolean = True
         Dim TableName As String = "EstmConcOpen"
 
-        SQL1 = "CREATE TABLE  If Not EXISTS " & TableName & "( "
-        SQL1 += "ConcID INTEGER(8) ,"
-        SQL1 += "ID INTEGER(4) Primary Key,"
-        SQL1 += "Fugo TEXT(32) ,"
-        SQL1 += "L REAL ,"
-        SQL1 += "H REAL ,"
-        SQL1 += "DelAreaFlag INTEGER(1) ,"
-        SQL1 += "DelVolFlag INTEGER(1) )"
+        sql = "CREATE TABLE  If Not EXISTS " & TableName & "( "
+        sql += "ConcID INTEGER(8) ,"
+        sql += "ID INTEGER(4) Primary Key,"
+        sql += "Fugo TEXT(32) ,"
+        sql += "L REAL ,"
+        sql += "H REAL ,"
+        sql += "DelAreaFlag INTEGER(1) ,"
+        sql += "DelVolFlag INTEGER(1) )"
 
         Try
-            _command.CommandText = SQL1
+            _command.CommandText = sql
             If (_command.ExecuteNonQuery() < 0) Then
                 ClearTable(TableName)
             End If
@@ -197,21 +194,21 @@ Partial Public Class Database
     ''' </summary>
     Private Function CreateEstmConcDupFTable() As Boolean
 
-        Dim SQL1 As String
+        Dim sql As String
         Dim bRet As Boolean = True
         Dim TableName As String = "EstmConcDupF"
 
-        SQL1 = "CREATE TABLE  If Not EXISTS " & TableName & "( "
-        SQL1 += "ConcID INTEGER(8) ,"
-        SQL1 += "ID INTEGER(4) Primary Key,"
-        SQL1 += "DupFFFFugo TEXT(32) ,"
-        SQL1 += "DupFFFB1 REAL ,"
-        SQL1 += "DupFFFB2 REAL ,"
-        SQL1 += "DupFFFD REAL ,"
-        SQL1 += "DupFFFLeng REAL )"
+        sql = "CREATE TABLE  If Not EXISTS " & TableName & "( "
+        sql += "ConcID INTEGER(8) ,"
+        sql += "ID INTEGER(4) Primary Key,"
+        sql += "DupFFFFugo TEXT(32) ,"
+        sql += "DupFFFB1 REAL ,"
+        sql += "DupFFFB2 REAL ,"
+        sql += "DupFFFD REAL ,"
+        sql += "DupFFFLeng REAL )"
 
         Try
-            _command.CommandText = SQL1
+            _command.CommandText = sql
             If (_command.ExecuteNonQuery() < 0) Then
                 ClearTable(TableName)
             End If
@@ -234,7 +231,7 @@ Partial Public Class Database
         ' Inserts wdata(1) onwards into EstmRebar; slot 0 is never written. Returns 0 on success,
         ' 10000 on a failed row or non-SQLite exception, and the SQLite ErrorCode on a SQLite
         ' exception.
-        Dim SQL1 As String
+        Dim sql As String
         Dim iRet As Integer = 0
         Dim tblName As String = "EstmRebar"
 
@@ -253,78 +250,78 @@ Partial Public Class Database
             Return iRet
         End If
 
-        SQL1 = "INSERT INTO " & tblName & "("
-        SQL1 += "ID,"
-        SQL1 += "BuzaiType,"
-        SQL1 += "FugoR,"
-        SQL1 += "Kai,"
-        SQL1 += "X1,"
-        SQL1 += "Y1,"
-        SQL1 += "X2,"
-        SQL1 += "Y2,"
-        SQL1 += "Offset_X1,"
-        SQL1 += "Offset_Y1,"
-        SQL1 += "Offset_X2,"
-        SQL1 += "Offset_Y2,"
-        SQL1 += "KEI,"
-        SQL1 += "LL,"
-        SQL1 += "NN,"
-        SQL1 += "WeightUnit,"
-        SQL1 += "WeightHon,"
-        SQL1 += "Weight,"
-        SQL1 += "Pat,"
-        SQL1 += "BarMate,"
-        SQL1 += "Setuzoku_KEI,"
-        SQL1 += "Setuzoku_BarMate,"
-        SQL1 += "Tugi_Num,"
-        SQL1 += "Asetu_MainTan1Num,"
-        SQL1 += "Asetu_MainNakaNum,"
-        SQL1 += "Asetu_MainTan2Num,"
-        SQL1 += "Asetu_ToshiNum,"
-        SQL1 += "Asetu_SpanNum,"
-        SQL1 += "Asetu_HariLeng,"
-        SQL1 += "Asetu_KijyunLeng,"
-        SQL1 += "Asetu_Rate,"
-        SQL1 += "Asetu_Keisu1,"
-        SQL1 += "Asetu_Keisu2,"
-        SQL1 += "Asetu_Num,"
-        SQL1 += "Asetu_Bikou)"
-        SQL1 += " VALUES (  "
-        SQL1 += "@ID,"
-        SQL1 += "@BuzaiType,"
-        SQL1 += "@FugoR,"
-        SQL1 += "@Kai,"
-        SQL1 += "@X1,"
-        SQL1 += "@Y1,"
-        SQL1 += "@X2,"
-        SQL1 += "@Y2,"
-        SQL1 += "@Offset_X1,"
-        SQL1 += "@Offset_Y1,"
-        SQL1 += "@Offset_X2,"
-        SQL1 += "@Offset_Y2,"
-        SQL1 += "@KEI,"
-        SQL1 += "@LL,"
-        SQL1 += "@NN,"
-        SQL1 += "@WeightUnit,"
-        SQL1 += "@WeightHon,"
-        SQL1 += "@Weight,"
-        SQL1 += "@Pat,"
-        SQL1 += "@BarMate,"
-        SQL1 += "@Setuzoku_KEI,"
-        SQL1 += "@Setuzoku_BarMate,"
-        SQL1 += "@Tugi_Num,"
-        SQL1 += "@Asetu_MainTan1Num,"
-        SQL1 += "@Asetu_MainNakaNum,"
-        SQL1 += "@Asetu_MainTan2Num,"
-        SQL1 += "@Asetu_ToshiNum,"
-        SQL1 += "@Asetu_SpanNum,"
-        SQL1 += "@Asetu_HariLeng,"
-        SQL1 += "@Asetu_KijyunLeng,"
-        SQL1 += "@Asetu_Rate,"
-        SQL1 += "@Asetu_Keisu1,"
-        SQL1 += "@Asetu_Keisu2,"
-        SQL1 += "@Asetu_Num,"
-        SQL1 += "@Asetu_Bikou)"
+        sql = "INSERT INTO " & tblName & "("
+        sql += "ID,"
+        sql += "BuzaiType,"
+        sql += "FugoR,"
+        sql += "Kai,"
+        sql += "X1,"
+        sql += "Y1,"
+        sql += "X2,"
+        sql += "Y2,"
+        sql += "Offset_X1,"
+        sql += "Offset_Y1,"
+        sql += "Offset_X2,"
+        sql += "Offset_Y2,"
+        sql += "KEI,"
+        sql += "LL,"
+        sql += "NN,"
+        sql += "WeightUnit,"
+        sql += "WeightHon,"
+        sql += "Weight,"
+        sql += "Pat,"
+        sql += "BarMate,"
+        sql += "Setuzoku_KEI,"
+        sql += "Setuzoku_BarMate,"
+        sql += "Tugi_Num,"
+        sql += "Asetu_MainTan1Num,"
+        sql += "Asetu_MainNakaNum,"
+        sql += "Asetu_MainTan2Num,"
+        sql += "Asetu_ToshiNum,"
+        sql += "Asetu_SpanNum,"
+        sql += "Asetu_HariLeng,"
+        sql += "Asetu_KijyunLeng,"
+        sql += "Asetu_Rate,"
+        sql += "Asetu_Keisu1,"
+        sql += "Asetu_Keisu2,"
+        sql += "Asetu_Num,"
+        sql += "Asetu_Bikou)"
+        sql += " VALUES (  "
+        sql += "@ID,"
+        sql += "@BuzaiType,"
+        sql += "@FugoR,"
+        sql += "@Kai,"
+        sql += "@X1,"
+        sql += "@Y1,"
+        sql += "@X2,"
+        sql += "@Y2,"
+        sql += "@Offset_X1,"
+        sql += "@Offset_Y1,"
+        sql += "@Offset_X2,"
+        sql += "@Offset_Y2,"
+        sql += "@KEI,"
+        sql += "@LL,"
+        sql += "@NN,"
+        sql += "@WeightUnit,"
+        sql += "@WeightHon,"
+        sql += "@Weight,"
+        sql += "@Pat,"
+        sql += "@BarMate,"
+        sql += "@Setuzoku_KEI,"
+        sql += "@Setuzoku_BarMate,"
+        sql += "@Tugi_Num,"
+        sql += "@Asetu_MainTan1Num,"
+        sql += "@Asetu_MainNakaNum,"
+        sql += "@Asetu_MainTan2Num,"
+        sql += "@Asetu_ToshiNum,"
+        sql += "@Asetu_SpanNum,"
+        sql += "@Asetu_HariLeng,"
+        sql += "@Asetu_KijyunLeng,"
+        sql += "@Asetu_Rate,"
+        sql += "@Asetu_Keisu1,"
+        sql += "@Asetu_Keisu2,"
+        sql += "@Asetu_Num,"
+        sql += "@Asetu_Bikou)"
 
         Try
 
@@ -371,7 +368,7 @@ Partial Public Class Database
                 _command.Parameters.Add("@Asetu_Num", DbType.Double).Value = wdata(J).Asetu.Num
                 _command.Parameters.Add("@Asetu_Bikou", DbType.String).Value = wdata(J).Asetu.Bikou
 
-                _command.CommandText = SQL1
+                _command.CommandText = sql
                 ' Each row's result replaces iRet, so after the loop it holds the outcome of the
                 ' last row executed. An exception stops the loop at the failing row.
                 iRet = _command.ExecuteNonQuery
