@@ -178,7 +178,6 @@ Partial Public Class Database
     ''' <returns>0:OK   0以外:DBエラー  10000:システムエラー</returns>
     Public Function ReadBRATHAI(ByRef rdatas() As FileFormat.BRATHAIxStructure, Optional ByVal whereinfo As String = "Select * FROM BRATHAI") As Integer
         Dim errsts As Integer = 0
-        Dim sql As String
         Dim i As Integer
         Dim reccou As Integer
         Dim sdr As SQLiteDataReader
@@ -202,9 +201,8 @@ Partial Public Class Database
             rdatas(i) = New FileFormat.BRATHAIxStructure
         Next
         ' whereinfo is a full SQL statement executed as given; the default reads every row.
-        sql = whereinfo
         Try
-            _command.CommandText = sql
+            _command.CommandText = whereinfo
             sdr = _command.ExecuteReader
             reccou = 1
             Do

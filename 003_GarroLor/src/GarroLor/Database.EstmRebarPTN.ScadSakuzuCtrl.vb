@@ -258,7 +258,6 @@ Partial Public Class Database
 	Public Function ReadEstmRebarPTN(ByRef rdatas() As FileFormat.EstmRebarPTNxStructure _
 								   , Optional ByVal whereinfo As String = "SELECT * FROM EstmRebarPTN") As Integer
 		Dim errcode As Integer = 0
-		Dim strSQL As String
 		Dim tablename As String = "EstmRebarPTN"
 		Dim length As Integer
         Dim i, j As Integer
@@ -294,9 +293,8 @@ Partial Public Class Database
             rdatas(i) = New FileFormat.EstmRebarPTNxStructure
         Next i
 
-        strSQL = whereinfo
         Try
-            _command.CommandText = strSQL
+            _command.CommandText = whereinfo
             dr = _command.ExecuteReader   'コマンドの実行及びレコードの取得
             i = 1
             ' The result of Read is not checked; the loop stops only when HasRows turns False

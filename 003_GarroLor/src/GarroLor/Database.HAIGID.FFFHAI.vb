@@ -386,7 +386,6 @@ Partial Public Class Database
                                Optional ByVal whereinfo As String = "SELECT * FROM FFFHAI") As Integer
 
         Dim retu As Integer = 0
-        Dim strSQL As String
         Dim dr As SQLiteDataReader
         Dim num As Integer, iDB As Integer
 
@@ -416,9 +415,8 @@ Partial Public Class Database
         Next
 
         'レコードの値を返す
-        strSQL = whereinfo
         Try
-            _command.CommandText = strSQL
+            _command.CommandText = whereinfo
             dr = _command.ExecuteReader
             num = 1
             Do

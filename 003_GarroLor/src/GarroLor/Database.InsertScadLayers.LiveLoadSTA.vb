@@ -637,7 +637,6 @@ Partial Public Class Database
 
 
         Dim ret As Integer = 0
-        Dim strSQL As String
         Dim rs As SQLiteDataReader
         Dim ic As Integer
         Dim maxvar As Integer
@@ -662,10 +661,8 @@ Partial Public Class Database
         Next
 
 
-        strSQL = whereinfo
-
         Try
-            _command.CommandText = strSQL
+            _command.CommandText = whereinfo
             rs = _command.ExecuteReader()
 
             maxvar = 1

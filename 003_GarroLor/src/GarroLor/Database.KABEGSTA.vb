@@ -403,7 +403,6 @@ Partial Public Class Database
     Public Function ReadKABEGSTA(ByRef rdatas() As FileFormat.KABEGSTAxStructure, Optional ByVal whereinfo As String = "Select * FROM KABEGSTA") As Integer
         ' whereinfo is the whole SELECT statement and is run as given; the default reads every
         ' layout. The result is 1-based and slot 0 stays empty.
-        Dim wSql As String
         Dim wret As Integer = 0
         Dim dr As SQLiteDataReader
         Dim wrec As Integer
@@ -433,10 +432,9 @@ Partial Public Class Database
                 rdatas(i) = New FileFormat.KABEGSTAxStructure
             Next
 
-            wSql = whereinfo
             Try
                 With _command
-                    .CommandText = wSql
+                    .CommandText = whereinfo
                     dr = .ExecuteReader()
                     wrec = 1
 

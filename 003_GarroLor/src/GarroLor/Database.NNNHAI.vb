@@ -166,7 +166,6 @@ Partial Public Class Database
     ''' rdatas(1..n) and rdatas(0) stays unused.
     ''' </summary>
     Public Function ReadNNNHAI(ByRef rdatas() As FileFormat.NNNHAIxStructure, Optional whereinfo As String = "SELECT * FROM NNNHAI") As Integer
-        Dim find_SQL As String
 
         Dim rtn As Integer = 0
         Dim records As System.Data.SQLite.SQLiteDataReader
@@ -193,10 +192,9 @@ Partial Public Class Database
         For COL_CNT = 1 To R_CNT
             rdatas(COL_CNT) = New FileFormat.NNNHAIxStructure
         Next
-        find_SQL = whereinfo
 
         Try
-            _command.CommandText = find_SQL
+            _command.CommandText = whereinfo
             records = _command.ExecuteReader
             R_CNT = 1
             Do

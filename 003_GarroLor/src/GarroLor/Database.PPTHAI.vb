@@ -195,11 +195,8 @@ Partial Public Class Database
             rdatas(i) = New FileFormat.PPTHAIxStructure
         Next
 
-        Dim sql As String
-        sql = whereinfo
-
         Try
-            Me._command.CommandText = sql
+            Me._command.CommandText = whereinfo
             dr = _command.ExecuteReader
             ' reccnt is reused here as the 1-based index of the slot being filled.
             reccnt = 1

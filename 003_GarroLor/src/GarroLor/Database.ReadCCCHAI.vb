@@ -11,7 +11,6 @@ Partial Public Class Database
     ''' <returns>エラーコード = 0:正常終了</returns>
     Public Function ReadCCCHAI(ByRef rdata() As CCCHAIxStructure, Optional ByVal whereinfo As String = "SELECT * FROM CCCHAI") As Integer
         'SQL文を設定する
-        Dim sql As String '実行SQL
         Dim dr As SQLiteDataReader
         Dim errorcode As Integer = 0
         Dim aryCount As Integer
@@ -49,9 +48,8 @@ Partial Public Class Database
 
         ' whereinfo is run as the complete SQL statement, not appended as a clause. It must select
         ' from CCCHAI using the column names matched below.
-        sql = whereinfo
         Try
-            Me._command.CommandText = sql
+            Me._command.CommandText = whereinfo
             dr = Me._command.ExecuteReader()
 
             ri = 1

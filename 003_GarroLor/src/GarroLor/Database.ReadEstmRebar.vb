@@ -44,14 +44,12 @@ Partial Public Class Database
             Next i
 
             '情報の取得
-            Dim sql As String
             ' whereinfo is the whole statement and runs as given, not just a WHERE clause appended
             ' to a fixed query.
-            sql = whereinfo
 
 
             Try
-                _command.CommandText = sql
+                _command.CommandText = whereinfo
                 Dim reader As SQLite.SQLiteDataReader
                 reader = _command.ExecuteReader()
                 ' recNum is reused here as the 1-based write index.

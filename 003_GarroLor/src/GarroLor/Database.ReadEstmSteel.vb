@@ -11,7 +11,6 @@ Partial Public Class Database
         ' row count. UBound(rdatas) is the table's total row count, so when whereinfo filters rows
         ' out, the trailing slots keep freshly constructed default records.
         Dim i, cnt As Integer
-        Dim sql As String
         Dim ferr As Integer = 0
         Dim dr As SQLiteDataReader
         Dim tablename As String = "EstmSteel"
@@ -40,10 +39,9 @@ Partial Public Class Database
 
         ' whereinfo is run as the complete statement, not appended to a SELECT, so it must name
         ' its own table and columns.
-        sql = whereinfo
 
         Try
-            _command.CommandText = sql
+            _command.CommandText = whereinfo
             dr = _command.ExecuteReader()
 
             ' cnt now serves as the next slot to fill, counting from 1.

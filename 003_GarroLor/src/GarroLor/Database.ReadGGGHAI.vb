@@ -17,7 +17,6 @@ Partial Public Class Database
         Dim i As Integer
         Dim reccnt As Integer
         Dim sqlColName As String
-        Dim sqlstr As String
         Dim sqlValue As SQLiteDataReader
 
         ' Any array the caller passed in is discarded. Even on the early return, the caller gets a
@@ -51,9 +50,8 @@ Partial Public Class Database
 
         ' Any statement works if its column names match the cases below. Columns with other names
         ' are ignored, and column order does not matter.
-        sqlstr = whereinfo
         Try
-            _command.CommandText = sqlstr
+            _command.CommandText = whereinfo
             sqlValue = _command.ExecuteReader
             ' Starts at 1 to match the 1-based layout of rdatas.
             cnt_r = 1

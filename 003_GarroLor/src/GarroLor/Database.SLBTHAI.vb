@@ -367,7 +367,6 @@ Partial Public Class Database
     Public Function ReadSLBTHAI(ByRef rdatas() As FileFormat.SLBTHAIxStructure, _
                              Optional ByVal whereinfo As String = "Select * FROM SLBTHAI") As Integer
         Dim ret As Integer = 0
-        Dim sSql As String
         Dim Datareader As SQLiteDataReader
         ' Callers always get a non-null array, even on the early return.
         rdatas = New FileFormat.SLBTHAIxStructure(0) {}   '要素0は未使用
@@ -392,10 +391,9 @@ Partial Public Class Database
             rdatas(no) = New FileFormat.SLBTHAIxStructure
         Next no
         ' whereinfo is run as a complete SQL statement, not appended as a WHERE clause.
-        sSql = whereinfo
 
         Try
-            _command.CommandText = sSql
+            _command.CommandText = whereinfo
             Datareader = _command.ExecuteReader()
 
             ' Rcnt is reused as the next slot to fill. The result of Read is not used, and the

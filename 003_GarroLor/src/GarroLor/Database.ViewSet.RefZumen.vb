@@ -395,7 +395,6 @@ NextField:
         Return result
     End Function
     Public Function ReadRefZumen(ByRef rdatas() As FileFormat.REFCTRLxStructure, Optional ByVal whereinfo As String = "Select * FROM REFCTRL") As Integer
-        Dim sql As String
         Dim result As Integer = 0
         ReDim rdatas(0)
         If AutoAccess Then Open()
@@ -413,9 +412,8 @@ NextField:
             rdatas(index) = New FileFormat.REFCTRLxStructure
         Next index
 
-        sql = whereinfo
         Try
-            _command.CommandText = sql
+            _command.CommandText = whereinfo
             reader = _command.ExecuteReader
             recordCount = 1
             Do

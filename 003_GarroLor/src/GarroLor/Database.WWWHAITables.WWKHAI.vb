@@ -347,7 +347,6 @@ Partial Public Class Database
     ''' strSelect is run exactly as passed and reads the whole table by default.
     ''' </summary>
     Private Function LoadWallRecords(ByRef aryData() As FileFormat.WWKHAIxStructure, Optional ByVal strSelect As String = "Select * FROM WWKHAI") As Integer
-        Dim strSql As String
         Dim rdData As SQLiteDataReader
         Dim numResult As Integer = 0
         '   配列の初期化
@@ -366,10 +365,9 @@ Partial Public Class Database
             Next i
         End If
 
-        strSql = strSelect
         Try
             '   全データの取得
-            _command.CommandText = strSql
+            _command.CommandText = strSelect
             rdData = _command.ExecuteReader
             '   データの格納
             intDataNum = 1

@@ -288,7 +288,6 @@ Partial Public Class Database
         Dim i As Integer
         Dim xCnt As Integer
         Dim xRecCnt As Integer
-        Dim xTmpStr As String
 
         xErrCode = 0
         '戻り値の初期化
@@ -309,9 +308,8 @@ Partial Public Class Database
         Next i
 
         'SQLステートメントを発行してデータセットを取得するためのコマンドオブジェクトを作成してコマンドオブジェクトにSQLを設定
-        xTmpStr = xSQL
         Try
-            _command.CommandText = xTmpStr
+            _command.CommandText = xSQL
             rd = _command.ExecuteReader()
 
             xCnt = 1

@@ -5,7 +5,6 @@ Partial Public Class Database
     Public Function ReadEstmConc(ByRef rdatas() As FileFormat.EstmConcxStructure, Optional whereinfo As String = "SELECT * FROM EstmConc") As Integer
 
         Dim y As Integer = 0
-        Dim schstr As String
         Dim index As Integer, rcy As Integer
         Dim tablename As String
 
@@ -34,11 +33,9 @@ Partial Public Class Database
             rdatas(index) = New FileFormat.EstmConcxStructure
         Next
 
-        schstr = whereinfo
-
         Try
             'SELECT句の設定
-            _command.CommandText = schstr
+            _command.CommandText = whereinfo
             Dim oReader As System.Data.SQLite.SQLiteDataReader = _command.ExecuteReader()
 
             rcy = 1
@@ -191,7 +188,6 @@ Partial Public Class Database
         ' Has no AutoAccess handling, so the connection must already be open, as it is when called
         ' from ReadEstmConc.
         Dim y As Integer = 0
-        Dim schstr As String
         Dim index As Integer, rcy As Integer
         Dim tablename As String
 
@@ -210,11 +206,9 @@ Partial Public Class Database
             rdatas(index) = New FileFormat.EstmConcOpenxStructure
         Next
 
-        schstr = whereinfo
-
         Try
             'SELECT句の設定
-            _command.CommandText = schstr
+            _command.CommandText = whereinfo
             Dim oReader As System.Data.SQLite.SQLiteDataReader = _command.ExecuteReader()
 
             rcy = 1
