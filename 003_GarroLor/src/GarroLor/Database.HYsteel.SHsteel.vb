@@ -7,7 +7,7 @@ Partial Public Class Database
 
     'H断面鋼材形鋼DB
     Public Function WriteHYsteel(HYsteeldata() As FileFormat.HYsteelxStructure) As Integer
-        Dim iRet As Integer
+        Dim idx As Integer
 
         Dim sSQl As String
         Dim ErrCode As Integer = 0
@@ -45,19 +45,19 @@ Partial Public Class Database
 
 
         Try
-            For iRet = 1 To UBound(HYsteeldata)
+            For idx = 1 To UBound(HYsteeldata)
                 ' The loop stops at the first exception, and rows inserted before the failing one
                 ' stay in the table.
                 _command.Parameters.Clear()
                 ' ID is the array index, so rows are stored with IDs 1 to UBound and slot 0 is
                 ' never written.
-                _command.Parameters.Add("@ID", DbType.Int16).Value = iRet
-                _command.Parameters.Add("@KEI", DbType.String).Value = HYsteeldata(iRet).KEI    'character・・・本体には無いもの
-                _command.Parameters.Add("@HH", DbType.Double).Value = HYsteeldata(iRet).HH   ' ・・・本体
-                _command.Parameters.Add("@BB", DbType.Double).Value = HYsteeldata(iRet).BB       ' ・・・本体
-                _command.Parameters.Add("@TW", DbType.Double).Value = HYsteeldata(iRet).TW    '・・・本体
-                _command.Parameters.Add("@TF", DbType.Double).Value = HYsteeldata(iRet).TF    '・・・本体
-                _command.Parameters.Add("@RR", DbType.Double).Value = HYsteeldata(iRet).RR    '・・・本体
+                _command.Parameters.Add("@ID", DbType.Int16).Value = idx
+                _command.Parameters.Add("@KEI", DbType.String).Value = HYsteeldata(idx).KEI    'character・・・本体には無いもの
+                _command.Parameters.Add("@HH", DbType.Double).Value = HYsteeldata(idx).HH   ' ・・・本体
+                _command.Parameters.Add("@BB", DbType.Double).Value = HYsteeldata(idx).BB       ' ・・・本体
+                _command.Parameters.Add("@TW", DbType.Double).Value = HYsteeldata(idx).TW    '・・・本体
+                _command.Parameters.Add("@TF", DbType.Double).Value = HYsteeldata(idx).TF    '・・・本体
+                _command.Parameters.Add("@RR", DbType.Double).Value = HYsteeldata(idx).RR    '・・・本体
 
 
                 _command.CommandText = sSQl
@@ -99,7 +99,7 @@ Partial Public Class Database
 
     'H断面鋼材形鋼DB
     Public Function ReadHYsteel(ByRef HYsteeldata() As FileFormat.HYsteelxStructure) As Integer
-        Dim iRet As Integer
+        Dim idx As Integer
 
         Dim sSQl As String
         Dim ErrCode As Integer = 0
@@ -127,8 +127,8 @@ Partial Public Class Database
         ' left it.
         ReDim HYsteeldata(i)
 
-        For iRet = 1 To i
-            HYsteeldata(iRet) = New FileFormat.HYsteelxStructure()
+        For idx = 1 To i
+            HYsteeldata(idx) = New FileFormat.HYsteelxStructure()
         Next
 
         'HYsteelを読込む
@@ -146,9 +146,9 @@ Partial Public Class Database
                 '全てのレコードが読み込まれた
                 If Not objRecord.HasRows Then Exit While
 
-                For iRet = 0 To objRecord.FieldCount - 1
-                    If Not objRecord.IsDBNull(iRet) Then
-                        FieldName = objRecord.GetName(iRet)
+                For idx = 0 To objRecord.FieldCount - 1
+                    If Not objRecord.IsDBNull(idx) Then
+                        FieldName = objRecord.GetName(idx)
 
                         ' Columns are matched by name, so column order does not matter. ID and
                         ' unknown columns are skipped, and a NULL column leaves the field at its
@@ -168,7 +168,7 @@ Partial Public Class Database
                                 HYsteeldata(i).RR = CType(objRecord("RR"), Double)
                         End Select
                     End If
-                Next iRet
+                Next idx
                 ' If the SELECT yields more rows than GetRecordNumber counted, the next row
                 ' indexes past the array; that exception is caught and the method returns 10000.
                 i = i + 1
@@ -272,7 +272,7 @@ Partial Public Class Database
 
     'SH断面鋼材形鋼DB
     Public Function WriteTblSHsteel(TblSHsteeldata() As FileFormat.SHsteelxStructure) As Integer
-        Dim iRet As Integer
+        Dim idx As Integer
 
         Dim sSQl As String
         Dim ErrCode As Integer = 0
@@ -315,15 +315,15 @@ Partial Public Class Database
         Try
             ' This uses the same 1-based layout as WriteHYsteel. Unlike the project-table writers,
             ' it does not call UpdateJobInfo or WriteArrays after success.
-            For iRet = 1 To UBound(TblSHsteeldata)
+            For idx = 1 To UBound(TblSHsteeldata)
                 _command.Parameters.Clear()
-                _command.Parameters.Add("@ID", DbType.Int16).Value = iRet
-                _command.Parameters.Add("@KEI", DbType.String).Value = TblSHsteeldata(iRet).KEI    'character・・・本体には無いもの
-                _command.Parameters.Add("@HH", DbType.Double).Value = TblSHsteeldata(iRet).HH   ' ・・・本体
-                _command.Parameters.Add("@BB", DbType.Double).Value = TblSHsteeldata(iRet).BB       ' ・・・本体
-                _command.Parameters.Add("@TW", DbType.Double).Value = TblSHsteeldata(iRet).TW    '・・・本体
-                _command.Parameters.Add("@TF", DbType.Double).Value = TblSHsteeldata(iRet).TF    '・・・本体
-                _command.Parameters.Add("@RR", DbType.Double).Value = TblSHsteeldata(iRet).RR    '・・・本体
+                _command.Parameters.Add("@ID", DbType.Int16).Value = idx
+                _command.Parameters.Add("@KEI", DbType.String).Value = TblSHsteeldata(idx).KEI    'character・・・本体には無いもの
+                _command.Parameters.Add("@HH", DbType.Double).Value = TblSHsteeldata(idx).HH   ' ・・・本体
+                _command.Parameters.Add("@BB", DbType.Double).Value = TblSHsteeldata(idx).BB       ' ・・・本体
+                _command.Parameters.Add("@TW", DbType.Double).Value = TblSHsteeldata(idx).TW    '・・・本体
+                _command.Parameters.Add("@TF", DbType.Double).Value = TblSHsteeldata(idx).TF    '・・・本体
+                _command.Parameters.Add("@RR", DbType.Double).Value = TblSHsteeldata(idx).RR    '・・・本体
 
 
                 _command.CommandText = sSQl
@@ -353,7 +353,7 @@ Partial Public Class Database
 
     'SH断面鋼材形鋼DB
     Public Function ReadTblSHsteel(ByRef TblSHsteeldata() As FileFormat.SHsteelxStructure) As Integer
-        Dim iRet As Integer
+        Dim idx As Integer
 
         Dim sSQl As String
         Dim ErrCode As Integer = 0
@@ -384,8 +384,8 @@ Partial Public Class Database
         End If
         ReDim TblSHsteeldata(i)
 
-        For iRet = 1 To i
-            TblSHsteeldata(iRet) = New FileFormat.SHsteelxStructure()
+        For idx = 1 To i
+            TblSHsteeldata(idx) = New FileFormat.SHsteelxStructure()
         Next
 
         'TblSHsteelを読込む
@@ -402,9 +402,9 @@ Partial Public Class Database
                 '全てのレコードが読み込まれた
                 If Not objRecord.HasRows Then Exit While
 
-                For iRet = 0 To objRecord.FieldCount - 1
-                    If Not objRecord.IsDBNull(iRet) Then
-                        FieldName = objRecord.GetName(iRet)
+                For idx = 0 To objRecord.FieldCount - 1
+                    If Not objRecord.IsDBNull(idx) Then
+                        FieldName = objRecord.GetName(idx)
 
                         Select Case FieldName
                             Case "KEI"
@@ -421,7 +421,7 @@ Partial Public Class Database
                                 TblSHsteeldata(i).RR = CType(objRecord("RR"), Double)
                         End Select
                     End If
-                Next iRet
+                Next idx
                 i = i + 1
 
             End While
@@ -453,7 +453,7 @@ Partial Public Class Database
 
     'SH断面鋼材形鋼DB
     Public Function WriteSHsteel(SHsteeldata() As FileFormat.SHsteelxStructure) As Integer
-        Dim iRet As Integer
+        Dim idx As Integer
 
         Dim sSQl As String
         Dim ErrCode As Integer = 0
@@ -488,15 +488,15 @@ Partial Public Class Database
 
 
         Try
-            For iRet = 1 To UBound(SHsteeldata)
+            For idx = 1 To UBound(SHsteeldata)
                 _command.Parameters.Clear()
-                _command.Parameters.Add("@ID", DbType.Int16).Value = iRet
-                _command.Parameters.Add("@KEI", DbType.String).Value = SHsteeldata(iRet).KEI    'character・・・本体には無いもの
-                _command.Parameters.Add("@HH", DbType.Double).Value = SHsteeldata(iRet).HH   ' ・・・本体
-                _command.Parameters.Add("@BB", DbType.Double).Value = SHsteeldata(iRet).BB       ' ・・・本体
-                _command.Parameters.Add("@TW", DbType.Double).Value = SHsteeldata(iRet).TW    '・・・本体
-                _command.Parameters.Add("@TF", DbType.Double).Value = SHsteeldata(iRet).TF    '・・・本体
-                _command.Parameters.Add("@RR", DbType.Double).Value = SHsteeldata(iRet).RR    '・・・本体
+                _command.Parameters.Add("@ID", DbType.Int16).Value = idx
+                _command.Parameters.Add("@KEI", DbType.String).Value = SHsteeldata(idx).KEI    'character・・・本体には無いもの
+                _command.Parameters.Add("@HH", DbType.Double).Value = SHsteeldata(idx).HH   ' ・・・本体
+                _command.Parameters.Add("@BB", DbType.Double).Value = SHsteeldata(idx).BB       ' ・・・本体
+                _command.Parameters.Add("@TW", DbType.Double).Value = SHsteeldata(idx).TW    '・・・本体
+                _command.Parameters.Add("@TF", DbType.Double).Value = SHsteeldata(idx).TF    '・・・本体
+                _command.Parameters.Add("@RR", DbType.Double).Value = SHsteeldata(idx).RR    '・・・本体
 
 
                 _command.CommandText = sSQl
@@ -532,7 +532,7 @@ Partial Public Class Database
 
     'SH断面鋼材形鋼DB
     Public Function ReadSHsteel(ByRef SHsteeldata() As FileFormat.SHsteelxStructure) As Integer
-        Dim iRet As Integer
+        Dim idx As Integer
 
         Dim sSQl As String
         Dim ErrCode As Integer = 0
@@ -557,8 +557,8 @@ Partial Public Class Database
         End If
         ReDim SHsteeldata(i)
 
-        For iRet = 1 To i
-            SHsteeldata(iRet) = New FileFormat.SHsteelxStructure()
+        For idx = 1 To i
+            SHsteeldata(idx) = New FileFormat.SHsteelxStructure()
         Next
 
         'SHsteelを読込む
@@ -575,9 +575,9 @@ Partial Public Class Database
                 '全てのレコードが読み込まれた
                 If Not objRecord.HasRows Then Exit While
 
-                For iRet = 0 To objRecord.FieldCount - 1
-                    If Not objRecord.IsDBNull(iRet) Then
-                        FieldName = objRecord.GetName(iRet)
+                For idx = 0 To objRecord.FieldCount - 1
+                    If Not objRecord.IsDBNull(idx) Then
+                        FieldName = objRecord.GetName(idx)
 
                         Select Case FieldName
                             Case "KEI"
@@ -594,7 +594,7 @@ Partial Public Class Database
                                 SHsteeldata(i).RR = CType(objRecord("RR"), Double)
                         End Select
                     End If
-                Next iRet
+                Next idx
                 i = i + 1
 
             End While

@@ -48,17 +48,17 @@ Partial Public Class Database
 
             ' wCount is the 1-based array slot for the current row.
             Dim wCount As Integer = 1
-            Dim wCount2 As Integer
+            Dim col As Integer
             While True
 
                 sdr.Read()
                 If sdr.HasRows = False Then Exit While
 
-                For wCount2 = 0 To sdr.FieldCount - 1
+                For col = 0 To sdr.FieldCount - 1
                     ' A NULL column leaves the default value of the new structure, and columns not
                     ' named below are ignored.
-                    If sdr.IsDBNull(wCount2) = False Then
-                        Select Case sdr.GetName(wCount2)
+                    If sdr.IsDBNull(col) = False Then
+                        Select Case sdr.GetName(col)
                             Case "NodeID" : rObj(wCount).NodeID = sdr("NodeID")
                             Case "Offset_X" : rObj(wCount).Offset.X = sdr("Offset_X")
                             Case "Offset_Y" : rObj(wCount).Offset.Y = sdr("Offset_Y")
@@ -301,15 +301,15 @@ Partial Public Class Database
             sdr = _command.ExecuteReader()
 
             Dim wCount As Integer = 1
-            Dim wCount2 As Integer
+            Dim col As Integer
             While True
 
                 sdr.Read()
                 If sdr.HasRows = False Then Exit While
 
-                For wCount2 = 0 To sdr.FieldCount - 1
-                    If sdr.IsDBNull(wCount2) = False Then
-                        Select Case sdr.GetName(wCount2)
+                For col = 0 To sdr.FieldCount - 1
+                    If sdr.IsDBNull(col) = False Then
+                        Select Case sdr.GetName(col)
                             ' The key columns are skipped because the array position already
                             ' carries the case number.
                             Case "GID", "CaseNo"
@@ -377,15 +377,15 @@ Partial Public Class Database
             sdr = _command.ExecuteReader()
 
             Dim wCount As Integer = 1
-            Dim wCount2 As Integer
+            Dim col As Integer
             While True
 
                 sdr.Read()
                 If sdr.HasRows = False Then Exit While
 
-                For wCount2 = 0 To sdr.FieldCount - 1
-                    If sdr.IsDBNull(wCount2) = False Then
-                        Select Case sdr.GetName(wCount2)
+                For col = 0 To sdr.FieldCount - 1
+                    If sdr.IsDBNull(col) = False Then
+                        Select Case sdr.GetName(col)
                             Case "GID", "CaseNo"
                             ' The column name "w" differs from the field name.
                             Case "w" : rObj(wCount).LoadIntensity = sdr("w")
@@ -450,15 +450,15 @@ Partial Public Class Database
             sdr = _command.ExecuteReader()
 
             Dim wCount As Integer = 1
-            Dim wCount2 As Integer
+            Dim col As Integer
             While True
 
                 sdr.Read()
                 If sdr.HasRows = False Then Exit While
 
-                For wCount2 = 0 To sdr.FieldCount - 1
-                    If sdr.IsDBNull(wCount2) = False Then
-                        Select Case sdr.GetName(wCount2)
+                For col = 0 To sdr.FieldCount - 1
+                    If sdr.IsDBNull(col) = False Then
+                        Select Case sdr.GetName(col)
                             Case "GID", "CaseNo"
                             Case "Ls" : rObj(wCount).Ls = sdr("Ls")
                             Case "Le" : rObj(wCount).Le = sdr("Le")
@@ -526,15 +526,15 @@ Partial Public Class Database
             sdr = _command.ExecuteReader()
 
             Dim wCount As Integer = 1
-            Dim wCount2 As Integer
+            Dim col As Integer
             While True
 
                 sdr.Read()
                 If sdr.HasRows = False Then Exit While
 
-                For wCount2 = 0 To sdr.FieldCount - 1
-                    If sdr.IsDBNull(wCount2) = False Then
-                        Select Case sdr.GetName(wCount2)
+                For col = 0 To sdr.FieldCount - 1
+                    If sdr.IsDBNull(col) = False Then
+                        Select Case sdr.GetName(col)
                             Case "GID", "CaseNo"
                             Case "Ls" : rObj(wCount).Ls = sdr("Ls")
                             Case "Le" : rObj(wCount).Le = sdr("Le")
