@@ -12,12 +12,12 @@ Partial Public Class Database
     ''' Reads the rebar control tables of a table group and their details
     ''' </summary>
     ''' <param name="TblID">[I ]table group ID</param>
-    ''' <param name="D">[O ]control tables</param>
+    ''' <param name="tekkinCtrl">[O ]control tables</param>
     ''' <param name="Flgpost">[I ]TRUE=Tbl table, FALSE=work table</param>
     ''' <returns>0 success
     '''          error code</returns>
     ''' <remarks></remarks>
-    Private Function LoadControlTables(ByVal TblID As Integer, ByRef D() As FileFormat.ScadTekkinCtrlxStructure, Optional ByVal Flgpost As Boolean = False) As Integer
+    Private Function LoadControlTables(ByVal TblID As Integer, ByRef tekkinCtrl() As FileFormat.ScadTekkinCtrlxStructure, Optional ByVal Flgpost As Boolean = False) As Integer
         Dim iRet As Integer = 0
         Dim sTable As String = ""
         Dim sCMD As String = ""
@@ -37,16 +37,16 @@ Partial Public Class Database
         Dim nCnt As Integer = GetRecordNumber(sTable, sWhere)
         If nCnt < 1 Then
             ' An empty group is not an error. It returns 0 with a one-element array holding only
-            ' the unused index 0, so callers looping from 1 to UBound(D) do nothing.
-            D = New FileFormat.ScadTekkinCtrlxStructure(0) {}
+            ' the unused index 0, so callers looping from 1 to UBound(tekkinCtrl) do nothing.
+            tekkinCtrl = New FileFormat.ScadTekkinCtrlxStructure(0) {}
             Return 0
         End If
         ' ReDim gives nCnt+1 elements and index 0 is left unused, so the tables sit at 1 to nCnt.
-        ' For example, 3 matching rows give D(0) to D(3), with data in D(1) to D(3).
-        ReDim D(nCnt)
+        ' For example, 3 matching rows give tekkinCtrl(0) to tekkinCtrl(3), with data in tekkinCtrl(1) to tekkinCtrl(3).
+        ReDim tekkinCtrl(nCnt)
 
         For i As Integer = 1 To nCnt
-            D(i) = New FileFormat.ScadTekkinCtrlxStructure
+            tekkinCtrl(i) = New FileFormat.ScadTekkinCtrlxStructure
         Next
 
         Try
@@ -70,16 +70,16 @@ Partial Public Class Database
                     ' and columns not listed here are ignored.
                     Select Case myDs.GetName(ii)
                         Case "TblID"
-                            D(nCnt).TblID = myDs("TblID")
+                            tekkinCtrl(nCnt).TblID = myDs("TblID")
                             Continue For
                         Case "TableNo"
-                            D(nCnt).TableNo = myDs("TableNo")
+                            tekkinCtrl(nCnt).TableNo = myDs("TableNo")
                             Continue For
                         Case "TableName"
-                            D(nCnt).TableName = myDs("TableName")
+                            tekkinCtrl(nCnt).TableName = myDs("TableName")
                             Continue For
                         Case "UseFlag"
-                            D(nCnt).UseFlag = myDs("UseFlag")
+                            tekkinCtrl(nCnt).UseFlag = myDs("UseFlag")
                             Continue For
                     End Select
                 Next
@@ -94,9 +94,9 @@ Partial Public Class Database
             Else
                 For i As Integer = 1 To nCnt
                     ' Each call overwrites iRet, so the value returned reflects the last table
-                    ' loaded. D(i) is passed ByRef so the detail values land in the array element
+                    ' loaded. tekkinCtrl(i) is passed ByRef so the detail values land in the array element
                     ' itself.
-                    iRet = LoadControlRecord(D(i).TblID, D(i).TableNo, D(i), Flgpost)
+                    iRet = LoadControlRecord(tekkinCtrl(i).TblID, tekkinCtrl(i).TableNo, tekkinCtrl(i), Flgpost)
                 Next
             End If
         Catch exSQLite As SQLiteException
@@ -119,12 +119,12 @@ Partial Public Class Database
     ''' </summary>
     ''' <param name="TblID">[I ]table group ID</param>
     ''' <param name="TableNo">[I ]table number</param>
-    ''' <param name="D">[O ]control table</param>
+    ''' <param name="tekkinCtrl">[O ]control table</param>
     ''' <param name="Flgpost">[I ]TRUE=Tbl table, FALSE=work table</param>
     ''' <returns>0 success
     '''          error code</returns>
     ''' <remarks></remarks>
-    Private Function LoadControlRecord(ByVal TblID As Integer, ByVal TableNo As Integer, ByRef D As FileFormat.ScadTekkinCtrlxStructure, Optional ByVal Flgpost As Boolean = False) As Integer
+    Private Function LoadControlRecord(ByVal TblID As Integer, ByVal TableNo As Integer, ByRef tekkinCtrl As FileFormat.ScadTekkinCtrlxStructure, Optional ByVal Flgpost As Boolean = False) As Integer
         Dim iRet As Integer = 0
         Dim sTable As String = ""
         Dim sCMD As String = ""
@@ -151,188 +151,188 @@ Partial Public Class Database
             myDs.Read()
             If myDs.HasRows Then
                 For ii As Integer = 0 To myDs.FieldCount - 1
-                    ' NULL columns leave the caller's existing value in D untouched, not reset.
+                    ' NULL columns leave the caller's existing value in tekkinCtrl untouched, not reset.
                     If myDs.IsDBNull(ii) = True Then Continue For
                     Select Case myDs.GetName(ii)
 
                         Case "TblID"
                             ' TblID and TableNo are read again from the detail row. Because of the
                             ' WHERE clause they match the values already passed in.
-                            D.TblID = myDs("TblID")
+                            tekkinCtrl.TblID = myDs("TblID")
                             Continue For
                         Case "TableNo"
-                            D.TableNo = myDs("TableNo")
+                            tekkinCtrl.TableNo = myDs("TableNo")
                             Continue For
                         ' Each bar size from D10 to D41 has five columns, MarkNo, OutSize, InSize,
                         ' MoveDist and CircleNum, mapped onto the matching RebarNN member. A new
                         ' bar size needs both a new group of cases and a new member.
                         Case "D10_MarkNo"
-                            D.Rebar10.MarkNo = myDs("D10_MarkNo")
+                            tekkinCtrl.Rebar10.MarkNo = myDs("D10_MarkNo")
                             Continue For
                         Case "D10_OutSize"
-                            D.Rebar10.OutSize = myDs("D10_OutSize")
+                            tekkinCtrl.Rebar10.OutSize = myDs("D10_OutSize")
                             Continue For
                         Case "D10_InSize"
-                            D.Rebar10.InSize = myDs("D10_InSize")
+                            tekkinCtrl.Rebar10.InSize = myDs("D10_InSize")
                             Continue For
                         Case "D10_MoveDist"
-                            D.Rebar10.MoveDist = myDs("D10_MoveDist")
+                            tekkinCtrl.Rebar10.MoveDist = myDs("D10_MoveDist")
                             Continue For
                         Case "D10_CircleNum"
-                            D.Rebar10.CircleNum = myDs("D10_CircleNum")
+                            tekkinCtrl.Rebar10.CircleNum = myDs("D10_CircleNum")
                             Continue For
                         Case "D13_MarkNo"
-                            D.Rebar13.MarkNo = myDs("D13_MarkNo")
+                            tekkinCtrl.Rebar13.MarkNo = myDs("D13_MarkNo")
                             Continue For
                         Case "D13_OutSize"
-                            D.Rebar13.OutSize = myDs("D13_OutSize")
+                            tekkinCtrl.Rebar13.OutSize = myDs("D13_OutSize")
                             Continue For
                         Case "D13_InSize"
-                            D.Rebar13.InSize = myDs("D13_InSize")
+                            tekkinCtrl.Rebar13.InSize = myDs("D13_InSize")
                             Continue For
                         Case "D13_MoveDist"
-                            D.Rebar13.MoveDist = myDs("D13_MoveDist")
+                            tekkinCtrl.Rebar13.MoveDist = myDs("D13_MoveDist")
                             Continue For
                         Case "D13_CircleNum"
-                            D.Rebar13.CircleNum = myDs("D13_CircleNum")
+                            tekkinCtrl.Rebar13.CircleNum = myDs("D13_CircleNum")
                             Continue For
                         Case "D16_MarkNo"
-                            D.Rebar16.MarkNo = myDs("D16_MarkNo")
+                            tekkinCtrl.Rebar16.MarkNo = myDs("D16_MarkNo")
                             Continue For
                         Case "D16_OutSize"
-                            D.Rebar16.OutSize = myDs("D16_OutSize")
+                            tekkinCtrl.Rebar16.OutSize = myDs("D16_OutSize")
                             Continue For
                         Case "D16_InSize"
-                            D.Rebar16.InSize = myDs("D16_InSize")
+                            tekkinCtrl.Rebar16.InSize = myDs("D16_InSize")
                             Continue For
                         Case "D16_MoveDist"
-                            D.Rebar16.MoveDist = myDs("D16_MoveDist")
+                            tekkinCtrl.Rebar16.MoveDist = myDs("D16_MoveDist")
                             Continue For
                         Case "D16_CircleNum"
-                            D.Rebar16.CircleNum = myDs("D16_CircleNum")
+                            tekkinCtrl.Rebar16.CircleNum = myDs("D16_CircleNum")
                             Continue For
                         Case "D19_MarkNo"
-                            D.Rebar19.MarkNo = myDs("D19_MarkNo")
+                            tekkinCtrl.Rebar19.MarkNo = myDs("D19_MarkNo")
                             Continue For
                         Case "D19_OutSize"
-                            D.Rebar19.OutSize = myDs("D19_OutSize")
+                            tekkinCtrl.Rebar19.OutSize = myDs("D19_OutSize")
                             Continue For
                         Case "D19_InSize"
-                            D.Rebar19.InSize = myDs("D19_InSize")
+                            tekkinCtrl.Rebar19.InSize = myDs("D19_InSize")
                             Continue For
                         Case "D19_MoveDist"
-                            D.Rebar19.MoveDist = myDs("D19_MoveDist")
+                            tekkinCtrl.Rebar19.MoveDist = myDs("D19_MoveDist")
                             Continue For
                         Case "D19_CircleNum"
-                            D.Rebar19.CircleNum = myDs("D19_CircleNum")
+                            tekkinCtrl.Rebar19.CircleNum = myDs("D19_CircleNum")
                             Continue For
 
                         Case "D22_MarkNo"
-                            D.Rebar22.MarkNo = myDs("D22_MarkNo")
+                            tekkinCtrl.Rebar22.MarkNo = myDs("D22_MarkNo")
                             Continue For
                         Case "D22_OutSize"
-                            D.Rebar22.OutSize = myDs("D22_OutSize")
+                            tekkinCtrl.Rebar22.OutSize = myDs("D22_OutSize")
                             Continue For
                         Case "D22_InSize"
-                            D.Rebar22.InSize = myDs("D22_InSize")
+                            tekkinCtrl.Rebar22.InSize = myDs("D22_InSize")
                             Continue For
                         Case "D22_MoveDist"
-                            D.Rebar22.MoveDist = myDs("D22_MoveDist")
+                            tekkinCtrl.Rebar22.MoveDist = myDs("D22_MoveDist")
                             Continue For
                         Case "D22_CircleNum"
-                            D.Rebar22.CircleNum = myDs("D22_CircleNum")
+                            tekkinCtrl.Rebar22.CircleNum = myDs("D22_CircleNum")
                             Continue For
                         Case "D25_MarkNo"
-                            D.Rebar25.MarkNo = myDs("D25_MarkNo")
+                            tekkinCtrl.Rebar25.MarkNo = myDs("D25_MarkNo")
                             Continue For
                         Case "D25_OutSize"
-                            D.Rebar25.OutSize = myDs("D25_OutSize")
+                            tekkinCtrl.Rebar25.OutSize = myDs("D25_OutSize")
                             Continue For
                         Case "D25_InSize"
-                            D.Rebar25.InSize = myDs("D25_InSize")
+                            tekkinCtrl.Rebar25.InSize = myDs("D25_InSize")
                             Continue For
                         Case "D25_MoveDist"
-                            D.Rebar25.MoveDist = myDs("D25_MoveDist")
+                            tekkinCtrl.Rebar25.MoveDist = myDs("D25_MoveDist")
                             Continue For
                         Case "D25_CircleNum"
-                            D.Rebar25.CircleNum = myDs("D25_CircleNum")
+                            tekkinCtrl.Rebar25.CircleNum = myDs("D25_CircleNum")
                             Continue For
 
                         Case "D29_MarkNo"
-                            D.Rebar29.MarkNo = myDs("D29_MarkNo")
+                            tekkinCtrl.Rebar29.MarkNo = myDs("D29_MarkNo")
                             Continue For
                         Case "D29_OutSize"
-                            D.Rebar29.OutSize = myDs("D29_OutSize")
+                            tekkinCtrl.Rebar29.OutSize = myDs("D29_OutSize")
                             Continue For
                         Case "D29_InSize"
-                            D.Rebar29.InSize = myDs("D29_InSize")
+                            tekkinCtrl.Rebar29.InSize = myDs("D29_InSize")
                             Continue For
                         Case "D29_MoveDist"
-                            D.Rebar29.MoveDist = myDs("D29_MoveDist")
+                            tekkinCtrl.Rebar29.MoveDist = myDs("D29_MoveDist")
                             Continue For
                         Case "D29_CircleNum"
-                            D.Rebar29.CircleNum = myDs("D29_CircleNum")
+                            tekkinCtrl.Rebar29.CircleNum = myDs("D29_CircleNum")
                             Continue For
                         Case "D32_MarkNo"
-                            D.Rebar32.MarkNo = myDs("D32_MarkNo")
+                            tekkinCtrl.Rebar32.MarkNo = myDs("D32_MarkNo")
                             Continue For
                         Case "D32_OutSize"
-                            D.Rebar32.OutSize = myDs("D32_OutSize")
+                            tekkinCtrl.Rebar32.OutSize = myDs("D32_OutSize")
                             Continue For
                         Case "D32_InSize"
-                            D.Rebar32.InSize = myDs("D32_InSize")
+                            tekkinCtrl.Rebar32.InSize = myDs("D32_InSize")
                             Continue For
                         Case "D32_MoveDist"
-                            D.Rebar32.MoveDist = myDs("D32_MoveDist")
+                            tekkinCtrl.Rebar32.MoveDist = myDs("D32_MoveDist")
                             Continue For
                         Case "D32_CircleNum"
-                            D.Rebar32.CircleNum = myDs("D32_CircleNum")
+                            tekkinCtrl.Rebar32.CircleNum = myDs("D32_CircleNum")
                             Continue For
                         Case "D35_MarkNo"
-                            D.Rebar35.MarkNo = myDs("D35_MarkNo")
+                            tekkinCtrl.Rebar35.MarkNo = myDs("D35_MarkNo")
                             Continue For
                         Case "D35_OutSize"
-                            D.Rebar35.OutSize = myDs("D35_OutSize")
+                            tekkinCtrl.Rebar35.OutSize = myDs("D35_OutSize")
                             Continue For
                         Case "D35_InSize"
-                            D.Rebar35.InSize = myDs("D35_InSize")
+                            tekkinCtrl.Rebar35.InSize = myDs("D35_InSize")
                             Continue For
                         Case "D35_MoveDist"
-                            D.Rebar35.MoveDist = myDs("D35_MoveDist")
+                            tekkinCtrl.Rebar35.MoveDist = myDs("D35_MoveDist")
                             Continue For
                         Case "D35_CircleNum"
-                            D.Rebar35.CircleNum = myDs("D35_CircleNum")
+                            tekkinCtrl.Rebar35.CircleNum = myDs("D35_CircleNum")
                             Continue For
 
                         Case "D38_MarkNo"
-                            D.Rebar38.MarkNo = myDs("D38_MarkNo")
+                            tekkinCtrl.Rebar38.MarkNo = myDs("D38_MarkNo")
                             Continue For
                         Case "D38_OutSize"
-                            D.Rebar38.OutSize = myDs("D38_OutSize")
+                            tekkinCtrl.Rebar38.OutSize = myDs("D38_OutSize")
                             Continue For
                         Case "D38_InSize"
-                            D.Rebar38.InSize = myDs("D38_InSize")
+                            tekkinCtrl.Rebar38.InSize = myDs("D38_InSize")
                             Continue For
                         Case "D38_MoveDist"
-                            D.Rebar38.MoveDist = myDs("D38_MoveDist")
+                            tekkinCtrl.Rebar38.MoveDist = myDs("D38_MoveDist")
                             Continue For
                         Case "D38_CircleNum"
-                            D.Rebar38.CircleNum = myDs("D38_CircleNum")
+                            tekkinCtrl.Rebar38.CircleNum = myDs("D38_CircleNum")
                             Continue For
                         Case "D41_MarkNo"
-                            D.Rebar41.MarkNo = myDs("D41_MarkNo")
+                            tekkinCtrl.Rebar41.MarkNo = myDs("D41_MarkNo")
                             Continue For
                         Case "D41_OutSize"
-                            D.Rebar41.OutSize = myDs("D41_OutSize")
+                            tekkinCtrl.Rebar41.OutSize = myDs("D41_OutSize")
                             Continue For
                         Case "D41_InSize"
-                            D.Rebar41.InSize = myDs("D41_InSize")
+                            tekkinCtrl.Rebar41.InSize = myDs("D41_InSize")
                             Continue For
                         Case "D41_MoveDist"
-                            D.Rebar41.MoveDist = myDs("D41_MoveDist")
+                            tekkinCtrl.Rebar41.MoveDist = myDs("D41_MoveDist")
                             Continue For
                         Case "D41_CircleNum"
-                            D.Rebar41.CircleNum = myDs("D41_CircleNum")
+                            tekkinCtrl.Rebar41.CircleNum = myDs("D41_CircleNum")
                             Continue For
                     End Select
                 Next
@@ -341,7 +341,7 @@ Partial Public Class Database
                 bFlag = True
             End If
             myDs.Close()
-            ' With no matching row, D is returned as passed in and the call reports 10000.
+            ' With no matching row, tekkinCtrl is returned as passed in and the call reports 10000.
             If bFlag = False Then
                 iRet = 10000
             End If
