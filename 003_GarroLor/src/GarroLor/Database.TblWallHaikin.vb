@@ -87,7 +87,7 @@ Partial Public Class Database
         Dim dr As SQLiteDataReader
         Dim fieldCount As Integer
 
-        Dim tdystr(1) As FileFormat.TblWallHaikinCtrlxStructure
+        Dim defaultCtrls(1) As FileFormat.TblWallHaikinCtrlxStructure
 
         ReDim TblWallHaikinCtrlData(0) '戻り値用変数のクリアーと添え字を１スタートにする
 
@@ -97,14 +97,14 @@ Partial Public Class Database
 
         If AutoAccess = True Then Call Open()
 
-        tdystr = DefaultDataSet.BuildWallHaikinTables 'デフォルトデータ設定
+        defaultCtrls = DefaultDataSet.BuildWallHaikinTables 'デフォルトデータ設定
 
         recsu = GetRecordNumber("TblWallHaikinCtrl", "")       '壁倍率データコントロールのレコード数
 
         If recsu < 1 Then
             If AutoAccess = True Then Call Close()
             ReDim TblWallHaikinCtrlData(1)
-            TblWallHaikinCtrlData = tdystr ' デフォルトデータ
+            TblWallHaikinCtrlData = defaultCtrls ' デフォルトデータ
             Return result
         End If
 
@@ -167,7 +167,7 @@ Partial Public Class Database
 
         If result <> 0 Then
             ReDim TblWallHaikinCtrlData(1)
-            TblWallHaikinCtrlData = tdystr ' デフォルトデータ
+            TblWallHaikinCtrlData = defaultCtrls ' デフォルトデータ
         End If
 
         Return result
@@ -186,8 +186,8 @@ Partial Public Class Database
         Dim dr As SQLiteDataReader
         Dim fieldCount As Integer
 
-        Dim tdystr(1) As FileFormat.TblWallHaikinCtrlxStructure
-        Dim tdystr2(0) As FileFormat.TblWallHaikinCtrlxStructure
+        Dim defaultCtrls(1) As FileFormat.TblWallHaikinCtrlxStructure
+        Dim ctrlRows(0) As FileFormat.TblWallHaikinCtrlxStructure
 
         ReDim TblWallHaikin(0) '戻り値用変数のクリアーと添え字を１スタートにする
 
@@ -197,19 +197,19 @@ Partial Public Class Database
 
         If AutoAccess = True Then Call Open()
 
-        tdystr = DefaultDataSet.BuildWallHaikinTables 'デフォルトデータ設定
+        defaultCtrls = DefaultDataSet.BuildWallHaikinTables 'デフォルトデータ設定
 
         recsu = GetRecordNumber("TblWallHaikinCtrl", "")       '壁倍率データコントロールのレコード数
         If recsu < 1 Then
             If AutoAccess = True Then Call Close()
-            ReDim tdystr2(1)
-            tdystr2 = tdystr
+            ReDim ctrlRows(1)
+            ctrlRows = defaultCtrls
             For i = 1 To 1
-                If tdystr2(i).UseFlag = "1" Then
+                If ctrlRows(i).UseFlag = "1" Then
 
-                    ReDim TblWallHaikin(UBound(tdystr2(i).TblWallHaikin))
-                    For j As Integer = 1 To UBound(tdystr2(i).TblWallHaikin)
-                        TblWallHaikin(j) = tdystr2(i).TblWallHaikin(j).Clone
+                    ReDim TblWallHaikin(UBound(ctrlRows(i).TblWallHaikin))
+                    For j As Integer = 1 To UBound(ctrlRows(i).TblWallHaikin)
+                        TblWallHaikin(j) = ctrlRows(i).TblWallHaikin(j).Clone
                     Next
 
                     Exit For
@@ -220,9 +220,9 @@ Partial Public Class Database
         End If
 
 
-        ReDim tdystr2(recsu)
+        ReDim ctrlRows(recsu)
         For i = 1 To recsu
-            tdystr2(i) = New FileFormat.TblWallHaikinCtrlxStructure
+            ctrlRows(i) = New FileFormat.TblWallHaikinCtrlxStructure
         Next
 
         sqlcmd = "Select * FROM TblWallHaikinCtrl"
@@ -244,13 +244,13 @@ Partial Public Class Database
                     Select Case dr.GetName(i)
 
                         Case "TblID"
-                            tdystr2(recsu).TblID = dr("TblID")
+                            ctrlRows(recsu).TblID = dr("TblID")
 
                         Case "TableName"
-                            tdystr2(recsu).TableName = dr("TableName")
+                            ctrlRows(recsu).TableName = dr("TableName")
 
                         Case "UseFlag"
-                            tdystr2(recsu).UseFlag = dr("UseFlag")
+                            ctrlRows(recsu).UseFlag = dr("UseFlag")
                     End Select
                 Next i
                 recsu = recsu + 1
@@ -262,8 +262,8 @@ Partial Public Class Database
             Else
                 result = 0
                 For i = 1 To recsu - 1
-                    If tdystr2(i).UseFlag = "1" Then
-                        result = ReadTblWallHaikin2(tdystr2(i).TblID, TblWallHaikin)
+                    If ctrlRows(i).UseFlag = "1" Then
+                        result = ReadTblWallHaikin2(ctrlRows(i).TblID, TblWallHaikin)
                         Exit For
                     End If
                 Next
@@ -283,14 +283,14 @@ Partial Public Class Database
 
         If result <> 0 Then ' デフォルトデータ設定
 
-            ReDim tdystr2(1)
-            tdystr2 = tdystr
+            ReDim ctrlRows(1)
+            ctrlRows = defaultCtrls
             For i = 1 To 1
-                If tdystr2(i).UseFlag = "1" Then
+                If ctrlRows(i).UseFlag = "1" Then
 
-                    ReDim TblWallHaikin(UBound(tdystr2(i).TblWallHaikin))
-                    For j As Integer = 1 To UBound(tdystr2(i).TblWallHaikin)
-                        TblWallHaikin(j) = tdystr2(i).TblWallHaikin(j).Clone
+                    ReDim TblWallHaikin(UBound(ctrlRows(i).TblWallHaikin))
+                    For j As Integer = 1 To UBound(ctrlRows(i).TblWallHaikin)
+                        TblWallHaikin(j) = ctrlRows(i).TblWallHaikin(j).Clone
                     Next
 
                     Exit For
