@@ -377,11 +377,11 @@ Partial Module BlockBuilder
     ''' (t, KeI, zIndex). Each index must lie between 0 and its Nsp value plus 1.
     ''' </summary>
     Private Sub CollectBars(ByVal t As Integer, ByVal KeI As Integer, ByVal zIndex As Integer, ByRef number As Integer)
-        Dim wind(CType(JobData.Nspx + 1, Integer), CType(JobData.Nspy + 1, Integer), CType(JobData.Nspz + 1, Integer), 2) As BarRecord
+        Dim wind(JobData.Nspx + 1, JobData.Nspy + 1, JobData.Nspz + 1, 2) As BarRecord
         Dim wpx, wpy, wpz As Integer
-        For wpx = 0 To CType(JobData.Nspx + 1, Integer)
-            For wpy = 0 To CType(JobData.Nspy + 1, Integer)
-                For wpz = 0 To CType(JobData.Nspz + 1, Integer)
+        For wpx = 0 To JobData.Nspx + 1
+            For wpy = 0 To JobData.Nspy + 1
+                For wpz = 0 To JobData.Nspz + 1
                     Dim ish As Integer
                     For ish = 0 To 2
                         wind(wpx, wpy, wpz, ish) = New BarRecord
@@ -398,11 +398,11 @@ Partial Module BlockBuilder
         barMat(0) = New BarGroup
         Dim barWorks() As BarElement = New BarElement(0 To 0) {}
         barWorks(0) = New BarElement
-        Dim Bzwork(CType(JobData.Nspx + 1, Integer), CType(JobData.Nspy + 1, Integer), CType(JobData.Nspz + 1, Integer)) As BarExtent
+        Dim Bzwork(JobData.Nspx + 1, JobData.Nspy + 1, JobData.Nspz + 1) As BarExtent
         Dim wx, wy, wz As Integer
-        For wx = 0 To CType(JobData.Nspx + 1, Integer)
-            For wy = 0 To CType(JobData.Nspy + 1, Integer)
-                For wz = 0 To CType(JobData.Nspz + 1, Integer)
+        For wx = 0 To JobData.Nspx + 1
+            For wy = 0 To JobData.Nspy + 1
+                For wz = 0 To JobData.Nspz + 1
                     Bzwork(wx, wy, wz) = New BarExtent
                 Next
             Next
