@@ -17,24 +17,24 @@ Partial Friend Class PolygonSplitter
 
     ''' <summary>
     ''' Extends the solid edges of one wall opening to the nearest beam or member face and merges
-    ''' the changed polygons into the model. Nothing is done unless MemberFlags.adj(8) is set and c
-    ''' appears in e from index 1 on. d is ByRef, so the moved points also reach the caller's
+    ''' the changed polygons into the model. Nothing is done unless MemberFlags.adj(8) is set and polygonIndex
+    ''' appears in targetIndices from index 1 on. polygon is ByRef, so the moved points also reach the caller's
     ''' polygon. Returns Nothing when the flag is off. Otherwise it returns the changed polygons
     ''' from index 1, with index 0 never filled.
     ''' </summary>
-    Private Shared Function SplitPolygons(ByVal c As Integer, ByRef d As Polygon3DArrayxStructure, ByVal e() As Integer) As Polygon3DArrayxStructure()
+    Private Shared Function SplitPolygons(ByVal polygonIndex As Integer, ByRef polygon As Polygon3DArrayxStructure, ByVal targetIndices() As Integer) As Polygon3DArrayxStructure()
         Dim nePolys() As Polygon3DArrayxStructure = Nothing
         Dim neNum As Integer = 0
         ' With the flag off, nePolys stays Nothing and MergePolygonsIntoModel is not called.
         If GarroLor.Poly3D.MemberFlags.ConnectFlags(8) = True Then
-            ' Sized by PolygonCount, but this call fills at most two slots: d, then wpoly.
+            ' Sized by PolygonCount, but this call fills at most two slots: polygon, then wpoly.
             ReDim nePolys(GarroLor.Poly3D.PolygonCount)
             Dim hantei As Boolean = False
-            ' Index 0 of e is never compared, so the list is read as 1-based.
-            For h = 1 To UBound(e)
+            ' Index 0 of targetIndices is never compared, so the list is read as 1-based.
+            For h = 1 To UBound(targetIndices)
                 ' In a single-line If, both statements after Then belong to it, so the loop ends
                 ' only on a match.
-                If e(h) = c Then hantei = True : Exit For
+                If targetIndices(h) = polygonIndex Then hantei = True : Exit For
             Next
 
             If hantei Then
@@ -50,20 +50,20 @@ Partial Friend Class PolygonSplitter
                 ' Takes the first hatch record whose GID equals d.HaiRec. If none matches,
                 ' WebWallHatch keeps whatever value it held before this call.
                 For ik = 1 To UBound(AllData.WWhai)
-                    If AllData.WWhai(ik).GroupId11 = d.HaiRec Then
+                    If AllData.WWhai(ik).GroupId11 = polygon.HaiRec Then
                         WebWallHatch = SetWWWhai(AllData.WWhai(ik))
                         Exit For
                     End If
                 Next
 
                 ' A result above 0 means a matching hatch polygon was found. wpoly is then read
-                ' and edited in step with d; at 0 only d is changed.
+                ' and edited in step with polygon; at 0 only polygon is changed.
                 howai = SearchPolyData({0, 2605}, WebWallHatch.GroupId11, AllData.PolygonArray)
                 wpoly = Nothing
                 datas = RemoveSpaces(WebWallHatch.WFugo)
                 Dim knNode As KEINODExStructure
                 Dim knNode1, knNode2, knNodec, knNode3 As KEINODExStructure
-                ' All four hatch nodes must resolve to a nonzero ID, or d is left as it is and
+                ' All four hatch nodes must resolve to a nonzero ID, or polygon is left as it is and
                 ' nothing is collected.
                 knNode = GetPolyNode(WebWallHatch.Point(1).NodeID)
                 If knNode.ID <> 0 Then
@@ -83,11 +83,11 @@ Partial Friend Class PolygonSplitter
                                     If GetNodeCoordinates(knNodec, xxc, yyc, hhc, "", "", "") Then
                                         Dim stano As String = ""
                                         If SetWWWstaData(datas, stano) <> 0 Then
-                                            SetPolygonPoint(d, bbx, bby, bbz)
+                                            SetPolygonPoint(polygon, bbx, bby, bbz)
                                             If howai > 0 Then
                                                 ' wpoly is filled from AllData.PolygonArray(howai).
                                                 ' The plane found below is later applied to it with
-                                                ' the same edge pattern used for d.
+                                                ' the same edge pattern used for polygon.
                                                 wpoly = SetPolygonData(AllData.PolygonArray(howai))
                                                 SetPolygonPoint(wpoly, tnx, tny, tnz)
                                             End If
@@ -108,9 +108,9 @@ Partial Friend Class PolygonSplitter
                                                 ' r3. 2702 with BUI 1 goes to r2 and with BUI 3 to
                                                 ' r4. Other BUI values are dropped, and a repeated
                                                 ' connection is listed twice.
-                                                For j = 1 To UBound(d.Connect)
-                                                    Dim oyasu As Integer = d.Connect(j).ConnectHaiRec
-                                                    Dim boatui As Integer = d.Connect(j).BUI
+                                                For j = 1 To UBound(polygon.Connect)
+                                                    Dim oyasu As Integer = polygon.Connect(j).ConnectHaiRec
+                                                    Dim boatui As Integer = polygon.Connect(j).BUI
                                                     Select Case AllData.PolygonArray(oyasu).LineID
                                                         Case 2402, 2502
                                                             ' ConnectHaiRec is used directly as an index into
@@ -126,8 +126,8 @@ Partial Friend Class PolygonSplitter
 
                                                 Dim watasi As Integer = 0
                                                 ' hantei is reused from here on: it now means a
-                                                ' plane was found and d was adjusted, not that c was
-                                                ' in e.
+                                                ' plane was found and polygon was adjusted, not that polygonIndex was
+                                                ' in targetIndices.
                                                 hantei = False
                                                 ' watasi = 3 skips the Point(1) end and watasi = 2
                                                 ' skips the Point(3) end. Any other value allows
@@ -136,10 +136,10 @@ Partial Friend Class PolygonSplitter
                                                 ' The centre line is built from solid d.SolidNum,
                                                 ' while the edges moved below belong to solids 1 and
                                                 ' 2.
-                                                Dim ptv1 As New Point3D(CDbl(d.Solids(d.SolidNum).Points(1).x), CDbl(d.Solids(d.SolidNum).Points(1).y), CDbl(d.Solids(d.SolidNum).Points(1).z))
-                                                Dim ptv2 As New Point3D(CDbl(d.Solids(d.SolidNum).Points(2).x), CDbl(d.Solids(d.SolidNum).Points(2).y), CDbl(d.Solids(d.SolidNum).Points(2).z))
-                                                Dim ptv3 As New Point3D(CDbl(d.Solids(d.SolidNum).Points(3).x), CDbl(d.Solids(d.SolidNum).Points(3).y), CDbl(d.Solids(d.SolidNum).Points(3).z))
-                                                Dim ptv4 As New Point3D(CDbl(d.Solids(d.SolidNum).Points(4).x), CDbl(d.Solids(d.SolidNum).Points(4).y), CDbl(d.Solids(d.SolidNum).Points(4).z))
+                                                Dim ptv1 As New Point3D(polygon.Solids(polygon.SolidNum).Points(1).x, polygon.Solids(polygon.SolidNum).Points(1).y, polygon.Solids(polygon.SolidNum).Points(1).z)
+                                                Dim ptv2 As New Point3D(polygon.Solids(polygon.SolidNum).Points(2).x, polygon.Solids(polygon.SolidNum).Points(2).y, polygon.Solids(polygon.SolidNum).Points(2).z)
+                                                Dim ptv3 As New Point3D(polygon.Solids(polygon.SolidNum).Points(3).x, polygon.Solids(polygon.SolidNum).Points(3).y, polygon.Solids(polygon.SolidNum).Points(3).z)
+                                                Dim ptv4 As New Point3D(polygon.Solids(polygon.SolidNum).Points(4).x, polygon.Solids(polygon.SolidNum).Points(4).y, polygon.Solids(polygon.SolidNum).Points(4).z)
                                                 ' ptc1 is the midpoint of vertices 1–2 and ptc2 of
                                                 ' vertices 4–3. For example, (0,0,0) and (0,0,100)
                                                 ' give (0,0,50). Each candidate plane is crossed
@@ -262,67 +262,67 @@ Partial Friend Class PolygonSplitter
                                                             ' at vertices 1, 2, 5 and 6 moves here. Each edge
                                                             ' reads endpoints that no earlier step in this block
                                                             ' has changed.
-                                                            ax = d.Solids(1).Points(1).x
-                                                            ay = d.Solids(1).Points(1).y
-                                                            az = d.Solids(1).Points(1).z
-                                                            bx = d.Solids(1).Points(4).x
-                                                            by = d.Solids(1).Points(4).y
-                                                            bz = d.Solids(1).Points(4).z
+                                                            ax = polygon.Solids(1).Points(1).x
+                                                            ay = polygon.Solids(1).Points(1).y
+                                                            az = polygon.Solids(1).Points(1).z
+                                                            bx = polygon.Solids(1).Points(4).x
+                                                            by = polygon.Solids(1).Points(4).y
+                                                            bz = polygon.Solids(1).Points(4).z
 
                                                             Dim lx, ly, lz As Double
                                                             If CalcCrossLinePlane(ax, ay, az, bx, by, bz, kax, kay, kaz1, kaz2, lx, ly, lz) <> -1 Then
-                                                                d.Solids(1).Points(1).x = lx
-                                                                d.Solids(1).Points(1).y = ly
-                                                                d.Solids(1).Points(1).z = lz
+                                                                polygon.Solids(1).Points(1).x = lx
+                                                                polygon.Solids(1).Points(1).y = ly
+                                                                polygon.Solids(1).Points(1).z = lz
                                                             End If
 
-                                                            ax = d.Solids(1).Points(2).x
-                                                            bx = d.Solids(1).Points(3).x
-                                                            ay = d.Solids(1).Points(2).y
-                                                            by = d.Solids(1).Points(3).y
-                                                            az = d.Solids(1).Points(2).z
-                                                            bz = d.Solids(1).Points(3).z
+                                                            ax = polygon.Solids(1).Points(2).x
+                                                            bx = polygon.Solids(1).Points(3).x
+                                                            ay = polygon.Solids(1).Points(2).y
+                                                            by = polygon.Solids(1).Points(3).y
+                                                            az = polygon.Solids(1).Points(2).z
+                                                            bz = polygon.Solids(1).Points(3).z
                                                             If CalcCrossLinePlane(ax, ay, az, bx, by, bz, kax, kay, kaz1, kaz2, lx, ly, lz) <> -1 Then
-                                                                d.Solids(1).Points(2).x = lx
-                                                                d.Solids(1).Points(2).y = ly
-                                                                d.Solids(1).Points(2).z = lz
+                                                                polygon.Solids(1).Points(2).x = lx
+                                                                polygon.Solids(1).Points(2).y = ly
+                                                                polygon.Solids(1).Points(2).z = lz
                                                             End If
 
-                                                            ax = d.Solids(1).Points(5).x
-                                                            bx = d.Solids(1).Points(8).x
-                                                            ay = d.Solids(1).Points(5).y
-                                                            by = d.Solids(1).Points(8).y
-                                                            az = d.Solids(1).Points(5).z
-                                                            bz = d.Solids(1).Points(8).z
+                                                            ax = polygon.Solids(1).Points(5).x
+                                                            bx = polygon.Solids(1).Points(8).x
+                                                            ay = polygon.Solids(1).Points(5).y
+                                                            by = polygon.Solids(1).Points(8).y
+                                                            az = polygon.Solids(1).Points(5).z
+                                                            bz = polygon.Solids(1).Points(8).z
                                                             If CalcCrossLinePlane(ax, ay, az, bx, by, bz, kax, kay, kaz1, kaz2, lx, ly, lz) <> -1 Then
-                                                                d.Solids(1).Points(5).x = lx
-                                                                d.Solids(1).Points(5).y = ly
-                                                                d.Solids(1).Points(5).z = lz
+                                                                polygon.Solids(1).Points(5).x = lx
+                                                                polygon.Solids(1).Points(5).y = ly
+                                                                polygon.Solids(1).Points(5).z = lz
                                                             End If
 
-                                                            ax = d.Solids(1).Points(6).x
-                                                            bx = d.Solids(1).Points(7).x
-                                                            ay = d.Solids(1).Points(6).y
-                                                            by = d.Solids(1).Points(7).y
-                                                            az = d.Solids(1).Points(6).z
-                                                            bz = d.Solids(1).Points(7).z
+                                                            ax = polygon.Solids(1).Points(6).x
+                                                            bx = polygon.Solids(1).Points(7).x
+                                                            ay = polygon.Solids(1).Points(6).y
+                                                            by = polygon.Solids(1).Points(7).y
+                                                            az = polygon.Solids(1).Points(6).z
+                                                            bz = polygon.Solids(1).Points(7).z
                                                             If CalcCrossLinePlane(ax, ay, az, bx, by, bz, kax, kay, kaz1, kaz2, lx, ly, lz) <> -1 Then
-                                                                d.Solids(1).Points(6).x = lx
-                                                                d.Solids(1).Points(6).y = ly
-                                                                d.Solids(1).Points(6).z = lz
+                                                                polygon.Solids(1).Points(6).x = lx
+                                                                polygon.Solids(1).Points(6).y = ly
+                                                                polygon.Solids(1).Points(6).z = lz
                                                             End If
 
                                                             ' Solid 2 vertices 1 and 2 are the midpoints of
                                                             ' solid 1 edges 1–5 and 2–6, so this must run after
                                                             ' the four moves. For example, x = 0 and x = 150
                                                             ' give 75.
-                                                            d.Solids(2).Points(1).x = (d.Solids(1).Points(1).x + d.Solids(1).Points(5).x) / 2
-                                                            d.Solids(2).Points(1).y = (d.Solids(1).Points(1).y + d.Solids(1).Points(5).y) / 2
-                                                            d.Solids(2).Points(1).z = (d.Solids(1).Points(1).z + d.Solids(1).Points(5).z) / 2
+                                                            polygon.Solids(2).Points(1).x = (polygon.Solids(1).Points(1).x + polygon.Solids(1).Points(5).x) / 2
+                                                            polygon.Solids(2).Points(1).y = (polygon.Solids(1).Points(1).y + polygon.Solids(1).Points(5).y) / 2
+                                                            polygon.Solids(2).Points(1).z = (polygon.Solids(1).Points(1).z + polygon.Solids(1).Points(5).z) / 2
 
-                                                            d.Solids(2).Points(2).x = (d.Solids(1).Points(2).x + d.Solids(1).Points(6).x) / 2
-                                                            d.Solids(2).Points(2).y = (d.Solids(1).Points(2).y + d.Solids(1).Points(6).y) / 2
-                                                            d.Solids(2).Points(2).z = (d.Solids(1).Points(2).z + d.Solids(1).Points(6).z) / 2
+                                                            polygon.Solids(2).Points(2).x = (polygon.Solids(1).Points(2).x + polygon.Solids(1).Points(6).x) / 2
+                                                            polygon.Solids(2).Points(2).y = (polygon.Solids(1).Points(2).y + polygon.Solids(1).Points(6).y) / 2
+                                                            polygon.Solids(2).Points(2).z = (polygon.Solids(1).Points(2).z + polygon.Solids(1).Points(6).z) / 2
                                                             ' wpoly is cut by the same plane, so the hatch
                                                             ' polygon ends where the opening does.
                                                             If howai > 0 Then
@@ -482,66 +482,66 @@ Partial Friend Class PolygonSplitter
                                                         ' unless the two ends coincide.
                                                         If kabv Then
                                                             Dim ax, ay, az, bx, by, bz As Double
-                                                            ax = d.Solids(1).Points(1).x
-                                                            ay = d.Solids(1).Points(1).y
-                                                            az = d.Solids(1).Points(1).z
-                                                            bx = d.Solids(1).Points(4).x
-                                                            by = d.Solids(1).Points(4).y
-                                                            bz = d.Solids(1).Points(4).z
+                                                            ax = polygon.Solids(1).Points(1).x
+                                                            ay = polygon.Solids(1).Points(1).y
+                                                            az = polygon.Solids(1).Points(1).z
+                                                            bx = polygon.Solids(1).Points(4).x
+                                                            by = polygon.Solids(1).Points(4).y
+                                                            bz = polygon.Solids(1).Points(4).z
 
                                                             Dim lx, ly, lz As Double
                                                             If CalcCrossLinePlane(ax, ay, az, bx, by, bz, kax, kay, kaz1, kaz2, lx, ly, lz) <> -1 Then
-                                                                d.Solids(1).Points(4).x = lx
-                                                                d.Solids(1).Points(4).y = ly
-                                                                d.Solids(1).Points(4).z = lz
+                                                                polygon.Solids(1).Points(4).x = lx
+                                                                polygon.Solids(1).Points(4).y = ly
+                                                                polygon.Solids(1).Points(4).z = lz
                                                             End If
 
-                                                            ax = d.Solids(1).Points(2).x
-                                                            bx = d.Solids(1).Points(3).x
-                                                            ay = d.Solids(1).Points(2).y
-                                                            by = d.Solids(1).Points(3).y
-                                                            az = d.Solids(1).Points(2).z
-                                                            bz = d.Solids(1).Points(3).z
+                                                            ax = polygon.Solids(1).Points(2).x
+                                                            bx = polygon.Solids(1).Points(3).x
+                                                            ay = polygon.Solids(1).Points(2).y
+                                                            by = polygon.Solids(1).Points(3).y
+                                                            az = polygon.Solids(1).Points(2).z
+                                                            bz = polygon.Solids(1).Points(3).z
                                                             If CalcCrossLinePlane(ax, ay, az, bx, by, bz, kax, kay, kaz1, kaz2, lx, ly, lz) <> -1 Then
-                                                                d.Solids(1).Points(3).x = lx
-                                                                d.Solids(1).Points(3).y = ly
-                                                                d.Solids(1).Points(3).z = lz
+                                                                polygon.Solids(1).Points(3).x = lx
+                                                                polygon.Solids(1).Points(3).y = ly
+                                                                polygon.Solids(1).Points(3).z = lz
                                                             End If
 
-                                                            ax = d.Solids(1).Points(5).x
-                                                            bx = d.Solids(1).Points(8).x
-                                                            ay = d.Solids(1).Points(5).y
-                                                            by = d.Solids(1).Points(8).y
-                                                            az = d.Solids(1).Points(5).z
-                                                            bz = d.Solids(1).Points(8).z
+                                                            ax = polygon.Solids(1).Points(5).x
+                                                            bx = polygon.Solids(1).Points(8).x
+                                                            ay = polygon.Solids(1).Points(5).y
+                                                            by = polygon.Solids(1).Points(8).y
+                                                            az = polygon.Solids(1).Points(5).z
+                                                            bz = polygon.Solids(1).Points(8).z
                                                             If CalcCrossLinePlane(ax, ay, az, bx, by, bz, kax, kay, kaz1, kaz2, lx, ly, lz) <> -1 Then
-                                                                d.Solids(1).Points(8).x = lx
-                                                                d.Solids(1).Points(8).y = ly
-                                                                d.Solids(1).Points(8).z = lz
+                                                                polygon.Solids(1).Points(8).x = lx
+                                                                polygon.Solids(1).Points(8).y = ly
+                                                                polygon.Solids(1).Points(8).z = lz
                                                             End If
 
-                                                            ax = d.Solids(1).Points(6).x
-                                                            bx = d.Solids(1).Points(7).x
-                                                            ay = d.Solids(1).Points(6).y
-                                                            by = d.Solids(1).Points(7).y
-                                                            az = d.Solids(1).Points(6).z
-                                                            bz = d.Solids(1).Points(7).z
+                                                            ax = polygon.Solids(1).Points(6).x
+                                                            bx = polygon.Solids(1).Points(7).x
+                                                            ay = polygon.Solids(1).Points(6).y
+                                                            by = polygon.Solids(1).Points(7).y
+                                                            az = polygon.Solids(1).Points(6).z
+                                                            bz = polygon.Solids(1).Points(7).z
                                                             If CalcCrossLinePlane(ax, ay, az, bx, by, bz, kax, kay, kaz1, kaz2, lx, ly, lz) <> -1 Then
-                                                                d.Solids(1).Points(7).x = lx
-                                                                d.Solids(1).Points(7).y = ly
-                                                                d.Solids(1).Points(7).z = lz
+                                                                polygon.Solids(1).Points(7).x = lx
+                                                                polygon.Solids(1).Points(7).y = ly
+                                                                polygon.Solids(1).Points(7).z = lz
                                                             End If
 
                                                             ' Solid 2 vertices 3 and 4 are the midpoints of
                                                             ' edges 3–7 and 4–8, and must follow the moves
                                                             ' above.
-                                                            d.Solids(2).Points(3).x = (d.Solids(1).Points(3).x + d.Solids(1).Points(7).x) / 2
-                                                            d.Solids(2).Points(3).y = (d.Solids(1).Points(3).y + d.Solids(1).Points(7).y) / 2
-                                                            d.Solids(2).Points(3).z = (d.Solids(1).Points(3).z + d.Solids(1).Points(7).z) / 2
+                                                            polygon.Solids(2).Points(3).x = (polygon.Solids(1).Points(3).x + polygon.Solids(1).Points(7).x) / 2
+                                                            polygon.Solids(2).Points(3).y = (polygon.Solids(1).Points(3).y + polygon.Solids(1).Points(7).y) / 2
+                                                            polygon.Solids(2).Points(3).z = (polygon.Solids(1).Points(3).z + polygon.Solids(1).Points(7).z) / 2
 
-                                                            d.Solids(2).Points(4).x = (d.Solids(1).Points(4).x + d.Solids(1).Points(8).x) / 2
-                                                            d.Solids(2).Points(4).y = (d.Solids(1).Points(4).y + d.Solids(1).Points(8).y) / 2
-                                                            d.Solids(2).Points(4).z = (d.Solids(1).Points(4).z + d.Solids(1).Points(8).z) / 2
+                                                            polygon.Solids(2).Points(4).x = (polygon.Solids(1).Points(4).x + polygon.Solids(1).Points(8).x) / 2
+                                                            polygon.Solids(2).Points(4).y = (polygon.Solids(1).Points(4).y + polygon.Solids(1).Points(8).y) / 2
+                                                            polygon.Solids(2).Points(4).z = (polygon.Solids(1).Points(4).z + polygon.Solids(1).Points(8).z) / 2
                                                             ' The same four edges of wpoly are cut by this end's
                                                             ' plane, and its solid 2 vertices 3 and 4 are then
                                                             ' recomputed.
@@ -610,10 +610,10 @@ Partial Friend Class PolygonSplitter
                                                 End If
 
                                                 ' Collected only when at least one end found a
-                                                ' plane. d comes first, then wpoly when howai > 0.
+                                                ' plane. polygon comes first, then wpoly when howai > 0.
                                                 If hantei Then
                                                     neNum += 1
-                                                    nePolys(neNum) = SetPolygonData(d)
+                                                    nePolys(neNum) = SetPolygonData(polygon)
                                                     If howai > 0 Then
                                                         neNum += 1
                                                         nePolys(neNum) = SetPolygonData(wpoly)
