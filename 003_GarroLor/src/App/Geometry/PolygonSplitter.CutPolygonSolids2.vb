@@ -6,13 +6,13 @@ Imports GarroLor.FileFormat
 Namespace App.Geometry
 Partial Class PolygonSplitter
         ''' <summary>
-        ''' Trims the solids of pile d at the planes of the members joined to its bottom and top. It
-        ''' runs only when MemberFlags.adj(14) is set; otherwise it returns Nothing and leaves d
-        ''' alone. d is ByRef, so its solid points are moved in place as well as copied into the
+        ''' Trims the solids of the pile polygon at the planes of the members joined to its bottom and top. It
+        ''' runs only when MemberFlags.adj(14) is set; otherwise it returns Nothing and leaves polygon
+        ''' alone. polygon is ByRef, so its solid points are moved in place as well as copied into the
         ''' result. Results start at index 1 and index 0 is unused, so a pile that was not cut
         ''' yields a one-element array.
         ''' </summary>
-        Private Shared Function CutPolygonSolids2(ByVal c As Integer, ByRef d As Polygon3DArrayxStructure, ByVal e As Integer()) As Polygon3DArrayxStructure()
+        Private Shared Function CutPolygonSolids2(ByVal polygonIndex As Integer, ByRef polygon As Polygon3DArrayxStructure, ByVal targetIndices As Integer()) As Polygon3DArrayxStructure()
         Dim c1 As Integer, Pass As Boolean, sip As Double, sir As Double, six As Double, siy As Double
         Dim cx As Double, dx As Double, ex As Double
         Dim wHAIt As Double
@@ -34,16 +34,16 @@ Partial Class PolygonSplitter
             ' PolygonCount is only an upper bound here; the array is trimmed to the real count at
             ' LN_EXIT.
             ReDim oc(PolygonCount)
-            ' The scan starts at index 1, so e(0) is never matched. A pile whose c is not listed
-            ' in e is never cut.
-            For c1 = 1 To UBound(e, 1)
-                If e(c1) = c Then Pass = True : Exit For
+            ' The scan starts at index 1, so targetIndices(0) is never matched. A pile whose polygonIndex is not listed
+            ' in targetIndices is never cut.
+            For c1 = 1 To UBound(targetIndices, 1)
+                If targetIndices(c1) = polygonIndex Then Pass = True : Exit For
             Next
             If Pass Then
                 ReDim IX2(0, 0), IY2(0, 0), Z22(0, 0)
                 '杭ハイレコード
                 For SCN = 1 To UBound(AllData.PPhai, 1)
-                    If AllData.PPhai(SCN).GID = d.HaiRec Then
+                    If AllData.PPhai(SCN).GID = polygon.HaiRec Then
                         PilePlanHatch = SetPPPhai(AllData.PPhai(SCN))
                         Exit For
                     End If
@@ -62,17 +62,17 @@ Partial Class PolygonSplitter
                             If jix = kix And jix > 1 Then jix = jix - 1
                             If SetPPPstaData(jix, 杭1) = 0 Then GoTo LN_EXIT
                         End If
-                        SetPolygonPoint(d, IX2, IY2, Z22)
+                        SetPolygonPoint(polygon, IX2, IY2, Z22)
                         ' These are per-solid flags indexed from 1. TopCN selects solids whose top
                         ' points are cut, and GCN selects those whose bottom points are cut.
-                        Dim TopCN(d.SolidNum) As Boolean, GCN(d.SolidNum) As Boolean
+                        Dim TopCN(polygon.SolidNum) As Boolean, GCN(polygon.SolidNum) As Boolean
                         With ColumnCoreHatch.Joint : .Flag = 0 : .Pos = 0 : End With
                         BasePlateSettings.ANKSB = 0
                         ' SNS holds three group sizes for consecutive solids in this order:
                         ' bottom-to-bottom, bottom-to-top, top-to-top. For example, with SNS =
                         ' {2,3,0}, solids 1-2 get TopCN, and GCN ends up true only for solids 3-5
                         ' because the second block clears 1-2.
-                        Dim SNS() As Integer = PolygonBuilder2.BuildPatternCodes(d.SolidNum)
+                        Dim SNS() As Integer = PolygonBuilder2.BuildPatternCodes(polygon.SolidNum)
                         Dim scr1 As Integer = 1
                         If SNS(0) > 0 Then '下端から下端がある場合
                             For SCN = scr1 To scr1 + SNS(0) - 1 : TopCN(SCN) = True : GCN(SCN) = True : Next
@@ -93,34 +93,34 @@ Partial Class PolygonSplitter
                         ' Index 0 of both lists is a placeholder, so UBound > 0 means at least one
                         ' joint was found.
                         ReDim UnderB(0), UnderT(0)
-                        For c1 = 1 To UBound(d.Connect)
+                        For c1 = 1 To UBound(polygon.Connect)
                             ' Codes 2002 and 2102 match but add nothing, so only the member joints
                             ' 3102 and 3202 affect the cut.
-                            Select Case AllData.PolygonArray(d.Connect(c1).ConnectHaiRec).LineID
+                            Select Case AllData.PolygonArray(polygon.Connect(c1).ConnectHaiRec).LineID
                                 Case 2002 '杭-杭:継手
                                 Case 2102 '杭-杭:仕口
                                 Case 3102 '杭-梁:仕口
                                     ' For both member codes, BUI 1 joints go to UnderT and feed
                                     ' the top cut, and BUI 2 joints go to UnderB and feed the
                                     ' bottom cut.
-                                    If d.Connect(c1).BUI = 1 Then '下仕口
+                                    If polygon.Connect(c1).BUI = 1 Then '下仕口
                                         '位置に関わらずとして仮設定
                                         ReDim Preserve UnderT(UBound(UnderT, 1) + 1)
-                                        UnderT(UBound(UnderT, 1)) = d.Connect(c1).ConnectHaiRec
+                                        UnderT(UBound(UnderT, 1)) = polygon.Connect(c1).ConnectHaiRec
                                     End If
-                                    If d.Connect(c1).BUI = 2 Then '上仕口
+                                    If polygon.Connect(c1).BUI = 2 Then '上仕口
                                         ReDim Preserve UnderB(UBound(UnderB, 1) + 1)
-                                        UnderB(UBound(UnderB, 1)) = d.Connect(c1).ConnectHaiRec
+                                        UnderB(UBound(UnderB, 1)) = polygon.Connect(c1).ConnectHaiRec
                                     End If
                                 Case 3202 '梁-杭:仕口
-                                    If d.Connect(c1).BUI = 1 Then '下仕口
+                                    If polygon.Connect(c1).BUI = 1 Then '下仕口
                                         '位置に関わらずとして仮設定
                                         ReDim Preserve UnderT(UBound(UnderT, 1) + 1)
-                                        UnderT(UBound(UnderT, 1)) = d.Connect(c1).ConnectHaiRec
+                                        UnderT(UBound(UnderT, 1)) = polygon.Connect(c1).ConnectHaiRec
                                     End If
-                                    If d.Connect(c1).BUI = 2 Then '上仕口
+                                    If polygon.Connect(c1).BUI = 2 Then '上仕口
                                         ReDim Preserve UnderB(UBound(UnderB, 1) + 1)
-                                        UnderB(UBound(UnderB, 1)) = d.Connect(c1).ConnectHaiRec
+                                        UnderB(UBound(UnderB, 1)) = polygon.Connect(c1).ConnectHaiRec
                                     End If
                             End Select
                         Next
@@ -212,11 +212,11 @@ Partial Class PolygonSplitter
                                         WHAIBOX.Xmin -= Tolerance : WHAIBOX.Ymin -= Tolerance : WHAIBOX.Xmax += Tolerance : WHAIBOX.Ymax += Tolerance
                                         ' The pile's start point must lie inside the member's
                                         ' widened footprint.
-                                        If (WHAIBOX.Xmin <= d.SinSx And d.SinSx <= WHAIBOX.Xmax) AndAlso (WHAIBOX.Ymin <= d.SinSy And d.SinSy <= WHAIBOX.Ymax) Then
-                                            If CalcPointIntoRegion(amr1, amr2, d.SinSx, d.SinSy, True) Then
+                                        If (WHAIBOX.Xmin <= polygon.SinSx And polygon.SinSx <= WHAIBOX.Xmax) AndAlso (WHAIBOX.Ymin <= polygon.SinSy And polygon.SinSy <= WHAIBOX.Ymax) Then
+                                            If CalcPointIntoRegion(amr1, amr2, polygon.SinSx, polygon.SinSy, True) Then
                                                 ' -1 means the pile axis does not meet the plane, so
                                                 ' this face is skipped.
-                                                If CalcCrossLinePlane(d.SinSx, d.SinSy, d.SinSz, d.SinEx, d.SinEy, d.SinEz, sip, sir, six, siy, cx, dx, ex) = -1 Then
+                                                If CalcCrossLinePlane(polygon.SinSx, polygon.SinSy, polygon.SinSz, polygon.SinEx, polygon.SinEy, polygon.SinEz, sip, sir, six, siy, cx, dx, ex) = -1 Then
                                                 Else
                                                     Dim WDEM As Double = Tolerance
                                                     Dim WLNG As Double = PointPointDist(amr81, amr82, amr84, amr85)
@@ -256,29 +256,29 @@ Partial Class PolygonSplitter
                                     ' XmnB to XmxB carry the four plane values from
                                     ' CalcMartinNewell into the cut.
                                     XmnB = wSIP : YmnB = wSIR : ZmnB = wSIX : XmxB = wSIY
-                                    For c2 = 1 To d.SolidNum
+                                    For c2 = 1 To polygon.SolidNum
                                         If GCN(c2) = False Then Continue For
                                         ' PointNum -1 marks a solid stored as two axis points,
                                         ' with point 1 as its bottom and point 2 as its top. Other
                                         ' solids are boxes whose corners 1-4 lie below corners
                                         ' 5-8.
-                                        If d.Solids(c2).PointNum = -1 Then
-                                            Dim SCP1 As Double = d.Solids(c2).Points(1).x, SCP2 As Double = d.Solids(c2).Points(1).y, SCP3 As Double = d.Solids(c2).Points(1).z
-                                            Dim SCP4 As Double = d.Solids(c2).Points(2).x, SCP5 As Double = d.Solids(c2).Points(2).y, SCP6 As Double = d.Solids(c2).Points(2).z
+                                        If polygon.Solids(c2).PointNum = -1 Then
+                                            Dim SCP1 As Double = polygon.Solids(c2).Points(1).x, SCP2 As Double = polygon.Solids(c2).Points(1).y, SCP3 As Double = polygon.Solids(c2).Points(1).z
+                                            Dim SCP4 As Double = polygon.Solids(c2).Points(2).x, SCP5 As Double = polygon.Solids(c2).Points(2).y, SCP6 As Double = polygon.Solids(c2).Points(2).z
                                             ' If the segment does not meet the plane, the point
                                             ' stays where it was.
                                             If CalcCrossLinePlane(SCP1, SCP2, SCP3, SCP4, SCP5, SCP6, XmnB, YmnB, ZmnB, XmxB, zn, zz, zx) = -1 Then Continue For
-                                            d.Solids(c2).Points(1).x = zn : d.Solids(c2).Points(1).y = zz : d.Solids(c2).Points(1).z = zx
-                                            If Subok3 Then d.Solids(c2).Points(1).z = d.Solids(c2).Points(1).z + wSBTM
+                                            polygon.Solids(c2).Points(1).x = zn : polygon.Solids(c2).Points(1).y = zz : polygon.Solids(c2).Points(1).z = zx
+                                            If Subok3 Then polygon.Solids(c2).Points(1).z = polygon.Solids(c2).Points(1).z + wSBTM
                                         Else
                                             ' Each bottom corner c3 slides along its edge toward
                                             ' c3+4 onto the plane.
                                             For c3 = 1 To 4
-                                                Dim SCP1 As Double = d.Solids(c2).Points(c3).x, SCP2 As Double = d.Solids(c2).Points(c3).y, SCP3 As Double = d.Solids(c2).Points(c3).z
-                                                Dim SCP4 As Double = d.Solids(c2).Points(c3 + 4).x, SCP5 As Double = d.Solids(c2).Points(c3 + 4).y, SCP6 As Double = d.Solids(c2).Points(c3 + 4).z
+                                                Dim SCP1 As Double = polygon.Solids(c2).Points(c3).x, SCP2 As Double = polygon.Solids(c2).Points(c3).y, SCP3 As Double = polygon.Solids(c2).Points(c3).z
+                                                Dim SCP4 As Double = polygon.Solids(c2).Points(c3 + 4).x, SCP5 As Double = polygon.Solids(c2).Points(c3 + 4).y, SCP6 As Double = polygon.Solids(c2).Points(c3 + 4).z
                                                 If CalcCrossLinePlane(SCP1, SCP2, SCP3, SCP4, SCP5, SCP6, XmnB, YmnB, ZmnB, XmxB, zn, zz, zx) = -1 Then Continue For
-                                                d.Solids(c2).Points(c3).x = zn : d.Solids(c2).Points(c3).y = zz : d.Solids(c2).Points(c3).z = zx
-                                                If Subok3 Then d.Solids(c2).Points(c3).z = d.Solids(c2).Points(c3).z + wSBTM
+                                                polygon.Solids(c2).Points(c3).x = zn : polygon.Solids(c2).Points(c3).y = zz : polygon.Solids(c2).Points(c3).z = zx
+                                                If Subok3 Then polygon.Solids(c2).Points(c3).z = polygon.Solids(c2).Points(c3).z + wSBTM
                                             Next
                                         End If
                                     Next
@@ -371,8 +371,8 @@ Partial Class PolygonSplitter
                                         WHAIBOX.Xmin -= Tolerance : WHAIBOX.Ymin -= Tolerance : WHAIBOX.Xmax += Tolerance : WHAIBOX.Ymax += Tolerance
                                         ' Unlike the bottom cut, only the footprint box is checked
                                         ' against the pile end point before intersecting.
-                                        If (WHAIBOX.Xmin <= d.SinEx And d.SinEx <= WHAIBOX.Xmax) AndAlso (WHAIBOX.Ymin <= d.SinEy And d.SinEy <= WHAIBOX.Ymax) Then
-                                            If CalcCrossLinePlane(d.SinSx, d.SinSy, d.SinSz, d.SinEx, d.SinEy, d.SinEz, tsp, tsr, tsx, tsy, cx, dx, ex) = -1 Then
+                                        If (WHAIBOX.Xmin <= polygon.SinEx And polygon.SinEx <= WHAIBOX.Xmax) AndAlso (WHAIBOX.Ymin <= polygon.SinEy And polygon.SinEy <= WHAIBOX.Ymax) Then
+                                            If CalcCrossLinePlane(polygon.SinSx, polygon.SinSy, polygon.SinSz, polygon.SinEx, polygon.SinEy, polygon.SinEz, tsp, tsr, tsx, tsy, cx, dx, ex) = -1 Then
                                             Else
                                                 Dim WDEM As Double = Tolerance
                                                 Dim WLNG As Double = PointPointDist(amr81, amr82, amr84, amr85)
@@ -418,23 +418,23 @@ Partial Class PolygonSplitter
                                         wbsx = tip : wbex = tir : wbsy = tix : wbey = tiy
                                     End If
 
-                                    For c2 = 1 To d.SolidNum
+                                    For c2 = 1 To polygon.SolidNum
                                         If TopCN(c2) = False Then Continue For
-                                        If d.Solids(c2).PointNum = -1 Then
-                                            Dim SCP1 As Double = d.Solids(c2).Points(1).x, SCP2 As Double = d.Solids(c2).Points(1).y, SCP3 As Double = d.Solids(c2).Points(1).z
-                                            Dim SCP4 As Double = d.Solids(c2).Points(2).x, SCP5 As Double = d.Solids(c2).Points(2).y, SCP6 As Double = d.Solids(c2).Points(2).z
+                                        If polygon.Solids(c2).PointNum = -1 Then
+                                            Dim SCP1 As Double = polygon.Solids(c2).Points(1).x, SCP2 As Double = polygon.Solids(c2).Points(1).y, SCP3 As Double = polygon.Solids(c2).Points(1).z
+                                            Dim SCP4 As Double = polygon.Solids(c2).Points(2).x, SCP5 As Double = polygon.Solids(c2).Points(2).y, SCP6 As Double = polygon.Solids(c2).Points(2).z
                                             If CalcCrossLinePlane(SCP1, SCP2, SCP3, SCP4, SCP5, SCP6, wbsx, wbex, wbsy, wbey, ccx, ccy, rad) = -1 Then Continue For
                                             ' When Sigu.T is 1, the cut top is pulled down by
                                             ' PinAki.
-                                            d.Solids(c2).Points(2).x = ccx : d.Solids(c2).Points(2).y = ccy : d.Solids(c2).Points(2).z = rad : If Subok3 Then d.Solids(c2).Points(2).z = d.Solids(c2).Points(2).z - wSBTM
+                                            polygon.Solids(c2).Points(2).x = ccx : polygon.Solids(c2).Points(2).y = ccy : polygon.Solids(c2).Points(2).z = rad : If Subok3 Then polygon.Solids(c2).Points(2).z = polygon.Solids(c2).Points(2).z - wSBTM
                                         Else
                                             ' Each top corner c3 slides along the edge from corner
                                             ' c3-4 onto the plane.
                                             For c3 = 5 To 8
-                                                Dim SCP1 As Double = d.Solids(c2).Points(c3 - 4).x, SCP2 As Double = d.Solids(c2).Points(c3 - 4).y, SCP3 As Double = d.Solids(c2).Points(c3 - 4).z
-                                                Dim SCP4 As Double = d.Solids(c2).Points(c3).x, SCP5 As Double = d.Solids(c2).Points(c3).y, SCP6 As Double = d.Solids(c2).Points(c3).z
+                                                Dim SCP1 As Double = polygon.Solids(c2).Points(c3 - 4).x, SCP2 As Double = polygon.Solids(c2).Points(c3 - 4).y, SCP3 As Double = polygon.Solids(c2).Points(c3 - 4).z
+                                                Dim SCP4 As Double = polygon.Solids(c2).Points(c3).x, SCP5 As Double = polygon.Solids(c2).Points(c3).y, SCP6 As Double = polygon.Solids(c2).Points(c3).z
                                                 If CalcCrossLinePlane(SCP1, SCP2, SCP3, SCP4, SCP5, SCP6, wbsx, wbex, wbsy, wbey, ccx, ccy, rad) = -1 Then Continue For
-                                                d.Solids(c2).Points(c3).x = ccx : d.Solids(c2).Points(c3).y = ccy : d.Solids(c2).Points(c3).z = rad : If Subok3 Then d.Solids(c2).Points(c3).z = d.Solids(c2).Points(c3).z - wSBTM
+                                                polygon.Solids(c2).Points(c3).x = ccx : polygon.Solids(c2).Points(c3).y = ccy : polygon.Solids(c2).Points(c3).z = rad : If Subok3 Then polygon.Solids(c2).Points(c3).z = polygon.Solids(c2).Points(c3).z - wSBTM
                                             Next
                                         End If
                                     Next
@@ -444,7 +444,7 @@ Partial Class PolygonSplitter
                         End If
                         ' A pile gets an output entry only if at least one of its ends was moved.
                         If Pass Then
-                            ic = ic + 1 : oc(ic) = SetPolygonData(d)
+                            ic = ic + 1 : oc(ic) = SetPolygonData(polygon)
                         End If
                     End If
                 End If
