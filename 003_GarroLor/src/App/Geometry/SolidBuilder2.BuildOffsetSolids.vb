@@ -4,10 +4,10 @@ Namespace App.Geometry
 Partial Friend Class SolidBuilder2
 
     ''' <summary>
-    ''' This fills g from KCPARy and h from HCPARy. Fields of d may be swapped, copied or capped
+    ''' This fills girderPoly from KCPARy and sleevePoly from HCPARy. Fields of section may be swapped, copied or capped
     ''' along the way.
     ''' </summary>
-    Private Shared Sub BuildOffsetSolids(ByVal c As FileFormat.GGGHAIxStructure, ByVal d As FileFormat.GGGSTAxStructure, ByVal e As FileFormat.KEINODExStructure, ByVal f As FileFormat.KEINODExStructure, ByRef g As FileFormat.Polygon3DArrayxStructure, ByRef h As FileFormat.Polygon3DArrayxStructure)
+    Private Shared Sub BuildOffsetSolids(ByVal member As FileFormat.GGGHAIxStructure, ByVal section As FileFormat.GGGSTAxStructure, ByVal startNode As FileFormat.KEINODExStructure, ByVal endNode As FileFormat.KEINODExStructure, ByRef girderPoly As FileFormat.Polygon3DArrayxStructure, ByRef sleevePoly As FileFormat.Polygon3DArrayxStructure)
 
         Dim a3 As New CoordTool.Point3D, b3 As New CoordTool.Point3D
         Dim s3 As New CoordTool.Point3D, t3 As New CoordTool.Point3D
@@ -21,25 +21,25 @@ Partial Friend Class SolidBuilder2
         Dim HCPARy(0) As FileFormat.Polygon3DArrayxStructure.Polygon3DSolid
         HCPARy(0) = New FileFormat.Polygon3DArrayxStructure.Polygon3DSolid
 
-        a3.x = e.PosiX
-        b3.x = f.PosiX
-        a3.y = e.PosiY
-        b3.y = f.PosiY
-        a3.z = e.PosiZ
-        b3.z = f.PosiZ
+        a3.x = startNode.PosiX
+        b3.x = endNode.PosiX
+        a3.y = startNode.PosiY
+        b3.y = endNode.PosiY
+        a3.z = startNode.PosiZ
+        b3.z = endNode.PosiZ
 
-        s3.x = a3.x + c.OffsetRC.SX
-        t3.x = b3.x + c.OffsetRC.EX
-        s3.y = a3.y + c.OffsetRC.SY
-        t3.y = b3.y + c.OffsetRC.EY
-        s3.z = a3.z + c.OffsetRC.SZ
-        t3.z = b3.z + c.OffsetRC.EZ
+        s3.x = a3.x + member.OffsetRC.SX
+        t3.x = b3.x + member.OffsetRC.EX
+        s3.y = a3.y + member.OffsetRC.SY
+        t3.y = b3.y + member.OffsetRC.EY
+        s3.z = a3.z + member.OffsetRC.SZ
+        t3.z = b3.z + member.OffsetRC.EZ
 
         ' When no face is hit, m3 and n3 stay at the offset ends, untrimmed.
         m3 = New CoordTool.Point3D(s3)
         n3 = New CoordTool.Point3D(t3)
 
-        ' Offset ends closer than 1e-6 write nothing, and g and h are left as they were. The same
+        ' Offset ends closer than 1e-6 write nothing, and girderPoly and sleevePoly are left as they were. The same
         ' holds at the second distance check below.
         If CoordTool.PointPointDist3D(s3, t3) >= 0.000001 Then
             Dim HCPPOA, HCPPOB As CoordTool.Point3D
@@ -58,11 +58,11 @@ Partial Friend Class SolidBuilder2
                 HAIMENtudo = 0
                 If A = 1 Then
                     HAIMENtudo = 0
-                    HCNode = New FileFormat.KEINODExStructure(e)
+                    HCNode = New FileFormat.KEINODExStructure(startNode)
                     HCPPOB = New CoordTool.Point3D(s3)
                 Else
                     HAIMENtudo = 1
-                    KCNode = New FileFormat.KEINODExStructure(f)
+                    KCNode = New FileFormat.KEINODExStructure(endNode)
                     KCPPOB = New CoordTool.Point3D(t3)
                 End If
 
@@ -71,14 +71,14 @@ Partial Friend Class SolidBuilder2
                 Dim KCSBUFtemp(0) As Integer
 
                 If HAIMENtudo = 0 Then
-                    X = Poly3D.PolyNodes(c.SNodeID).X
-                    dh = Poly3D.PolyNodes(c.SNodeID).Y
-                    LastX = Poly3D.PolyNodes(c.SNodeID).Z
+                    X = Poly3D.PolyNodes(member.SNodeID).X
+                    dh = Poly3D.PolyNodes(member.SNodeID).Y
+                    LastX = Poly3D.PolyNodes(member.SNodeID).Z
                 End If
                 If HAIMENtudo = 1 Then
-                    X = Poly3D.PolyNodes(c.ENodeID).X
-                    dh = Poly3D.PolyNodes(c.ENodeID).Y
-                    LastX = Poly3D.PolyNodes(c.ENodeID).Z
+                    X = Poly3D.PolyNodes(member.ENodeID).X
+                    dh = Poly3D.PolyNodes(member.ENodeID).Y
+                    LastX = Poly3D.PolyNodes(member.ENodeID).Z
                 End If
 
                 ' An empty grid cell or a zero HaiRec leaves KCSBIMid at size 0, so this end is
@@ -182,7 +182,7 @@ Partial Friend Class SolidBuilder2
                                                 ' positive, and the end only when it is zero or
                                                 ' negative. So with DeLengRC 0 both ends are
                                                 ' trimmed.
-                                                If c.DeLengRC >= 0 Then
+                                                If member.DeLengRC >= 0 Then
                                                     SK1 = CoordTool.PointPointDist3D(t3, r3)
                                                     ' At the start the distance is taken from t3, so the
                                                     ' kept hit is the face nearest the opposite end. The
@@ -198,7 +198,7 @@ Partial Friend Class SolidBuilder2
                                                     End If
                                                 End If
                                             Else
-                                                If c.DeLengRC <= 0 Then
+                                                If member.DeLengRC <= 0 Then
                                                     SK1 = CoordTool.PointPointDist3D(s3, r3)
                                                     If mlen > SK1 Then
                                                         mlen = SK1
@@ -222,7 +222,7 @@ Partial Friend Class SolidBuilder2
             Dim nptype As Integer
             nptype = 0
 
-            If d.TypeRC = "O" Then
+            If section.TypeRC = "O" Then
                 Dim bk1, by1 As Integer
                 Dim PtClass As Integer
                 Dim HCPPOO As String
@@ -231,8 +231,8 @@ Partial Friend Class SolidBuilder2
                 bk1 = 0
                 by1 = 0
                 PtClass = 0
-                HCPPOO = c.OutIn.S
-                KCPPOO = c.OutIn.E
+                HCPPOO = member.OutIn.S
+                KCPPOO = member.OutIn.E
                 sort = 0
                 If HCPPOO = "O" Then
                     bk1 = 0
@@ -261,10 +261,10 @@ Partial Friend Class SolidBuilder2
                     Dim POSiS(0) As CoordTool.Point3D
                     Dim POSiE(0) As CoordTool.Point3D
 
-                    CalcSub.CollectIntersectingMembers(d, c.GroupId6, 0, e, s3, HCPBIMid, KCSBIMid, KCSBUFtemp, 8, POSiS, POSiE)
-                    ' This is reassigned after each collection, so it holds d as it was before the
+                    CalcSub.CollectIntersectingMembers(section, member.GroupId6, 0, startNode, s3, HCPBIMid, KCSBIMid, KCSBUFtemp, 8, POSiS, POSiE)
+                    ' This is reassigned after each collection, so it holds section as it was before the
                     ' width and length changes below.
-                    FileFormat.GirderGroupSettings = d.Clone
+                    FileFormat.GirderGroupSettings = section.Clone
 
                     For max = 1 To UBound(KCSBIMid)
                         Dim se3 As Double = CoordTool.LineLineDegree(s3.x, s3.y, t3.x, t3.y, POSiS(max).x, POSiS(max).y, POSiE(max).x, POSiE(max).y)
@@ -288,8 +288,8 @@ Partial Friend Class SolidBuilder2
                     ReDim KCSBUFtemp(0)
                     ReDim POSiS(0)
                     ReDim POSiE(0)
-                    CalcSub.CollectIntersectingMembers(d, c.GroupId6, 1, f, t3, HCPBIMid, KCSBIMid, KCSBUFtemp, 8, POSiS, POSiE)
-                    FileFormat.GirderGroupSettings = d.Clone
+                    CalcSub.CollectIntersectingMembers(section, member.GroupId6, 1, endNode, t3, HCPBIMid, KCSBIMid, KCSBUFtemp, 8, POSiS, POSiE)
+                    FileFormat.GirderGroupSettings = section.Clone
                     For max = 1 To UBound(KCSBIMid)
                         Dim se3 As Double = CoordTool.LineLineDegree(s3.x, s3.y, t3.x, t3.y, POSiS(max).x, POSiS(max).y, POSiE(max).x, POSiE(max).y)
 
@@ -304,25 +304,25 @@ Partial Friend Class SolidBuilder2
                         End If
                     Next
                 End If
-                ' 0 keeps d as given. 1 swaps left and right. 2 copies right onto left. 3 copies
+                ' 0 keeps section as given. 1 swaps left and right. 2 copies right onto left. 3 copies
                 ' left onto right. nptype stays 0 whenever TypeRC is not "O".
                 If bk1 = 0 And by1 = 1 Then
                     nptype = 0
                 ElseIf bk1 = 1 And by1 = 0 Then
                     nptype = 1
-                    CoordTool.SwapValue(d.LeftBottomWidth, d.RightBottomWidth)
-                    CoordTool.SwapValue(d.LeftDeckDepth, d.RightDeckDepth)
-                    CoordTool.SwapValue(d.LeftLengthRc, d.RightLengthRc)
+                    CoordTool.SwapValue(section.LeftBottomWidth, section.RightBottomWidth)
+                    CoordTool.SwapValue(section.LeftDeckDepth, section.RightDeckDepth)
+                    CoordTool.SwapValue(section.LeftLengthRc, section.RightLengthRc)
                 ElseIf bk1 = 1 And by1 = 1 Then
                     nptype = 2
-                    d.LeftBottomWidth = d.RightBottomWidth
-                    d.LeftDeckDepth = d.RightDeckDepth
-                    d.LeftLengthRc = d.RightLengthRc
+                    section.LeftBottomWidth = section.RightBottomWidth
+                    section.LeftDeckDepth = section.RightDeckDepth
+                    section.LeftLengthRc = section.RightLengthRc
                 ElseIf bk1 = 0 And by1 = 0 Then
                     nptype = 3
-                    d.RightBottomWidth = d.LeftBottomWidth
-                    d.RightDeckDepth = d.LeftDeckDepth
-                    d.RightLengthRc = d.LeftLengthRc
+                    section.RightBottomWidth = section.LeftBottomWidth
+                    section.RightDeckDepth = section.LeftDeckDepth
+                    section.RightLengthRc = section.LeftLengthRc
                 End If
             End If
 
@@ -339,43 +339,43 @@ Partial Friend Class SolidBuilder2
                 ' the part already trimmed off the end; for example, -3 with 0.2 trimmed gives
                 ' 2.8. The start is then rebuilt from n3 using SP, and the right length is capped
                 ' at SP.
-                If c.DeLengRC < 0 Then
+                If member.DeLengRC < 0 Then
                     Dim SP As Double
-                    SP = Math.Abs(c.DeLengRC) - CoordTool.PointPointDist3D(t3, n3)
-                    d.LeftLengthRc = 0
+                    SP = Math.Abs(member.DeLengRC) - CoordTool.PointPointDist3D(t3, n3)
+                    section.LeftLengthRc = 0
                     CoordTool.CalcMove3D(n3, n3, m3, SP, r3)
                     m3 = New CoordTool.Point3D(r3)
-                    If SP < d.RightLengthRc Then d.RightLengthRc = SP
+                    If SP < section.RightLengthRc Then section.RightLengthRc = SP
                 End If
                 ' This mirrors the negative case, counting from the start.
-                If c.DeLengRC > 0 Then
+                If member.DeLengRC > 0 Then
                     Dim SP As Double
-                    SP = Math.Abs(c.DeLengRC) - CoordTool.PointPointDist3D(s3, m3)
-                    d.RightLengthRc = 0
+                    SP = Math.Abs(member.DeLengRC) - CoordTool.PointPointDist3D(s3, m3)
+                    section.RightLengthRc = 0
                     CoordTool.CalcMove3D(m3, m3, n3, SP, r3)
                     n3 = New CoordTool.Point3D(r3)
-                    If SP < d.LeftLengthRc Then d.LeftLengthRc = SP
+                    If SP < section.LeftLengthRc Then section.LeftLengthRc = SP
                 End If
                 w = CoordTool.PointPointDist3D(m3, n3)
                 ' Except for type "A", a zero end length defaults to a quarter of the span. It is
                 ' applied only at the ends that DeLengRC allows; for example, w 8 gives 2.
-                If d.TypeRC <> "A" Then
-                    If c.DeLengRC > 0 And d.LeftLengthRc = 0 Then d.LeftLengthRc = w / 4
-                    If c.DeLengRC < 0 And d.RightLengthRc = 0 Then d.RightLengthRc = w / 4
-                    If c.DeLengRC = 0 Then
-                        If d.LeftLengthRc = 0 Then d.LeftLengthRc = w / 4
-                        If d.RightLengthRc = 0 Then d.RightLengthRc = w / 4
+                If section.TypeRC <> "A" Then
+                    If member.DeLengRC > 0 And section.LeftLengthRc = 0 Then section.LeftLengthRc = w / 4
+                    If member.DeLengRC < 0 And section.RightLengthRc = 0 Then section.RightLengthRc = w / 4
+                    If member.DeLengRC = 0 Then
+                        If section.LeftLengthRc = 0 Then section.LeftLengthRc = w / 4
+                        If section.RightLengthRc = 0 Then section.RightLengthRc = w / 4
                     End If
                 End If
                 ' If both end lengths together reach the span, they are split in proportion and
                 ' each is shortened by 0.01 so they do not meet. For example, w 8 with 5 and 5
                 ' gives a split at 4, then 3.99 and 3.99.
-                If d.LeftLengthRc > 0 And d.RightLengthRc > 0 Then
-                    If d.LeftLengthRc + d.RightLengthRc - w > -0.00001 Then
+                If section.LeftLengthRc > 0 And section.RightLengthRc > 0 Then
+                    If section.LeftLengthRc + section.RightLengthRc - w > -0.00001 Then
                         Dim SplitLen As Double
-                        SplitLen = w * d.LeftLengthRc / (d.LeftLengthRc + d.RightLengthRc)
-                        d.LeftLengthRc = SplitLen - 0.01
-                        d.RightLengthRc = w - SplitLen - 0.01
+                        SplitLen = w * section.LeftLengthRc / (section.LeftLengthRc + section.RightLengthRc)
+                        section.LeftLengthRc = SplitLen - 0.01
+                        section.RightLengthRc = w - SplitLen - 0.01
                     End If
                 End If
                 Dim BFOO As Integer
@@ -396,39 +396,39 @@ Partial Friend Class SolidBuilder2
                 ' The other builder also runs when the adjusted ends share the same X here, or the
                 ' same Y below.
                 If z = 0 Then
-                    BuildPolygonSolids(c, d, nptype, m3, n3, KCPARy, HCPARy)
+                    BuildPolygonSolids(member, section, nptype, m3, n3, KCPARy, HCPARy)
                     If m3.x = n3.x Then
-                        BuildPolygonSolids2(c, d, nptype, m3, n3, KCPARy, HCPARy)
+                        BuildPolygonSolids2(member, section, nptype, m3, n3, KCPARy, HCPARy)
                     End If
                 Else
-                    BuildPolygonSolids2(c, d, nptype, m3, n3, KCPARy, HCPARy)
+                    BuildPolygonSolids2(member, section, nptype, m3, n3, KCPARy, HCPARy)
                     If m3.y = n3.y Then
-                        BuildPolygonSolids(c, d, nptype, m3, n3, KCPARy, HCPARy)
+                        BuildPolygonSolids(member, section, nptype, m3, n3, KCPARy, HCPARy)
                     End If
                 End If
 
-                g.SinSx = s3.x
-                g.SinSy = s3.y
-                g.SinSz = s3.z
-                g.SinEx = t3.x
-                g.SinEy = t3.y
-                g.SinEz = t3.z
+                girderPoly.SinSx = s3.x
+                girderPoly.SinSy = s3.y
+                girderPoly.SinSz = s3.z
+                girderPoly.SinEx = t3.x
+                girderPoly.SinEy = t3.y
+                girderPoly.SinEz = t3.z
 
                 ' Index 0 of the local arrays is unused, so SolidNum is the upper bound and solids
                 ' are copied from 1. Points are copied from 0. New solid and point objects are
-                ' built, so g does not share them with KCPARy.
-                g.SolidNum = CInt(UBound(KCPARy))
-                ReDim g.Solids(UBound(KCPARy))
+                ' built, so girderPoly does not share them with KCPARy.
+                girderPoly.SolidNum = CInt(UBound(KCPARy))
+                ReDim girderPoly.Solids(UBound(KCPARy))
                 For [SET] = 1 To UBound(KCPARy)
-                    g.Solids([SET]) = New FileFormat.Polygon3DArrayxStructure.Polygon3DSolid With {
+                    girderPoly.Solids([SET]) = New FileFormat.Polygon3DArrayxStructure.Polygon3DSolid With {
                         .PointNum = KCPARy([SET]).PointNum,
                         .PointFlag = KCPARy([SET]).PointFlag,
                         .PointNot = KCPARy([SET]).PointNot
                     }
 
-                    ReDim g.Solids([SET]).Points(UBound(KCPARy([SET]).Points))
+                    ReDim girderPoly.Solids([SET]).Points(UBound(KCPARy([SET]).Points))
                     For SLI = 0 To UBound(KCPARy([SET]).Points)
-                        g.Solids([SET]).Points(SLI) = New FileFormat.Polygon3DArrayxStructure.Polygon3DPoint With {
+                        girderPoly.Solids([SET]).Points(SLI) = New FileFormat.Polygon3DArrayxStructure.Polygon3DPoint With {
                             .x = KCPARy([SET]).Points(SLI).x,
                             .y = KCPARy([SET]).Points(SLI).y,
                             .z = KCPARy([SET]).Points(SLI).z
@@ -437,25 +437,25 @@ Partial Friend Class SolidBuilder2
 
                 Next
 
-                ' h gets the same start and end as g, but its solids come from HCPARy.
-                h.SinSx = s3.x
-                h.SinSy = s3.y
-                h.SinSz = s3.z
-                h.SinEx = t3.x
-                h.SinEy = t3.y
-                h.SinEz = t3.z
-                h.SolidNum = CInt(UBound(HCPARy))
-                ReDim h.Solids(UBound(HCPARy))
+                ' sleevePoly gets the same start and end as girderPoly, but its solids come from HCPARy.
+                sleevePoly.SinSx = s3.x
+                sleevePoly.SinSy = s3.y
+                sleevePoly.SinSz = s3.z
+                sleevePoly.SinEx = t3.x
+                sleevePoly.SinEy = t3.y
+                sleevePoly.SinEz = t3.z
+                sleevePoly.SolidNum = CInt(UBound(HCPARy))
+                ReDim sleevePoly.Solids(UBound(HCPARy))
                 For [SET] = 1 To UBound(HCPARy)
-                    h.Solids([SET]) = New FileFormat.Polygon3DArrayxStructure.Polygon3DSolid With {
+                    sleevePoly.Solids([SET]) = New FileFormat.Polygon3DArrayxStructure.Polygon3DSolid With {
                         .PointNum = HCPARy([SET]).PointNum,
                         .PointFlag = HCPARy([SET]).PointFlag,
                         .PointNot = HCPARy([SET]).PointNot
                     }
 
-                    ReDim h.Solids([SET]).Points(UBound(HCPARy([SET]).Points))
+                    ReDim sleevePoly.Solids([SET]).Points(UBound(HCPARy([SET]).Points))
                     For SLI = 0 To UBound(HCPARy([SET]).Points)
-                        h.Solids([SET]).Points(SLI) = New FileFormat.Polygon3DArrayxStructure.Polygon3DPoint With {
+                        sleevePoly.Solids([SET]).Points(SLI) = New FileFormat.Polygon3DArrayxStructure.Polygon3DPoint With {
                             .x = HCPARy([SET]).Points(SLI).x,
                             .y = HCPARy([SET]).Points(SLI).y,
                             .z = HCPARy([SET]).Points(SLI).z
