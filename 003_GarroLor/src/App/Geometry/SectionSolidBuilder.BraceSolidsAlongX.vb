@@ -1,15 +1,15 @@
 Namespace App.Geometry
 Partial Class SectionSolidBuilder
 
-    Private Shared Sub BuildSolids2(ByVal c As GarroLor.CoordTool.Point3D,
-                           ByVal d As GarroLor.CoordTool.Point3D,
-                           ByRef e() As GarroLor.FileFormat.Polygon3DArrayxStructure.Polygon3DSolid)
+    Private Shared Sub BuildSolids2(ByVal startPoint As GarroLor.CoordTool.Point3D,
+                           ByVal endPoint As GarroLor.CoordTool.Point3D,
+                           ByRef solids() As GarroLor.FileFormat.Polygon3DArrayxStructure.Polygon3DSolid)
 
         Dim f As Integer
 
         Dim g As Integer = 0
         Dim h As Integer = 0
-        Dim i As Integer = 0
+        Dim partCount As Integer = 0
 
         Dim j, k, l, m, n, o As Double
         Dim p, q As GarroLor.CoordTool.Point3D
@@ -20,8 +20,8 @@ Partial Class SectionSolidBuilder
 
         f = 0
 
-        ' When both nodes share the same x, nothing is built and e is left as it was.
-        If c.x <> d.x Then '断面は覆工断面　　元データ
+        ' When both nodes share the same x, nothing is built and solids is left as it was.
+        If startPoint.x <> endPoint.x Then '断面は覆工断面　　元データ
 
             Dim u As New GarroLor.CoordTool.Vector3D
             Dim v As New GarroLor.CoordTool.Vector3D
@@ -29,37 +29,37 @@ Partial Class SectionSolidBuilder
 
             ' The frame is taken from the raw node points before they are shifted, and it is
             ' reused for every part.
-            GarroLor.CalcSub.ComputeAxisFrame(c, d, u, v, w)
+            GarroLor.CalcSub.ComputeAxisFrame(startPoint, endPoint, u, v, w)
 
             ' Both ends get the same two offsets, CKbr.e2 and minus half of CShape.HH, along v and
             ' w. The segment therefore keeps its direction and the frame still fits it. For
             ' example, HH = 600 shifts both ends by 300.
-            GarroLor.CalcSub.TransformPointOffset(c.x, c.y, c.z, GarroLor.FileFormat.GirderGroupSettings.CenterBracing.e2, -GarroLor.FileFormat.GirderGroupSettings.CShape.HH / 2,
+            GarroLor.CalcSub.TransformPointOffset(startPoint.x, startPoint.y, startPoint.z, GarroLor.FileFormat.GirderGroupSettings.CenterBracing.e2, -GarroLor.FileFormat.GirderGroupSettings.CShape.HH / 2,
                                 v.x, v.y, v.z, w.x, w.y, w.z,
-                                c.x, c.y, c.z)
+                                startPoint.x, startPoint.y, startPoint.z)
 
-            GarroLor.CalcSub.TransformPointOffset(d.x, d.y, d.z, GarroLor.FileFormat.GirderGroupSettings.CenterBracing.e2, -GarroLor.FileFormat.GirderGroupSettings.CShape.HH / 2,
+            GarroLor.CalcSub.TransformPointOffset(endPoint.x, endPoint.y, endPoint.z, GarroLor.FileFormat.GirderGroupSettings.CenterBracing.e2, -GarroLor.FileFormat.GirderGroupSettings.CShape.HH / 2,
                                 v.x, v.y, v.z, w.x, w.y, w.z,
-                                d.x, d.y, d.z)
+                                endPoint.x, endPoint.y, endPoint.z)
 
-            ' Index 0 is unused. Slots 1 to i list the parts to build in order: 1 is the main
-            ' member, 2 the left extension and 3 the right extension. i never exceeds 3.
-            Dim x(3) As Integer
+            ' Index 0 is unused. Slots 1 to partCount list the parts to build in order: 1 is the main
+            ' member, 2 the left extension and 3 the right extension. partCount never exceeds 3.
+            Dim partCodes(3) As Integer
 
-            i = i + 1
-            x(i) = 1
+            partCount = partCount + 1
+            partCodes(partCount) = 1
 
             g = 0
             h = 0
             If GarroLor.FileFormat.GirderGroupSettings.LeftLengthS > 0 Then
-                i = i + 1
-                x(i) = 2
+                partCount = partCount + 1
+                partCodes(partCount) = 2
                 g = 2
             End If
 
             If GarroLor.FileFormat.GirderGroupSettings.RightLengthS > 0 Then
-                i = i + 1
-                x(i) = 3
+                partCount = partCount + 1
+                partCodes(partCount) = 3
                 h = 3
             End If
 
@@ -68,30 +68,30 @@ Partial Class SectionSolidBuilder
             s = 0
             t = 0
 
-            j = c.x
-            k = c.y
-            l = c.z
-            m = d.x
-            n = d.y
-            o = d.z
+            j = startPoint.x
+            k = startPoint.y
+            l = startPoint.z
+            m = endPoint.x
+            n = endPoint.y
+            o = endPoint.z
 
             p = New GarroLor.CoordTool.Point3D(j, k, l)
             q = New GarroLor.CoordTool.Point3D(m, n, o)
 
-            For z As Integer = 1 To i
+            For z As Integer = 1 To partCount
 
                 Dim KEI1 As String = ""
                 Dim KEI2 As Integer = 0
                 Dim kyori As Double = 0
 
-                Select Case x(z)
+                Select Case partCodes(z)
                     Case 1
                         KEI1 = RemoveSpaces(GarroLor.FileFormat.GirderGroupSettings.CShape.KEI)
                         ' KEI2 is 3 when the main member is the only part and 0 when any extension
                         ' exists. The extensions use 1 for left and 2 for right.
-                        If i = 1 Then KEI2 = 3 Else KEI2 = 0
+                        If partCount = 1 Then KEI2 = 3 Else KEI2 = 0
                         If KEI1 = "DM" Then KEI1 = RemoveSpaces(GarroLor.FileFormat.GirderGroupSettings.LShape.KEI)
-                        ' The main member's start is moved LLLS from c toward d, leaving that
+                        ' The main member's start is moved LLLS from startPoint toward endPoint, leaving that
                         ' length to the left extension. For example, a 5000 span with LLLS = 500
                         ' starts the main member 500 in.
                         If GarroLor.FileFormat.GirderGroupSettings.LeftLengthS > 0 Then
@@ -101,7 +101,7 @@ Partial Class SectionSolidBuilder
                                                          m, n, o,
                                                          kyori, p.x, p.y, p.z)
                         End If
-                        ' The end is moved RLLS back from d toward c, using the original c as the
+                        ' The end is moved RLLS back from endPoint toward startPoint, using the original startPoint as the
                         ' direction, so this does not depend on the left move.
                         If GarroLor.FileFormat.GirderGroupSettings.RightLengthS > 0 Then
                             kyori = GarroLor.FileFormat.GirderGroupSettings.RightLengthS
@@ -126,74 +126,74 @@ Partial Class SectionSolidBuilder
                     Case "H", "HY", "SH", "BH"
                         BuildSectionSolids(p, q,
                            u, v, w,
-                           f, x(z), KEI2,
-                           e)
+                           f, partCodes(z), KEI2,
+                           solids)
                     Case "CT"
                         BuildShapeSolids2(p, q,
                            u, v, w,
-                           f, x(z), KEI2,
-                           e)
+                           f, partCodes(z), KEI2,
+                           solids)
                     Case "C"
                         ' With the development flag on, C and 2C switch to other builders. The
                         ' solid counts below then become 5 and 10 in place of 3 and 6.
                         If GarroLor.BasicTool.DevelopmentFlag.BeamBraceKozaiTypeAdded = False Then
                             BuildMirroredSectionSolids(p, q,
                                u, v, w,
-                               f, x(z), KEI2,
-                               e)
+                               f, partCodes(z), KEI2,
+                               solids)
                         Else
                             BuildSectionSolids3(p, q,
                                u, v, w,
-                               f, x(z), KEI2,
-                               e)
+                               f, partCodes(z), KEI2,
+                               solids)
                         End If
                     Case "2C"
                         If GarroLor.BasicTool.DevelopmentFlag.BeamBraceKozaiTypeAdded = False Then
                             BuildSectionSolids2(p, q,
                                u, v, w,
-                               f, x(z), KEI2,
-                               e)
+                               f, partCodes(z), KEI2,
+                               solids)
                         Else
                             BuildSectionSolids4(p, q,
                                u, v, w,
-                               f, x(z), KEI2,
-                               e)
+                               f, partCodes(z), KEI2,
+                               solids)
                         End If
                     Case "M"
                         BuildMirroredSectionSolids(p, q,
                            u, v, w,
-                           f, x(z), KEI2,
-                           e)
+                           f, partCodes(z), KEI2,
+                           solids)
                     Case "2M"
                         BuildSectionSolids2(p, q,
                            u, v, w,
-                           f, x(z), KEI2,
-                           e)
+                           f, partCodes(z), KEI2,
+                           solids)
                     Case "L"
                         BuildHalfWidthSectionSolids(p, q,
                            u, v, w,
-                           f, x(z), KEI2,
-                           e)
+                           f, partCodes(z), KEI2,
+                           solids)
                     Case "2L"
                         BuildFullWidthSectionSolids(p, q,
                            u, v, w,
-                           f, x(z), KEI2,
-                           e)
+                           f, partCodes(z), KEI2,
+                           solids)
                     Case "B"
                         BuildShapeSolids(p, q,
                            u, v, w,
-                           f, x(z), KEI2,
-                           e)
+                           f, partCodes(z), KEI2,
+                           solids)
                     ' P builds from the two ends alone, with no frame and no KEI2.
                     Case "P"
                         AppendEdgeSolids(p, q,
-                           f, x(z),
-                           e)
+                           f, partCodes(z),
+                           solids)
                 End Select
 
                 ' The main member was built on ends pulled in by the extension lengths. Resetting
                 ' p and q here gives each extension the full offset span. The main member is
-                ' always x(1), so it is always built first.
+                ' always partCodes(1), so it is always built first.
                 p = New GarroLor.CoordTool.Point3D(j, k, l)
                 q = New GarroLor.CoordTool.Point3D(m, n, o)
 
@@ -201,7 +201,7 @@ Partial Class SectionSolidBuilder
 
                 st1 = 1
 
-                Select Case x(z)
+                Select Case partCodes(z)
                     Case 2
                         st2 = 1
                         st3 = s
@@ -226,26 +226,26 @@ Partial Class SectionSolidBuilder
                     Select Case KEI1
                         Case "B", "2L"
                             BuildNodeGrids(st1, st1 + 3,
-                               e,
+                               solids,
                                xx1, xx2, xx3,
                                KEI1)
                             cntMax = 4
                         Case "P", "L", "CT"
                             BuildNodeGrids(st1, st1 + 1,
-                               e,
+                               solids,
                                xx1, xx2, xx3,
                                KEI1)
                             cntMax = 2
                         Case "C"
                             If GarroLor.BasicTool.DevelopmentFlag.BeamBraceKozaiTypeAdded = False Then
                                 BuildNodeGrids(st1, st1 + 2,
-                                   e,
+                                   solids,
                                    xx1, xx2, xx3,
                                    KEI1)
                                 cntMax = 3
                             Else
                                 BuildNodeGrids(st1, st1 + 4,
-                                   e,
+                                   solids,
                                    xx1, xx2, xx3,
                                    KEI1)
                                 cntMax = 5
@@ -253,20 +253,20 @@ Partial Class SectionSolidBuilder
                         Case "2C"
                             If GarroLor.BasicTool.DevelopmentFlag.BeamBraceKozaiTypeAdded = False Then
                                 BuildNodeGrids(st1, st1 + 5,
-                                   e,
+                                   solids,
                                    xx1, xx2, xx3,
                                    KEI1)
                                 cntMax = 6
                             Else
                                 BuildNodeGrids(st1, st1 + 9,
-                                   e,
+                                   solids,
                                    xx1, xx2, xx3,
                                    KEI1)
                                 cntMax = 10
                             End If
                         Case "2M"
                             BuildNodeGrids(st1, st1 + 5,
-                               e,
+                               solids,
                                xx1, xx2, xx3,
                                KEI1)
                             cntMax = 6
@@ -275,7 +275,7 @@ Partial Class SectionSolidBuilder
                         ' this step.
                         Case Else
                             BuildNodeGrids(st1, st1 + 2,
-                               e,
+                               solids,
                                xx1, xx2, xx3,
                                KEI1)
                             cntMax = 3
@@ -285,8 +285,8 @@ Partial Class SectionSolidBuilder
                     ' x1 and x2 are the z spans between points 1 and 3 of the first main and first
                     ' extension solid. SA is their difference: for example, 300 and 450 give SA =
                     ' 150. Solid 2 of a three-solid section is moved by this amount.
-                    x1 = Math.Abs(e(st1).Points(3).z - e(st1).Points(1).z)
-                    x2 = Math.Abs(e(st3).Points(3).z - e(st3).Points(1).z)
+                    x1 = Math.Abs(solids(st1).Points(3).z - solids(st1).Points(1).z)
+                    x2 = Math.Abs(solids(st3).Points(3).z - solids(st3).Points(1).z)
                     Dim SA As Double = x2 - x1
 
                     ' sts1 is the main member's solid and sts2 the extension solid at the same
@@ -309,10 +309,10 @@ Partial Class SectionSolidBuilder
                                 If GarroLor.FileFormat.GirderGroupSettings.TypeS = "D" Then '刃先までの延長
 
                                     For i2 As Integer = 5 To 8
-                                        GarroLor.CoordTool.CalcMove3D(e(sts2).Points(i2 - 4).x, e(sts2).Points(i2 - 4).y, e(sts2).Points(i2 - 4).z,
-                                                                  e(sts2).Points(i2 - 4).x, e(sts2).Points(i2 - 4).y, e(sts2).Points(i2 - 4).z,
-                                                                  e(sts2).Points(i2).x, e(sts2).Points(i2).y, e(sts2).Points(i2).z,
-                                                                  GarroLor.FileFormat.GirderGroupSettings.LeftLengthS, e(sts2).Points(i2).x, e(sts2).Points(i2).y, e(sts2).Points(i2).z)
+                                        GarroLor.CoordTool.CalcMove3D(solids(sts2).Points(i2 - 4).x, solids(sts2).Points(i2 - 4).y, solids(sts2).Points(i2 - 4).z,
+                                                                  solids(sts2).Points(i2 - 4).x, solids(sts2).Points(i2 - 4).y, solids(sts2).Points(i2 - 4).z,
+                                                                  solids(sts2).Points(i2).x, solids(sts2).Points(i2).y, solids(sts2).Points(i2).z,
+                                                                  GarroLor.FileFormat.GirderGroupSettings.LeftLengthS, solids(sts2).Points(i2).x, solids(sts2).Points(i2).y, solids(sts2).Points(i2).z)
                                     Next
 
                                 Else
@@ -324,9 +324,9 @@ Partial Class SectionSolidBuilder
                                             ' Two-solid sections (P, L, CT) share a single corner.
                                             ' Point 2 of the extension solid takes point 1 of the
                                             ' matching main solid.
-                                            e(sts2).Points(2).x = e(sts1).Points(2 - 1).x
-                                            e(sts2).Points(2).y = e(sts1).Points(2 - 1).y
-                                            e(sts2).Points(2).z = e(sts1).Points(2 - 1).z
+                                            solids(sts2).Points(2).x = solids(sts1).Points(2 - 1).x
+                                            solids(sts2).Points(2).y = solids(sts1).Points(2 - 1).y
+                                            solids(sts2).Points(2).z = solids(sts1).Points(2 - 1).z
 
                                         Case Else
 
@@ -334,9 +334,9 @@ Partial Class SectionSolidBuilder
                                             ' solid's start corners 1 to 4, so the two faces meet
                                             ' with no gap or overlap.
                                             For i2 As Integer = 5 To 8
-                                                e(sts2).Points(i2).x = e(sts1).Points(i2 - 4).x
-                                                e(sts2).Points(i2).y = e(sts1).Points(i2 - 4).y
-                                                e(sts2).Points(i2).z = e(sts1).Points(i2 - 4).z
+                                                solids(sts2).Points(i2).x = solids(sts1).Points(i2 - 4).x
+                                                solids(sts2).Points(i2).y = solids(sts1).Points(i2 - 4).y
+                                                solids(sts2).Points(i2).z = solids(sts1).Points(i2 - 4).z
                                             Next
 
                                     End Select
@@ -351,55 +351,55 @@ Partial Class SectionSolidBuilder
                                         Select Case tEg
                                             Case 0
 
-                                                GarroLor.CoordTool.CalcMove3D(e(sts2).Points(6).x, e(sts2).Points(6).y, e(sts2).Points(6).z,
-                                                                            e(sts2).Points(6).x, e(sts2).Points(6).y, e(sts2).Points(6).z,
-                                                                            e(sts2).Points(7).x, e(sts2).Points(7).y, e(sts2).Points(7).z,
-                                                                            x2, e(sts2).Points(7).x, e(sts2).Points(7).y, e(sts2).Points(7).z)
+                                                GarroLor.CoordTool.CalcMove3D(solids(sts2).Points(6).x, solids(sts2).Points(6).y, solids(sts2).Points(6).z,
+                                                                            solids(sts2).Points(6).x, solids(sts2).Points(6).y, solids(sts2).Points(6).z,
+                                                                            solids(sts2).Points(7).x, solids(sts2).Points(7).y, solids(sts2).Points(7).z,
+                                                                            x2, solids(sts2).Points(7).x, solids(sts2).Points(7).y, solids(sts2).Points(7).z)
 
-                                                GarroLor.CoordTool.CalcMove3D(e(sts2).Points(5).x, e(sts2).Points(5).y, e(sts2).Points(5).z,
-                                                                            e(sts2).Points(5).x, e(sts2).Points(5).y, e(sts2).Points(5).z,
-                                                                            e(sts2).Points(8).x, e(sts2).Points(8).y, e(sts2).Points(8).z,
-                                                                            x2, e(sts2).Points(8).x, e(sts2).Points(8).y, e(sts2).Points(8).z)
+                                                GarroLor.CoordTool.CalcMove3D(solids(sts2).Points(5).x, solids(sts2).Points(5).y, solids(sts2).Points(5).z,
+                                                                            solids(sts2).Points(5).x, solids(sts2).Points(5).y, solids(sts2).Points(5).z,
+                                                                            solids(sts2).Points(8).x, solids(sts2).Points(8).y, solids(sts2).Points(8).z,
+                                                                            x2, solids(sts2).Points(8).x, solids(sts2).Points(8).y, solids(sts2).Points(8).z)
 
                                             Case 1
 
-                                                GarroLor.CoordTool.CalcMove3D(e(sts2).Points(8).x, e(sts2).Points(8).y, e(sts2).Points(8).z,
-                                                                            e(sts2).Points(8).x, e(sts2).Points(8).y, e(sts2).Points(8).z,
-                                                                            e(sts2).Points(5).x, e(sts2).Points(5).y, e(sts2).Points(5).z,
-                                                                            x2, e(sts2).Points(5).x, e(sts2).Points(5).y, e(sts2).Points(5).z)
+                                                GarroLor.CoordTool.CalcMove3D(solids(sts2).Points(8).x, solids(sts2).Points(8).y, solids(sts2).Points(8).z,
+                                                                            solids(sts2).Points(8).x, solids(sts2).Points(8).y, solids(sts2).Points(8).z,
+                                                                            solids(sts2).Points(5).x, solids(sts2).Points(5).y, solids(sts2).Points(5).z,
+                                                                            x2, solids(sts2).Points(5).x, solids(sts2).Points(5).y, solids(sts2).Points(5).z)
 
-                                                GarroLor.CoordTool.CalcMove3D(e(sts2).Points(7).x, e(sts2).Points(7).y, e(sts2).Points(7).z,
-                                                                            e(sts2).Points(7).x, e(sts2).Points(7).y, e(sts2).Points(7).z,
-                                                                            e(sts2).Points(6).x, e(sts2).Points(6).y, e(sts2).Points(6).z,
-                                                                            x2, e(sts2).Points(6).x, e(sts2).Points(6).y, e(sts2).Points(6).z)
+                                                GarroLor.CoordTool.CalcMove3D(solids(sts2).Points(7).x, solids(sts2).Points(7).y, solids(sts2).Points(7).z,
+                                                                            solids(sts2).Points(7).x, solids(sts2).Points(7).y, solids(sts2).Points(7).z,
+                                                                            solids(sts2).Points(6).x, solids(sts2).Points(6).y, solids(sts2).Points(6).z,
+                                                                            x2, solids(sts2).Points(6).x, solids(sts2).Points(6).y, solids(sts2).Points(6).z)
 
                                             Case 2
 
-                                                GarroLor.CoordTool.CalcMove3D(e(sts2).Points(5).x, e(sts2).Points(5).y, e(sts2).Points(5).z,
-                                                                           e(sts2).Points(5).x, e(sts2).Points(5).y, e(sts2).Points(5).z,
-                                                                           e(sts2).Points(8).x, e(sts2).Points(8).y, e(sts2).Points(8).z,
-                                                                           SA, e(sts2).Points(5).x, e(sts2).Points(5).y, e(sts2).Points(5).z)
+                                                GarroLor.CoordTool.CalcMove3D(solids(sts2).Points(5).x, solids(sts2).Points(5).y, solids(sts2).Points(5).z,
+                                                                           solids(sts2).Points(5).x, solids(sts2).Points(5).y, solids(sts2).Points(5).z,
+                                                                           solids(sts2).Points(8).x, solids(sts2).Points(8).y, solids(sts2).Points(8).z,
+                                                                           SA, solids(sts2).Points(5).x, solids(sts2).Points(5).y, solids(sts2).Points(5).z)
 
-                                                GarroLor.CoordTool.CalcMove3D(e(sts2).Points(6).x, e(sts2).Points(6).y, e(sts2).Points(6).z,
-                                                                           e(sts2).Points(6).x, e(sts2).Points(6).y, e(sts2).Points(6).z,
-                                                                           e(sts2).Points(7).x, e(sts2).Points(7).y, e(sts2).Points(7).z,
-                                                                           SA, e(sts2).Points(6).x, e(sts2).Points(6).y, e(sts2).Points(6).z)
+                                                GarroLor.CoordTool.CalcMove3D(solids(sts2).Points(6).x, solids(sts2).Points(6).y, solids(sts2).Points(6).z,
+                                                                           solids(sts2).Points(6).x, solids(sts2).Points(6).y, solids(sts2).Points(6).z,
+                                                                           solids(sts2).Points(7).x, solids(sts2).Points(7).y, solids(sts2).Points(7).z,
+                                                                           SA, solids(sts2).Points(6).x, solids(sts2).Points(6).y, solids(sts2).Points(6).z)
 
                                                 ' These four moves run in order and each one reads
                                                 ' points the earlier ones may already have moved.
                                                 ' Point 7 heads toward the new point 6, and point 8
                                                 ' toward the new point 5, so reordering the calls
                                                 ' changes the end face.
-                                                GarroLor.CoordTool.CalcMove3D(e(sts2).Points(7).x, e(sts2).Points(7).y, e(sts2).Points(7).z,
-                                                                    e(sts2).Points(7).x, e(sts2).Points(7).y, e(sts2).Points(7).z,
-                                                                    e(sts2).Points(6).x, e(sts2).Points(6).y, e(sts2).Points(6).z,
-                                                                    SA, e(sts2).Points(7).x, e(sts2).Points(7).y, e(sts2).Points(7).z)
+                                                GarroLor.CoordTool.CalcMove3D(solids(sts2).Points(7).x, solids(sts2).Points(7).y, solids(sts2).Points(7).z,
+                                                                    solids(sts2).Points(7).x, solids(sts2).Points(7).y, solids(sts2).Points(7).z,
+                                                                    solids(sts2).Points(6).x, solids(sts2).Points(6).y, solids(sts2).Points(6).z,
+                                                                    SA, solids(sts2).Points(7).x, solids(sts2).Points(7).y, solids(sts2).Points(7).z)
 
 
-                                                GarroLor.CoordTool.CalcMove3D(e(sts2).Points(8).x, e(sts2).Points(8).y, e(sts2).Points(8).z,
-                                                                                e(sts2).Points(8).x, e(sts2).Points(8).y, e(sts2).Points(8).z,
-                                                                                e(sts2).Points(5).x, e(sts2).Points(5).y, e(sts2).Points(5).z,
-                                                                                SA, e(sts2).Points(8).x, e(sts2).Points(8).y, e(sts2).Points(8).z)
+                                                GarroLor.CoordTool.CalcMove3D(solids(sts2).Points(8).x, solids(sts2).Points(8).y, solids(sts2).Points(8).z,
+                                                                                solids(sts2).Points(8).x, solids(sts2).Points(8).y, solids(sts2).Points(8).z,
+                                                                                solids(sts2).Points(5).x, solids(sts2).Points(5).y, solids(sts2).Points(5).z,
+                                                                                SA, solids(sts2).Points(8).x, solids(sts2).Points(8).y, solids(sts2).Points(8).z)
 
                                         End Select
 
@@ -415,10 +415,10 @@ Partial Class SectionSolidBuilder
                                 If GarroLor.FileFormat.GirderGroupSettings.TypeS = "D" Then '刃先までの延長
 
                                     For i2 As Integer = 1 To 4
-                                        GarroLor.CoordTool.CalcMove3D(e(sts2).Points(i2 + 4).x, e(sts2).Points(i2 + 4).y, e(sts2).Points(i2 + 4).z,
-                                                                e(sts2).Points(i2 + 4).x, e(sts2).Points(i2 + 4).y, e(sts2).Points(i2 + 4).z,
-                                                                e(sts2).Points(i2).x, e(sts2).Points(i2).y, e(sts2).Points(i2).z,
-                                                                GarroLor.FileFormat.GirderGroupSettings.RightLengthS, e(sts2).Points(i2).x, e(sts2).Points(i2).y, e(sts2).Points(i2).z)
+                                        GarroLor.CoordTool.CalcMove3D(solids(sts2).Points(i2 + 4).x, solids(sts2).Points(i2 + 4).y, solids(sts2).Points(i2 + 4).z,
+                                                                solids(sts2).Points(i2 + 4).x, solids(sts2).Points(i2 + 4).y, solids(sts2).Points(i2 + 4).z,
+                                                                solids(sts2).Points(i2).x, solids(sts2).Points(i2).y, solids(sts2).Points(i2).z,
+                                                                GarroLor.FileFormat.GirderGroupSettings.RightLengthS, solids(sts2).Points(i2).x, solids(sts2).Points(i2).y, solids(sts2).Points(i2).z)
                                     Next
 
                                 Else
@@ -429,18 +429,18 @@ Partial Class SectionSolidBuilder
 
                                             ' In the right-hand case the extension's point 1 takes
                                             ' the main solid's point 2.
-                                            e(sts2).Points(1).x = e(sts1).Points(1 + 1).x
-                                            e(sts2).Points(1).y = e(sts1).Points(1 + 1).y
-                                            e(sts2).Points(1).z = e(sts1).Points(1 + 1).z
+                                            solids(sts2).Points(1).x = solids(sts1).Points(1 + 1).x
+                                            solids(sts2).Points(1).y = solids(sts1).Points(1 + 1).y
+                                            solids(sts2).Points(1).z = solids(sts1).Points(1 + 1).z
 
                                         Case Else
 
                                             ' The extension's start corners 1 to 4 take the main
                                             ' solid's end corners 5 to 8.
                                             For i2 As Integer = 1 To 4
-                                                e(sts2).Points(i2).x = e(sts1).Points(i2 + 4).x
-                                                e(sts2).Points(i2).y = e(sts1).Points(i2 + 4).y
-                                                e(sts2).Points(i2).z = e(sts1).Points(i2 + 4).z
+                                                solids(sts2).Points(i2).x = solids(sts1).Points(i2 + 4).x
+                                                solids(sts2).Points(i2).y = solids(sts1).Points(i2 + 4).y
+                                                solids(sts2).Points(i2).z = solids(sts1).Points(i2 + 4).z
                                             Next
 
                                     End Select
@@ -453,49 +453,49 @@ Partial Class SectionSolidBuilder
                                         Select Case tEg
                                             Case 0
 
-                                                GarroLor.CoordTool.CalcMove3D(e(sts2).Points(2).x, e(sts2).Points(2).y, e(sts2).Points(2).z,
-                                                                        e(sts2).Points(2).x, e(sts2).Points(2).y, e(sts2).Points(2).z,
-                                                                        e(sts2).Points(3).x, e(sts2).Points(3).y, e(sts2).Points(3).z,
-                                                                        x2, e(sts2).Points(3).x, e(sts2).Points(3).y, e(sts2).Points(3).z)
+                                                GarroLor.CoordTool.CalcMove3D(solids(sts2).Points(2).x, solids(sts2).Points(2).y, solids(sts2).Points(2).z,
+                                                                        solids(sts2).Points(2).x, solids(sts2).Points(2).y, solids(sts2).Points(2).z,
+                                                                        solids(sts2).Points(3).x, solids(sts2).Points(3).y, solids(sts2).Points(3).z,
+                                                                        x2, solids(sts2).Points(3).x, solids(sts2).Points(3).y, solids(sts2).Points(3).z)
 
-                                                GarroLor.CoordTool.CalcMove3D(e(sts2).Points(1).x, e(sts2).Points(1).y, e(sts2).Points(1).z,
-                                                                        e(sts2).Points(1).x, e(sts2).Points(1).y, e(sts2).Points(1).z,
-                                                                        e(sts2).Points(4).x, e(sts2).Points(4).y, e(sts2).Points(4).z,
-                                                                        x2, e(sts2).Points(4).x, e(sts2).Points(4).y, e(sts2).Points(4).z)
+                                                GarroLor.CoordTool.CalcMove3D(solids(sts2).Points(1).x, solids(sts2).Points(1).y, solids(sts2).Points(1).z,
+                                                                        solids(sts2).Points(1).x, solids(sts2).Points(1).y, solids(sts2).Points(1).z,
+                                                                        solids(sts2).Points(4).x, solids(sts2).Points(4).y, solids(sts2).Points(4).z,
+                                                                        x2, solids(sts2).Points(4).x, solids(sts2).Points(4).y, solids(sts2).Points(4).z)
 
                                             Case 1
 
-                                                GarroLor.CoordTool.CalcMove3D(e(sts2).Points(4).x, e(sts2).Points(4).y, e(sts2).Points(4).z,
-                                                                        e(sts2).Points(4).x, e(sts2).Points(4).y, e(sts2).Points(4).z,
-                                                                        e(sts2).Points(1).x, e(sts2).Points(1).y, e(sts2).Points(1).z,
-                                                                        x2, e(sts2).Points(1).x, e(sts2).Points(1).y, e(sts2).Points(1).z)
+                                                GarroLor.CoordTool.CalcMove3D(solids(sts2).Points(4).x, solids(sts2).Points(4).y, solids(sts2).Points(4).z,
+                                                                        solids(sts2).Points(4).x, solids(sts2).Points(4).y, solids(sts2).Points(4).z,
+                                                                        solids(sts2).Points(1).x, solids(sts2).Points(1).y, solids(sts2).Points(1).z,
+                                                                        x2, solids(sts2).Points(1).x, solids(sts2).Points(1).y, solids(sts2).Points(1).z)
 
-                                                GarroLor.CoordTool.CalcMove3D(e(sts2).Points(3).x, e(sts2).Points(3).y, e(sts2).Points(3).z,
-                                                                        e(sts2).Points(3).x, e(sts2).Points(3).y, e(sts2).Points(3).z,
-                                                                        e(sts2).Points(2).x, e(sts2).Points(2).y, e(sts2).Points(2).z,
-                                                                        x2, e(sts2).Points(2).x, e(sts2).Points(2).y, e(sts2).Points(2).z)
+                                                GarroLor.CoordTool.CalcMove3D(solids(sts2).Points(3).x, solids(sts2).Points(3).y, solids(sts2).Points(3).z,
+                                                                        solids(sts2).Points(3).x, solids(sts2).Points(3).y, solids(sts2).Points(3).z,
+                                                                        solids(sts2).Points(2).x, solids(sts2).Points(2).y, solids(sts2).Points(2).z,
+                                                                        x2, solids(sts2).Points(2).x, solids(sts2).Points(2).y, solids(sts2).Points(2).z)
 
                                             Case 2
 
-                                                GarroLor.CoordTool.CalcMove3D(e(sts2).Points(1).x, e(sts2).Points(1).y, e(sts2).Points(1).z,
-                                                                            e(sts2).Points(1).x, e(sts2).Points(1).y, e(sts2).Points(1).z,
-                                                                            e(sts2).Points(4).x, e(sts2).Points(4).y, e(sts2).Points(4).z,
-                                                                            SA, e(sts2).Points(1).x, e(sts2).Points(1).y, e(sts2).Points(1).z)
+                                                GarroLor.CoordTool.CalcMove3D(solids(sts2).Points(1).x, solids(sts2).Points(1).y, solids(sts2).Points(1).z,
+                                                                            solids(sts2).Points(1).x, solids(sts2).Points(1).y, solids(sts2).Points(1).z,
+                                                                            solids(sts2).Points(4).x, solids(sts2).Points(4).y, solids(sts2).Points(4).z,
+                                                                            SA, solids(sts2).Points(1).x, solids(sts2).Points(1).y, solids(sts2).Points(1).z)
 
-                                                GarroLor.CoordTool.CalcMove3D(e(sts2).Points(2).x, e(sts2).Points(2).y, e(sts2).Points(2).z,
-                                                                           e(sts2).Points(2).x, e(sts2).Points(2).y, e(sts2).Points(2).z,
-                                                                           e(sts2).Points(3).x, e(sts2).Points(3).y, e(sts2).Points(3).z,
-                                                                           SA, e(sts2).Points(2).x, e(sts2).Points(2).y, e(sts2).Points(2).z)
+                                                GarroLor.CoordTool.CalcMove3D(solids(sts2).Points(2).x, solids(sts2).Points(2).y, solids(sts2).Points(2).z,
+                                                                           solids(sts2).Points(2).x, solids(sts2).Points(2).y, solids(sts2).Points(2).z,
+                                                                           solids(sts2).Points(3).x, solids(sts2).Points(3).y, solids(sts2).Points(3).z,
+                                                                           SA, solids(sts2).Points(2).x, solids(sts2).Points(2).y, solids(sts2).Points(2).z)
 
-                                                GarroLor.CoordTool.CalcMove3D(e(sts2).Points(3).x, e(sts2).Points(3).y, e(sts2).Points(3).z,
-                                                                        e(sts2).Points(3).x, e(sts2).Points(3).y, e(sts2).Points(3).z,
-                                                                        e(sts2).Points(2).x, e(sts2).Points(2).y, e(sts2).Points(2).z,
-                                                                        SA, e(sts2).Points(3).x, e(sts2).Points(3).y, e(sts2).Points(3).z)
+                                                GarroLor.CoordTool.CalcMove3D(solids(sts2).Points(3).x, solids(sts2).Points(3).y, solids(sts2).Points(3).z,
+                                                                        solids(sts2).Points(3).x, solids(sts2).Points(3).y, solids(sts2).Points(3).z,
+                                                                        solids(sts2).Points(2).x, solids(sts2).Points(2).y, solids(sts2).Points(2).z,
+                                                                        SA, solids(sts2).Points(3).x, solids(sts2).Points(3).y, solids(sts2).Points(3).z)
 
-                                                GarroLor.CoordTool.CalcMove3D(e(sts2).Points(4).x, e(sts2).Points(4).y, e(sts2).Points(4).z,
-                                                                            e(sts2).Points(4).x, e(sts2).Points(4).y, e(sts2).Points(4).z,
-                                                                            e(sts2).Points(1).x, e(sts2).Points(1).y, e(sts2).Points(1).z,
-                                                                            SA, e(sts2).Points(4).x, e(sts2).Points(4).y, e(sts2).Points(4).z)
+                                                GarroLor.CoordTool.CalcMove3D(solids(sts2).Points(4).x, solids(sts2).Points(4).y, solids(sts2).Points(4).z,
+                                                                            solids(sts2).Points(4).x, solids(sts2).Points(4).y, solids(sts2).Points(4).z,
+                                                                            solids(sts2).Points(1).x, solids(sts2).Points(1).y, solids(sts2).Points(1).z,
+                                                                            SA, solids(sts2).Points(4).x, solids(sts2).Points(4).y, solids(sts2).Points(4).z)
 
                                         End Select
 
@@ -513,17 +513,17 @@ Partial Class SectionSolidBuilder
 
                     ' g and h hold 2 and 3 only when the left or right extension exists, and 0
                     ' otherwise. No part code is 0, so an absent side never gets pin offsets.
-                    If x(z) = g Then
+                    If partCodes(z) = g Then
                         ApplyPinOffsets(1, st3,
-                           UBound(e),
-                           e,
+                           UBound(solids),
+                           solids,
                            1)
                     End If
 
-                    If x(z) = h Then
+                    If partCodes(z) = h Then
                         ApplyPinOffsets(2, st3,
-                           UBound(e),
-                           e,
+                           UBound(solids),
+                           solids,
                            3)
                     End If
 
@@ -533,9 +533,9 @@ Partial Class SectionSolidBuilder
 
             ' This pass runs after every part is built, so the flags are set on the finished
             ' solids.
-            For z As Integer = 1 To i
+            For z As Integer = 1 To partCount
 
-                Dim AshiKei As Integer = x(z)
+                Dim AshiKei As Integer = partCodes(z)
 
                 If AshiKei = 1 Then
 
@@ -547,12 +547,12 @@ Partial Class SectionSolidBuilder
 
                         Dim pEg1, pEg2 As Integer
                         ' Each part is taken to own three solids, so part z covers indices z*3-2
-                        ' to z*3. The main member is always z = 1, so e(1) to e(3) are flagged.
+                        ' to z*3. The main member is always z = 1, so solids(1) to solids(3) are flagged.
                         pEg2 = z * 3
                         pEg1 = pEg2 - 2
 
                         For i2 As Integer = pEg1 To pEg2
-                            e(i2).PointNot = True
+                            solids(i2).PointNot = True
                         Next
 
                     End If
