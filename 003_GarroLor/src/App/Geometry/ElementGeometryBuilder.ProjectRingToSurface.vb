@@ -12,22 +12,22 @@ Namespace App.Geometry
 Partial Friend Class ElementGeometryBuilder
 
     ''' <summary>
-    ''' Snaps vertex g of the ring onto the nearest face of a connected solid. It gathers faces from
-    ''' every solid connected to g, casts a ray from FlagPoi through Heimen to pick the nearest face
-    ''' in reach, then moves the vertex and the one after it in k onto that plane. c, d and f are
+    ''' Snaps vertex pointId of the ring onto the nearest face of a connected solid. It gathers faces from
+    ''' every solid connected to pointId, casts a ray from FlagPoi through Heimen to pick the nearest face
+    ''' in reach, then moves the vertex and the one after it in outlinePoints onto that plane. floorFrom, floorTo and normal are
     ''' not read.
     ''' </summary>
-    Private Shared Function ProjectRingToSurface(ByVal c As Integer,
-                            ByVal d As Integer,
-                            ByVal e As Point3D(),
-                           ByVal f As Vector3D,
-                           ByVal g As Integer,
-                           ByVal h As Point3D,
-                           ByVal i As Point3D,
-                           ByVal j() As Polygon3DArrayxStructure.Polygon3DConnect,
-           ByRef k() As Point3D,
-           ByRef l() As Integer,
-           ByRef m() As Integer) As Double
+    Private Shared Function ProjectRingToSurface(ByVal floorFrom As Integer,
+                            ByVal floorTo As Integer,
+                            ByVal points As Point3D(),
+                           ByVal normal As Vector3D,
+                           ByVal pointId As Integer,
+                           ByVal startPoint As Point3D,
+                           ByVal endPoint As Point3D,
+                           ByVal connects() As Polygon3DArrayxStructure.Polygon3DConnect,
+           ByRef outlinePoints() As Point3D,
+           ByRef hitRecs() As Integer,
+           ByRef hitPointIds() As Integer) As Double
 
         'ポイントオートフラグが１の場合・新ロジック
         '第一引数　変更する建物ＢＵＩ 
@@ -44,51 +44,51 @@ Partial Friend Class ElementGeometryBuilder
 
         ''ポイントオートフラグが１の場合・新ロジック
 
-        If WebWallHatch.Point(g).AutoFlag = 1 Then
+        If WebWallHatch.Point(pointId).AutoFlag = 1 Then
 
             Dim IkitaiSC As Point3D
             Dim IkitaiEC As Point3D
-            IkitaiSC = New Point3D(e(0))
-            IkitaiEC = New Point3D(e(1))
+            IkitaiSC = New Point3D(points(0))
+            IkitaiEC = New Point3D(points(1))
 
 
             Dim FlagPoi As Point3D
-            ' FlagPoi is the midpoint of h and i. The line from it through Heimen is the search
+            ' FlagPoi is the midpoint of startPoint and endPoint. The line from it through Heimen is the search
             ' ray used for every face.
-            FlagPoi = New Point3D((h.x + i.x) / 2, (h.y + i.y) / 2, (h.z + i.z) / 2)
+            FlagPoi = New Point3D((startPoint.x + endPoint.x) / 2, (startPoint.y + endPoint.y) / 2, (startPoint.z + endPoint.z) / 2)
 
             Dim Tatekakuwaku() As Point3D
-            ' Tatekakuwaku is a 1-based copy of e. With 4 vertices it has slots 0 to 4; slot 0 is
-            ' left Nothing and slot n holds e(n - 1).
-            ReDim Tatekakuwaku(UBound(e) + 1)
+            ' Tatekakuwaku is a 1-based copy of points. With 4 vertices it has slots 0 to 4; slot 0 is
+            ' left Nothing and slot n holds points(n - 1).
+            ReDim Tatekakuwaku(UBound(points) + 1)
 
-            For Number = 1 To UBound(e) + 1
-                Tatekakuwaku(Number) = New Point3D(e(Number - 1))
+            For Number = 1 To UBound(points) + 1
+                Tatekakuwaku(Number) = New Point3D(points(Number - 1))
             Next
 
             '平面
             Dim Heimen As Point3D
-            Heimen = CalcSub.FindEdgeIntersection(g, FlagPoi, Tatekakuwaku)
+            Heimen = CalcSub.FindEdgeIntersection(pointId, FlagPoi, Tatekakuwaku)
 
 
             Dim HaInum(0) As Integer '検索建物
 
-            ' The loop starts at 1, so j(0) is never read.
-            For Number = 1 To UBound(j)
-                If j(Number).BUI = g Then
+            ' The loop starts at 1, so connects(0) is never read.
+            For Number = 1 To UBound(connects)
+                If connects(Number).BUI = pointId Then
                     ReDim Preserve HaInum(UBound(HaInum) + 1)
                     ' HaInum keeps the HaiRec of each connected polygon, with slot 0 as a
                     ' placeholder, so UBound > 0 below means at least one neighbour was found. A
                     ' neighbour listed twice adds its faces twice, which does not change the
                     ' nearest pick.
-                    HaInum(UBound(HaInum)) = AllData.PolygonArray(j(Number).ConnectHaiRec).HaiRec
+                    HaInum(UBound(HaInum)) = AllData.PolygonArray(connects(Number).ConnectHaiRec).HaiRec
                 End If
             Next
 
             If UBound(HaInum) > 0 Then
                 '最短距離で格納
                 Dim Ne As Double = Double.MaxValue
-                ' WVector is the direction from e(0) to e(1) in the x-y plane. It is only used
+                ' WVector is the direction from points(0) to points(1) in the x-y plane. It is only used
                 ' when rotating chimney corners.
                 Dim WVector As Double = PointPointDegree360(IkitaiSC.x, IkitaiSC.y, IkitaiEC.x, IkitaiEC.y)
                 Dim Piid As Integer = 0 '建物id
@@ -503,36 +503,36 @@ Partial Friend Class ElementGeometryBuilder
                 If Piid > 0 Then
                     '建物IDが更新されているので平面上に計算
                     '法線作成
-                    ReDim Preserve l(UBound(l) + 1) '移動元建物id
-                    l(UBound(l)) = Piid
+                    ReDim Preserve hitRecs(UBound(hitRecs) + 1) '移動元建物id
+                    hitRecs(UBound(hitRecs)) = Piid
 
-                    ReDim Preserve m(UBound(m) + 1) '新建物BUI
-                    m(UBound(m)) = g
+                    ReDim Preserve hitPointIds(UBound(hitPointIds) + 1) '新建物BUI
+                    hitPointIds(UBound(hitPointIds)) = pointId
 
-                    ' g is a 1-based vertex number. c3 is that vertex in k, c4 the next one, c5
-                    ' the previous one and c6 the one after c4, all wrapping by e.Count. With 4
-                    ' vertices and g = 4 they are c3 = 3, c4 = 0, c5 = 2 and c6 = 1. g must lie
-                    ' between 1 and e.Count, and k needs at least e.Count points.
-                    Dim c3 As Integer = g - 1
+                    ' pointId is a 1-based vertex number. c3 is that vertex in outlinePoints, c4 the next one, c5
+                    ' the previous one and c6 the one after c4, all wrapping by points.Count. With 4
+                    ' vertices and pointId = 4 they are c3 = 3, c4 = 0, c5 = 2 and c6 = 1. pointId must lie
+                    ' between 1 and points.Count, and outlinePoints needs at least points.Count points.
+                    Dim c3 As Integer = pointId - 1
                     Dim c4 As Integer = c3 + 1
-                    If c4 > e.Count - 1 Then
+                    If c4 > points.Count - 1 Then
                         c4 = 0
                     End If
                     Dim c5 As Integer = c3 - 1
                     If c5 < 0 Then
-                        c5 = e.Count - 1
+                        c5 = points.Count - 1
                     End If
                     Dim c6 As Integer = c4 + 1
-                    If c6 > e.Count - 1 Then
+                    If c6 > points.Count - 1 Then
                         c6 = 0
                     End If
 
                     ' New points are made here, so both tests and both intersections read the
-                    ' positions as they were before k(c3) is replaced.
-                    Dim w1 As New Point3D(k(c3))
-                    Dim w2 As New Point3D(k(c4))
-                    Dim w3 As New Point3D(k(c5))
-                    Dim w4 As New Point3D(k(c6))
+                    ' positions as they were before outlinePoints(c3) is replaced.
+                    Dim w1 As New Point3D(outlinePoints(c3))
+                    Dim w2 As New Point3D(outlinePoints(c4))
+                    Dim w3 As New Point3D(outlinePoints(c5))
+                    Dim w4 As New Point3D(outlinePoints(c6))
                     Dim w5 As New Point3D '新座標取得エリア
 
                     '頂点同士つながっているかＣｈｅｋ
@@ -555,14 +555,14 @@ Partial Friend Class ElementGeometryBuilder
                         ' straight-line length. An offset of (3, 4, 0) counts as 7, not 5, so
                         ' diagonal moves are rejected sooner.
                         If Math.Abs(w1.x - w5.x) + Math.Abs(w1.y - w5.y) + Math.Abs(w1.z - w5.z) < CalcSub.Tolerance + KobetuHaba Then
-                            k(c3) = New Point3D(w5)
+                            outlinePoints(c3) = New Point3D(w5)
                         End If
 
                     End If
 
                     If CalcCrossLinePlane(w2, w4, Polygon3D, w5) <> -1 Then
                         If Math.Abs(w2.x - w5.x) + Math.Abs(w2.y - w5.y) + Math.Abs(w2.z - w5.z) < CalcSub.Tolerance + KobetuHaba Then
-                            k(c4) = New Point3D(w5)
+                            outlinePoints(c4) = New Point3D(w5)
                         End If
                     End If
 
