@@ -47,7 +47,7 @@ Partial Friend Class PolygonSplitter
                 Dim howai As Integer
                 Dim wpoly As Polygon3DArrayxStructure
                 Dim datas As String
-                ' Takes the first hatch record whose GID equals d.HaiRec. If none matches,
+                ' Takes the first hatch record whose GID equals polygon.HaiRec. If none matches,
                 ' WebWallHatch keeps whatever value it held before this call.
                 For ik = 1 To UBound(AllData.WWhai)
                     If AllData.WWhai(ik).GroupId11 = polygon.HaiRec Then
@@ -133,7 +133,7 @@ Partial Friend Class PolygonSplitter
                                                 ' skips the Point(3) end. Any other value allows
                                                 ' both.
                                                 watasi = ClassifyBuildLevel(WebWallHatch, knNode, knNode1, knNodec, knNode3)
-                                                ' The centre line is built from solid d.SolidNum,
+                                                ' The centre line is built from solid polygon.SolidNum,
                                                 ' while the edges moved below belong to solids 1 and
                                                 ' 2.
                                                 Dim ptv1 As New Point3D(polygon.Solids(polygon.SolidNum).Points(1).x, polygon.Solids(polygon.SolidNum).Points(1).y, polygon.Solids(polygon.SolidNum).Points(1).z)
