@@ -4,7 +4,7 @@ Partial Public Module DefaultDataSet
     ''' <summary>
     ''' ByRef lets this routine replace the caller's array, not only its elements.
     ''' </summary>
-    Private Sub UpdateStructures(ByRef l As FileFormat.CG400490520xStructure())
+    Private Sub FillC520(ByRef l As FileFormat.CG400490520xStructure())
 
     End Sub
 #End Region

@@ -5,7 +5,7 @@ Partial Public Module DefaultDataSet
     ''' parameterless-constructed entry, and l(1) to l(n) hold the catalogue rows in the order
     ''' written below. Any array passed in is discarded, not merged.
     ''' </summary>
-    Private Sub PopulateDefaultSections(ByRef l() As FileFormat.CG400490520xStructure)
+    Private Sub FillG400(ByRef l() As FileFormat.CG400490520xStructure)
         ' This is the capacity ceiling, not the row count. Because Visual Basic array bounds are
         ' inclusive, ReDim l(400) gives indexes 0 to 400. That leaves room for 400 rows after slot
         ' 0. A 401st row would throw IndexOutOfRangeException at its assignment, before the trim

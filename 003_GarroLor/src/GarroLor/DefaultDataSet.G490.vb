@@ -6,7 +6,7 @@ Partial Public Module DefaultDataSet
     ''' dropped by the ReDim. After the final trim, index 0 holds a parameterless entry and the 318
     ''' rows sit at 1..318, so UBound(l) equals the row count.
     ''' </summary>
-    Private Sub BuildSectionTable(ByRef l() As FileFormat.CG400490520xStructure)
+    Private Sub FillG490(ByRef l() As FileFormat.CG400490520xStructure)
         ' This is an upper bound for the working array, not the row count. Rows are stored at
         ' index indSec with no bounds check, so adding rows past 400 makes the next assignment
         ' throw IndexOutOfRangeException. Raise this number before the table outgrows it.

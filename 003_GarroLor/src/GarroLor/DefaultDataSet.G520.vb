@@ -11,7 +11,7 @@ Partial Public Module DefaultDataSet
     ''' <summary>
     ''' ByRef lets this routine replace the caller's whole array reference.
     ''' </summary>
-    Private Sub ProcessStructures(ByRef l As FileFormat.CG400490520xStructure())
+    Private Sub FillG520(ByRef l As FileFormat.CG400490520xStructure())
 
     End Sub
 End Module

@@ -304,30 +304,30 @@ Partial Public Module DefaultDataSet
         tblret(0) = New FileFormat.CG400490520xStructure()
         Select Case ee
             Case "TblC400", "C400"
-                PopulateSections(tblret)
+                FillC400(tblret)
             Case "TblC490", "C490"
-                FillSectionTable(tblret)
+                FillC490(tblret)
             Case "TblC520", "C520"
-                UpdateStructures(tblret)
+                FillC520(tblret)
             Case "TblG400", "G400"
-                PopulateDefaultSections(tblret)
+                FillG400(tblret)
             Case "TblG490", "G490"
-                BuildSectionTable(tblret)
+                FillG490(tblret)
             Case "TblG520", "G520"
-                ProcessStructures(tblret)
+                FillG520(tblret)
         End Select
         Return tblret
     End Function
 
     ''' <summary>
-    ''' The C400 and C490 section catalogues. Like C520 (UpdateStructures) and G520
-    ''' (ProcessStructures), no rows of them are in this source, so l stays as passed: the
+    ''' The C400 and C490 section catalogues. Like C520 (FillC520) and G520
+    ''' (FillG520), no rows of them are in this source, so l stays as passed: the
     ''' one-slot array with no catalogue row.
     ''' </summary>
-    Private Sub PopulateSections(ByRef l() As FileFormat.CG400490520xStructure)
+    Private Sub FillC400(ByRef l() As FileFormat.CG400490520xStructure)
     End Sub
 
-    Private Sub FillSectionTable(ByRef l() As FileFormat.CG400490520xStructure)
+    Private Sub FillC490(ByRef l() As FileFormat.CG400490520xStructure)
     End Sub
 
 End Module
