@@ -144,8 +144,8 @@ Partial Public Class CalcSub
                         Dim xz(0, 0) As Double
                         Dim xxt() As Double
                         Dim xyt() As Double
-                        Dim flag1 As Boolean = False            '開始点が含まれた場合、trueに変化する
-                        Dim flag2 As Boolean = False
+                        Dim startFound As Boolean = False            '開始点が含まれた場合、trueに変化する
+                        Dim endFound As Boolean = False
 
                         usx = Poly3D.AllData.PolygonArray(cx).SinSx
                         usy = Poly3D.AllData.PolygonArray(cx).SinSy
@@ -357,7 +357,7 @@ Partial Public Class CalcSub
                                                 End If
 
                                                 If rat = True Then
-                                                    flag1 = True
+                                                    startFound = True
                                                     ' Exit For leaves the face loop, so a polygon that
                                                     ' matches at the start is not tested for the end in
                                                     ' this branch. The Contains check keeps en free of
@@ -383,7 +383,7 @@ Partial Public Class CalcSub
                                                 End If
 
                                                 If rat = True Then
-                                                    flag2 = True
+                                                    endFound = True
                                                     If em.Contains(cx) Then
                                                         Exit For
                                                     End If
@@ -399,7 +399,7 @@ Partial Public Class CalcSub
                             Next pn
                             ' One matching face is enough for this polygon, so the remaining faces
                             ' are skipped.
-                            If flag1 = True Or flag2 = True Then
+                            If startFound = True Or endFound = True Then
                                 Exit For
                             End If
                         Next j
@@ -427,8 +427,8 @@ Partial Public Class CalcSub
 
                             Dim Ttbd3 As CoordTool.BoundingBox3D
 
-                            Dim flag1 As Boolean = False
-                            Dim flag2 As Boolean = False
+                            Dim startFound As Boolean = False
+                            Dim endFound As Boolean = False
 
                             Dim na1, na2, na3, na4 As Double
                             Dim nb1, nb2, nb3, nb4 As Double
@@ -606,7 +606,7 @@ Partial Public Class CalcSub
                                             CoordTool.CalcMartinNewell(xx(jkl, 3), xy(jkl, 3), xz(jkl, 3), xx(jkl, 4), xy(jkl, 4), xz(jkl, 4), xx(jkl, 8), xy(jkl, 8), xz(jkl, 8), nd1, nd2, nd3, nd4)
                                         End If
 
-                                        If st = True And flag1 = False Then        'P線と面が交差する点
+                                        If st = True And startFound = False Then        'P線と面が交差する点
                                             For t1 As Integer = 1 To 2
                                                 '面の数だけ移動した点を射影するため移動する
                                                 Select Case t1
@@ -653,7 +653,7 @@ Partial Public Class CalcSub
                                                             End If
 
                                                             If jjh = True Then
-                                                                flag1 = True
+                                                                startFound = True
                                                                 If en.Contains(cx) Then
                                                                     ' Exit For leaves the two-plane loop once the start
                                                                     ' is matched. Contains prevents the same polygon
@@ -672,7 +672,7 @@ Partial Public Class CalcSub
                                             Next
                                         End If
 
-                                        If ed = True And flag2 = False Then          '終点が含まれる
+                                        If ed = True And endFound = False Then          '終点が含まれる
                                             For t2 As Integer = 1 To 2
                                                 '面の数だけ移動した点を射影するため移動する
                                                 Select Case t2
@@ -711,7 +711,7 @@ Partial Public Class CalcSub
                                                             End If
 
                                                             If jjh = True Then
-                                                                flag2 = True
+                                                                endFound = True
                                                                 If em.Contains(cx) Then
                                                                     Exit For
                                                                 End If
@@ -729,11 +729,11 @@ Partial Public Class CalcSub
                                         ' Scanning stops as soon as every end that was in range
                                         ' has been matched. An end whose floor range did not
                                         ' overlap needs no match.
-                                        If (st = False Or st = True And flag1 = True) And (ed = False Or ed = True And flag2 = True) Then
+                                        If (st = False Or st = True And startFound = True) And (ed = False Or ed = True And endFound = True) Then
                                             Exit For
                                         End If
                                     Next
-                                    If (st = False Or st = True And flag1 = True) And (ed = False Or ed = True And flag2 = True) Then
+                                    If (st = False Or st = True And startFound = True) And (ed = False Or ed = True And endFound = True) Then
                                         Exit For
                                     End If
                                 Next cc
@@ -741,14 +741,14 @@ Partial Public Class CalcSub
                                 ' This is a fallback when no face crossing was found: the start
                                 ' counts as connected if it is within Tolerance of the joint's own
                                 ' start or end point in 3D.
-                                If flag1 = False Then
+                                If startFound = False Then
                                     'P線が角の近距離に存在する
                                     If st = True Then           '開始点が含まれる
                                         Dim ABC As Double, BCD As Double
                                         ABC = CoordTool.PointPointDist3D(Sx, Sy, Sz, Usx, Usy, Usz)
                                         BCD = CoordTool.PointPointDist3D(Sx, Sy, Sz, Uex, Uey, Uez)
                                         If ABC <= Tolerance Or BCD <= Tolerance Then
-                                            flag1 = True
+                                            startFound = True
                                             If en.Contains(cx) = False Then
                                                 '開始点が含まれている
                                                 ReDim Preserve en(UBound(en) + 1)
@@ -758,13 +758,13 @@ Partial Public Class CalcSub
                                     End If
                                 End If
 
-                                If flag2 = False Then
+                                If endFound = False Then
                                     If ed = True Then          '終点が含まれる
                                         Dim ABC As Double, BCD As Double
                                         ABC = CoordTool.PointPointDist3D(Ex, Ey, Ez, Usx, Usy, Usz)
                                         BCD = CoordTool.PointPointDist3D(Ex, Ey, Ez, Uex, Uey, Uez)
                                         If ABC <= Tolerance Or BCD <= Tolerance Then
-                                            flag2 = True
+                                            endFound = True
                                             If em.Contains(cx) = False Then
                                                 '終点が含まれている
                                                 ReDim Preserve em(UBound(em) + 1)

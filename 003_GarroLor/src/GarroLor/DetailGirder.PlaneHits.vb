@@ -755,31 +755,31 @@ Namespace GarroLor
             planeB = 0.0#
             planeC = 0.0#
             planeD = 0.0#
-            Dim flag2 As Boolean = False
+            Dim visible As Boolean = False
             If Detail3D.IsAborted Then
                 ' The two blockSide branches are the same. While aborted, other blockSide values
                 ' return False.
                 If blockSide = 0 Then
                     If Detail3D.ProgressCountA = FileFormat.GirderGroupHatch.EndX And Detail3D.ProgressCountB = FileFormat.GirderGroupHatch.EndY And Detail3D.ProgressCountC = webRec Then
-                        flag2 = True
+                        visible = True
                     End If
                     If Detail3D.ProgressCountA = FileFormat.GirderGroupHatch.StartX And Detail3D.ProgressCountB = FileFormat.GirderGroupHatch.StartY And Detail3D.ProgressCountC = webRec Then
-                        flag2 = True
+                        visible = True
                     End If
                 ElseIf blockSide = 1 Then
                     If Detail3D.ProgressCountA = FileFormat.GirderGroupHatch.EndX And Detail3D.ProgressCountB = FileFormat.GirderGroupHatch.EndY And Detail3D.ProgressCountC = webRec Then
-                        flag2 = True
+                        visible = True
                     End If
                     If Detail3D.ProgressCountA = FileFormat.GirderGroupHatch.StartX And Detail3D.ProgressCountB = FileFormat.GirderGroupHatch.StartY And Detail3D.ProgressCountC = webRec Then
-                        flag2 = True
+                        visible = True
                     End If
                 End If
             Else
-                flag2 = True
+                visible = True
             End If
             Dim tx As Double
             Dim tp, tq, tr As Double
-            If flag2 Then
+            If visible Then
                 If Detail3D.IsAborted Then
                     ' A quarter of the axis length. Example: 8000 gives 2000 from the matched end
                     ' toward the other end.
@@ -812,7 +812,7 @@ Namespace GarroLor
                 End If
 
             End If
-            Return flag2
+            Return visible
         End Function
         ''' <summary>
         ''' Always True unless aborted with progress matching this girder and webRec. In that case
@@ -820,35 +820,35 @@ Namespace GarroLor
         ''' blockSide values return True.
         ''' </summary>
         Private Shared Function IsDetailAllowed(ByVal blockSide As Integer, ByVal webRec As Integer, ByVal position As Integer) As Boolean
-            Dim flag1 As Boolean = True
+            Dim allowed As Boolean = True
             If Detail3D.IsAborted Then
                 If blockSide = 0 Then
                     If Detail3D.ProgressCountA = FileFormat.GirderGroupHatch.EndX And Detail3D.ProgressCountB = FileFormat.GirderGroupHatch.EndY And Detail3D.ProgressCountC = webRec Then
                         If position = 1 Then
-                            flag1 = False
+                            allowed = False
                         End If
                     End If
                     If Detail3D.ProgressCountA = FileFormat.GirderGroupHatch.StartX And Detail3D.ProgressCountB = FileFormat.GirderGroupHatch.StartY And Detail3D.ProgressCountC = webRec Then
                         If position = 2 Then
-                            flag1 = False
+                            allowed = False
                         End If
                     End If
 
                 ElseIf blockSide = 1 Then
                     If Detail3D.ProgressCountA = FileFormat.GirderGroupHatch.EndX And Detail3D.ProgressCountB = FileFormat.GirderGroupHatch.EndY And Detail3D.ProgressCountC = webRec Then
                         If position = 1 Then
-                            flag1 = False
+                            allowed = False
                         End If
                     End If
                     If Detail3D.ProgressCountA = FileFormat.GirderGroupHatch.StartX And Detail3D.ProgressCountB = FileFormat.GirderGroupHatch.StartY And Detail3D.ProgressCountC = webRec Then
                         If position = 2 Then
-                            flag1 = False
+                            allowed = False
                         End If
                     End If
                 End If
             End If
 
-            Return flag1
+            Return allowed
         End Function
     End Class
 #End Region
