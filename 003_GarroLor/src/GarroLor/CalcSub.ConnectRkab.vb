@@ -110,18 +110,18 @@ Partial Public Class CalcSub
             Select Case lntype
                 Case 2302
 
-                    Dim flag As Boolean = True
+                    Dim touches As Boolean = True
 
                     ' Polygons whose floor range does not touch lb2's, counting both ends as
                     ' inclusive, are skipped.
                     If Poly3D.AllData.PolygonArray(L).FloorTo < lb2.FloorFrom Or lb2.FloorTo < Poly3D.AllData.PolygonArray(L).FloorFrom Then
-                        flag = False
+                        touches = False
                     End If
-                    If Not flag Then Exit Select
+                    If Not touches Then Exit Select
 
                     For i As Integer = 1 To Poly3D.AllData.PolygonArray(L).SolidNum
                         If Poly3D.AllData.PolygonArray(L).Solids(i).PointNot = True Then Continue For
-                        flag = False
+                        touches = False
 
                         Dim b As New CoordTool.BoundingBox3D
                         For i0 As Integer = 1 To Poly3D.AllData.PolygonArray(L).Solids(i).PointNum
@@ -136,14 +136,14 @@ Partial Public Class CalcSub
                             If b.Xmin <= p(i2).x And p(i2).x <= b.Xmax AndAlso
                                         b.Ymin <= p(i2).y And p(i2).y <= b.Ymax AndAlso
                                         b.Zmin <= p(i2).z And p(i2).z <= b.Zmax Then
-                                flag = True
+                                touches = True
                                 Exit For
                             End If
-                            If flag = False Then
+                            If touches = False Then
                                 If b.Xmin <= pm1(i2).x And pm1(i2).x <= b.Xmax AndAlso
                                             b.Ymin <= pm1(i2).y And pm1(i2).y <= b.Ymax AndAlso
                                             b.Zmin <= pm1(i2).z And pm1(i2).z <= b.Zmax Then
-                                    flag = True
+                                    touches = True
                                     Exit For
                                 End If
                             End If
@@ -152,7 +152,7 @@ Partial Public Class CalcSub
                         ' solids of this polygon are not examined. The girder branch does the
                         ' same, and the Exit For in the web wall and slab branch has the same
                         ' effect.
-                        If Not flag Then GoTo L2
+                        If Not touches Then GoTo L2
                         Dim pS As CoordTool.Point3D()
                         ReDim pS(8)
                         ' PointNum -1 marks a bar given by two axis points, Points(1) and
@@ -280,7 +280,7 @@ Partial Public Class CalcSub
 
                     For i As Integer = 1 To Poly3D.AllData.PolygonArray(L).SolidNum
                         If Poly3D.AllData.PolygonArray(L).Solids(i).PointNot = True Then Continue For
-                        Dim flag As Boolean = False
+                        Dim touches As Boolean = False
                         Dim met As Integer = 0
 
                         ' Girder boxes grow by a fixed 10 rather than Tolerance. They also grow in
@@ -299,14 +299,14 @@ Partial Public Class CalcSub
                             If b.Xmin <= p(i2).x And p(i2).x <= b.Xmax AndAlso
                                         b.Ymin <= p(i2).y And p(i2).y <= b.Ymax AndAlso
                                         b.Zmin <= p(i2).z And p(i2).z <= b.Zmax Then
-                                flag = True
+                                touches = True
                                 Exit For
                             End If
-                            If flag = False Then
+                            If touches = False Then
                                 If b.Xmin <= pm1(i2).x And pm1(i2).x <= b.Xmax AndAlso
                                             b.Ymin <= pm1(i2).y And pm1(i2).y <= b.Ymax AndAlso
                                             b.Zmin <= pm1(i2).z And pm1(i2).z <= b.Zmax Then
-                                    flag = True
+                                    touches = True
                                     Exit For
                                 End If
                             End If
@@ -314,66 +314,66 @@ Partial Public Class CalcSub
                             ' first of the 1/4, 3/4, 1/8, 3/8, 5/8, 7/8 points found inside the
                             ' box. The points are tested in that order on one edge before moving
                             ' to the next edge.
-                            If flag = False Then
+                            If touches = False Then
                                 If b.Xmin <= p14(i2).x And p14(i2).x <= b.Xmax AndAlso
                                             b.Ymin <= p14(i2).y And p14(i2).y <= b.Ymax AndAlso
                                             b.Zmin <= p14(i2).z And p14(i2).z <= b.Zmax Then
-                                    flag = True
+                                    touches = True
                                     met = 1
                                     Exit For
                                 End If
                             End If
-                            If flag = False Then
+                            If touches = False Then
                                 If b.Xmin <= p34(i2).x And p34(i2).x <= b.Xmax AndAlso
                                             b.Ymin <= p34(i2).y And p34(i2).y <= b.Ymax AndAlso
                                             b.Zmin <= p34(i2).z And p34(i2).z <= b.Zmax Then
-                                    flag = True
+                                    touches = True
                                     met = 2
                                     Exit For
                                 End If
                             End If
 
 
-                            If flag = False Then
+                            If touches = False Then
                                 If b.Xmin <= p18(i2).x And p18(i2).x <= b.Xmax AndAlso
                                             b.Ymin <= p18(i2).y And p18(i2).y <= b.Ymax AndAlso
                                             b.Zmin <= p18(i2).z And p18(i2).z <= b.Zmax Then
-                                    flag = True
+                                    touches = True
                                     met = 3
                                     Exit For
                                 End If
                             End If
-                            If flag = False Then
+                            If touches = False Then
                                 If b.Xmin <= p38(i2).x And p38(i2).x <= b.Xmax AndAlso
                                             b.Ymin <= p38(i2).y And p38(i2).y <= b.Ymax AndAlso
                                             b.Zmin <= p38(i2).z And p38(i2).z <= b.Zmax Then
-                                    flag = True
+                                    touches = True
                                     met = 4
                                     Exit For
                                 End If
                             End If
-                            If flag = False Then
+                            If touches = False Then
                                 If b.Xmin <= p58(i2).x And p58(i2).x <= b.Xmax AndAlso
                                             b.Ymin <= p58(i2).y And p58(i2).y <= b.Ymax AndAlso
                                             b.Zmin <= p58(i2).z And p58(i2).z <= b.Zmax Then
-                                    flag = True
+                                    touches = True
                                     met = 5
                                     Exit For
                                 End If
                             End If
 
-                            If flag = False Then
+                            If touches = False Then
                                 If b.Xmin <= p78(i2).x And p78(i2).x <= b.Xmax AndAlso
                                             b.Ymin <= p78(i2).y And p78(i2).y <= b.Ymax AndAlso
                                             b.Zmin <= p78(i2).z And p78(i2).z <= b.Zmax Then
-                                    flag = True
+                                    touches = True
                                     met = 6
                                     Exit For
                                 End If
                             End If
 
                         Next
-                        If Not flag Then GoTo L2
+                        If Not touches Then GoTo L2
 
                         Dim pS() As CoordTool.Point3D
                         If Poly3D.AllData.PolygonArray(L).Solids(i).PointNum = -1 Then
@@ -503,7 +503,7 @@ Partial Public Class CalcSub
                             End If
 
 
-                            Dim flag8 As Boolean = False
+                            Dim touches As Boolean = False
 
                             Dim b As New CoordTool.BoundingBox3D
                             For i0 As Integer = 1 To Poly3D.AllData.PolygonArray(L).Solids(i).PointNum
@@ -517,19 +517,19 @@ Partial Public Class CalcSub
                                 If b.Xmin <= p(i2).x And p(i2).x <= b.Xmax AndAlso
                                             b.Ymin <= p(i2).y And p(i2).y <= b.Ymax AndAlso
                                             b.Zmin <= p(i2).z And p(i2).z <= b.Zmax Then
-                                    flag8 = True
+                                    touches = True
                                     Exit For
                                 End If
-                                If flag8 = False Then
+                                If touches = False Then
                                     If b.Xmin <= pm1(i2).x And pm1(i2).x <= b.Xmax AndAlso
                                                 b.Ymin <= pm1(i2).y And pm1(i2).y <= b.Ymax AndAlso
                                                 b.Zmin <= pm1(i2).z And pm1(i2).z <= b.Zmax Then
-                                        flag8 = True
+                                        touches = True
                                         Exit For
                                     End If
                                 End If
                             Next
-                            If Not flag8 Then Exit For
+                            If Not touches Then Exit For
 
                             Dim pS() As CoordTool.Point3D
                             ReDim pS(Poly3D.AllData.PolygonArray(L).Solids(i).PointNum)
