@@ -4,12 +4,12 @@ Namespace GarroLor
 Partial Public Class CalcSub
 #Region "パス上に隣接する形鋼を探す"
     ''' <summary>
-    ''' Poly3D.AllData.PolygonArray(a)の形鋼に隣接する形鋼を求める
+    ''' Poly3D.AllData.PolygonArray(selfIndex)の形鋼に隣接する形鋼を求める
     ''' </summary>
-    ''' <param name="a">隣接する形鋼を探す形鋼リスト番号</param>
-    ''' <param name="b">形鋼データ</param>
-    ''' <param name="c">断面算定用データ</param>
-    Friend Shared Function GetConnections(ByVal a As Integer, ByVal b As FileFormat.Polygon3DArrayxStructure, ByVal c As FileFormat.CCCHAIxStructure()) As FileFormat.Polygon3DArrayxStructure.Polygon3DConnect()
+    ''' <param name="selfIndex">隣接する形鋼を探す形鋼リスト番号</param>
+    ''' <param name="column">形鋼データ</param>
+    ''' <param name="columnHais">断面算定用データ</param>
+    Friend Shared Function GetConnections(ByVal selfIndex As Integer, ByVal column As FileFormat.Polygon3DArrayxStructure, ByVal columnHais As FileFormat.CCCHAIxStructure()) As FileFormat.Polygon3DArrayxStructure.Polygon3DConnect()
         ' The result is 1-based: slot 0 is an empty placeholder, so a UBound of 0 means no
         ' neighbour. Lower-end links carry code 2 and upper-end links code 1.
         Dim LinkNo(0) As FileFormat.Polygon3DArrayxStructure.Polygon3DConnect
@@ -28,11 +28,11 @@ Partial Public Class CalcSub
         Dim STACBP As FileFormat.CBPSTAxStructure = SetDataClass.SetCBPsta(FileFormat.ColumnBasePlateSettings)
 
         '半分の長さが必要な始点座標
-        SinKU1 = b.SinSx : SinKU2 = b.SinSy : SinKW1 = b.SinSz
+        SinKU1 = column.SinSx : SinKU2 = column.SinSy : SinKW1 = column.SinSz
         '半分の長さが必要な終点座標
-        SinKV1 = b.SinEx : SinKV2 = b.SinEy : SinKW2 = b.SinEz
+        SinKV1 = column.SinEx : SinKV2 = column.SinEy : SinKW2 = column.SinEz
 
-        GetShasiBoxCoordinate(c, b, Alo1, Ato1, BZZ1, 0)
+        GetShasiBoxCoordinate(columnHais, column, Alo1, Ato1, BZZ1, 0)
 
         Dim bNode As Integer = FileFormat.ColumnCoreHatch.BNodeID
         Dim tNode As Integer = FileFormat.ColumnCoreHatch.TNodeID
@@ -64,11 +64,11 @@ Partial Public Class CalcSub
 
         For i As Integer = 1 To Poly3D.PolygonCount
             ' The member is skipped against itself.
-            If i = a Then Continue For
+            If i = selfIndex Then Continue For
             Select Case Poly3D.AllData.PolygonArray(i).LineID
                 Case 2002
                     '胴差し部材との交差判定
-                    If b.FloorFrom = Poly3D.AllData.PolygonArray(i).FloorFrom Then
+                    If column.FloorFrom = Poly3D.AllData.PolygonArray(i).FloorFrom Then
 
                         Dim SinSx, SinSy, SinSz, SinEx, SinEy, SinEz As Double
 
@@ -117,8 +117,8 @@ Partial Public Class CalcSub
                     End If
                 Case 3102
                     '水平部材(床梁、腰掛け梁等)との交差判定
-                    If b.FloorFrom = Poly3D.AllData.PolygonArray(i).FloorFrom Or b.FloorFrom = Poly3D.AllData.PolygonArray(i).FloorTo Or _
-                       b.FloorTo = Poly3D.AllData.PolygonArray(i).FloorFrom Or b.FloorTo = Poly3D.AllData.PolygonArray(i).FloorTo Then
+                    If column.FloorFrom = Poly3D.AllData.PolygonArray(i).FloorFrom Or column.FloorFrom = Poly3D.AllData.PolygonArray(i).FloorTo Or _
+                       column.FloorTo = Poly3D.AllData.PolygonArray(i).FloorFrom Or column.FloorTo = Poly3D.AllData.PolygonArray(i).FloorTo Then
 
                         Dim SinSx, SinSy, SinSz, SinEx, SinEy, SinEz As Double
                         Dim KaiU(0), KaiV(0) As Double
@@ -167,9 +167,9 @@ Partial Public Class CalcSub
 
                         ' From here on, SinSx, SinSy, SinEx and SinEy hold the lengthened ends,
                         ' not the stored ones.
-                        If b.FloorFrom = Poly3D.AllData.PolygonArray(i).FloorFrom Then
+                        If column.FloorFrom = Poly3D.AllData.PolygonArray(i).FloorFrom Then
 
-                            ' When b's bottom node is this gusset's start node, only the heights
+                            ' When column's bottom node is this gusset's start node, only the heights
                             ' are compared and no outline test is made.
                             If bNode = Poly3D.AllData.GGhai(GNo).SNodeID Then
                                 If Abs(SinKW1 - SinSz) < Tolerance Then
@@ -178,12 +178,12 @@ Partial Public Class CalcSub
                                 End If
                             Else
                                 ' Otherwise the plan outlines must overlap, and then member i must
-                                ' be level within Tolerance or carry a face at b's start height.
+                                ' be level within Tolerance or carry a face at column's start height.
                                 If RegionsOverlap(SinKU1, SinKU2, Alo2, Ato2, SinSx, SinSy, KaiU, KaiV) Then
                                     If Abs(SinEz - SinSz) < Tolerance Then
                                         AddUnique(i, LNN1)
                                         kc = True
-                                    ElseIf IsPlaneHit(2, b, Poly3D.AllData.PolygonArray(i)) Then
+                                    ElseIf IsPlaneHit(2, column, Poly3D.AllData.PolygonArray(i)) Then
                                         AddUnique(i, LNN1)
                                         kc = True
                                     End If
@@ -194,7 +194,7 @@ Partial Public Class CalcSub
 
                         ' Once the start side has matched, kc skips the end-side test for the same
                         ' member.
-                        If kc = False AndAlso b.FloorFrom = Poly3D.AllData.PolygonArray(i).FloorTo Then
+                        If kc = False AndAlso column.FloorFrom = Poly3D.AllData.PolygonArray(i).FloorTo Then
 
                             If bNode = Poly3D.AllData.GGhai(GNo).ENodeID Then
                                 If Abs(SinKW1 - SinEz) < Tolerance Then
@@ -206,7 +206,7 @@ Partial Public Class CalcSub
                                     If Abs(SinEz - SinSz) < Tolerance Then
                                         AddUnique(i, LNN1)
                                         kc = True
-                                    ElseIf IsPlaneHit(2, b, Poly3D.AllData.PolygonArray(i)) Then
+                                    ElseIf IsPlaneHit(2, column, Poly3D.AllData.PolygonArray(i)) Then
                                         AddUnique(i, LNN1)
                                         kc = True
                                     End If
@@ -215,7 +215,7 @@ Partial Public Class CalcSub
 
                         End If
 
-                        If b.FloorTo = Poly3D.AllData.PolygonArray(i).FloorFrom Then
+                        If column.FloorTo = Poly3D.AllData.PolygonArray(i).FloorFrom Then
 
                             If tNode = Poly3D.AllData.GGhai(GNo).SNodeID Then
                                 If Abs(SinKW2 - SinSz) < Tolerance Then
@@ -227,7 +227,7 @@ Partial Public Class CalcSub
                                     If Abs(SinEz - SinSz) < Tolerance Then
                                         AddUnique(i, LNN2)
                                         kd = True
-                                    ElseIf IsPlaneHit(1, b, Poly3D.AllData.PolygonArray(i)) Then
+                                    ElseIf IsPlaneHit(1, column, Poly3D.AllData.PolygonArray(i)) Then
                                         AddUnique(i, LNN2)
                                         kd = True
                                     End If
@@ -238,7 +238,7 @@ Partial Public Class CalcSub
 
                         ' Once the start side has matched, kd skips the end-side test for the same
                         ' member.
-                        If kd = False AndAlso b.FloorTo = Poly3D.AllData.PolygonArray(i).FloorTo Then
+                        If kd = False AndAlso column.FloorTo = Poly3D.AllData.PolygonArray(i).FloorTo Then
 
                             If tNode = Poly3D.AllData.GGhai(GNo).ENodeID Then
                                 If Abs(SinKW2 - SinEz) < Tolerance Then
@@ -250,7 +250,7 @@ Partial Public Class CalcSub
                                     If Abs(SinSz - SinEz) < Tolerance Then
                                         AddUnique(i, LNN2)
                                         kd = True
-                                    ElseIf IsPlaneHit(1, b, Poly3D.AllData.PolygonArray(i)) Then
+                                    ElseIf IsPlaneHit(1, column, Poly3D.AllData.PolygonArray(i)) Then
                                         AddUnique(i, LNN2)
                                         kd = True
                                     End If
@@ -264,7 +264,7 @@ Partial Public Class CalcSub
                 Case 2102
                     '母屋、垂木との交差判定
 
-                    If b.FloorFrom = Poly3D.AllData.PolygonArray(i).FloorFrom Then
+                    If column.FloorFrom = Poly3D.AllData.PolygonArray(i).FloorFrom Then
 
                         Dim SinSx, SinSy, SinSz, SinEx, SinEy, SinEz As Double
 
@@ -310,7 +310,7 @@ Partial Public Class CalcSub
 
                 Case 3002
                     '間柱部材との交差判定
-                    If b.FloorFrom = Poly3D.AllData.PolygonArray(i).FloorTo Or b.FloorTo = Poly3D.AllData.PolygonArray(i).FloorFrom Then
+                    If column.FloorFrom = Poly3D.AllData.PolygonArray(i).FloorTo Or column.FloorTo = Poly3D.AllData.PolygonArray(i).FloorFrom Then
 
                         Dim SinSx, SinSy, SinSz, SinEx, SinEy, SinEz As Double
                         Dim LX2(0), LY2(0), LZ2(0), LX1(0), LY1(0), BX1(0), BY1(0) As Double
@@ -324,7 +324,7 @@ Partial Public Class CalcSub
                         SinEy = Poly3D.AllData.PolygonArray(i).SinEy
                         SinEz = Poly3D.AllData.PolygonArray(i).SinEz
 
-                        GetShasiBoxCoordinate(c, Poly3D.AllData.PolygonArray(i), LX2, LY2, LZ2, 0)
+                        GetShasiBoxCoordinate(columnHais, Poly3D.AllData.PolygonArray(i), LX2, LY2, LZ2, 0)
 
                         ReDim LX1(4), LY1(4), BX1(4), BY1(4)
                         LX1(1) = LX2(1) : LY1(1) = LY2(1)
@@ -339,16 +339,16 @@ Partial Public Class CalcSub
                         LX1(4) = LX2(4) : LY1(4) = LY2(4)
                         BX1(4) = LX2(8) : BY1(4) = LY2(8)
 
-                        ' b's bottom is matched to the stud's end and upper outline (BX1). b's top
+                        ' column's bottom is matched to the stud's end and upper outline (BX1). column's top
                         ' is matched to the stud's start and lower outline (LX1).
-                        If b.FloorFrom = Poly3D.AllData.PolygonArray(i).FloorTo Then
+                        If column.FloorFrom = Poly3D.AllData.PolygonArray(i).FloorTo Then
                             If RegionsOverlap(SinKU1, SinKU2, Alo2, Ato2, SinEx, SinEy, BX1, BY1) Then
                                 ' This is overwritten on each match, so with several matches the
                                 ' highest index is kept.
                                 Li = i
                             End If
                         End If
-                        If b.FloorTo = Poly3D.AllData.PolygonArray(i).FloorFrom Then
+                        If column.FloorTo = Poly3D.AllData.PolygonArray(i).FloorFrom Then
                             If RegionsOverlap(SinKV1, SinKV2, BXX1, BXY1, SinSx, SinSy, LX1, LY1) Then
                                 Lo = i
                             End If
@@ -358,7 +358,7 @@ Partial Public Class CalcSub
                     End If
                 Case 3401
                     '小壁との交差判定(100105修正)
-                    If b.FloorFrom <> Poly3D.AllData.PolygonArray(i).FloorFrom Or b.HaiRec <> Poly3D.AllData.PolygonArray(i).HaiRec Then
+                    If column.FloorFrom <> Poly3D.AllData.PolygonArray(i).FloorFrom Or column.HaiRec <> Poly3D.AllData.PolygonArray(i).HaiRec Then
                         Continue For
                     End If
 
@@ -460,15 +460,15 @@ Partial Public Class CalcSub
 
 
     ''' <summary>
-    ''' Returns True when b's axis meets a face of member c at b's own end height. wd = 1 compares
-    ''' with b's end Z; any other value compares with its start Z. Only the highest crossing over
+    ''' Returns True when column's axis meets a face of member target at column's own end height. wd = 1 compares
+    ''' with column's end Z; any other value compares with its start Z. Only the highest crossing over
     ''' all faces is compared.
     ''' </summary>
-    Private Shared Function IsPlaneHit(ByVal wd As Integer, ByVal b As FileFormat.Polygon3DArrayxStructure, ByVal c As FileFormat.Polygon3DArrayxStructure) As Boolean
+    Private Shared Function IsPlaneHit(ByVal wd As Integer, ByVal column As FileFormat.Polygon3DArrayxStructure, ByVal target As FileFormat.Polygon3DArrayxStructure) As Boolean
         Dim rc As Boolean = False
         Dim SHOX1(0, 0), SHOY1(0, 0), SHOZ1(0, 0) As Double
 
-        Call GetShariBoxCoordinate(Poly3D.AllData.GGhai, c, SHOX1, SHOY1, SHOZ1)
+        Call GetShariBoxCoordinate(Poly3D.AllData.GGhai, target, SHOX1, SHOY1, SHOZ1)
 
         Dim kmA As Double
         Dim kmB As Double
@@ -529,14 +529,14 @@ Partial Public Class CalcSub
             Call CoordTool.CalcMartinNewell(PX1(1), PY1(1), PZ1(1), PX1(2), PY1(2), PZ1(2), PX1(3), PY1(3), PZ1(3), kmA, kmB, kmC, kmD)
 
             ' A return of -1 is skipped. Otherwise only the highest crossing Z is kept.
-            If CoordTool.CalcCrossLinePlane(b.SinSx, b.SinSy, b.SinSz, b.SinEx, b.SinEy, b.SinEz, kmA, kmB, kmC, kmD, hnmX, hnmY, hnmZ) <> -1 AndAlso hnmZ > hnmMax Then hnmMax = hnmZ
+            If CoordTool.CalcCrossLinePlane(column.SinSx, column.SinSy, column.SinSz, column.SinEx, column.SinEy, column.SinEz, kmA, kmB, kmC, kmD, hnmX, hnmY, hnmZ) <> -1 AndAlso hnmZ > hnmMax Then hnmMax = hnmZ
         Next
         If wd = 1 Then
-            If Abs(b.SinEz - hnmMax) < Tolerance Then
+            If Abs(column.SinEz - hnmMax) < Tolerance Then
                 rc = True
             End If
         Else
-            If Abs(b.SinSz - hnmMax) < Tolerance Then
+            If Abs(column.SinSz - hnmMax) < Tolerance Then
                 rc = True
             End If
         End If
