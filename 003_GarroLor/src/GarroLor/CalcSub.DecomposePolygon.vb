@@ -673,9 +673,9 @@ Partial Public Class CalcSub
 
 
     '   ¶°Ē×ÄÕ°ÄŻ
-    Private Shared Function IsValidPolygonFace(ByVal a As Integer, ByVal b() As Integer, ByVal c() As Point3D) As Boolean
-        ' Checks whether candidate piece b(0..a-1), with indices into outline c(1..), may be cut
-        ' off. It returns False if b(2) or b(3) lies on the line b(0)-b(1), or if another outline
+    Private Shared Function IsValidPolygonFace(ByVal cornerCount As Integer, ByVal corners() As Integer, ByVal outline() As Point3D) As Boolean
+        ' Checks whether candidate piece corners(0..cornerCount-1), with indices into outline(1..), may be cut
+        ' off. It returns False if corners(2) or corners(3) lies on the line corners(0)-corners(1), or if another outline
         ' vertex lies inside the piece. It also returns False if CalcCross gives 0 for one of its
         ' edges against an outline edge, or if an edge midpoint falls outside the outline.
         Dim b1, b2 As Double
@@ -686,70 +686,70 @@ Partial Public Class CalcSub
         '   ĄĀŻ
         IsValidPolygonFace = False
 
-        For Num = 3 To a
-            ' For a triangle only b(2) is tested. For a quadrilateral both b(2) and b(3) are
+        For Num = 3 To cornerCount
+            ' For a triangle only corners(2) is tested. For a quadrilateral both corners(2) and corners(3) are
             ' tested.
-            If Math.Abs(LinePointDist(c(b(0)).X, c(b(0)).Y, c(b(1)).X, c(b(1)).Y, c(b(Num - 1)).X, c(b(Num - 1)).Y)) <= 0.000001 Then Exit Function
+            If Math.Abs(LinePointDist(outline(corners(0)).X, outline(corners(0)).Y, outline(corners(1)).X, outline(corners(1)).Y, outline(corners(Num - 1)).X, outline(corners(Num - 1)).Y)) <= 0.000001 Then Exit Function
         Next Num
 
         Dim Sx(), Sy() As Double
 
         ' Sx and Sy are 1-based to match the outline arrays, and index 0 stays 0.
-        ReDim Sx(a), Sy(a)
-        For Num = 1 To a
-            Sx(Num) = c(b(Num - 1)).X
-            Sy(Num) = c(b(Num - 1)).Y
+        ReDim Sx(cornerCount), Sy(cornerCount)
+        For Num = 1 To cornerCount
+            Sx(Num) = outline(corners(Num - 1)).X
+            Sy(Num) = outline(corners(Num - 1)).Y
         Next Num
 
         '   ¶°Ē×ÄÕ°ÄŻę×¼
-        For i = 1 To UBound(c)
-            For n = 0 To a - 1
-                If (i = b(n)) Then
+        For i = 1 To UBound(outline)
+            For n = 0 To cornerCount - 1
+                If (i = corners(n)) Then
                     Exit For
                 End If
             Next n
             ' Only outline vertices that are not part of the candidate are tested for lying inside
             ' it.
-            If n > a - 1 Then
-                If (CalcPointIntoRegion(Sx, Sy, c(i).X, c(i).Y, False) = True) Then Exit Function
+            If n > cornerCount - 1 Then
+                If (CalcPointIntoRegion(Sx, Sy, outline(i).X, outline(i).Y, False) = True) Then Exit Function
             End If
         Next i
 
         '   ±āēżń×¼
-        For n = 0 To a - 1
+        For n = 0 To cornerCount - 1
 
             nx = n + 1
-            If nx > a - 1 Then nx = 0
+            If nx > cornerCount - 1 Then nx = 0
 
-            For j = 1 To UBound(c)
+            For j = 1 To UBound(outline)
 
                 ' Outline edges run from j to j + 1, and the last vertex joins back to 1.
                 m = j + 1
-                If m > UBound(c) Then m = 1
+                If m > UBound(outline) Then m = 1
 
                 ' The candidate edge itself is skipped in either direction.
-                If Not (j = b(n) And m = b(nx)) Then
-                    If Not (j = b(nx) And m = b(n)) Then
+                If Not (j = corners(n) And m = corners(nx)) Then
+                    If Not (j = corners(nx) And m = corners(n)) Then
 
-                        b1 = Math.Abs(PointPointDist(c(j).X, c(j).Y, c(b(n)).X, c(b(n)).Y))
-                        b2 = Math.Abs(PointPointDist(c(j).X, c(j).Y, c(b(nx)).X, c(b(nx)).Y))
-                        b3 = Math.Abs(PointPointDist(c(m).X, c(m).Y, c(b(n)).X, c(b(n)).Y))
-                        b4 = Math.Abs(PointPointDist(c(m).X, c(m).Y, c(b(nx)).X, c(b(nx)).Y))
+                        b1 = Math.Abs(PointPointDist(outline(j).X, outline(j).Y, outline(corners(n)).X, outline(corners(n)).Y))
+                        b2 = Math.Abs(PointPointDist(outline(j).X, outline(j).Y, outline(corners(nx)).X, outline(corners(nx)).Y))
+                        b3 = Math.Abs(PointPointDist(outline(m).X, outline(m).Y, outline(corners(n)).X, outline(corners(n)).Y))
+                        b4 = Math.Abs(PointPointDist(outline(m).X, outline(m).Y, outline(corners(nx)).X, outline(corners(nx)).Y))
 
                         ' Edges with end points within 1e-6 of each other are skipped, so touching
                         ' at a shared vertex never rejects the face.
                         If (b1 > 0.000001 And b2 > 0.000001 And b3 > 0.000001 And b4 > 0.000001) Then
 
-                            b1 = Math.Abs(LinePointDistArea(c(j).X, c(j).Y, c(m).X, c(m).Y, c(b(n)).X, c(b(n)).Y))
-                            b2 = Math.Abs(LinePointDistArea(c(j).X, c(j).Y, c(m).X, c(m).Y, c(b(nx)).X, c(b(nx)).Y))
-                            b3 = Math.Abs(LinePointDistArea(c(b(n)).X, c(b(n)).Y, c(b(nx)).X, c(b(nx)).Y, c(j).X, c(j).Y))
-                            b4 = Math.Abs(LinePointDistArea(c(b(n)).X, c(b(n)).Y, c(b(nx)).X, c(b(nx)).Y, c(m).X, c(m).Y))
+                            b1 = Math.Abs(LinePointDistArea(outline(j).X, outline(j).Y, outline(m).X, outline(m).Y, outline(corners(n)).X, outline(corners(n)).Y))
+                            b2 = Math.Abs(LinePointDistArea(outline(j).X, outline(j).Y, outline(m).X, outline(m).Y, outline(corners(nx)).X, outline(corners(nx)).Y))
+                            b3 = Math.Abs(LinePointDistArea(outline(corners(n)).X, outline(corners(n)).Y, outline(corners(nx)).X, outline(corners(nx)).Y, outline(j).X, outline(j).Y))
+                            b4 = Math.Abs(LinePointDistArea(outline(corners(n)).X, outline(corners(n)).Y, outline(corners(nx)).X, outline(corners(nx)).Y, outline(m).X, outline(m).Y))
 
                             ' Results at or below 1e-6, or equal to Double.MaxValue, skip the
                             ' CalcCross test.
                             If (b1 <> Double.MaxValue And b1 > 0.000001 And b2 <> Double.MaxValue And b2 > 0.000001 And b3 <> Double.MaxValue And b3 > 0.000001 And b4 <> Double.MaxValue And b4 > 0.000001) Then
 
-                                If (CalcCross(c(j).X, c(j).Y, c(m).X, c(m).Y, c(b(n)).X, c(b(n)).Y, c(b(nx)).X, c(b(nx)).Y, p, q) = 0) Then Exit Function
+                                If (CalcCross(outline(j).X, outline(j).Y, outline(m).X, outline(m).Y, outline(corners(n)).X, outline(corners(n)).Y, outline(corners(nx)).X, outline(corners(nx)).Y, p, q) = 0) Then Exit Function
 
                             End If
                         End If
@@ -761,21 +761,21 @@ Partial Public Class CalcSub
         Dim Px(), Py() As Double
         Dim Bx, By As Double
 
-        ReDim Px(UBound(c)), Py(UBound(c))
-        For Num = 1 To UBound(c)
-            Px(Num) = c(Num).X
-            Py(Num) = c(Num).Y
+        ReDim Px(UBound(outline)), Py(UBound(outline))
+        For Num = 1 To UBound(outline)
+            Px(Num) = outline(Num).X
+            Py(Num) = outline(Num).Y
         Next Num
 
-        For n = 0 To a - 1
+        For n = 0 To cornerCount - 1
 
             nx = n + 1
-            If nx > a - 1 Then nx = 0
+            If nx > cornerCount - 1 Then nx = 0
 
             ' Each candidate edge is tested at its midpoint. For example, edge (0,0)-(4,2) is
             ' tested at (2,1), and a midpoint outside the outline rejects the face.
-            Bx = (Px(b(n)) + Px(b(nx))) / 2
-            By = (Py(b(n)) + Py(b(nx))) / 2
+            Bx = (Px(corners(n)) + Px(corners(nx))) / 2
+            By = (Py(corners(n)) + Py(corners(nx))) / 2
 
             If (Not CalcPointIntoRegion(Px, Py, Bx, By, True)) Then Exit Function
 
@@ -814,14 +814,14 @@ Partial Public Class CalcSub
     ''' PointNot, where a nonzero value means True. Columns 1.. hold the X, Y and Z of each point.
     ''' Row 0 is skipped and Solids(0) is left unset.
     ''' </summary>
-    Friend Shared Sub LoadPolygonStructure(ByRef a As Polygon3DArrayxStructure, ByVal soup(,) As Double, ByVal ent(,) As Double, ByVal entsub(,) As Double)
-        a.SolidNum = UBound(soup, 1)
-        ReDim a.Solids(UBound(soup, 1))
+    Friend Shared Sub LoadPolygonStructure(ByRef polygon As Polygon3DArrayxStructure, ByVal soup(,) As Double, ByVal ent(,) As Double, ByVal entsub(,) As Double)
+        polygon.SolidNum = UBound(soup, 1)
+        ReDim polygon.Solids(UBound(soup, 1))
 
         For i As Integer = 1 To UBound(soup, 1)
 
-            a.Solids(i) = New Polygon3DArrayxStructure.Polygon3DSolid()
-            With a.Solids(i)
+            polygon.Solids(i) = New Polygon3DArrayxStructure.Polygon3DSolid()
+            With polygon.Solids(i)
                 .PointNum = CInt(soup(i, 0))
                 .PointFlag = ent(i, 0)
                 .PointNot = (entsub(i, 0) <> 0)
