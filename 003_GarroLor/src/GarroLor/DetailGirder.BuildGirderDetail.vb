@@ -10,12 +10,12 @@ Namespace GarroLor
 Partial Public Class DetailGirder
 
 	''' <summary>
-	''' Builds DetailTemplate for the girder polygon h: it loads the girder settings and hatch,
+	''' Builds DetailTemplate for the polygon girder: it loads the girder settings and hatch,
 	''' applies the covers of the connected members, then makes one stirrup record and one rebar
 	''' layout per eight-point solid. Every path that reaches the end returns True. DetailTemplate
-	''' stays Nothing when the polygon is rejected. g is only handed on to BuildRebarLayout.
+	''' stays Nothing when the polygon is rejected. index is only handed on to BuildRebarLayout.
 	''' </summary>
-	Private Shared Function BuildGirderDetail(g As Integer, ByRef h As Polygon3DArrayxStructure) As Boolean
+	Private Shared Function BuildGirderDetail(index As Integer, ByRef girder As Polygon3DArrayxStructure) As Boolean
 		Dim i, j, k As Integer
 		Dim y4 As String
 		Dim z4 As Integer
@@ -68,26 +68,26 @@ Partial Public Class DetailGirder
 
 		DetailTemplate = Nothing
 
-		i = h.LineID
-		j = h.SolidNum
-		k = h.HaiRec
-		y4 = h.StaFile
-		z4 = h.StaRec
-		Fugo = h.FgoName
+		i = girder.LineID
+		j = girder.SolidNum
+		k = girder.HaiRec
+		y4 = girder.StaFile
+		z4 = girder.StaRec
+		Fugo = girder.FgoName
 
-		XSP = h.SinSx
-		YSP = h.SinSy
-		ZSP = h.SinSz
-		XEP = h.SinEx
-		YEP = h.SinEy
-		ZEP = h.SinEz
+		XSP = girder.SinSx
+		YSP = girder.SinSy
+		ZSP = girder.SinSz
+		XEP = girder.SinEx
+		YEP = girder.SinEy
+		ZEP = girder.SinEz
 
 		Err = False
 
 		' Only LineID 2402 loads settings and covers. Any other id goes straight on with Err True,
 		' using whatever GirderGroupSettings and GirderGroupHatch already hold.
 		If i = 2402 Then
-			If IsSectionAligned(h, XSP, YSP, ZSP, XEP, YEP, ZEP) = True Then
+			If IsSectionAligned(girder, XSP, YSP, ZSP, XEP, YEP, ZEP) = True Then
 				Select Case y4
 					Case "FGGSTA"
 						' Station records are 1-based. An index of 0 or beyond UBound leaves
@@ -168,7 +168,7 @@ Partial Public Class DetailGirder
 
 					' Err is used as a go-ahead flag from here on. It is cleared after the end
 					' connections are normalised, so only the abort test below decides.
-					Call NormalizeEndConnections(h, GirderGroupHatch, GirderGroupSettings)
+					Call NormalizeEndConnections(girder, GirderGroupHatch, GirderGroupSettings)
 					Err = False
 
 					' When Detail3D.IsAborted is set, only a girder whose start or end grid point
@@ -282,12 +282,12 @@ Partial Public Class DetailGirder
 						' BUI 1 fills the first set (TempPD1, TempPD3, SX) and BUI 2 the second
 						' (TempPD2, TempPD4, EX). Other BUI values are ignored. A later connection
 						' with the same BUI replaces an earlier one.
-						For TSK As Integer = 1 To UBound(h.Connect)
+						For TSK As Integer = 1 To UBound(girder.Connect)
 
 
 							Dim CRSHAIREC As Integer
 
-							CRSHAIREC = h.Connect(TSK).ConnectHaiRec
+							CRSHAIREC = girder.Connect(TSK).ConnectHaiRec
 
 							Select Case JobData.PolygonArray(CRSHAIREC).LineID
 
@@ -313,7 +313,7 @@ Partial Public Class DetailGirder
 									If CalcSub.GetNodeCoordinates(NS3, S_KP1_X, S_KP1_Y, S_KP1_Z, NSYAKU, NSYAKU2, NSYAKU3) = False Then
 									Else
 
-										If h.Connect(TSK).BUI = 1 Then
+										If girder.Connect(TSK).BUI = 1 Then
 											SX = 0
 											TempPD1 = JobData.PolygonArray(CRSHAIREC).Clone
 											TempCCS1 = ColumnCoreSettings.Clone
@@ -323,7 +323,7 @@ Partial Public Class DetailGirder
 											CCCFlg = True
 
 
-										ElseIf h.Connect(TSK).BUI = 2 Then
+										ElseIf girder.Connect(TSK).BUI = 2 Then
 											EX = 0
 											TempPD2 = JobData.PolygonArray(CRSHAIREC).Clone
 											TempCCS2 = ColumnCoreSettings.Clone
@@ -385,7 +385,7 @@ Partial Public Class DetailGirder
 											End If
 
 
-											If h.Connect(TSK).BUI = 1 Then
+											If girder.Connect(TSK).BUI = 1 Then
 												If TMP_Z = GUISUU3 Then
 													SX = 1
 												Else
@@ -401,7 +401,7 @@ Partial Public Class DetailGirder
 												CCCFlg = True
 
 
-											ElseIf h.Connect(TSK).BUI = 2 Then
+											ElseIf girder.Connect(TSK).BUI = 2 Then
 												If TMP_Z = GUISUU3 Then
 													EX = 1
 												Else
@@ -426,7 +426,7 @@ Partial Public Class DetailGirder
 									FrameFormSettings = SetDataClass.SetFFFsta(JobData.FFFSTA(JobData.PolygonArray(CRSHAIREC).StaRec))
 									FrameFormHatch = SetDataClass.SearchJobDataFFhai(JobData.PolygonArray(CRSHAIREC).HaiRec)
 
-									If h.Connect(TSK).BUI = 1 Then
+									If girder.Connect(TSK).BUI = 1 Then
 
 										TempPD3 = JobData.PolygonArray(CRSHAIREC).Clone
 										TempFFS1 = FrameFormSettings.Clone
@@ -435,7 +435,7 @@ Partial Public Class DetailGirder
 										CrsCenterFlg = True
 										CrsRightFlg = True
 
-									ElseIf h.Connect(TSK).BUI = 2 Then
+									ElseIf girder.Connect(TSK).BUI = 2 Then
 
 										TempPD4 = JobData.PolygonArray(CRSHAIREC).Clone
 										TempFFS2 = FrameFormSettings.Clone
@@ -461,7 +461,7 @@ Partial Public Class DetailGirder
 
 							ColumnCoreHatch = TempCCH1.Clone
 
-							Call ComputeSolidLimits(h, SX, CCCFlg, TempPD1, CrsRightFlg, TempPD3, CovLft, CovRgt, CovBtm, CovTop, STSKLOP, EDSKLOP, STSKSP, EDSKSP)
+							Call ComputeSolidLimits(girder, SX, CCCFlg, TempPD1, CrsRightFlg, TempPD3, CovLft, CovRgt, CovBtm, CovTop, STSKLOP, EDSKLOP, STSKSP, EDSKSP)
 						End If
 
 
@@ -474,7 +474,7 @@ Partial Public Class DetailGirder
 
 							ColumnCoreHatch = TempCCH2.Clone
 
-							Call ComputeSolidLimits(h, EX, CCLEFTFlg, TempPD2, CCRIGHTFlg, TempPD4, CovLft, CovRgt, CovBtm, CovTop, STSKLOP, EDSKLOP, STSKSP, EDSKSP)
+							Call ComputeSolidLimits(girder, EX, CCLEFTFlg, TempPD2, CCRIGHTFlg, TempPD4, CovLft, CovRgt, CovBtm, CovTop, STSKLOP, EDSKLOP, STSKSP, EDSKSP)
 						End If
 					End If
 				End If
@@ -690,15 +690,15 @@ Partial Public Class DetailGirder
 			Dim BangouFlag As Boolean
 
 			BangouFlag = False
-			If FindPolygonIndex(3102, h.HaiRec) > 0 Then BangouFlag = True
+			If FindPolygonIndex(3102, girder.HaiRec) > 0 Then BangouFlag = True
 
 
 			' Only eight-point solids are detailed. Others are passed over without a record.
-			For JCnt As Integer = 1 To h.SolidNum
+			For JCnt As Integer = 1 To girder.SolidNum
 
 				Dim PntNum As Integer
 
-				PntNum = h.Solids(JCnt).PointNum
+				PntNum = girder.Solids(JCnt).PointNum
 
 				If PntNum = 8 Then
 
@@ -710,7 +710,7 @@ Partial Public Class DetailGirder
 					' PointFlag is read as decimal digits: the tens digit gives SBZTyp, the
 					' hundreds digit SBZNUM, and the thousands and above SBTK. For example, 2310
 					' gives SBZTyp 1, SBZNUM 3 and SBTK 2. The units digit is not read.
-					SBZ = CInt(h.Solids(JCnt).PointFlag)
+					SBZ = CInt(girder.Solids(JCnt).PointFlag)
 
 					SBZTyp = (SBZ Mod 100) \ 10
 					SBZNUM = (SBZ Mod 1000) \ 100
@@ -878,7 +878,7 @@ Partial Public Class DetailGirder
 
 						For CCnt As Integer = 0 To 7
 							SAN(CCnt) = CCnt + 1
-							CoordTool.Observation(h.Solids(JCnt).Points(SAN(CCnt)).x, h.Solids(JCnt).Points(SAN(CCnt)).y, h.Solids(JCnt).Points(SAN(CCnt)).z, X, SAB(CCnt).X, SAB(CCnt).Y, SAB(CCnt).Z)
+							CoordTool.Observation(girder.Solids(JCnt).Points(SAN(CCnt)).x, girder.Solids(JCnt).Points(SAN(CCnt)).y, girder.Solids(JCnt).Points(SAN(CCnt)).z, X, SAB(CCnt).X, SAB(CCnt).Y, SAB(CCnt).Z)
 						Next
 
 						Dim CCnt4 As Integer
@@ -944,15 +944,15 @@ Partial Public Class DetailGirder
 						For CCnt As Integer = 0 To 3
 							CCNT2 = CCNT2 + 1
 
-							S_AVEX = S_AVEX + h.Solids(JCnt).Points(SAN(CCnt)).x
-							S_AVEY = S_AVEY + h.Solids(JCnt).Points(SAN(CCnt)).y
-							S_AVEZ = S_AVEZ + h.Solids(JCnt).Points(SAN(CCnt)).z
+							S_AVEX = S_AVEX + girder.Solids(JCnt).Points(SAN(CCnt)).x
+							S_AVEY = S_AVEY + girder.Solids(JCnt).Points(SAN(CCnt)).y
+							S_AVEZ = S_AVEZ + girder.Solids(JCnt).Points(SAN(CCnt)).z
 						Next
 						For CCnt As Integer = 4 To 7
 							P1 = P1 + 1
-							AVEX = AVEX + h.Solids(JCnt).Points(SAN(CCnt)).x
-							AVEY = AVEY + h.Solids(JCnt).Points(SAN(CCnt)).y
-							AVEZ = AVEZ + h.Solids(JCnt).Points(SAN(CCnt)).z
+							AVEX = AVEX + girder.Solids(JCnt).Points(SAN(CCnt)).x
+							AVEY = AVEY + girder.Solids(JCnt).Points(SAN(CCnt)).y
+							AVEZ = AVEZ + girder.Solids(JCnt).Points(SAN(CCnt)).z
 						Next
 						AVEX = AVEX / P1
 						AVEY = AVEY / P1
@@ -967,14 +967,14 @@ Partial Public Class DetailGirder
 						Dim AVESY(4 - 1) As Detail3D.Polygon3DStructure_Dbl
 
 						For CCnt As Integer = 0 To 3
-							AVESY(CCnt).X = h.Solids(JCnt).Points(SAN(CCnt)).x
-							AVESY(CCnt).Y = h.Solids(JCnt).Points(SAN(CCnt)).y
-							AVESY(CCnt).Z = h.Solids(JCnt).Points(SAN(CCnt)).z
+							AVESY(CCnt).X = girder.Solids(JCnt).Points(SAN(CCnt)).x
+							AVESY(CCnt).Y = girder.Solids(JCnt).Points(SAN(CCnt)).y
+							AVESY(CCnt).Z = girder.Solids(JCnt).Points(SAN(CCnt)).z
 						Next
 						For CCnt As Integer = 4 To 7
-							AVESX(CCnt - 4).X = h.Solids(JCnt).Points(SAN(CCnt)).x
-							AVESX(CCnt - 4).Y = h.Solids(JCnt).Points(SAN(CCnt)).y
-							AVESX(CCnt - 4).Z = h.Solids(JCnt).Points(SAN(CCnt)).z
+							AVESX(CCnt - 4).X = girder.Solids(JCnt).Points(SAN(CCnt)).x
+							AVESX(CCnt - 4).Y = girder.Solids(JCnt).Points(SAN(CCnt)).y
+							AVESX(CCnt - 4).Z = girder.Solids(JCnt).Points(SAN(CCnt)).z
 						Next
 
 
@@ -1361,15 +1361,15 @@ Partial Public Class DetailGirder
 										End If
 									Else
 
-										Dim MA1 As Double = h.Solids(JCnt).Points(1).x
-										Dim MA2 As Double = h.Solids(JCnt).Points(1).y
-										Dim MA3 As Double = h.Solids(JCnt).Points(1).z
-										Dim MB1 As Double = h.Solids(JCnt).Points(2).x
-										Dim MB2 As Double = h.Solids(JCnt).Points(2).y
-										Dim MB3 As Double = h.Solids(JCnt).Points(2).z
-										Dim MC1 As Double = h.Solids(JCnt).Points(5).x
-										Dim MC2 As Double = h.Solids(JCnt).Points(5).y
-										Dim MC3 As Double = h.Solids(JCnt).Points(5).z
+										Dim MA1 As Double = girder.Solids(JCnt).Points(1).x
+										Dim MA2 As Double = girder.Solids(JCnt).Points(1).y
+										Dim MA3 As Double = girder.Solids(JCnt).Points(1).z
+										Dim MB1 As Double = girder.Solids(JCnt).Points(2).x
+										Dim MB2 As Double = girder.Solids(JCnt).Points(2).y
+										Dim MB3 As Double = girder.Solids(JCnt).Points(2).z
+										Dim MC1 As Double = girder.Solids(JCnt).Points(5).x
+										Dim MC2 As Double = girder.Solids(JCnt).Points(5).y
+										Dim MC3 As Double = girder.Solids(JCnt).Points(5).z
 
 										Call Detail3D.ComputePlaneCoefficients(MA1, MA2, MA3, MB1, MB2, MB3, MC1, MC2, MC3, PlnA, PlnB, PlnC, PlnD)
 
@@ -1561,15 +1561,15 @@ Partial Public Class DetailGirder
 
 									Else
 
-										Dim MA1 As Double = h.Solids(JCnt).Points(1).x
-										Dim MA2 As Double = h.Solids(JCnt).Points(1).y
-										Dim MA3 As Double = h.Solids(JCnt).Points(1).z
-										Dim MB1 As Double = h.Solids(JCnt).Points(2).x
-										Dim MB2 As Double = h.Solids(JCnt).Points(2).y
-										Dim MB3 As Double = h.Solids(JCnt).Points(2).z
-										Dim MC1 As Double = h.Solids(JCnt).Points(5).x
-										Dim MC2 As Double = h.Solids(JCnt).Points(5).y
-										Dim MC3 As Double = h.Solids(JCnt).Points(5).z
+										Dim MA1 As Double = girder.Solids(JCnt).Points(1).x
+										Dim MA2 As Double = girder.Solids(JCnt).Points(1).y
+										Dim MA3 As Double = girder.Solids(JCnt).Points(1).z
+										Dim MB1 As Double = girder.Solids(JCnt).Points(2).x
+										Dim MB2 As Double = girder.Solids(JCnt).Points(2).y
+										Dim MB3 As Double = girder.Solids(JCnt).Points(2).z
+										Dim MC1 As Double = girder.Solids(JCnt).Points(5).x
+										Dim MC2 As Double = girder.Solids(JCnt).Points(5).y
+										Dim MC3 As Double = girder.Solids(JCnt).Points(5).z
 
 										Call Detail3D.ComputePlaneCoefficients(MA1, MA2, MA3, MB1, MB2, MB3, MC1, MC2, MC3, PlnA, PlnB, PlnC, PlnD)
 
@@ -1630,15 +1630,15 @@ Partial Public Class DetailGirder
 
 							Else
 
-								Dim MA1 As Double = h.Solids(JCnt).Points(1).x
-								Dim MA2 As Double = h.Solids(JCnt).Points(1).y
-								Dim MA3 As Double = h.Solids(JCnt).Points(1).z
-								Dim MB1 As Double = h.Solids(JCnt).Points(2).x
-								Dim MB2 As Double = h.Solids(JCnt).Points(2).y
-								Dim MB3 As Double = h.Solids(JCnt).Points(2).z
-								Dim MC1 As Double = h.Solids(JCnt).Points(5).x
-								Dim MC2 As Double = h.Solids(JCnt).Points(5).y
-								Dim MC3 As Double = h.Solids(JCnt).Points(5).z
+								Dim MA1 As Double = girder.Solids(JCnt).Points(1).x
+								Dim MA2 As Double = girder.Solids(JCnt).Points(1).y
+								Dim MA3 As Double = girder.Solids(JCnt).Points(1).z
+								Dim MB1 As Double = girder.Solids(JCnt).Points(2).x
+								Dim MB2 As Double = girder.Solids(JCnt).Points(2).y
+								Dim MB3 As Double = girder.Solids(JCnt).Points(2).z
+								Dim MC1 As Double = girder.Solids(JCnt).Points(5).x
+								Dim MC2 As Double = girder.Solids(JCnt).Points(5).y
+								Dim MC3 As Double = girder.Solids(JCnt).Points(5).z
 
 								Call Detail3D.ComputePlaneCoefficients(MA1, MA2, MA3, MB1, MB2, MB3, MC1, MC2, MC3, PlnA, PlnB, PlnC, PlnD)
 
@@ -1664,7 +1664,7 @@ Partial Public Class DetailGirder
 
 						' Sizes are passed as the number after the first character. For example,
 						' "D25" gives 25, and "" or "D" gives 0.
-						Call BuildRebarLayout(g, h, 2, TMP_Z, TMP_HO, X, REP, EE, BangouFlag, SBZ, Val(Mid(CurTekMrk, 2)), Val(Mid(CurHoTekMrk, 2)), CurTekKou, MaxTekKou, CurHoshuu, CurHoTypNum, CurHoTyp, CurHoCPit, HoopHaichi, HoopKa, DX)
+						Call BuildRebarLayout(index, girder, 2, TMP_Z, TMP_HO, X, REP, EE, BangouFlag, SBZ, Val(Mid(CurTekMrk, 2)), Val(Mid(CurHoTekMrk, 2)), CurTekKou, MaxTekKou, CurHoshuu, CurHoTypNum, CurHoTyp, CurHoCPit, HoopHaichi, HoopKa, DX)
 
 					End If
 
@@ -1673,7 +1673,7 @@ Partial Public Class DetailGirder
 			Next
 
 			' Det3DRec is set to one past Detail3D.DetailCount.
-			h.Det3DRec = Detail3D.DetailCount + 1
+			girder.Det3DRec = Detail3D.DetailCount + 1
 
 		End If
 
