@@ -5,11 +5,11 @@ Namespace GarroLor
         ''' <summary>
         ''' Builds _detailResult for one 2102 or 2302 polygon entry. It derives local axes from the
         ''' placement angle, trims the clear core ends against adjoining members, writes station
-        ''' text summarising the bars, and adds one hoop record per eligible solid. c is ByRef and
+        ''' text summarising the bars, and adds one hoop record per eligible solid. column is ByRef and
         ''' receives the next Det3DRec when a record is built. The method also writes shared state:
         ''' FileFormat settings, _cornerPlate, _clearance and _offsetY.
         ''' </summary>
-        Private Shared Function BuildColumnDetail(ByRef c As FileFormat.Polygon3DArrayxStructure) As Boolean
+        Private Shared Function BuildColumnDetail(ByRef column As FileFormat.Polygon3DArrayxStructure) As Boolean
 
             BuildColumnDetail = False
             Dim haisuu As Integer = 0
@@ -21,24 +21,24 @@ Namespace GarroLor
             _detailResult = Nothing
 
             '   データの取り出し
-            Dim lineID As Integer = c.LineID                         '   線分ロ－カル変数
-            Dim solidNum As Integer = c.SolidNum                     '   立体数
-            Dim sakuzuflag As Integer = c.SakuzuFlag                 '   作図済フラグ
-            Dim haifile As String = c.HaiFile                        '   配置ファイル
-            Dim haiRec As Integer = c.HaiRec                         '   配置レコード
-            Dim det3drec As Integer = c.Det3DRec                     '   3D部材レコード
-            Dim stafile As String = c.StaFile                        '   断面形状ファイル
-            Dim staRec As Integer = c.StaRec                         '   断面形状レコード
-            Dim buzai1 As Double = c.Buzai1                          '   部材１
-            Dim fgoID As Integer = c.JointId
-            Dim fgoname As String = c.FgoName
-            Dim buzai2 As Double = c.Buzai2                          '   部材２
-            Dim sinsx As Double = c.SinSx                            '   芯始点Ｘ
-            Dim sinsy As Double = c.SinSy                            '   芯始点Ｙ
-            Dim sinsz As Double = c.SinSz                            '   芯始点Ｚ
-            Dim sinex As Double = c.SinEx                            '   芯終点Ｘ
-            Dim siney As Double = c.SinEy                            '   芯終点Ｙ
-            Dim sinez As Double = c.SinEz                            '   芯終点Ｚ
+            Dim lineID As Integer = column.LineID                         '   線分ロ－カル変数
+            Dim solidNum As Integer = column.SolidNum                     '   立体数
+            Dim sakuzuflag As Integer = column.SakuzuFlag                 '   作図済フラグ
+            Dim haifile As String = column.HaiFile                        '   配置ファイル
+            Dim haiRec As Integer = column.HaiRec                         '   配置レコード
+            Dim det3drec As Integer = column.Det3DRec                     '   3D部材レコード
+            Dim stafile As String = column.StaFile                        '   断面形状ファイル
+            Dim staRec As Integer = column.StaRec                         '   断面形状レコード
+            Dim buzai1 As Double = column.Buzai1                          '   部材１
+            Dim fgoID As Integer = column.JointId
+            Dim fgoname As String = column.FgoName
+            Dim buzai2 As Double = column.Buzai2                          '   部材２
+            Dim sinsx As Double = column.SinSx                            '   芯始点Ｘ
+            Dim sinsy As Double = column.SinSy                            '   芯始点Ｙ
+            Dim sinsz As Double = column.SinSz                            '   芯始点Ｚ
+            Dim sinex As Double = column.SinEx                            '   芯終点Ｘ
+            Dim siney As Double = column.SinEy                            '   芯終点Ｙ
+            Dim sinez As Double = column.SinEz                            '   芯終点Ｚ
 
             Dim flg As Boolean
 
@@ -87,7 +87,7 @@ Namespace GarroLor
                         topz = stz + 1
                         btmz = stz
 
-                        GetZRange(c, sinez, sinsz)
+                        GetZRange(column, sinez, sinsz)
 
                         enx = stx
                         eny = sty
@@ -730,9 +730,9 @@ Namespace GarroLor
                 If lineID = 2302 Then
                     ' Connect is scanned from index 1 and must be allocated. Only the first BUI 1
                     ' connection that is a 2302 is taken.
-                    For ipn = 1 To UBound(c.Connect)
-                        If c.Connect(ipn).BUI = 1 Then
-                            kk = c.Connect(ipn).ConnectHaiRec
+                    For ipn = 1 To UBound(column.Connect)
+                        If column.Connect(ipn).BUI = 1 Then
+                            kk = column.Connect(ipn).ConnectHaiRec
 
                             vLn = JobData.PolygonArray(kk).LineID
                             Select Case vLn
@@ -767,9 +767,9 @@ Jump1:
 
                     Else
                         vStno = 0
-                        For ipn = 1 To UBound(c.Connect)
-                            If c.Connect(ipn).BUI = 1 Then
-                                kk = c.Connect(ipn).ConnectHaiRec
+                        For ipn = 1 To UBound(column.Connect)
+                            If column.Connect(ipn).BUI = 1 Then
+                                kk = column.Connect(ipn).ConnectHaiRec
 
                                 vLn = JobData.PolygonArray(kk).LineID
 
@@ -897,9 +897,9 @@ Jump1:
                 connStaRec = 0
 
                 If lineID = 2302 Then
-                    For ipn = 1 To UBound(c.Connect)
-                        If c.Connect(ipn).BUI = 2 Then
-                            kk = c.Connect(ipn).ConnectHaiRec
+                    For ipn = 1 To UBound(column.Connect)
+                        If column.Connect(ipn).BUI = 2 Then
+                            kk = column.Connect(ipn).ConnectHaiRec
 
                             vLn = JobData.PolygonArray(kk).LineID
                             Select Case vLn
@@ -931,9 +931,9 @@ Jump2:
 
                     Else
                         vStno = 0
-                        For ipn = 1 To UBound(c.Connect)
-                            If c.Connect(ipn).BUI = 2 Then
-                                kk = c.Connect(ipn).ConnectHaiRec
+                        For ipn = 1 To UBound(column.Connect)
+                            If column.Connect(ipn).BUI = 2 Then
+                                kk = column.Connect(ipn).ConnectHaiRec
                                 vLn = JobData.PolygonArray(kk).LineID
 
                                 Select Case vLn
@@ -980,11 +980,11 @@ Jump2:
 
                     If Not BKKYOU Then
                         BKKYOU = False
-                        ' This search runs for 2102 as well, so c.Connect must be allocated for
+                        ' This search runs for 2102 as well, so column.Connect must be allocated for
                         ' both line IDs.
-                        For ipn = 1 To UBound(c.Connect)
-                            If c.Connect(ipn).BUI = 2 Then
-                                kk = c.Connect(ipn).ConnectHaiRec
+                        For ipn = 1 To UBound(column.Connect)
+                            If column.Connect(ipn).BUI = 2 Then
+                                kk = column.Connect(ipn).ConnectHaiRec
 
                                 vLn = JobData.PolygonArray(kk).LineID
                                 Select Case vLn
@@ -1417,7 +1417,7 @@ Jump3:
 Jump5:
 
                     ' Only PointNum -1 and 8 solids produce hoop data; any other value is ignored.
-                    Select Case c.Solids(vSn).PointNum
+                    Select Case column.Solids(vSn).PointNum
                         Case -1
 
                             ' _clearance and _offsetY are shared fields. A -1 solid resets both to
@@ -1428,7 +1428,7 @@ Jump5:
 
                             ' HaiRec is made negative here and positive for an 8-point solid, so
                             ' its sign reflects the last kind of solid processed.
-                            If c.Solids(vSn).PointFlag >= 0 And c.Solids(vSn).PointNot = False Then
+                            If column.Solids(vSn).PointFlag >= 0 And column.Solids(vSn).PointNot = False Then
                                 _detailResult.HaiRec = -Math.Abs(_detailResult.HaiRec)
 
                                 store = ""
@@ -1493,7 +1493,7 @@ Jump5:
                                     End If
                                     ' Points(2).x and Points(4).x hold PointFlag - M rather than a
                                     ' coordinate.
-                                    _detailResult.HoopStps(kk).Points(2).x = c.Solids(vSn).PointFlag - _cornerPlate.M
+                                    _detailResult.HoopStps(kk).Points(2).x = column.Solids(vSn).PointFlag - _cornerPlate.M
 
                                     If headnum = 2 Then
                                         CoordTool.CalcMove3D(ptEx, ptEy, ptEz, sinex, siney, sinez, sinsx, sinsy, sinsz, maxlen, xx, yy, zz)
@@ -1503,7 +1503,7 @@ Jump5:
                                     Else
                                         CoordTool.CalcMove3D(ptEx, ptEy, ptEz, sinex, siney, sinez, sinsx, sinsy, sinsz, _originOffset, _detailResult.HoopStps(kk).Points(3).x, _detailResult.HoopStps(kk).Points(3).y, _detailResult.HoopStps(kk).Points(3).z)
                                     End If
-                                    _detailResult.HoopStps(kk).Points(4).x = c.Solids(vSn).PointFlag - _cornerPlate.M
+                                    _detailResult.HoopStps(kk).Points(4).x = column.Solids(vSn).PointFlag - _cornerPlate.M
                                 Else
 
                                     If headnum = 1 Then
@@ -1520,7 +1520,7 @@ Jump5:
                                             CoordTool.CalcMove3D(ptSx, ptSy, ptSz, sinsx, sinsy, sinsz, sinex, siney, sinez, _originOffset, _detailResult.HoopStps(kk).Points(1).x, _detailResult.HoopStps(kk).Points(1).y, _detailResult.HoopStps(kk).Points(1).z)
                                         End If
                                     End If
-                                    _detailResult.HoopStps(kk).Points(2).x = c.Solids(vSn).PointFlag - _cornerPlate.M
+                                    _detailResult.HoopStps(kk).Points(2).x = column.Solids(vSn).PointFlag - _cornerPlate.M
 
                                     If headnum = 2 Then
                                         CoordTool.CalcMove3D(ptEx, ptEy, ptEz, sinex, siney, sinez, sinsx, sinsy, sinsz, maxlen, xx, yy, zz)
@@ -1537,7 +1537,7 @@ Jump5:
                                         End If
                                     End If
 
-                                    _detailResult.HoopStps(kk).Points(4).x = c.Solids(vSn).PointFlag - _cornerPlate.M
+                                    _detailResult.HoopStps(kk).Points(4).x = column.Solids(vSn).PointFlag - _cornerPlate.M
 
                                 End If
 
@@ -1552,9 +1552,9 @@ Jump5:
                                     ' ends. tx(1).X and tx(3).X carry PointFlag - M, and the Z
                                     ' slots carry sinez and sinsz, not coordinates.
                                     CoordTool.Observation(ptSx, ptSy, ptSz, obs, tx(0).X, tx(0).Y, tx(0).Z)
-                                    tx(1).X = c.Solids(vSn).PointFlag - _cornerPlate.M
+                                    tx(1).X = column.Solids(vSn).PointFlag - _cornerPlate.M
                                     CoordTool.Observation(ptEx, ptEy, ptEz, obs, tx(2).X, tx(2).Y, tx(2).Z)
-                                    tx(3).X = c.Solids(vSn).PointFlag - _cornerPlate.M
+                                    tx(3).X = column.Solids(vSn).PointFlag - _cornerPlate.M
 
                                     tx(1).Z = sinez
                                     tx(3).Z = sinsz
@@ -1566,9 +1566,9 @@ Jump5:
                                     ReDim tx(3)
 
                                     CoordTool.Observation(ptSx, ptSy, ptSz, obs, tx(0).X, tx(0).Y, tx(0).Z)
-                                    tx(1).X = c.Solids(vSn).PointFlag - _cornerPlate.M
+                                    tx(1).X = column.Solids(vSn).PointFlag - _cornerPlate.M
                                     CoordTool.Observation(ptEx, ptEy, ptEz, obs, tx(2).X, tx(2).Y, tx(2).Z)
-                                    tx(3).X = c.Solids(vSn).PointFlag - _cornerPlate.M
+                                    tx(3).X = column.Solids(vSn).PointFlag - _cornerPlate.M
 
                                     ' Example: ptS at z 100 and ptE at z 2900 on a vertical core
                                     ' give 2800.
@@ -1583,7 +1583,7 @@ Jump5:
 
                         Case 8
 
-                            If c.Solids(vSn).PointNot = False Then
+                            If column.Solids(vSn).PointNot = False Then
 
                                 _detailResult.HaiRec = Math.Abs(_detailResult.HaiRec)
 
@@ -1761,7 +1761,7 @@ Jump5:
                                         ' it.
                                         For i4 As Integer = 0 To 3
 
-                                            CoordTool.CalcCrossLinePlane(c.Solids(vSn).Points(1 + i4).x, c.Solids(vSn).Points(1 + i4).y, c.Solids(vSn).Points(1 + i4).z, c.Solids(vSn).Points(5 + i4).x, c.Solids(vSn).Points(5 + i4).y, c.Solids(vSn).Points(5 + i4).z, obs(3, 1), obs(3, 2), obs(3, 3), RM, xx, yy, zz)
+                                            CoordTool.CalcCrossLinePlane(column.Solids(vSn).Points(1 + i4).x, column.Solids(vSn).Points(1 + i4).y, column.Solids(vSn).Points(1 + i4).z, column.Solids(vSn).Points(5 + i4).x, column.Solids(vSn).Points(5 + i4).y, column.Solids(vSn).Points(5 + i4).z, obs(3, 1), obs(3, 2), obs(3, 3), RM, xx, yy, zz)
 
                                             PM = -Math.Sign(xx * obs(1, 1) + yy * obs(1, 2) + zz * obs(1, 3) + obs(1, 4))
                                             QM = -Math.Sign(xx * obs(2, 1) + yy * obs(2, 2) + zz * obs(2, 3) + obs(2, 4))
@@ -1769,7 +1769,7 @@ Jump5:
                                             CoordTool.CalcMove3D(xx, yy, zz, 0, 0, 0, obs(1, 1), obs(1, 2), obs(1, 3), 0, exx, exy, exz)
                                             CoordTool.CalcMove3D(exx, exy, exz, 0, 0, 0, obs(2, 1), obs(2, 2), obs(2, 3), 0, tx(i4).X, tx(i4).Y, tx(i4).Z)
 
-                                            CoordTool.CalcCrossLinePlane(c.Solids(vSn).Points(1 + i4).x, c.Solids(vSn).Points(1 + i4).y, c.Solids(vSn).Points(1 + i4).z, c.Solids(vSn).Points(5 + i4).x, c.Solids(vSn).Points(5 + i4).y, c.Solids(vSn).Points(5 + i4).z, obs(3, 1), obs(3, 2), obs(3, 3), RR, xx, yy, zz)
+                                            CoordTool.CalcCrossLinePlane(column.Solids(vSn).Points(1 + i4).x, column.Solids(vSn).Points(1 + i4).y, column.Solids(vSn).Points(1 + i4).z, column.Solids(vSn).Points(5 + i4).x, column.Solids(vSn).Points(5 + i4).y, column.Solids(vSn).Points(5 + i4).z, obs(3, 1), obs(3, 2), obs(3, 3), RR, xx, yy, zz)
 
                                             PM = -Math.Sign(xx * obs(1, 1) + yy * obs(1, 2) + zz * obs(1, 3) + obs(1, 4))
                                             QM = -Math.Sign(xx * obs(2, 1) + yy * obs(2, 2) + zz * obs(2, 3) + obs(2, 4))
@@ -1820,7 +1820,7 @@ Jump5:
 
                                     SetBoundaryByQuadrant(i5, _cornerPlate, _clearance, _offsetY)
 
-                                    CoordTool.CalcCrossLinePlane(c.Solids(vSn).Points(1 + i5).x, c.Solids(vSn).Points(1 + i5).y, c.Solids(vSn).Points(1 + i5).z, c.Solids(vSn).Points(5 + i5).x, c.Solids(vSn).Points(5 + i5).y, c.Solids(vSn).Points(5 + i5).z, obs(3, 1), obs(3, 2), obs(3, 3), RM, xx, yy, zz)
+                                    CoordTool.CalcCrossLinePlane(column.Solids(vSn).Points(1 + i5).x, column.Solids(vSn).Points(1 + i5).y, column.Solids(vSn).Points(1 + i5).z, column.Solids(vSn).Points(5 + i5).x, column.Solids(vSn).Points(5 + i5).y, column.Solids(vSn).Points(5 + i5).z, obs(3, 1), obs(3, 2), obs(3, 3), RM, xx, yy, zz)
 
                                     ' PM and QM are minus the sign of the point's local X and Y,
                                     ' so the moves below push each corner toward the core. A
@@ -1833,7 +1833,7 @@ Jump5:
                                     CoordTool.CalcMove3D(xx, yy, zz, 0, 0, 0, obs(1, 1), obs(1, 2), obs(1, 3), _clearance * PM, mvX, mvY, mvZ)
                                     CoordTool.CalcMove3D(mvX, mvY, mvZ, 0, 0, 0, obs(2, 1), obs(2, 2), obs(2, 3), _offsetY * QM, tx(i5).X, tx(i5).Y, tx(i5).Z)
 
-                                    CoordTool.CalcCrossLinePlane(c.Solids(vSn).Points(1 + i5).x, c.Solids(vSn).Points(1 + i5).y, c.Solids(vSn).Points(1 + i5).z, c.Solids(vSn).Points(5 + i5).x, c.Solids(vSn).Points(5 + i5).y, c.Solids(vSn).Points(5 + i5).z, obs(3, 1), obs(3, 2), obs(3, 3), RR, xx, yy, zz)
+                                    CoordTool.CalcCrossLinePlane(column.Solids(vSn).Points(1 + i5).x, column.Solids(vSn).Points(1 + i5).y, column.Solids(vSn).Points(1 + i5).z, column.Solids(vSn).Points(5 + i5).x, column.Solids(vSn).Points(5 + i5).y, column.Solids(vSn).Points(5 + i5).z, obs(3, 1), obs(3, 2), obs(3, 3), RR, xx, yy, zz)
 
                                     PM = -Math.Sign(xx * obs(1, 1) + yy * obs(1, 2) + zz * obs(1, 3) + obs(1, 4))
                                     QM = -Math.Sign(xx * obs(2, 1) + yy * obs(2, 2) + zz * obs(2, 3) + obs(2, 4))
@@ -1929,7 +1929,7 @@ Jump5:
                 Next
 
                 '   次回の範囲をセット
-                c.Det3DRec = Detail3D.DetailCount + 1
+                column.Det3DRec = Detail3D.DetailCount + 1
 
             End If
 

@@ -12,7 +12,7 @@ Namespace GarroLor
         ''' True even if nothing was written. It overwrites the shared FileFormat settings and
         ''' hatches, _detailStructure and _ribPlate.
         ''' </summary>
-        Private Shared Function BuildColumnDetails(ByRef c As FileFormat.Polygon3DArrayxStructure) As Boolean
+        Private Shared Function BuildColumnDetails(ByRef column As FileFormat.Polygon3DArrayxStructure) As Boolean
             Dim nodeX As Integer = 0, nodeY As Integer = 0, nodeZ As Integer = 0
             Dim topNodeX As Integer = 0, topNodeY As Integer = 0, topNodeZ As Integer = 0
             Dim upperFloor As Integer = 0, lowerFloor As Integer = 0
@@ -116,20 +116,20 @@ Namespace GarroLor
             ' because AddColumnPlates takes two.
             hookType = JobData.BuildSettings.Rebar.CTopHook
             footingHookType = JobData.BuildSettings.Rebar.CTopHook
-            lineId = c.LineID
-            solidNum = c.SolidNum
-            haiFile = c.HaiFile
-            haiRec = c.HaiRec
-            det3DRec = c.Det3DRec
-            staFile = c.StaFile
-            staRec = c.StaRec
-            fgoName = c.FgoName
-            sinSx = c.SinSx
-            sinSy = c.SinSy
-            sinSz = c.SinSz
-            sinEx = c.SinEx
-            sinEy = c.SinEy
-            sinEz = c.SinEz
+            lineId = column.LineID
+            solidNum = column.SolidNum
+            haiFile = column.HaiFile
+            haiRec = column.HaiRec
+            det3DRec = column.Det3DRec
+            staFile = column.StaFile
+            staRec = column.StaRec
+            fgoName = column.FgoName
+            sinSx = column.SinSx
+            sinSy = column.SinSy
+            sinSz = column.SinSz
+            sinEx = column.SinEx
+            sinEy = column.SinEy
+            sinEz = column.SinEz
 
             ' All bar data below is read from the column's own Det3DRec entry through
             ' _detailStructure.
@@ -319,26 +319,26 @@ Namespace GarroLor
             For solidIndex As Integer = 1 To solidNum
                 ' A round solid (PointNum -1) stores only two points, so only points 1 and 2 are
                 ' read. Every other solid is read as eight points.
-                If c.Solids(solidIndex).PointNum = -1 Then
-                    If maxZ < c.Solids(solidIndex).Points(1).z Then
-                        maxZ = c.Solids(solidIndex).Points(1).z
+                If column.Solids(solidIndex).PointNum = -1 Then
+                    If maxZ < column.Solids(solidIndex).Points(1).z Then
+                        maxZ = column.Solids(solidIndex).Points(1).z
                     End If
-                    If minZ > c.Solids(solidIndex).Points(1).z Then
-                        minZ = c.Solids(solidIndex).Points(1).z
+                    If minZ > column.Solids(solidIndex).Points(1).z Then
+                        minZ = column.Solids(solidIndex).Points(1).z
                     End If
-                    If maxZ < c.Solids(solidIndex).Points(2).z Then
-                        maxZ = c.Solids(solidIndex).Points(2).z
+                    If maxZ < column.Solids(solidIndex).Points(2).z Then
+                        maxZ = column.Solids(solidIndex).Points(2).z
                     End If
-                    If minZ > c.Solids(solidIndex).Points(2).z Then
-                        minZ = c.Solids(solidIndex).Points(2).z
+                    If minZ > column.Solids(solidIndex).Points(2).z Then
+                        minZ = column.Solids(solidIndex).Points(2).z
                     End If
                 Else
                     For pointIndex As Integer = 1 To 8
-                        If maxZ < c.Solids(solidIndex).Points(pointIndex).z Then
-                            maxZ = c.Solids(solidIndex).Points(pointIndex).z
+                        If maxZ < column.Solids(solidIndex).Points(pointIndex).z Then
+                            maxZ = column.Solids(solidIndex).Points(pointIndex).z
                         End If
-                        If minZ > c.Solids(solidIndex).Points(pointIndex).z Then
-                            minZ = c.Solids(solidIndex).Points(pointIndex).z
+                        If minZ > column.Solids(solidIndex).Points(pointIndex).z Then
+                            minZ = column.Solids(solidIndex).Points(pointIndex).z
                         End If
                     Next
                 End If
@@ -364,19 +364,19 @@ Namespace GarroLor
                     faceAMinZ = Double.MaxValue
                     faceBMinZ = Double.MaxValue
                     For pointIndex As Integer = 1 To 4
-                        faceACenterX += c.Solids(solid).Points(pointIndex).x
-                        faceACenterY += c.Solids(solid).Points(pointIndex).y
-                        faceACenterZ += c.Solids(solid).Points(pointIndex).z
-                        If faceAMinZ > c.Solids(solid).Points(pointIndex).z Then
-                            faceAMinZ = c.Solids(solid).Points(pointIndex).z
+                        faceACenterX += column.Solids(solid).Points(pointIndex).x
+                        faceACenterY += column.Solids(solid).Points(pointIndex).y
+                        faceACenterZ += column.Solids(solid).Points(pointIndex).z
+                        If faceAMinZ > column.Solids(solid).Points(pointIndex).z Then
+                            faceAMinZ = column.Solids(solid).Points(pointIndex).z
                         End If
                     Next
                     For pointIndex As Integer = 5 To 8
-                        faceBCenterX += c.Solids(solid).Points(pointIndex).x
-                        faceBCenterY += c.Solids(solid).Points(pointIndex).y
-                        faceBCenterZ += c.Solids(solid).Points(pointIndex).z
-                        If faceBMinZ > c.Solids(solid).Points(pointIndex).z Then
-                            faceBMinZ = c.Solids(solid).Points(pointIndex).z
+                        faceBCenterX += column.Solids(solid).Points(pointIndex).x
+                        faceBCenterY += column.Solids(solid).Points(pointIndex).y
+                        faceBCenterZ += column.Solids(solid).Points(pointIndex).z
+                        If faceBMinZ > column.Solids(solid).Points(pointIndex).z Then
+                            faceBMinZ = column.Solids(solid).Points(pointIndex).z
                         End If
                     Next
                     faceACenterX /= 4
@@ -412,7 +412,7 @@ Namespace GarroLor
                 End If
 
                 isRound = False
-                If c.Solids(solid).PointNum = -1 Then
+                If column.Solids(solid).PointNum = -1 Then
                     isRound = True
                 End If
 
@@ -538,17 +538,17 @@ Namespace GarroLor
                     If lineId = 2102 Then
                         adjacentColumn = 0
                     Else
-                        adjacentColumn = FindConnectedPolygon(2302, c, 2, "CCCHAI")
+                        adjacentColumn = FindConnectedPolygon(2302, column, 2, "CCCHAI")
                     End If
                     If adjacentColumn = 0 Then
                         If haiFile = "FCCHAI" Then
                             ' An FCCHAI base takes only the footing's lowest point. A round
                             ' footing solid adds only its point 1, and jointTopZ is left unset.
-                            footingPolygon = FindConnectedPolygon(2002, c, 2, "")
+                            footingPolygon = FindConnectedPolygon(2002, column, 2, "")
                             If footingPolygon <> 0 Then
                                 Dim footingSolidNum As Integer = JobData.PolygonArray(footingPolygon).SolidNum
                                 jointBottomZ = Double.MaxValue
-                                footingLinkPolygon = FindConnectedPolygon(2052, c, 2, "")
+                                footingLinkPolygon = FindConnectedPolygon(2052, column, 2, "")
 
                                 For footingSolid As Integer = 1 To footingSolidNum
                                     If JobData.PolygonArray(footingPolygon).Solids(footingSolid).PointNum = -1 Then
@@ -565,7 +565,7 @@ Namespace GarroLor
                                 Next
                             End If
                         Else
-                            footingPolygon = FindConnectedPolygon(2002, c, 2, "")
+                            footingPolygon = FindConnectedPolygon(2002, column, 2, "")
                             If footingPolygon <> 0 Then
                                 ' A non-FCCHAI footing is used only when its GUID has a footing
                                 ' hatch. All top values then become the footing top and all bottom
@@ -574,7 +574,7 @@ Namespace GarroLor
                                 If footingHaiIndex > 0 Then
                                     FileFormat.FrameFormHatch = SetDataClass.SetFFFhai(JobData.FootingHais(footingHaiIndex))
                                     footingHaiIndex = SetDataClass.SetFFFstaData(JobData.PolygonArray(footingPolygon).FgoName)
-                                    footingLinkPolygon = FindConnectedPolygon(2052, c, 2, "")
+                                    footingLinkPolygon = FindConnectedPolygon(2052, column, 2, "")
 
                                     Dim footingSolidNum As Integer = JobData.PolygonArray(footingPolygon).SolidNum
                                     jointBottomZ = Double.MaxValue
@@ -615,9 +615,9 @@ Namespace GarroLor
                         ' the bounds of the named sta array and that record's Fugo equals the
                         ' polygon's FgoName.
                         If footingPolygon = 0 Then
-                            For connectIndex As Integer = 1 To UBound(c.Connect)
-                                If c.Connect(connectIndex).BUI = 2 Then
-                                    Dim girderPolygon As Integer = c.Connect(connectIndex).ConnectHaiRec
+                            For connectIndex As Integer = 1 To UBound(column.Connect)
+                                If column.Connect(connectIndex).BUI = 2 Then
+                                    Dim girderPolygon As Integer = column.Connect(connectIndex).ConnectHaiRec
                                     Dim girderMatched As Boolean = False
                                     Dim direction As Integer
                                     Dim pointCount As Integer
@@ -1025,8 +1025,8 @@ Namespace GarroLor
                                 Dim faceY(0, 0) As Double
                                 Dim faceZ(0, 0) As Double
 
-                                FillPointCoordinates(c, coordsX, coordsY, coordsZ)
-                                FindNearestSolid(c, nodeX, nodeY, nodeZ, faceX, faceY, faceZ, coordsX, coordsY, coordsZ, jointBottomZ, nearestSolid)
+                                FillPointCoordinates(column, coordsX, coordsY, coordsZ)
+                                FindNearestSolid(column, nodeX, nodeY, nodeZ, faceX, faceY, faceZ, coordsX, coordsY, coordsZ, jointBottomZ, nearestSolid)
                             End If
                         End If
 
@@ -1370,9 +1370,9 @@ Namespace GarroLor
                 If lineId <> 2102 Then
                     Dim topGirderSta As Integer = 0
                     Dim topDirection As Integer = 0
-                    For connectIndex As Integer = 1 To UBound(c.Connect)
-                        If c.Connect(connectIndex).BUI = 1 Then
-                            Dim girderPolygon As Integer = c.Connect(connectIndex).ConnectHaiRec
+                    For connectIndex As Integer = 1 To UBound(column.Connect)
+                        If column.Connect(connectIndex).BUI = 1 Then
+                            Dim girderPolygon As Integer = column.Connect(connectIndex).ConnectHaiRec
                             Dim girderMatched As Boolean = False
                             Dim pointCount As Integer
 
@@ -1698,7 +1698,7 @@ Namespace GarroLor
                 If lineId = 2102 Then
                     adjacentColumn = 0
                 Else
-                    adjacentColumn = FindConnectedPolygon(2302, c, 1, "CCCHAI")
+                    adjacentColumn = FindConnectedPolygon(2302, column, 1, "CCCHAI")
                 End If
                 If adjacentColumn <> 0 Then
                     adjacentPolygon = adjacentColumn
@@ -1780,7 +1780,7 @@ Namespace GarroLor
                             End If
                         Next
 
-                        BuildColumnHoops(c, adjacentDetail, haiFile, bottomSegments, topSegments, elementCount, elements, nodeX, nodeY, nodeZ, fgoName, staFile, fccFlag, adjacentPolygon,
+                        BuildColumnHoops(column, adjacentDetail, haiFile, bottomSegments, topSegments, elementCount, elements, nodeX, nodeY, nodeZ, fgoName, staFile, fccFlag, adjacentPolygon,
                                          jointTopZ, jointBottomZ, Val(hoopBarSize), centerEndX, centerEndY, centerEndZ,
                                          centerStartX, centerStartY, centerStartZ, -1, topFaceCover, bottomFaceCover, headTopFaceCover, headBottomFaceCover)
                     End If

@@ -13,25 +13,25 @@ Partial Public Class DetailColumn
     ''' positions. Bottom hoops are made when a bottom connection exists, and top hoops when a top
     ''' connection exists.
     ''' </summary>
-    Private Shared Function BuildColumnRebar(ByRef c As FileFormat.Polygon3DArrayxStructure) As Boolean
-        Dim LineID As Integer = c.LineID
-        Dim SolidNum As Integer = c.SolidNum
-        Dim SakuzuFlag As String = c.SakuzuFlag
-        Dim HaiFile As String = c.HaiFile
-        Dim HaiRec As Integer = c.HaiRec
-        Dim Det3DRec As Integer = c.Det3DRec
-        Dim StaFile As String = c.StaFile
-        Dim StaRec As Integer = c.StaRec
-        Dim Buzai1 As String = c.Buzai1
-        Dim FgoID As String = c.JointId
-        Dim FgoName As String = c.FgoName
-        Dim Buzai2 As String = c.Buzai2
-        Dim SinSx As Double = c.SinSx
-        Dim SinSy As Double = c.SinSy
-        Dim SinSz As Double = c.SinSz
-        Dim SinEx As Double = c.SinEx
-        Dim SinEy As Double = c.SinEy
-        Dim SinEz As Double = c.SinEz
+    Private Shared Function BuildColumnRebar(ByRef column As FileFormat.Polygon3DArrayxStructure) As Boolean
+        Dim LineID As Integer = column.LineID
+        Dim SolidNum As Integer = column.SolidNum
+        Dim SakuzuFlag As String = column.SakuzuFlag
+        Dim HaiFile As String = column.HaiFile
+        Dim HaiRec As Integer = column.HaiRec
+        Dim Det3DRec As Integer = column.Det3DRec
+        Dim StaFile As String = column.StaFile
+        Dim StaRec As Integer = column.StaRec
+        Dim Buzai1 As String = column.Buzai1
+        Dim FgoID As String = column.JointId
+        Dim FgoName As String = column.FgoName
+        Dim Buzai2 As String = column.Buzai2
+        Dim SinSx As Double = column.SinSx
+        Dim SinSy As Double = column.SinSy
+        Dim SinSz As Double = column.SinSz
+        Dim SinEx As Double = column.SinEx
+        Dim SinEy As Double = column.SinEy
+        Dim SinEz As Double = column.SinEz
         Dim Sh As Integer
         Dim Ss As Integer
         Dim Sw As Integer
@@ -226,7 +226,7 @@ Partial Public Class DetailColumn
             For j04 = 1 To SolidNum
                 ' Solids with PointNum -1 stand for the column axis. Their start coordinates feed
                 ' the minimums and their end coordinates feed the maximums.
-                If c.Solids(j04).PointNum = -1 Then
+                If column.Solids(j04).PointNum = -1 Then
                     If ZMILen > SinSx Then ZMILen = SinSx
                     If ZPLLen < SinEx Then ZPLLen = SinEx
                     If YMILen > SinSy Then YMILen = SinSy
@@ -235,24 +235,24 @@ Partial Public Class DetailColumn
                     If XPLLen < SinEz Then XPLLen = SinEz
                 Else
                     Dim j05 As Integer
-                    For j05 = 1 To c.Solids(j04).PointNum
-                        If ZMILen > c.Solids(j04).Points(j05).x Then
-                            ZMILen = c.Solids(j04).Points(j05).x
+                    For j05 = 1 To column.Solids(j04).PointNum
+                        If ZMILen > column.Solids(j04).Points(j05).x Then
+                            ZMILen = column.Solids(j04).Points(j05).x
                         End If
-                        If YMILen > c.Solids(j04).Points(j05).y Then
-                            YMILen = c.Solids(j04).Points(j05).y
+                        If YMILen > column.Solids(j04).Points(j05).y Then
+                            YMILen = column.Solids(j04).Points(j05).y
                         End If
-                        If XMILen > c.Solids(j04).Points(j05).z Then
-                            XMILen = c.Solids(j04).Points(j05).z
+                        If XMILen > column.Solids(j04).Points(j05).z Then
+                            XMILen = column.Solids(j04).Points(j05).z
                         End If
-                        If ZPLLen < c.Solids(j04).Points(j05).x Then
-                            ZPLLen = c.Solids(j04).Points(j05).x
+                        If ZPLLen < column.Solids(j04).Points(j05).x Then
+                            ZPLLen = column.Solids(j04).Points(j05).x
                         End If
-                        If YPLLen < c.Solids(j04).Points(j05).y Then
-                            YPLLen = c.Solids(j04).Points(j05).y
+                        If YPLLen < column.Solids(j04).Points(j05).y Then
+                            YPLLen = column.Solids(j04).Points(j05).y
                         End If
-                        If XPLLen < c.Solids(j04).Points(j05).z Then
-                            XPLLen = c.Solids(j04).Points(j05).z
+                        If XPLLen < column.Solids(j04).Points(j05).z Then
+                            XPLLen = column.Solids(j04).Points(j05).z
                         End If
                     Next j05
                 End If
@@ -274,7 +274,7 @@ Partial Public Class DetailColumn
 
             ' FindExtremeConnection fills the z range and the two connection flags. A zero flag
             ' skips the hoops at that end.
-            Call FindExtremeConnection(c, Pnt, zpmax, zpmin, TopConnect, BottomConnect)
+            Call FindExtremeConnection(column, Pnt, zpmax, zpmin, TopConnect, BottomConnect)
 
             Dim xpmax As Double = Double.MinValue
             Dim xpmin As Double = Double.MaxValue
@@ -283,29 +283,29 @@ Partial Public Class DetailColumn
 
             For j16 = 1 To SolidNum
                 ' Axis-type solids add only the z of their two end points.
-                If c.Solids(j16).PointNum = -1 Then
-                    If xpmax < c.Solids(j16).Points(1).z Then
-                        xpmax = c.Solids(j16).Points(1).z
+                If column.Solids(j16).PointNum = -1 Then
+                    If xpmax < column.Solids(j16).Points(1).z Then
+                        xpmax = column.Solids(j16).Points(1).z
                     End If
-                    If xpmin > c.Solids(j16).Points(1).z Then
-                        xpmin = c.Solids(j16).Points(1).z
+                    If xpmin > column.Solids(j16).Points(1).z Then
+                        xpmin = column.Solids(j16).Points(1).z
                     End If
-                    If xpmax < c.Solids(j16).Points(2).z Then
-                        xpmax = c.Solids(j16).Points(2).z
+                    If xpmax < column.Solids(j16).Points(2).z Then
+                        xpmax = column.Solids(j16).Points(2).z
                     End If
-                    If xpmin > c.Solids(j16).Points(2).z Then
-                        xpmin = c.Solids(j16).Points(2).z
+                    If xpmin > column.Solids(j16).Points(2).z Then
+                        xpmin = column.Solids(j16).Points(2).z
                     End If
                 Else
                     Dim De As Integer
                     ' Solids other than the axis type are read as eight points each, so each must
                     ' hold at least eight points.
                     For De = 1 To 8
-                        If xpmax < c.Solids(j16).Points(De).z Then
-                            xpmax = c.Solids(j16).Points(De).z
+                        If xpmax < column.Solids(j16).Points(De).z Then
+                            xpmax = column.Solids(j16).Points(De).z
                         End If
-                        If xpmin > c.Solids(j16).Points(De).z Then
-                            xpmin = c.Solids(j16).Points(De).z
+                        If xpmin > column.Solids(j16).Points(De).z Then
+                            xpmin = column.Solids(j16).Points(De).z
                         End If
                     Next De
                 End If
@@ -359,7 +359,7 @@ Partial Public Class DetailColumn
             If BottomConnect <> 0 Then
                 Call GetPolygonBounds(_holeGrid(2, _detailIndex), U1, V1, Hi, zm, xm, ym)
                 Dim bzpos As Integer
-                Dim bCrn As Integer = FindConnectedPolygon(2002, c, 2, "")
+                Dim bCrn As Integer = FindConnectedPolygon(2002, column, 2, "")
                 If bCrn > 0 Then
                     ' This reuses the extent variables as outputs. Pnt is already computed, so its
                     ' value does not change. The polygon is then dropped when the axis start lies
@@ -372,7 +372,7 @@ Partial Public Class DetailColumn
                         If Det > 0 Then
                             FileFormat.FrameFormHatch = SetDataClass.SetFFFhai(JobData.FootingHais(Det))
                             Det = SetDataClass.SetFFFstaData(JobData.PolygonArray(bCrn).FgoName)
-                            bzpos = FindConnectedPolygon(2052, c, 2, "")
+                            bzpos = FindConnectedPolygon(2052, column, 2, "")
                         End If
                     End If
                 End If
@@ -385,7 +385,7 @@ Partial Public Class DetailColumn
                     Dim Kind As String = "D" & Kei
                     Call Detail3D.SetRebarMaterialData(cui, StaFile, 0, 0, 1, MatName, RebarVal1, RebarVal2, RebarVal3, RebarVal4, RebarVal5, Kind)
 
-                    Call AddColumnGeometry(c,
+                    Call AddColumnGeometry(column,
                                            j7,
                                            Det3DRec,
                                            bzpos,
