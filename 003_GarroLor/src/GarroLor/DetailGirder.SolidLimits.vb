@@ -642,218 +642,218 @@ Partial Public Class DetailGirder
     ''' NA(GH, ...), with -1 meaning unmapped. Row 3 flags the nodes chosen as marks.
     ''' </summary>
     Private Shared Sub DistributeSegmentNodes(ByVal GH As Integer, ByVal HEAD As Integer, _
-                          ByVal num0 As Integer, ByVal num1 As Integer, ByVal num3 As Integer, ByRef NA(,) As Double, ByRef NB(,) As Double)
+                          ByVal hoopKind As Integer, ByVal maxCount As Integer, ByVal minCount As Integer, ByRef NA(,) As Double, ByRef NB(,) As Double)
         Dim n As Integer
         Dim dif As Double
         Dim buf1 As Double
-        Dim num5, num6, num7 As Integer
-        Dim num9, num10, num11 As Integer
+        Dim thirdMark, secondMark, firstMark As Integer
+        Dim thirdNode, secondNode, firstNode As Integer
         ' With HEAD 0, positions are copied straight from NA. Otherwise interior nodes are spaced
         ' evenly between the two ends.
         If HEAD = 0 Then
-            For n = 1 To num1
+            For n = 1 To maxCount
                 NB(0, n) = NA(GH, n)
             Next
         Else
-            ' Example: ends at 0 and 4000 with num1 = 5 give 1000, 2000 and 3000. With num1 of 2
+            ' Example: ends at 0 and 4000 with maxCount = 5 give 1000, 2000 and 3000. With maxCount of 2
             ' or less, the loop does not run.
-            dif = (NB(0, num1) - NB(0, 1))
-            For n = 2 To num1 - 1
-                NB(0, n) = NB(0, 1) + (n - 1) * dif / (num1 - 1)
+            dif = (NB(0, maxCount) - NB(0, 1))
+            For n = 2 To maxCount - 1
+                NB(0, n) = NB(0, 1) + (n - 1) * dif / (maxCount - 1)
                 NB(HEAD, n) = -1
             Next
         End If
-        num7 = 0
-        num6 = 0
-        num5 = 0
+        firstMark = 0
+        secondMark = 0
+        thirdMark = 0
         Dim i, i1, i4 As Integer
-        ' num0 sets how many nodes are marked: 3 marks one, 4 marks two, 5 marks three. Any other
-        ' value marks none and leaves num7 at 0.
-        Select Case num0
+        ' hoopKind sets how many nodes are marked: 3 marks one, 4 marks two, 5 marks three. Any other
+        ' value marks none and leaves firstMark at 0.
+        Select Case hoopKind
             Case 3
-                ' This tests whether num1 is odd; the middle node is marked. For example, 7 gives
+                ' This tests whether maxCount is odd; the middle node is marked. For example, 7 gives
                 ' node 4 and 6 gives node 3.
-                If num1 / 2 <> num1 \ 2 Then
-                    num7 = num1 \ 2 + 1
+                If maxCount / 2 <> maxCount \ 2 Then
+                    firstMark = maxCount \ 2 + 1
                 Else
-                    num7 = num1 \ 2
+                    firstMark = maxCount \ 2
                 End If
-                NB(3, num7) = 1
+                NB(3, firstMark) = 1
             Case 4
                 '節点数 4の時
-                Select Case num1
+                Select Case maxCount
                     Case 3
-                        num7 = 2
-                        NB(3, num7) = 1
+                        firstMark = 2
+                        NB(3, firstMark) = 1
                     Case 4
-                        num7 = 2
-                        num6 = 3
-                        NB(3, num7) = 1
-                        NB(3, num6) = 1
+                        firstMark = 2
+                        secondMark = 3
+                        NB(3, firstMark) = 1
+                        NB(3, secondMark) = 1
                     Case 6
-                        num7 = 3
-                        num6 = 4
-                        NB(3, num7) = 1
-                        NB(3, num6) = 1
+                        firstMark = 3
+                        secondMark = 4
+                        NB(3, firstMark) = 1
+                        NB(3, secondMark) = 1
                     Case 9
-                        num7 = 4
-                        num6 = 6
-                        NB(3, num7) = 1
-                        NB(3, num6) = 1
+                        firstMark = 4
+                        secondMark = 6
+                        NB(3, firstMark) = 1
+                        NB(3, secondMark) = 1
                     Case Else
-                        ' Marks nodes near the thirds. Example: num1 = 10 gives i = 3, i1 = 0, and
-                        ' marks 4 and 7. num1 = 11 gives marks 4 and 8.
-                        i = (num1 - 1) \ 3
-                        i1 = (num1 - 1) - (i * 3)
+                        ' Marks nodes near the thirds. Example: maxCount = 10 gives i = 3, i1 = 0, and
+                        ' marks 4 and 7. maxCount = 11 gives marks 4 and 8.
+                        i = (maxCount - 1) \ 3
+                        i1 = (maxCount - 1) - (i * 3)
                         Select Case i1
                             Case 0
-                                num7 = 1 + i
-                                num6 = 1 + i * 2
+                                firstMark = 1 + i
+                                secondMark = 1 + i * 2
                             Case 1
-                                num7 = 1 + i
-                                num6 = 1 + i * 2 + 1
+                                firstMark = 1 + i
+                                secondMark = 1 + i * 2 + 1
                             Case 2
-                                num7 = 1 + i
-                                num6 = 1 + i * 2 + 1
+                                firstMark = 1 + i
+                                secondMark = 1 + i * 2 + 1
                         End Select
-                        NB(3, num7) = 1
-                        NB(3, num6) = 1
+                        NB(3, firstMark) = 1
+                        NB(3, secondMark) = 1
                 End Select
             Case 5
-                Select Case num1
+                Select Case maxCount
                     Case 3
-                        num7 = 2
-                        NB(3, num7) = 1
+                        firstMark = 2
+                        NB(3, firstMark) = 1
                     Case 4
-                        num7 = 2
-                        num6 = 3
-                        NB(3, num7) = 1
-                        NB(3, num6) = 1
+                        firstMark = 2
+                        secondMark = 3
+                        NB(3, firstMark) = 1
+                        NB(3, secondMark) = 1
                     Case 5
-                        num7 = 2
-                        num6 = 3
-                        num5 = 4
-                        NB(3, num7) = 1
-                        NB(3, num6) = 1
-                        NB(3, num5) = 1
+                        firstMark = 2
+                        secondMark = 3
+                        thirdMark = 4
+                        NB(3, firstMark) = 1
+                        NB(3, secondMark) = 1
+                        NB(3, thirdMark) = 1
                     Case 7
-                        num7 = 2
-                        num6 = 4
-                        num5 = 6
-                        NB(3, num7) = 1
-                        NB(3, num6) = 1
-                        NB(3, num5) = 1
+                        firstMark = 2
+                        secondMark = 4
+                        thirdMark = 6
+                        NB(3, firstMark) = 1
+                        NB(3, secondMark) = 1
+                        NB(3, thirdMark) = 1
                     Case Else
-                        ' Marks nodes near the quarters. Example: num1 = 9 gives num7 = 5, num6 =
-                        ' 3 and num5 = 7. After the swap the marks are 3, 5 and 7.
-                        If num1 / 2 <> num1 \ 2 Then
-                            num7 = num1 \ 2 + 1
+                        ' Marks nodes near the quarters. Example: maxCount = 9 gives firstMark = 5, secondMark =
+                        ' 3 and thirdMark = 7. After the swap the marks are 3, 5 and 7.
+                        If maxCount / 2 <> maxCount \ 2 Then
+                            firstMark = maxCount \ 2 + 1
                         Else
-                            num7 = num1 \ 2
+                            firstMark = maxCount \ 2
                         End If
-                        If num7 / 2 <> num7 \ 2 Then
-                            num6 = num7 \ 2 + 1
+                        If firstMark / 2 <> firstMark \ 2 Then
+                            secondMark = firstMark \ 2 + 1
                         Else
-                            num6 = num7 \ 2 + 1
+                            secondMark = firstMark \ 2 + 1
                         End If
-                        i4 = num1 - num7 + 1
+                        i4 = maxCount - firstMark + 1
                         If i4 / 2 <> i4 \ 2 Then
-                            num5 = num7 + i4 \ 2
+                            thirdMark = firstMark + i4 \ 2
                         Else
-                            num5 = num7 + i4 \ 2 - 1
+                            thirdMark = firstMark + i4 \ 2 - 1
                         End If
-                        ' After this, num7 is the lowest mark, num6 the middle one and num5 the
+                        ' After this, firstMark is the lowest mark, secondMark the middle one and thirdMark the
                         ' highest.
-                        If num7 > num6 Then
-                            Call CoordTool.SwapValue(num7, num6)
+                        If firstMark > secondMark Then
+                            Call CoordTool.SwapValue(firstMark, secondMark)
                         End If
-                        NB(3, num7) = 1
-                        NB(3, num6) = 1
-                        NB(3, num5) = 1
+                        NB(3, firstMark) = 1
+                        NB(3, secondMark) = 1
+                        NB(3, thirdMark) = 1
                 End Select
         End Select
-        ' Runs only when the NA node count num3 differs from num1. Interior NA nodes 2..num3-1 are
+        ' Runs only when the NA node count minCount differs from maxCount. Interior NA nodes 2..minCount-1 are
         ' moved onto the marked positions, and the link is recorded in row HEAD.
-        If num1 <> num3 Then
-            If num3 > 2 Then
-                If num3 > num0 Then
+        If maxCount <> minCount Then
+            If minCount > 2 Then
+                If minCount > hoopKind Then
                     buf1 = 9999
                     ' With enough NA nodes, each mark takes the nearest interior NA node, and that
                     ' node's position is overwritten.
-                    For num8 = 2 To num3 - 1
+                    For nodeNo = 2 To minCount - 1
 
                         ' A candidate must beat the best distance so far by at least 0.1, so near
                         ' ties keep the lower index.
-                        If System.Math.Abs(buf1 - System.Math.Abs(NB(0, num7) - NA(GH, num8))) >= 0.1 Then
-                            If buf1 > System.Math.Abs(NB(0, num7) - NA(GH, num8)) Then
-                                buf1 = System.Math.Abs(NB(0, num7) - NA(GH, num8))
-                                num11 = num8
+                        If System.Math.Abs(buf1 - System.Math.Abs(NB(0, firstMark) - NA(GH, nodeNo))) >= 0.1 Then
+                            If buf1 > System.Math.Abs(NB(0, firstMark) - NA(GH, nodeNo)) Then
+                                buf1 = System.Math.Abs(NB(0, firstMark) - NA(GH, nodeNo))
+                                firstNode = nodeNo
                             End If
                         End If
                     Next
-                    NA(GH, num11) = NB(0, num7)
-                    NB(HEAD, num7) = num11
-                    If num6 > 0 Then
+                    NA(GH, firstNode) = NB(0, firstMark)
+                    NB(HEAD, firstMark) = firstNode
+                    If secondMark > 0 Then
                         buf1 = 9999
-                        For num8 = 2 To num3 - 1
-                            If System.Math.Abs(buf1 - System.Math.Abs(NB(0, num6) - NA(GH, num8))) >= 0.1 Then
-                                If buf1 > System.Math.Abs(NB(0, num6) - NA(GH, num8)) Then
-                                    buf1 = System.Math.Abs(NB(0, num6) - NA(GH, num8))
-                                    num10 = num8
+                        For nodeNo = 2 To minCount - 1
+                            If System.Math.Abs(buf1 - System.Math.Abs(NB(0, secondMark) - NA(GH, nodeNo))) >= 0.1 Then
+                                If buf1 > System.Math.Abs(NB(0, secondMark) - NA(GH, nodeNo)) Then
+                                    buf1 = System.Math.Abs(NB(0, secondMark) - NA(GH, nodeNo))
+                                    secondNode = nodeNo
                                 End If
                             End If
                         Next
-                        NA(GH, num10) = NB(0, num6)
-                        NB(HEAD, num6) = num10
+                        NA(GH, secondNode) = NB(0, secondMark)
+                        NB(HEAD, secondMark) = secondNode
                     End If
-                    If num5 > 0 Then
+                    If thirdMark > 0 Then
                         buf1 = 9999
-                        For num8 = 2 To num3 - 1
-                            If System.Math.Abs(buf1 - System.Math.Abs(NB(0, num5) - NA(GH, num8))) >= 0.1 Then
-                                If buf1 > System.Math.Abs(NB(0, num5) - NA(GH, num8)) Then
-                                    buf1 = System.Math.Abs(NB(0, num5) - NA(GH, num8))
-                                    num9 = num8
+                        For nodeNo = 2 To minCount - 1
+                            If System.Math.Abs(buf1 - System.Math.Abs(NB(0, thirdMark) - NA(GH, nodeNo))) >= 0.1 Then
+                                If buf1 > System.Math.Abs(NB(0, thirdMark) - NA(GH, nodeNo)) Then
+                                    buf1 = System.Math.Abs(NB(0, thirdMark) - NA(GH, nodeNo))
+                                    thirdNode = nodeNo
                                 End If
                             End If
                         Next
-                        NA(GH, num9) = NB(0, num5)
-                        NB(HEAD, num5) = num9
+                        NA(GH, thirdNode) = NB(0, thirdMark)
+                        NB(HEAD, thirdMark) = thirdNode
                     End If
-                ElseIf num3 = num0 Then '上と下が同じ
-                    ' With equal counts, NA nodes 2, 3 and 4 take the marks in the order num7,
-                    ' num6, num5.
-                    NA(GH, 2) = NB(0, num7)
-                    NB(HEAD, num7) = 2
-                    If num6 > 0 Then
-                        NA(GH, 3) = NB(0, num6)
-                        NB(HEAD, num6) = 3
+                ElseIf minCount = hoopKind Then '上と下が同じ
+                    ' With equal counts, NA nodes 2, 3 and 4 take the marks in the order firstMark,
+                    ' secondMark, thirdMark.
+                    NA(GH, 2) = NB(0, firstMark)
+                    NB(HEAD, firstMark) = 2
+                    If secondMark > 0 Then
+                        NA(GH, 3) = NB(0, secondMark)
+                        NB(HEAD, secondMark) = 3
                     End If
-                    If num5 > 0 Then
-                        NA(GH, 4) = NB(0, num5)
-                        NB(HEAD, num5) = 4
+                    If thirdMark > 0 Then
+                        NA(GH, 4) = NB(0, thirdMark)
+                        NB(HEAD, thirdMark) = 4
                     End If
-                ElseIf num3 < num0 Then
+                ElseIf minCount < hoopKind Then
                     ' With fewer NA nodes than marks, a single interior node takes the middle mark
                     ' when three exist, and two nodes take the outer marks.
-                    Select Case num0
+                    Select Case hoopKind
                         Case 4
-                            NA(GH, 2) = NB(0, num7)
-                            NB(HEAD, num7) = 2
+                            NA(GH, 2) = NB(0, firstMark)
+                            NB(HEAD, firstMark) = 2
                         Case 5
-                            If num3 = 3 Then
-                                If num6 > 0 And num5 > 0 Then
-                                    NA(GH, 2) = NB(0, num6)
-                                    NB(HEAD, num6) = 2
+                            If minCount = 3 Then
+                                If secondMark > 0 And thirdMark > 0 Then
+                                    NA(GH, 2) = NB(0, secondMark)
+                                    NB(HEAD, secondMark) = 2
                                 Else
-                                    NA(GH, 2) = NB(0, num7)
-                                    NB(HEAD, num7) = 2
+                                    NA(GH, 2) = NB(0, firstMark)
+                                    NB(HEAD, firstMark) = 2
                                 End If
                             End If
-                            If num3 = 4 Then
-                                NA(GH, 2) = NB(0, num7)
-                                NB(HEAD, num7) = 2
-                                NA(GH, 3) = NB(0, num5)
-                                NB(HEAD, num5) = 3
+                            If minCount = 4 Then
+                                NA(GH, 2) = NB(0, firstMark)
+                                NB(HEAD, firstMark) = 2
+                                NA(GH, 3) = NB(0, thirdMark)
+                                NB(HEAD, thirdMark) = 3
                             End If
                     End Select
                 End If
@@ -862,15 +862,15 @@ Partial Public Class DetailGirder
     End Sub
 
     ''' <summary>
-    ''' Advances the cursor SFC through NA(GH, SFC..num0), skipping -1 entries. The first other
+    ''' Advances the cursor SFC through NA(GH, SFC..maxCount), skipping -1 entries. The first other
     ''' entry is replaced by MOJI/2 if it is 0 or equals HEAD, for example 300 gives 150, and SFC
     ''' then moves past it.
     ''' </summary>
     Private Shared Sub MarkNodeMidpoint(ByVal GH As Integer, ByVal HEAD As Integer, _
-ByVal num0 As Integer, ByVal MOJI As Double, ByRef SFC As Integer, ByRef NA(,) As Double)
+ByVal maxCount As Integer, ByVal MOJI As Double, ByRef SFC As Integer, ByRef NA(,) As Double)
         Dim n As Integer
-        ' If every entry from SFC on is -1, or SFC exceeds num0, SFC is left as it was.
-        For n = SFC To num0
+        ' If every entry from SFC on is -1, or SFC exceeds maxCount, SFC is left as it was.
+        For n = SFC To maxCount
             If NA(GH, n) <> -1 Then
                 SFC = n
                 If NA(GH, n) = 0 Then
