@@ -43,7 +43,7 @@ Partial Public Class DetailGirder
         Dim zMin, zMax As Double
         Dim cenX, cenY, cenZ As Double
 
-        Dim num1, num2, num4, num5, numh, numk, numy, numt As Integer
+        Dim plane1Pt2, plane1Pt1, plane2Pt1, plane2Pt2, halfPoints, numk, plane1Pt3, plane2Pt3 As Integer
 
         '補剛材幅最大
         habu = FileFormat.GirderGroupHatch.Kbr.U
@@ -75,21 +75,21 @@ Partial Public Class DetailGirder
         ' Averages the first half and the second half of solid 1's points to get its two end
         ' centres, buf1..3 and buf4..6. With 8 points, points 1–4 make the first centre and points
         ' 5–8 the second.
-        numh = CInt(Skel_Node(1, 0) / 2.0)
-        For numk = 1 To numh
+        halfPoints = CInt(Skel_Node(1, 0) / 2.0)
+        For numk = 1 To halfPoints
             buf1 = buf1 + Skel_Node(1, numk)
-            buf4 = buf4 + Skel_Node(1, numk + numh)
+            buf4 = buf4 + Skel_Node(1, numk + halfPoints)
             buf2 = buf2 + Skel_XNode(1, numk)
-            buf5 = buf5 + Skel_XNode(1, numk + numh)
+            buf5 = buf5 + Skel_XNode(1, numk + halfPoints)
             buf3 = buf3 + Skel_YNode(1, numk)
-            buf6 = buf6 + Skel_YNode(1, numk + numh)
+            buf6 = buf6 + Skel_YNode(1, numk + halfPoints)
         Next
-        buf1 = buf1 / numh
-        buf4 = buf4 / numh
-        buf2 = buf2 / numh
-        buf5 = buf5 / numh
-        buf3 = buf3 / numh
-        buf6 = buf6 / numh
+        buf1 = buf1 / halfPoints
+        buf4 = buf4 / halfPoints
+        buf2 = buf2 / halfPoints
+        buf5 = buf5 / halfPoints
+        buf3 = buf3 / halfPoints
+        buf6 = buf6 / halfPoints
         '2点目
         x = buf4 - buf1
         y = buf5 - buf2
@@ -300,10 +300,10 @@ Partial Public Class DetailGirder
                     End If
                 Next
             Next
-            numh = CInt(KNA(1, 0) / 2.0)
-            cenX = cenX / numh
-            cenY = cenY / numh
-            cenZ = cenZ / numh
+            halfPoints = CInt(KNA(1, 0) / 2.0)
+            cenX = cenX / halfPoints
+            cenY = cenY / halfPoints
+            cenZ = cenZ / halfPoints
         End If
 
         '補剛材の座標値を取得し幅Habuの最大値、最小値を求める
@@ -317,38 +317,38 @@ Partial Public Class DetailGirder
                 '下のフランジ
                 Select Case nh
                     Case 1
-                        num2 = 1        '補剛材ＵＰ座標値格納先頭節点　1
-                        num1 = 2        '最寄の腹板座標値格納先頭節点　2面節点
-                        numy = 6        '腹板側節点
-                        num4 = 2        '舌板座標格納先頭節点1
-                        num5 = 3        '下面座標格納先頭節点
-                        numt = 7        '下の節点
+                        plane1Pt1 = 1        '補剛材ＵＰ座標値格納先頭節点　1
+                        plane1Pt2 = 2        '最寄の腹板座標値格納先頭節点　2面節点
+                        plane1Pt3 = 6        '腹板側節点
+                        plane2Pt1 = 2        '舌板座標格納先頭節点1
+                        plane2Pt2 = 3        '下面座標格納先頭節点
+                        plane2Pt3 = 7        '下の節点
                     Case 2
-                        num2 = 2        '補剛材ＵＰ座標値格納先頭節点
-                        num1 = 3        '最寄の腹板座標値格納先頭節点
-                        numy = 7        '腹板側節点
-                        num4 = 3        '舌板座標格納先頭節点
-                        num5 = 4        '下面座標格納先頭節点
-                        numt = 8        '下の節点
+                        plane1Pt1 = 2        '補剛材ＵＰ座標値格納先頭節点
+                        plane1Pt2 = 3        '最寄の腹板座標値格納先頭節点
+                        plane1Pt3 = 7        '腹板側節点
+                        plane2Pt1 = 3        '舌板座標格納先頭節点
+                        plane2Pt2 = 4        '下面座標格納先頭節点
+                        plane2Pt3 = 8        '下の節点
                     Case 3
-                        num2 = 3        '補剛材ＵＰ座標値格納先頭節点
-                        num1 = 4        '最寄の腹板座標値格納先頭節点
-                        numy = 8        '腹板側節点
-                        num4 = 4        '舌板座標格納先頭節点
-                        num5 = 1        '下面座標格納先頭節点
-                        numt = 5        '下の節点
+                        plane1Pt1 = 3        '補剛材ＵＰ座標値格納先頭節点
+                        plane1Pt2 = 4        '最寄の腹板座標値格納先頭節点
+                        plane1Pt3 = 8        '腹板側節点
+                        plane2Pt1 = 4        '舌板座標格納先頭節点
+                        plane2Pt2 = 1        '下面座標格納先頭節点
+                        plane2Pt3 = 5        '下の節点
                     Case 4
-                        num2 = 4        '補剛材ＵＰ座標値格納先頭節点
-                        num1 = 1        '最寄の腹板座標値格納先頭節点
-                        numy = 5        '腹板側節点
-                        num4 = 1        '舌板座標格納先頭節点
-                        num5 = 2        '下面座標格納先頭節点
-                        numt = 6        '下の節点
+                        plane1Pt1 = 4        '補剛材ＵＰ座標値格納先頭節点
+                        plane1Pt2 = 1        '最寄の腹板座標値格納先頭節点
+                        plane1Pt3 = 5        '腹板側節点
+                        plane2Pt1 = 1        '舌板座標格納先頭節点
+                        plane2Pt2 = 2        '下面座標格納先頭節点
+                        plane2Pt3 = 6        '下の節点
                 End Select
                 ' The two planes are adjacent faces of the column box. In case 1 they pass through
                 ' 1-2-6 and 2-3-7, so a point lying on both sits on their shared edge 2–6.
-                CoordTool.CalcMartinNewell(MNA(numk, num2), MNB(numk, num2), MNC(numk, num2), MNA(numk, num1), MNB(numk, num1), MNC(numk, num1), MNA(numk, numy), MNB(numk, numy), MNC(numk, numy), p1a, p1b, p1c, p1d)
-                CoordTool.CalcMartinNewell(MNA(numk, num4), MNB(numk, num4), MNC(numk, num4), MNA(numk, num5), MNB(numk, num5), MNC(numk, num5), MNA(numk, numt), MNB(numk, numt), MNC(numk, numt), p2a, p2b, p2c, p2d)
+                CoordTool.CalcMartinNewell(MNA(numk, plane1Pt1), MNB(numk, plane1Pt1), MNC(numk, plane1Pt1), MNA(numk, plane1Pt2), MNB(numk, plane1Pt2), MNC(numk, plane1Pt2), MNA(numk, plane1Pt3), MNB(numk, plane1Pt3), MNC(numk, plane1Pt3), p1a, p1b, p1c, p1d)
+                CoordTool.CalcMartinNewell(MNA(numk, plane2Pt1), MNB(numk, plane2Pt1), MNC(numk, plane2Pt1), MNA(numk, plane2Pt2), MNB(numk, plane2Pt2), MNC(numk, plane2Pt2), MNA(numk, plane2Pt3), MNB(numk, plane2Pt3), MNC(numk, plane2Pt3), p2a, p2b, p2c, p2d)
                 ' Looks for a skeleton point lying, within 1e-6, on that column edge.
                 For ni = 1 To Skel.SolidNum
                     For k = 1 To CInt(Skel_Node(ni, 0))
