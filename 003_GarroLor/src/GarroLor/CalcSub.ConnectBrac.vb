@@ -148,36 +148,36 @@ Partial Public Class CalcSub
                     ReDim BarArray2(panelYouso)
                     ' The starting plan section is corners 1 to 4. It is replaced below by the
                     ' section at the crossing height when the candidate axis is not vertical.
-                    For i11 As Integer = 1 To panelYouso
-                        BarArray(i11) = sx1(i11)
-                        BarArray2(i11) = sy1(i11)
+                    For corner As Integer = 1 To panelYouso
+                        BarArray(corner) = sx1(corner)
+                        BarArray2(corner) = sy1(corner)
                     Next
                     ' This is the Z range over all eight corners. It rejects axis crossings above
                     ' or below the candidate.
                     Pminz = Double.MaxValue
                     Pmaxz = Double.MinValue
-                    For i11 As Integer = 1 To panelYouso * 2 'ブレース配列
-                        If Pminz > sz1(i11) Then
-                            Pminz = sz1(i11)
+                    For corner As Integer = 1 To panelYouso * 2 'ブレース配列
+                        If Pminz > sz1(corner) Then
+                            Pminz = sz1(corner)
                         End If
-                        If Pmaxz < sz1(i11) Then
-                            Pmaxz = sz1(i11)
+                        If Pmaxz < sz1(corner) Then
+                            Pmaxz = sz1(corner)
                         End If
                     Next
-                    ' Each side face is the plane through corner i11, the next corner round the
-                    ' ring, and the next corner on the other ring. For example, i11 = 4 gives
+                    ' Each side face is the plane through corner, the next corner round the
+                    ' ring, and the next corner on the other ring. For example, corner = 4 gives
                     ' corners 4, 1 and 5, because ibu wraps from 5 to 1 and iU wraps from 9 to 5.
-                    For i11 As Integer = 1 To panelYouso
-                        Dim iby As Integer = i11
-                        Dim ibu As Integer = i11 + 1
+                    For corner As Integer = 1 To panelYouso
+                        Dim iby As Integer = corner
+                        Dim ibu As Integer = corner + 1
                         If ibu > panelYouso Then
                             ibu = 1
                         End If
-                        Dim iU As Integer = panelYouso + i11 + 1
+                        Dim iU As Integer = panelYouso + corner + 1
                         If iU > panelYouso * 2 Then
                             iU = panelYouso + 1
                         End If
-                        Dim iD As Integer = panelYouso + i11
+                        Dim iD As Integer = panelYouso + corner
                         CoordTool.CalcMartinNewell(sx1(iby), sy1(iby), sz1(iby), sx1(ibu), sy1(ibu), sz1(ibu),
                                     sx1(iU), sy1(iU), sz1(iU), s1, s2, s3, s4)
                         ' The whole base axis line is crossed with the face plane. A result of -1
@@ -365,29 +365,29 @@ Partial Public Class CalcSub
                     ' nList takes the segment whose corner 3–4 midpoint is nearest the candidate
                     ' start point. nList2 takes the segment whose corner 7–8 midpoint is nearest
                     ' the candidate end point. Both can be the same row.
-                    For i11 As Integer = 1 To UBound(boxX, 1)
-                        aveX1 = (boxX(i11, 3) + boxX(i11, 4)) / 2
-                        aveY1 = (boxY(i11, 3) + boxY(i11, 4)) / 2
-                        aveZ1 = (boxZ(i11, 3) + boxZ(i11, 4)) / 2
+                    For segNo As Integer = 1 To UBound(boxX, 1)
+                        aveX1 = (boxX(segNo, 3) + boxX(segNo, 4)) / 2
+                        aveY1 = (boxY(segNo, 3) + boxY(segNo, 4)) / 2
+                        aveZ1 = (boxZ(segNo, 3) + boxZ(segNo, 4)) / 2
                         disPlayApart = CoordTool.PointPointDist3D(ix1, iy1, iz1, aveX1, aveY1, aveZ1)
                         If minDisPlayApart > disPlayApart Then
                             minDisPlayApart = disPlayApart
-                            For i12 As Integer = 1 To 8
-                                nList(i12, 1) = boxX(i11, i12)
-                                nList(i12, 2) = boxY(i11, i12)
-                                nList(i12, 3) = boxZ(i11, i12)
+                            For corner As Integer = 1 To 8
+                                nList(corner, 1) = boxX(segNo, corner)
+                                nList(corner, 2) = boxY(segNo, corner)
+                                nList(corner, 3) = boxZ(segNo, corner)
                             Next
                         End If
-                        aveX1 = (boxX(i11, 7) + boxX(i11, 8)) / 2
-                        aveY1 = (boxY(i11, 7) + boxY(i11, 8)) / 2
-                        aveZ1 = (boxZ(i11, 7) + boxZ(i11, 8)) / 2
+                        aveX1 = (boxX(segNo, 7) + boxX(segNo, 8)) / 2
+                        aveY1 = (boxY(segNo, 7) + boxY(segNo, 8)) / 2
+                        aveZ1 = (boxZ(segNo, 7) + boxZ(segNo, 8)) / 2
                         disPlayApart = CoordTool.PointPointDist3D(ix2, iy2, iz2, aveX1, aveY1, aveZ1)
                         If minDisPlayApart2 > disPlayApart Then
                             minDisPlayApart2 = disPlayApart
-                            For i12 As Integer = 1 To 8
-                                nList2(i12, 1) = boxX(i11, i12)
-                                nList2(i12, 2) = boxY(i11, i12)
-                                nList2(i12, 3) = boxZ(i11, i12)
+                            For corner As Integer = 1 To 8
+                                nList2(corner, 1) = boxX(segNo, corner)
+                                nList2(corner, 2) = boxY(segNo, corner)
+                                nList2(corner, 3) = boxZ(segNo, corner)
                             Next
                         End If
                     Next
@@ -443,63 +443,63 @@ Partial Public Class CalcSub
                         Dim iidan3 As Integer = idan + 4
                         Dim iidan4 As Integer = idan
 
-                        For i11 As Integer = 1 To UBound(boxX, 1)
+                        For segNo As Integer = 1 To UBound(boxX, 1)
                             ReDim nList4(4)
                             ReDim nList5(4)
                             ' This is the plan region from corners 3, 4, 8 and 7, in that
                             ' sequence. A crossing must fall inside it to count.
-                            nList4(1) = boxX(i11, 3)
-                            nList5(1) = boxY(i11, 3)
-                            nList4(2) = boxX(i11, 4)
-                            nList5(2) = boxY(i11, 4)
-                            nList4(3) = boxX(i11, 8)
-                            nList5(3) = boxY(i11, 8)
-                            nList4(4) = boxX(i11, 7)
-                            nList5(4) = boxY(i11, 7)
+                            nList4(1) = boxX(segNo, 3)
+                            nList5(1) = boxY(segNo, 3)
+                            nList4(2) = boxX(segNo, 4)
+                            nList5(2) = boxY(segNo, 4)
+                            nList4(3) = boxX(segNo, 8)
+                            nList5(3) = boxY(segNo, 8)
+                            nList4(4) = boxX(segNo, 7)
+                            nList5(4) = boxY(segNo, 7)
 
                             'ﾊﾞｯﾃﾝ0
-                            CoordTool.CalcMartinNewell(boxX(i11, 1), boxY(i11, 1), boxZ(i11, 1),
-                                        boxX(i11, 4), boxY(i11, 4), boxZ(i11, 4),
-                                        boxX(i11, 8), boxY(i11, 8), boxZ(i11, 8),
+                            CoordTool.CalcMartinNewell(boxX(segNo, 1), boxY(segNo, 1), boxZ(segNo, 1),
+                                        boxX(segNo, 4), boxY(segNo, 4), boxZ(segNo, 4),
+                                        boxX(segNo, 8), boxY(segNo, 8), boxZ(segNo, 8),
                                         bCpx1, bCpy1, bCpz1, bCpx2)
                             'ﾊﾞｯﾃﾝ1
-                            CoordTool.CalcMartinNewell(boxX(i11, 2), boxY(i11, 2), boxZ(i11, 2),
-                                        boxX(i11, 6), boxY(i11, 6), boxZ(i11, 6),
-                                        boxX(i11, 7), boxY(i11, 7), boxZ(i11, 7),
+                            CoordTool.CalcMartinNewell(boxX(segNo, 2), boxY(segNo, 2), boxZ(segNo, 2),
+                                        boxX(segNo, 6), boxY(segNo, 6), boxZ(segNo, 6),
+                                        boxX(segNo, 7), boxY(segNo, 7), boxZ(segNo, 7),
                                         bCpx3, bCpy3, bCpz3, bCpx4)
                             'ﾊﾞｯﾃﾝ2
-                            CoordTool.CalcMartinNewell(boxX(i11, 1), boxY(i11, 1), boxZ(i11, 1),
-                                      boxX(i11, 5), boxY(i11, 5), boxZ(i11, 5),
-                                      boxX(i11, 6), boxY(i11, 6), boxZ(i11, 6),
+                            CoordTool.CalcMartinNewell(boxX(segNo, 1), boxY(segNo, 1), boxZ(segNo, 1),
+                                      boxX(segNo, 5), boxY(segNo, 5), boxZ(segNo, 5),
+                                      boxX(segNo, 6), boxY(segNo, 6), boxZ(segNo, 6),
                                       bCpx5, bCpy5, bCpz5, bCpx6)
                             'ﾊﾞｯﾃﾝ3
-                            CoordTool.CalcMartinNewell(boxX(i11, 3), boxY(i11, 3), boxZ(i11, 3),
-                                        boxX(i11, 7), boxY(i11, 7), boxZ(i11, 7),
-                                        boxX(i11, 8), boxY(i11, 8), boxZ(i11, 8),
+                            CoordTool.CalcMartinNewell(boxX(segNo, 3), boxY(segNo, 3), boxZ(segNo, 3),
+                                        boxX(segNo, 7), boxY(segNo, 7), boxZ(segNo, 7),
+                                        boxX(segNo, 8), boxY(segNo, 8), boxZ(segNo, 8),
                                         bCpx7, bCpy7, bCpz7, bCpx8)
                             ' The centroid of the eight corners is used only to orient planes 2
                             ' and 3.
-                            Dim aveX As Double = (boxX(i11, 1) + boxX(i11, 2) + boxX(i11, 3) + boxX(i11, 4) + boxX(i11, 5) +
-                                                  boxX(i11, 6) + boxX(i11, 7) + boxX(i11, 8)) / 8
-                            Dim aveY As Double = (boxY(i11, 1) + boxY(i11, 2) + boxY(i11, 3) + boxY(i11, 4) + boxY(i11, 5) +
-                                                  boxY(i11, 6) + boxY(i11, 7) + boxY(i11, 8)) / 8
-                            Dim aveZ As Double = (boxZ(i11, 1) + boxZ(i11, 2) + boxZ(i11, 3) + boxZ(i11, 4) + boxZ(i11, 5) +
-                                                  boxZ(i11, 6) + boxZ(i11, 7) + boxZ(i11, 8)) / 8
+                            Dim aveX As Double = (boxX(segNo, 1) + boxX(segNo, 2) + boxX(segNo, 3) + boxX(segNo, 4) + boxX(segNo, 5) +
+                                                  boxX(segNo, 6) + boxX(segNo, 7) + boxX(segNo, 8)) / 8
+                            Dim aveY As Double = (boxY(segNo, 1) + boxY(segNo, 2) + boxY(segNo, 3) + boxY(segNo, 4) + boxY(segNo, 5) +
+                                                  boxY(segNo, 6) + boxY(segNo, 7) + boxY(segNo, 8)) / 8
+                            Dim aveZ As Double = (boxZ(segNo, 1) + boxZ(segNo, 2) + boxZ(segNo, 3) + boxZ(segNo, 4) + boxZ(segNo, 5) +
+                                                  boxZ(segNo, 6) + boxZ(segNo, 7) + boxZ(segNo, 8)) / 8
                             ' The test on dis and dis2 accepts a point only when its signed
                             ' distance from planes 2 and 3 is at least -0.00001. That presumes the
                             ' centroid is on the non-negative side of each plane. When the
                             ' centroid's distance is below 0.00001, plane 2 is rebuilt from
                             ' corners 1, 2, 6 and plane 3 from corners 3, 4, 8.
                             If CoordTool.PlanePointDist(bCpx5, bCpy5, bCpz5, bCpx6, aveX, aveY, aveZ) < 0.00001 Then
-                                CoordTool.CalcMartinNewell(boxX(i11, 1), boxY(i11, 1), boxZ(i11, 1),
-                                       boxX(i11, 2), boxY(i11, 2), boxZ(i11, 2),
-                                       boxX(i11, 6), boxY(i11, 6), boxZ(i11, 6),
+                                CoordTool.CalcMartinNewell(boxX(segNo, 1), boxY(segNo, 1), boxZ(segNo, 1),
+                                       boxX(segNo, 2), boxY(segNo, 2), boxZ(segNo, 2),
+                                       boxX(segNo, 6), boxY(segNo, 6), boxZ(segNo, 6),
                                        bCpx5, bCpy5, bCpz5, bCpx6)
                             End If
                             If CoordTool.PlanePointDist(bCpx7, bCpy7, bCpz7, bCpx8, aveX, aveY, aveZ) < 0.00001 Then
-                                CoordTool.CalcMartinNewell(boxX(i11, 3), boxY(i11, 3), boxZ(i11, 3),
-                                        boxX(i11, 4), boxY(i11, 4), boxZ(i11, 4),
-                                        boxX(i11, 8), boxY(i11, 8), boxZ(i11, 8),
+                                CoordTool.CalcMartinNewell(boxX(segNo, 3), boxY(segNo, 3), boxZ(segNo, 3),
+                                        boxX(segNo, 4), boxY(segNo, 4), boxZ(segNo, 4),
+                                        boxX(segNo, 8), boxY(segNo, 8), boxZ(segNo, 8),
                                         bCpx7, bCpy7, bCpz7, bCpx8)
                             End If
                             ' This search stops once the start end has matched on some segment.
