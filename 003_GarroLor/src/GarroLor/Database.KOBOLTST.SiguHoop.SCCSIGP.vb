@@ -23,10 +23,10 @@ Partial Public Class Database
 
     Private Function CreateGjjstaTable() As Boolean
         Dim strSQL As String
-        Dim flag As Boolean
+        Dim success As Boolean
         Dim er As Integer
 
-        flag = True
+        success = True
 
         '基本データ用テーブル作成
         strSQL = "CREATE TABLE  IF NOT EXISTS GJJSTA( "
@@ -76,10 +76,10 @@ Partial Public Class Database
                 ClearTable("")
             End If
         Catch ex As Exception
-            flag = False
+            success = False
         End Try
 
-        Return flag
+        Return success
     End Function
 
 #End Region
@@ -92,10 +92,10 @@ Partial Public Class Database
     ''' <remarks></remarks>
     Private Function CreateKobolttstTable() As Boolean
         Dim strSQL As String
-        Dim flag As Boolean
+        Dim success As Boolean
         Dim er As Integer
 
-        flag = True
+        success = True
 
         '基本データ用テーブル作成
 
@@ -115,10 +115,10 @@ Partial Public Class Database
                 ClearTable("KOBOLTST")
             End If
         Catch ex As Exception
-            flag = False
+            success = False
         End Try
 
-        Return flag
+        Return success
     End Function
 
     ''' <summary>
@@ -373,10 +373,10 @@ Partial Public Class Database
     ''' <remarks></remarks>
     Private Function CreateSiguHoopTable() As Boolean
         Dim strSQL As String
-        Dim flag As Boolean
+        Dim success As Boolean
         Dim er As Integer
 
-        flag = True
+        success = True
 
         '基本データ用テーブル作成
         strSQL = "CREATE TABLE  IF NOT EXISTS SiguHoop( "
@@ -398,10 +398,10 @@ Partial Public Class Database
                 ClearTable("SiguHoop")
             End If
         Catch ex As Exception
-            flag = False
+            success = False
         End Try
 
-        Return flag
+        Return success
     End Function
 
     ''' <summary>
@@ -641,10 +641,10 @@ Partial Public Class Database
     ''' <remarks></remarks>
     Private Function CreateTableSCCSIGP() As Boolean
         Dim strSQL As String
-        Dim flag As Boolean
+        Dim success As Boolean
         Dim er As Integer
 
-        flag = True
+        success = True
 
         '基本データ用テーブル作成
         strSQL = "CREATE TABLE  IF NOT EXISTS SCCSIGP( "
@@ -664,10 +664,10 @@ Partial Public Class Database
                 ClearTable("SCCSIGP")
             End If
         Catch ex As Exception
-            flag = False
+            success = False
         End Try
 
-        Return flag
+        Return success
     End Function
 
     ''' <summary>

@@ -392,7 +392,7 @@ Partial Public Class Database
     'LayoutListテーブルを作る（存在しない場合）
     Private Function CreateLayoutListTable() As Boolean
         Dim sql As String
-        Dim flag As Boolean = True
+        Dim success As Boolean = True
 
         ' IF NOT EXISTS leaves an existing table and its rows untouched. Only a missing table is
         ' created.
@@ -414,16 +414,16 @@ Partial Public Class Database
             End If
         Catch ex As Exception
             ' A failure returns False, which WriteLayoutList does not check.
-            flag = False
+            success = False
         End Try
 
-        Return flag
+        Return success
     End Function
 
     'ZumenListテーブルを作る（存在しない場合）
     Private Function CreateZumenListTable() As Boolean
         Dim sql As String
-        Dim flag As Boolean = True
+        Dim success As Boolean = True
 
         sql = "CREATE TABLE  IF NOT EXISTS ZumenList( "
         sql += "ID INTEGER(4),"
@@ -482,16 +482,16 @@ Partial Public Class Database
                 Call ClearTable("ZumenList")
             End If
         Catch ex As Exception
-            flag = False
+            success = False
         End Try
 
-        Return flag
+        Return success
     End Function
 
     'FugoDataテーブルを作る（存在しない場合）
     Private Function CreateFugoDataTable() As Boolean
         Dim sql As String
-        Dim flag As Boolean = True
+        Dim success As Boolean = True
 
         sql = "CREATE TABLE  IF NOT EXISTS FugoData( "
         sql += "ID INTEGER(4),"
@@ -510,16 +510,16 @@ Partial Public Class Database
                 Call ClearTable("FugoData")
             End If
         Catch ex As Exception
-            flag = False
+            success = False
         End Try
 
-        Return flag
+        Return success
     End Function
 
     'KaiDataテーブルを作る（存在しない場合）
     Private Function CreateKaiDataTable() As Boolean
         Dim sql As String
-        Dim flag As Boolean = True
+        Dim success As Boolean = True
 
         sql = "CREATE TABLE  IF NOT EXISTS KaiData( "
         sql += "ID INTEGER(4),"
@@ -538,16 +538,16 @@ Partial Public Class Database
                 Call ClearTable("KaiData")
             End If
         Catch ex As Exception
-            flag = False
+            success = False
         End Try
 
-        Return flag
+        Return success
     End Function
 
     'LayoutFuseJikuテーブルを作る（存在しない場合）
     Private Function CreateLayoutFuseJikuTable() As Boolean
         Dim sql As String
-        Dim flag As Boolean = True
+        Dim success As Boolean = True
 
         ' The columns are identical to LayoutList, under a different table name.
         sql = "CREATE TABLE  IF NOT EXISTS LayoutFuseJiku( "
@@ -566,10 +566,10 @@ Partial Public Class Database
                 Call ClearTable("LayoutFuseJiku")
             End If
         Catch ex As Exception
-            flag = False
+            success = False
         End Try
 
-        Return flag
+        Return success
     End Function
 #End Region
 
