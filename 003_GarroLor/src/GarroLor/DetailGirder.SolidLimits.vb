@@ -35,7 +35,7 @@ Partial Public Class DetailGirder
 
         Dim x, y, z As Double
 
-        Dim buf1, buf2, buf3, buf4, buf5, buf6 As Double
+        Dim startX, startY, startZ, endX, endY, endZ As Double
         Dim mvX, mvY, mvZ As Double
         Dim rotX, rotY, rotZ As Double
         Dim p1a, p1b, p1c, p1d As Double
@@ -66,34 +66,34 @@ Partial Public Class DetailGirder
         Next
 
         '1点目
-        buf1 = 0.0
-        buf2 = 0.0
-        buf3 = 0.0
-        buf4 = 0.0
-        buf5 = 0.0
-        buf6 = 0.0
+        startX = 0.0
+        startY = 0.0
+        startZ = 0.0
+        endX = 0.0
+        endY = 0.0
+        endZ = 0.0
         ' Averages the first half and the second half of solid 1's points to get its two end
-        ' centres, buf1..3 and buf4..6. With 8 points, points 1–4 make the first centre and points
+        ' centres, startX..startZ and endX..endZ. With 8 points, points 1–4 make the first centre and points
         ' 5–8 the second.
         halfPoints = CInt(Skel_Node(1, 0) / 2.0)
         For numk = 1 To halfPoints
-            buf1 = buf1 + Skel_Node(1, numk)
-            buf4 = buf4 + Skel_Node(1, numk + halfPoints)
-            buf2 = buf2 + Skel_XNode(1, numk)
-            buf5 = buf5 + Skel_XNode(1, numk + halfPoints)
-            buf3 = buf3 + Skel_YNode(1, numk)
-            buf6 = buf6 + Skel_YNode(1, numk + halfPoints)
+            startX = startX + Skel_Node(1, numk)
+            endX = endX + Skel_Node(1, numk + halfPoints)
+            startY = startY + Skel_XNode(1, numk)
+            endY = endY + Skel_XNode(1, numk + halfPoints)
+            startZ = startZ + Skel_YNode(1, numk)
+            endZ = endZ + Skel_YNode(1, numk + halfPoints)
         Next
-        buf1 = buf1 / halfPoints
-        buf4 = buf4 / halfPoints
-        buf2 = buf2 / halfPoints
-        buf5 = buf5 / halfPoints
-        buf3 = buf3 / halfPoints
-        buf6 = buf6 / halfPoints
+        startX = startX / halfPoints
+        endX = endX / halfPoints
+        startY = startY / halfPoints
+        endY = endY / halfPoints
+        startZ = startZ / halfPoints
+        endZ = endZ / halfPoints
         '2点目
-        x = buf4 - buf1
-        y = buf5 - buf2
-        z = buf6 - buf3
+        x = endX - startX
+        y = endY - startY
+        z = endZ - startZ
         dis = Math.Sqrt(x * x + y * y + z * z)
         If dis = 0 Then
         Else
@@ -137,18 +137,18 @@ Partial Public Class DetailGirder
                         buf3g = Kcn.Solids(nh).Points(2).z
                         Dim buf4x As Double
                         Dim buf4y As Double
-                        Dim buf14 As Integer
-                        buf14 = 0
+                        Dim pointNo As Integer
+                        pointNo = 0
                         ' Row 0 holds the count 8 in MNA and the half width in MNB. MNB(1,0) is
                         ' later tested to tell an expanded box from a copied solid.
-                        MNA(nh, buf14) = 8
-                        MNB(nh, buf14) = buf3a
-                        MNC(nh, buf14) = 0
+                        MNA(nh, pointNo) = 8
+                        MNB(nh, pointNo) = buf3a
+                        MNC(nh, pointNo) = 0
                         Dim buf20 As Double
                         buf20 = buf3b
                         buf4x = buf3c
                         buf4y = buf3d
-                        buf14 = 1
+                        pointNo = 1
                         ' Each corner is the end point shifted ±half width along the horizontal
                         ' girder axis (x,y,0), then ±half width along (dxi,dyi,0). Corners 1–4 use
                         ' the signs (-,-), (+,-), (+,+), (-,+).
@@ -158,42 +158,42 @@ Partial Public Class DetailGirder
                         CoordTool.CalcMove3D(mvX, mvY, mvZ, _
                                              0, 0, 0, dxi, dyi, 0, _
                                              -buf3a, rotX, rotY, rotZ)
-                        MNA(nh, buf14) = rotX
-                        MNB(nh, buf14) = rotY
-                        MNC(nh, buf14) = rotZ
-                        buf14 = 2
+                        MNA(nh, pointNo) = rotX
+                        MNB(nh, pointNo) = rotY
+                        MNC(nh, pointNo) = rotZ
+                        pointNo = 2
                         CoordTool.CalcMove3D(buf20, buf4x, buf4y, _
                                              0, 0, 0, x, y, 0, _
                                              buf3a, mvX, mvY, mvZ)
                         CoordTool.CalcMove3D(mvX, mvY, mvZ, _
                                              0, 0, 0, dxi, dyi, 0, _
                                              -buf3a, rotX, rotY, rotZ)
-                        MNA(nh, buf14) = rotX
-                        MNB(nh, buf14) = rotY
-                        MNC(nh, buf14) = rotZ
-                        buf14 = 3
+                        MNA(nh, pointNo) = rotX
+                        MNB(nh, pointNo) = rotY
+                        MNC(nh, pointNo) = rotZ
+                        pointNo = 3
                         CoordTool.CalcMove3D(buf20, buf4x, buf4y, _
                                              0, 0, 0, x, y, 0, _
                                              buf3a, mvX, mvY, mvZ)
                         CoordTool.CalcMove3D(mvX, mvY, mvZ, _
                                              0, 0, 0, dxi, dyi, 0, _
                                              buf3a, rotX, rotY, rotZ)
-                        MNA(nh, buf14) = rotX
-                        MNB(nh, buf14) = rotY
-                        MNC(nh, buf14) = rotZ
-                        buf14 = 4
+                        MNA(nh, pointNo) = rotX
+                        MNB(nh, pointNo) = rotY
+                        MNC(nh, pointNo) = rotZ
+                        pointNo = 4
                         CoordTool.CalcMove3D(buf20, buf4x, buf4y, _
                                              0, 0, 0, x, y, 0, _
                                              -buf3a, mvX, mvY, mvZ)
                         CoordTool.CalcMove3D(mvX, mvY, mvZ, _
                                              0, 0, 0, dxi, dyi, 0, _
                                              buf3a, rotX, rotY, rotZ)
-                        MNA(nh, buf14) = rotX
-                        MNB(nh, buf14) = rotY
-                        MNC(nh, buf14) = rotZ
+                        MNA(nh, pointNo) = rotX
+                        MNB(nh, pointNo) = rotY
+                        MNC(nh, pointNo) = rotZ
                         buf4x = buf3f
                         buf4y = buf3g
-                        buf14 = 5
+                        pointNo = 5
                         ' Corners 5–8 repeat the same sign pattern around the second end point, so
                         ' corner k+4 lies opposite corner k.
                         CoordTool.CalcMove3D(buf3e, buf4x, buf4y, _
@@ -205,10 +205,10 @@ Partial Public Class DetailGirder
                                              dxi, dyi, 0, -buf3a, _
                                              rotX, rotY, _
                                              rotZ)
-                        MNA(nh, buf14) = rotX
-                        MNB(nh, buf14) = rotY
-                        MNC(nh, buf14) = rotZ
-                        buf14 = 6
+                        MNA(nh, pointNo) = rotX
+                        MNB(nh, pointNo) = rotY
+                        MNC(nh, pointNo) = rotZ
+                        pointNo = 6
                         CoordTool.CalcMove3D(buf3e, buf4x, buf4y, _
                                              0, 0, 0, x, y, _
                                              0, buf3a, mvX, _
@@ -218,10 +218,10 @@ Partial Public Class DetailGirder
                                              dxi, dyi, 0, -buf3a, _
                                              rotX, rotY, _
                                              rotZ)
-                        MNA(nh, buf14) = rotX
-                        MNB(nh, buf14) = rotY
-                        MNC(nh, buf14) = rotZ
-                        buf14 = 7
+                        MNA(nh, pointNo) = rotX
+                        MNB(nh, pointNo) = rotY
+                        MNC(nh, pointNo) = rotZ
+                        pointNo = 7
                         CoordTool.CalcMove3D(buf3e, buf4x, buf4y, _
                                              0, 0, 0, x, y, _
                                              0, buf3a, mvX, _
@@ -231,10 +231,10 @@ Partial Public Class DetailGirder
                                              dxi, dyi, 0, buf3a, _
                                              rotX, rotY, _
                                              rotZ)
-                        MNA(nh, buf14) = rotX
-                        MNB(nh, buf14) = rotY
-                        MNC(nh, buf14) = rotZ
-                        buf14 = 8
+                        MNA(nh, pointNo) = rotX
+                        MNB(nh, pointNo) = rotY
+                        MNC(nh, pointNo) = rotZ
+                        pointNo = 8
                         CoordTool.CalcMove3D(buf3e, buf4x, buf4y, _
                                              0, 0, 0, x, y, _
                                              0, -buf3a, mvX, _
@@ -244,9 +244,9 @@ Partial Public Class DetailGirder
                                              dxi, dyi, 0, buf3a, _
                                              rotX, rotY, _
                                              rotZ)
-                        MNA(nh, buf14) = rotX
-                        MNB(nh, buf14) = rotY
-                        MNC(nh, buf14) = rotZ
+                        MNA(nh, pointNo) = rotX
+                        MNB(nh, pointNo) = rotY
+                        MNC(nh, pointNo) = rotZ
                     End If
                 Else
                     ' Copied solids keep MNB(nh,0) at 0, which marks them as not expanded from a
@@ -362,8 +362,8 @@ Partial Public Class DetailGirder
                                                                  ptX, ptY, ptZ)) <= 0.000001 Then
                             ' Only the sign of dis is used: a positive value feeds the upper
                             ' clearance Hu, anything else the lower clearance Hd.
-                            dis = CoordTool.LinePointDist(buf1, buf2, buf4, _
-                                                            buf5, ptX, ptY)
+                            dis = CoordTool.LinePointDist(startX, startY, endX, _
+                                                            endY, ptX, ptY)
                             ' An expanded box has no face-specific clearance, so the middle value
                             ' Kbr.M is used.
                             If MNB(1, 0) > 0 Then
@@ -645,7 +645,7 @@ Partial Public Class DetailGirder
                           ByVal hoopKind As Integer, ByVal maxCount As Integer, ByVal minCount As Integer, ByRef NA(,) As Double, ByRef NB(,) As Double)
         Dim n As Integer
         Dim dif As Double
-        Dim buf1 As Double
+        Dim bestDist As Double
         Dim thirdMark, secondMark, firstMark As Integer
         Dim thirdNode, secondNode, firstNode As Integer
         ' With HEAD 0, positions are copied straight from NA. Otherwise interior nodes are spaced
@@ -777,16 +777,16 @@ Partial Public Class DetailGirder
         If maxCount <> minCount Then
             If minCount > 2 Then
                 If minCount > hoopKind Then
-                    buf1 = 9999
+                    bestDist = 9999
                     ' With enough NA nodes, each mark takes the nearest interior NA node, and that
                     ' node's position is overwritten.
                     For nodeNo = 2 To minCount - 1
 
                         ' A candidate must beat the best distance so far by at least 0.1, so near
                         ' ties keep the lower index.
-                        If System.Math.Abs(buf1 - System.Math.Abs(NB(0, firstMark) - NA(GH, nodeNo))) >= 0.1 Then
-                            If buf1 > System.Math.Abs(NB(0, firstMark) - NA(GH, nodeNo)) Then
-                                buf1 = System.Math.Abs(NB(0, firstMark) - NA(GH, nodeNo))
+                        If System.Math.Abs(bestDist - System.Math.Abs(NB(0, firstMark) - NA(GH, nodeNo))) >= 0.1 Then
+                            If bestDist > System.Math.Abs(NB(0, firstMark) - NA(GH, nodeNo)) Then
+                                bestDist = System.Math.Abs(NB(0, firstMark) - NA(GH, nodeNo))
                                 firstNode = nodeNo
                             End If
                         End If
@@ -794,11 +794,11 @@ Partial Public Class DetailGirder
                     NA(GH, firstNode) = NB(0, firstMark)
                     NB(HEAD, firstMark) = firstNode
                     If secondMark > 0 Then
-                        buf1 = 9999
+                        bestDist = 9999
                         For nodeNo = 2 To minCount - 1
-                            If System.Math.Abs(buf1 - System.Math.Abs(NB(0, secondMark) - NA(GH, nodeNo))) >= 0.1 Then
-                                If buf1 > System.Math.Abs(NB(0, secondMark) - NA(GH, nodeNo)) Then
-                                    buf1 = System.Math.Abs(NB(0, secondMark) - NA(GH, nodeNo))
+                            If System.Math.Abs(bestDist - System.Math.Abs(NB(0, secondMark) - NA(GH, nodeNo))) >= 0.1 Then
+                                If bestDist > System.Math.Abs(NB(0, secondMark) - NA(GH, nodeNo)) Then
+                                    bestDist = System.Math.Abs(NB(0, secondMark) - NA(GH, nodeNo))
                                     secondNode = nodeNo
                                 End If
                             End If
@@ -807,11 +807,11 @@ Partial Public Class DetailGirder
                         NB(HEAD, secondMark) = secondNode
                     End If
                     If thirdMark > 0 Then
-                        buf1 = 9999
+                        bestDist = 9999
                         For nodeNo = 2 To minCount - 1
-                            If System.Math.Abs(buf1 - System.Math.Abs(NB(0, thirdMark) - NA(GH, nodeNo))) >= 0.1 Then
-                                If buf1 > System.Math.Abs(NB(0, thirdMark) - NA(GH, nodeNo)) Then
-                                    buf1 = System.Math.Abs(NB(0, thirdMark) - NA(GH, nodeNo))
+                            If System.Math.Abs(bestDist - System.Math.Abs(NB(0, thirdMark) - NA(GH, nodeNo))) >= 0.1 Then
+                                If bestDist > System.Math.Abs(NB(0, thirdMark) - NA(GH, nodeNo)) Then
+                                    bestDist = System.Math.Abs(NB(0, thirdMark) - NA(GH, nodeNo))
                                     thirdNode = nodeNo
                                 End If
                             End If
