@@ -144,15 +144,13 @@ Partial Public Class DetailGirder
                         MNA(nh, pointNo) = 8
                         MNB(nh, pointNo) = buf3a
                         MNC(nh, pointNo) = 0
-                        Dim buf20 As Double
-                        buf20 = buf3b
                         buf4x = buf3c
                         buf4y = buf3d
                         pointNo = 1
                         ' Each corner is the end point shifted ±half width along the horizontal
                         ' girder axis (x,y,0), then ±half width along (dxi,dyi,0). Corners 1–4 use
                         ' the signs (-,-), (+,-), (+,+), (-,+).
-                        CoordTool.CalcMove3D(buf20, buf4x, buf4y, _
+                        CoordTool.CalcMove3D(buf3b, buf4x, buf4y, _
                                              0, 0, 0, x, y, 0, _
                                              -buf3a, mvX, mvY, mvZ)
                         CoordTool.CalcMove3D(mvX, mvY, mvZ, _
@@ -162,7 +160,7 @@ Partial Public Class DetailGirder
                         MNB(nh, pointNo) = rotY
                         MNC(nh, pointNo) = rotZ
                         pointNo = 2
-                        CoordTool.CalcMove3D(buf20, buf4x, buf4y, _
+                        CoordTool.CalcMove3D(buf3b, buf4x, buf4y, _
                                              0, 0, 0, x, y, 0, _
                                              buf3a, mvX, mvY, mvZ)
                         CoordTool.CalcMove3D(mvX, mvY, mvZ, _
@@ -172,7 +170,7 @@ Partial Public Class DetailGirder
                         MNB(nh, pointNo) = rotY
                         MNC(nh, pointNo) = rotZ
                         pointNo = 3
-                        CoordTool.CalcMove3D(buf20, buf4x, buf4y, _
+                        CoordTool.CalcMove3D(buf3b, buf4x, buf4y, _
                                              0, 0, 0, x, y, 0, _
                                              buf3a, mvX, mvY, mvZ)
                         CoordTool.CalcMove3D(mvX, mvY, mvZ, _
@@ -182,7 +180,7 @@ Partial Public Class DetailGirder
                         MNB(nh, pointNo) = rotY
                         MNC(nh, pointNo) = rotZ
                         pointNo = 4
-                        CoordTool.CalcMove3D(buf20, buf4x, buf4y, _
+                        CoordTool.CalcMove3D(buf3b, buf4x, buf4y, _
                                              0, 0, 0, x, y, 0, _
                                              -buf3a, mvX, mvY, mvZ)
                         CoordTool.CalcMove3D(mvX, mvY, mvZ, _
