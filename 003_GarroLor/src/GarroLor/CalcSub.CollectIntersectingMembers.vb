@@ -342,7 +342,7 @@ Partial Public Class CalcSub
                                 If (NLR = Kai1) Then
                                     ' Index 0 of PolygonArray is not scanned.
                                     For CLS = 1 To UBound(Poly3D.AllData.PolygonArray)
-                                        If Poly3D.AllData.PolygonArray(CLS).LineID = 2302 Then
+                                        If Poly3D.AllData.PolygonArray(CLS).LineID = CadLineID.RhasID Then
                                             If (Poly3D.AllData.PolygonArray(CLS).FloorTo = NLR And Poly3D.AllData.PolygonArray(CLS).FloorTo > Poly3D.AllData.PolygonArray(CLS).FloorFrom) Then
                                                 GoTo NextCCCHAI
                                             End If

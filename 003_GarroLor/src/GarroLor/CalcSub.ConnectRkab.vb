@@ -482,7 +482,7 @@ Partial Public Class CalcSub
                     End Select
 
                     If flagB = True Or flagZ = True Then
-                        If Poly3D.AllData.PolygonArray(L).LineID = 2702 Then
+                        If Poly3D.AllData.PolygonArray(L).LineID = CadLineID.SlabID Then
                             ' Exit Select leaves this polygon with no faces added.
                             If Not SolidsIntersect(lb2, Poly3D.AllData.PolygonArray(L)) Then
                                 Exit Select
@@ -495,7 +495,7 @@ Partial Public Class CalcSub
 
                             ' With Buzai2 non-zero only the first solid is considered; reaching a
                             ' later one ends the loop.
-                            If Poly3D.AllData.PolygonArray(L).LineID = 2702 Then
+                            If Poly3D.AllData.PolygonArray(L).LineID = CadLineID.SlabID Then
                                 If Poly3D.AllData.PolygonArray(L).Buzai2 = 0 Then
                                 Else
                                     If i > 1 Then Exit For
@@ -604,7 +604,7 @@ Partial Public Class CalcSub
                                 ' Slab faces follow the girder tagging: the top floor face goes to
                                 ' edge 3, the bottom floor face to edge 1. Web wall faces get tag
                                 ' 0.
-                                If Poly3D.AllData.PolygonArray(L).LineID = 2702 Then
+                                If Poly3D.AllData.PolygonArray(L).LineID = CadLineID.SlabID Then
                                     If i2 = 1 Then
                                         aF(UBound(aF)) = 3
                                     End If

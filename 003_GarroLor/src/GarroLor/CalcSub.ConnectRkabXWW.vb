@@ -446,7 +446,7 @@ Partial Public Class CalcSub
                     End Select
 
                     If KaiJOG1 = True OrElse KaiJOG2 = True Then
-                        If Poly3D.AllData.PolygonArray(i).LineID = 2702 Then
+                        If Poly3D.AllData.PolygonArray(i).LineID = CadLineID.SlabID Then
                             ' For 2702 the solids must also intersect. Otherwise Exit Select
                             ' leaves this member without adding any plane.
                             If SolidsIntersect(Polygon3DArray, Poly3D.AllData.PolygonArray(i)) = False Then
@@ -455,7 +455,7 @@ Partial Public Class CalcSub
                         End If
                         For j As Integer = 1 To Poly3D.AllData.PolygonArray(i).SolidNum
                             If Poly3D.AllData.PolygonArray(i).Solids(j).PointNot = False Then
-                                If Poly3D.AllData.PolygonArray(i).LineID = 2702 Then
+                                If Poly3D.AllData.PolygonArray(i).LineID = CadLineID.SlabID Then
                                     ' When Buzai2 is nonzero, only the first solid of a 2702
                                     ' member is used.
                                     If Poly3D.AllData.PolygonArray(i).Buzai2 <> 0 And j > 1 Then
@@ -492,7 +492,7 @@ Partial Public Class CalcSub
                                 ' A 2602 member always contributes both faces. A 2702 member
                                 ' contributes each face only if its own storey flag matched.
                                 For k As Integer = 1 To 2
-                                    If Poly3D.AllData.PolygonArray(i).LineID = 2702 Then
+                                    If Poly3D.AllData.PolygonArray(i).LineID = CadLineID.SlabID Then
                                         If k = 1 And KaiJOG2 = False Then Continue For
                                         If k = 2 And KaiJOG1 = False Then Continue For
                                     End If
@@ -542,7 +542,7 @@ Partial Public Class CalcSub
                                     ReDim Preserve GAxType(UBound(GAxType) + 1)
                                     ' For 2702 the lower face gets type 3 and the upper type 1, as
                                     ' for columns and walls; 2602 faces get type 0.
-                                    If Poly3D.AllData.PolygonArray(i).LineID = 2702 Then
+                                    If Poly3D.AllData.PolygonArray(i).LineID = CadLineID.SlabID Then
                                         If k = 1 Then
                                             GAxType(UBound(GAxType)) = 3
                                         End If

@@ -133,9 +133,9 @@ Partial Public Class CalcSub
                                 Dim a2 As Boolean
                                 a2 = RegionsOverlap(zSx, zSy, ul, ur, avgX2, avgY2, lr1, ly1)
                                 If a2 = True Then
-                                    If Poly3D.AllData.PolygonArray(iA).LineID = 2402 Then
+                                    If Poly3D.AllData.PolygonArray(iA).LineID = CadLineID.RharID Then
                                         Call AddUnique(iA, iU1)
-                                    ElseIf Poly3D.AllData.PolygonArray(iA).LineID = 2502 Then
+                                    ElseIf Poly3D.AllData.PolygonArray(iA).LineID = CadLineID.RkobID Then
                                         Call AddUnique(iA, jR1)
                                     End If
                                     mSFlagSx = True
@@ -156,9 +156,9 @@ Partial Public Class CalcSub
                                 ' centroid.
                                 a9 = RegionsOverlap(zEx, zEy, ll, lr, avgX1, avgY1, ul1, ur1)
                                 If a9 = True Then
-                                    If Poly3D.AllData.PolygonArray(iA).LineID = 2402 Then
+                                    If Poly3D.AllData.PolygonArray(iA).LineID = CadLineID.RharID Then
                                         Call AddUnique(iA, iD1)
-                                    ElseIf Poly3D.AllData.PolygonArray(iA).LineID = 2502 Then
+                                    ElseIf Poly3D.AllData.PolygonArray(iA).LineID = CadLineID.RkobID Then
                                         Call AddUnique(iA, jL1)
                                     End If
 

@@ -157,18 +157,18 @@ Public Class Detail3D
                         ' divisors for the gauge percentages.
                         Select Case JobData.PolygonArray(n).HaiFile
                             Case "CCCHAI"
-                                If JobData.PolygonArray(n).LineID = 2302 Then gaugeType = 1
+                                If JobData.PolygonArray(n).LineID = CadLineID.RhasID Then gaugeType = 1
                             Case "FCCHAI"
-                                If JobData.PolygonArray(n).LineID = 2102 Then gaugeType = 1
+                                If JobData.PolygonArray(n).LineID = CadLineID.FhasID Then gaugeType = 1
                             Case "GGGHAI"
-                                If JobData.PolygonArray(n).LineID = 2402 Then gaugeType = 2
+                                If JobData.PolygonArray(n).LineID = CadLineID.RharID Then gaugeType = 2
                             Case "KOBAHAI"
-                                If JobData.PolygonArray(n).LineID = 2502 Then gaugeType = 3
+                                If JobData.PolygonArray(n).LineID = CadLineID.RkobID Then gaugeType = 3
                             Case "PPPHAI"
-                                If JobData.PolygonArray(n).LineID = 2802 Then gaugeType = 4
+                                If JobData.PolygonArray(n).LineID = CadLineID.RpstID Then gaugeType = 4
                             Case "FFFHAI"
-                                If JobData.PolygonArray(n).LineID = 2002 Then gaugeType = 5
-                                If JobData.PolygonArray(n).LineID = 2052 Then gaugeType = 6
+                                If JobData.PolygonArray(n).LineID = CadLineID.KisoID Then gaugeType = 5
+                                If JobData.PolygonArray(n).LineID = CadLineID.KuiID Then gaugeType = 6
                         End Select
                         If gaugeType > 0 Then
                             totalCounts(gaugeType) += 1
@@ -354,18 +354,18 @@ Public Class Detail3D
                         gaugeType = 0
                         Select Case JobData.PolygonArray(pd).HaiFile
                             Case "CCCHAI"
-                                If JobData.PolygonArray(pd).LineID = 2302 Then gaugeType = 1
+                                If JobData.PolygonArray(pd).LineID = CadLineID.RhasID Then gaugeType = 1
                             Case "FCCHAI"
-                                If JobData.PolygonArray(pd).LineID = 2102 Then gaugeType = 1
+                                If JobData.PolygonArray(pd).LineID = CadLineID.FhasID Then gaugeType = 1
                             Case "GGGHAI"
-                                If JobData.PolygonArray(pd).LineID = 2402 Then gaugeType = 2
+                                If JobData.PolygonArray(pd).LineID = CadLineID.RharID Then gaugeType = 2
                             Case "KOBAHAI"
-                                If JobData.PolygonArray(pd).LineID = 2502 Then gaugeType = 3
+                                If JobData.PolygonArray(pd).LineID = CadLineID.RkobID Then gaugeType = 3
                             Case "PPPHAI"
-                                If JobData.PolygonArray(pd).LineID = 2802 Then gaugeType = 4
+                                If JobData.PolygonArray(pd).LineID = CadLineID.RpstID Then gaugeType = 4
                             Case "FFFHAI"
-                                If JobData.PolygonArray(pd).LineID = 2002 Then gaugeType = 5
-                                If JobData.PolygonArray(pd).LineID = 2052 Then gaugeType = 6
+                                If JobData.PolygonArray(pd).LineID = CadLineID.KisoID Then gaugeType = 5
+                                If JobData.PolygonArray(pd).LineID = CadLineID.KuiID Then gaugeType = 6
                             Case Else
                                 Continue For
                         End Select
@@ -380,7 +380,7 @@ Public Class Detail3D
 
                         Select Case JobData.PolygonArray(pd).HaiFile
                             Case "CCCHAI", "FCCHAI"
-                                If JobData.PolygonArray(pd).LineID = 2302 Or JobData.PolygonArray(pd).LineID = 2102 Then
+                                If JobData.PolygonArray(pd).LineID = CadLineID.RhasID Or JobData.PolygonArray(pd).LineID = CadLineID.FhasID Then
                                     Dim columnDetails() As FileFormat.Detail3DArrayxStructure = DetailColumn.BuildDetails(JobData.PolygonArray(pd), "")
                                     AppendDetailArray(columnDetails)
                                     If UBound(columnDetails, 1) > 0 Then
@@ -393,7 +393,7 @@ Public Class Detail3D
                                     End If
                                 End If
                             Case "GGGHAI"
-                                If JobData.PolygonArray(pd).LineID = 2402 Then
+                                If JobData.PolygonArray(pd).LineID = CadLineID.RharID Then
                                     Dim girderDetails() As FileFormat.Detail3DArrayxStructure = DetailGirder.CreateGirderDetails(pd, JobData.PolygonArray(pd), "")
                                     AppendDetailArray(girderDetails)
                                     If UBound(girderDetails, 1) > 0 Then
@@ -401,7 +401,7 @@ Public Class Detail3D
                                     End If
                                 End If
                             Case "KOBAHAI"
-                                If JobData.PolygonArray(pd).LineID = 2502 Then
+                                If JobData.PolygonArray(pd).LineID = CadLineID.RkobID Then
                                     Dim beamDetails() As FileFormat.Detail3DArrayxStructure = DetailBeam.CreateDetails(pd, JobData.PolygonArray(pd), "")
                                     AppendDetailArray(beamDetails)
                                     If UBound(beamDetails, 1) > 0 Then
@@ -409,18 +409,18 @@ Public Class Detail3D
                                     End If
                                 End If
                             Case "PPPHAI"
-                                If JobData.PolygonArray(pd).LineID = 2802 AndAlso UBound(DetailColumn.BuildDetailsFromPolygon(JobData.PolygonArray(pd), ""), 1) > 0 Then
+                                If JobData.PolygonArray(pd).LineID = CadLineID.RpstID AndAlso UBound(DetailColumn.BuildDetailsFromPolygon(JobData.PolygonArray(pd), ""), 1) > 0 Then
                                     JobData.PolygonArray(pd).Det3DRec = DetailCount
                                 End If
                             Case "FFFHAI"
-                                If JobData.PolygonArray(pd).LineID = 2002 Then
+                                If JobData.PolygonArray(pd).LineID = CadLineID.KisoID Then
                                     Dim kisoDetails() As FileFormat.Detail3DArrayxStructure = DetailKiso.BuildKisoRecords(JobData.PolygonArray(pd), "")
                                     AppendDetailArray(kisoDetails)
                                     If UBound(kisoDetails, 1) > 0 Then
                                         JobData.PolygonArray(pd).Det3DRec = DetailCount
                                     End If
                                 End If
-                                If JobData.PolygonArray(pd).LineID = 2052 Then
+                                If JobData.PolygonArray(pd).LineID = CadLineID.KuiID Then
                                     Dim kuiDetails() As FileFormat.Detail3DArrayxStructure = DetailKiso.BuildKuiRecords(JobData.PolygonArray(pd), "")
                                     AppendDetailArray(kuiDetails)
                                     If UBound(kuiDetails, 1) > 0 Then
@@ -440,13 +440,13 @@ Public Class Detail3D
                         gaugeType = 0
                         Select Case JobData.PolygonArray(pz).HaiFile
                             Case "CCCHAI"
-                                If JobData.PolygonArray(pz).LineID = 2302 Then gaugeType = 7
+                                If JobData.PolygonArray(pz).LineID = CadLineID.RhasID Then gaugeType = 7
                             Case "FCCHAI"
-                                If JobData.PolygonArray(pz).LineID = 2102 Then gaugeType = 7
+                                If JobData.PolygonArray(pz).LineID = CadLineID.FhasID Then gaugeType = 7
                             Case "GGGHAI"
-                                If JobData.PolygonArray(pz).LineID = 2402 Then gaugeType = 8
+                                If JobData.PolygonArray(pz).LineID = CadLineID.RharID Then gaugeType = 8
                             Case "KOBAHAI"
-                                If JobData.PolygonArray(pz).LineID = 2502 Then gaugeType = 9
+                                If JobData.PolygonArray(pz).LineID = CadLineID.RkobID Then gaugeType = 9
                             Case Else
                                 Continue For
                         End Select
@@ -460,15 +460,15 @@ Public Class Detail3D
 
                         Select Case JobData.PolygonArray(pz).HaiFile
                             Case "CCCHAI", "FCCHAI"
-                                If JobData.PolygonArray(pz).LineID = 2302 Or JobData.PolygonArray(pz).LineID = 2102 Then
+                                If JobData.PolygonArray(pz).LineID = CadLineID.RhasID Or JobData.PolygonArray(pz).LineID = CadLineID.FhasID Then
                                     DetailColumn.ApplyPlateNutRules(JobData.PolygonArray(pz), "", PlateNutUse)
                                 End If
                             Case "GGGHAI"
-                                If JobData.PolygonArray(pz).LineID = 2402 Then
+                                If JobData.PolygonArray(pz).LineID = CadLineID.RharID Then
                                     DetailGirder.ApplyPlateNutLayout(pz, JobData.PolygonArray(pz), "", PlateNutUse)
                                 End If
                             Case "KOBAHAI"
-                                If JobData.PolygonArray(pz).LineID = 2502 Then
+                                If JobData.PolygonArray(pz).LineID = CadLineID.RkobID Then
                                     DetailBeam.ApplyPolygons(pz, JobData.PolygonArray(pz), "")
                                 End If
                         End Select

@@ -43,7 +43,7 @@ Partial Public Class DetailColumn
         Dim rti As Boolean = False
 
         ' Only line type 2802 is handled; for any other type the hoop steps are skipped.
-        If LineID = 2802 Then
+        If LineID = CadLineID.RpstID Then
             FileFormat.ColumnCoreSettings = SetDataClass.SetPPPsta(JobData.PPPSTA(StaRec))
             '①始点と終点の座標を求める
             FileFormat.PilePlanHatch = SetDataClass.SearchJobDataPPhai(HaiRec)

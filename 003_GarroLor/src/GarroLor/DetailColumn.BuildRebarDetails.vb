@@ -592,7 +592,7 @@ Partial Public Class DetailColumn
                                 ' Only connected polygons with LineID 2402 are read as girders.
                                 ' GirderGroupHatch is replaced before the settings check, so it
                                 ' changes even when the record is then rejected.
-                                If JobData.PolygonArray(connRec).LineID = 2402 Then
+                                If JobData.PolygonArray(connRec).LineID = CadLineID.RharID Then
                                     girderStaRec = JobData.PolygonArray(connRec).StaRec
                                     girderIdx = FindGirderIndex(JobData.PolygonArray(connRec).HaiRec)
                                     FileFormat.GirderGroupHatch = JobData.GGhai(girderIdx).Clone()
@@ -1245,7 +1245,7 @@ Partial Public Class DetailColumn
                     If poly.Connect(connNo).BUI = 1 Then
                         Dim connRec As Integer = poly.Connect(connNo).ConnectHaiRec
                         found = False
-                        If JobData.PolygonArray(connRec).LineID = 2402 Then
+                        If JobData.PolygonArray(connRec).LineID = CadLineID.RharID Then
                             topGirderStaRec = JobData.PolygonArray(connRec).StaRec
                             topGirderIdx = FindGirderIndex(JobData.PolygonArray(connRec).HaiRec)
                             FileFormat.GirderGroupHatch = JobData.GGhai(topGirderIdx).Clone()

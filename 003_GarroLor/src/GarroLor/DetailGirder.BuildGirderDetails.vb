@@ -425,10 +425,10 @@ Namespace GarroLor
                 pl_group = FindPolygonIndex(1, g, h, sz, long_dir, pl_end_type, plb, plk)
                 If plb > 0 Then
                     ' These two LineID values clear plb, so that end uses the no-plb anchor rule.
-                    If JobData.PolygonArray(plb).LineID = 2002 Then
+                    If JobData.PolygonArray(plb).LineID = CadLineID.KisoID Then
                         plb = 0
                     End If
-                    If JobData.PolygonArray(plb).LineID = 2102 Then
+                    If JobData.PolygonArray(plb).LineID = CadLineID.FhasID Then
                         plb = 0
                     End If
                 End If
@@ -448,10 +448,10 @@ Namespace GarroLor
             If stiffenerFlag <> 1 Then
                 pr_group = FindPolygonIndex(2, g, h, sz, long_dir, pr_end_type, prb, prk)
                 If prb > 0 Then
-                    If JobData.PolygonArray(prb).LineID = 2002 Then
+                    If JobData.PolygonArray(prb).LineID = CadLineID.KisoID Then
                         prb = 0
                     End If
-                    If JobData.PolygonArray(prb).LineID = 2102 Then
+                    If JobData.PolygonArray(prb).LineID = CadLineID.FhasID Then
                         prb = 0
                     End If
                 End If
@@ -489,7 +489,7 @@ Namespace GarroLor
                     isMatch = False
                     ' LineID 2402 takes its faces from the polygon surface. Other polygons use the
                     ' nearest planes around the end.
-                    If JobData.PolygonArray(pl_group).LineID = 2402 Then
+                    If JobData.PolygonArray(pl_group).LineID = CadLineID.RharID Then
                         isMatch = FindPolygonSurfaceHits(g, h, 0, g0(0, 0).STX, g0(0, 0).STY, g0(0, 0).STZ, g0(0, 0).ENX, g0(0, 0).ENY, g0(0, 0).ENZ, pl_group, face1X, face1Y, face1Z, face1D, face2X, face2Y, face2Z, face2D)
                     Else
                         isMatch = FindNearestPlaneHits(g0(0, 0).STX, g0(0, 0).STY, g0(0, 0).STZ, g0(0, 0).ENX, g0(0, 0).ENY, g0(0, 0).ENZ, pl_group, pl_end_type, face1X, face1Y, face1Z, face1D, face2X, face2Y, face2Z, face2D)
@@ -859,7 +859,7 @@ Namespace GarroLor
                 If pr_group <> 0 AndAlso seg = g0(0, 0).Kei Then
                     useEndPoint = False
                     isMatch = False
-                    If JobData.PolygonArray(pr_group).LineID = 2402 Then
+                    If JobData.PolygonArray(pr_group).LineID = CadLineID.RharID Then
                         isMatch = FindPolygonSurfaceHits(g, h, 1, g0(0, 0).ENX, g0(0, 0).ENY, g0(0, 0).ENZ, g0(0, 0).STX, g0(0, 0).STY, g0(0, 0).STZ, pr_group, face1X, face1Y, face1Z, face1D, face2X, face2Y, face2Z, face2D)
                     Else
                         isMatch = FindNearestPlaneHits(g0(0, 0).ENX, g0(0, 0).ENY, g0(0, 0).ENZ, g0(0, 0).STX, g0(0, 0).STY, g0(0, 0).STZ, pr_group, pr_end_type, face1X, face1Y, face1Z, face1D, face2X, face2Y, face2Z, face2D)
@@ -1182,7 +1182,7 @@ Namespace GarroLor
                     If (g0(seg, bar).Flg And 2) = 0 And pl_group <> 0 Then
                         useEndPoint = False
                         isMatch = False
-                        If JobData.PolygonArray(pl_group).LineID = 2402 Then
+                        If JobData.PolygonArray(pl_group).LineID = CadLineID.RharID Then
                             isMatch = FindPolygonSurfaceHits(g, h, 0, g0(0, 0).STX, g0(0, 0).STY, g0(0, 0).STZ, g0(0, 0).ENX, g0(0, 0).ENY, g0(0, 0).ENZ, pl_group, face1X, face1Y, face1Z, face1D, face2X, face2Y, face2Z, face2D)
                         Else
                             isMatch = FindNearestPlaneHits(g0(0, 0).STX, g0(0, 0).STY, g0(0, 0).STZ, g0(0, 0).ENX, g0(0, 0).ENY, g0(0, 0).ENZ, pl_group, pl_end_type, face1X, face1Y, face1Z, face1D, face2X, face2Y, face2Z, face2D)
@@ -1805,7 +1805,7 @@ Namespace GarroLor
                     If (g0(seg, bar).Flg And 4) = 0 And pr_group <> 0 Then
                         useEndPoint = False
                         isMatch = False
-                        If JobData.PolygonArray(pr_group).LineID = 2402 Then
+                        If JobData.PolygonArray(pr_group).LineID = CadLineID.RharID Then
                             isMatch = FindPolygonSurfaceHits(g, h, 1, g0(0, 0).ENX, g0(0, 0).ENY, g0(0, 0).ENZ, g0(0, 0).STX, g0(0, 0).STY, g0(0, 0).STZ, pr_group, face1X, face1Y, face1Z, face1D, face2X, face2Y, face2Z, face2D)
                         Else
                             isMatch = FindNearestPlaneHits(g0(0, 0).ENX, g0(0, 0).ENY, g0(0, 0).ENZ, g0(0, 0).STX, g0(0, 0).STY, g0(0, 0).STZ, pr_group, pr_end_type, face1X, face1Y, face1Z, face1D, face2X, face2Y, face2Z, face2D)

@@ -432,10 +432,10 @@ Partial Public Class DetailGirder
             ' A connected member with LineID 2002 or 2102 counts as no connection (startConnRec
             ' 0). That selects the first branch of the hook rule.
             If (startConnRec > 0) Then
-                If (JobData.PolygonArray(startConnRec).LineID = 2002) Then
+                If (JobData.PolygonArray(startConnRec).LineID = CadLineID.KisoID) Then
                     startConnRec = 0
                 End If
-                If (JobData.PolygonArray(startConnRec).LineID = 2102) Then
+                If (JobData.PolygonArray(startConnRec).LineID = CadLineID.FhasID) Then
                     startConnRec = 0
                 End If
             End If
@@ -455,10 +455,10 @@ Partial Public Class DetailGirder
         If (endFlag <> 1) Then
             endPoly = FindPolygonIndex(2, polyIndex, poly, girderZ, direction, endBracket, endConnRec, endConnFlag)
             If (endConnRec > 0) Then
-                If (JobData.PolygonArray(endConnRec).LineID = 2002) Then
+                If (JobData.PolygonArray(endConnRec).LineID = CadLineID.KisoID) Then
                     endConnRec = 0
                 End If
-                If (JobData.PolygonArray(endConnRec).LineID = 2102) Then
+                If (JobData.PolygonArray(endConnRec).LineID = CadLineID.FhasID) Then
                     endConnRec = 0
                 End If
             End If
@@ -493,7 +493,7 @@ Partial Public Class DetailGirder
             If (startPoly <> 0 AndAlso seg = 1) Then
                 useEndPoint = False
                 hit = False
-                If (JobData.PolygonArray(startPoly).LineID = 2402) Then
+                If (JobData.PolygonArray(startPoly).LineID = CadLineID.RharID) Then
                     hit = FindPolygonSurfaceHits(polyIndex, poly, 0, mainSegs(0, 0).STX, mainSegs(0, 0).STY, mainSegs(0, 0).STZ, mainSegs(0, 0).ENX, mainSegs(0, 0).ENY, mainSegs(0, 0).ENZ, startPoly, outerA, outerB, outerC, outerD, innerA, innerB, innerC, innerD)
                 Else
                     hit = FindNearestPlaneHits(mainSegs(0, 0).STX, mainSegs(0, 0).STY, mainSegs(0, 0).STZ, mainSegs(0, 0).ENX, mainSegs(0, 0).ENY, mainSegs(0, 0).ENZ, startPoly, startBracket, outerA, outerB, outerC, outerD, innerA, innerB, innerC, innerD)
@@ -816,7 +816,7 @@ Partial Public Class DetailGirder
             If (endPoly <> 0 AndAlso seg = mainSegs(0, 0).Kei) Then
                 useEndPoint = False
                 hit = False
-                If (JobData.PolygonArray(endPoly).LineID = 2402) Then
+                If (JobData.PolygonArray(endPoly).LineID = CadLineID.RharID) Then
                     hit = FindPolygonSurfaceHits(polyIndex, poly, 1, mainSegs(0, 0).ENX, mainSegs(0, 0).ENY, mainSegs(0, 0).ENZ, mainSegs(0, 0).STX, mainSegs(0, 0).STY, mainSegs(0, 0).STZ, endPoly, outerA, outerB, outerC, outerD, innerA, innerB, innerC, innerD)
                 Else
                     hit = FindNearestPlaneHits(mainSegs(0, 0).ENX, mainSegs(0, 0).ENY, mainSegs(0, 0).ENZ, mainSegs(0, 0).STX, mainSegs(0, 0).STY, mainSegs(0, 0).STZ, endPoly, endBracket, outerA, outerB, outerC, outerD, innerA, innerB, innerC, innerD)
@@ -1150,7 +1150,7 @@ Partial Public Class DetailGirder
                 If ((mainSegs(seg, bar).Flg And 2) = 0 And startPoly <> 0) Then
                     useEndPoint = False
                     hit = False
-                    If (JobData.PolygonArray(startPoly).LineID = 2402) Then
+                    If (JobData.PolygonArray(startPoly).LineID = CadLineID.RharID) Then
                         hit = FindPolygonSurfaceHits(polyIndex, poly, 0, mainSegs(0, 0).STX, mainSegs(0, 0).STY, mainSegs(0, 0).STZ, mainSegs(0, 0).ENX, mainSegs(0, 0).ENY, mainSegs(0, 0).ENZ, startPoly, outerA, outerB, outerC, outerD, innerA, innerB, innerC, innerD)
                     Else
                         hit = FindNearestPlaneHits(mainSegs(0, 0).STX, mainSegs(0, 0).STY, mainSegs(0, 0).STZ, mainSegs(0, 0).ENX, mainSegs(0, 0).ENY, mainSegs(0, 0).ENZ, startPoly, startBracket, outerA, outerB, outerC, outerD, innerA, innerB, innerC, innerD)
@@ -1892,7 +1892,7 @@ Partial Public Class DetailGirder
                 If ((mainSegs(seg, bar).Flg And 4) = 0 And endPoly <> 0) Then
                     useEndPoint = False
                     hit = False
-                    If (JobData.PolygonArray(endPoly).LineID = 2402) Then
+                    If (JobData.PolygonArray(endPoly).LineID = CadLineID.RharID) Then
                         hit = FindPolygonSurfaceHits(polyIndex, poly, 1, mainSegs(0, 0).ENX, mainSegs(0, 0).ENY, mainSegs(0, 0).ENZ, mainSegs(0, 0).STX, mainSegs(0, 0).STY, mainSegs(0, 0).STZ, endPoly, outerA, outerB, outerC, outerD, innerA, innerB, innerC, innerD)
                     Else
                         hit = FindNearestPlaneHits(mainSegs(0, 0).ENX, mainSegs(0, 0).ENY, mainSegs(0, 0).ENZ, mainSegs(0, 0).STX, mainSegs(0, 0).STY, mainSegs(0, 0).STZ, endPoly, endBracket, outerA, outerB, outerC, outerD, innerA, innerB, innerC, innerD)

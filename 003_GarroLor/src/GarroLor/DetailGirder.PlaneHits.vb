@@ -113,7 +113,7 @@ Namespace GarroLor
                                             For k As Integer = 1 To UBound(JobData.PolygonArray(conPolyNo).Connect)
                                                 If JobData.PolygonArray(conPolyNo).Connect(k).BUI = 1 Then
                                                     Dim tnn As Integer = JobData.PolygonArray(conPolyNo).Connect(k).ConnectHaiRec
-                                                    If JobData.PolygonArray(tnn).LineID = 2302 Then
+                                                    If JobData.PolygonArray(tnn).LineID = CadLineID.RhasID Then
                                                         basePNo2 = tnn
                                                         Exit For
                                                     End If
@@ -124,7 +124,7 @@ Namespace GarroLor
                                             For k As Integer = 1 To UBound(JobData.PolygonArray(conPolyNo).Connect)
                                                 If JobData.PolygonArray(conPolyNo).Connect(k).BUI = 2 Then
                                                     Dim tnn As Integer = JobData.PolygonArray(conPolyNo).Connect(k).ConnectHaiRec
-                                                    If JobData.PolygonArray(tnn).LineID = 2302 Then
+                                                    If JobData.PolygonArray(tnn).LineID = CadLineID.RhasID Then
                                                         basePNo = tnn
                                                         Exit For
                                                     End If

@@ -896,7 +896,7 @@ Partial Public Class DetailGirder
                             polyNo1 = FindPolygonIndex(1, levelNo, girderPoly, polyKey1, polyKey2, bracket1, foundA, foundB)
                             If polyNo1 > 0 Then
                                 hit = False
-                                If JobData.PolygonArray(polyNo1).LineID = 2402 Then
+                                If JobData.PolygonArray(polyNo1).LineID = CadLineID.RharID Then
                                     hit = FindPolygonSurfaceHits(levelNo, girderPoly, 0, startX, startY, startZ, endX, endY, endZ, polyNo1, coefA, coefB, coefC, coefD, coefE, coefF, coefG, coefH)
                                 Else
                                     hit = FindNearestPlaneHits(startX, startY, startZ, endX, endY, endZ, polyNo1, bracket1, coefA, coefB, coefC, coefD, coefE, coefF, coefG, coefH)
@@ -937,7 +937,7 @@ Partial Public Class DetailGirder
                             polyNo2 = FindPolygonIndex(2, levelNo, girderPoly, polyKey1, polyKey2, bracket2, foundB, foundA)
                             If polyNo2 > 0 Then
                                 hit = False
-                                If JobData.PolygonArray(polyNo2).LineID = 2402 Then
+                                If JobData.PolygonArray(polyNo2).LineID = CadLineID.RharID Then
                                     hit = FindPolygonSurfaceHits(levelNo, girderPoly, 1, endX, endY, endZ, startX, startY, startZ, polyNo2, coefA, coefB, coefC, coefD, coefE, coefF, coefG, coefH)
                                 Else
                                     hit = FindNearestPlaneHits(endX, endY, endZ, startX, startY, startZ, polyNo2, bracket2, coefA, coefB, coefC, coefD, coefE, coefF, coefG, coefH)

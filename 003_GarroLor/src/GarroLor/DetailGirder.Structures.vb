@@ -861,7 +861,7 @@ Partial Public Class DetailGirder
                     ' The hit counters are reset before every search, so nothing carries over
                     ' between the start end and the end end.
                     crossIndex = FindPolygonIndex(1, detailIndex, polygon, topZ, correction, startBracket, hitA, hitB)
-                    If crossIndex > 0 AndAlso JobData.PolygonArray(crossIndex).LineID = 2402 Then
+                    If crossIndex > 0 AndAlso JobData.PolygonArray(crossIndex).LineID = CadLineID.RharID Then
                         ' Mode 0 with the coordinates in start-to-end order. The end branch passes
                         ' mode 1 with them reversed.
                         isValid = FindPolygonSurfaceHits(detailIndex, polygon, 0, startX, startY, startZ, endX, endY, endZ, crossIndex, planeA, planeB, planeC, planeD, otherA, otherB, otherC, otherD)
@@ -891,7 +891,7 @@ Partial Public Class DetailGirder
                     hitB = 0
                     hitA = 0
                     crossIndex = FindPolygonIndex(2, detailIndex, polygon, topZ, correction, endBracket, hitB, hitA)
-                    If crossIndex > 0 AndAlso JobData.PolygonArray(crossIndex).LineID = 2402 Then
+                    If crossIndex > 0 AndAlso JobData.PolygonArray(crossIndex).LineID = CadLineID.RharID Then
                         isValid = FindPolygonSurfaceHits(detailIndex, polygon, 1, endX, endY, endZ, startX, startY, startZ, crossIndex, planeA, planeB, planeC, planeD, otherA, otherB, otherC, otherD)
                         If isValid Then
                             ' Mirror of the start cut: corners 5–8 move along their edges toward
