@@ -95,7 +95,7 @@ Partial Public Class CalcSub
             Dim roofFlag As Boolean = False
             Dim floorFlag As Boolean = False
             Select Case Poly3D.AllData.PolygonArray(i1).LineID
-                Case 3002, 3702 'ブレース、コンバーコラム
+                Case CadLineID.ShasID, CadLineID.SpstID 'ブレース、コンバーコラム
                     ' Both range bounds are inclusive. A candidate whose floors cover both
                     ' FloorFrom and FloorTo gets both flags, and both ends are searched against
                     ' it.
@@ -133,11 +133,11 @@ Partial Public Class CalcSub
                     iz2 = Poly3D.AllData.PolygonArray(i1).SinEz
 
                     Select Case Poly3D.AllData.PolygonArray(i1).LineID
-                        Case 3002
+                        Case CadLineID.ShasID
                             ' Indices 1 to 4 of sx1..sz1 are read as one ring of corners and 5 to
                             ' 8 as the matching ring, with corner k joined to corner k + 4.
                             GetShasiBoxCoordinate(cccHai, Poly3D.AllData.PolygonArray(i1), sx1, sy1, sz1, 0)
-                        Case 3702
+                        Case CadLineID.SpstID
                             GetShasiBoxCoordinate(pptHai, Poly3D.AllData.PolygonArray(i1), sx1, sy1, sz1)
                     End Select
                     Dim mPlaneApart As Double = 0.0
@@ -319,11 +319,11 @@ Partial Public Class CalcSub
                     iz2 = Poly3D.AllData.PolygonArray(i1).SinEz
 
                     Select Case Poly3D.AllData.PolygonArray(i1).LineID
-                        Case 3102
+                        Case CadLineID.SharID
                             ' boxX..boxZ hold one row per segment, with that segment's eight
                             ' corners in columns 1 to 8.
                             GetShariBoxCoordinate(gggHai, Poly3D.AllData.PolygonArray(i1), boxX, boxY, boxZ)
-                        Case 3202
+                        Case CadLineID.SkobID
                             GetShariBoxCoordinate(kobtHai, Poly3D.AllData.PolygonArray(i1), boxX, boxY, boxZ)
                     End Select
 

@@ -108,7 +108,7 @@ Partial Public Class CalcSub
                 Select Case Poly3D.AllData.PolygonArray(i).LineID
                     ' For these IDs the start qualifies when both share FloorFrom, and the end
                     ' qualifies when the beam's FloorTo equals the member's FloorFrom.
-                    Case 2102, 2202
+                    Case CadLineID.FhasID, CadLineID.NemaID
                         If xPoly3D.FloorFrom = Poly3D.AllData.PolygonArray(i).FloorFrom Then sVerti = True
                         If xPoly3D.FloorTo = Poly3D.AllData.PolygonArray(i).FloorFrom Then eVerti = True
                         If sVerti Or eVerti Then
@@ -120,7 +120,7 @@ Partial Public Class CalcSub
                         End If
                     ' This is an inclusive floor test: an end qualifies when its floor lies within
                     ' the member's FloorFrom to FloorTo.
-                    Case 2302
+                    Case CadLineID.RhasID
                         If (Poly3D.AllData.PolygonArray(i).FloorFrom <= xPoly3D.FloorFrom) And
                                 (xPoly3D.FloorFrom <= Poly3D.AllData.PolygonArray(i).FloorTo) Then
                             sVerti = True
@@ -136,7 +136,7 @@ Partial Public Class CalcSub
                             wrkDist = GetBuzaiAtPoint(ex1, ey1, ez1, i)
                             If sDist2_1 < wrkDist Then sDist2_1 = wrkDist
                         End If
-                    Case 2402
+                    Case CadLineID.RharID
                         ' In VB, And binds tighter than Or, so this reads as (start floor in
                         ' range) Or (end floor in range). sVerti and eVerti are not set here; the
                         ' box tests below decide them.

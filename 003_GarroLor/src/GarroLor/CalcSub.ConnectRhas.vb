@@ -49,7 +49,7 @@ Partial Public Class CalcSub
         For idx As Integer = 1 To Poly3D.PolygonCount
             If idx <> polygonIndex Then
                 Select Case Poly3D.AllData.PolygonArray(idx).LineID
-                    Case 2002
+                    Case CadLineID.KisoID
                         If polygon.FloorFrom <> Poly3D.AllData.PolygonArray(idx).FloorFrom Then GoTo NextPolygon
 
                         Dim endX As Double = 0, endY As Double = 0, endZ As Double = 0, ptX(0, 0) As Double, ptY(0, 0) As Double, ptZ(0, 0) As Double, edgeX(0) As Double, edgeY(0) As Double
@@ -74,7 +74,7 @@ Partial Public Class CalcSub
                                 nearestIndexB = idx
                             End If
                         End If
-                    Case 2102
+                    Case CadLineID.FhasID
 
                         If polygon.FloorFrom <> Poly3D.AllData.PolygonArray(idx).FloorFrom Then GoTo NextPolygon
 
@@ -96,7 +96,7 @@ Partial Public Class CalcSub
                                 nearestIndexA = idx
                             End If
                         End If
-                    Case 2402
+                    Case CadLineID.RharID
 
                         ' Kept only if this member and the column share at least one floor at
                         ' either end.
@@ -184,7 +184,7 @@ Partial Public Class CalcSub
                             End If
                         End If
 
-                    Case 2302
+                    Case CadLineID.RhasID
                         ' Only members on the floor directly below (their FloorTo) or directly
                         ' above (their FloorFrom) are considered.
                         If polygon.FloorFrom = Poly3D.AllData.PolygonArray(idx).FloorTo Or polygon.FloorTo = Poly3D.AllData.PolygonArray(idx).FloorFrom Then

@@ -464,7 +464,7 @@ Partial Public Class CalcSub
                     Dim flagB As Boolean = False
 
                     Select Case Poly3D.AllData.PolygonArray(L).LineID
-                        Case 2602
+                        Case CadLineID.RkabID
                             If Poly3D.AllData.PolygonArray(L).HaiFile <> "WWWHAI" Then Continue For
 
                             If Poly3D.AllData.PolygonArray(L).FloorFrom <= lb2.FloorFrom And lb2.FloorFrom <= Poly3D.AllData.PolygonArray(L).FloorTo Then
@@ -474,7 +474,7 @@ Partial Public Class CalcSub
                                 flagB = True
                             End If
 
-                        Case 2702
+                        Case CadLineID.SlabID
                             ' Slabs match on exact floor. flagZ is set when the slab's floor is
                             ' lb2's bottom floor, and flagB when it is lb2's top floor.
                             If Poly3D.AllData.PolygonArray(L).FloorFrom = lb2.FloorFrom Then flagZ = True
@@ -543,7 +543,7 @@ Partial Public Class CalcSub
                                 ' on lb2's top floor, the second half on its bottom floor. Web
                                 ' wall faces are added for both halves.
                                 Select Case Poly3D.AllData.PolygonArray(L).LineID
-                                    Case 2702
+                                    Case CadLineID.SlabID
                                         If i2 = 1 Then
                                             If Not flagB Then Continue For
                                         End If
@@ -577,9 +577,9 @@ Partial Public Class CalcSub
                                 ' than 0. In every other case they widen by 0.
                                 Dim dsz As Double = 0
                                 Select Case Poly3D.AllData.PolygonArray(L).LineID
-                                    Case 2602
+                                    Case CadLineID.RkabID
                                         dsz = Tolerance
-                                    Case 2702
+                                    Case CadLineID.SlabID
                                         If Poly3D.AllData.PolygonArray(L).Buzai2 <> 0 Then
                                             If SetDataClass.SetSLABstaData(Poly3D.AllData.PolygonArray(L).FgoName) > 0 Then
                                                 dsz = FileFormat.SlabLayoutSettings.HN1LNG

@@ -87,7 +87,7 @@ Partial Public Class CalcSub
             End If
             ' Any other LineID adds no planes.
             Select Case Poly3D.AllData.PolygonArray(i).LineID
-                Case 2302
+                Case CadLineID.RhasID
                     Dim Kai As Boolean = True
                     '階
                     If Poly3D.AllData.PolygonArray(i).FloorTo < Polygon3DArray.FloorFrom Or Polygon3DArray.FloorTo < Poly3D.AllData.PolygonArray(i).FloorFrom Then
@@ -253,7 +253,7 @@ Partial Public Class CalcSub
                             GHani(UBound(GHani)) = Haba
                         Next n
                     Next j
-                Case 2402, 2502
+                Case CadLineID.RharID, CadLineID.RkobID
                     '柱・壁
                     Dim Kai1 As Boolean = False
                     Dim Kai2 As Boolean = False
@@ -421,20 +421,20 @@ Partial Public Class CalcSub
                         Next k
                     Next j
 
-                Case 2602, 2702
+                Case CadLineID.RkabID, CadLineID.SlabID
                     Dim KaiJOG1, KaiJOG2 As Boolean
                     KaiJOG1 = False
                     KaiJOG2 = False
                     '階
                     Select Case Poly3D.AllData.PolygonArray(i).LineID
-                        Case 2602
+                        Case CadLineID.RkabID
                             If Poly3D.AllData.PolygonArray(i).FloorFrom <= Polygon3DArray.FloorFrom And Polygon3DArray.FloorFrom <= Poly3D.AllData.PolygonArray(i).FloorTo Then
                                 KaiJOG1 = True
                             End If
                             If Poly3D.AllData.PolygonArray(i).FloorFrom <= Polygon3DArray.FloorTo And Polygon3DArray.FloorTo <= Poly3D.AllData.PolygonArray(i).FloorTo Then
                                 KaiJOG2 = True
                             End If
-                        Case 2702
+                        Case CadLineID.SlabID
                             ' 2702 members need an exact FloorFrom match with the target's
                             ' FloorFrom or FloorTo, not a range test.
                             If Poly3D.AllData.PolygonArray(i).FloorFrom = Polygon3DArray.FloorFrom Then
@@ -523,9 +523,9 @@ Partial Public Class CalcSub
                                     ' slab length from the settings, but only when Buzai2 is
                                     ' nonzero and SetSLABstaData returns more than 0; otherwise 0.
                                     Select Case Poly3D.AllData.PolygonArray(i).LineID
-                                        Case 2602
+                                        Case CadLineID.RkabID
                                             Haba = Tolerance
-                                        Case 2702
+                                        Case CadLineID.SlabID
                                             If Poly3D.AllData.PolygonArray(i).Buzai2 <> 0 Then
                                                 If SetDataClass.SetSLABstaData(Poly3D.AllData.PolygonArray(i).FgoName) > 0 Then
                                                     Haba = FileFormat.SlabLayoutSettings.HN1LNG

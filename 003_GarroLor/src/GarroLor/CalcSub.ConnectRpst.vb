@@ -64,7 +64,7 @@ Partial Public Class CalcSub
             Select Case Poly3D.AllData.PolygonArray(iA).LineID
 
                 '******** Module  4.3.5.2 １方向外形との接続情報抽出
-                Case 2402, 2502
+                Case CadLineID.RharID, CadLineID.RkobID
                     ' VB's And binds tighter than Or, so this reads (neighbour FloorFrom in range)
                     ' Or (neighbour FloorTo in range), both bounds inclusive.
                     If poly.FloorFrom <= Poly3D.AllData.PolygonArray(iA).FloorFrom And Poly3D.AllData.PolygonArray(iA).FloorFrom <= poly.FloorTo Or
@@ -176,7 +176,7 @@ Partial Public Class CalcSub
                     Next
                     '********************************************************
 
-                Case 2702
+                Case CadLineID.SlabID
                     ' Unlike the one-direction case, only the neighbour's FloorFrom is tested
                     ' against this section's floor range.
                     If poly.FloorFrom <= Poly3D.AllData.PolygonArray(iA).FloorFrom And Poly3D.AllData.PolygonArray(iA).FloorFrom <= poly.FloorTo Then

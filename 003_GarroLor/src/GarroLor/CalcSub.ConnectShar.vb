@@ -119,7 +119,7 @@ Partial Public Class CalcSub
             If hno <> n Then
 
                 Select Case Poly3D.AllData.PolygonArray(hno).LineID
-                    Case 3002
+                    Case CadLineID.ShasID
                         ' A column qualifies only if its floor range contains both SHSA.FloorFrom
                         ' and SHSA.FloorTo.
                         If Poly3D.AllData.PolygonArray(hno).FloorFrom > SHSA.FloorFrom Or SHSA.FloorFrom > Poly3D.AllData.PolygonArray(hno).FloorTo Then
@@ -199,7 +199,7 @@ Partial Public Class CalcSub
                 If hno <> n Then
 
                     Select Case Poly3D.AllData.PolygonArray(hno).LineID
-                        Case 3002
+                        Case CadLineID.ShasID
 
                             If Poly3D.AllData.PolygonArray(hno).FloorFrom > SHSA.FloorFrom Or SHSA.FloorFrom > Poly3D.AllData.PolygonArray(hno).FloorTo Then
                                 Continue For
@@ -256,7 +256,7 @@ Partial Public Class CalcSub
                 Dim GLF As Boolean = False
                 Dim GRF As Boolean = False
                 Select Case Poly3D.AllData.PolygonArray(KNO).LineID
-                    Case 3102
+                    Case CadLineID.SharID
                         ' A pipe qualifies if either of the member's floors lies in its range,
                         ' which is looser than the column filter.
                         If Not ((Poly3D.AllData.PolygonArray(KNO).FloorFrom <= SHSA.FloorFrom And SHSA.FloorFrom <= Poly3D.AllData.PolygonArray(KNO).FloorTo) Or

@@ -66,7 +66,7 @@ Partial Public Class CalcSub
             ' The member is skipped against itself.
             If i = selfIndex Then Continue For
             Select Case Poly3D.AllData.PolygonArray(i).LineID
-                Case 2002
+                Case CadLineID.KisoID
                     '胴差し部材との交差判定
                     If column.FloorFrom = Poly3D.AllData.PolygonArray(i).FloorFrom Then
 
@@ -115,7 +115,7 @@ Partial Public Class CalcSub
 
                         End If
                     End If
-                Case 3102
+                Case CadLineID.SharID
                     '水平部材(床梁、腰掛け梁等)との交差判定
                     If column.FloorFrom = Poly3D.AllData.PolygonArray(i).FloorFrom Or column.FloorFrom = Poly3D.AllData.PolygonArray(i).FloorTo Or _
                        column.FloorTo = Poly3D.AllData.PolygonArray(i).FloorFrom Or column.FloorTo = Poly3D.AllData.PolygonArray(i).FloorTo Then
@@ -261,7 +261,7 @@ Partial Public Class CalcSub
 
                     End If
 
-                Case 2102
+                Case CadLineID.FhasID
                     '母屋、垂木との交差判定
 
                     If column.FloorFrom = Poly3D.AllData.PolygonArray(i).FloorFrom Then
@@ -308,7 +308,7 @@ Partial Public Class CalcSub
                         End If
                     End If
 
-                Case 3002
+                Case CadLineID.ShasID
                     '間柱部材との交差判定
                     If column.FloorFrom = Poly3D.AllData.PolygonArray(i).FloorTo Or column.FloorTo = Poly3D.AllData.PolygonArray(i).FloorFrom Then
 
@@ -356,7 +356,7 @@ Partial Public Class CalcSub
 
 
                     End If
-                Case 3401
+                Case CadLineID.BplPID
                     '小壁との交差判定(100105修正)
                     If column.FloorFrom <> Poly3D.AllData.PolygonArray(i).FloorFrom Or column.HaiRec <> Poly3D.AllData.PolygonArray(i).HaiRec Then
                         Continue For

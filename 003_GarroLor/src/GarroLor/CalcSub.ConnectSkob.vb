@@ -158,9 +158,9 @@ Partial Public Class CalcSub
 
                         '柱をAREAで処理
                         Select Case Poly3D.AllData.PolygonArray(i).LineID
-                            Case 3002
+                            Case CadLineID.ShasID
                                 Call GetShasiBoxCoordinate(CCCPolygon, Poly3D.AllData.PolygonArray(i), CBX, CBY, CBZ, 0) '断面形状別に取得
-                            Case 3702
+                            Case CadLineID.SpstID
                                 Call GetShasiBoxCoordinate(PPTPolygon, Poly3D.AllData.PolygonArray(i), CBX, CBY, CBZ) '断面形状別に取得
                         End Select
 
@@ -294,9 +294,9 @@ Partial Public Class CalcSub
                             ke2y = Poly3D.AllData.PolygonArray(i).SinEy
                             ke2z = Poly3D.AllData.PolygonArray(i).SinEz
                             Select Case Poly3D.AllData.PolygonArray(i).LineID
-                                Case 3102
+                                Case CadLineID.SharID
                                     Call GetShariBoxCoordinate(GGGPolygon, Poly3D.AllData.PolygonArray(i), MX, MY, MZ)
-                                Case 3202
+                                Case CadLineID.SkobID
                                     '小梁の場合
                                     Call GetShariBoxCoordinate(KOBPolygon, Poly3D.AllData.PolygonArray(i), MX, MY, MZ)
                             End Select

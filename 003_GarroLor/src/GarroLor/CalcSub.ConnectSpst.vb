@@ -76,7 +76,7 @@ Partial Public Class CalcSub
             ' Pd itself is skipped by its index k.
             If ao = k Then Continue For
             Select Case Poly3D.AllData.PolygonArray(ao).LineID
-                Case 3102, 3202
+                Case CadLineID.SharID, CadLineID.SkobID
 
                     '階の範囲が重なる場合だけチェックする
                     If Pd.FloorFrom <= Poly3D.AllData.PolygonArray(ao).FloorFrom And Poly3D.AllData.PolygonArray(ao).FloorFrom <= Pd.FloorTo Or Pd.FloorFrom <= Poly3D.AllData.PolygonArray(ao).FloorTo And Poly3D.AllData.PolygonArray(ao).FloorTo <= Pd.FloorTo Then
@@ -92,10 +92,10 @@ Partial Public Class CalcSub
                         Sinez = Poly3D.AllData.PolygonArray(ao).SinEz
 
                         Select Case Poly3D.AllData.PolygonArray(ao).LineID
-                            Case 3102
+                            Case CadLineID.SharID
                                 ' Braces take their box from RGsta and angled braces from RGKsta.
                                 GetShariBoxCoordinate(RGsta, Poly3D.AllData.PolygonArray(ao), PoSx, PoSy, PoSz)
-                            Case 3202
+                            Case CadLineID.SkobID
                                 GetShariBoxCoordinate(RGKsta, Poly3D.AllData.PolygonArray(ao), PoSx, PoSy, PoSz)
                         End Select
 
@@ -185,9 +185,9 @@ Partial Public Class CalcSub
                                     If RegionsOverlap(Sx, Sy, PolySx, PolySy, Pcx, Pcy, Epx, Epy) = True Then
 
                                         Select Case Poly3D.AllData.PolygonArray(ao).LineID
-                                            Case 3102
+                                            Case CadLineID.SharID
                                                 AddUnique(ao, YPS)
-                                            Case 3202
+                                            Case CadLineID.SkobID
                                                 AddUnique(ao, YPSs)
                                         End Select
                                         PSsta = True
@@ -213,9 +213,9 @@ Partial Public Class CalcSub
                                     If RegionsOverlap(Ex, Ey, PolyEx, PolyEy, CCX, CCY, Pos, Poy) = True Then
 
                                         Select Case Poly3D.AllData.PolygonArray(ao).LineID
-                                            Case 3102
+                                            Case CadLineID.SharID
                                                 AddUnique(ao, YPE)
-                                            Case 3202
+                                            Case CadLineID.SkobID
                                                 AddUnique(ao, YPEe)
                                         End Select
 

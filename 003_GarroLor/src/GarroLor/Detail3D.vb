@@ -746,7 +746,7 @@ Public Class Detail3D
         For L As Integer = 1 To UBound(JobData.PolygonArray, 1)
             SaveArray(L) = JobData.PolygonArray(L).Clone
             Select Case JobData.PolygonArray(L).LineID
-                Case 2402
+                Case CadLineID.RharID
                     DetailGirder.TrimSolidsToGirder(L, JobData.PolygonArray(L))
             End Select
         Next L

@@ -623,7 +623,7 @@ Namespace GarroLor
                                     Dim pointCount As Integer
 
                                     Select Case JobData.PolygonArray(girderPolygon).LineID
-                                        Case 2402
+                                        Case CadLineID.RharID
                                             Dim girderSta As Integer = JobData.PolygonArray(girderPolygon).StaRec
                                             bottomGirder = FindGirderIndex(JobData.PolygonArray(girderPolygon).HaiRec)
                                             ' GirderGroupHatch is replaced for every candidate
@@ -1377,7 +1377,7 @@ Namespace GarroLor
                             Dim pointCount As Integer
 
                             Select Case JobData.PolygonArray(girderPolygon).LineID
-                                Case 2402
+                                Case CadLineID.RharID
                                     topGirderSta = JobData.PolygonArray(girderPolygon).StaRec
                                     topGirder = FindGirderIndex(JobData.PolygonArray(girderPolygon).HaiRec)
                                     FileFormat.GirderGroupHatch = JobData.GGhai(topGirder).Clone

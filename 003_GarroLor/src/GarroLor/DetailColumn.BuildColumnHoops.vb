@@ -123,7 +123,7 @@ Partial Public Class DetailColumn
         ' is used only by the bottom-bar anchorage test at 1133.
         If topBars(0).Sx = 0 Then
             Select Case JobData.PolygonArray(topIndex).LineID
-                Case 2102
+                Case CadLineID.FhasID
                     FileFormat.FoundationCoreHatch = SetDataClass.SearchJobDataFCChai(JobData.PolygonArray(topIndex).HaiRec)
                     _cornerPlate.D = FileFormat.FoundationCoreHatch.Kbr.D
                     _cornerPlate.U = FileFormat.FoundationCoreHatch.Kbr.U
@@ -138,7 +138,7 @@ Partial Public Class DetailColumn
                         ' used for the hoop line at 1257.
                         GetZRange(JobData.PolygonArray(topIndex), startZ, endZ)
                     End If
-                Case 2302
+                Case CadLineID.RhasID
                     FileFormat.ColumnCoreHatch = SetDataClass.SearchJobDataCChai(JobData.PolygonArray(topIndex).HaiRec)
                     _cornerPlate.D = FileFormat.ColumnCoreHatch.Kbr.D
                     _cornerPlate.U = FileFormat.ColumnCoreHatch.Kbr.U
@@ -175,7 +175,7 @@ Partial Public Class DetailColumn
         ' and _cornerPlate values win. bd2 is used by the top-bar anchorage test at 777.
         If bottomBars(0).Sx = 0 Then
             Select Case JobData.PolygonArray(bottomIndex).LineID
-                Case 2102
+                Case CadLineID.FhasID
                     FileFormat.FoundationCoreHatch = SetDataClass.SearchJobDataFCChai(JobData.PolygonArray(bottomIndex).HaiRec)
                     _cornerPlate.D = FileFormat.FoundationCoreHatch.Kbr.D
                     _cornerPlate.U = FileFormat.FoundationCoreHatch.Kbr.U
@@ -188,7 +188,7 @@ Partial Public Class DetailColumn
                         hoopLevel = sLevel
                         GetZRange(JobData.PolygonArray(bottomIndex), startZ, endZ)
                     End If
-                Case 2302
+                Case CadLineID.RhasID
                     FileFormat.ColumnCoreHatch = SetDataClass.SearchJobDataCChai(JobData.PolygonArray(bottomIndex).HaiRec)
                     _cornerPlate.D = FileFormat.ColumnCoreHatch.Kbr.D
                     _cornerPlate.U = FileFormat.ColumnCoreHatch.Kbr.U
@@ -893,14 +893,14 @@ Partial Public Class DetailColumn
                         ' This reloads the bottom member's core hatch so that _cornerPlate.M is
                         ' that member's value for the distance test on the next line.
                         Select Case JobData.PolygonArray(bottomIndex).LineID
-                            Case 2102
+                            Case CadLineID.FhasID
                                 FileFormat.FoundationCoreHatch = SetDataClass.SearchJobDataFCChai(JobData.PolygonArray(bottomIndex).HaiRec)
                                 _cornerPlate.D = FileFormat.FoundationCoreHatch.Kbr.D
                                 _cornerPlate.U = FileFormat.FoundationCoreHatch.Kbr.U
                                 _cornerPlate.L = FileFormat.FoundationCoreHatch.Kbr.L
                                 _cornerPlate.R = FileFormat.FoundationCoreHatch.Kbr.R
                                 _cornerPlate.M = FileFormat.FoundationCoreHatch.Kbr.M
-                            Case 2302
+                            Case CadLineID.RhasID
                                 FileFormat.ColumnCoreHatch = SetDataClass.SearchJobDataCChai(JobData.PolygonArray(bottomIndex).HaiRec)
                                 _cornerPlate.D = FileFormat.ColumnCoreHatch.Kbr.D
                                 _cornerPlate.U = FileFormat.ColumnCoreHatch.Kbr.U
@@ -1304,14 +1304,14 @@ Partial Public Class DetailColumn
                         CoordTool.CalcCrossLinePlane(column.SinSx, column.SinSy, column.SinSz, column.SinEx, column.SinEy, column.SinEz, _
                             OtherCTeityaku(k).VecX, OtherCTeityaku(k).VecY, OtherCTeityaku(k).VecZ, planeD, p3x, p3y, p3z)
                         Select Case column.LineID
-                            Case 2102
+                            Case CadLineID.FhasID
                                 FileFormat.FoundationCoreHatch = SetDataClass.SearchJobDataFCChai(column.HaiRec)
                                 _cornerPlate.D = FileFormat.FoundationCoreHatch.Kbr.D
                                 _cornerPlate.U = FileFormat.FoundationCoreHatch.Kbr.U
                                 _cornerPlate.L = FileFormat.FoundationCoreHatch.Kbr.L
                                 _cornerPlate.R = FileFormat.FoundationCoreHatch.Kbr.R
                                 _cornerPlate.M = FileFormat.FoundationCoreHatch.Kbr.M
-                            Case 2302
+                            Case CadLineID.RhasID
                                 FileFormat.ColumnCoreHatch = SetDataClass.SearchJobDataCChai(JobData.PolygonArray(bottomIndex).HaiRec)
                                 _cornerPlate.D = FileFormat.ColumnCoreHatch.Kbr.D
                                 _cornerPlate.U = FileFormat.ColumnCoreHatch.Kbr.U

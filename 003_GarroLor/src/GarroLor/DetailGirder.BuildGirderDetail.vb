@@ -292,7 +292,7 @@ Partial Public Class DetailGirder
 							Select Case JobData.PolygonArray(CRSHAIREC).LineID
 
 
-								Case 2102 'FCCSTA,FCCHAI
+								Case CadLineID.FhasID 'FCCSTA,FCCHAI
 
 									ColumnCoreSettings = SetDataClass.SetFCCsta(JobData.FCCSTA(JobData.PolygonArray(CRSHAIREC).StaRec))
 									FoundationCoreHatch = SetDataClass.SearchJobDataFCChai(JobData.PolygonArray(CRSHAIREC).HaiRec)
@@ -334,7 +334,7 @@ Partial Public Class DetailGirder
 										End If
 									End If
 
-								Case 2302
+								Case CadLineID.RhasID
 
 									ColumnCoreSettings = SetDataClass.SetCCCsta(JobData.CCCSTA(JobData.PolygonArray(CRSHAIREC).StaRec))
 									ColumnCoreHatch = SetDataClass.SearchJobDataCChai(JobData.PolygonArray(CRSHAIREC).HaiRec)
@@ -421,7 +421,7 @@ Partial Public Class DetailGirder
 
 									End If
 
-								Case 2002 'FFFSTA,FFFHAI
+								Case CadLineID.KisoID 'FFFSTA,FFFHAI
 
 									FrameFormSettings = SetDataClass.SetFFFsta(JobData.FFFSTA(JobData.PolygonArray(CRSHAIREC).StaRec))
 									FrameFormHatch = SetDataClass.SearchJobDataFFhai(JobData.PolygonArray(CRSHAIREC).HaiRec)

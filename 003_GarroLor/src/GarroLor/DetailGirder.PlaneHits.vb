@@ -66,7 +66,7 @@ Namespace GarroLor
                         Dim conPolyNo As Integer = polygon.Connect(conNo).ConnectHaiRec
 
                         Select Case JobData.PolygonArray(conPolyNo).LineID
-                            Case 2302
+                            Case CadLineID.RhasID
                                 ' ColumnCoreSettings and ColumnCoreHatch are shared and are left
                                 ' set to this polygon's data.
                                 FileFormat.ColumnCoreSettings = SetDataClass.SetCCCsta(JobData.CCCSTA(JobData.PolygonArray(conPolyNo).StaRec))
@@ -136,13 +136,13 @@ Namespace GarroLor
                                 Next
                             ' When several connections share a LineID, the last one in Connect
                             ' order is kept.
-                            Case 2102
+                            Case CadLineID.FhasID
                                 poly2102 = conPolyNo
-                            Case 2002
+                            Case CadLineID.KisoID
                                 poly2002 = conPolyNo
-                            Case 2202
+                            Case CadLineID.NemaID
                                 poly2202 = conPolyNo
-                            Case 2402
+                            Case CadLineID.RharID
                                 ' GirderGroupHatch is shared. It is cloned, swapped to read the
                                 ' other girder's Correction, then restored, so callers see it
                                 ' unchanged. The connection counts only when its Correction
