@@ -247,7 +247,7 @@ Namespace GarroLor
             Dim c1, c2, c3 As Integer
             Dim planeA, planeB, planeC, planeD As Double
             Dim crossX, crossY, crossZ As Double
-            Dim flg As Boolean = False
+            Dim hits As Boolean = False
 
             Dim ox, oy, oz As Double     '頂点座標
             Dim ax, ay, az As Double
@@ -260,7 +260,7 @@ Namespace GarroLor
                 If JobData.PolygonArray(polyNo).Solids(cnt).PointNum = -1 Then
                     myrangez1 = JobData.PolygonArray(polyNo).Solids(cnt).Points(1).z
                     myrangez2 = JobData.PolygonArray(polyNo).Solids(cnt).Points(2).z
-                    flg = True
+                    hits = True
                     ' Cylinder solids only compare endpoint Z with Points(1).z and Points(2).z.
                     ' The test expects Points(1).z to be below Points(2).z; otherwise only the
                     ' 0.00001 tolerance checks can pass.
@@ -270,7 +270,7 @@ Namespace GarroLor
                             Not (Abs(endZ - myrangez2) < 0.00001) AndAlso
                             Not (myrangez1 < startZ And startZ < myrangez2) AndAlso
                             Not (myrangez1 <= endZ And endZ < myrangez2) Then
-                        flg = False
+                        hits = False
                     End If
                 Else
                     ' The Z range of a box solid is the min and max over all of its points.
@@ -315,39 +315,39 @@ Namespace GarroLor
                         onez = JobData.PolygonArray(polyNo).Solids(cnt).Points(c3).z
                         Detail3D.ComputePlaneCoefficients(ox, oy, oz, ax, ay, az, onex, oney, onez, planeA, planeB, planeC, planeD)
                         If CoordTool.CalcCrossLinePlane(startX, startY, startZ, endX, endY, endZ, planeA, planeB, planeC, planeD, crossX, crossY, crossZ) <> -1 Then
-                            flg = True
+                            hits = True
 
                             ' A crossing counts only inside the Z range. A bound within 0.00001
                             ' counts as inside.
                             If Not (Abs(crossZ - myrangez1) < 0.00001) AndAlso
                                         Not (Abs(crossZ - myrangez2) < 0.00001) AndAlso
                                         Not (myrangez1 < crossZ And crossZ < myrangez2) Then
-                                flg = False
+                                hits = False
                             End If
 
-                            If flg Then Exit For
+                            If hits Then Exit For
 
                         End If
                         ' With useHojo, the line shifted down by hojoThick is also tested against
                         ' the same face. Either crossing counts.
                         If useHojo AndAlso (CoordTool.CalcCrossLinePlane(startX, startY, startZ - hojoThick, endX, endY, endZ - hojoThick, planeA, planeB, planeC, planeD, crossX, crossY, crossZ) <> -1) Then
-                            flg = True
+                            hits = True
 
                             If Not (Abs(crossZ - myrangez1) < 0.00001) AndAlso
                                         Not (Abs(crossZ - myrangez2) < 0.00001) AndAlso
                                         Not (myrangez1 < crossZ And crossZ < myrangez2) Then
-                                flg = False
+                                hits = False
                             End If
 
-                            If flg Then Exit For
+                            If hits Then Exit For
 
                         End If
                     Next
                 End If
-                If flg Then Exit For
+                If hits Then Exit For
 
             Next
-            Return flg
+            Return hits
 
         End Function
         ''' <summary>
@@ -358,7 +358,7 @@ Namespace GarroLor
         Private Shared Function FindNearestPlaneHits(ByVal startX As Double, ByVal startY As Double, ByVal startZ As Double, ByVal endX As Double, ByVal endY As Double, ByVal endZ As Double,
                                    ByVal polyNo As Integer, ByVal bracket As GirderBracket, ByRef nearA As Double, ByRef nearB As Double, ByRef nearC As Double, ByRef nearD As Double,
                                    ByRef farA As Double, ByRef farB As Double, ByRef farC As Double, ByRef farD As Double) As Boolean
-            Dim flg As Boolean = False
+            Dim found As Boolean = False
             Dim sunpy As Double
             Dim sunpy2 As Double
             Dim pno As Integer
@@ -431,14 +431,14 @@ Namespace GarroLor
                         ' Both distances are set together in the first loop, so either both or
                         ' neither changed.
                         If sunpy <> Double.MaxValue And sunpy2 <> Double.MinValue Then
-                            flg = True
+                            found = True
                         End If
-                        If flg = False Then
+                        If found = False Then
                             If IsPointInsideBox(xc1, m1, zc1, bracket, 30) Then
-                                flg = True
+                                found = True
                             End If
                         End If
-                        If flg = False Then
+                        If found = False Then
                             For c As Integer = 1 To 4
                                 If CoordTool.CalcCrossLinePlane(startX, startY, startZ, endX, endY, endZ, bracket.KeiA(c), bracket.KeiB(c), bracket.KeiC(c), bracket.KeiD(c), x1, y1, z1) <> -1 Then
                                     Dim vecK1 As Double = endX - startX
@@ -496,7 +496,7 @@ Namespace GarroLor
                             End If
 
                             If sunpy <> Double.MaxValue And sunpy2 <> Double.MinValue Then
-                                flg = True
+                                found = True
                             End If
 
                         End If
@@ -568,11 +568,11 @@ Namespace GarroLor
                         ' Both moved points are taken into the frame built at Points(1). The
                         ' result is True only when each lies within radius of that origin in the
                         ' first two coordinates.
-                        If Sqrt(ufx51 * ufx51 + ufy51 * ufy51) <= radius And Sqrt(ufx54 * ufx54 + ufy54 * ufy54) <= radius Then flg = True
+                        If Sqrt(ufx51 * ufx51 + ufy51 * ufy51) <= radius And Sqrt(ufx54 * ufx54 + ufy54 * ufy54) <= radius Then found = True
                 End Select
             End If
 
-            Return flg
+            Return found
         End Function
         ''' <summary>
         ''' Finds near and far planes of the polygon crossed by the axis, with distances measured
@@ -586,7 +586,7 @@ Namespace GarroLor
                                    ByRef nearA As Double, ByRef nearB As Double, ByRef nearC As Double, ByRef nearD As Double,
                                    ByRef farA As Double, ByRef farB As Double, ByRef farC As Double, ByRef farD As Double) As Boolean
             Dim crossX, crossY, crossZ As Double
-            Dim flg As Boolean = False
+            Dim found As Boolean = False
             Dim length, minDist, maxDist As Double
             Dim bracket As New GirderBracket()
             length = Sqrt((endX - startX) * (endX - startX) + (endY - startY) * (endY - startY) + (endZ - startZ) * (endZ - startZ))
@@ -739,9 +739,9 @@ Namespace GarroLor
 
             ' True only when both a nearest and a farthest distance were recorded.
             If Not (minDist = Double.MaxValue) And Not (maxDist = Double.MinValue) Then
-                flg = True
+                found = True
             End If
-            Return flg
+            Return found
         End Function
         ''' <summary>
         ''' Both plane arguments are zeroed first. When not aborted the result is True with a zero
