@@ -139,12 +139,12 @@ Partial Public Class Database
     End Function
 
     '機能　：Select & マーキングデータ(TblExtTmark)を読み込む
-    '引数　：i              :TblID
+    '引数　：TblID          :TblID
     '       ：udtEstTmarkx() :マーキングデータ配列(TblExtTmark)
     '       ：bStdDB         :標準DB? True = StdDB
     '戻り値：0  = Success
     '       ：以外 = Failed;エラーコード
-    Private Function LoadTmarks(ByVal i As Integer, ByRef udtEstTmarkx() As FileFormat.EstTmarkxStructure, ByVal bStdDB As Boolean) As Integer
+    Private Function LoadTmarks(ByVal TblID As Integer, ByRef udtEstTmarkx() As FileFormat.EstTmarkxStructure, ByVal bStdDB As Boolean) As Integer
         LoadTmarks = 0
 
         Dim TABLE_NAME As String
@@ -158,10 +158,10 @@ Partial Public Class Database
 
 
         If bStdDB Then
-            TABLE_NAME = "TblEstTmark" : WHERE_STRING = " WHERE TblID=" & i.ToString
+            TABLE_NAME = "TblEstTmark" : WHERE_STRING = " WHERE TblID=" & TblID.ToString
 
         Else
-            TABLE_NAME = "EstTmark" : WHERE_STRING = " WHERE TblID=" & i.ToString
+            TABLE_NAME = "EstTmark" : WHERE_STRING = " WHERE TblID=" & TblID.ToString
 
         End If
         sql = "Select * FROM " & TABLE_NAME & WHERE_STRING
@@ -216,8 +216,8 @@ Partial Public Class Database
             ' Children are fetched with ID = m, the row's position in the read, not the stored ID
             ' column. This matches SaveTmarks, which writes each mark with its array index as ID.
             For m As Integer = 1 To count
-                LoadTmarkLines(i, m, udtEstTmarkx(m).Line, bStdDB)
-                LoadTmarkCircles(i, m, udtEstTmarkx(m).Circle, bStdDB)
+                LoadTmarkLines(TblID, m, udtEstTmarkx(m).Line, bStdDB)
+                LoadTmarkCircles(TblID, m, udtEstTmarkx(m).Circle, bStdDB)
             Next
         Catch ex As SQLite.SQLiteException
             ' SQLite errors return their ErrorCode; any other exception returns 10000 with its
@@ -231,13 +231,13 @@ Partial Public Class Database
     End Function
 
     '機能　：Select & マーキングデータ－直線(TblEstTmarkLine)を読み込む
-    '引数　：i             :TblID
-    ' j             :ID
+    '引数　：TblID         :TblID
+    ' MarkID        :ID
     ' udtEstTmarkLinex() :マーキングデータ－直線配列(TblEstTmarkLine)
     ' bStdDB        :標準DB? True = StdDB
     '戻り値：0  = Success
     '       ：以外 = Failed;エラーコード
-    Private Function LoadTmarkLines(ByVal i As Integer, ByVal j As Integer, ByRef udtEstTmarkLinex() As FileFormat.EstTmarkLinexStructure, ByVal bStdDB As Boolean) As Integer
+    Private Function LoadTmarkLines(ByVal TblID As Integer, ByVal MarkID As Integer, ByRef udtEstTmarkLinex() As FileFormat.EstTmarkLinexStructure, ByVal bStdDB As Boolean) As Integer
         LoadTmarkLines = 0
 
         Dim TABLE_NAME As String
@@ -251,9 +251,9 @@ Partial Public Class Database
 
 
         If bStdDB Then
-            TABLE_NAME = "TblEstTmarkLine" : WHERE_STRING = " WHERE TblID=" & i.ToString & " AND ID=" & j.ToString
+            TABLE_NAME = "TblEstTmarkLine" : WHERE_STRING = " WHERE TblID=" & TblID.ToString & " AND ID=" & MarkID.ToString
         Else
-            TABLE_NAME = "EstTmarkLine" : WHERE_STRING = " WHERE TblID=" & i.ToString & " AND ID=" & j.ToString
+            TABLE_NAME = "EstTmarkLine" : WHERE_STRING = " WHERE TblID=" & TblID.ToString & " AND ID=" & MarkID.ToString
         End If
         sql = "Select * FROM " & TABLE_NAME & WHERE_STRING
 
@@ -308,13 +308,13 @@ Partial Public Class Database
     End Function
 
     '機能　：Select & マーキングデータ－マーキング円(TblEstTmarkCircle)を読み込む
-    '引数　：i                :TblID
-    '       ：j                :ID
+    '引数　：TblID            :TblID
+    '       ：MarkID           :ID
     '       ：udtEstTmarkCirclex() :マーキングデータ－マーキング円配列(TblEstTmarkCircle)
     '       ：bStdDB           :標準DB? True = StdDB
     '戻り値：0  = Success
     '       ：以外 = Failed;エラーコード
-    Private Function LoadTmarkCircles(ByVal i As Integer, ByVal j As Integer, ByRef udtEstTmarkCirclex() As FileFormat.EstTmarkCirclexStructure, ByVal bStdDB As Boolean) As Integer
+    Private Function LoadTmarkCircles(ByVal TblID As Integer, ByVal MarkID As Integer, ByRef udtEstTmarkCirclex() As FileFormat.EstTmarkCirclexStructure, ByVal bStdDB As Boolean) As Integer
         LoadTmarkCircles = 0
 
         Dim TABLE_NAME As String
@@ -327,10 +327,10 @@ Partial Public Class Database
 
 
         If bStdDB Then
-            TABLE_NAME = "TblEstTmarkCircle" : WHERE_STRING = " WHERE TblID=" & i.ToString & " AND ID=" & j.ToString
+            TABLE_NAME = "TblEstTmarkCircle" : WHERE_STRING = " WHERE TblID=" & TblID.ToString & " AND ID=" & MarkID.ToString
 
         Else
-            TABLE_NAME = "EstTmarkCircle" : WHERE_STRING = " WHERE TblID=" & i.ToString & " AND ID=" & j.ToString
+            TABLE_NAME = "EstTmarkCircle" : WHERE_STRING = " WHERE TblID=" & TblID.ToString & " AND ID=" & MarkID.ToString
 
         End If
         sql = "Select * FROM " & TABLE_NAME & WHERE_STRING
@@ -388,12 +388,12 @@ Partial Public Class Database
     End Function
 
     '機能　：Insert into マーキングデータ(TblExtTmark)
-    '引数　：i              :TblID
+    '引数　：TblID          :TblID
     ' udtEstTmarkx() :マーキングデータ配列(TblExtTmark)
     ' bStdDB         :標準DB? True = StdDB
     '戻り値：0  = Success
     '       ：以外 = Failed;エラーコード
-    Private Function SaveTmarks(ByVal i As Integer, ByVal udtEstTmarkx() As FileFormat.EstTmarkxStructure, ByVal bStdDB As Boolean) As Integer
+    Private Function SaveTmarks(ByVal TblID As Integer, ByVal udtEstTmarkx() As FileFormat.EstTmarkxStructure, ByVal bStdDB As Boolean) As Integer
         SaveTmarks = 0
 
         Dim TABLE_NAME As String
@@ -431,7 +431,7 @@ Partial Public Class Database
                 ' Parameters and CommandText are rebuilt on every pass because the child saves
                 ' below reuse _command and replace both.
                 _command.Parameters.Clear()
-                _command.Parameters.Add("@TblID", DbType.Int16).Value = i
+                _command.Parameters.Add("@TblID", DbType.Int16).Value = TblID
                 _command.Parameters.Add("@ID", DbType.Int16).Value = j
                 _command.Parameters.Add("@KEI", DbType.String).Value = udtEstTmarkx(j).KEI
                 _command.Parameters.Add("@DrawSize", DbType.Double).Value = udtEstTmarkx(j).DrawSize
@@ -444,8 +444,8 @@ Partial Public Class Database
 
                 ' Each call here overwrites the code from the step before. Unless an exception is
                 ' caught, the result is whatever the last SaveTmarkCircles call returned.
-                SaveTmarks = SaveTmarkLines(i, j, udtEstTmarkx(j).Line, bStdDB)
-                SaveTmarks = SaveTmarkCircles(i, j, udtEstTmarkx(j).Circle, bStdDB)
+                SaveTmarks = SaveTmarkLines(TblID, j, udtEstTmarkx(j).Line, bStdDB)
+                SaveTmarks = SaveTmarkCircles(TblID, j, udtEstTmarkx(j).Circle, bStdDB)
 
             Next
         Catch ex As SQLite.SQLiteException
@@ -458,13 +458,13 @@ Partial Public Class Database
     End Function
 
     '機能　：Insert into マーキングデータ－直線(TblEstTmarkLine)
-    '引数　：i               :TblID
-    ' j               :ID
+    '引数　：TblID           :TblID
+    ' MarkID          :ID
     ' udtEstTmarkLinex() :マーキングデータ－直線配列(TblEstTmarkLine)
     ' bStdDB          :標準DB? True = StdDB
     '戻り値：0  = Success
     '       ：以外 = Failed;エラーコード
-    Private Function SaveTmarkLines(ByVal i As Integer, ByVal j As Integer, ByVal udtEstTmarkLinex() As FileFormat.EstTmarkLinexStructure, ByVal bStdDB As Boolean) As Integer
+    Private Function SaveTmarkLines(ByVal TblID As Integer, ByVal MarkID As Integer, ByVal udtEstTmarkLinex() As FileFormat.EstTmarkLinexStructure, ByVal bStdDB As Boolean) As Integer
         SaveTmarkLines = 0
 
         Dim TABLE_NAME As String
@@ -502,8 +502,8 @@ Partial Public Class Database
             ' loop.
             For k As Integer = 1 To UBound(udtEstTmarkLinex)
                 _command.Parameters.Clear()
-                _command.Parameters.Add("@TblID", DbType.Int16).Value = i
-                _command.Parameters.Add("@ID", DbType.Int16).Value = j
+                _command.Parameters.Add("@TblID", DbType.Int16).Value = TblID
+                _command.Parameters.Add("@ID", DbType.Int16).Value = MarkID
                 _command.Parameters.Add("@LineID", DbType.Int16).Value = k
                 _command.Parameters.Add("@Sx", DbType.Double).Value = udtEstTmarkLinex(k).Sx
                 _command.Parameters.Add("@Sy", DbType.Double).Value = udtEstTmarkLinex(k).Sy
@@ -525,14 +525,14 @@ Partial Public Class Database
     End Function
 
     '機能　：Insert into マーキングデータ－マーキング円(TblEstTmarkCircle)
-    '引数　：i                :TblID
-    ' j                :ID
+    '引数　：TblID            :TblID
+    ' MarkID           :ID
     ' udtEstTmarkCirclex() :マーキングデータ－マーキング円配列(TblEstTmarkCircle)
     ' bStdDB           :標準DB? True = StdDB
     '戻り値：0  = Success
     '       ：以外 = Failed;エラーコード
 
-    Private Function SaveTmarkCircles(ByVal i As Integer, ByVal j As Integer, ByVal udtEstTmarkCirclex() As FileFormat.EstTmarkCirclexStructure, ByVal bStdDB As Boolean) As Integer
+    Private Function SaveTmarkCircles(ByVal TblID As Integer, ByVal MarkID As Integer, ByVal udtEstTmarkCirclex() As FileFormat.EstTmarkCirclexStructure, ByVal bStdDB As Boolean) As Integer
         SaveTmarkCircles = 0
 
         Dim TABLE_NAME As String
@@ -572,8 +572,8 @@ Partial Public Class Database
             ' ends the loop.
             For k As Integer = 1 To UBound(udtEstTmarkCirclex)
                 _command.Parameters.Clear()
-                _command.Parameters.Add("@TblID", DbType.Int16).Value = i
-                _command.Parameters.Add("@ID", DbType.Int16).Value = j
+                _command.Parameters.Add("@TblID", DbType.Int16).Value = TblID
+                _command.Parameters.Add("@ID", DbType.Int16).Value = MarkID
                 _command.Parameters.Add("@CircleID", DbType.Int16).Value = k
                 _command.Parameters.Add("@Cx", DbType.Double).Value = udtEstTmarkCirclex(k).Cx
                 _command.Parameters.Add("@Cy", DbType.Double).Value = udtEstTmarkCirclex(k).Cy
