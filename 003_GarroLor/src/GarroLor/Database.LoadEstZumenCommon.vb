@@ -9,16 +9,16 @@ Partial Public Class Database
     '共通 ---------------------
 
     '図面要素 -----------------
-    Private Function LoadEstZumenCommon(ByVal TblID As Integer, ByRef u As FileFormat.EstZumenCommonxStructure, fSTD As Boolean) As Integer
+    Private Function LoadEstZumenCommon(ByVal TblID As Integer, ByRef common As FileFormat.EstZumenCommonxStructure, fSTD As Boolean) As Integer
         Dim buf As String, where As String
         Dim dr As SQLiteDataReader
         Dim fn As String
         Dim fFind As Boolean = False
 
         LoadEstZumenCommon = 0
-        ' u is reset first, so on any failure the caller gets default values, not data from an
+        ' common is reset first, so on any failure the caller gets default values, not data from an
         ' earlier call.
-        u = New FileFormat.EstZumenCommonxStructure
+        common = New FileFormat.EstZumenCommonxStructure
 
         If fSTD = True Then fn = "TblEstZumenCommon" Else fn = "EstZumenCommon"
 
@@ -44,23 +44,23 @@ Partial Public Class Database
 
                             ' With Option Strict Off each value is converted at run time. A value
                             ' that cannot convert throws and ends in the general Catch with 10000.
-                            Case "TitleOnOff" : u.TitleOnOff = dr("TitleOnOff")
-                            Case "TitleHeight" : u.TitleHeight = dr("TitleHeight")
-                            Case "TitleAki" : u.TitleAki = dr("TitleAki")
-                            Case "TitleScaleAki" : u.TitleScaleAki = dr("TitleScaleAki")
-                            Case "SunpoAki" : u.SunpoAki = dr("SunpoAki")
-                            Case "SunpoLength" : u.SunpoLength = dr("SunpoLength")
-                            Case "SunpoSpace" : u.SunpoSpace = dr("SunpoSpace")
-                            Case "TumeOnOff" : u.TumeOnOff = dr("TumeOnOff")
-                            Case "ListFormHOOP" : u.ListFormHOOP = dr("ListFormHOOP")
-                            Case "ListFormSTP" : u.ListFormSTP = dr("ListFormSTP")
-                            Case "BDsepOnOff" : u.BDsepOnOff = dr("BDsepOnOff")
-                            Case "KozaiMark1" : u.KozaiMark1 = dr("KozaiMark1")
-                            Case "KozaiMark2" : u.KozaiMark2 = dr("KozaiMark2")
-                            Case "KozaiMark3" : u.KozaiMark3 = dr("KozaiMark3")
-                            Case "KozaiMark4" : u.KozaiMark4 = dr("KozaiMark4")
-                            Case "KozaiMark5" : u.KozaiMark5 = dr("KozaiMark5")
-                            Case "KozaiMark6" : u.KozaiMark6 = dr("KozaiMark6")
+                            Case "TitleOnOff" : common.TitleOnOff = dr("TitleOnOff")
+                            Case "TitleHeight" : common.TitleHeight = dr("TitleHeight")
+                            Case "TitleAki" : common.TitleAki = dr("TitleAki")
+                            Case "TitleScaleAki" : common.TitleScaleAki = dr("TitleScaleAki")
+                            Case "SunpoAki" : common.SunpoAki = dr("SunpoAki")
+                            Case "SunpoLength" : common.SunpoLength = dr("SunpoLength")
+                            Case "SunpoSpace" : common.SunpoSpace = dr("SunpoSpace")
+                            Case "TumeOnOff" : common.TumeOnOff = dr("TumeOnOff")
+                            Case "ListFormHOOP" : common.ListFormHOOP = dr("ListFormHOOP")
+                            Case "ListFormSTP" : common.ListFormSTP = dr("ListFormSTP")
+                            Case "BDsepOnOff" : common.BDsepOnOff = dr("BDsepOnOff")
+                            Case "KozaiMark1" : common.KozaiMark1 = dr("KozaiMark1")
+                            Case "KozaiMark2" : common.KozaiMark2 = dr("KozaiMark2")
+                            Case "KozaiMark3" : common.KozaiMark3 = dr("KozaiMark3")
+                            Case "KozaiMark4" : common.KozaiMark4 = dr("KozaiMark4")
+                            Case "KozaiMark5" : common.KozaiMark5 = dr("KozaiMark5")
+                            Case "KozaiMark6" : common.KozaiMark6 = dr("KozaiMark6")
 
                             End Select
                         End If
@@ -89,14 +89,14 @@ Partial Public Class Database
     ''' Uses the same lookup and return codes as LoadEstZumenCommon, for the beam-position label
     ''' texts.
     ''' </summary>
-    Private Function LoadEstZumenHariPosName(ByVal TblID As Integer, ByRef u As FileFormat.EstZumenHariPosNamexStructure, fSTD As Boolean) As Integer
+    Private Function LoadEstZumenHariPosName(ByVal TblID As Integer, ByRef hariPosName As FileFormat.EstZumenHariPosNamexStructure, fSTD As Boolean) As Integer
         Dim buf As String, where As String
         Dim dr As SQLiteDataReader
         Dim fn As String
         Dim fFind As Boolean = False
 
         LoadEstZumenHariPosName = 0
-        u = New FileFormat.EstZumenHariPosNamexStructure
+        hariPosName = New FileFormat.EstZumenHariPosNamexStructure
 
         If fSTD = True Then fn = "TblEstZumenHariPosName" Else fn = "EstZumenHariPosName"
 
@@ -114,23 +114,23 @@ Partial Public Class Database
                 For i = 0 To dr.FieldCount - 1
                     If dr.IsDBNull(i) = False Then
                         Select Case dr.GetName(i)
-                            Case "A" : u.FullSectionLabel = dr("A")
-                            Case "E2" : u.EndLabel = dr("E2")
-                            Case "C2" : u.CenterLabel = dr("C2")
-                            Case "LL" : u.LeftEndLabel = dr("LL")
-                            Case "CR" : u.CenterRightLabel = dr("CR")
-                            Case "LC" : u.LeftCenterLabel = dr("LC")
-                            Case "RR" : u.RightEndLabel = dr("RR")
-                            Case "CantiBase" : u.CantiBase = dr("CantiBase")
-                            Case "CantiTip" : u.CantiTip = dr("CantiTip")
+                            Case "A" : hariPosName.FullSectionLabel = dr("A")
+                            Case "E2" : hariPosName.EndLabel = dr("E2")
+                            Case "C2" : hariPosName.CenterLabel = dr("C2")
+                            Case "LL" : hariPosName.LeftEndLabel = dr("LL")
+                            Case "CR" : hariPosName.CenterRightLabel = dr("CR")
+                            Case "LC" : hariPosName.LeftCenterLabel = dr("LC")
+                            Case "RR" : hariPosName.RightEndLabel = dr("RR")
+                            Case "CantiBase" : hariPosName.CantiBase = dr("CantiBase")
+                            Case "CantiTip" : hariPosName.CantiTip = dr("CantiTip")
 
-                            Case "L3" : u.Span3LeftLabel = dr("L3")
-                            Case "C3" : u.Span3CenterLabel = dr("C3")
-                            Case "R3" : u.Span3RightLabel = dr("R3")
-                            Case "OciO" : u.OuterEndLabel = dr("OciO")
-                            Case "OciC" : u.MiddleLabel = dr("OciC")
-                            Case "OciI" : u.InnerEndLabel = dr("OciI")
-                            Case "Dan3TanbuType" : u.Dan3TanbuType = dr("Dan3TanbuType")
+                            Case "L3" : hariPosName.Span3LeftLabel = dr("L3")
+                            Case "C3" : hariPosName.Span3CenterLabel = dr("C3")
+                            Case "R3" : hariPosName.Span3RightLabel = dr("R3")
+                            Case "OciO" : hariPosName.OuterEndLabel = dr("OciO")
+                            Case "OciC" : hariPosName.MiddleLabel = dr("OciC")
+                            Case "OciI" : hariPosName.InnerEndLabel = dr("OciI")
+                            Case "Dan3TanbuType" : hariPosName.Dan3TanbuType = dr("Dan3TanbuType")
 
                         End Select
                     End If
