@@ -291,11 +291,11 @@ Partial Public Class DetailGirder
                     ' The last edge closes the ring back to point 1.
                     If KCou > WCou Then KCou = 1
 
-                    SX(JJJ) = CDbl(JobData.PolygonArray(CL).Solids(JCou).Points(JJJ).x)
-                    SY(JJJ) = CDbl(JobData.PolygonArray(CL).Solids(JCou).Points(JJJ).y)
+                    SX(JJJ) = JobData.PolygonArray(CL).Solids(JCou).Points(JJJ).x
+                    SY(JJJ) = JobData.PolygonArray(CL).Solids(JCou).Points(JJJ).y
 
-                    EX(JJJ) = CDbl(JobData.PolygonArray(CL).Solids(JCou).Points(KCou).x)
-                    EY(JJJ) = CDbl(JobData.PolygonArray(CL).Solids(JCou).Points(KCou).y)
+                    EX(JJJ) = JobData.PolygonArray(CL).Solids(JCou).Points(KCou).x
+                    EY(JJJ) = JobData.PolygonArray(CL).Solids(JCou).Points(KCou).y
 
                     P1x = SX(JJJ)
                     P1y = SY(JJJ)
