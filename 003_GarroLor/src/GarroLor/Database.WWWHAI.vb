@@ -184,21 +184,21 @@ Partial Public Class Database
 
         '開口データを書き込む
         If WriteWWWHAI = 0 Then
-            ' Openings of every wall are gathered into one 1-based array with o(0) left unused.
-            ' For example, walls with 2 and 3 openings give o(1) to o(5). Walls whose Open is
+            ' Openings of every wall are gathered into one 1-based array with openings(0) left unused.
+            ' For example, walls with 2 and 3 openings give openings(1) to openings(5). Walls whose Open is
             ' Nothing or holds only element 0 add nothing.
             Dim osum As Integer = 0
-            Dim o() As FileFormat.WWKHAIxStructure
-            ReDim o(0)
+            Dim openings() As FileFormat.WWKHAIxStructure
+            ReDim openings(0)
             For i = 1 To UBound(wdata)
                 If wdata(i).Open Is Nothing OrElse UBound(wdata(i).Open) = 0 Then Continue For
                 For ix = 1 To UBound(wdata(i).Open)
                     osum += 1
-                    ReDim Preserve o(osum)
-                    o(osum) = wdata(i).Open(ix).Clone
+                    ReDim Preserve openings(osum)
+                    openings(osum) = wdata(i).Open(ix).Clone
                 Next
             Next
-            WriteWWWHAI = SaveWallRecords(o)
+            WriteWWWHAI = SaveWallRecords(openings)
         End If
 
         ' Job info is updated only when the walls, points and openings all returned 0.
