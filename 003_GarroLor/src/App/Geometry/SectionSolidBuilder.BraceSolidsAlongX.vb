@@ -5,41 +5,41 @@ Partial Class SectionSolidBuilder
                            ByVal endPoint As GarroLor.CoordTool.Point3D,
                            ByRef solids() As GarroLor.FileFormat.Polygon3DArrayxStructure.Polygon3DSolid)
 
-        Dim f As Integer
+        Dim direction As Integer
 
-        Dim g As Integer = 0
-        Dim h As Integer = 0
+        Dim leftPartCode As Integer = 0
+        Dim rightPartCode As Integer = 0
         Dim partCount As Integer = 0
 
-        Dim j, k, l, m, n, o As Double
-        Dim p, q As GarroLor.CoordTool.Point3D
+        Dim startX, startY, startZ, endX, endY, endZ As Double
+        Dim partStart, partEnd As GarroLor.CoordTool.Point3D
 
-        Dim r As Integer = 0
-        Dim s As Integer = 0
-        Dim t As Integer = 0
+        Dim solidBase As Integer = 0
+        Dim leftFirstSolid As Integer = 0
+        Dim rightFirstSolid As Integer = 0
 
-        f = 0
+        direction = 0
 
         ' When both nodes share the same x, nothing is built and solids is left as it was.
         If startPoint.x <> endPoint.x Then '断面は覆工断面　　元データ
 
-            Dim u As New GarroLor.CoordTool.Vector3D
-            Dim v As New GarroLor.CoordTool.Vector3D
-            Dim w As New GarroLor.CoordTool.Vector3D
+            Dim axisVec As New GarroLor.CoordTool.Vector3D
+            Dim sideVec As New GarroLor.CoordTool.Vector3D
+            Dim upVec As New GarroLor.CoordTool.Vector3D
 
             ' The frame is taken from the raw node points before they are shifted, and it is
             ' reused for every part.
-            GarroLor.CalcSub.ComputeAxisFrame(startPoint, endPoint, u, v, w)
+            GarroLor.CalcSub.ComputeAxisFrame(startPoint, endPoint, axisVec, sideVec, upVec)
 
-            ' Both ends get the same two offsets, CKbr.e2 and minus half of CShape.HH, along v and
-            ' w. The segment therefore keeps its direction and the frame still fits it. For
+            ' Both ends get the same two offsets, CKbr.e2 and minus half of CShape.HH, along sideVec and
+            ' upVec. The segment therefore keeps its direction and the frame still fits it. For
             ' example, HH = 600 shifts both ends by 300.
             GarroLor.CalcSub.TransformPointOffset(startPoint.x, startPoint.y, startPoint.z, GarroLor.FileFormat.GirderGroupSettings.CenterBracing.e2, -GarroLor.FileFormat.GirderGroupSettings.CShape.HH / 2,
-                                v.x, v.y, v.z, w.x, w.y, w.z,
+                                sideVec.x, sideVec.y, sideVec.z, upVec.x, upVec.y, upVec.z,
                                 startPoint.x, startPoint.y, startPoint.z)
 
             GarroLor.CalcSub.TransformPointOffset(endPoint.x, endPoint.y, endPoint.z, GarroLor.FileFormat.GirderGroupSettings.CenterBracing.e2, -GarroLor.FileFormat.GirderGroupSettings.CShape.HH / 2,
-                                v.x, v.y, v.z, w.x, w.y, w.z,
+                                sideVec.x, sideVec.y, sideVec.z, upVec.x, upVec.y, upVec.z,
                                 endPoint.x, endPoint.y, endPoint.z)
 
             ' Index 0 is unused. Slots 1 to partCount list the parts to build in order: 1 is the main
@@ -49,34 +49,34 @@ Partial Class SectionSolidBuilder
             partCount = partCount + 1
             partCodes(partCount) = 1
 
-            g = 0
-            h = 0
+            leftPartCode = 0
+            rightPartCode = 0
             If GarroLor.FileFormat.GirderGroupSettings.LeftLengthS > 0 Then
                 partCount = partCount + 1
                 partCodes(partCount) = 2
-                g = 2
+                leftPartCode = 2
             End If
 
             If GarroLor.FileFormat.GirderGroupSettings.RightLengthS > 0 Then
                 partCount = partCount + 1
                 partCodes(partCount) = 3
-                h = 3
+                rightPartCode = 3
             End If
 
 
-            r = 0
-            s = 0
-            t = 0
+            solidBase = 0
+            leftFirstSolid = 0
+            rightFirstSolid = 0
 
-            j = startPoint.x
-            k = startPoint.y
-            l = startPoint.z
-            m = endPoint.x
-            n = endPoint.y
-            o = endPoint.z
+            startX = startPoint.x
+            startY = startPoint.y
+            startZ = startPoint.z
+            endX = endPoint.x
+            endY = endPoint.y
+            endZ = endPoint.z
 
-            p = New GarroLor.CoordTool.Point3D(j, k, l)
-            q = New GarroLor.CoordTool.Point3D(m, n, o)
+            partStart = New GarroLor.CoordTool.Point3D(startX, startY, startZ)
+            partEnd = New GarroLor.CoordTool.Point3D(endX, endY, endZ)
 
             For z As Integer = 1 To partCount
 
@@ -96,106 +96,106 @@ Partial Class SectionSolidBuilder
                         ' starts the main member 500 in.
                         If GarroLor.FileFormat.GirderGroupSettings.LeftLengthS > 0 Then
                             kyori = GarroLor.FileFormat.GirderGroupSettings.LeftLengthS
-                            GarroLor.CoordTool.CalcMove3D(j, k, l,
-                                                         j, k, l,
-                                                         m, n, o,
-                                                         kyori, p.x, p.y, p.z)
+                            GarroLor.CoordTool.CalcMove3D(startX, startY, startZ,
+                                                         startX, startY, startZ,
+                                                         endX, endY, endZ,
+                                                         kyori, partStart.x, partStart.y, partStart.z)
                         End If
                         ' The end is moved RLLS back from endPoint toward startPoint, using the original startPoint as the
                         ' direction, so this does not depend on the left move.
                         If GarroLor.FileFormat.GirderGroupSettings.RightLengthS > 0 Then
                             kyori = GarroLor.FileFormat.GirderGroupSettings.RightLengthS
-                            GarroLor.CoordTool.CalcMove3D(m, n, o,
-                                                         m, n, o,
-                                                         j, k, l,
-                                                         kyori, q.x, q.y, q.z)
+                            GarroLor.CoordTool.CalcMove3D(endX, endY, endZ,
+                                                         endX, endY, endZ,
+                                                         startX, startY, startZ,
+                                                         kyori, partEnd.x, partEnd.y, partEnd.z)
                         End If
                     Case 2
                         KEI1 = RemoveSpaces(GarroLor.FileFormat.GirderGroupSettings.LShape.KEI)
-                        ' r stays 0 in this method, so s here and t below are both 1. The
+                        ' solidBase stays 0 in this method, so leftFirstSolid here and rightFirstSolid below are both 1. The
                         ' extension's solids are then read from index 1, the same start as st1.
-                        s = r + 1
+                        leftFirstSolid = solidBase + 1
                         KEI2 = 1
                     Case 3
                         KEI1 = RemoveSpaces(GarroLor.FileFormat.GirderGroupSettings.RShape.KEI)
-                        t = r + 1
+                        rightFirstSolid = solidBase + 1
                         KEI2 = 2
                 End Select
 
                 Select Case KEI1
                     Case "H", "HY", "SH", "BH"
-                        BuildSectionSolids(p, q,
-                           u, v, w,
-                           f, partCodes(z), KEI2,
+                        BuildSectionSolids(partStart, partEnd,
+                           axisVec, sideVec, upVec,
+                           direction, partCodes(z), KEI2,
                            solids)
                     Case "CT"
-                        BuildShapeSolids2(p, q,
-                           u, v, w,
-                           f, partCodes(z), KEI2,
+                        BuildShapeSolids2(partStart, partEnd,
+                           axisVec, sideVec, upVec,
+                           direction, partCodes(z), KEI2,
                            solids)
                     Case "C"
                         ' With the development flag on, C and 2C switch to other builders. The
                         ' solid counts below then become 5 and 10 in place of 3 and 6.
                         If GarroLor.BasicTool.DevelopmentFlag.BeamBraceKozaiTypeAdded = False Then
-                            BuildMirroredSectionSolids(p, q,
-                               u, v, w,
-                               f, partCodes(z), KEI2,
+                            BuildMirroredSectionSolids(partStart, partEnd,
+                               axisVec, sideVec, upVec,
+                               direction, partCodes(z), KEI2,
                                solids)
                         Else
-                            BuildSectionSolids3(p, q,
-                               u, v, w,
-                               f, partCodes(z), KEI2,
+                            BuildSectionSolids3(partStart, partEnd,
+                               axisVec, sideVec, upVec,
+                               direction, partCodes(z), KEI2,
                                solids)
                         End If
                     Case "2C"
                         If GarroLor.BasicTool.DevelopmentFlag.BeamBraceKozaiTypeAdded = False Then
-                            BuildSectionSolids2(p, q,
-                               u, v, w,
-                               f, partCodes(z), KEI2,
+                            BuildSectionSolids2(partStart, partEnd,
+                               axisVec, sideVec, upVec,
+                               direction, partCodes(z), KEI2,
                                solids)
                         Else
-                            BuildSectionSolids4(p, q,
-                               u, v, w,
-                               f, partCodes(z), KEI2,
+                            BuildSectionSolids4(partStart, partEnd,
+                               axisVec, sideVec, upVec,
+                               direction, partCodes(z), KEI2,
                                solids)
                         End If
                     Case "M"
-                        BuildMirroredSectionSolids(p, q,
-                           u, v, w,
-                           f, partCodes(z), KEI2,
+                        BuildMirroredSectionSolids(partStart, partEnd,
+                           axisVec, sideVec, upVec,
+                           direction, partCodes(z), KEI2,
                            solids)
                     Case "2M"
-                        BuildSectionSolids2(p, q,
-                           u, v, w,
-                           f, partCodes(z), KEI2,
+                        BuildSectionSolids2(partStart, partEnd,
+                           axisVec, sideVec, upVec,
+                           direction, partCodes(z), KEI2,
                            solids)
                     Case "L"
-                        BuildHalfWidthSectionSolids(p, q,
-                           u, v, w,
-                           f, partCodes(z), KEI2,
+                        BuildHalfWidthSectionSolids(partStart, partEnd,
+                           axisVec, sideVec, upVec,
+                           direction, partCodes(z), KEI2,
                            solids)
                     Case "2L"
-                        BuildFullWidthSectionSolids(p, q,
-                           u, v, w,
-                           f, partCodes(z), KEI2,
+                        BuildFullWidthSectionSolids(partStart, partEnd,
+                           axisVec, sideVec, upVec,
+                           direction, partCodes(z), KEI2,
                            solids)
                     Case "B"
-                        BuildShapeSolids(p, q,
-                           u, v, w,
-                           f, partCodes(z), KEI2,
+                        BuildShapeSolids(partStart, partEnd,
+                           axisVec, sideVec, upVec,
+                           direction, partCodes(z), KEI2,
                            solids)
                     ' P builds from the two ends alone, with no frame and no KEI2.
                     Case "P"
-                        AppendEdgeSolids(p, q,
-                           f, partCodes(z),
+                        AppendEdgeSolids(partStart, partEnd,
+                           direction, partCodes(z),
                            solids)
                 End Select
 
                 ' The main member was built on ends pulled in by the extension lengths. Resetting
-                ' p and q here gives each extension the full offset span. The main member is
+                ' partStart and partEnd here gives each extension the full offset span. The main member is
                 ' always partCodes(1), so it is always built first.
-                p = New GarroLor.CoordTool.Point3D(j, k, l)
-                q = New GarroLor.CoordTool.Point3D(m, n, o)
+                partStart = New GarroLor.CoordTool.Point3D(startX, startY, startZ)
+                partEnd = New GarroLor.CoordTool.Point3D(endX, endY, endZ)
 
                 Dim st1, st2, st3 As Integer
 
@@ -204,10 +204,10 @@ Partial Class SectionSolidBuilder
                 Select Case partCodes(z)
                     Case 2
                         st2 = 1
-                        st3 = s
+                        st3 = leftFirstSolid
                     Case 3
                         st2 = 2
-                        st3 = t
+                        st3 = rightFirstSolid
                     Case Else
                         st2 = 0
                         st1 = 0
@@ -511,16 +511,16 @@ Partial Class SectionSolidBuilder
                     xx2 = Nothing
                     xx3 = Nothing
 
-                    ' g and h hold 2 and 3 only when the left or right extension exists, and 0
+                    ' leftPartCode and rightPartCode hold 2 and 3 only when the left or right extension exists, and 0
                     ' otherwise. No part code is 0, so an absent side never gets pin offsets.
-                    If partCodes(z) = g Then
+                    If partCodes(z) = leftPartCode Then
                         ApplyPinOffsets(1, st3,
                            UBound(solids),
                            solids,
                            1)
                     End If
 
-                    If partCodes(z) = h Then
+                    If partCodes(z) = rightPartCode Then
                         ApplyPinOffsets(2, st3,
                            UBound(solids),
                            solids,
