@@ -23,12 +23,12 @@ Namespace App.Geometry
 
             Dim r3D As Polygon3DArrayxStructure()
             Dim tmpr3D() As Polygon3DArrayxStructure = Nothing
-            Dim num As Integer = 0
+            Dim newPolygonCount As Integer = 0
 
             ' With adj(13) off, nothing is merged and Nothing is returned.
             If Poly3D.MemberFlags.ConnectFlags(13) Then
                 ' At most one face is added, at index 1. Slot 0 stays unused, and the trim at the
-                ' end cuts the array to 0 To num.
+                ' end cuts the array to 0 To newPolygonCount.
                 ReDim tmpr3D(0 To Poly3D.PolygonCount)
 
                 Dim TzukeiFlg As Boolean = False
@@ -695,10 +695,10 @@ Namespace App.Geometry
                                     ' added here.
                                     If kekka = True Then
                                         '鉛直面の座標修正完了
-                                        num += 1
-                                        ' num rises at most once, so the face always lands at
+                                        newPolygonCount += 1
+                                        ' newPolygonCount rises at most once, so the face always lands at
                                         ' index 1.
-                                        tmpr3D(num) = SetDataClass.SetPolygonData(SINTATE_Pol)
+                                        tmpr3D(newPolygonCount) = SetDataClass.SetPolygonData(SINTATE_Pol)
                                     End If
 
                                 End If
@@ -709,7 +709,7 @@ Namespace App.Geometry
                 End If
 
                 '使わない配列の削除
-                ReDim Preserve tmpr3D(0 To num)
+                ReDim Preserve tmpr3D(0 To newPolygonCount)
 
                 ' Merging happens even when no face was added; the array then holds only the
                 ' unused slot 0.

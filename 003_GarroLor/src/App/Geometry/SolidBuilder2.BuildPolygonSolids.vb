@@ -25,22 +25,22 @@ Partial Friend Class SolidBuilder2
         Dim movedZ As Double
 
         Dim bfStCenter As New Point3D
-        ' Slots 1 to num list the segments in build order: 1 centre, 2 left end, 3 right end.
+        ' Slots 1 to segmentCount list the segments in build order: 1 centre, 2 left end, 3 right end.
         ' Later segments read lastPoint1 and lastPoint2 as earlier segments left them, so this
         ' order must be kept.
         Dim bfLLLCrossSec(3) As Integer
-        Dim num As Integer = 1
-        bfLLLCrossSec(num) = 1
+        Dim segmentCount As Integer = 1
+        bfLLLCrossSec(segmentCount) = 1
         ' Type "A" always gets only the centre segment, whatever the end lengths.
         If sta.TypeRC = "A" Then
         Else : If sta.LeftLengthRc > 0.0# Then
-                num += 1
-                bfLLLCrossSec(num) = 2
+                segmentCount += 1
+                bfLLLCrossSec(segmentCount) = 2
             End If
 
             If sta.RightLengthRc > 0.0# Then
-                num += 1
-                bfLLLCrossSec(num) = 3
+                segmentCount += 1
+                bfLLLCrossSec(segmentCount) = 3
             End If
 
         End If
@@ -64,7 +64,7 @@ Partial Friend Class SolidBuilder2
         Dim lastPoint2 As New Point3D(ptEnd)
 
 
-        For secIdx = 1 To num
+        For secIdx = 1 To segmentCount
             Dim secType As Integer = bfLLLCrossSec(secIdx)
             Dim useRight As Boolean
             Select Case secType
@@ -164,7 +164,7 @@ Partial Friend Class SolidBuilder2
 
             ' The stored face code is the segment's base code plus GetFaceCode's value. Both the
             ' concrete solid and the thickness solid carry it.
-            faceFlag += GetFaceCode(num, secIdx, bfLLLCrossSec, hai.DeLengRC)
+            faceFlag += GetFaceCode(segmentCount, secIdx, bfLLLCrossSec, hai.DeLengRC)
             For bf = 0 To 1
                 Dim baseX As Double
                 Dim baseY As Double
@@ -209,7 +209,7 @@ Partial Friend Class SolidBuilder2
 
                 End If
 
-                num = 1
+                segmentCount = 1
                 Return
             End If
 
