@@ -85,18 +85,18 @@ Partial Module BlockBuilder
 
         '自身を複製するためのクローンメソッド
         Public Function Clone() As BarBlock
-            Dim obj As BarBlock
+            Dim copy As BarBlock
             ' Serializing to memory and reading back copies the whole object graph, so the copy
             ' shares no arrays or points with this block and edits to either side stay apart.
-            Using bf As New MemoryStream()
-                Dim f As New Runtime.Serialization.Formatters.Binary.BinaryFormatter
-                f.Serialize(bf, Me)
+            Using stream As New MemoryStream()
+                Dim formatter As New Runtime.Serialization.Formatters.Binary.BinaryFormatter
+                formatter.Serialize(stream, Me)
                 ' The stream must be rewound after writing, or Deserialize would start reading at
                 ' its end and fail.
-                bf.Position = 0
-                obj = DirectCast(f.Deserialize(bf), BarBlock)
+                stream.Position = 0
+                copy = DirectCast(formatter.Deserialize(stream), BarBlock)
             End Using
-            Return obj
+            Return copy
         End Function
     End Class
 
@@ -175,16 +175,16 @@ Partial Module BlockBuilder
 
         '自身を複製するためのクローンメソッド
         Public Function Clone() As BarElement
-            Dim obj As BarElement
-            Using bf As New MemoryStream()
-                Dim f As New Runtime.Serialization.Formatters.Binary.BinaryFormatter
+            Dim copy As BarElement
+            Using stream As New MemoryStream()
+                Dim formatter As New Runtime.Serialization.Formatters.Binary.BinaryFormatter
                 ' This works the same way as BarBlock.Clone. Any field added to this class must be
                 ' serializable as well.
-                f.Serialize(bf, Me)
-                bf.Position = 0
-                obj = DirectCast(f.Deserialize(bf), BarElement)
+                formatter.Serialize(stream, Me)
+                stream.Position = 0
+                copy = DirectCast(formatter.Deserialize(stream), BarElement)
             End Using
-            Return obj
+            Return copy
         End Function
     End Class
 
@@ -208,14 +208,14 @@ Partial Module BlockBuilder
 
         '自身を複製するためのクローンメソッド
         Public Function Clone() As BarGroup
-            Dim obj As BarGroup
-            Using bf As New MemoryStream()
-                Dim f As New Runtime.Serialization.Formatters.Binary.BinaryFormatter
-                f.Serialize(bf, Me)
-                bf.Position = 0
-                obj = DirectCast(f.Deserialize(bf), BarGroup)
+            Dim copy As BarGroup
+            Using stream As New MemoryStream()
+                Dim formatter As New Runtime.Serialization.Formatters.Binary.BinaryFormatter
+                formatter.Serialize(stream, Me)
+                stream.Position = 0
+                copy = DirectCast(formatter.Deserialize(stream), BarGroup)
             End Using
-            Return obj
+            Return copy
         End Function
     End Class
 
@@ -248,14 +248,14 @@ Partial Module BlockBuilder
 
         '自身を複製するためのクローンメソッド
         Public Function Clone() As BarRecord
-            Dim obj As BarRecord
-            Using bf As New MemoryStream()
-                Dim f As New Runtime.Serialization.Formatters.Binary.BinaryFormatter
-                f.Serialize(bf, Me)
-                bf.Position = 0
-                obj = DirectCast(f.Deserialize(bf), BarRecord)
+            Dim copy As BarRecord
+            Using stream As New MemoryStream()
+                Dim formatter As New Runtime.Serialization.Formatters.Binary.BinaryFormatter
+                formatter.Serialize(stream, Me)
+                stream.Position = 0
+                copy = DirectCast(formatter.Deserialize(stream), BarRecord)
             End Using
-            Return obj
+            Return copy
         End Function
     End Class
 
@@ -274,14 +274,14 @@ Partial Module BlockBuilder
 
         '自身を複製するためのクローンメソッド
         Public Function Clone() As BarExtent
-            Dim obj As BarExtent
-            Using bf As New MemoryStream()
-                Dim f As New Runtime.Serialization.Formatters.Binary.BinaryFormatter
-                f.Serialize(bf, Me)
-                bf.Position = 0
-                obj = DirectCast(f.Deserialize(bf), BarExtent)
+            Dim copy As BarExtent
+            Using stream As New MemoryStream()
+                Dim formatter As New Runtime.Serialization.Formatters.Binary.BinaryFormatter
+                formatter.Serialize(stream, Me)
+                stream.Position = 0
+                copy = DirectCast(formatter.Deserialize(stream), BarExtent)
             End Using
-            Return obj
+            Return copy
         End Function
     End Class
 End Module
