@@ -374,9 +374,9 @@ Partial Module BlockBuilder
 
     ''' <summary>
     ''' Builds empty per-cell grids and returns in number the count of bar elements added for cell
-    ''' (t, KeI, zIndex). Each index must lie between 0 and its Nsp value plus 1.
+    ''' (xIndex, yIndex, zIndex). Each index must lie between 0 and its Nsp value plus 1.
     ''' </summary>
-    Private Sub CollectBars(ByVal t As Integer, ByVal KeI As Integer, ByVal zIndex As Integer, ByRef number As Integer)
+    Private Sub CollectBars(ByVal xIndex As Integer, ByVal yIndex As Integer, ByVal zIndex As Integer, ByRef number As Integer)
         Dim wind(JobData.Nspx + 1, JobData.Nspy + 1, JobData.Nspz + 1, 2) As BarRecord
         Dim wpx, wpy, wpz As Integer
         For wpx = 0 To JobData.Nspx + 1
@@ -411,7 +411,7 @@ Partial Module BlockBuilder
         Dim tempk2 As Integer = 0
 
         ' Only shelf 0 of the chosen cell is passed.
-        AddBarElements(wind(t, KeI, zIndex, k1), k2, BARDBASE, barWorkf, barMat, BARD, barWorks, Bzwork, tempk2)
+        AddBarElements(wind(xIndex, yIndex, zIndex, k1), k2, BARDBASE, barWorkf, barMat, BARD, barWorks, Bzwork, tempk2)
 
         number = BARD
     End Sub

@@ -233,34 +233,34 @@ Partial Module BlockBuilder
                 Return Val(ff)
         End Select
     End Function
-    Private Sub RotatePointAboutAxis(ByVal ikaku As Double, ByVal a As Point3D,
-                    ByVal b As Point3D, ByVal c As Point3D,
+    Private Sub RotatePointAboutAxis(ByVal ikaku As Double, ByVal axisStart As Point3D,
+                    ByVal axisOffset As Point3D, ByVal pointToRotate As Point3D,
                     ByRef qp1ax As Double, ByRef qp1ay As Double, ByRef qp1az As Double,
                     ByRef qp2ax As Double, ByRef qp2ay As Double, ByRef qp2az As Double)
         Dim p1ax, p1ay, p1az As Double
         Dim p2ax, p2ay, p2az As Double
         Dim p3ax, p3ay, p3az As Double
-        ' With no angle, a and b are returned as passed.
+        ' With no angle, axisStart and axisOffset are returned as passed.
         If Abs(ikaku) < 0.00001 Then
-            qp1ax = a.x
-            qp1ay = a.y
-            qp1az = a.z
-            qp2ax = b.x
-            qp2ay = b.y
-            qp2az = b.z
+            qp1ax = axisStart.x
+            qp1ay = axisStart.y
+            qp1az = axisStart.z
+            qp2ax = axisOffset.x
+            qp2ay = axisOffset.y
+            qp2az = axisOffset.z
             Exit Sub
         Else
-            p1ax = a.x
-            p1ay = a.y
-            p1az = a.z
-            p2ax = c.x
-            p2ay = c.y
-            p2az = c.z
-            ' The axis runs from a to a + b, so b is an offset from a rather than a point.
-            p3ax = p1ax + b.x
-            p3ay = p1ay + b.y
-            p3az = p1az + b.z
-            ' The first output is c, and the second is c after AxisRotate turns it by ikaku.
+            p1ax = axisStart.x
+            p1ay = axisStart.y
+            p1az = axisStart.z
+            p2ax = pointToRotate.x
+            p2ay = pointToRotate.y
+            p2az = pointToRotate.z
+            ' The axis runs from axisStart to axisStart + axisOffset, so axisOffset is an offset from axisStart rather than a point.
+            p3ax = p1ax + axisOffset.x
+            p3ay = p1ay + axisOffset.y
+            p3az = p1az + axisOffset.z
+            ' The first output is pointToRotate, and the second is pointToRotate after AxisRotate turns it by ikaku.
             qp1ax = p2ax
             qp1ay = p2ay
             qp1az = p2az
@@ -268,14 +268,14 @@ Partial Module BlockBuilder
         End If
 
     End Sub
-    Private Function FloorDivide(ByVal p1 As Double, ByVal p2 As Double) As Integer
+    Private Function FloorDivide(ByVal dividend As Double, ByVal divisor As Double) As Integer
         Dim i1 As Integer
-        If Abs(p1 - p2) < 0.00001 Then
+        If Abs(dividend - divisor) < 0.00001 Then
             ' Equal values give 0 rather than 1; 1200 over 500 gives 2.
-            i1 = Int(p1 / p2 + 0.00001) - 1
+            i1 = Int(dividend / divisor + 0.00001) - 1
         Else
             ' Int rounds down, so -1.5 gives -2.
-            i1 = Int(p1 / p2)
+            i1 = Int(dividend / divisor)
         End If
         Return i1
     End Function
