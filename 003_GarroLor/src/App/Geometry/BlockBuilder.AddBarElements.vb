@@ -19,36 +19,36 @@ Namespace App.Geometry
         ''' </summary>
         Private Sub AddBarElements(ByVal JobCls As BarRecord, ByVal I2 As Integer, ByRef E As Integer, ByRef Jyoto As BarElement(), ByRef JyotoZai As BarGroup(), ByRef h As Integer, ByRef Joint As BarElement(), ByRef BZ As BarExtent(,,), Optional ByVal mode As Integer = 0)
             Dim I3 As Integer
-            Dim i, J As Integer
-            Dim K As Integer
-            Dim L As Integer
+            Dim cellX, cellY As Integer
+            Dim cellZ As Integer
+            Dim lineAxis As Integer
             I3 = JobCls.Rec(I2)
-            i = 0
-            J = 0
-            K = 0
-            L = 0
-            ' STX, STY and STZ give the grid cell i, J, K that is stamped on every piece and
+            cellX = 0
+            cellY = 0
+            cellZ = 0
+            lineAxis = 0
+            ' STX, STY and STZ give the grid cell cellX, cellY, cellZ that is stamped on every piece and
             ' selects the BZ cell.
             Dim blcode As Integer = JobData.DetailArray(I3).BzType
-            K = JobData.DetailArray(I3).STZ
-            i = JobData.DetailArray(I3).StartX
-            J = JobData.DetailArray(I3).StartY
+            cellZ = JobData.DetailArray(I3).STZ
+            cellX = JobData.DetailArray(I3).StartX
+            cellY = JobData.DetailArray(I3).StartY
 
             Dim pn As Integer = JobCls.PolyRec
-            ' L is 0 when the polygon line runs along X, 1 along Y and 2 otherwise, within 0.00001
+            ' lineAxis is 0 when the polygon line runs along X, 1 along Y and 2 otherwise, within 0.00001
             ' on the unit vector: (0, 0) to (3000, 0) gives 0. A zero-length line divides 0 by 0,
-            ' fails both tests and stays 2. Only the blcode 2 and 3 path uses L; the column path
+            ' fails both tests and stays 2. Only the blcode 2 and 3 path uses lineAxis; the column path
             ' writes 0.
-            L = 2
+            lineAxis = 2
             Dim vx As Double = JobData.PolygonArray(pn).SinEx - JobData.PolygonArray(pn).SinSx
             Dim vy As Double = JobData.PolygonArray(pn).SinEy - JobData.PolygonArray(pn).SinSy
             Dim lpd As Double = Math.Sqrt(vx ^ 2 + vy ^ 2)
             vx = vx / lpd
             vy = vy / lpd
             If (Math.Abs(Math.Abs(vx) - 1) < 0.00001 And Math.Abs(vy) < 0.00001) Then
-                L = 0
+                lineAxis = 0
             ElseIf (Math.Abs(Math.Abs(vy) - 1) < 0.00001 And Math.Abs(vx) < 0.00001) Then
-                L = 1
+                lineAxis = 1
             End If
 
             Dim TR1 As Double = 0
@@ -264,9 +264,9 @@ Namespace App.Geometry
                                         Joint(h).BarMat = ""
                                         Joint(h).Layer = JobCls.Layers(I2)
                                         Joint(h).HaiIndex = BZTOPG
-                                        Joint(h).LayerX = i
-                                        Joint(h).LayerY = J
-                                        Joint(h).LayerZ = K
+                                        Joint(h).LayerX = cellX
+                                        Joint(h).LayerY = cellY
+                                        Joint(h).LayerZ = cellZ
                                         Joint(h).LayerHeight = 0
                                     End If
                                     Dim HHB As Integer = 0
@@ -320,7 +320,7 @@ Namespace App.Geometry
                                                 CoordTool.AxisRotate(Qax, Qay, Qaz, ZumaX1, ZumaY1, ZumaZ1, ZumaX2, ZumaY2, ZumaZ2, RR, PX0, PY0, PZ0)
                                                 CoordTool.AxisRotate(Pvax, Pvay, Pvaz, ZumaX1, ZumaY1, ZumaZ1, ZumaX2, ZumaY2, ZumaZ2, RR, PX1, PY1, PZ1)
                                                 CoordTool.CalcCrossLinePlane(PX0, PY0, PZ0, PX1, PY1, PZ1, pax, pay, paz, RVX, cx2, cy2, dx2)
-                                                AppendBlock(h, Joint, cx1, cy1, dx1, cx2, cy2, dx2, FileFormat.ColumnCoreSettings.Fugo, i, J, K, 0, SFG, 0, 0, 0, 0, 0, 0)
+                                                AppendBlock(h, Joint, cx1, cy1, dx1, cx2, cy2, dx2, FileFormat.ColumnCoreSettings.Fugo, cellX, cellY, cellZ, 0, SFG, 0, 0, 0, 0, 0, 0)
                                             Next
                                         Else
                                             Dim pi As Integer = 0
@@ -345,7 +345,7 @@ Namespace App.Geometry
                                                 ElseIf (I5 = 2) Then
                                                     ex2 = Math.Sqrt(Math.Pow(cx1 - cx2, 2) + Math.Pow(cy1 - cy2, 2) + Math.Pow(dx1 - dx2, 2))
                                                 End If
-                                                AppendBlock(h, Joint, cx1, cy1, dx1, cx2, cy2, dx2, FileFormat.ColumnCoreSettings.Fugo, i, J, K, 0, SFG, 0, 0, 0, 0, 0, 0)
+                                                AppendBlock(h, Joint, cx1, cy1, dx1, cx2, cy2, dx2, FileFormat.ColumnCoreSettings.Fugo, cellX, cellY, cellZ, 0, SFG, 0, 0, 0, 0, 0, 0)
                                             Next
                                             ' With more than two bars on either side, the element
                                             ' just drawn goes to SplitBlockIntoPanels with
@@ -368,9 +368,9 @@ Namespace App.Geometry
                                             Joint(h).BarMat = ""
                                             Joint(h).Layer = JobCls.Layers(I2)
                                             Joint(h).HaiIndex = BZTOPG
-                                            Joint(h).LayerX = i
-                                            Joint(h).LayerY = J
-                                            Joint(h).LayerZ = K
+                                            Joint(h).LayerX = cellX
+                                            Joint(h).LayerY = cellY
+                                            Joint(h).LayerZ = cellZ
                                             Joint(h).LayerHeight = 0
                                         End If
                                         If SFG = True Then
@@ -389,7 +389,7 @@ Namespace App.Geometry
                                                 CoordTool.AxisRotate(Qax, Qay, Qaz, ZumaX1, ZumaY1, ZumaZ1, ZumaX2, ZumaY2, ZumaZ2, RR, PX0, PY0, PZ0)
                                                 CoordTool.AxisRotate(Pvax, Pvay, Pvaz, ZumaX1, ZumaY1, ZumaZ1, ZumaX2, ZumaY2, ZumaZ2, RR, PX1, PY1, PZ1)
                                                 CoordTool.CalcCrossLinePlane(PX0, PY0, PZ0, PX1, PY1, PZ1, pax, pay, paz, RVX, cx2, cy2, dx2)
-                                                AppendBlock(h, Joint, cx1, cy1, dx1, cx2, cy2, dx2, FileFormat.ColumnCoreSettings.Fugo, i, J, K, 0, SFG, 0, 0, 0, 0, 0, 0)
+                                                AppendBlock(h, Joint, cx1, cy1, dx1, cx2, cy2, dx2, FileFormat.ColumnCoreSettings.Fugo, cellX, cellY, cellZ, 0, SFG, 0, 0, 0, 0, 0, 0)
                                             Next
                                         Else
                                             Dim pi As Integer = 0
@@ -405,7 +405,7 @@ Namespace App.Geometry
                                                 CoordTool.CalcMove3D(ZumaX1, ZumaY1, ZumaZ1, ZumaX1, ZumaY1, ZumaZ1, ZumaX2, ZumaY2, ZumaZ2, para * (i1 + I5 / 4) / Ft, MvX, MvY, MvZ)
                                                 RVX = -(MvX * pax + MvY * pay + MvZ * paz)
                                                 CoordTool.CalcCrossLinePlane(JobData.DetailArray(I3).HoopStps(I4).Points(pi).x, JobData.DetailArray(I3).HoopStps(I4).Points(pi).y, JobData.DetailArray(I3).HoopStps(I4).Points(pi).z, JobData.DetailArray(I3).HoopStps(I4).Points(pi + 4).x, JobData.DetailArray(I3).HoopStps(I4).Points(pi + 4).y, JobData.DetailArray(I3).HoopStps(I4).Points(pi + 4).z, pax, pay, paz, RVX, cx2, cy2, dx2)
-                                                AppendBlock(h, Joint, cx1, cy1, dx1, cx2, cy2, dx2, FileFormat.ColumnCoreSettings.Fugo, i, J, K, 0, SFG, 0, 0, 0, 0, 0, 0)
+                                                AppendBlock(h, Joint, cx1, cy1, dx1, cx2, cy2, dx2, FileFormat.ColumnCoreSettings.Fugo, cellX, cellY, cellZ, 0, SFG, 0, 0, 0, 0, 0, 0)
                                             Next
                                             If FileFormat.ColumnCoreSettings.BHOOP.XNUM > 2 Or FileFormat.ColumnCoreSettings.BHOOP.YNUM > 2 Then
                                                 SplitBlockIntoPanels(BRNPID, h, Joint, BZLID, ColTenPark, 0, 0, "")
@@ -445,9 +445,9 @@ Namespace App.Geometry
                                                 Joint(h).BarMat = ""
                                                 Joint(h).Layer = JobCls.Layers(I2)
                                                 Joint(h).HaiIndex = BZTOPG
-                                                Joint(h).LayerX = i
-                                                Joint(h).LayerY = J
-                                                Joint(h).LayerZ = K
+                                                Joint(h).LayerX = cellX
+                                                Joint(h).LayerY = cellY
+                                                Joint(h).LayerZ = cellZ
                                                 Joint(h).LayerHeight = 0
                                                 cx1 = 0
                                                 cx2 = ex1
@@ -455,7 +455,7 @@ Namespace App.Geometry
                                                 cy2 = 0
                                                 dx1 = 0
                                                 dx2 = 0
-                                                AppendBlock(h, Joint, cx1, cy1, dx1, cx2, cy2, dx2, FileFormat.ColumnCoreSettings.Fugo, i, J, K, 0, False, 0, 0, 0, 0, 0, 0)
+                                                AppendBlock(h, Joint, cx1, cy1, dx1, cx2, cy2, dx2, FileFormat.ColumnCoreSettings.Fugo, cellX, cellY, cellZ, 0, False, 0, 0, 0, 0, 0, 0)
                                             Next
                                         End If
                                         If FileFormat.ColumnCoreSettings.BHOOP.YNUM = 2 Then
@@ -470,9 +470,9 @@ Namespace App.Geometry
                                                 Joint(h).BarMat = ""
                                                 Joint(h).Layer = JobCls.Layers(I2)
                                                 Joint(h).HaiIndex = BZTOPG
-                                                Joint(h).LayerX = i
-                                                Joint(h).LayerY = J
-                                                Joint(h).LayerZ = K
+                                                Joint(h).LayerX = cellX
+                                                Joint(h).LayerY = cellY
+                                                Joint(h).LayerZ = cellZ
                                                 Joint(h).LayerHeight = 0
                                                 cx1 = 0
                                                 cx2 = ex2
@@ -480,7 +480,7 @@ Namespace App.Geometry
                                                 cy2 = 0
                                                 dx1 = 0
                                                 dx2 = 0
-                                                AppendBlock(h, Joint, cx1, cy1, dx1, cx2, cy2, dx2, FileFormat.ColumnCoreSettings.Fugo, i, J, K, 0, False, 0, 0, 0, 0, 0, 0)
+                                                AppendBlock(h, Joint, cx1, cy1, dx1, cx2, cy2, dx2, FileFormat.ColumnCoreSettings.Fugo, cellX, cellY, cellZ, 0, False, 0, 0, 0, 0, 0, 0)
                                             Next
                                         End If
                                     End If
@@ -608,9 +608,9 @@ Namespace App.Geometry
                                 ' PSFT 2 marks the first panel at grid level 1, and PSFT 1 the
                                 ' last panel at level Nspz; all others are 0. Only PSFT 2 queries
                                 ' FindJobEntry with RV 1; all others use RV 0.
-                                If (K = 1 And I4 = 1) Then
+                                If (cellZ = 1 And I4 = 1) Then
                                     PSFT = 2
-                                ElseIf (K = JobData.Nspz And I4 = JobData.DetailArray(I3).PanelN) Then
+                                ElseIf (cellZ = JobData.Nspz And I4 = JobData.DetailArray(I3).PanelN) Then
                                     PSFT = 1
                                 End If
 
@@ -632,7 +632,7 @@ Namespace App.Geometry
                                     ' When FindJobEntry finds nothing, the panel keeps its own
                                     ' mark and diameter; otherwise both come from splitting
                                     ' TenTOP.
-                                    If FindJobEntry(K, FileFormat.ColumnCoreSettings.Fugo, TenTOP, TenBOT, BL, RV) = False Then
+                                    If FindJobEntry(cellZ, FileFormat.ColumnCoreSettings.Fugo, TenTOP, TenBOT, BL, RV) = False Then
                                         CTM = pnT
                                         CTK = pnK
                                     Else
@@ -640,7 +640,7 @@ Namespace App.Geometry
                                     End If
                                 Else    '底辺
                                     Dim RV As Integer = 0
-                                    If FindJobEntry(K, FileFormat.ColumnCoreSettings.Fugo, TenTOP, TenBOT, BL, RV) = False Then
+                                    If FindJobEntry(cellZ, FileFormat.ColumnCoreSettings.Fugo, TenTOP, TenBOT, BL, RV) = False Then
                                         CTM = pnT
                                         CTK = pnK
                                     Else
@@ -686,9 +686,9 @@ Namespace App.Geometry
                                     End If
                                     Joint(h).Layer = JobCls.Layers(I2)
                                     Joint(h).HaiIndex = BZTOPG
-                                    Joint(h).LayerX = i
-                                    Joint(h).LayerY = J
-                                    Joint(h).LayerZ = K
+                                    Joint(h).LayerX = cellX
+                                    Joint(h).LayerY = cellY
+                                    Joint(h).LayerZ = cellZ
                                     Joint(h).LayerHeight = 0
                                     '相対移動量計算
                                     CoordTool.CalcMove3D(Pbx, Pby, Pbz, 0, 0, 0, Fax, Fay, Faz, LL1 * i1 / Ft, QP1x, QP1y, QP1z)
@@ -705,7 +705,7 @@ Namespace App.Geometry
                                             CoordTool.AxisRotate(Qax, Qay, Qaz, Pbx, Pby, Pbz, Pmx, Pmy, Pmz, RR, PnX0, PnY0, PnZ0)
                                             CoordTool.AxisRotate(Pvax, Pvay, Pvaz, Pbx, Pby, Pbz, Pmx, Pmy, Pmz, RR, PnX1, PnY1, PnZ1)
                                             CoordTool.CalcCrossLinePlane(PnX0, PnY0, PnZ0, PnX1, PnY1, PnZ1, Fax, Fay, Faz, RVX, cx2, cy2, dx2)
-                                            AppendBlock(h, Joint, cx1, cy1, dx1, cx2, cy2, dx2, FileFormat.ColumnCoreSettings.Fugo, i, J, K, 0, SFG, 0, 0, 0, 0, 0, 0)
+                                            AppendBlock(h, Joint, cx1, cy1, dx1, cx2, cy2, dx2, FileFormat.ColumnCoreSettings.Fugo, cellX, cellY, cellZ, 0, SFG, 0, 0, 0, 0, 0, 0)
                                         Next
                                     Else
                                         Dim pi As Integer = 0
@@ -717,7 +717,7 @@ Namespace App.Geometry
                                             End If
                                             CoordTool.CalcCrossLinePlane(JobData.DetailArray(I3).Panels(I4).Points(I5).x, JobData.DetailArray(I3).Panels(I4).Points(I5).y, JobData.DetailArray(I3).Panels(I4).Points(I5).z, JobData.DetailArray(I3).Panels(I4).Points(I5 + 4).x, JobData.DetailArray(I3).Panels(I4).Points(I5 + 4).y, JobData.DetailArray(I3).Panels(I4).Points(I5 + 4).z, Fax, Fay, Faz, RVX, cx1, cy1, dx1)
                                             CoordTool.CalcCrossLinePlane(JobData.DetailArray(I3).Panels(I4).Points(pi).x, JobData.DetailArray(I3).Panels(I4).Points(pi).y, JobData.DetailArray(I3).Panels(I4).Points(pi).z, JobData.DetailArray(I3).Panels(I4).Points(pi + 4).x, JobData.DetailArray(I3).Panels(I4).Points(pi + 4).y, JobData.DetailArray(I3).Panels(I4).Points(pi + 4).z, Fax, Fay, Faz, RVX, cx2, cy2, dx2)
-                                            AppendBlock(h, Joint, cx1, cy1, dx1, cx2, cy2, dx2, FileFormat.ColumnCoreSettings.Fugo, i, J, K, 0, SFG, 0, 0, 0, 0, 0, 0)
+                                            AppendBlock(h, Joint, cx1, cy1, dx1, cx2, cy2, dx2, FileFormat.ColumnCoreSettings.Fugo, cellX, cellY, cellZ, 0, SFG, 0, 0, 0, 0, 0, 0)
                                         Next
                                         ZumaX01 = 0
                                         ZumaY01 = 0
@@ -762,9 +762,9 @@ Namespace App.Geometry
                         Jyoto(E).BarMat = ""
                         Jyoto(E).Layer = JobCls.Layers(I2)
                         Jyoto(E).HaiIndex = BZTOPG
-                        Jyoto(E).LayerX = i
-                        Jyoto(E).LayerY = J
-                        Jyoto(E).LayerZ = K
+                        Jyoto(E).LayerX = cellX
+                        Jyoto(E).LayerY = cellY
+                        Jyoto(E).LayerZ = cellZ
                         Jyoto(E).LayerHeight = 0
 
                         Jyoto(E).StartPoints = New CoordTool.Point3D(1) {}
@@ -795,9 +795,9 @@ Namespace App.Geometry
                         Jyoto(E).End2 = New Integer(1) {}
                         Jyoto(E).Fugo(1) = FileFormat.ColumnCoreSettings.Fugo
                         Jyoto(E).Angles(1) = 0
-                        Jyoto(E).TORIX(1) = i
-                        Jyoto(E).TORIY(1) = J
-                        Jyoto(E).ToriZ(1) = K
+                        Jyoto(E).TORIX(1) = cellX
+                        Jyoto(E).TORIY(1) = cellY
+                        Jyoto(E).ToriZ(1) = cellZ
                         Jyoto(E).Torio(1) = 0
                         Jyoto(E).End1(1) = 0
                         Jyoto(E).End2(1) = 0
@@ -821,7 +821,7 @@ Namespace App.Geometry
                         Dim TX As Integer = Jyoto(E).TORIX(1) '柱または梁ブロックにおける連結座標
                         Dim TY As Integer = Jyoto(E).TORIY(1) '柱または梁ブロックにおける連結座標
                         Dim TZ As Integer = Jyoto(E).ToriZ(1) '柱または梁ブロックにおける連結座標
-                        ' Every main bar of the block writes the same cell BZ(i, J, K). If any
+                        ' Every main bar of the block writes the same cell BZ(cellX, cellY, cellZ). If any
                         ' hoop set had a pitch of 10 or more, the cell gets the axis ends of the
                         ' last such set; otherwise the ends of the last main bar win.
                         If flg = True Then
@@ -1101,10 +1101,10 @@ Namespace App.Geometry
                                     Joint(h).BarMat = ""
                                     Joint(h).Layer = JobCls.Layers(I2)
                                     Joint(h).HaiIndex = BZTOPG
-                                    Joint(h).LayerX = i
-                                    Joint(h).LayerY = J
-                                    Joint(h).LayerZ = K
-                                    Joint(h).LayerHeight = L
+                                    Joint(h).LayerX = cellX
+                                    Joint(h).LayerY = cellY
+                                    Joint(h).LayerZ = cellZ
+                                    Joint(h).LayerHeight = lineAxis
                                 End If
 
                                 Dim WTFLG As Integer = 0
@@ -1166,7 +1166,7 @@ Namespace App.Geometry
 
                                         CoordTool.CalcMove3D(TR1, TR2, TR3, TR1, TR2, TR3, TRR1, TRR2, TRR3, Kaba123, cx1, cy1, dx1)
                                         CoordTool.CalcMove3D(TRR1, TRR2, TRR3, TRR1, TRR2, TRR3, TR1, TR2, TR3, Kaba123, cx2, cy2, dx2)
-                                        AppendBlock(h, Joint, cx1, cy1, dx1, cx2, cy2, dx2, FileFormat.GirderGroupSettings.Fugo, i, J, K, L, False, TSKR1, TSKR2, StX1, StY1, EdX1, EdY1)
+                                        AppendBlock(h, Joint, cx1, cy1, dx1, cx2, cy2, dx2, FileFormat.GirderGroupSettings.Fugo, cellX, cellY, cellZ, lineAxis, False, TSKR1, TSKR2, StX1, StY1, EdX1, EdY1)
                                     Else
                                         Dim pib As Integer = 0
                                         For pic = 1 To 4
@@ -1176,7 +1176,7 @@ Namespace App.Geometry
                                             End If
                                             CoordTool.CalcCrossLinePlane(JobData.DetailArray(I3).HoopStps(I4).Points(pic).x, JobData.DetailArray(I3).HoopStps(I4).Points(pic).y, JobData.DetailArray(I3).HoopStps(I4).Points(pic).z, JobData.DetailArray(I3).HoopStps(I4).Points(pic + 4).x, JobData.DetailArray(I3).HoopStps(I4).Points(pic + 4).y, JobData.DetailArray(I3).HoopStps(I4).Points(pic + 4).z, AX01, BX01, CX01, RVX, cx1, cy1, dx1)
                                             CoordTool.CalcCrossLinePlane(JobData.DetailArray(I3).HoopStps(I4).Points(pib).x, JobData.DetailArray(I3).HoopStps(I4).Points(pib).y, JobData.DetailArray(I3).HoopStps(I4).Points(pib).z, JobData.DetailArray(I3).HoopStps(I4).Points(pib + 4).x, JobData.DetailArray(I3).HoopStps(I4).Points(pib + 4).y, JobData.DetailArray(I3).HoopStps(I4).Points(pib + 4).z, AX01, BX01, CX01, RVX, cx2, cy2, dx2)
-                                            AppendBlock(h, Joint, cx1, cy1, dx1, cx2, cy2, dx2, FileFormat.GirderGroupSettings.Fugo, i, J, K, L, False, TSKR1, TSKR2, StX1, StY1, EdX1, EdY1)
+                                            AppendBlock(h, Joint, cx1, cy1, dx1, cx2, cy2, dx2, FileFormat.GirderGroupSettings.Fugo, cellX, cellY, cellZ, lineAxis, False, TSKR1, TSKR2, StX1, StY1, EdX1, EdY1)
                                             ' ZS3 takes the length of an edge whose two ends have
                                             ' equal z, plus the diameter, less 10: a 400 edge with
                                             ' diameter 13 gives 403. The last such edge over all
@@ -1202,10 +1202,10 @@ Namespace App.Geometry
                                         Joint(h).BarMat = ""
                                         Joint(h).Layer = JobCls.Layers(I2)
                                         Joint(h).HaiIndex = BZTOPG
-                                        Joint(h).LayerX = i
-                                        Joint(h).LayerY = J
-                                        Joint(h).LayerZ = K
-                                        Joint(h).LayerHeight = L
+                                        Joint(h).LayerX = cellX
+                                        Joint(h).LayerY = cellY
+                                        Joint(h).LayerZ = cellZ
+                                        Joint(h).LayerHeight = lineAxis
                                     End If
                                     Dim i121a As Integer = 0
                                     For i121b = 1 To 4
@@ -1219,7 +1219,7 @@ Namespace App.Geometry
                                         RVX = -(KabaT0 * AX01 + KabaT1 * BX01 + DZua * CX01)
 
                                         CoordTool.CalcCrossLinePlane(JobData.DetailArray(I3).HoopStps(I4).Points(i121a).x, JobData.DetailArray(I3).HoopStps(I4).Points(i121a).y, JobData.DetailArray(I3).HoopStps(I4).Points(i121a).z, JobData.DetailArray(I3).HoopStps(I4).Points(i121a + 4).x, JobData.DetailArray(I3).HoopStps(I4).Points(i121a + 4).y, JobData.DetailArray(I3).HoopStps(I4).Points(i121a + 4).z, AX01, BX01, CX01, RVX, cx2, cy2, dx2)
-                                        AppendBlock(h, Joint, cx1, cy1, dx1, cx2, cy2, dx2, FileFormat.GirderGroupSettings.Fugo, i, J, K, L, False, TSKR1, TSKR2, StX1, StY1, EdX1, EdY1)
+                                        AppendBlock(h, Joint, cx1, cy1, dx1, cx2, cy2, dx2, FileFormat.GirderGroupSettings.Fugo, cellX, cellY, cellZ, lineAxis, False, TSKR1, TSKR2, StX1, StY1, EdX1, EdY1)
                                     Next
                                 End If
                             Next
@@ -1243,17 +1243,17 @@ Namespace App.Geometry
                                                 Joint(h).BarMat = ""
                                                 Joint(h).Layer = JobCls.Layers(I2)
                                                 Joint(h).HaiIndex = BZTOPG
-                                                Joint(h).LayerX = i
-                                                Joint(h).LayerY = J
-                                                Joint(h).LayerZ = K
-                                                Joint(h).LayerHeight = L
+                                                Joint(h).LayerX = cellX
+                                                Joint(h).LayerY = cellY
+                                                Joint(h).LayerZ = cellZ
+                                                Joint(h).LayerHeight = lineAxis
                                                 dx1 = JobData.DetailArray(I3).HoopStps(I4).Points(1).z + (JobData.DetailArray(I3).HoopStps(I4).Points(2).z - JobData.DetailArray(I3).HoopStps(I4).Points(1).z) * (i121b / (HST + 1))
                                                 dx2 = JobData.DetailArray(I3).HoopStps(I4).Points(4).z + (JobData.DetailArray(I3).HoopStps(I4).Points(3).z - JobData.DetailArray(I3).HoopStps(I4).Points(4).z) * (i121b / (HST + 1))
                                                 cy1 = JobData.DetailArray(I3).HoopStps(I4).Points(1).y + (JobData.DetailArray(I3).HoopStps(I4).Points(2).y - JobData.DetailArray(I3).HoopStps(I4).Points(1).y) * (i121b / (HST + 1))
                                                 cy2 = JobData.DetailArray(I3).HoopStps(I4).Points(4).y + (JobData.DetailArray(I3).HoopStps(I4).Points(3).y - JobData.DetailArray(I3).HoopStps(I4).Points(4).y) * (i121b / (HST + 1))
                                                 cx1 = JobData.DetailArray(I3).HoopStps(I4).Points(1).x + (JobData.DetailArray(I3).HoopStps(I4).Points(2).x - JobData.DetailArray(I3).HoopStps(I4).Points(1).x) * (i121b / (HST + 1))
                                                 cx2 = JobData.DetailArray(I3).HoopStps(I4).Points(4).x + (JobData.DetailArray(I3).HoopStps(I4).Points(3).x - JobData.DetailArray(I3).HoopStps(I4).Points(4).x) * (i121b / (HST + 1))
-                                                AppendBlock(h, Joint, cx1, cy1, dx1, cx2, cy2, dx2, FileFormat.GirderGroupSettings.Fugo, i, J, K, L, False, 0, 0, 0, 0, 0, 0)
+                                                AppendBlock(h, Joint, cx1, cy1, dx1, cx2, cy2, dx2, FileFormat.GirderGroupSettings.Fugo, cellX, cellY, cellZ, lineAxis, False, 0, 0, 0, 0, 0, 0)
                                             Next
                                         Next
                                     Else
@@ -1269,17 +1269,17 @@ Namespace App.Geometry
                                                 Joint(h).BarMat = ""
                                                 Joint(h).Layer = JobCls.Layers(I2)
                                                 Joint(h).HaiIndex = BZTOPG
-                                                Joint(h).LayerX = i
-                                                Joint(h).LayerY = J
-                                                Joint(h).LayerZ = K
-                                                Joint(h).LayerHeight = L
+                                                Joint(h).LayerX = cellX
+                                                Joint(h).LayerY = cellY
+                                                Joint(h).LayerZ = cellZ
+                                                Joint(h).LayerHeight = lineAxis
                                                 dx1 = JobData.DetailArray(I3).HoopStps(I4).Points(1).z + (JobData.DetailArray(I3).HoopStps(I4).Points(2).z - JobData.DetailArray(I3).HoopStps(I4).Points(1).z) * (i121b / (HST + 1))
                                                 dx2 = JobData.DetailArray(I3).HoopStps(I4).Points(4).z + (JobData.DetailArray(I3).HoopStps(I4).Points(3).z - JobData.DetailArray(I3).HoopStps(I4).Points(4).z) * (i121b / (HST + 1))
                                                 cy1 = JobData.DetailArray(I3).HoopStps(I4).Points(1).y + (JobData.DetailArray(I3).HoopStps(I4).Points(2).y - JobData.DetailArray(I3).HoopStps(I4).Points(1).y) * (i121b / (HST + 1))
                                                 cy2 = JobData.DetailArray(I3).HoopStps(I4).Points(4).y + (JobData.DetailArray(I3).HoopStps(I4).Points(3).y - JobData.DetailArray(I3).HoopStps(I4).Points(4).y) * (i121b / (HST + 1))
                                                 cx1 = JobData.DetailArray(I3).HoopStps(I4).Points(1).x + (JobData.DetailArray(I3).HoopStps(I4).Points(2).x - JobData.DetailArray(I3).HoopStps(I4).Points(1).x) * (i121b / (HST + 1))
                                                 cx2 = JobData.DetailArray(I3).HoopStps(I4).Points(4).x + (JobData.DetailArray(I3).HoopStps(I4).Points(3).x - JobData.DetailArray(I3).HoopStps(I4).Points(4).x) * (i121b / (HST + 1))
-                                                AppendBlock(h, Joint, cx1, cy1, dx1, cx2, cy2, dx2, FileFormat.GirderGroupSettings.Fugo, i, J, K, L, False, 0, 0, 0, 0, 0, 0)
+                                                AppendBlock(h, Joint, cx1, cy1, dx1, cx2, cy2, dx2, FileFormat.GirderGroupSettings.Fugo, cellX, cellY, cellZ, lineAxis, False, 0, 0, 0, 0, 0, 0)
                                             Next
                                         Next
                                     End If
@@ -1300,17 +1300,17 @@ Namespace App.Geometry
                                 Joint(h).BarMat = ""
                                 Joint(h).Layer = JobCls.Layers(I2)
                                 Joint(h).HaiIndex = BZTOPG
-                                Joint(h).LayerX = i
-                                Joint(h).LayerY = J
-                                Joint(h).LayerZ = K
-                                Joint(h).LayerHeight = L
+                                Joint(h).LayerX = cellX
+                                Joint(h).LayerY = cellY
+                                Joint(h).LayerZ = cellZ
+                                Joint(h).LayerHeight = lineAxis
                                 cx1 = 0
                                 cx2 = ZS3
                                 cy1 = 0
                                 cy2 = 0
                                 dx1 = 0
                                 dx2 = 0
-                                AppendBlock(h, Joint, cx1, cy1, dx1, cx2, cy2, dx2, FileFormat.GirderGroupSettings.Fugo, i, J, K, L, False, 0, 0, 0, 0, 0, 0)
+                                AppendBlock(h, Joint, cx1, cy1, dx1, cx2, cy2, dx2, FileFormat.GirderGroupSettings.Fugo, cellX, cellY, cellZ, lineAxis, False, 0, 0, 0, 0, 0, 0)
                             Next
                         End If
                     End If
@@ -1331,10 +1331,10 @@ Namespace App.Geometry
                         Jyoto(E).BarMat = ""
                         Jyoto(E).Layer = JobCls.Layers(I2)
                         Jyoto(E).HaiIndex = BZTOPG
-                        Jyoto(E).LayerX = i
-                        Jyoto(E).LayerY = J
-                        Jyoto(E).LayerZ = K
-                        Jyoto(E).LayerHeight = L
+                        Jyoto(E).LayerX = cellX
+                        Jyoto(E).LayerY = cellY
+                        Jyoto(E).LayerZ = cellZ
+                        Jyoto(E).LayerHeight = lineAxis
 
                         Jyoto(E).StartPoints = New CoordTool.Point3D(1) {}
                         Jyoto(E).EndPoints = New CoordTool.Point3D(1) {}
@@ -1362,10 +1362,10 @@ Namespace App.Geometry
                         Jyoto(E).End2 = New Integer(1) {}
                         Jyoto(E).Fugo(1) = FileFormat.GirderGroupSettings.Fugo
                         Jyoto(E).Angles(1) = 0
-                        Jyoto(E).TORIX(1) = i
-                        Jyoto(E).TORIY(1) = J
-                        Jyoto(E).ToriZ(1) = K
-                        Jyoto(E).Torio(1) = L
+                        Jyoto(E).TORIX(1) = cellX
+                        Jyoto(E).TORIY(1) = cellY
+                        Jyoto(E).ToriZ(1) = cellZ
+                        Jyoto(E).Torio(1) = lineAxis
                         Jyoto(E).End1(1) = 0
                         Jyoto(E).End2(1) = 0
 
@@ -1387,7 +1387,7 @@ Namespace App.Geometry
                         JyotoZai(E).ToriZ(1) = JobData.DetailArray(I3).STZ
                         Dim PSST As New CoordTool.Point3D
                         Dim PSTCHG As Boolean = False
-                        ' Torio(1) is L. For a member along X (0) the bar is reversed so it runs
+                        ' Torio(1) is lineAxis. For a member along X (0) the bar is reversed so it runs
                         ' toward larger x, and along Y (1) toward larger y; oblique members (2)
                         ' keep their order. Only Jyoto is reversed, and JyotoZai keeps the
                         ' MainPoints order.
@@ -1574,10 +1574,10 @@ Namespace App.Geometry
                                     Jyoto(E).BarMat = ""
                                     Jyoto(E).Layer = JobCls.Layers(I2)
                                     Jyoto(E).HaiIndex = BZTOPG
-                                    Jyoto(E).LayerX = i
-                                    Jyoto(E).LayerY = J
-                                    Jyoto(E).LayerZ = K
-                                    Jyoto(E).LayerHeight = L
+                                    Jyoto(E).LayerX = cellX
+                                    Jyoto(E).LayerY = cellY
+                                    Jyoto(E).LayerZ = cellZ
+                                    Jyoto(E).LayerHeight = lineAxis
 
                                     Jyoto(E).Pos = 3
                                     Jyoto(E).StartPoints = New CoordTool.Point3D(1) {}
@@ -1606,10 +1606,10 @@ Namespace App.Geometry
                                     Jyoto(E).End2 = New Integer(1) {}
                                     Jyoto(E).Fugo(1) = FileFormat.GirderGroupSettings.Fugo
                                     Jyoto(E).Angles(1) = 0.0#
-                                    Jyoto(E).TORIX(1) = i
-                                    Jyoto(E).TORIY(1) = J
-                                    Jyoto(E).ToriZ(1) = K
-                                    Jyoto(E).Torio(1) = L
+                                    Jyoto(E).TORIX(1) = cellX
+                                    Jyoto(E).TORIY(1) = cellY
+                                    Jyoto(E).ToriZ(1) = cellZ
+                                    Jyoto(E).Torio(1) = lineAxis
                                     Jyoto(E).End1(1) = 0
                                     Jyoto(E).End2(1) = 0
 
@@ -1641,10 +1641,10 @@ Namespace App.Geometry
                                     Jyoto(E).BarMat = ""
                                     Jyoto(E).Layer = JobCls.Layers(I2)
                                     Jyoto(E).HaiIndex = BZTOPG
-                                    Jyoto(E).LayerX = i
-                                    Jyoto(E).LayerY = J
-                                    Jyoto(E).LayerZ = K
-                                    Jyoto(E).LayerHeight = L
+                                    Jyoto(E).LayerX = cellX
+                                    Jyoto(E).LayerY = cellY
+                                    Jyoto(E).LayerZ = cellZ
+                                    Jyoto(E).LayerHeight = lineAxis
 
                                     Jyoto(E).Pos = 3
                                     Jyoto(E).StartPoints = New CoordTool.Point3D(1) {}
@@ -1673,10 +1673,10 @@ Namespace App.Geometry
                                     Jyoto(E).End2 = New Integer(1) {}
                                     Jyoto(E).Fugo(1) = FileFormat.GirderGroupSettings.Fugo
                                     Jyoto(E).Angles(1) = 0.0#
-                                    Jyoto(E).TORIX(1) = i
-                                    Jyoto(E).TORIY(1) = J
-                                    Jyoto(E).ToriZ(1) = K
-                                    Jyoto(E).Torio(1) = L
+                                    Jyoto(E).TORIX(1) = cellX
+                                    Jyoto(E).TORIY(1) = cellY
+                                    Jyoto(E).ToriZ(1) = cellZ
+                                    Jyoto(E).Torio(1) = lineAxis
                                     Jyoto(E).End1(1) = 0
                                     Jyoto(E).End2(1) = 0
 
