@@ -7,14 +7,14 @@ Partial Friend Class SolidBuilder2
 
 #Region "3D梁"
 
-    Private Shared Sub CutSolidsAtJoints(ByVal C As FileFormat.GGGHAIxStructure, ByVal D As FileFormat.GGGSTAxStructure, ByVal KK As Integer, ByVal ch As CoordTool.Point3D, ByVal ci As CoordTool.Point3D, ByRef A() As FileFormat.Polygon3DArrayxStructure.Polygon3DSolid, Optional ByVal diaBegin As CoordTool.Plane3D = Nothing, Optional ByVal diaEnd As CoordTool.Plane3D = Nothing)
+    Private Shared Sub CutSolidsAtJoints(ByVal hai As FileFormat.GGGHAIxStructure, ByVal sta As FileFormat.GGGSTAxStructure, ByVal KK As Integer, ByVal cutStart As CoordTool.Point3D, ByVal cutEnd As CoordTool.Point3D, ByRef solids() As FileFormat.Polygon3DArrayxStructure.Polygon3DSolid, Optional ByVal diaBegin As CoordTool.Plane3D = Nothing, Optional ByVal diaEnd As CoordTool.Plane3D = Nothing)
         ''3D梁の立方体を作成する関数
-        ''<引数>C()    :配置情報構造体
-        ''<引数>D()    :構造体情報構造体
+        ''<引数>hai    :配置情報構造体
+        ''<引数>sta    :構造体情報構造体
         ''<引数>KK     :配置梁ユニーク番号　1から続く連番（同一タイプの構造体複数配置がある場合に利用）
-        ''<引数>ch     :始点座標
-        ''<引数>ci     :終点座標
-        ''<引数>A()    :3D梁ポリゴンデータの配列
+        ''<引数>cutStart :始点座標
+        ''<引数>cutEnd   :終点座標
+        ''<引数>solids() :3D梁ポリゴンデータの配列
         ''<引数>diaBegin ：3D梁の接続する壁、柱等に含まれる平面情報（開始側）
         ''<引数>diaEnd   ：3D梁の接続する壁、柱等に含まれる平面情報（終了側）
         ''<履歴><2008.2.27>ハンチ・天端作成追加
@@ -32,7 +32,7 @@ Partial Friend Class SolidBuilder2
         Dim LLF As Integer = 0
         Dim RLF As Integer = 0
         Dim SS As Integer = 0
-        Dim X As Integer = 0
+        Dim lastSolid As Integer = 0
         Dim vs As Integer = 0
         Dim ve As Integer = 0
         Dim vx As Integer = 0
@@ -41,8 +41,8 @@ Partial Friend Class SolidBuilder2
 
         sectionNo = 1
 
-        ' A beam whose ends share the same y builds no solids, and A is returned unchanged.
-        If ch.y = ci.y Then
+        ' A beam whose ends share the same y builds no solids, and solids is returned unchanged.
+        If cutStart.y = cutEnd.y Then
             Exit Sub
         End If
 
@@ -51,23 +51,23 @@ Partial Friend Class SolidBuilder2
         Dim dy As New CoordTool.Vector3D
         Dim dz As New CoordTool.Vector3D
 
-        CalcSub.ComputeAlignedFrame(ch, ci, dx, dy, dz) 'ローカル座標3軸を取得
+        CalcSub.ComputeAlignedFrame(cutStart, cutEnd, dx, dy, dz) 'ローカル座標3軸を取得
 
         ''''''''''''''''''''''Offset 2010.9.27
-        If D.CenterBracing.e2 > 0.00001 Then
-            widthOffset = D.CenterBottomWidth / 2 - D.CenterBracing.e2
-        ElseIf D.CenterBracing.e2 < 0 Then
-            widthOffset = -(D.CenterBottomWidth / 2 + D.CenterBracing.e2)
+        If sta.CenterBracing.e2 > 0.00001 Then
+            widthOffset = sta.CenterBottomWidth / 2 - sta.CenterBracing.e2
+        ElseIf sta.CenterBracing.e2 < 0 Then
+            widthOffset = -(sta.CenterBottomWidth / 2 + sta.CenterBracing.e2)
         End If
 
         ''''''''オフセットをかけておく'''''''''
-        Dim chKYOCK As New CoordTool.Point3D With {.x = ch.x, .y = ch.y, .z = ch.z}
-        Dim CiKYOCK As New CoordTool.Point3D With {.x = ci.x, .y = ci.y, .z = ci.z}
+        Dim chKYOCK As New CoordTool.Point3D With {.x = cutStart.x, .y = cutStart.y, .z = cutStart.z}
+        Dim CiKYOCK As New CoordTool.Point3D With {.x = cutEnd.x, .y = cutEnd.y, .z = cutEnd.z}
 
         ' Both ends get the same width and half-height shift, so the axis direction from
         ' ComputeAlignedFrame stays valid for the shifted line.
-        CalcSub.TransformPointReversed(chKYOCK.x, chKYOCK.y, chKYOCK.z, -widthOffset, -D.CShape.HH / 2, dx.x, dx.y, dx.z, dz.x, dz.y, dz.z, ch.x, ch.y, ch.z)
-        CalcSub.TransformPointReversed(CiKYOCK.x, CiKYOCK.y, CiKYOCK.z, -widthOffset, -D.CShape.HH / 2, dx.x, dx.y, dx.z, dz.x, dz.y, dz.z, ci.x, ci.y, ci.z)
+        CalcSub.TransformPointReversed(chKYOCK.x, chKYOCK.y, chKYOCK.z, -widthOffset, -sta.CShape.HH / 2, dx.x, dx.y, dx.z, dz.x, dz.y, dz.z, cutStart.x, cutStart.y, cutStart.z)
+        CalcSub.TransformPointReversed(CiKYOCK.x, CiKYOCK.y, CiKYOCK.z, -widthOffset, -sta.CShape.HH / 2, dx.x, dx.y, dx.z, dz.x, dz.y, dz.z, cutEnd.x, cutEnd.y, cutEnd.z)
 
         '--------------------------------------------------------------
         'ダイヤフラムと繋ぐ梁の場合
@@ -77,14 +77,14 @@ Partial Friend Class SolidBuilder2
             ' With DiaphragmFlag set, each given plane moves that end of the axis to its crossing
             ' with the plane.
             If diaBegin IsNot Nothing AndAlso diaBegin IsNot New CoordTool.Plane3D() Then
-                CoordTool.CalcCrossLinePlane(ch, ci, diaBegin, pointX)
-                ch.x = pointX.x : ch.y = pointX.y : ch.z = pointX.z
+                CoordTool.CalcCrossLinePlane(cutStart, cutEnd, diaBegin, pointX)
+                cutStart.x = pointX.x : cutStart.y = pointX.y : cutStart.z = pointX.z
             End If
             If diaEnd IsNot Nothing AndAlso diaEnd IsNot New CoordTool.Plane3D() Then
                 ' The end cut uses the start point as already trimmed. That point lies on the same
                 ' axis, so the line direction used for the end plane does not change.
-                CoordTool.CalcCrossLinePlane(ch, ci, diaEnd, pointX)
-                ci.x = pointX.x : ci.y = pointX.y : ci.z = pointX.z
+                CoordTool.CalcCrossLinePlane(cutStart, cutEnd, diaEnd, pointX)
+                cutEnd.x = pointX.x : cutEnd.y = pointX.y : cutEnd.z = pointX.z
             End If
         End If
 
@@ -101,50 +101,50 @@ Partial Friend Class SolidBuilder2
 
         '''<履歴><2008.3.17>C言語では、Select～Caseはこのようには書けない為修正
         Select Case True
-            Case (C.DeLengS > 0 And Math.Abs(C.DeLengS) < D.LeftLengthS) 'OK
+            Case (hai.DeLengS > 0 And Math.Abs(hai.DeLengS) < sta.LeftLengthS) 'OK
                 SS = SS + 1
                 CKKS(SS) = 4
-                C.Joint.SL = 0
-                C.Joint.EL = 0
-            Case (C.DeLengS < 0 And Math.Abs(C.DeLengS) < D.RightLengthS)
+                hai.Joint.SL = 0
+                hai.Joint.EL = 0
+            Case (hai.DeLengS < 0 And Math.Abs(hai.DeLengS) < sta.RightLengthS)
                 SS = SS + 1
                 CKKS(SS) = 5
-                C.Joint.SL = 0
-                C.Joint.EL = 0
+                hai.Joint.SL = 0
+                hai.Joint.EL = 0
             Case Else
                 '同時配置を行うものの処理追加
-                If C.Joint.SL > 0 And C.Joint.SL > D.LeftLengthS Then ' 20070507
+                If hai.Joint.SL > 0 And hai.Joint.SL > sta.LeftLengthS Then ' 20070507
                     SS = SS + 1
                     CKKS(SS) = 2
                     ' LLF and RLF are set only in this branch and keep the last start-side and
                     ' end-side code. The later AdjustSolidPoints call runs for that section alone.
                     LLF = 2
                 End If
-                If C.Joint.EL > 0 And C.Joint.EL > D.RightLengthS Then '  20070507
+                If hai.Joint.EL > 0 And hai.Joint.EL > sta.RightLengthS Then '  20070507
                     SS = SS + 1
                     CKKS(SS) = 3
                     RLF = 3
                 End If
 
-                If C.DeLengS = 0 Then
-                    If D.LeftLengthS > 0 Then
+                If hai.DeLengS = 0 Then
+                    If sta.LeftLengthS > 0 Then
                         SS = SS + 1
                         CKKS(SS) = 4
                         LLF = 4
                     End If
 
-                    If D.RightLengthS > 0 Then
+                    If sta.RightLengthS > 0 Then
                         SS = SS + 1
                         CKKS(SS) = 5
                         RLF = 5
                     End If
                 Else '鉄骨梁の基本スペースオフセットがある場合の処理　2007.8.29
-                    If C.DeLengS > 0 And D.LeftLengthS > 0 Then
+                    If hai.DeLengS > 0 And sta.LeftLengthS > 0 Then
                         SS = SS + 1
                         CKKS(SS) = 4
                         LLF = 4
                     End If
-                    If C.DeLengS < 0 And D.RightLengthS > 0 Then
+                    If hai.DeLengS < 0 And sta.RightLengthS > 0 Then
                         SS = SS + 1
                         CKKS(SS) = 5
                         RLF = 5
@@ -152,18 +152,18 @@ Partial Friend Class SolidBuilder2
                 End If
         End Select
 
-        X = 0
+        lastSolid = 0
         vs = 0
         ve = 0
         vx = 0
         vxe = 0
 
-        Dim xS As Double = ch.x
-        Dim yS As Double = ch.y
-        Dim zS As Double = ch.z
-        Dim xE As Double = ci.x
-        Dim yE As Double = ci.y
-        Dim zE As Double = ci.z
+        Dim xS As Double = cutStart.x
+        Dim yS As Double = cutStart.y
+        Dim zS As Double = cutStart.z
+        Dim xE As Double = cutEnd.x
+        Dim yE As Double = cutEnd.y
+        Dim zE As Double = cutEnd.z
         ''計算用変数
         Dim posiS As New CoordTool.Point3D(xS, yS, zS)
         Dim posiE As New CoordTool.Point3D(xE, yE, zE)
@@ -174,7 +174,7 @@ Partial Friend Class SolidBuilder2
             Dim X1, N, J As Integer
             Select Case CKKS(i)
                 Case 1
-                    kei = SCLib4.RemoveSpaces(D.CShape.KEI)
+                    kei = SCLib4.RemoveSpaces(sta.CShape.KEI)
                     ' STEP 3 is used only when the main section is the sole section.
                     If SS = 1 Then
                         [STEP] = 3
@@ -183,128 +183,128 @@ Partial Friend Class SolidBuilder2
                     End If
                     ' A "DM" center shape is built with the kind of the end shape on that side.
                     If kei = "DM" Then
-                        kei = SCLib4.RemoveSpaces(D.LShape.KEI)
+                        kei = SCLib4.RemoveSpaces(sta.LShape.KEI)
                     End If
                     ' The main section is shortened at each end by the larger of the haunch and
                     ' joint lengths. Example: LeftLengthS 500 and Joint.SL 800 move the start 800
                     ' toward the end.
-                    If D.LeftLengthS > 0 Or C.Joint.SL > 0 Then
-                        If D.LeftLengthS > C.Joint.SL Then
-                            KA = D.LeftLengthS
+                    If sta.LeftLengthS > 0 Or hai.Joint.SL > 0 Then
+                        If sta.LeftLengthS > hai.Joint.SL Then
+                            KA = sta.LeftLengthS
                         Else
-                            KA = C.Joint.SL
+                            KA = hai.Joint.SL
                         End If
                         CoordTool.CalcMove3D(xS, yS, zS, xS, yS, zS, xE, yE, zE, KA, posiS.x, posiS.y, posiS.z)
                     End If
-                    If D.RightLengthS > 0 Or C.Joint.EL > 0 Then '20070507fan
-                        If D.RightLengthS > C.Joint.EL Then
-                            KA = D.RightLengthS
+                    If sta.RightLengthS > 0 Or hai.Joint.EL > 0 Then '20070507fan
+                        If sta.RightLengthS > hai.Joint.EL Then
+                            KA = sta.RightLengthS
                         Else
-                            KA = C.Joint.EL
+                            KA = hai.Joint.EL
                         End If
                         CoordTool.CalcMove3D(xE, yE, zE, xE, yE, zE, xS, yS, zS, KA, posiE.x, posiE.y, posiE.z)
                     End If
 
                 Case 2
 
-                    kei = SCLib4.RemoveSpaces(D.CShape.KEI)
+                    kei = SCLib4.RemoveSpaces(sta.CShape.KEI)
                     ' vs, ve, vx and vxe record the first solid index of the joint and haunch
                     ' sections. They are later used to join the faces between sections.
-                    vs = X + 1
+                    vs = lastSolid + 1
                     [STEP] = 1
                     If kei = "DM" Then
-                        kei = SCLib4.RemoveSpaces(D.LShape.KEI)
+                        kei = SCLib4.RemoveSpaces(sta.LShape.KEI)
                     End If
-                    If D.LeftLengthS > 0 Then
-                        CoordTool.CalcMove3D(xS, yS, zS, xS, yS, zS, xE, yE, zE, D.LeftLengthS, posiS.x, posiS.y, posiS.z)
+                    If sta.LeftLengthS > 0 Then
+                        CoordTool.CalcMove3D(xS, yS, zS, xS, yS, zS, xE, yE, zE, sta.LeftLengthS, posiS.x, posiS.y, posiS.z)
                         [STEP] = 0
                     End If
                 Case 3
 
-                    kei = SCLib4.RemoveSpaces(D.CShape.KEI)
-                    ve = X + 1
+                    kei = SCLib4.RemoveSpaces(sta.CShape.KEI)
+                    ve = lastSolid + 1
                     [STEP] = 2
                     If kei = "DM" Then
-                        kei = SCLib4.RemoveSpaces(D.RShape.KEI)
+                        kei = SCLib4.RemoveSpaces(sta.RShape.KEI)
                     End If
-                    If D.RightLengthS > 0 Then  '20070507
-                        CoordTool.CalcMove3D(xE, yE, zE, xE, yE, zE, xS, yS, zS, D.RightLengthS, posiE.x, posiE.y, posiE.z)
+                    If sta.RightLengthS > 0 Then  '20070507
+                        CoordTool.CalcMove3D(xE, yE, zE, xE, yE, zE, xS, yS, zS, sta.RightLengthS, posiE.x, posiE.y, posiE.z)
                         [STEP] = 0
                     End If
                 Case 4
-                    kei = SCLib4.RemoveSpaces(D.LShape.KEI)
-                    vx = X + 1
+                    kei = SCLib4.RemoveSpaces(sta.LShape.KEI)
+                    vx = lastSolid + 1
                     [STEP] = 1
                 Case 5
-                    kei = SCLib4.RemoveSpaces(D.RShape.KEI)
-                    vxe = X + 1
+                    kei = SCLib4.RemoveSpaces(sta.RShape.KEI)
+                    vxe = lastSolid + 1
                     [STEP] = 2
             End Select
 
             Select Case kei
                 Case "HY", "BH", "SH", "H"
-                    CreateVerticalSectionSolids(C, D, posiS, posiE, dx, dy, dz, sectionNo, CKKS(i), [STEP], A, KK) '2005.9.29
+                    CreateVerticalSectionSolids(hai, sta, posiS, posiE, dx, dy, dz, sectionNo, CKKS(i), [STEP], solids, KK) '2005.9.29
                 Case "C"
-                    CreateHorizontalSectionSolids(C, D, posiS, posiE, dx, dy, dz, sectionNo, CKKS(i), [STEP], A, KK)
+                    CreateHorizontalSectionSolids(hai, sta, posiS, posiE, dx, dy, dz, sectionNo, CKKS(i), [STEP], solids, KK)
                 Case "B"
-                    AddSectionSolids(C, D, posiS, posiE, dx, dy, dz, sectionNo, CKKS(i), [STEP], A, KK) '2005.9.29
+                    AddSectionSolids(hai, sta, posiS, posiE, dx, dy, dz, sectionNo, CKKS(i), [STEP], solids, KK) '2005.9.29
                 Case "P"
-                    Call AddSectionPlanePolygons(C, D, posiS, posiE, sectionNo, CKKS(i), A)
+                    Call AddSectionPlanePolygons(hai, sta, posiS, posiE, sectionNo, CKKS(i), solids)
             End Select
 
-            ' After every pass, X holds the highest index in A. The next section records X + 1 as
+            ' After every pass, lastSolid holds the highest index in solids. The next section records lastSolid + 1 as
             ' its first solid.
-            X = UBound(A)
+            lastSolid = UBound(solids)
 
-            If CKKS(i) = 1 And (C.Joint.SL > 0 Or C.Joint.EL > 0) Then
-                Dim N0 As Integer = X - 1 '最後のルーバー面を代入
+            If CKKS(i) = 1 And (hai.Joint.SL > 0 Or hai.Joint.EL > 0) Then
+                Dim N0 As Integer = lastSolid - 1 '最後のルーバー面を代入
 
                 ' The trim runs only when points 4 and 8 differ in Z, so a level main section
-                ' keeps its ends. Index X - 1 assumes the last section added three solids at X - 2
-                ' to X.
-                If kei <> "P" AndAlso A(N0).Points(4).z <> A(N0).Points(8).z Then
+                ' keeps its ends. Index lastSolid - 1 assumes the last section added three solids at lastSolid - 2
+                ' to lastSolid.
+                If kei <> "P" AndAlso solids(N0).Points(4).z <> solids(N0).Points(8).z Then
                     Dim zz As Double
 
-                    If C.Joint.SL > 0 And D.LeftLengthS < C.Joint.SL Then
-                        zz = A(N0).Points(4).z
+                    If hai.Joint.SL > 0 And sta.LeftLengthS < hai.Joint.SL Then
+                        zz = solids(N0).Points(4).z
                         ' The cut plane passes through a point found by moving Joint.SL
                         ' horizontally along the 4 to 8 edge at the height of point 4. It spans
                         ' the directions 4 to 3 and 4 to 1, and the 1000 is only the length used
                         ' to place the two spanning points.
-                        CoordTool.CalcMove3D(xS, yS, zz, A(N0).Points(4).x, A(N0).Points(4).y, zz, A(N0).Points(8).x, A(N0).Points(8).y, zz, C.Joint.SL, pxx1, pyy1, pzz1)
-                        CoordTool.CalcMove3D(pxx1, pyy1, pzz1, A(N0).Points(4).x, A(N0).Points(4).y, A(N0).Points(4).z, A(N0).Points(3).x, A(N0).Points(3).y, A(N0).Points(3).z, 1000, pxx2, pyy2, pzz2)
-                        CoordTool.CalcMove3D(pxx1, pyy1, pzz1, A(N0).Points(4).x, A(N0).Points(4).y, A(N0).Points(4).z, A(N0).Points(1).x, A(N0).Points(1).y, A(N0).Points(1).z, 1000, pxx3, pyy3, pzz3)
+                        CoordTool.CalcMove3D(xS, yS, zz, solids(N0).Points(4).x, solids(N0).Points(4).y, zz, solids(N0).Points(8).x, solids(N0).Points(8).y, zz, hai.Joint.SL, pxx1, pyy1, pzz1)
+                        CoordTool.CalcMove3D(pxx1, pyy1, pzz1, solids(N0).Points(4).x, solids(N0).Points(4).y, solids(N0).Points(4).z, solids(N0).Points(3).x, solids(N0).Points(3).y, solids(N0).Points(3).z, 1000, pxx2, pyy2, pzz2)
+                        CoordTool.CalcMove3D(pxx1, pyy1, pzz1, solids(N0).Points(4).x, solids(N0).Points(4).y, solids(N0).Points(4).z, solids(N0).Points(1).x, solids(N0).Points(1).y, solids(N0).Points(1).z, 1000, pxx3, pyy3, pzz3)
                         Call CoordTool.CalcMartinNewell(pxx1, pyy1, pzz1, pxx2, pyy2, pzz2, pxx3, pyy3, pzz3, PxZZc1, PyZZc1, PzZZc1, KCZZc1)
 
-                        For wwh As Integer = X - 2 To X '2015.7.16
+                        For wwh As Integer = lastSolid - 2 To lastSolid '2015.7.16
                             For wwj As Integer = 1 To 4 ' 20070620
                                 ' Each start vertex slides along its own edge toward the matching
                                 ' end vertex until it meets the plane. A return of -1 means no
                                 ' crossing, and the vertex stays where it was.
-                                If CoordTool.CalcCrossLinePlane(A(wwh).Points(wwj).x, A(wwh).Points(wwj).y, A(wwh).Points(wwj).z, A(wwh).Points(wwj + 4).x, A(wwh).Points(wwj + 4).y, A(wwh).Points(wwj + 4).z, PxZZc1, PyZZc1, PzZZc1, KCZZc1, crsX, crsY, zz) <> -1 Then
-                                    A(wwh).Points(wwj).x = crsX
-                                    A(wwh).Points(wwj).y = crsY
-                                    A(wwh).Points(wwj).z = zz
+                                If CoordTool.CalcCrossLinePlane(solids(wwh).Points(wwj).x, solids(wwh).Points(wwj).y, solids(wwh).Points(wwj).z, solids(wwh).Points(wwj + 4).x, solids(wwh).Points(wwj + 4).y, solids(wwh).Points(wwj + 4).z, PxZZc1, PyZZc1, PzZZc1, KCZZc1, crsX, crsY, zz) <> -1 Then
+                                    solids(wwh).Points(wwj).x = crsX
+                                    solids(wwh).Points(wwj).y = crsY
+                                    solids(wwh).Points(wwj).z = zz
                                 End If
                             Next
                         Next
                     End If
-                    If C.Joint.EL > 0 And D.RightLengthS < C.Joint.EL Then
-                        zz = A(N0).Points(8).z
+                    If hai.Joint.EL > 0 And sta.RightLengthS < hai.Joint.EL Then
+                        zz = solids(N0).Points(8).z
 
                         ' This mirrors the start trim with points 8, 7 and 5 and distance
                         ' Joint.EL, and slides vertices 5 to 8 back toward 1 to 4.
-                        CoordTool.CalcMove3D(xE, yE, zz, A(N0).Points(8).x, A(N0).Points(8).y, zz, A(N0).Points(4).x, A(N0).Points(4).y, zz, C.Joint.EL, pxx1, pyy1, pzz1)
-                        CoordTool.CalcMove3D(pxx1, pyy1, pzz1, A(N0).Points(8).x, A(N0).Points(8).y, A(N0).Points(8).z, A(N0).Points(7).x, A(N0).Points(7).y, A(N0).Points(7).z, 1000, pxx2, pyy2, pzz2)
-                        CoordTool.CalcMove3D(pxx1, pyy1, pzz1, A(N0).Points(8).x, A(N0).Points(8).y, A(N0).Points(8).z, A(N0).Points(5).x, A(N0).Points(5).y, A(N0).Points(5).z, 1000, pxx3, pyy3, pzz3)
+                        CoordTool.CalcMove3D(xE, yE, zz, solids(N0).Points(8).x, solids(N0).Points(8).y, zz, solids(N0).Points(4).x, solids(N0).Points(4).y, zz, hai.Joint.EL, pxx1, pyy1, pzz1)
+                        CoordTool.CalcMove3D(pxx1, pyy1, pzz1, solids(N0).Points(8).x, solids(N0).Points(8).y, solids(N0).Points(8).z, solids(N0).Points(7).x, solids(N0).Points(7).y, solids(N0).Points(7).z, 1000, pxx2, pyy2, pzz2)
+                        CoordTool.CalcMove3D(pxx1, pyy1, pzz1, solids(N0).Points(8).x, solids(N0).Points(8).y, solids(N0).Points(8).z, solids(N0).Points(5).x, solids(N0).Points(5).y, solids(N0).Points(5).z, 1000, pxx3, pyy3, pzz3)
                         Call CoordTool.CalcMartinNewell(pxx1, pyy1, pzz1, pxx2, pyy2, pzz2, pxx3, pyy3, pzz3, PxZZc1, PyZZc1, PzZZc1, KCZZc1)
 
-                        For wwh As Integer = X - 2 To X '2015.7.16
+                        For wwh As Integer = lastSolid - 2 To lastSolid '2015.7.16
                             For wwj As Integer = 5 To 8 ' 20070620
-                                If CoordTool.CalcCrossLinePlane(A(wwh).Points(wwj).x, A(wwh).Points(wwj).y, A(wwh).Points(wwj).z, A(wwh).Points(wwj - 4).x, A(wwh).Points(wwj - 4).y, A(wwh).Points(wwj - 4).z, PxZZc1, PyZZc1, PzZZc1, KCZZc1, crsX, crsY, zz) <> -1 Then
-                                    A(wwh).Points(wwj).x = crsX
-                                    A(wwh).Points(wwj).y = crsY
-                                    A(wwh).Points(wwj).z = zz
+                                If CoordTool.CalcCrossLinePlane(solids(wwh).Points(wwj).x, solids(wwh).Points(wwj).y, solids(wwh).Points(wwj).z, solids(wwh).Points(wwj - 4).x, solids(wwh).Points(wwj - 4).y, solids(wwh).Points(wwj - 4).z, PxZZc1, PyZZc1, PzZZc1, KCZZc1, crsX, crsY, zz) <> -1 Then
+                                    solids(wwh).Points(wwj).x = crsX
+                                    solids(wwh).Points(wwj).y = crsY
+                                    solids(wwh).Points(wwj).z = zz
                                 End If
                             Next
                         Next
@@ -356,13 +356,13 @@ Partial Friend Class SolidBuilder2
                 ' Solids per section: 4 for "B", 2 for "P", 3 otherwise. S drives how many solids
                 ' are joined below.
                 If kei = "B" Then
-                    Call BuildElementCoordinates(X1, X1 + 3, A, CX, CY, CZ, kei, "G") '2005.9.29
+                    Call BuildElementCoordinates(X1, X1 + 3, solids, CX, CY, CZ, kei, "G") '2005.9.29
                     S = 4
                 ElseIf kei = "P" Then
-                    Call BuildElementCoordinates(X1, X1 + 1, A, CX, CY, CZ, kei, "G") '2005.9.29
+                    Call BuildElementCoordinates(X1, X1 + 1, solids, CX, CY, CZ, kei, "G") '2005.9.29
                     S = 2
                 Else
-                    Call BuildElementCoordinates(X1, X1 + 2, A, CX, CY, CZ, kei, "G") '2005.9.29
+                    Call BuildElementCoordinates(X1, X1 + 2, solids, CX, CY, CZ, kei, "G") '2005.9.29
                     S = 3
                 End If
                 Dim Ush As Double
@@ -370,8 +370,8 @@ Partial Friend Class SolidBuilder2
 
                 ' Ush is the height of the source section and Ueh the height of the section being
                 ' joined. Example: 600 and 800 give Fch = 200.
-                Ush = Math.Abs(A(X1).Points(3).z - A(X1).Points(1).z)
-                Ueh = Math.Abs(A(N).Points(3).z - A(N).Points(1).z)
+                Ush = Math.Abs(solids(X1).Points(3).z - solids(X1).Points(1).z)
+                Ueh = Math.Abs(solids(N).Points(3).z - solids(N).Points(1).z)
                 '   2006.6.14
                 Dim Fch As Double
                 Fch = Ueh - Ush
@@ -386,54 +386,54 @@ Partial Friend Class SolidBuilder2
                         ' For TypeS "D", the end face is rebuilt by stretching from the opposite
                         ' face by KA instead of copying. Example: Joint.SL 800 and LeftLengthS 500
                         ' give KA = 300.
-                        If D.TypeS = "D" Then '2014/9/2
+                        If sta.TypeS = "D" Then '2014/9/2
                             '仮対応　GRとして配置した場合、BとPは、最低限の機能ではないために表示崩れが起きる可能性がある
                             For WH As Integer = 5 To 8
-                                Dim px1 As Double = A(MN).Points(WH - 4).x
-                                Dim py1 As Double = A(MN).Points(WH - 4).y
-                                Dim pz1 As Double = A(MN).Points(WH - 4).z
-                                Dim px2 As Double = A(MN).Points(WH).x
-                                Dim py2 As Double = A(MN).Points(WH).y
-                                Dim pz2 As Double = A(MN).Points(WH).z
+                                Dim px1 As Double = solids(MN).Points(WH - 4).x
+                                Dim py1 As Double = solids(MN).Points(WH - 4).y
+                                Dim pz1 As Double = solids(MN).Points(WH - 4).z
+                                Dim px2 As Double = solids(MN).Points(WH).x
+                                Dim py2 As Double = solids(MN).Points(WH).y
+                                Dim pz2 As Double = solids(MN).Points(WH).z
                                 If CKKS(i) = 2 Then
-                                    If C.Joint.SL > 0 Then
+                                    If hai.Joint.SL > 0 Then
                                         ' 2006.6.14
-                                        KA = C.Joint.SL - D.LeftLengthS
+                                        KA = hai.Joint.SL - sta.LeftLengthS
                                     Else
-                                        KA = D.LeftLengthS
+                                        KA = sta.LeftLengthS
                                     End If
                                 ElseIf CKKS(i) = 4 Then
                                     If vs = 0 Then
-                                        If C.Joint.SL <= D.LeftLengthS Then
-                                            KA = D.LeftLengthS
+                                        If hai.Joint.SL <= sta.LeftLengthS Then
+                                            KA = sta.LeftLengthS
                                         Else
-                                            KA = C.Joint.SL - D.LeftLengthS
+                                            KA = hai.Joint.SL - sta.LeftLengthS
                                         End If
                                     Else
-                                        KA = D.LeftLengthS
+                                        KA = sta.LeftLengthS
                                     End If
                                 End If
 
                                 CoordTool.CalcMove3D(px1, py1, pz1, px1, py1, pz1, px2, py2, pz2, KA, pxx4, pyy4, pzz4)
 
-                                A(MN).Points(WH).x = pxx4
-                                A(MN).Points(WH).y = pyy4
-                                A(MN).Points(WH).z = pzz4
+                                solids(MN).Points(WH).x = pxx4
+                                solids(MN).Points(WH).y = pyy4
+                                solids(MN).Points(WH).z = pzz4
                             Next
                         Else
                             If S = 2 Then
                                 Dim WH As Integer = 2
-                                A(MN).Points(WH).x = A(MLL).Points(WH - 1).x
-                                A(MN).Points(WH).y = A(MLL).Points(WH - 1).y
-                                A(MN).Points(WH).z = A(MLL).Points(WH - 1).z
+                                solids(MN).Points(WH).x = solids(MLL).Points(WH - 1).x
+                                solids(MN).Points(WH).y = solids(MLL).Points(WH - 1).y
+                                solids(MN).Points(WH).z = solids(MLL).Points(WH - 1).z
                             Else
                                 ' The start-side section's end face (points 5 to 8) is set onto
                                 ' the source's start face (points 1 to 4), so the two solids meet
                                 ' without a gap.
                                 For WH As Integer = 5 To 8
-                                    A(MN).Points(WH).x = A(MLL).Points(WH - 4).x
-                                    A(MN).Points(WH).y = A(MLL).Points(WH - 4).y
-                                    A(MN).Points(WH).z = A(MLL).Points(WH - 4).z
+                                    solids(MN).Points(WH).x = solids(MLL).Points(WH - 4).x
+                                    solids(MN).Points(WH).y = solids(MLL).Points(WH - 4).y
+                                    solids(MN).Points(WH).z = solids(MLL).Points(WH - 4).z
                                 Next
                             End If
 
@@ -441,86 +441,86 @@ Partial Friend Class SolidBuilder2
                                 Select Case ML  ' 2006.6.14
                                     Case 0
                                         '面が開始面のとき始点４頂点(5-8)の移動
-                                        CoordTool.CalcMove3D(A(MN).Points(6).x, A(MN).Points(6).y, A(MN).Points(6).z, A(MN).Points(6).x, A(MN).Points(6).y, A(MN).Points(6).z, A(MN).Points(7).x, A(MN).Points(7).y, A(MN).Points(7).z, Ueh, A(MN).Points(7).x, A(MN).Points(7).y, A(MN).Points(7).z)
-                                        CoordTool.CalcMove3D(A(MN).Points(5).x, A(MN).Points(5).y, A(MN).Points(5).z, A(MN).Points(5).x, A(MN).Points(5).y, A(MN).Points(5).z, A(MN).Points(8).x, A(MN).Points(8).y, A(MN).Points(8).z, Ueh, A(MN).Points(8).x, A(MN).Points(8).y, A(MN).Points(8).z)
+                                        CoordTool.CalcMove3D(solids(MN).Points(6).x, solids(MN).Points(6).y, solids(MN).Points(6).z, solids(MN).Points(6).x, solids(MN).Points(6).y, solids(MN).Points(6).z, solids(MN).Points(7).x, solids(MN).Points(7).y, solids(MN).Points(7).z, Ueh, solids(MN).Points(7).x, solids(MN).Points(7).y, solids(MN).Points(7).z)
+                                        CoordTool.CalcMove3D(solids(MN).Points(5).x, solids(MN).Points(5).y, solids(MN).Points(5).z, solids(MN).Points(5).x, solids(MN).Points(5).y, solids(MN).Points(5).z, solids(MN).Points(8).x, solids(MN).Points(8).y, solids(MN).Points(8).z, Ueh, solids(MN).Points(8).x, solids(MN).Points(8).y, solids(MN).Points(8).z)
 
                                     Case 1
                                         '頂点または面を逆順にする場合の頂点移動
-                                        CoordTool.CalcMove3D(A(MN).Points(8).x, A(MN).Points(8).y, A(MN).Points(8).z, A(MN).Points(8).x, A(MN).Points(8).y, A(MN).Points(8).z, A(MN).Points(5).x, A(MN).Points(5).y, A(MN).Points(5).z, Ueh, A(MN).Points(5).x, A(MN).Points(5).y, A(MN).Points(5).z)
-                                        CoordTool.CalcMove3D(A(MN).Points(7).x, A(MN).Points(7).y, A(MN).Points(7).z, A(MN).Points(7).x, A(MN).Points(7).y, A(MN).Points(7).z, A(MN).Points(6).x, A(MN).Points(6).y, A(MN).Points(6).z, Ueh, A(MN).Points(6).x, A(MN).Points(6).y, A(MN).Points(6).z)
+                                        CoordTool.CalcMove3D(solids(MN).Points(8).x, solids(MN).Points(8).y, solids(MN).Points(8).z, solids(MN).Points(8).x, solids(MN).Points(8).y, solids(MN).Points(8).z, solids(MN).Points(5).x, solids(MN).Points(5).y, solids(MN).Points(5).z, Ueh, solids(MN).Points(5).x, solids(MN).Points(5).y, solids(MN).Points(5).z)
+                                        CoordTool.CalcMove3D(solids(MN).Points(7).x, solids(MN).Points(7).y, solids(MN).Points(7).z, solids(MN).Points(7).x, solids(MN).Points(7).y, solids(MN).Points(7).z, solids(MN).Points(6).x, solids(MN).Points(6).y, solids(MN).Points(6).z, Ueh, solids(MN).Points(6).x, solids(MN).Points(6).y, solids(MN).Points(6).z)
 
                                     Case 2
-                                        CoordTool.CalcMove3D(A(MN).Points(5).x, A(MN).Points(5).y, A(MN).Points(5).z, A(MN).Points(5).x, A(MN).Points(5).y, A(MN).Points(5).z, A(MN).Points(8).x, A(MN).Points(8).y, A(MN).Points(8).z, Fch, A(MN).Points(5).x, A(MN).Points(5).y, A(MN).Points(5).z)
-                                        CoordTool.CalcMove3D(A(MN).Points(6).x, A(MN).Points(6).y, A(MN).Points(6).z, A(MN).Points(6).x, A(MN).Points(6).y, A(MN).Points(6).z, A(MN).Points(7).x, A(MN).Points(7).y, A(MN).Points(7).z, Fch, A(MN).Points(6).x, A(MN).Points(6).y, A(MN).Points(6).z)
-                                        CoordTool.CalcMove3D(A(MN).Points(7).x, A(MN).Points(7).y, A(MN).Points(7).z, A(MN).Points(7).x, A(MN).Points(7).y, A(MN).Points(7).z, A(MN).Points(6).x, A(MN).Points(6).y, A(MN).Points(6).z, Fch, A(MN).Points(7).x, A(MN).Points(7).y, A(MN).Points(7).z)
-                                        CoordTool.CalcMove3D(A(MN).Points(8).x, A(MN).Points(8).y, A(MN).Points(8).z, A(MN).Points(8).x, A(MN).Points(8).y, A(MN).Points(8).z, A(MN).Points(5).x, A(MN).Points(5).y, A(MN).Points(5).z, Fch, A(MN).Points(8).x, A(MN).Points(8).y, A(MN).Points(8).z)
+                                        CoordTool.CalcMove3D(solids(MN).Points(5).x, solids(MN).Points(5).y, solids(MN).Points(5).z, solids(MN).Points(5).x, solids(MN).Points(5).y, solids(MN).Points(5).z, solids(MN).Points(8).x, solids(MN).Points(8).y, solids(MN).Points(8).z, Fch, solids(MN).Points(5).x, solids(MN).Points(5).y, solids(MN).Points(5).z)
+                                        CoordTool.CalcMove3D(solids(MN).Points(6).x, solids(MN).Points(6).y, solids(MN).Points(6).z, solids(MN).Points(6).x, solids(MN).Points(6).y, solids(MN).Points(6).z, solids(MN).Points(7).x, solids(MN).Points(7).y, solids(MN).Points(7).z, Fch, solids(MN).Points(6).x, solids(MN).Points(6).y, solids(MN).Points(6).z)
+                                        CoordTool.CalcMove3D(solids(MN).Points(7).x, solids(MN).Points(7).y, solids(MN).Points(7).z, solids(MN).Points(7).x, solids(MN).Points(7).y, solids(MN).Points(7).z, solids(MN).Points(6).x, solids(MN).Points(6).y, solids(MN).Points(6).z, Fch, solids(MN).Points(7).x, solids(MN).Points(7).y, solids(MN).Points(7).z)
+                                        CoordTool.CalcMove3D(solids(MN).Points(8).x, solids(MN).Points(8).y, solids(MN).Points(8).z, solids(MN).Points(8).x, solids(MN).Points(8).y, solids(MN).Points(8).z, solids(MN).Points(5).x, solids(MN).Points(5).y, solids(MN).Points(5).z, Fch, solids(MN).Points(8).x, solids(MN).Points(8).y, solids(MN).Points(8).z)
                                 End Select
                             End If
                         End If
                     Else
-                        If D.TypeS = "D" Then '2014/9/2
+                        If sta.TypeS = "D" Then '2014/9/2
                             ' 2006.6.14
                             For WH As Integer = 1 To 4
-                                Dim px1 As Double = A(MN).Points(WH + 4).x
-                                Dim py1 As Double = A(MN).Points(WH + 4).y
-                                Dim pz1 As Double = A(MN).Points(WH + 4).z
-                                Dim px2 As Double = A(MN).Points(WH).x
-                                Dim py2 As Double = A(MN).Points(WH).y
-                                Dim pz2 As Double = A(MN).Points(WH).z
+                                Dim px1 As Double = solids(MN).Points(WH + 4).x
+                                Dim py1 As Double = solids(MN).Points(WH + 4).y
+                                Dim pz1 As Double = solids(MN).Points(WH + 4).z
+                                Dim px2 As Double = solids(MN).Points(WH).x
+                                Dim py2 As Double = solids(MN).Points(WH).y
+                                Dim pz2 As Double = solids(MN).Points(WH).z
                                 If CKKS(i) = 3 Then ' 2007.10.31
-                                    If C.Joint.EL > 0 Then
+                                    If hai.Joint.EL > 0 Then
                                         ' 2006.6.14
-                                        KA = C.Joint.EL - D.RightLengthS
+                                        KA = hai.Joint.EL - sta.RightLengthS
                                     Else
-                                        KA = D.RightLengthS
+                                        KA = sta.RightLengthS
                                     End If
                                 ElseIf CKKS(i) = 5 Then
                                     If ve = 0 Then  '2007.10.31
-                                        If C.Joint.EL <= D.RightLengthS Then
-                                            KA = D.RightLengthS
+                                        If hai.Joint.EL <= sta.RightLengthS Then
+                                            KA = sta.RightLengthS
                                         Else
-                                            KA = C.Joint.EL - D.RightLengthS
+                                            KA = hai.Joint.EL - sta.RightLengthS
                                         End If
                                     Else
-                                        KA = D.RightLengthS
+                                        KA = sta.RightLengthS
                                     End If
                                 End If
 
                                 CoordTool.CalcMove3D(px1, py1, pz1, px1, py1, pz1, px2, py2, pz2, KA, pxx6, pyy6, pzz6)
 
-                                A(MN).Points(WH).x = pxx6
-                                A(MN).Points(WH).y = pyy6
-                                A(MN).Points(WH).z = pzz6
+                                solids(MN).Points(WH).x = pxx6
+                                solids(MN).Points(WH).y = pyy6
+                                solids(MN).Points(WH).z = pzz6
                             Next
                         Else
                             If S = 2 Then
                                 Dim WH As Integer = 1
-                                A(MN).Points(WH).x = A(MLL).Points(WH + 1).x
-                                A(MN).Points(WH).y = A(MLL).Points(WH + 1).y
-                                A(MN).Points(WH).z = A(MLL).Points(WH + 1).z
+                                solids(MN).Points(WH).x = solids(MLL).Points(WH + 1).x
+                                solids(MN).Points(WH).y = solids(MLL).Points(WH + 1).y
+                                solids(MN).Points(WH).z = solids(MLL).Points(WH + 1).z
                             Else
                                 ' The end-side mirror copies points 5 to 8 of the source into
                                 ' points 1 to 4 of the section being joined.
                                 For WH As Integer = 1 To 4
-                                    A(MN).Points(WH).x = A(MLL).Points(WH + 4).x
-                                    A(MN).Points(WH).y = A(MLL).Points(WH + 4).y
-                                    A(MN).Points(WH).z = A(MLL).Points(WH + 4).z
+                                    solids(MN).Points(WH).x = solids(MLL).Points(WH + 4).x
+                                    solids(MN).Points(WH).y = solids(MLL).Points(WH + 4).y
+                                    solids(MN).Points(WH).z = solids(MLL).Points(WH + 4).z
                                 Next
                             End If
                             '
                             If S = 3 Then
                                 Select Case ML
                                     Case 0
-                                        CoordTool.CalcMove3D(A(MN).Points(2).x, A(MN).Points(2).y, A(MN).Points(2).z, A(MN).Points(2).x, A(MN).Points(2).y, A(MN).Points(2).z, A(MN).Points(3).x, A(MN).Points(3).y, A(MN).Points(3).z, Ueh, A(MN).Points(3).x, A(MN).Points(3).y, A(MN).Points(3).z)
-                                        CoordTool.CalcMove3D(A(MN).Points(1).x, A(MN).Points(1).y, A(MN).Points(1).z, A(MN).Points(1).x, A(MN).Points(1).y, A(MN).Points(1).z, A(MN).Points(4).x, A(MN).Points(4).y, A(MN).Points(4).z, Ueh, A(MN).Points(4).x, A(MN).Points(4).y, A(MN).Points(4).z)
+                                        CoordTool.CalcMove3D(solids(MN).Points(2).x, solids(MN).Points(2).y, solids(MN).Points(2).z, solids(MN).Points(2).x, solids(MN).Points(2).y, solids(MN).Points(2).z, solids(MN).Points(3).x, solids(MN).Points(3).y, solids(MN).Points(3).z, Ueh, solids(MN).Points(3).x, solids(MN).Points(3).y, solids(MN).Points(3).z)
+                                        CoordTool.CalcMove3D(solids(MN).Points(1).x, solids(MN).Points(1).y, solids(MN).Points(1).z, solids(MN).Points(1).x, solids(MN).Points(1).y, solids(MN).Points(1).z, solids(MN).Points(4).x, solids(MN).Points(4).y, solids(MN).Points(4).z, Ueh, solids(MN).Points(4).x, solids(MN).Points(4).y, solids(MN).Points(4).z)
                                     Case 1
-                                        CoordTool.CalcMove3D(A(MN).Points(4).x, A(MN).Points(4).y, A(MN).Points(4).z, A(MN).Points(4).x, A(MN).Points(4).y, A(MN).Points(4).z, A(MN).Points(1).x, A(MN).Points(1).y, A(MN).Points(1).z, Ueh, A(MN).Points(1).x, A(MN).Points(1).y, A(MN).Points(1).z)
-                                        CoordTool.CalcMove3D(A(MN).Points(3).x, A(MN).Points(3).y, A(MN).Points(3).z, A(MN).Points(3).x, A(MN).Points(3).y, A(MN).Points(3).z, A(MN).Points(2).x, A(MN).Points(2).y, A(MN).Points(2).z, Ueh, A(MN).Points(2).x, A(MN).Points(2).y, A(MN).Points(2).z)
+                                        CoordTool.CalcMove3D(solids(MN).Points(4).x, solids(MN).Points(4).y, solids(MN).Points(4).z, solids(MN).Points(4).x, solids(MN).Points(4).y, solids(MN).Points(4).z, solids(MN).Points(1).x, solids(MN).Points(1).y, solids(MN).Points(1).z, Ueh, solids(MN).Points(1).x, solids(MN).Points(1).y, solids(MN).Points(1).z)
+                                        CoordTool.CalcMove3D(solids(MN).Points(3).x, solids(MN).Points(3).y, solids(MN).Points(3).z, solids(MN).Points(3).x, solids(MN).Points(3).y, solids(MN).Points(3).z, solids(MN).Points(2).x, solids(MN).Points(2).y, solids(MN).Points(2).z, Ueh, solids(MN).Points(2).x, solids(MN).Points(2).y, solids(MN).Points(2).z)
                                     Case 2
-                                        CoordTool.CalcMove3D(A(MN).Points(1).x, A(MN).Points(1).y, A(MN).Points(1).z, A(MN).Points(1).x, A(MN).Points(1).y, A(MN).Points(1).z, A(MN).Points(4).x, A(MN).Points(4).y, A(MN).Points(4).z, Fch, A(MN).Points(1).x, A(MN).Points(1).y, A(MN).Points(1).z)
-                                        CoordTool.CalcMove3D(A(MN).Points(2).x, A(MN).Points(2).y, A(MN).Points(2).z, A(MN).Points(2).x, A(MN).Points(2).y, A(MN).Points(2).z, A(MN).Points(3).x, A(MN).Points(3).y, A(MN).Points(3).z, Fch, A(MN).Points(2).x, A(MN).Points(2).y, A(MN).Points(2).z)
-                                        CoordTool.CalcMove3D(A(MN).Points(3).x, A(MN).Points(3).y, A(MN).Points(3).z, A(MN).Points(3).x, A(MN).Points(3).y, A(MN).Points(3).z, A(MN).Points(2).x, A(MN).Points(2).y, A(MN).Points(2).z, Fch, A(MN).Points(3).x, A(MN).Points(3).y, A(MN).Points(3).z)
-                                        CoordTool.CalcMove3D(A(MN).Points(4).x, A(MN).Points(4).y, A(MN).Points(4).z, A(MN).Points(4).x, A(MN).Points(4).y, A(MN).Points(4).z, A(MN).Points(1).x, A(MN).Points(1).y, A(MN).Points(1).z, Fch, A(MN).Points(4).x, A(MN).Points(4).y, A(MN).Points(4).z)
+                                        CoordTool.CalcMove3D(solids(MN).Points(1).x, solids(MN).Points(1).y, solids(MN).Points(1).z, solids(MN).Points(1).x, solids(MN).Points(1).y, solids(MN).Points(1).z, solids(MN).Points(4).x, solids(MN).Points(4).y, solids(MN).Points(4).z, Fch, solids(MN).Points(1).x, solids(MN).Points(1).y, solids(MN).Points(1).z)
+                                        CoordTool.CalcMove3D(solids(MN).Points(2).x, solids(MN).Points(2).y, solids(MN).Points(2).z, solids(MN).Points(2).x, solids(MN).Points(2).y, solids(MN).Points(2).z, solids(MN).Points(3).x, solids(MN).Points(3).y, solids(MN).Points(3).z, Fch, solids(MN).Points(2).x, solids(MN).Points(2).y, solids(MN).Points(2).z)
+                                        CoordTool.CalcMove3D(solids(MN).Points(3).x, solids(MN).Points(3).y, solids(MN).Points(3).z, solids(MN).Points(3).x, solids(MN).Points(3).y, solids(MN).Points(3).z, solids(MN).Points(2).x, solids(MN).Points(2).y, solids(MN).Points(2).z, Fch, solids(MN).Points(3).x, solids(MN).Points(3).y, solids(MN).Points(3).z)
+                                        CoordTool.CalcMove3D(solids(MN).Points(4).x, solids(MN).Points(4).y, solids(MN).Points(4).z, solids(MN).Points(4).x, solids(MN).Points(4).y, solids(MN).Points(4).z, solids(MN).Points(1).x, solids(MN).Points(1).y, solids(MN).Points(1).z, Fch, solids(MN).Points(4).x, solids(MN).Points(4).y, solids(MN).Points(4).z)
                                 End Select
                             End If
                         End If
@@ -532,24 +532,24 @@ Partial Friend Class SolidBuilder2
                 CZ = Nothing
 
                 If CKKS(i) = LLF Then
-                    AdjustSolidPoints(C, 1, N, UBound(A), A, 2)
+                    AdjustSolidPoints(hai, 1, N, UBound(solids), solids, 2)
                 End If
                 If CKKS(i) = RLF Then
-                    AdjustSolidPoints(C, 2, N, UBound(A), A, 4)
+                    AdjustSolidPoints(hai, 2, N, UBound(solids), solids, 4)
                 End If
 
             End If
         Next i
 
-        If D.CShape.KEI <> "B" AndAlso D.CShape.KEI <> "P" Then
+        If sta.CShape.KEI <> "B" AndAlso sta.CShape.KEI <> "P" Then
             '2005.9.29
             Dim handan3D As Integer = 0
 
             ' This test uses <= but the branch choice above uses <. When the offset equals the
             ' haunch length, both the Case Else sections and this copy run.
-            If C.DeLengS > 0 And Math.Abs(C.DeLengS) <= D.LeftLengthS Then
+            If hai.DeLengS > 0 And Math.Abs(hai.DeLengS) <= sta.LeftLengthS Then
                 handan3D = 3
-            ElseIf C.DeLengS < 0 And Math.Abs(C.DeLengS) <= D.RightLengthS Then
+            ElseIf hai.DeLengS < 0 And Math.Abs(hai.DeLengS) <= sta.RightLengthS Then
                 handan3D = 4
             End If
 
@@ -560,47 +560,47 @@ Partial Friend Class SolidBuilder2
                         Case 3
                             For j As Integer = 5 To 8
                                 ''立方体の始点面をコピー
-                                A(SN).Points(j).x = A(SN - 3).Points(j).x
-                                A(SN).Points(j).y = A(SN - 3).Points(j).y
-                                A(SN).Points(j).z = A(SN - 3).Points(j).z  '2005.9.30
+                                solids(SN).Points(j).x = solids(SN - 3).Points(j).x
+                                solids(SN).Points(j).y = solids(SN - 3).Points(j).y
+                                solids(SN).Points(j).z = solids(SN - 3).Points(j).z  '2005.9.30
                             Next
                         Case 4
                             For j As Integer = 1 To 4
                                 ''立方体の始点面をコピー
-                                A(SN).Points(j).x = A(SN - 3).Points(j).x
-                                A(SN).Points(j).y = A(SN - 3).Points(j).y
-                                A(SN).Points(j).z = A(SN - 3).Points(j).z  '2005.9.30
+                                solids(SN).Points(j).x = solids(SN - 3).Points(j).x
+                                solids(SN).Points(j).y = solids(SN - 3).Points(j).y
+                                solids(SN).Points(j).z = solids(SN - 3).Points(j).z  '2005.9.30
                             Next
                     End Select
                 Next
 
-                ' ReDim A(3) below has no Preserve and drops every solid. The deep copy into B
+                ' ReDim solids(3) below has no Preserve and drops every solid. The deep copy into B
                 ' keeps the points that are read back after it.
-                Dim B(UBound(A)) As FileFormat.Polygon3DArrayxStructure.Polygon3DSolid 'ローカル変数：一時避難用配列宣言
-                For SN As Integer = 1 To UBound(A)
+                Dim B(UBound(solids)) As FileFormat.Polygon3DArrayxStructure.Polygon3DSolid 'ローカル変数：一時避難用配列宣言
+                For SN As Integer = 1 To UBound(solids)
                     B(SN) = New FileFormat.Polygon3DArrayxStructure.Polygon3DSolid With {
-                        .PointNum = A(SN).PointNum,
-                        .PointFlag = A(SN).PointFlag,
-                        .PointNot = A(SN).PointNot}
-                    ReDim B(SN).Points(UBound(A(SN).Points))
-                    For Y As Integer = 1 To UBound(A(SN).Points)
-                        B(SN).Points(Y) = New FileFormat.Polygon3DArrayxStructure.Polygon3DPoint With {.x = A(SN).Points(Y).x, .y = A(SN).Points(Y).y, .z = A(SN).Points(Y).z}
+                        .PointNum = solids(SN).PointNum,
+                        .PointFlag = solids(SN).PointFlag,
+                        .PointNot = solids(SN).PointNot}
+                    ReDim B(SN).Points(UBound(solids(SN).Points))
+                    For Y As Integer = 1 To UBound(solids(SN).Points)
+                        B(SN).Points(Y) = New FileFormat.Polygon3DArrayxStructure.Polygon3DPoint With {.x = solids(SN).Points(Y).x, .y = solids(SN).Points(Y).y, .z = solids(SN).Points(Y).z}
                     Next
                 Next
 
-                ReDim A(3)
+                ReDim solids(3)
 
                 For SN As Integer = 1 To 3 ''終端の断面は考慮しない
-                    A(SN) = New FileFormat.Polygon3DArrayxStructure.Polygon3DSolid With {
+                    solids(SN) = New FileFormat.Polygon3DArrayxStructure.Polygon3DSolid With {
                         .PointNum = B(SN).PointNum,
                         .PointFlag = B(SN).PointFlag,
                         .PointNot = B(SN).PointNot}
-                    ReDim A(SN).Points(UBound(B(SN).Points))
+                    ReDim solids(SN).Points(UBound(B(SN).Points))
                     For Y As Integer = 1 To UBound(B(SN).Points)
                         ' Points come from B(SN + 3), the haunch solids 4 to 6, while PointNum,
-                        ' PointFlag and PointNot come from B(SN). A ends holding only indices 1 to
+                        ' PointFlag and PointNot come from B(SN). solids ends holding only indices 1 to
                         ' 3, and index 0 stays unused.
-                        A(SN).Points(Y) = New FileFormat.Polygon3DArrayxStructure.Polygon3DPoint With {.x = B(SN + 3).Points(Y).x, .y = B(SN + 3).Points(Y).y, .z = B(SN + 3).Points(Y).z}
+                        solids(SN).Points(Y) = New FileFormat.Polygon3DArrayxStructure.Polygon3DPoint With {.x = B(SN + 3).Points(Y).x, .y = B(SN + 3).Points(Y).y, .z = B(SN + 3).Points(Y).z}
                     Next
                 Next
             End If
@@ -610,9 +610,9 @@ Partial Friend Class SolidBuilder2
         For i As Integer = 1 To SS
             Select Case CKKS(i)
                 Case 1, 2, 3
-                    If SCLib4.RemoveSpaces(D.CShape.KEI) = "DM" Then
+                    If SCLib4.RemoveSpaces(sta.CShape.KEI) = "DM" Then
                         For N1 As Integer = ((i * 3) - 2) To i * 3
-                            A(N1).PointNot = True
+                            solids(N1).PointNot = True
                         Next
                     End If
             End Select
