@@ -95,7 +95,7 @@ Partial Friend Class PolygonSplitter
                                             ' Only four-corner hatches are adjusted. Any other
                                             ' Corner value leaves hantei False, so nothing is
                                             ' collected.
-                                            If CInt(WebWallHatch.Corner) = 4 Then
+                                            If WebWallHatch.Corner = 4 Then
                                                 ' Each list starts with a placeholder at index 0.
                                                 ' Real entries begin at 1, so UBound > 0 means at
                                                 ' least one neighbour.

@@ -18,10 +18,10 @@ Partial Class SolidBuilder
             Case "R", "P"
                 P1_1 = New Point3D(P1.Solids(1).Points(1).x, P1.Solids(1).Points(1).y, P1.Solids(1).Points(1).z)
                 P1_2 = New Point3D(P1.Solids(1).Points(2).x, P1.Solids(1).Points(2).y, P1.Solids(1).Points(2).z)
-                ' Only the two points of solid 1 and its PointFlag, converted to Double, are used
+                ' Only the two points of solid 1 and its PointFlag are used
                 ' here. SetCylinderBox receives the corner array and is the only source of corners
                 ' in this case.
-                Call SetCylinderBox(P1_1, P1_2, CDbl(P1.Solids(1).PointFlag), FEMP03ELM00)
+                Call SetCylinderBox(P1_1, P1_2, P1.Solids(1).PointFlag, FEMP03ELM00)
             Case "B", "C", "M", "H", "BH"
                 ' Corners 1, 2, 5 and 6 come from solid 1 and corners 3, 4, 7 and 8 from solid 2,
                 ' so these shapes need at least two solids of eight points.

@@ -417,7 +417,7 @@ Partial Friend Class SolidBuilder2
                 ' Index 0 of the local arrays is unused, so SolidNum is the upper bound and solids
                 ' are copied from 1. Points are copied from 0. New solid and point objects are
                 ' built, so girderPoly does not share them with KCPARy.
-                girderPoly.SolidNum = CInt(UBound(KCPARy))
+                girderPoly.SolidNum = UBound(KCPARy)
                 ReDim girderPoly.Solids(UBound(KCPARy))
                 For [SET] = 1 To UBound(KCPARy)
                     girderPoly.Solids([SET]) = New FileFormat.Polygon3DArrayxStructure.Polygon3DSolid With {
@@ -444,7 +444,7 @@ Partial Friend Class SolidBuilder2
                 sleevePoly.SinEx = t3.x
                 sleevePoly.SinEy = t3.y
                 sleevePoly.SinEz = t3.z
-                sleevePoly.SolidNum = CInt(UBound(HCPARy))
+                sleevePoly.SolidNum = UBound(HCPARy)
                 ReDim sleevePoly.Solids(UBound(HCPARy))
                 For [SET] = 1 To UBound(HCPARy)
                     sleevePoly.Solids([SET]) = New FileFormat.Polygon3DArrayxStructure.Polygon3DSolid With {
