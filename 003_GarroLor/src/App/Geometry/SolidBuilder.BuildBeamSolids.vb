@@ -19,9 +19,9 @@ Partial Friend Class SolidBuilder
     ''' <param name="poly">生成したソリッドの格納先</param>
     ''' <remarks></remarks>
     Private Shared Sub BuildBeamSolids(ByVal startNode As KEINODExStructure, ByVal endNode As KEINODExStructure,
-                            ByVal startNo As Integer, ByVal endNo As Integer,
-                            ByVal startLevel As Integer, ByVal startKind As Integer,
-                            ByVal endKind As Integer, ByVal endLevel As Integer,
+                            ByVal startGridX As Integer, ByVal startGridY As Integer,
+                            ByVal startLevel As Integer, ByVal endGridX As Integer,
+                            ByVal endGridY As Integer, ByVal endLevel As Integer,
                             ByRef poly As Polygon3DArrayxStructure)
 
         Dim Buzai1, Buzai2 As Double
