@@ -16,38 +16,38 @@ Partial Friend Class SolidBuilder2
     ''' per segment, and Detail holds every solid. The section shape is read from shared settings
     ''' that this call selects first.
     ''' </summary>
-    Friend Shared Function CreateLineDrawing(ByVal td As Polygon3DArrayxStructure, ByVal drawName As String, ByVal cutPlane As Plane3D) As Poly3D.PolyDataArrangeDraw
-        Dim tc As Poly3D.PolyDataArrangeDraw
+    Friend Shared Function CreateLineDrawing(ByVal polygon As Polygon3DArrayxStructure, ByVal drawName As String, ByVal cutPlane As Plane3D) As Poly3D.PolyDataArrangeDraw
+        Dim drawing As Poly3D.PolyDataArrangeDraw
 
-        tc = New Poly3D.PolyDataArrangeDraw
+        drawing = New Poly3D.PolyDataArrangeDraw
 
         '各種データコピー
-        Select Case td.HaiFile
+        Select Case polygon.HaiFile
             Case "GGGHAI"
-                GirderGroupHatch = SetGGGhai(GetGGGHaiByGid(td.HaiRec))
+                GirderGroupHatch = SetGGGhai(GetGGGHaiByGid(polygon.HaiRec))
             Case "KOBAHAI"
-                KobanHatch = SetKOBAhai(GetKOBAhaiByGid(td.HaiRec))
+                KobanHatch = SetKOBAhai(GetKOBAhaiByGid(polygon.HaiRec))
         End Select
 
         ' If StaFile matches none of these names, GirderGroupSettings keeps whatever value it
         ' already held, and the shape branch below uses that.
-        Select Case td.StaFile
+        Select Case polygon.StaFile
             Case "FGGSTA"
-                GirderGroupSettings = SetGGGsta(FGGSTA(td.StaRec))
+                GirderGroupSettings = SetGGGsta(FGGSTA(polygon.StaRec))
             Case "CFGSTA"
-                GirderGroupSettings = SetGGGsta(CFGSTA(td.StaRec))
+                GirderGroupSettings = SetGGGsta(CFGSTA(polygon.StaRec))
             Case "GGGSTA"
-                GirderGroupSettings = SetGGGsta(GGGSTA(td.StaRec))
+                GirderGroupSettings = SetGGGsta(GGGSTA(polygon.StaRec))
             Case "CGGSTA"
-                GirderGroupSettings = SetGGGsta(CGGSTA(td.StaRec))
+                GirderGroupSettings = SetGGGsta(CGGSTA(polygon.StaRec))
             Case "FBBSTA"
-                GirderGroupSettings = SetBBBsta(FBBSTA(td.StaRec))
+                GirderGroupSettings = SetBBBsta(FBBSTA(polygon.StaRec))
             Case "CFBSTA"
-                GirderGroupSettings = SetBBBsta(BeamStartsCF(td.StaRec))
+                GirderGroupSettings = SetBBBsta(BeamStartsCF(polygon.StaRec))
             Case "BBBSTA"
-                GirderGroupSettings = SetBBBsta(BBBSTA(td.StaRec))
+                GirderGroupSettings = SetBBBsta(BBBSTA(polygon.StaRec))
             Case "CBBSTA"
-                GirderGroupSettings = SetBBBsta(CBBSTA(td.StaRec))
+                GirderGroupSettings = SetBBBsta(CBBSTA(polygon.StaRec))
         End Select
 
 
@@ -61,9 +61,9 @@ Partial Friend Class SolidBuilder2
                 Dim xe As Point3D
                 Dim xf As Double
                 Dim xg As Integer
-                xs = New Point3D(td.Solids(1).Points(1).x, td.Solids(1).Points(1).y, td.Solids(1).Points(1).z)
-                xe = New Point3D(td.Solids(1).Points(2).x, td.Solids(1).Points(2).y, td.Solids(1).Points(2).z)
-                xf = td.Solids(1).PointFlag
+                xs = New Point3D(polygon.Solids(1).Points(1).x, polygon.Solids(1).Points(1).y, polygon.Solids(1).Points(1).z)
+                xe = New Point3D(polygon.Solids(1).Points(2).x, polygon.Solids(1).Points(2).y, polygon.Solids(1).Points(2).z)
+                xf = polygon.Solids(1).PointFlag
                 ' SetCylinderBox fills xu(1..8) from the two axis ends and the point flag. The end
                 ' faces are then pinned to planes through the axis ends.
                 SetCylinderBox(xs, xe, xf, xu)
@@ -80,15 +80,15 @@ Partial Friend Class SolidBuilder2
                     ProjectPointsToPlane(xu, New Plane3D(0, 1, 0, -xe.y), 1)
                 End If
 
-                DrawSectionOutline(drawName, cutPlane, td.LineID, td.Solids(1), xu, tc.Simple, False)
+                DrawSectionOutline(drawName, cutPlane, polygon.LineID, polygon.Solids(1), xu, drawing.Simple, False)
 
-                For xg = 1 To td.SolidNum
+                For xg = 1 To polygon.SolidNum
                     ' ReDim clears xu, so no point from the previous solid can leak into this one
                     ' before SetCylinderBox refills it.
                     ReDim xu(8)
-                    xs = New Point3D(td.Solids(xg).Points(1).x, td.Solids(xg).Points(1).y, td.Solids(xg).Points(1).z)
-                    xe = New Point3D(td.Solids(xg).Points(2).x, td.Solids(xg).Points(2).y, td.Solids(xg).Points(2).z)
-                    xf = td.Solids(xg).PointFlag
+                    xs = New Point3D(polygon.Solids(xg).Points(1).x, polygon.Solids(xg).Points(1).y, polygon.Solids(xg).Points(1).z)
+                    xe = New Point3D(polygon.Solids(xg).Points(2).x, polygon.Solids(xg).Points(2).y, polygon.Solids(xg).Points(2).z)
+                    xf = polygon.Solids(xg).PointFlag
                     SetCylinderBox(xs, xe, xf, xu)
                     'XU()で左・下・奥の配置にする。
 
@@ -103,7 +103,7 @@ Partial Friend Class SolidBuilder2
                         ProjectPointsToPlane(xu, New Plane3D(0, 1, 0, -xe.y), 1)
                     End If
 
-                    DrawSectionOutline(drawName, cutPlane, td.LineID, td.Solids(xg), xu, tc.Detail, False)
+                    DrawSectionOutline(drawName, cutPlane, polygon.LineID, polygon.Solids(xg), xu, drawing.Detail, False)
                 Next xg
             ' Every shape except P shares the detail step at the end. Only the simple-view corner
             ' layout differs per shape.
@@ -119,15 +119,15 @@ Partial Friend Class SolidBuilder2
                         ' 8 from the second. The remaining two are read only by the detail loop.
                         ' The loop reads up to Solids(ya + 1), so SolidNum must reach every
                         ' started group. For example, SolidNum 8 gives ya = 1 and 5.
-                        For ya = 1 To td.SolidNum Step 4
-                            xu(1) = New Point3D(td.Solids(ya + 0).Points(1).x, td.Solids(ya + 0).Points(1).y, td.Solids(ya + 0).Points(1).z)
-                            xu(2) = New Point3D(td.Solids(ya + 0).Points(2).x, td.Solids(ya + 0).Points(2).y, td.Solids(ya + 0).Points(2).z)
-                            xu(3) = New Point3D(td.Solids(ya + 1).Points(3).x, td.Solids(ya + 1).Points(3).y, td.Solids(ya + 1).Points(3).z)
-                            xu(4) = New Point3D(td.Solids(ya + 1).Points(4).x, td.Solids(ya + 1).Points(4).y, td.Solids(ya + 1).Points(4).z)
-                            xu(5) = New Point3D(td.Solids(ya + 0).Points(5).x, td.Solids(ya + 0).Points(5).y, td.Solids(ya + 0).Points(5).z)
-                            xu(6) = New Point3D(td.Solids(ya + 0).Points(6).x, td.Solids(ya + 0).Points(6).y, td.Solids(ya + 0).Points(6).z)
-                            xu(7) = New Point3D(td.Solids(ya + 1).Points(7).x, td.Solids(ya + 1).Points(7).y, td.Solids(ya + 1).Points(7).z)
-                            xu(8) = New Point3D(td.Solids(ya + 1).Points(8).x, td.Solids(ya + 1).Points(8).y, td.Solids(ya + 1).Points(8).z)
+                        For ya = 1 To polygon.SolidNum Step 4
+                            xu(1) = New Point3D(polygon.Solids(ya + 0).Points(1).x, polygon.Solids(ya + 0).Points(1).y, polygon.Solids(ya + 0).Points(1).z)
+                            xu(2) = New Point3D(polygon.Solids(ya + 0).Points(2).x, polygon.Solids(ya + 0).Points(2).y, polygon.Solids(ya + 0).Points(2).z)
+                            xu(3) = New Point3D(polygon.Solids(ya + 1).Points(3).x, polygon.Solids(ya + 1).Points(3).y, polygon.Solids(ya + 1).Points(3).z)
+                            xu(4) = New Point3D(polygon.Solids(ya + 1).Points(4).x, polygon.Solids(ya + 1).Points(4).y, polygon.Solids(ya + 1).Points(4).z)
+                            xu(5) = New Point3D(polygon.Solids(ya + 0).Points(5).x, polygon.Solids(ya + 0).Points(5).y, polygon.Solids(ya + 0).Points(5).z)
+                            xu(6) = New Point3D(polygon.Solids(ya + 0).Points(6).x, polygon.Solids(ya + 0).Points(6).y, polygon.Solids(ya + 0).Points(6).z)
+                            xu(7) = New Point3D(polygon.Solids(ya + 1).Points(7).x, polygon.Solids(ya + 1).Points(7).y, polygon.Solids(ya + 1).Points(7).z)
+                            xu(8) = New Point3D(polygon.Solids(ya + 1).Points(8).x, polygon.Solids(ya + 1).Points(8).y, polygon.Solids(ya + 1).Points(8).z)
 
                             ' A new solid is built on each pass, so every DrawSolidEdges call gets
                             ' its own points. xu is reused, but all eight entries are overwritten
@@ -138,7 +138,7 @@ Partial Friend Class SolidBuilder2
                                 xs.Points(xi).y = xu(xi).y
                                 xs.Points(xi).z = xu(xi).z
                             Next xi
-                            DrawSolidEdges(drawName, xs, tc.Simple)
+                            DrawSolidEdges(drawName, xs, drawing.Simple)
                         Next ya
 
                     Case "CT"
@@ -151,28 +151,28 @@ Partial Friend Class SolidBuilder2
                         ' CalcMove3D with its own point as base, the direction toward its partner
                         ' corner, and CShape.HH as the distance. Corners 3, 4, 7 and 8 are copied
                         ' unchanged.
-                        For ya = 1 To td.SolidNum Step 2
+                        For ya = 1 To polygon.SolidNum Step 2
                             Dim yd As New Point3D()
                             ' k1 and k2 are reassigned before every CalcMove3D call. Each call
                             ' needs its own corner pair, and reusing the previous pair would
                             ' offset the wrong edge.
                             k1 = 4 : k2 = 1
-                            CalcMove3D(td.Solids(ya + 0).Points(k1).x, td.Solids(ya + 0).Points(k1).y, td.Solids(ya + 0).Points(k1).z, td.Solids(ya + 0).Points(k1).x, td.Solids(ya + 0).Points(k1).y, td.Solids(ya + 0).Points(k1).z, td.Solids(ya + 0).Points(k2).x, td.Solids(ya + 0).Points(k2).y, td.Solids(ya + 0).Points(k2).z, GirderGroupSettings.CShape.HH, yd.x, yd.y, yd.z)
+                            CalcMove3D(polygon.Solids(ya + 0).Points(k1).x, polygon.Solids(ya + 0).Points(k1).y, polygon.Solids(ya + 0).Points(k1).z, polygon.Solids(ya + 0).Points(k1).x, polygon.Solids(ya + 0).Points(k1).y, polygon.Solids(ya + 0).Points(k1).z, polygon.Solids(ya + 0).Points(k2).x, polygon.Solids(ya + 0).Points(k2).y, polygon.Solids(ya + 0).Points(k2).z, GirderGroupSettings.CShape.HH, yd.x, yd.y, yd.z)
                             xu(1) = New Point3D(yd.x, yd.y, yd.z)
                             k1 = 3 : k2 = 2
-                            CalcMove3D(td.Solids(ya + 0).Points(k1).x, td.Solids(ya + 0).Points(k1).y, td.Solids(ya + 0).Points(k1).z, td.Solids(ya + 0).Points(k1).x, td.Solids(ya + 0).Points(k1).y, td.Solids(ya + 0).Points(k1).z, td.Solids(ya + 0).Points(k2).x, td.Solids(ya + 0).Points(k2).y, td.Solids(ya + 0).Points(k2).z, GirderGroupSettings.CShape.HH, yd.x, yd.y, yd.z)
+                            CalcMove3D(polygon.Solids(ya + 0).Points(k1).x, polygon.Solids(ya + 0).Points(k1).y, polygon.Solids(ya + 0).Points(k1).z, polygon.Solids(ya + 0).Points(k1).x, polygon.Solids(ya + 0).Points(k1).y, polygon.Solids(ya + 0).Points(k1).z, polygon.Solids(ya + 0).Points(k2).x, polygon.Solids(ya + 0).Points(k2).y, polygon.Solids(ya + 0).Points(k2).z, GirderGroupSettings.CShape.HH, yd.x, yd.y, yd.z)
                             xu(2) = New Point3D(yd.x, yd.y, yd.z)
-                            xu(3) = New Point3D(td.Solids(ya + 0).Points(3).x, td.Solids(ya + 0).Points(3).y, td.Solids(ya + 0).Points(3).z)
-                            xu(4) = New Point3D(td.Solids(ya + 0).Points(4).x, td.Solids(ya + 0).Points(4).y, td.Solids(ya + 0).Points(4).z)
+                            xu(3) = New Point3D(polygon.Solids(ya + 0).Points(3).x, polygon.Solids(ya + 0).Points(3).y, polygon.Solids(ya + 0).Points(3).z)
+                            xu(4) = New Point3D(polygon.Solids(ya + 0).Points(4).x, polygon.Solids(ya + 0).Points(4).y, polygon.Solids(ya + 0).Points(4).z)
 
                             k1 = 8 : k2 = 5
-                            CalcMove3D(td.Solids(ya + 0).Points(k1).x, td.Solids(ya + 0).Points(k1).y, td.Solids(ya + 0).Points(k1).z, td.Solids(ya + 0).Points(k1).x, td.Solids(ya + 0).Points(k1).y, td.Solids(ya + 0).Points(k1).z, td.Solids(ya + 0).Points(k2).x, td.Solids(ya + 0).Points(k2).y, td.Solids(ya + 0).Points(k2).z, GirderGroupSettings.CShape.HH, yd.x, yd.y, yd.z)
+                            CalcMove3D(polygon.Solids(ya + 0).Points(k1).x, polygon.Solids(ya + 0).Points(k1).y, polygon.Solids(ya + 0).Points(k1).z, polygon.Solids(ya + 0).Points(k1).x, polygon.Solids(ya + 0).Points(k1).y, polygon.Solids(ya + 0).Points(k1).z, polygon.Solids(ya + 0).Points(k2).x, polygon.Solids(ya + 0).Points(k2).y, polygon.Solids(ya + 0).Points(k2).z, GirderGroupSettings.CShape.HH, yd.x, yd.y, yd.z)
                             xu(5) = New Point3D(yd.x, yd.y, yd.z)
                             k1 = 7 : k2 = 6
-                            CalcMove3D(td.Solids(ya + 0).Points(k1).x, td.Solids(ya + 0).Points(k1).y, td.Solids(ya + 0).Points(k1).z, td.Solids(ya + 0).Points(k1).x, td.Solids(ya + 0).Points(k1).y, td.Solids(ya + 0).Points(k1).z, td.Solids(ya + 0).Points(k2).x, td.Solids(ya + 0).Points(k2).y, td.Solids(ya + 0).Points(k2).z, GirderGroupSettings.CShape.HH, yd.x, yd.y, yd.z)
+                            CalcMove3D(polygon.Solids(ya + 0).Points(k1).x, polygon.Solids(ya + 0).Points(k1).y, polygon.Solids(ya + 0).Points(k1).z, polygon.Solids(ya + 0).Points(k1).x, polygon.Solids(ya + 0).Points(k1).y, polygon.Solids(ya + 0).Points(k1).z, polygon.Solids(ya + 0).Points(k2).x, polygon.Solids(ya + 0).Points(k2).y, polygon.Solids(ya + 0).Points(k2).z, GirderGroupSettings.CShape.HH, yd.x, yd.y, yd.z)
                             xu(6) = New Point3D(yd.x, yd.y, yd.z)
-                            xu(7) = New Point3D(td.Solids(ya + 0).Points(7).x, td.Solids(ya + 0).Points(7).y, td.Solids(ya + 0).Points(7).z)
-                            xu(8) = New Point3D(td.Solids(ya + 0).Points(8).x, td.Solids(ya + 0).Points(8).y, td.Solids(ya + 0).Points(8).z)
+                            xu(7) = New Point3D(polygon.Solids(ya + 0).Points(7).x, polygon.Solids(ya + 0).Points(7).y, polygon.Solids(ya + 0).Points(7).z)
+                            xu(8) = New Point3D(polygon.Solids(ya + 0).Points(8).x, polygon.Solids(ya + 0).Points(8).y, polygon.Solids(ya + 0).Points(8).z)
 
                             Dim xs As New Polygon3DArrayxStructure.Polygon3DSolid(8)
                             For xi = 1 To 8
@@ -180,7 +180,7 @@ Partial Friend Class SolidBuilder2
                                 xs.Points(xi).y = xu(xi).y
                                 xs.Points(xi).z = xu(xi).z
                             Next xi
-                            DrawSolidEdges(drawName, xs, tc.Simple)
+                            DrawSolidEdges(drawName, xs, drawing.Simple)
 
                         Next ya
                     Case "C"
@@ -189,16 +189,16 @@ Partial Friend Class SolidBuilder2
                         ' A C segment spans five solids, and only the first two supply box
                         ' corners. With SolidNum 10 the loop runs at ya = 1 and 6, reading
                         ' Solids(1), (2), (6) and (7).
-                        For ya = 1 To td.SolidNum Step 5
-                            xu(1) = New Point3D(td.Solids(ya + 0).Points(1).x, td.Solids(ya + 0).Points(1).y, td.Solids(ya + 0).Points(1).z)
-                            xu(2) = New Point3D(td.Solids(ya + 0).Points(2).x, td.Solids(ya + 0).Points(2).y, td.Solids(ya + 0).Points(2).z)
-                            xu(3) = New Point3D(td.Solids(ya + 1).Points(3).x, td.Solids(ya + 1).Points(3).y, td.Solids(ya + 1).Points(3).z)
-                            xu(4) = New Point3D(td.Solids(ya + 1).Points(4).x, td.Solids(ya + 1).Points(4).y, td.Solids(ya + 1).Points(4).z)
+                        For ya = 1 To polygon.SolidNum Step 5
+                            xu(1) = New Point3D(polygon.Solids(ya + 0).Points(1).x, polygon.Solids(ya + 0).Points(1).y, polygon.Solids(ya + 0).Points(1).z)
+                            xu(2) = New Point3D(polygon.Solids(ya + 0).Points(2).x, polygon.Solids(ya + 0).Points(2).y, polygon.Solids(ya + 0).Points(2).z)
+                            xu(3) = New Point3D(polygon.Solids(ya + 1).Points(3).x, polygon.Solids(ya + 1).Points(3).y, polygon.Solids(ya + 1).Points(3).z)
+                            xu(4) = New Point3D(polygon.Solids(ya + 1).Points(4).x, polygon.Solids(ya + 1).Points(4).y, polygon.Solids(ya + 1).Points(4).z)
 
-                            xu(5) = New Point3D(td.Solids(ya + 0).Points(5).x, td.Solids(ya + 0).Points(5).y, td.Solids(ya + 0).Points(5).z)
-                            xu(6) = New Point3D(td.Solids(ya + 0).Points(6).x, td.Solids(ya + 0).Points(6).y, td.Solids(ya + 0).Points(6).z)
-                            xu(7) = New Point3D(td.Solids(ya + 1).Points(7).x, td.Solids(ya + 1).Points(7).y, td.Solids(ya + 1).Points(7).z)
-                            xu(8) = New Point3D(td.Solids(ya + 1).Points(8).x, td.Solids(ya + 1).Points(8).y, td.Solids(ya + 1).Points(8).z)
+                            xu(5) = New Point3D(polygon.Solids(ya + 0).Points(5).x, polygon.Solids(ya + 0).Points(5).y, polygon.Solids(ya + 0).Points(5).z)
+                            xu(6) = New Point3D(polygon.Solids(ya + 0).Points(6).x, polygon.Solids(ya + 0).Points(6).y, polygon.Solids(ya + 0).Points(6).z)
+                            xu(7) = New Point3D(polygon.Solids(ya + 1).Points(7).x, polygon.Solids(ya + 1).Points(7).y, polygon.Solids(ya + 1).Points(7).z)
+                            xu(8) = New Point3D(polygon.Solids(ya + 1).Points(8).x, polygon.Solids(ya + 1).Points(8).y, polygon.Solids(ya + 1).Points(8).z)
 
                             Dim xs As New Polygon3DArrayxStructure.Polygon3DSolid(8)
                             For xi = 1 To 8
@@ -206,7 +206,7 @@ Partial Friend Class SolidBuilder2
                                 xs.Points(xi).y = xu(xi).y
                                 xs.Points(xi).z = xu(xi).z
                             Next xi
-                            DrawSolidEdges(drawName, xs, tc.Simple)
+                            DrawSolidEdges(drawName, xs, drawing.Simple)
 
                         Next ya
 
@@ -217,16 +217,16 @@ Partial Friend Class SolidBuilder2
                         ' which puts the outer faces of both channels into one box. The highest
                         ' offset read is ya + 6, so with step 10 SolidNum must be a multiple of 10
                         ' for every group to be complete.
-                        For ya = 1 To td.SolidNum Step 10
-                            xu(1) = New Point3D(td.Solids(ya + 0).Points(1).x, td.Solids(ya + 0).Points(1).y, td.Solids(ya + 0).Points(1).z)
-                            xu(2) = New Point3D(td.Solids(ya + 5).Points(2).x, td.Solids(ya + 5).Points(2).y, td.Solids(ya + 5).Points(2).z)
-                            xu(3) = New Point3D(td.Solids(ya + 6).Points(3).x, td.Solids(ya + 6).Points(3).y, td.Solids(ya + 6).Points(3).z)
-                            xu(4) = New Point3D(td.Solids(ya + 1).Points(4).x, td.Solids(ya + 1).Points(4).y, td.Solids(ya + 1).Points(4).z)
+                        For ya = 1 To polygon.SolidNum Step 10
+                            xu(1) = New Point3D(polygon.Solids(ya + 0).Points(1).x, polygon.Solids(ya + 0).Points(1).y, polygon.Solids(ya + 0).Points(1).z)
+                            xu(2) = New Point3D(polygon.Solids(ya + 5).Points(2).x, polygon.Solids(ya + 5).Points(2).y, polygon.Solids(ya + 5).Points(2).z)
+                            xu(3) = New Point3D(polygon.Solids(ya + 6).Points(3).x, polygon.Solids(ya + 6).Points(3).y, polygon.Solids(ya + 6).Points(3).z)
+                            xu(4) = New Point3D(polygon.Solids(ya + 1).Points(4).x, polygon.Solids(ya + 1).Points(4).y, polygon.Solids(ya + 1).Points(4).z)
 
-                            xu(5) = New Point3D(td.Solids(ya + 0).Points(5).x, td.Solids(ya + 0).Points(5).y, td.Solids(ya + 0).Points(5).z)
-                            xu(6) = New Point3D(td.Solids(ya + 5).Points(6).x, td.Solids(ya + 5).Points(6).y, td.Solids(ya + 5).Points(6).z)
-                            xu(7) = New Point3D(td.Solids(ya + 6).Points(7).x, td.Solids(ya + 6).Points(7).y, td.Solids(ya + 6).Points(7).z)
-                            xu(8) = New Point3D(td.Solids(ya + 1).Points(8).x, td.Solids(ya + 1).Points(8).y, td.Solids(ya + 1).Points(8).z)
+                            xu(5) = New Point3D(polygon.Solids(ya + 0).Points(5).x, polygon.Solids(ya + 0).Points(5).y, polygon.Solids(ya + 0).Points(5).z)
+                            xu(6) = New Point3D(polygon.Solids(ya + 5).Points(6).x, polygon.Solids(ya + 5).Points(6).y, polygon.Solids(ya + 5).Points(6).z)
+                            xu(7) = New Point3D(polygon.Solids(ya + 6).Points(7).x, polygon.Solids(ya + 6).Points(7).y, polygon.Solids(ya + 6).Points(7).z)
+                            xu(8) = New Point3D(polygon.Solids(ya + 1).Points(8).x, polygon.Solids(ya + 1).Points(8).y, polygon.Solids(ya + 1).Points(8).z)
 
                             Dim xs As New Polygon3DArrayxStructure.Polygon3DSolid(8)
                             For xi = 1 To 8
@@ -234,7 +234,7 @@ Partial Friend Class SolidBuilder2
                                 xs.Points(xi).y = xu(xi).y
                                 xs.Points(xi).z = xu(xi).z
                             Next xi
-                            DrawSolidEdges(drawName, xs, tc.Simple)
+                            DrawSolidEdges(drawName, xs, drawing.Simple)
 
                         Next ya
 
@@ -244,16 +244,16 @@ Partial Friend Class SolidBuilder2
                         ' A 2M segment spans six solids, and its corners come from offsets 0, 3, 4
                         ' and 1. With SolidNum 12 the loop runs at ya = 1 and 7, reading up to
                         ' Solids(11).
-                        For ya = 1 To td.SolidNum Step 6
-                            xu(1) = New Point3D(td.Solids(ya + 0).Points(1).x, td.Solids(ya + 0).Points(1).y, td.Solids(ya + 0).Points(1).z)
-                            xu(2) = New Point3D(td.Solids(ya + 3).Points(2).x, td.Solids(ya + 3).Points(2).y, td.Solids(ya + 3).Points(2).z)
-                            xu(3) = New Point3D(td.Solids(ya + 4).Points(3).x, td.Solids(ya + 4).Points(3).y, td.Solids(ya + 4).Points(3).z)
-                            xu(4) = New Point3D(td.Solids(ya + 1).Points(4).x, td.Solids(ya + 1).Points(4).y, td.Solids(ya + 1).Points(4).z)
+                        For ya = 1 To polygon.SolidNum Step 6
+                            xu(1) = New Point3D(polygon.Solids(ya + 0).Points(1).x, polygon.Solids(ya + 0).Points(1).y, polygon.Solids(ya + 0).Points(1).z)
+                            xu(2) = New Point3D(polygon.Solids(ya + 3).Points(2).x, polygon.Solids(ya + 3).Points(2).y, polygon.Solids(ya + 3).Points(2).z)
+                            xu(3) = New Point3D(polygon.Solids(ya + 4).Points(3).x, polygon.Solids(ya + 4).Points(3).y, polygon.Solids(ya + 4).Points(3).z)
+                            xu(4) = New Point3D(polygon.Solids(ya + 1).Points(4).x, polygon.Solids(ya + 1).Points(4).y, polygon.Solids(ya + 1).Points(4).z)
 
-                            xu(5) = New Point3D(td.Solids(ya + 0).Points(5).x, td.Solids(ya + 0).Points(5).y, td.Solids(ya + 0).Points(5).z)
-                            xu(6) = New Point3D(td.Solids(ya + 3).Points(6).x, td.Solids(ya + 3).Points(6).y, td.Solids(ya + 3).Points(6).z)
-                            xu(7) = New Point3D(td.Solids(ya + 4).Points(7).x, td.Solids(ya + 4).Points(7).y, td.Solids(ya + 4).Points(7).z)
-                            xu(8) = New Point3D(td.Solids(ya + 1).Points(8).x, td.Solids(ya + 1).Points(8).y, td.Solids(ya + 1).Points(8).z)
+                            xu(5) = New Point3D(polygon.Solids(ya + 0).Points(5).x, polygon.Solids(ya + 0).Points(5).y, polygon.Solids(ya + 0).Points(5).z)
+                            xu(6) = New Point3D(polygon.Solids(ya + 3).Points(6).x, polygon.Solids(ya + 3).Points(6).y, polygon.Solids(ya + 3).Points(6).z)
+                            xu(7) = New Point3D(polygon.Solids(ya + 4).Points(7).x, polygon.Solids(ya + 4).Points(7).y, polygon.Solids(ya + 4).Points(7).z)
+                            xu(8) = New Point3D(polygon.Solids(ya + 1).Points(8).x, polygon.Solids(ya + 1).Points(8).y, polygon.Solids(ya + 1).Points(8).z)
 
                             Dim xs As New Polygon3DArrayxStructure.Polygon3DSolid(8)
                             For xi = 1 To 8
@@ -261,7 +261,7 @@ Partial Friend Class SolidBuilder2
                                 xs.Points(xi).y = xu(xi).y
                                 xs.Points(xi).z = xu(xi).z
                             Next xi
-                            DrawSolidEdges(drawName, xs, tc.Simple)
+                            DrawSolidEdges(drawName, xs, drawing.Simple)
 
                         Next ya
                     Case "L"
@@ -271,24 +271,24 @@ Partial Friend Class SolidBuilder2
                         Dim xu(8) As Point3D
                         ' An L segment is two solids. Corners 2 and 6 are derived from the second
                         ' solid by moving points 1 and 5 toward points 2 and 6 by CShape.BB.
-                        For ya = 1 To td.SolidNum Step 2
+                        For ya = 1 To polygon.SolidNum Step 2
                             Dim yd As New Point3D()
                             Dim yt As New Point3D()
 
                             k1 = 1 : k2 = 2
-                            CalcMove3D(td.Solids(ya + 1).Points(k1).x, td.Solids(ya + 1).Points(k1).y, td.Solids(ya + 1).Points(k1).z, td.Solids(ya + 1).Points(k1).x, td.Solids(ya + 1).Points(k1).y, td.Solids(ya + 1).Points(k1).z, td.Solids(ya + 1).Points(k2).x, td.Solids(ya + 1).Points(k2).y, td.Solids(ya + 1).Points(k2).z, GirderGroupSettings.CShape.BB, yd.x, yd.y, yd.z)
+                            CalcMove3D(polygon.Solids(ya + 1).Points(k1).x, polygon.Solids(ya + 1).Points(k1).y, polygon.Solids(ya + 1).Points(k1).z, polygon.Solids(ya + 1).Points(k1).x, polygon.Solids(ya + 1).Points(k1).y, polygon.Solids(ya + 1).Points(k1).z, polygon.Solids(ya + 1).Points(k2).x, polygon.Solids(ya + 1).Points(k2).y, polygon.Solids(ya + 1).Points(k2).z, GirderGroupSettings.CShape.BB, yd.x, yd.y, yd.z)
                             k1 = 5 : k2 = 6
-                            CalcMove3D(td.Solids(ya + 1).Points(k1).x, td.Solids(ya + 1).Points(k1).y, td.Solids(ya + 1).Points(k1).z, td.Solids(ya + 1).Points(k1).x, td.Solids(ya + 1).Points(k1).y, td.Solids(ya + 1).Points(k1).z, td.Solids(ya + 1).Points(k2).x, td.Solids(ya + 1).Points(k2).y, td.Solids(ya + 1).Points(k2).z, GirderGroupSettings.CShape.BB, yt.x, yt.y, yt.z)
+                            CalcMove3D(polygon.Solids(ya + 1).Points(k1).x, polygon.Solids(ya + 1).Points(k1).y, polygon.Solids(ya + 1).Points(k1).z, polygon.Solids(ya + 1).Points(k1).x, polygon.Solids(ya + 1).Points(k1).y, polygon.Solids(ya + 1).Points(k1).z, polygon.Solids(ya + 1).Points(k2).x, polygon.Solids(ya + 1).Points(k2).y, polygon.Solids(ya + 1).Points(k2).z, GirderGroupSettings.CShape.BB, yt.x, yt.y, yt.z)
 
-                            xu(1) = New Point3D(td.Solids(ya + 1).Points(1).x, td.Solids(ya + 1).Points(1).y, td.Solids(ya + 1).Points(1).z)
+                            xu(1) = New Point3D(polygon.Solids(ya + 1).Points(1).x, polygon.Solids(ya + 1).Points(1).y, polygon.Solids(ya + 1).Points(1).z)
                             xu(2) = New Point3D(yd.x, yd.y, yd.z)
-                            xu(3) = New Point3D(td.Solids(1).Points(3).x, td.Solids(1).Points(3).y, td.Solids(1).Points(3).z)
-                            xu(4) = New Point3D(td.Solids(1).Points(4).x, td.Solids(1).Points(4).y, td.Solids(1).Points(4).z)
+                            xu(3) = New Point3D(polygon.Solids(1).Points(3).x, polygon.Solids(1).Points(3).y, polygon.Solids(1).Points(3).z)
+                            xu(4) = New Point3D(polygon.Solids(1).Points(4).x, polygon.Solids(1).Points(4).y, polygon.Solids(1).Points(4).z)
 
-                            xu(5) = New Point3D(td.Solids(ya + 1).Points(5).x, td.Solids(ya + 1).Points(5).y, td.Solids(ya + 1).Points(5).z)
+                            xu(5) = New Point3D(polygon.Solids(ya + 1).Points(5).x, polygon.Solids(ya + 1).Points(5).y, polygon.Solids(ya + 1).Points(5).z)
                             xu(6) = New Point3D(yt.x, yt.y, yt.z)
-                            xu(7) = New Point3D(td.Solids(1).Points(7).x, td.Solids(1).Points(7).y, td.Solids(1).Points(7).z)
-                            xu(8) = New Point3D(td.Solids(1).Points(8).x, td.Solids(1).Points(8).y, td.Solids(1).Points(8).z)
+                            xu(7) = New Point3D(polygon.Solids(1).Points(7).x, polygon.Solids(1).Points(7).y, polygon.Solids(1).Points(7).z)
+                            xu(8) = New Point3D(polygon.Solids(1).Points(8).x, polygon.Solids(1).Points(8).y, polygon.Solids(1).Points(8).z)
 
                             Dim xs As New Polygon3DArrayxStructure.Polygon3DSolid(8)
                             For xi = 1 To 8
@@ -296,7 +296,7 @@ Partial Friend Class SolidBuilder2
                                 xs.Points(xi).y = xu(xi).y
                                 xs.Points(xi).z = xu(xi).z
                             Next xi
-                            DrawSolidEdges(drawName, xs, tc.Simple)
+                            DrawSolidEdges(drawName, xs, drawing.Simple)
 
                         Next ya
                     Case "2L"
@@ -306,7 +306,7 @@ Partial Friend Class SolidBuilder2
                         ' moved toward points 1 and 5 by BB. Corners 2 and 6 come from solid ya +
                         ' 3, moved in the opposite direction by BB. Together they span both
                         ' angles.
-                        For ya = 1 To td.SolidNum Step 4
+                        For ya = 1 To polygon.SolidNum Step 4
                             Dim yd1 As New Point3D()
                             Dim yt1 As New Point3D()
                             Dim yd2 As New Point3D()
@@ -318,24 +318,24 @@ Partial Friend Class SolidBuilder2
                             ' That swap is what moves the two angles' corners in opposite
                             ' directions.
                             k1 = 2 : k2 = 1
-                            CalcMove3D(td.Solids(ya + 1).Points(k1).x, td.Solids(ya + 1).Points(k1).y, td.Solids(ya + 1).Points(k1).z, td.Solids(ya + 1).Points(k1).x, td.Solids(ya + 1).Points(k1).y, td.Solids(ya + 1).Points(k1).z, td.Solids(ya + 1).Points(k2).x, td.Solids(ya + 1).Points(k2).y, td.Solids(ya + 1).Points(k2).z, GirderGroupSettings.CShape.BB, yd1.x, yd1.y, yd1.z)
+                            CalcMove3D(polygon.Solids(ya + 1).Points(k1).x, polygon.Solids(ya + 1).Points(k1).y, polygon.Solids(ya + 1).Points(k1).z, polygon.Solids(ya + 1).Points(k1).x, polygon.Solids(ya + 1).Points(k1).y, polygon.Solids(ya + 1).Points(k1).z, polygon.Solids(ya + 1).Points(k2).x, polygon.Solids(ya + 1).Points(k2).y, polygon.Solids(ya + 1).Points(k2).z, GirderGroupSettings.CShape.BB, yd1.x, yd1.y, yd1.z)
                             k1 = 6 : k2 = 5
-                            CalcMove3D(td.Solids(ya + 1).Points(k1).x, td.Solids(ya + 1).Points(k1).y, td.Solids(ya + 1).Points(k1).z, td.Solids(ya + 1).Points(k1).x, td.Solids(ya + 1).Points(k1).y, td.Solids(ya + 1).Points(k1).z, td.Solids(ya + 1).Points(k2).x, td.Solids(ya + 1).Points(k2).y, td.Solids(ya + 1).Points(k2).z, GirderGroupSettings.CShape.BB, yt1.x, yt1.y, yt1.z)
+                            CalcMove3D(polygon.Solids(ya + 1).Points(k1).x, polygon.Solids(ya + 1).Points(k1).y, polygon.Solids(ya + 1).Points(k1).z, polygon.Solids(ya + 1).Points(k1).x, polygon.Solids(ya + 1).Points(k1).y, polygon.Solids(ya + 1).Points(k1).z, polygon.Solids(ya + 1).Points(k2).x, polygon.Solids(ya + 1).Points(k2).y, polygon.Solids(ya + 1).Points(k2).z, GirderGroupSettings.CShape.BB, yt1.x, yt1.y, yt1.z)
 
                             k1 = 1 : k2 = 2
-                            CalcMove3D(td.Solids(ya + 3).Points(k1).x, td.Solids(ya + 3).Points(k1).y, td.Solids(ya + 3).Points(k1).z, td.Solids(ya + 3).Points(k1).x, td.Solids(ya + 3).Points(k1).y, td.Solids(ya + 3).Points(k1).z, td.Solids(ya + 3).Points(k2).x, td.Solids(ya + 3).Points(k2).y, td.Solids(ya + 3).Points(k2).z, GirderGroupSettings.CShape.BB, yd2.x, yd2.y, yd2.z)
+                            CalcMove3D(polygon.Solids(ya + 3).Points(k1).x, polygon.Solids(ya + 3).Points(k1).y, polygon.Solids(ya + 3).Points(k1).z, polygon.Solids(ya + 3).Points(k1).x, polygon.Solids(ya + 3).Points(k1).y, polygon.Solids(ya + 3).Points(k1).z, polygon.Solids(ya + 3).Points(k2).x, polygon.Solids(ya + 3).Points(k2).y, polygon.Solids(ya + 3).Points(k2).z, GirderGroupSettings.CShape.BB, yd2.x, yd2.y, yd2.z)
                             k1 = 5 : k2 = 6
-                            CalcMove3D(td.Solids(ya + 3).Points(k1).x, td.Solids(ya + 3).Points(k1).y, td.Solids(ya + 3).Points(k1).z, td.Solids(ya + 3).Points(k1).x, td.Solids(ya + 3).Points(k1).y, td.Solids(ya + 3).Points(k1).z, td.Solids(ya + 3).Points(k2).x, td.Solids(ya + 3).Points(k2).y, td.Solids(ya + 3).Points(k2).z, GirderGroupSettings.CShape.BB, yt2.x, yt2.y, yt2.z)
+                            CalcMove3D(polygon.Solids(ya + 3).Points(k1).x, polygon.Solids(ya + 3).Points(k1).y, polygon.Solids(ya + 3).Points(k1).z, polygon.Solids(ya + 3).Points(k1).x, polygon.Solids(ya + 3).Points(k1).y, polygon.Solids(ya + 3).Points(k1).z, polygon.Solids(ya + 3).Points(k2).x, polygon.Solids(ya + 3).Points(k2).y, polygon.Solids(ya + 3).Points(k2).z, GirderGroupSettings.CShape.BB, yt2.x, yt2.y, yt2.z)
 
                             xu(1) = New Point3D(yd1.x, yd1.y, yd1.z)
                             xu(2) = New Point3D(yd2.x, yd2.y, yd2.z)
-                            xu(3) = New Point3D(td.Solids(ya + 3).Points(3).x, td.Solids(ya + 3).Points(3).y, td.Solids(ya + 3).Points(3).z)
-                            xu(4) = New Point3D(td.Solids(ya + 0).Points(4).x, td.Solids(ya + 0).Points(4).y, td.Solids(ya + 0).Points(4).z)
+                            xu(3) = New Point3D(polygon.Solids(ya + 3).Points(3).x, polygon.Solids(ya + 3).Points(3).y, polygon.Solids(ya + 3).Points(3).z)
+                            xu(4) = New Point3D(polygon.Solids(ya + 0).Points(4).x, polygon.Solids(ya + 0).Points(4).y, polygon.Solids(ya + 0).Points(4).z)
 
                             xu(5) = New Point3D(yt1.x, yt1.y, yt1.z)
                             xu(6) = New Point3D(yt2.x, yt2.y, yt2.z)
-                            xu(7) = New Point3D(td.Solids(ya + 3).Points(7).x, td.Solids(ya + 3).Points(7).y, td.Solids(ya + 3).Points(7).z)
-                            xu(8) = New Point3D(td.Solids(ya + 0).Points(8).x, td.Solids(ya + 0).Points(8).y, td.Solids(ya + 0).Points(8).z)
+                            xu(7) = New Point3D(polygon.Solids(ya + 3).Points(7).x, polygon.Solids(ya + 3).Points(7).y, polygon.Solids(ya + 3).Points(7).z)
+                            xu(8) = New Point3D(polygon.Solids(ya + 0).Points(8).x, polygon.Solids(ya + 0).Points(8).y, polygon.Solids(ya + 0).Points(8).z)
 
                             Dim xs As New Polygon3DArrayxStructure.Polygon3DSolid(8)
                             For xi = 1 To 8
@@ -343,7 +343,7 @@ Partial Friend Class SolidBuilder2
                                 xs.Points(xi).y = xu(xi).y
                                 xs.Points(xi).z = xu(xi).z
                             Next xi
-                            DrawSolidEdges(drawName, xs, tc.Simple)
+                            DrawSolidEdges(drawName, xs, drawing.Simple)
 
                         Next ya
                     Case Else
@@ -352,15 +352,15 @@ Partial Friend Class SolidBuilder2
                         ' This is the three-solid layout used by every shape not named above. The
                         ' box takes corners 1, 2, 5 and 6 from the first solid and corners 3, 4, 7
                         ' and 8 from the second.
-                        For yx = 1 To td.SolidNum Step 3
-                            xu(1) = New Point3D(td.Solids(yx + 0).Points(1).x, td.Solids(yx + 0).Points(1).y, td.Solids(yx + 0).Points(1).z)
-                            xu(2) = New Point3D(td.Solids(yx + 0).Points(2).x, td.Solids(yx + 0).Points(2).y, td.Solids(yx + 0).Points(2).z)
-                            xu(3) = New Point3D(td.Solids(yx + 1).Points(3).x, td.Solids(yx + 1).Points(3).y, td.Solids(yx + 1).Points(3).z)
-                            xu(4) = New Point3D(td.Solids(yx + 1).Points(4).x, td.Solids(yx + 1).Points(4).y, td.Solids(yx + 1).Points(4).z)
-                            xu(5) = New Point3D(td.Solids(yx + 0).Points(5).x, td.Solids(yx + 0).Points(5).y, td.Solids(yx + 0).Points(5).z)
-                            xu(6) = New Point3D(td.Solids(yx + 0).Points(6).x, td.Solids(yx + 0).Points(6).y, td.Solids(yx + 0).Points(6).z)
-                            xu(7) = New Point3D(td.Solids(yx + 1).Points(7).x, td.Solids(yx + 1).Points(7).y, td.Solids(yx + 1).Points(7).z)
-                            xu(8) = New Point3D(td.Solids(yx + 1).Points(8).x, td.Solids(yx + 1).Points(8).y, td.Solids(yx + 1).Points(8).z)
+                        For yx = 1 To polygon.SolidNum Step 3
+                            xu(1) = New Point3D(polygon.Solids(yx + 0).Points(1).x, polygon.Solids(yx + 0).Points(1).y, polygon.Solids(yx + 0).Points(1).z)
+                            xu(2) = New Point3D(polygon.Solids(yx + 0).Points(2).x, polygon.Solids(yx + 0).Points(2).y, polygon.Solids(yx + 0).Points(2).z)
+                            xu(3) = New Point3D(polygon.Solids(yx + 1).Points(3).x, polygon.Solids(yx + 1).Points(3).y, polygon.Solids(yx + 1).Points(3).z)
+                            xu(4) = New Point3D(polygon.Solids(yx + 1).Points(4).x, polygon.Solids(yx + 1).Points(4).y, polygon.Solids(yx + 1).Points(4).z)
+                            xu(5) = New Point3D(polygon.Solids(yx + 0).Points(5).x, polygon.Solids(yx + 0).Points(5).y, polygon.Solids(yx + 0).Points(5).z)
+                            xu(6) = New Point3D(polygon.Solids(yx + 0).Points(6).x, polygon.Solids(yx + 0).Points(6).y, polygon.Solids(yx + 0).Points(6).z)
+                            xu(7) = New Point3D(polygon.Solids(yx + 1).Points(7).x, polygon.Solids(yx + 1).Points(7).y, polygon.Solids(yx + 1).Points(7).z)
+                            xu(8) = New Point3D(polygon.Solids(yx + 1).Points(8).x, polygon.Solids(yx + 1).Points(8).y, polygon.Solids(yx + 1).Points(8).z)
 
                             Dim xs As New Polygon3DArrayxStructure.Polygon3DSolid(8)
                             For xi = 1 To 8
@@ -368,7 +368,7 @@ Partial Friend Class SolidBuilder2
                                 xs.Points(xi).y = xu(xi).y
                                 xs.Points(xi).z = xu(xi).z
                             Next xi
-                            DrawSolidEdges(drawName, xs, tc.Simple)
+                            DrawSolidEdges(drawName, xs, drawing.Simple)
                         Next yx
 
                     End Select
@@ -376,15 +376,15 @@ Partial Friend Class SolidBuilder2
 
                 ' For every non-pipe shape, the detail view draws each stored solid as it is, with
                 ' no merging.
-                For xg = 1 To td.SolidNum
-                    DrawSolidEdges(drawName, td.Solids(xg), tc.Detail)
+                For xg = 1 To polygon.SolidNum
+                    DrawSolidEdges(drawName, polygon.Solids(xg), drawing.Detail)
                 Next xg
 
         End Select
         'オブジェクトデータ設定ここまで-------------------------------------------------------------------------
 
 
-        Return tc
+        Return drawing
 
     End Function
 
