@@ -9,47 +9,47 @@ Partial Friend Class SolidBuilder2
     ''' </summary>
     Private Shared Sub BuildOffsetSolids(ByVal member As FileFormat.GGGHAIxStructure, ByVal section As FileFormat.GGGSTAxStructure, ByVal startNode As FileFormat.KEINODExStructure, ByVal endNode As FileFormat.KEINODExStructure, ByRef girderPoly As FileFormat.Polygon3DArrayxStructure, ByRef sleevePoly As FileFormat.Polygon3DArrayxStructure)
 
-        Dim a3 As New CoordTool.Point3D, b3 As New CoordTool.Point3D
-        Dim s3 As New CoordTool.Point3D, t3 As New CoordTool.Point3D
-        Dim m3 As New CoordTool.Point3D, n3 As New CoordTool.Point3D
-        Dim r3 As New CoordTool.Point3D
+        Dim nodeStart As New CoordTool.Point3D, nodeEnd As New CoordTool.Point3D
+        Dim memberStart As New CoordTool.Point3D, memberEnd As New CoordTool.Point3D
+        Dim cutStart As New CoordTool.Point3D, cutEnd As New CoordTool.Point3D
+        Dim crossPoint As New CoordTool.Point3D
         Dim z As Integer
-        Dim k2 As Double = 0.1
+        Dim boxMargin As Double = 0.1
 
         Dim KCPARy(0) As FileFormat.Polygon3DArrayxStructure.Polygon3DSolid
         KCPARy(0) = New FileFormat.Polygon3DArrayxStructure.Polygon3DSolid
         Dim HCPARy(0) As FileFormat.Polygon3DArrayxStructure.Polygon3DSolid
         HCPARy(0) = New FileFormat.Polygon3DArrayxStructure.Polygon3DSolid
 
-        a3.x = startNode.PosiX
-        b3.x = endNode.PosiX
-        a3.y = startNode.PosiY
-        b3.y = endNode.PosiY
-        a3.z = startNode.PosiZ
-        b3.z = endNode.PosiZ
+        nodeStart.x = startNode.PosiX
+        nodeEnd.x = endNode.PosiX
+        nodeStart.y = startNode.PosiY
+        nodeEnd.y = endNode.PosiY
+        nodeStart.z = startNode.PosiZ
+        nodeEnd.z = endNode.PosiZ
 
-        s3.x = a3.x + member.OffsetRC.SX
-        t3.x = b3.x + member.OffsetRC.EX
-        s3.y = a3.y + member.OffsetRC.SY
-        t3.y = b3.y + member.OffsetRC.EY
-        s3.z = a3.z + member.OffsetRC.SZ
-        t3.z = b3.z + member.OffsetRC.EZ
+        memberStart.x = nodeStart.x + member.OffsetRC.SX
+        memberEnd.x = nodeEnd.x + member.OffsetRC.EX
+        memberStart.y = nodeStart.y + member.OffsetRC.SY
+        memberEnd.y = nodeEnd.y + member.OffsetRC.EY
+        memberStart.z = nodeStart.z + member.OffsetRC.SZ
+        memberEnd.z = nodeEnd.z + member.OffsetRC.EZ
 
-        ' When no face is hit, m3 and n3 stay at the offset ends, untrimmed.
-        m3 = New CoordTool.Point3D(s3)
-        n3 = New CoordTool.Point3D(t3)
+        ' When no face is hit, cutStart and cutEnd stay at the offset ends, untrimmed.
+        cutStart = New CoordTool.Point3D(memberStart)
+        cutEnd = New CoordTool.Point3D(memberEnd)
 
         ' Offset ends closer than 1e-6 write nothing, and girderPoly and sleevePoly are left as they were. The same
         ' holds at the second distance check below.
-        If CoordTool.PointPointDist3D(s3, t3) >= 0.000001 Then
+        If CoordTool.PointPointDist3D(memberStart, memberEnd) >= 0.000001 Then
             Dim HCPPOA, HCPPOB As CoordTool.Point3D
             Dim KCPPOA, KCPPOB As CoordTool.Point3D
             Dim HCNode, KCNode As FileFormat.KEINODExStructure
-            HCPPOA = New CoordTool.Point3D(s3)
-            HCPPOB = New CoordTool.Point3D(s3)
+            HCPPOA = New CoordTool.Point3D(memberStart)
+            HCPPOB = New CoordTool.Point3D(memberStart)
             Dim HCPPOS As New CoordTool.Plane3D
-            KCPPOA = New CoordTool.Point3D(t3)
-            KCPPOB = New CoordTool.Point3D(t3)
+            KCPPOA = New CoordTool.Point3D(memberEnd)
+            KCPPOB = New CoordTool.Point3D(memberEnd)
             Dim KCPPOS As New CoordTool.Plane3D
             Dim SLI, SLJ, [SET] As Integer
 
@@ -59,11 +59,11 @@ Partial Friend Class SolidBuilder2
                 If A = 1 Then
                     HAIMENtudo = 0
                     HCNode = New FileFormat.KEINODExStructure(startNode)
-                    HCPPOB = New CoordTool.Point3D(s3)
+                    HCPPOB = New CoordTool.Point3D(memberStart)
                 Else
                     HAIMENtudo = 1
                     KCNode = New FileFormat.KEINODExStructure(endNode)
-                    KCPPOB = New CoordTool.Point3D(t3)
+                    KCPPOB = New CoordTool.Point3D(memberEnd)
                 End If
 
                 Dim HCPBIMid(0) As String
@@ -107,7 +107,7 @@ Partial Friend Class SolidBuilder2
                     mlen = Double.MaxValue
                     ' This is the plan angle of the offset axis, used only to turn the
                     ' axis-and-radius solids.
-                    degree1 = CoordTool.PointPointDegree360(s3.x, s3.y, t3.x, t3.y)
+                    degree1 = CoordTool.PointPointDegree360(memberStart.x, memberStart.y, memberEnd.x, memberEnd.y)
                     For xi = 1 To UBound(KCSBIMid)
                         k3o = SetDataClass.SearchPolyData(New Integer() {0, 2102, 2202, 2302}, KCSBIMid(xi), Poly3D.AllData.PolygonArray)
 
@@ -171,11 +171,11 @@ Partial Friend Class SolidBuilder2
                                     SenLanZu1 = New CoordTool.Plane3D(PolySolid(SLI), PolySolid(SLJ), PolySolid(ou))
 
                                     ' A result of -1 skips this face.
-                                    If CoordTool.CalcCrossLinePlane(s3, t3, SenLanZu1, r3) <> -1 Then
+                                    If CoordTool.CalcCrossLinePlane(memberStart, memberEnd, SenLanZu1, crossPoint) <> -1 Then
                                         ' Only X and Y are tested against the face bounds, widened
-                                        ' by k2 on each side. Z is not checked.
-                                        If PoMaCoA1.Xmin - k2 <= r3.x And r3.x <= PoMaCoA1.Xmax + k2 And
-                                           PoMaCoA1.Ymin - k2 <= r3.y And r3.y <= PoMaCoA1.Ymax + k2 Then
+                                        ' by boxMargin on each side. Z is not checked.
+                                        If PoMaCoA1.Xmin - boxMargin <= crossPoint.x And crossPoint.x <= PoMaCoA1.Xmax + boxMargin And
+                                           PoMaCoA1.Ymin - boxMargin <= crossPoint.y And crossPoint.y <= PoMaCoA1.Ymax + boxMargin Then
                                             Dim SK1 As Double = 0
                                             If A = 1 Then
                                                 ' The start is trimmed only when DeLengRC is zero or
@@ -183,29 +183,29 @@ Partial Friend Class SolidBuilder2
                                                 ' negative. So with DeLengRC 0 both ends are
                                                 ' trimmed.
                                                 If member.DeLengRC >= 0 Then
-                                                    SK1 = CoordTool.PointPointDist3D(t3, r3)
-                                                    ' At the start the distance is taken from t3, so the
+                                                    SK1 = CoordTool.PointPointDist3D(memberEnd, crossPoint)
+                                                    ' At the start the distance is taken from memberEnd, so the
                                                     ' kept hit is the face nearest the opposite end. The
-                                                    ' end mirrors this from s3.
+                                                    ' end mirrors this from memberStart.
                                                     If mlen > SK1 Then
                                                         mlen = SK1
                                                         BinZan1 = KCSBIMid(xi)
-                                                        ot1 = CoordTool.LinePointDist3D(f3, d3, r3)
+                                                        ot1 = CoordTool.LinePointDist3D(f3, d3, crossPoint)
                                                         ' The face plane is kept so the adjusted ends can be
                                                         ' cut against it again later.
                                                         HCPPOS = SenLanZu1.Clone
-                                                        m3 = New CoordTool.Point3D(r3)
+                                                        cutStart = New CoordTool.Point3D(crossPoint)
                                                     End If
                                                 End If
                                             Else
                                                 If member.DeLengRC <= 0 Then
-                                                    SK1 = CoordTool.PointPointDist3D(s3, r3)
+                                                    SK1 = CoordTool.PointPointDist3D(memberStart, crossPoint)
                                                     If mlen > SK1 Then
                                                         mlen = SK1
                                                         BinZan1 = KCSBIMid(xi)
-                                                        ot2 = CoordTool.LinePointDist3D(f3, d3, r3)
+                                                        ot2 = CoordTool.LinePointDist3D(f3, d3, crossPoint)
                                                         KCPPOS = SenLanZu1.Clone
-                                                        n3 = New CoordTool.Point3D(r3)
+                                                        cutEnd = New CoordTool.Point3D(crossPoint)
                                                     End If
                                                 End If
                                             End If
@@ -261,13 +261,13 @@ Partial Friend Class SolidBuilder2
                     Dim POSiS(0) As CoordTool.Point3D
                     Dim POSiE(0) As CoordTool.Point3D
 
-                    CalcSub.CollectIntersectingMembers(section, member.GroupId6, 0, startNode, s3, HCPBIMid, KCSBIMid, KCSBUFtemp, 8, POSiS, POSiE)
+                    CalcSub.CollectIntersectingMembers(section, member.GroupId6, 0, startNode, memberStart, HCPBIMid, KCSBIMid, KCSBUFtemp, 8, POSiS, POSiE)
                     ' This is reassigned after each collection, so it holds section as it was before the
                     ' width and length changes below.
                     FileFormat.GirderGroupSettings = section.Clone
 
                     For max = 1 To UBound(KCSBIMid)
-                        Dim se3 As Double = CoordTool.LineLineDegree(s3.x, s3.y, t3.x, t3.y, POSiS(max).x, POSiS(max).y, POSiE(max).x, POSiE(max).y)
+                        Dim se3 As Double = CoordTool.LineLineDegree(memberStart.x, memberStart.y, memberEnd.x, memberEnd.y, POSiS(max).x, POSiS(max).y, POSiE(max).x, POSiE(max).y)
 
                         ' A crossing member within 45 degrees of parallel to the girder sets the
                         ' flag, counting both directions and the inclusive limits. Members between
@@ -288,10 +288,10 @@ Partial Friend Class SolidBuilder2
                     ReDim KCSBUFtemp(0)
                     ReDim POSiS(0)
                     ReDim POSiE(0)
-                    CalcSub.CollectIntersectingMembers(section, member.GroupId6, 1, endNode, t3, HCPBIMid, KCSBIMid, KCSBUFtemp, 8, POSiS, POSiE)
+                    CalcSub.CollectIntersectingMembers(section, member.GroupId6, 1, endNode, memberEnd, HCPBIMid, KCSBIMid, KCSBUFtemp, 8, POSiS, POSiE)
                     FileFormat.GirderGroupSettings = section.Clone
                     For max = 1 To UBound(KCSBIMid)
-                        Dim se3 As Double = CoordTool.LineLineDegree(s3.x, s3.y, t3.x, t3.y, POSiS(max).x, POSiS(max).y, POSiE(max).x, POSiE(max).y)
+                        Dim se3 As Double = CoordTool.LineLineDegree(memberStart.x, memberStart.y, memberEnd.x, memberEnd.y, POSiS(max).x, POSiS(max).y, POSiE(max).x, POSiE(max).y)
 
                         If -180 <= se3 And se3 <= -135 Then
                             by1 = 1 : Exit For
@@ -327,36 +327,36 @@ Partial Friend Class SolidBuilder2
             End If
 
             ' Ties, including a vertical girder, go to z 1. z is taken before the length and plane
-            ' adjustments move m3 and n3.
-            If Math.Abs(m3.x - n3.x) > Math.Abs(m3.y - n3.y) Then
+            ' adjustments move cutStart and cutEnd.
+            If Math.Abs(cutStart.x - cutEnd.x) > Math.Abs(cutStart.y - cutEnd.y) Then
                 z = 0
             Else
                 z = 1
             End If
-            If CoordTool.PointPointDist3D(m3, n3) >= 0.000001 Then
+            If CoordTool.PointPointDist3D(cutStart, cutEnd) >= 0.000001 Then
                 Dim w As Double
                 ' With a negative DeLengRC the length counts from the end. SP is that length less
                 ' the part already trimmed off the end; for example, -3 with 0.2 trimmed gives
-                ' 2.8. The start is then rebuilt from n3 using SP, and the right length is capped
+                ' 2.8. The start is then rebuilt from cutEnd using SP, and the right length is capped
                 ' at SP.
                 If member.DeLengRC < 0 Then
                     Dim SP As Double
-                    SP = Math.Abs(member.DeLengRC) - CoordTool.PointPointDist3D(t3, n3)
+                    SP = Math.Abs(member.DeLengRC) - CoordTool.PointPointDist3D(memberEnd, cutEnd)
                     section.LeftLengthRc = 0
-                    CoordTool.CalcMove3D(n3, n3, m3, SP, r3)
-                    m3 = New CoordTool.Point3D(r3)
+                    CoordTool.CalcMove3D(cutEnd, cutEnd, cutStart, SP, crossPoint)
+                    cutStart = New CoordTool.Point3D(crossPoint)
                     If SP < section.RightLengthRc Then section.RightLengthRc = SP
                 End If
                 ' This mirrors the negative case, counting from the start.
                 If member.DeLengRC > 0 Then
                     Dim SP As Double
-                    SP = Math.Abs(member.DeLengRC) - CoordTool.PointPointDist3D(s3, m3)
+                    SP = Math.Abs(member.DeLengRC) - CoordTool.PointPointDist3D(memberStart, cutStart)
                     section.RightLengthRc = 0
-                    CoordTool.CalcMove3D(m3, m3, n3, SP, r3)
-                    n3 = New CoordTool.Point3D(r3)
+                    CoordTool.CalcMove3D(cutStart, cutStart, cutEnd, SP, crossPoint)
+                    cutEnd = New CoordTool.Point3D(crossPoint)
                     If SP < section.LeftLengthRc Then section.LeftLengthRc = SP
                 End If
-                w = CoordTool.PointPointDist3D(m3, n3)
+                w = CoordTool.PointPointDist3D(cutStart, cutEnd)
                 ' Except for type "A", a zero end length defaults to a quarter of the span. It is
                 ' applied only at the ends that DeLengRC allows; for example, w 8 gives 2.
                 If section.TypeRC <> "A" Then
@@ -379,40 +379,40 @@ Partial Friend Class SolidBuilder2
                     End If
                 End If
                 Dim BFOO As Integer
-                ' The ends are cut again against the face planes kept above. s3 and t3 take the
+                ' The ends are cut again against the face planes kept above. memberStart and memberEnd take the
                 ' cut points too, so the stored start and end match the solids. The second cut
-                ' uses the already updated m3.
-                BFOO = CoordTool.CalcCrossLinePlane(m3, n3, HCPPOS, r3)
+                ' uses the already updated cutStart.
+                BFOO = CoordTool.CalcCrossLinePlane(cutStart, cutEnd, HCPPOS, crossPoint)
                 If BFOO <> -1 Then
-                    s3 = New CoordTool.Point3D(r3)
-                    m3 = New CoordTool.Point3D(r3)
+                    memberStart = New CoordTool.Point3D(crossPoint)
+                    cutStart = New CoordTool.Point3D(crossPoint)
                 End If
-                BFOO = CoordTool.CalcCrossLinePlane(m3, n3, KCPPOS, r3)
+                BFOO = CoordTool.CalcCrossLinePlane(cutStart, cutEnd, KCPPOS, crossPoint)
                 If BFOO <> -1 Then
-                    t3 = New CoordTool.Point3D(r3)
-                    n3 = New CoordTool.Point3D(r3)
+                    memberEnd = New CoordTool.Point3D(crossPoint)
+                    cutEnd = New CoordTool.Point3D(crossPoint)
                 End If
 
                 ' The other builder also runs when the adjusted ends share the same X here, or the
                 ' same Y below.
                 If z = 0 Then
-                    BuildPolygonSolids(member, section, nptype, m3, n3, KCPARy, HCPARy)
-                    If m3.x = n3.x Then
-                        BuildPolygonSolids2(member, section, nptype, m3, n3, KCPARy, HCPARy)
+                    BuildPolygonSolids(member, section, nptype, cutStart, cutEnd, KCPARy, HCPARy)
+                    If cutStart.x = cutEnd.x Then
+                        BuildPolygonSolids2(member, section, nptype, cutStart, cutEnd, KCPARy, HCPARy)
                     End If
                 Else
-                    BuildPolygonSolids2(member, section, nptype, m3, n3, KCPARy, HCPARy)
-                    If m3.y = n3.y Then
-                        BuildPolygonSolids(member, section, nptype, m3, n3, KCPARy, HCPARy)
+                    BuildPolygonSolids2(member, section, nptype, cutStart, cutEnd, KCPARy, HCPARy)
+                    If cutStart.y = cutEnd.y Then
+                        BuildPolygonSolids(member, section, nptype, cutStart, cutEnd, KCPARy, HCPARy)
                     End If
                 End If
 
-                girderPoly.SinSx = s3.x
-                girderPoly.SinSy = s3.y
-                girderPoly.SinSz = s3.z
-                girderPoly.SinEx = t3.x
-                girderPoly.SinEy = t3.y
-                girderPoly.SinEz = t3.z
+                girderPoly.SinSx = memberStart.x
+                girderPoly.SinSy = memberStart.y
+                girderPoly.SinSz = memberStart.z
+                girderPoly.SinEx = memberEnd.x
+                girderPoly.SinEy = memberEnd.y
+                girderPoly.SinEz = memberEnd.z
 
                 ' Index 0 of the local arrays is unused, so SolidNum is the upper bound and solids
                 ' are copied from 1. Points are copied from 0. New solid and point objects are
@@ -438,12 +438,12 @@ Partial Friend Class SolidBuilder2
                 Next
 
                 ' sleevePoly gets the same start and end as girderPoly, but its solids come from HCPARy.
-                sleevePoly.SinSx = s3.x
-                sleevePoly.SinSy = s3.y
-                sleevePoly.SinSz = s3.z
-                sleevePoly.SinEx = t3.x
-                sleevePoly.SinEy = t3.y
-                sleevePoly.SinEz = t3.z
+                sleevePoly.SinSx = memberStart.x
+                sleevePoly.SinSy = memberStart.y
+                sleevePoly.SinSz = memberStart.z
+                sleevePoly.SinEx = memberEnd.x
+                sleevePoly.SinEy = memberEnd.y
+                sleevePoly.SinEz = memberEnd.z
                 sleevePoly.SolidNum = UBound(HCPARy)
                 ReDim sleevePoly.Solids(UBound(HCPARy))
                 For [SET] = 1 To UBound(HCPARy)
