@@ -312,11 +312,11 @@ Partial Friend Class PolygonSplitter
                                                                 ' corners and movedCorners run from 0 to 8 with slot
                                                                 ' 0 unused, matching the 1-based corner numbering of
                                                                 ' colX.
-                                                                Dim corners(8) As GarroLor.CoordTool.Point3D
+                                                                Dim corners(CornerCount) As GarroLor.CoordTool.Point3D
                                                                 For cornerNo As Integer = 1 To CornerCount
                                                                     corners(cornerNo) = New GarroLor.CoordTool.Point3D(colX(boxNo, cornerNo), colY(boxNo, cornerNo), colZ(boxNo, cornerNo))
                                                                 Next
-                                                                Dim movedCorners(8) As GarroLor.CoordTool.Point3D
+                                                                Dim movedCorners(CornerCount) As GarroLor.CoordTool.Point3D
                                                                 ' Every corner is moved by pinGap along the line to
                                                                 ' its partner in the pairs 1-2, 3-4, 5-6 and 7-8.
                                                                 ' Positions are read from corners and written to
@@ -567,11 +567,11 @@ Partial Friend Class PolygonSplitter
                                                         GirderGroupSettings = SetDataClass.SetGGGsta(savedSta)
                                                         For boxNo As Integer = 1 To UBound(colX)
                                                             If reinforced = True Then
-                                                                Dim corners(8) As GarroLor.CoordTool.Point3D
+                                                                Dim corners(CornerCount) As GarroLor.CoordTool.Point3D
                                                                 For cornerNo As Integer = 1 To CornerCount
                                                                     corners(cornerNo) = New GarroLor.CoordTool.Point3D(colX(boxNo, cornerNo), colY(boxNo, cornerNo), colZ(boxNo, cornerNo))
                                                                 Next
-                                                                Dim movedCorners(8) As GarroLor.CoordTool.Point3D
+                                                                Dim movedCorners(CornerCount) As GarroLor.CoordTool.Point3D
                                                                 For cornerNo As Integer = 1 To CornerCount
                                                                     Select Case cornerNo
                                                                         Case 1
