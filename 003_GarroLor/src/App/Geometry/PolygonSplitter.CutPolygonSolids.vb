@@ -232,20 +232,20 @@ Partial Class PolygonSplitter
                         ' start misses it. Because distance starts at MaxValue, the first edge
                         ' always sets maxH to its mid-height, which replaces any crossing height
                         ' found just above. Example: an edge with z 3000 and 3100 gives 3050.
-                        Dim w As Double = Math.Abs(CoordTool.LinePointDist(dx(1), dy(1), dx(2), dy(2), H3DPoly.SinSx, H3DPoly.SinSy))
+                        Dim edgeDistance As Double = Math.Abs(CoordTool.LinePointDist(dx(1), dy(1), dx(2), dy(2), H3DPoly.SinSx, H3DPoly.SinSy))
                         ' AndAlso binds tighter than OrElse. A strictly nearer edge always wins.
                         ' Only when two edges are within 0.00001 of each other does the higher
                         ' mid-height win.
-                        If distance > w OrElse Math.Abs(distance - w) < 0.00001 AndAlso maxH < (dz(1) + dz(2)) / 2 Then
+                        If distance > edgeDistance OrElse Math.Abs(distance - edgeDistance) < 0.00001 AndAlso maxH < (dz(1) + dz(2)) / 2 Then
                             isFlg = True
                             maxH = (dz(1) + dz(2)) / 2
-                            distance = w
+                            distance = edgeDistance
                         End If
-                        w = Math.Abs(CoordTool.LinePointDist(dx(3), dy(3), dx(4), dy(4), H3DPoly.SinSx, H3DPoly.SinSy))
-                        If distance > w OrElse Math.Abs(distance - w) < 0.00001 AndAlso maxH < (dz(3) + dz(4)) / 2 Then
+                        edgeDistance = Math.Abs(CoordTool.LinePointDist(dx(3), dy(3), dx(4), dy(4), H3DPoly.SinSx, H3DPoly.SinSy))
+                        If distance > edgeDistance OrElse Math.Abs(distance - edgeDistance) < 0.00001 AndAlso maxH < (dz(3) + dz(4)) / 2 Then
                             isFlg = True
                             maxH = (dz(3) + dz(4)) / 2
-                            distance = w
+                            distance = edgeDistance
                         End If
                     Next j
                     ' Keeps the highest height over all records, and the record that gave it, for
@@ -318,12 +318,12 @@ ContinueLLLHane1:
                 Dim maxZ As Double = System.Double.MinValue
                 For i = 1 To UBound(WorkX)
                     ' The plane comes from the three points after the halved value in column 0.
-                    ' Example: 8 gives a = 4, so points 5, 6 and 7 are used. 5 gives CInt(2.5) = 2
+                    ' Example: 8 gives halfCount = 4, so points 5, 6 and 7 are used. 5 gives CInt(2.5) = 2
                     ' under banker's rounding, so points 3, 4 and 5 are used.
-                    Dim a As Integer = CInt(WorkX(i, 0) / 2)
-                    Call CoordTool.CalcMartinNewell(WorkX(i, a + 1), WorkY(i, a + 1), WorkZ(i, a + 1),
-                                            WorkX(i, a + 2), WorkY(i, a + 2), WorkZ(i, a + 2),
-                                            WorkX(i, a + 3), WorkY(i, a + 3), WorkZ(i, a + 3),
+                    Dim halfCount As Integer = CInt(WorkX(i, 0) / 2)
+                    Call CoordTool.CalcMartinNewell(WorkX(i, halfCount + 1), WorkY(i, halfCount + 1), WorkZ(i, halfCount + 1),
+                                            WorkX(i, halfCount + 2), WorkY(i, halfCount + 2), WorkZ(i, halfCount + 2),
+                                            WorkX(i, halfCount + 3), WorkY(i, halfCount + 3), WorkZ(i, halfCount + 3),
                                             Shari2MNa, Shari2MNb, Shari2MNc, Shari2MNd)
                     If CoordTool.CalcCrossLinePlane(H3DPoly.SinSx, H3DPoly.SinSy, H3DPoly.SinSz, H3DPoly.SinEx, H3DPoly.SinEy, H3DPoly.SinEz, Shari2MNa, Shari2MNb, Shari2MNc, Shari2MNd, tmpX, tmpY, tmpZ) <> -1 Then
                         '交点がある
@@ -603,19 +603,19 @@ ContinueLLHJL1:
                                 lastZ = tmpZ
                             End If
                         ElseIf Not isFlg Then
-                            Dim w As Double = Math.Abs(CoordTool.LinePointDist(dx(1), dy(1), dx(2), dy(2), H3DPoly.SinSx, H3DPoly.SinSy))
+                            Dim edgeDistance As Double = Math.Abs(CoordTool.LinePointDist(dx(1), dy(1), dx(2), dy(2), H3DPoly.SinSx, H3DPoly.SinSy))
                             ' Ties here prefer the lower mid-height, the opposite of the other
                             ' passes, because this branch keeps the smallest height.
-                            If distance > w OrElse (Math.Abs(distance - w) < 0.00001 AndAlso maxH > (dz(1) + dz(2)) / 2) Then
+                            If distance > edgeDistance OrElse (Math.Abs(distance - edgeDistance) < 0.00001 AndAlso maxH > (dz(1) + dz(2)) / 2) Then
                                 isFlg1 = True
                                 maxH = (dz(1) + dz(2)) / 2
-                                distance = w
+                                distance = edgeDistance
                             End If
-                            w = Math.Abs(CoordTool.LinePointDist(dx(3), dy(3), dx(4), dy(4), H3DPoly.SinSx, H3DPoly.SinSy))
-                            If distance > w OrElse (Math.Abs(distance - w) < 0.00001 AndAlso maxH > (dz(3) + dz(4)) / 2) Then
+                            edgeDistance = Math.Abs(CoordTool.LinePointDist(dx(3), dy(3), dx(4), dy(4), H3DPoly.SinSx, H3DPoly.SinSy))
+                            If distance > edgeDistance OrElse (Math.Abs(distance - edgeDistance) < 0.00001 AndAlso maxH > (dz(3) + dz(4)) / 2) Then
                                 isFlg1 = True
                                 maxH = (dz(3) + dz(4)) / 2
-                                distance = w
+                                distance = edgeDistance
                             End If
                         End If
                     Next j
@@ -764,21 +764,21 @@ SkipLabel:
                         End If
                     End If
                     Dim DistTol As Double = 0.001
-                    Dim w As Double = Math.Abs(CoordTool.LinePointDist(dx(1), dy(1), dx(2), dy(2), H3DPoly.SinEx, H3DPoly.SinEy))
+                    Dim edgeDistance As Double = Math.Abs(CoordTool.LinePointDist(dx(1), dy(1), dx(2), dy(2), H3DPoly.SinEx, H3DPoly.SinEy))
                     ' And/Or here do not short-circuit, and And binds tighter than Or. A new edge
                     ' must be nearer by more than DistTol (0.001) to win on distance. Within
                     ' DistTol, the higher mid-height wins. Distances use the stretched dx/dy
                     ' whenever the box test above passed.
-                    If distance > w And Math.Abs(distance - w) > DistTol Or Math.Abs(distance - w) < DistTol And maxH < (dz(1) + dz(2)) / 2 Then
+                    If distance > edgeDistance And Math.Abs(distance - edgeDistance) > DistTol Or Math.Abs(distance - edgeDistance) < DistTol And maxH < (dz(1) + dz(2)) / 2 Then
                         isFlg = True
                         maxH = (dz(1) + dz(2)) / 2
-                        distance = w
+                        distance = edgeDistance
                     End If
-                    w = Math.Abs(CoordTool.LinePointDist(dx(3), dy(3), dx(4), dy(4), H3DPoly.SinEx, H3DPoly.SinEy))
-                    If distance > w And Math.Abs(distance - w) > DistTol Or Math.Abs(distance - w) < DistTol And maxH < (dz(3) + dz(4)) / 2 Then
+                    edgeDistance = Math.Abs(CoordTool.LinePointDist(dx(3), dy(3), dx(4), dy(4), H3DPoly.SinEx, H3DPoly.SinEy))
+                    If distance > edgeDistance And Math.Abs(distance - edgeDistance) > DistTol Or Math.Abs(distance - edgeDistance) < DistTol And maxH < (dz(3) + dz(4)) / 2 Then
                         isFlg = True
                         maxH = (dz(3) + dz(4)) / 2
-                        distance = w
+                        distance = edgeDistance
                     End If
                 Next j
                 ' TopHaiRec is the last record that raised maxZ.
