@@ -120,26 +120,26 @@ Partial Friend Class SolidBuilder2
                                 ReDim PolySolid(8)
                                 ' PointNum -1 marks a solid stored as an axis from Points(1) to
                                 ' Points(2) with half-width PointFlag. It is expanded into an
-                                ' eight-corner box of section 2R by 2R, then turned about that
-                                ' axis by the girder's plan angle. For example, W3 at (0,0,0) with
-                                ' R 0.5 gives the first face from (-0.5,-0.5,0) to (0.5,0.5,0).
+                                ' eight-corner box of section 2 halfWidth by 2 halfWidth, then turned about that
+                                ' axis by the girder's plan angle. For example, axisStart at (0,0,0) with
+                                ' halfWidth 0.5 gives the first face from (-0.5,-0.5,0) to (0.5,0.5,0).
                                 If Poly3D.AllData.PolygonArray(k3o).Solids(z).PointNum = -1 Then
-                                    Dim W3, E3 As CoordTool.Point3D
-                                    Dim R As Double
-                                    R = Poly3D.AllData.PolygonArray(k3o).Solids(z).PointFlag
-                                    W3 = New CoordTool.Point3D(Poly3D.AllData.PolygonArray(k3o).Solids(z).Points(1).x, Poly3D.AllData.PolygonArray(k3o).Solids(z).Points(1).y, Poly3D.AllData.PolygonArray(k3o).Solids(z).Points(1).z)
-                                    E3 = New CoordTool.Point3D(Poly3D.AllData.PolygonArray(k3o).Solids(z).Points(2).x, Poly3D.AllData.PolygonArray(k3o).Solids(z).Points(2).y, Poly3D.AllData.PolygonArray(k3o).Solids(z).Points(2).z)
-                                    PolySolid(1) = New CoordTool.Point3D(W3.x - R, W3.y - R, W3.z)
-                                    PolySolid(2) = New CoordTool.Point3D(W3.x + R, W3.y - R, W3.z)
-                                    PolySolid(3) = New CoordTool.Point3D(W3.x + R, W3.y + R, W3.z)
-                                    PolySolid(4) = New CoordTool.Point3D(W3.x - R, W3.y + R, W3.z)
-                                    PolySolid(5) = New CoordTool.Point3D(E3.x - R, E3.y - R, E3.z)
-                                    PolySolid(6) = New CoordTool.Point3D(E3.x + R, E3.y - R, E3.z)
-                                    PolySolid(7) = New CoordTool.Point3D(E3.x + R, E3.y + R, E3.z)
-                                    PolySolid(8) = New CoordTool.Point3D(E3.x - R, E3.y + R, E3.z)
+                                    Dim axisStart, axisEnd As CoordTool.Point3D
+                                    Dim halfWidth As Double
+                                    halfWidth = Poly3D.AllData.PolygonArray(k3o).Solids(z).PointFlag
+                                    axisStart = New CoordTool.Point3D(Poly3D.AllData.PolygonArray(k3o).Solids(z).Points(1).x, Poly3D.AllData.PolygonArray(k3o).Solids(z).Points(1).y, Poly3D.AllData.PolygonArray(k3o).Solids(z).Points(1).z)
+                                    axisEnd = New CoordTool.Point3D(Poly3D.AllData.PolygonArray(k3o).Solids(z).Points(2).x, Poly3D.AllData.PolygonArray(k3o).Solids(z).Points(2).y, Poly3D.AllData.PolygonArray(k3o).Solids(z).Points(2).z)
+                                    PolySolid(1) = New CoordTool.Point3D(axisStart.x - halfWidth, axisStart.y - halfWidth, axisStart.z)
+                                    PolySolid(2) = New CoordTool.Point3D(axisStart.x + halfWidth, axisStart.y - halfWidth, axisStart.z)
+                                    PolySolid(3) = New CoordTool.Point3D(axisStart.x + halfWidth, axisStart.y + halfWidth, axisStart.z)
+                                    PolySolid(4) = New CoordTool.Point3D(axisStart.x - halfWidth, axisStart.y + halfWidth, axisStart.z)
+                                    PolySolid(5) = New CoordTool.Point3D(axisEnd.x - halfWidth, axisEnd.y - halfWidth, axisEnd.z)
+                                    PolySolid(6) = New CoordTool.Point3D(axisEnd.x + halfWidth, axisEnd.y - halfWidth, axisEnd.z)
+                                    PolySolid(7) = New CoordTool.Point3D(axisEnd.x + halfWidth, axisEnd.y + halfWidth, axisEnd.z)
+                                    PolySolid(8) = New CoordTool.Point3D(axisEnd.x - halfWidth, axisEnd.y + halfWidth, axisEnd.z)
                                     For SLJ = 1 To 8
                                         Dim TempSLO As New CoordTool.Point3D(PolySolid(SLJ))
-                                        CoordTool.AxisRotate(PolySolid(SLJ), W3, E3, degree1, TempSLO)
+                                        CoordTool.AxisRotate(PolySolid(SLJ), axisStart, axisEnd, degree1, TempSLO)
                                     Next
                                 Else
                                     For SLJ = 1 To 8
@@ -334,7 +334,7 @@ Partial Friend Class SolidBuilder2
                 z = 1
             End If
             If CoordTool.PointPointDist3D(cutStart, cutEnd) >= 0.000001 Then
-                Dim w As Double
+                Dim span As Double
                 ' With a negative DeLengRC the length counts from the end. SP is that length less
                 ' the part already trimmed off the end; for example, -3 with 0.2 trimmed gives
                 ' 2.8. The start is then rebuilt from cutEnd using SP, and the right length is capped
@@ -356,26 +356,26 @@ Partial Friend Class SolidBuilder2
                     cutEnd = New CoordTool.Point3D(crossPoint)
                     If SP < section.LeftLengthRc Then section.LeftLengthRc = SP
                 End If
-                w = CoordTool.PointPointDist3D(cutStart, cutEnd)
+                span = CoordTool.PointPointDist3D(cutStart, cutEnd)
                 ' Except for type "A", a zero end length defaults to a quarter of the span. It is
-                ' applied only at the ends that DeLengRC allows; for example, w 8 gives 2.
+                ' applied only at the ends that DeLengRC allows; for example, span 8 gives 2.
                 If section.TypeRC <> "A" Then
-                    If member.DeLengRC > 0 And section.LeftLengthRc = 0 Then section.LeftLengthRc = w / 4
-                    If member.DeLengRC < 0 And section.RightLengthRc = 0 Then section.RightLengthRc = w / 4
+                    If member.DeLengRC > 0 And section.LeftLengthRc = 0 Then section.LeftLengthRc = span / 4
+                    If member.DeLengRC < 0 And section.RightLengthRc = 0 Then section.RightLengthRc = span / 4
                     If member.DeLengRC = 0 Then
-                        If section.LeftLengthRc = 0 Then section.LeftLengthRc = w / 4
-                        If section.RightLengthRc = 0 Then section.RightLengthRc = w / 4
+                        If section.LeftLengthRc = 0 Then section.LeftLengthRc = span / 4
+                        If section.RightLengthRc = 0 Then section.RightLengthRc = span / 4
                     End If
                 End If
                 ' If both end lengths together reach the span, they are split in proportion and
-                ' each is shortened by 0.01 so they do not meet. For example, w 8 with 5 and 5
+                ' each is shortened by 0.01 so they do not meet. For example, span 8 with 5 and 5
                 ' gives a split at 4, then 3.99 and 3.99.
                 If section.LeftLengthRc > 0 And section.RightLengthRc > 0 Then
-                    If section.LeftLengthRc + section.RightLengthRc - w > -0.00001 Then
+                    If section.LeftLengthRc + section.RightLengthRc - span > -0.00001 Then
                         Dim SplitLen As Double
-                        SplitLen = w * section.LeftLengthRc / (section.LeftLengthRc + section.RightLengthRc)
+                        SplitLen = span * section.LeftLengthRc / (section.LeftLengthRc + section.RightLengthRc)
                         section.LeftLengthRc = SplitLen - 0.01
-                        section.RightLengthRc = w - SplitLen - 0.01
+                        section.RightLengthRc = span - SplitLen - 0.01
                     End If
                 End If
                 Dim BFOO As Integer
