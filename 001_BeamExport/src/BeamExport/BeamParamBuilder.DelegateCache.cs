@@ -314,17 +314,8 @@ namespace BeamExport {
 			internal BeamParamBuilder.ElementData2[] ArrayIdentity(BeamParamBuilder.ElementData2[] g) {
 				return g;
 			}
-			internal BeamParamBuilder.ElementData2[] ArrayIdentityAlt(BeamParamBuilder.ElementData2[] g) {
-				return g;
-			}
-			internal BeamParamBuilder.ElementData2[] ArrayIdentityAlt2(BeamParamBuilder.ElementData2[] g) {
-				return g;
-			}
 			internal bool IsMemberTypeParam(BeamParamBuilder.ParamEntry g) {
 				return g.ParamName == StringTable.Ή();
-			}
-			internal Vector3 IdentityXyzAlt(Vector3 g) {
-				return g;
 			}
 			internal List<BeamParamBuilder.ParamEntry> GetPolyParams(DiffBuilder.DiffMember g) {
 				return g.ParameterList;
@@ -339,29 +330,14 @@ namespace BeamExport {
 			internal BeamParamBuilder.ElementData2 FirstElement(BeamParamBuilder.ElementData2[] g) {
 				return g[0];
 			}
-			internal ValueTuple<BeamParamBuilder.ElementData2[], int> PairWithIndex(BeamParamBuilder.ElementData2[] g, int h) {
-				return new ValueTuple<BeamParamBuilder.ElementData2[], int>(g, h);
-			}
-			internal Vector3 IdentityXyzAlt2(Vector3 g) {
-				return g;
-			}
 			internal List<BeamParamBuilder.ParamEntry> GetParams(BeamParamBuilder.ElementData2 g) {
 				return g.Params;
 			}
-			internal string GetElementName(BeamParamBuilder.ElementData2 g) {
+			internal string GetNote(BeamParamBuilder.ElementData2 g) {
 				return g.Note;
 			}
 			internal int GetPolyIndexAlt(DiffBuilder.DiffMember g) {
 				return g.PolyIndex;
-			}
-			internal Vector3 IdentityXyzAlt3(Vector3 g) {
-				return g;
-			}
-			internal List<BeamParamBuilder.ParamEntry> GetParamsAlt(BeamParamBuilder.ElementData2 g) {
-				return g.Params;
-			}
-			internal string GetNameAlt(BeamParamBuilder.ElementData2 g) {
-				return g.Note;
 			}
 			internal bool IsBraPolygon(DiffBuilder.DiffMember g) {
 				return g.IsBrace;
@@ -375,62 +351,20 @@ namespace BeamExport {
 			internal BeamParamBuilder.ElementData2 IdentityElement(BeamParamBuilder.ElementData2 g) {
 				return g;
 			}
-			internal BeamParamBuilder.ElementData2 IdentityElementAlt(BeamParamBuilder.ElementData2 g) {
-				return g;
-			}
-			internal BeamParamBuilder.ElementData2 IdentityElementAlt2(BeamParamBuilder.ElementData2 g) {
-				return g;
-			}
-			internal Vector3 IdentityXyzAlt4(Vector3 g) {
-				return g;
-			}
 			internal bool IsParamKindEta(BeamParamBuilder.ParamEntry g) {
 				return g.ParamName == StringTable.Έ();
 			}
 			internal ValueTuple<BeamParamBuilder.ElementData2, int> PairElementWithIndex(BeamParamBuilder.ElementData2 g, int h) {
 				return new ValueTuple<BeamParamBuilder.ElementData2, int>(g, h);
 			}
-			internal Vector3 IdentityXyzAlt5(Vector3 g) {
-				return g;
-			}
 			internal Vector3 GetPointXyz(DiffBuilder.MemberEnd g) {
 				return g.EndPoint;
-			}
-			internal Vector3 IdentityXyzAlt6(Vector3 g) {
-				return g;
 			}
 			internal bool IsKisPolygon(DiffBuilder.DiffMember g) {
 				return g.IsFoundation;
 			}
-			internal BeamParamBuilder.ElementData2[] ArrayIdentityAlt3(BeamParamBuilder.ElementData2[] g) {
-				return g;
-			}
-			internal Vector3 IdentityXyzAlt7(Vector3 g) {
-				return g;
-			}
-			internal BeamParamBuilder.ElementData2 FirstElementAlt(BeamParamBuilder.ElementData2[] g) {
-				return g[0];
-			}
 			internal ValueTuple<BeamParamBuilder.ElementData2[], int> PairArrayWithIndex(BeamParamBuilder.ElementData2[] g, int h) {
 				return new ValueTuple<BeamParamBuilder.ElementData2[], int>(g, h);
-			}
-			internal Vector3 IdentityXyzAlt8(Vector3 g) {
-				return g;
-			}
-			internal List<BeamParamBuilder.ParamEntry> GetParamsAlt2(BeamParamBuilder.ElementData2 g) {
-				return g.Params;
-			}
-			internal string GetNameAlt2(BeamParamBuilder.ElementData2 g) {
-				return g.Note;
-			}
-			internal Vector3 IdentityXyzAlt9(Vector3 g) {
-				return g;
-			}
-			internal List<BeamParamBuilder.ParamEntry> GetParamsAlt3(BeamParamBuilder.ElementData2 g) {
-				return g.Params;
-			}
-			internal string GetNameAlt3(BeamParamBuilder.ElementData2 g) {
-				return g.Note;
 			}
 			internal ValueTuple<BeamParamBuilder.ParamEntry, int> PairParamWithIndex(BeamParamBuilder.ParamEntry g, int h) {
 				return new ValueTuple<BeamParamBuilder.ParamEntry, int>(g, h);

@@ -15,7 +15,7 @@ namespace BeamExport
 		{
 			EnumBuzaiType eBuzaiType = EnumBuzaiType.基礎;
 			List<DiffBuilder.DiffMember> list = DiffBuilder.MemberList.Where(new Func<DiffBuilder.DiffMember, bool>(DelegateCache.Instance.IsKisPolygon)).ToList<DiffBuilder.DiffMember>();
-			List<ElementData2[]> list2 = BeamParamBuilder.CachedSets.FoundationGroups.Select(new Func<ElementData2[], ElementData2[]>(DelegateCache.Instance.ArrayIdentityAlt3)).ToList<ElementData2[]>();
+			List<ElementData2[]> list2 = BeamParamBuilder.CachedSets.FoundationGroups.Select(new Func<ElementData2[], ElementData2[]>(DelegateCache.Instance.ArrayIdentity)).ToList<ElementData2[]>();
 			// When foundation comparison is off, the old groups are only added to the viewer and
 			// no change records are produced.
 			if (!(DiffContext.CurrentParams.IncludeFoundation))
@@ -23,7 +23,7 @@ namespace BeamExport
 				foreach (ElementData2[] array in list2)
 				{
 					string text = BeamParamBuilder.JoinDistinctNames(array);
-					ModelViewer.SecondaryMembers.Add(new ModelViewer.Element(array[0].Points.Select(new Func<Vector3, Vector3>(DelegateCache.Instance.IdentityXyzAlt7)).ToList<Vector3>(), eBuzaiType, array[0].Sign, text, "", null, null));
+					ModelViewer.SecondaryMembers.Add(new ModelViewer.Element(array[0].Points.Select(new Func<Vector3, Vector3>(DelegateCache.Instance.IdentityXyz)).ToList<Vector3>(), eBuzaiType, array[0].Sign, text, "", null, null));
 				}
 				return;
 			}
@@ -62,18 +62,18 @@ namespace BeamExport
 					// element lies nearest the member's end-point centroid becomes the changed
 					// entry. The other groups in list3 go to the else branch below and are
 					// reported as deleted.
-					int num = (list3.Count > 1) ? BeamParamBuilder.FindNearestPolygon(list3.Select(new Func<ElementData2[], ElementData2>(DelegateCache.Instance.FirstElementAlt)).ToList<ElementData2>(), context.SbRecord) : 0;
+					int num = (list3.Count > 1) ? BeamParamBuilder.FindNearestPolygon(list3.Select(new Func<ElementData2[], ElementData2>(DelegateCache.Instance.FirstElement)).ToList<ElementData2>(), context.SbRecord) : 0;
 					foreach (ValueTuple<ElementData2[], int> pair in list3.Select(new Func<ElementData2[], int, ValueTuple<ElementData2[], int>>(DelegateCache.Instance.PairArrayWithIndex)))
 					{
 						ElementData2[] array = pair.Item1;
 						int index = pair.Item2;
 						string levelName = array[0].Id;
-						ModelViewer.SecondaryMembers.Add(new ModelViewer.Element(array[0].Points.Select(new Func<Vector3, Vector3>(DelegateCache.Instance.IdentityXyzAlt8)).ToList<Vector3>(), eBuzaiType, array[0].Sign, levelName, context.SbRecord.LevelName, context.SbRecord.XAxisNames, context.SbRecord.YAxisNames));
+						ModelViewer.SecondaryMembers.Add(new ModelViewer.Element(array[0].Points.Select(new Func<Vector3, Vector3>(DelegateCache.Instance.IdentityXyz)).ToList<Vector3>(), eBuzaiType, array[0].Sign, levelName, context.SbRecord.LevelName, context.SbRecord.XAxisNames, context.SbRecord.YAxisNames));
 						// This must be read straight after the Add, so that it holds the index of
 						// the element just appended.
 						int polyIndex = ModelViewer.SecondaryMembers.Count - 1;
-						List<ParamEntry> uclList = BeamParamBuilder.ConcatLists(array.Select(new Func<ElementData2, List<ParamEntry>>(DelegateCache.Instance.GetParamsAlt2)).ToArray<List<ParamEntry>>());
-						List<string> axisNameList = array.Select(new Func<ElementData2, string>(DelegateCache.Instance.GetNameAlt2)).ToList<string>();
+						List<ParamEntry> uclList = BeamParamBuilder.ConcatLists(array.Select(new Func<ElementData2, List<ParamEntry>>(DelegateCache.Instance.GetParams)).ToArray<List<ParamEntry>>());
+						List<string> axisNameList = array.Select(new Func<ElementData2, string>(DelegateCache.Instance.GetNote)).ToList<string>();
 						if (BeamParamBuilder.IsWithinMember(eBuzaiType, context.SbRecord.Ends, true))
 						{
 							if (index == num)
@@ -108,12 +108,12 @@ namespace BeamExport
 			foreach (ElementData2[] array2 in list2)
 			{
 				string text = BeamParamBuilder.JoinDistinctNames(array2);
-				ModelViewer.SecondaryMembers.Add(new ModelViewer.Element(array2[0].Points.Select(new Func<Vector3, Vector3>(DelegateCache.Instance.IdentityXyzAlt9)).ToList<Vector3>(), eBuzaiType, array2[0].Sign, text, "", null, null));
+				ModelViewer.SecondaryMembers.Add(new ModelViewer.Element(array2[0].Points.Select(new Func<Vector3, Vector3>(DelegateCache.Instance.IdentityXyz)).ToList<Vector3>(), eBuzaiType, array2[0].Sign, text, "", null, null));
 				int polyIndex2 = ModelViewer.SecondaryMembers.Count - 1;
 				if (BeamParamBuilder.AllPointsInBounds(array2[0].Points))
 				{
-					List<ParamEntry> ucl = BeamParamBuilder.ConcatLists(array2.Select(new Func<ElementData2, List<ParamEntry>>(DelegateCache.Instance.GetParamsAlt3)).ToArray<List<ParamEntry>>());
-					List<string> axisNameList2 = array2.Select(new Func<ElementData2, string>(DelegateCache.Instance.GetNameAlt3)).ToList<string>();
+					List<ParamEntry> ucl = BeamParamBuilder.ConcatLists(array2.Select(new Func<ElementData2, List<ParamEntry>>(DelegateCache.Instance.GetParams)).ToArray<List<ParamEntry>>());
+					List<string> axisNameList2 = array2.Select(new Func<ElementData2, string>(DelegateCache.Instance.GetNote)).ToList<string>();
 					List<DiffRecords.ParamEntry> parameterList4 = BeamParamBuilder.ToDiffParams(ucl, false);
 					BeamParamBuilder.AddDeletedEntry(polyIndex2, eBuzaiType, text, parameterList4, axisNameList2);
 				}
