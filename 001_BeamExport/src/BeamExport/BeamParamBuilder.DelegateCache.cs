@@ -388,37 +388,15 @@ namespace BeamExport {
 				return new ValueTuple<EnumParamType, string, EnumKind>(g.ParamType, g.ParamName, g.Kind);
 			}
 			/// <summary>
-			/// AxisIndices is a triple; several accessors read the same item so that each query has
-			/// its own cached delegate.
+			/// AxisIndices holds the X and Y grid line numbers and the floor number of the end.
 			/// </summary>
-			internal int GetPolyIdA(DiffBuilder.MemberEnd g) {
+			internal int GetXAxisIndex(DiffBuilder.MemberEnd g) {
 				return g.AxisIndices.Item1;
 			}
-			internal int GetPolyIdB(DiffBuilder.MemberEnd g) {
-				return g.AxisIndices.Item1;
-			}
-			internal int GetPolyIdC(DiffBuilder.MemberEnd g) {
+			internal int GetYAxisIndex(DiffBuilder.MemberEnd g) {
 				return g.AxisIndices.Item2;
 			}
-			internal int GetPolyIdD(DiffBuilder.MemberEnd g) {
-				return g.AxisIndices.Item2;
-			}
-			internal int GetPolyItem3A(DiffBuilder.MemberEnd g) {
-				return g.AxisIndices.Item3;
-			}
-			internal int GetPolyIdE(DiffBuilder.MemberEnd g) {
-				return g.AxisIndices.Item1;
-			}
-			internal int GetPolyIdF(DiffBuilder.MemberEnd g) {
-				return g.AxisIndices.Item1;
-			}
-			internal int GetPolyIdG(DiffBuilder.MemberEnd g) {
-				return g.AxisIndices.Item2;
-			}
-			internal int GetPolyIdH(DiffBuilder.MemberEnd g) {
-				return g.AxisIndices.Item2;
-			}
-			internal int GetPolyIdI(DiffBuilder.MemberEnd g) {
+			internal int GetFloorIndex(DiffBuilder.MemberEnd g) {
 				return g.AxisIndices.Item3;
 			}
 			internal string GetHandle(BeamParamBuilder.ElementData2 g) {
@@ -428,21 +406,6 @@ namespace BeamExport {
 				// True when the change has at least one active parameter, which is the negation of
 				// HasNoActiveParams.
 				return !g.HasNoActiveParams();
-			}
-			internal int GetPolyItem3B(DiffBuilder.MemberEnd g) {
-				return g.AxisIndices.Item3;
-			}
-			internal int GetPolyItem3C(DiffBuilder.MemberEnd g) {
-				return g.AxisIndices.Item3;
-			}
-			internal int GetPolyItem3D(DiffBuilder.MemberEnd g) {
-				return g.AxisIndices.Item3;
-			}
-			internal int GetPolyItem3E(DiffBuilder.MemberEnd g) {
-				return g.AxisIndices.Item3;
-			}
-			internal int GetPolyItem3F(DiffBuilder.MemberEnd g) {
-				return g.AxisIndices.Item3;
 			}
 			internal double GetZ(Polygon3DArrayxStructure.Polygon3DPoint g) {
 				return g.z;
@@ -494,13 +457,10 @@ namespace BeamExport {
 				return g.Y;
 			}
 			/// <summary>
-			/// -1 in Item3 marks that index as unset.
+			/// -1 as the floor number marks it as unset.
 			/// </summary>
-			internal bool HasValidItem3(DiffBuilder.MemberEnd g) {
+			internal bool HasFloorIndex(DiffBuilder.MemberEnd g) {
 				return g.AxisIndices.Item3 != -1;
-			}
-			internal int GetItem3(DiffBuilder.MemberEnd g) {
-				return g.AxisIndices.Item3;
 			}
 			/// <summary>
 			/// Multiplies every component by 1000; the value 1.25 becomes 1250.
@@ -508,9 +468,6 @@ namespace BeamExport {
 			internal Vector3 ScaleXyzThousand(Vector3 g) {
 				g = g * 1000.0;
 				return g;
-			}
-			internal int GetItem3Alt(DiffBuilder.MemberEnd g) {
-				return g.AxisIndices.Item3;
 			}
 			internal Vector3 RoundedXyz(Vector3 g) {
 				return g.ToPlanar();

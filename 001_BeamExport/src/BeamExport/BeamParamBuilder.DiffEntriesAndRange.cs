@@ -259,10 +259,10 @@ namespace BeamExport
 			case EnumBuzaiType.壁:
 				// A wall is tested over the bounding range of all its ends, at the lowest level
 				// among them.
-				result = BeamParamBuilder.AnyCellInRange(celList.Min(new Func<DiffBuilder.MemberEnd, int>(DelegateCache.Instance.GetPolyIdA)), celList.Max(new Func<DiffBuilder.MemberEnd, int>(DelegateCache.Instance.GetPolyIdB)), celList.Min(new Func<DiffBuilder.MemberEnd, int>(DelegateCache.Instance.GetPolyIdC)), celList.Max(new Func<DiffBuilder.MemberEnd, int>(DelegateCache.Instance.GetPolyIdD)), celList.Min(new Func<DiffBuilder.MemberEnd, int>(DelegateCache.Instance.GetPolyItem3A)), false);
+				result = BeamParamBuilder.AnyCellInRange(celList.Min(new Func<DiffBuilder.MemberEnd, int>(DelegateCache.Instance.GetXAxisIndex)), celList.Max(new Func<DiffBuilder.MemberEnd, int>(DelegateCache.Instance.GetXAxisIndex)), celList.Min(new Func<DiffBuilder.MemberEnd, int>(DelegateCache.Instance.GetYAxisIndex)), celList.Max(new Func<DiffBuilder.MemberEnd, int>(DelegateCache.Instance.GetYAxisIndex)), celList.Min(new Func<DiffBuilder.MemberEnd, int>(DelegateCache.Instance.GetFloorIndex)), false);
 				break;
 			case EnumBuzaiType.スラブ:
-				result = BeamParamBuilder.AnyCellInRange(celList.Min(new Func<DiffBuilder.MemberEnd, int>(DelegateCache.Instance.GetPolyIdE)), celList.Max(new Func<DiffBuilder.MemberEnd, int>(DelegateCache.Instance.GetPolyIdF)), celList.Min(new Func<DiffBuilder.MemberEnd, int>(DelegateCache.Instance.GetPolyIdG)), celList.Max(new Func<DiffBuilder.MemberEnd, int>(DelegateCache.Instance.GetPolyIdH)), celList.Min(new Func<DiffBuilder.MemberEnd, int>(DelegateCache.Instance.GetPolyIdI)), true);
+				result = BeamParamBuilder.AnyCellInRange(celList.Min(new Func<DiffBuilder.MemberEnd, int>(DelegateCache.Instance.GetXAxisIndex)), celList.Max(new Func<DiffBuilder.MemberEnd, int>(DelegateCache.Instance.GetXAxisIndex)), celList.Min(new Func<DiffBuilder.MemberEnd, int>(DelegateCache.Instance.GetYAxisIndex)), celList.Max(new Func<DiffBuilder.MemberEnd, int>(DelegateCache.Instance.GetYAxisIndex)), celList.Min(new Func<DiffBuilder.MemberEnd, int>(DelegateCache.Instance.GetFloorIndex)), true);
 				break;
 			default:
 				result = false;
