@@ -242,9 +242,6 @@ namespace BeamExport {
 			internal bool IsMiddleHeightParam(BeamParamBuilder.ParamEntry g) {
 				return g.ParamName == StringTable.Ώ();
 			}
-			internal string GetElementId(BeamParamBuilder.ElementData2 g) {
-				return g.Sign;
-			}
 			internal bool IsFoundationKind(BeamParamBuilder.ElementData2 g) {
 				return g.Kind == EnumKind.基礎;
 			}
@@ -264,16 +261,10 @@ namespace BeamExport {
 			internal string NameOfDistance(ValueTuple<string, double> g) {
 				return g.Item1;
 			}
-			internal string NameOfDistanceAlt(ValueTuple<string, double> g) {
-				return g.Item1;
-			}
 			internal double DistanceOfName(ValueTuple<string, double> g) {
 				return g.Item2;
 			}
-			internal string NameOfEntry(ValueTuple<string, double> g) {
-				return g.Item1;
-			}
-			internal Vector3 PolyPointWorldPosition(DiffBuilder.MemberEnd g) {
+			internal Vector3 GetEndPoint(DiffBuilder.MemberEnd g) {
 				return g.EndPoint;
 			}
 			internal Vector3 IdentityXyz(Vector3 g) {
@@ -289,9 +280,6 @@ namespace BeamExport {
 				// Holds when the name text equals the code text; it does not look at State.
 				return g.Name == g.Code;
 			}
-			internal bool IsChangedFlag(DiffReport.DiffRecords.BuzaiChange g) {
-				return g.State == EnumState.変更;
-			}
 			internal bool IsFloorNameParam(DiffReport.DiffRecords.ParamEntry g) {
 				return g.Name == StringTable.Ό();
 			}
@@ -306,9 +294,6 @@ namespace BeamExport {
 				return g.Values != null;
 			}
 			internal bool IsNotEqual(DiffReport.DiffRecords.ParamEntry g) {
-				return !g.IsEqual;
-			}
-			internal bool IsNotEqualAlt(DiffReport.DiffRecords.ParamEntry g) {
 				return !g.IsEqual;
 			}
 			internal BeamParamBuilder.ElementData2[] ArrayIdentity(BeamParamBuilder.ElementData2[] g) {
@@ -336,9 +321,6 @@ namespace BeamExport {
 			internal string GetNote(BeamParamBuilder.ElementData2 g) {
 				return g.Note;
 			}
-			internal int GetPolyIndexAlt(DiffBuilder.DiffMember g) {
-				return g.PolyIndex;
-			}
 			internal bool IsBraPolygon(DiffBuilder.DiffMember g) {
 				return g.IsBrace;
 			}
@@ -356,9 +338,6 @@ namespace BeamExport {
 			}
 			internal ValueTuple<BeamParamBuilder.ElementData2, int> PairElementWithIndex(BeamParamBuilder.ElementData2 g, int h) {
 				return new ValueTuple<BeamParamBuilder.ElementData2, int>(g, h);
-			}
-			internal Vector3 GetPointXyz(DiffBuilder.MemberEnd g) {
-				return g.EndPoint;
 			}
 			internal bool IsKisPolygon(DiffBuilder.DiffMember g) {
 				return g.IsFoundation;
@@ -410,9 +389,6 @@ namespace BeamExport {
 			internal double GetZ(Polygon3DArrayxStructure.Polygon3DPoint g) {
 				return g.z;
 			}
-			internal double GetZAlt(Polygon3DArrayxStructure.Polygon3DPoint g) {
-				return g.z;
-			}
 			/// <summary>
 			/// A null point, or a point whose conversion gives null, becomes the origin instead of
 			/// null, so callers never see a null vector.
@@ -432,13 +408,10 @@ namespace BeamExport {
 			internal bool IsWithinRangeFive(Vector3 g, int h) {
 				return 5 <= h && h <= 8;
 			}
-			internal double GetHo(Vector3 g) {
+			internal double GetX(Vector3 g) {
 				return g.X;
 			}
-			internal bool IsWithinRangeFiveAlt(Vector3 g, int h) {
-				return 5 <= h && h <= 8;
-			}
-			internal double GetHp(Vector3 g) {
+			internal double GetY(Vector3 g) {
 				return g.Y;
 			}
 			/// <summary>
@@ -446,15 +419,6 @@ namespace BeamExport {
 			/// </summary>
 			internal bool IsWithinRangeOne(Vector3 g, int h) {
 				return 1 <= h && h <= 4;
-			}
-			internal double GetHoAlt(Vector3 g) {
-				return g.X;
-			}
-			internal bool IsWithinRangeOneAlt(Vector3 g, int h) {
-				return 1 <= h && h <= 4;
-			}
-			internal double GetHpAlt(Vector3 g) {
-				return g.Y;
 			}
 			/// <summary>
 			/// -1 as the floor number marks it as unset.
@@ -469,13 +433,10 @@ namespace BeamExport {
 				g = g * 1000.0;
 				return g;
 			}
-			internal Vector3 RoundedXyz(Vector3 g) {
+			internal Vector3 ToPlanarXyz(Vector3 g) {
 				return g.ToPlanar();
 			}
-			internal Vector3 RoundedXyzAlt(Vector3 g) {
-				return g.ToPlanar();
-			}
-			internal Vector3 RoundedSlabPoint(SlabPoint g) {
+			internal Vector3 PlanarSlabPoint(SlabPoint g) {
 				return g.Point.ToPlanar();
 			}
 			internal Vector3 ToXyzOfPoint(Polygon3DArrayxStructure.Polygon3DPoint g) {

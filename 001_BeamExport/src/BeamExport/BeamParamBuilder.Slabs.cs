@@ -304,7 +304,7 @@ namespace BeamExport
             paramType = DiffCommon.EnumParamType.部材のXY座標;
             // Each slab point is taken in plan, giving the same xyzKind outline form as the other
             // side.
-            list.Add(new BeamParamBuilder.ParamEntry(StringTable.bwr(), slab.Positions.Select(new Func<SlabPoint, Vector3>(BeamParamBuilder.DelegateCache.Instance.RoundedSlabPoint)).ToList<Vector3>(), DiffCommon.EnumIfcKind.xyzKind, paramType, DiffTool.EnumKind.no, false, false, true));
+            list.Add(new BeamParamBuilder.ParamEntry(StringTable.bwr(), slab.Positions.Select(new Func<SlabPoint, Vector3>(BeamParamBuilder.DelegateCache.Instance.PlanarSlabPoint)).ToList<Vector3>(), DiffCommon.EnumIfcKind.xyzKind, paramType, DiffTool.EnumKind.no, false, false, true));
             list.Add(new BeamParamBuilder.ParamEntry(StringTable.bws(), StringTable.bwt(), DiffCommon.EnumIfcKind.stringKind, paramType, DiffTool.EnumKind.no, false, false, true));
             paramType = DiffCommon.EnumParamType.断面寸法;
             list.Add(new BeamParamBuilder.ParamEntry(StringTable.bwu(), slab.Thickness, DiffCommon.EnumIfcKind.doubleKind, paramType, DiffTool.EnumKind.no, false, false, true));

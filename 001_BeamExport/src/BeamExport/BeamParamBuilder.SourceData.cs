@@ -27,7 +27,7 @@ namespace BeamExport
             {
                 try
                 {
-                    var ptList = clmSB.Ends.Select(DelegateCache.Instance.PolyPointWorldPosition).ToList();
+                    var ptList = clmSB.Ends.Select(DelegateCache.Instance.GetEndPoint).ToList();
 
                     // Special-end members with a default Kind are left out of the viewer only when
                     // they are columns, girders or beams; other kinds still get an element.
@@ -108,7 +108,7 @@ namespace BeamExport
                     var buzaiType = information[0].BuzaiType;
 
                     // この部材名の部材要素を格納する
-                    var information_2 = information.Find(DelegateCache.Instance.IsChangedFlag);
+                    var information_2 = information.Find(DelegateCache.Instance.IsChanged);
                     if (information_2 == null)
                         continue;
 
@@ -356,7 +356,7 @@ namespace BeamExport
                             // 壁の場合、4点の隣り合う辺が直交していなければ対象外とする
                             if (ustatus == DiffCommon.EnumBuzaiType.壁)
                             {
-                                var oPtList = clmSB.Ends.Select(DelegateCache.Instance.GetPointXyz).ToList();
+                                var oPtList = clmSB.Ends.Select(DelegateCache.Instance.GetEndPoint).ToList();
                                 // Only four-point outlines are checked; walls with any other point
                                 // count go straight to comparison.
                                 if (oPtList.Count == 4)

@@ -280,7 +280,7 @@ namespace BeamExport
 		{
 			BeamParamBuilder.ClosestPairBuilder csst = new BeamParamBuilder.ClosestPairBuilder();
 			csst.GroupResults = new List<BeamParamBuilder.ElementData2[]>();
-			foreach (string guid in elements.Select(new Func<BeamParamBuilder.ElementData2, string>(BeamParamBuilder.DelegateCache.Instance.GetElementId)).Distinct<string>().ToList<string>())
+			foreach (string guid in elements.Select(new Func<BeamParamBuilder.ElementData2, string>(BeamParamBuilder.DelegateCache.Instance.GetGuid)).Distinct<string>().ToList<string>())
 			{
 				BeamParamBuilder.ElementGuidFinder cscr = new BeamParamBuilder.ElementGuidFinder();
 				cscr.Guid = guid;
