@@ -449,18 +449,8 @@ namespace BeamExport {
 				return f.Sign == this.Guid;
 			}
 		}
-		private sealed class ElementGuidFinder {
-			public string Guid;
-			internal bool MatchesGuidAlt(BeamParamBuilder.ElementData2 f) {
-				return f.Sign == this.Guid;
-			}
-		}
 		[StructLayout(LayoutKind.Auto)]
-		private struct ClosestPairBuilder {
-			public List<BeamParamBuilder.ElementData2[]> GroupResults;
-		}
-		[StructLayout(LayoutKind.Auto)]
-		private struct GroupCollectionAlt {
+		private struct GroupCollection {
 			public List<BeamParamBuilder.ElementData2[]> GroupResults;
 		}
 		private sealed class CandidateItem {

@@ -19,7 +19,7 @@ namespace BeamExport
         /// <summary>
         /// Builds a group with one element, used when there is nothing to pair it with.
         /// </summary>
-        private static void AddSingleGroup(ElementData2 dat, ref GroupCollectionAlt groups)
+        private static void AddSingleGroup(ElementData2 dat, ref GroupCollection groups)
         {
             groups.GroupResults.Add(new ElementData2[] { dat });
 
@@ -29,7 +29,7 @@ namespace BeamExport
         /// Builds one group with the foundation first and then its piles; either may be null, and a
         /// null one is simply left out.
         /// </summary>
-        private static void AddGroupWithKuis(ElementData2 kiso, List<ElementData2> kuis, ref ClosestPairBuilder groups)
+        private static void AddGroupWithKuis(ElementData2 kiso, List<ElementData2> kuis, ref GroupCollection groups)
         {
             List<ElementData2> buzais = new List<ElementData2>();
 

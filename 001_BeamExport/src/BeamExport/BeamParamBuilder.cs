@@ -151,16 +151,16 @@ namespace BeamExport
 		/// </summary>
 		private static List<BeamParamBuilder.ElementData2[]> GroupPairsByTolerance(List<BeamParamBuilder.ElementData2> tmp, bool isMakeCode = false)
 		{
-			BeamParamBuilder.GroupCollectionAlt csco = new BeamParamBuilder.GroupCollectionAlt();
-			csco.GroupResults = new List<BeamParamBuilder.ElementData2[]>();
+			BeamParamBuilder.GroupCollection groups = new BeamParamBuilder.GroupCollection();
+			groups.GroupResults = new List<BeamParamBuilder.ElementData2[]>();
 			foreach (string guid in tmp.Select(new Func<BeamParamBuilder.ElementData2, string>(BeamParamBuilder.DelegateCache.Instance.GetGuid)).Distinct<string>().ToList<string>())
 			{
-				BeamParamBuilder.ElementGuidMatcher cspp = new BeamParamBuilder.ElementGuidMatcher();
-				cspp.Guid = guid;
-				List<BeamParamBuilder.ElementData2> list = tmp.Where(new Func<BeamParamBuilder.ElementData2, bool>(cspp.MatchesGuid)).ToList<BeamParamBuilder.ElementData2>();
+				BeamParamBuilder.ElementGuidMatcher matcher = new BeamParamBuilder.ElementGuidMatcher();
+				matcher.Guid = guid;
+				List<BeamParamBuilder.ElementData2> list = tmp.Where(new Func<BeamParamBuilder.ElementData2, bool>(matcher.MatchesGuid)).ToList<BeamParamBuilder.ElementData2>();
 				if (list.Count == 1)
 				{
-					BeamParamBuilder.AddSingleGroup(list[0], ref csco);
+					BeamParamBuilder.AddSingleGroup(list[0], ref groups);
 				}
 				else if (list.Count == 2)
 				{
@@ -168,7 +168,7 @@ namespace BeamExport
 					// second, whatever order they arrived in.
 					if (list[0].Kind == EnumKind.RC && list[1].Kind == EnumKind.S)
 					{
-						csco.GroupResults.Add(new BeamParamBuilder.ElementData2[]
+						groups.GroupResults.Add(new BeamParamBuilder.ElementData2[]
 						{
 							list[0],
 							list[1]
@@ -176,7 +176,7 @@ namespace BeamExport
 					}
 					else if (list[0].Kind == EnumKind.S && list[1].Kind == EnumKind.RC)
 					{
-						csco.GroupResults.Add(new BeamParamBuilder.ElementData2[]
+						groups.GroupResults.Add(new BeamParamBuilder.ElementData2[]
 						{
 							list[1],
 							list[0]
@@ -184,8 +184,8 @@ namespace BeamExport
 					}
 					else
 					{
-						BeamParamBuilder.AddSingleGroup(list[0], ref csco);
-						BeamParamBuilder.AddSingleGroup(list[1], ref csco);
+						BeamParamBuilder.AddSingleGroup(list[0], ref groups);
+						BeamParamBuilder.AddSingleGroup(list[1], ref groups);
 					}
 				}
 				else
@@ -218,7 +218,7 @@ namespace BeamExport
 							if ((data.Points[0].DistanceTo(data2.Points[0]) < num && data.Points[1].DistanceTo(data2.Points[1]) < num) || (data.Points[0].DistanceTo(data2.Points[1]) < num && data.Points[1].DistanceTo(data2.Points[0]) < num))
 							{
 								flag = true;
-								csco.GroupResults.Add(new BeamParamBuilder.ElementData2[]
+								groups.GroupResults.Add(new BeamParamBuilder.ElementData2[]
 								{
 									data,
 									data2
@@ -232,7 +232,7 @@ namespace BeamExport
 						}
 						if (!flag)
 						{
-							csco.GroupResults.Add(new BeamParamBuilder.ElementData2[]
+							groups.GroupResults.Add(new BeamParamBuilder.ElementData2[]
 							{
 								data
 							});
@@ -242,14 +242,14 @@ namespace BeamExport
 					// single-element groups, so no member from either kind is dropped.
 					foreach (BeamParamBuilder.ElementData2 data3 in list3)
 					{
-						csco.GroupResults.Add(new BeamParamBuilder.ElementData2[]
+						groups.GroupResults.Add(new BeamParamBuilder.ElementData2[]
 						{
 							data3
 						});
 					}
 				}
 			}
-			return csco.GroupResults;
+			return groups.GroupResults;
 		}
 
 		internal static double ComputeHalfMaxTolerance(BeamParamBuilder.ElementData2 data)
@@ -278,24 +278,24 @@ namespace BeamExport
 		/// </summary>
 		private static List<BeamParamBuilder.ElementData2[]> GroupFoundationsWithPiles(List<BeamParamBuilder.ElementData2> elements)
 		{
-			BeamParamBuilder.ClosestPairBuilder csst = new BeamParamBuilder.ClosestPairBuilder();
-			csst.GroupResults = new List<BeamParamBuilder.ElementData2[]>();
+			BeamParamBuilder.GroupCollection groups = new BeamParamBuilder.GroupCollection();
+			groups.GroupResults = new List<BeamParamBuilder.ElementData2[]>();
 			foreach (string guid in elements.Select(new Func<BeamParamBuilder.ElementData2, string>(BeamParamBuilder.DelegateCache.Instance.GetGuid)).Distinct<string>().ToList<string>())
 			{
-				BeamParamBuilder.ElementGuidFinder cscr = new BeamParamBuilder.ElementGuidFinder();
-				cscr.Guid = guid;
-				List<BeamParamBuilder.ElementData2> source = elements.Where(new Func<BeamParamBuilder.ElementData2, bool>(cscr.MatchesGuidAlt)).ToList<BeamParamBuilder.ElementData2>();
+				BeamParamBuilder.ElementGuidMatcher matcher = new BeamParamBuilder.ElementGuidMatcher();
+				matcher.Guid = guid;
+				List<BeamParamBuilder.ElementData2> source = elements.Where(new Func<BeamParamBuilder.ElementData2, bool>(matcher.MatchesGuid)).ToList<BeamParamBuilder.ElementData2>();
 				List<BeamParamBuilder.ElementData2> foundations = source.Where(new Func<BeamParamBuilder.ElementData2, bool>(BeamParamBuilder.DelegateCache.Instance.IsFoundationKind)).ToList<BeamParamBuilder.ElementData2>();
 				List<BeamParamBuilder.ElementData2> piles = source.Where(new Func<BeamParamBuilder.ElementData2, bool>(BeamParamBuilder.DelegateCache.Instance.IsPileKind)).ToList<BeamParamBuilder.ElementData2>();
 				if (foundations.Count == 1)
 				{
-					BeamParamBuilder.AddGroupWithKuis(foundations[0], piles, ref csst);
+					BeamParamBuilder.AddGroupWithKuis(foundations[0], piles, ref groups);
 				}
 				else if (foundations.Count == 0)
 				{
 					foreach (BeamParamBuilder.ElementData2 item in piles)
 					{
-						csst.GroupResults.Add(new BeamParamBuilder.ElementData2[]
+						groups.GroupResults.Add(new BeamParamBuilder.ElementData2[]
 						{
 							item
 						});
@@ -321,14 +321,14 @@ namespace BeamExport
 					}
 					foreach (ValueTuple<BeamParamBuilder.ElementData2, List<BeamParamBuilder.ElementData2>> valueTuple in foundationPiles)
 					{
-						BeamParamBuilder.AddGroupWithKuis(valueTuple.Item1, valueTuple.Item2, ref csst);
+						BeamParamBuilder.AddGroupWithKuis(valueTuple.Item1, valueTuple.Item2, ref groups);
 					}
 				}
 			}
 			// After grouping, the first element of each group gets a count of the other elements
 			// in it, so a foundation with three piles records 3. A group whose first element has
 			// no matching parameter is left unchanged.
-			foreach (BeamParamBuilder.ElementData2[] group in csst.GroupResults)
+			foreach (BeamParamBuilder.ElementData2[] group in groups.GroupResults)
 			{
 				// In a pile-only group the first element is the pile itself, so the count is set
 				// to 0 when that pile has the parameter.
@@ -338,7 +338,7 @@ namespace BeamExport
 					entry.Value = global::System.Linq.Enumerable.Count<BeamParamBuilder.ElementData2>(group) - 1;
 				}
 			}
-			return csst.GroupResults;
+			return groups.GroupResults;
 		}
 
 		internal static BeamParamBuilder.ElementSet CachedSets;
