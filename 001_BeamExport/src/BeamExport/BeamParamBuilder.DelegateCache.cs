@@ -516,9 +516,6 @@ namespace BeamExport {
 				// LineID CadLineID.KuiID; PolyIndex must be a valid index into JobData.PolygonArray.
 				return f != null && f.GUID == JobData.PolygonArray[this.SbRecord.PolyIndex].GUID && f.LineID == CadLineID.KuiID;
 			}
-			internal bool MatchesPolygonGuidAlt(Polygon3DArrayxStructure f) {
-				return f != null && f.GUID == JobData.PolygonArray[this.SbRecord.PolyIndex].GUID && f.LineID == CadLineID.KuiID;
-			}
 		}
 		private sealed class SegmentContext {
 			public ValueTuple<List<BeamParamBuilder.ParamEntry>, Vector3> SirKuiPoint;
@@ -535,9 +532,6 @@ namespace BeamExport {
 		private sealed class ParamKindMatcher {
 			public ValueTuple<EnumParamType, string, EnumKind> paramKind;
 			internal bool MatchesParamKind(BeamParamBuilder.ParamEntry f) {
-				return f.ParamType == this.paramKind.Item1 && f.ParamName == this.paramKind.Item2 && f.Kind == this.paramKind.Item3;
-			}
-			internal bool MatchesParamKindAlt(BeamParamBuilder.ParamEntry f) {
 				return f.ParamType == this.paramKind.Item1 && f.ParamName == this.paramKind.Item2 && f.Kind == this.paramKind.Item3;
 			}
 		}

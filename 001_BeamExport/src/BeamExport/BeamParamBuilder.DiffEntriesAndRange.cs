@@ -79,7 +79,7 @@ namespace BeamExport
 							if (index == num)
 							{
 								List<DiffRecords.ParamEntry> parameterList2 = BeamParamBuilder.MatchItemPairs(list4, uclList);
-								int rowNumber2 = JobData.PolygonArray.ToList<Polygon3DArrayxStructure>().FindIndex(new Predicate<Polygon3DArrayxStructure>(context.MatchesPolygonGuidAlt));
+								int rowNumber2 = JobData.PolygonArray.ToList<Polygon3DArrayxStructure>().FindIndex(new Predicate<Polygon3DArrayxStructure>(context.MatchesPolygonGuid));
 								List<int> rowNumberList2 = new List<int>
 								{
 									context.SbRecord.PolyIndex
@@ -192,7 +192,7 @@ namespace BeamExport
 				ParamKindMatcher matcher = new ParamKindMatcher();
 				matcher.paramKind = paramKind;
 				ParamEntry cl = current.Find(new Predicate<ParamEntry>(matcher.MatchesParamKind));
-				ParamEntry cl2 = coming.Find(new Predicate<ParamEntry>(matcher.MatchesParamKindAlt));
+				ParamEntry cl2 = coming.Find(new Predicate<ParamEntry>(matcher.MatchesParamKind));
 				if (cl != null && cl2 != null)
 				{
 					// The coming side supplies the value array and the current side supplies the
