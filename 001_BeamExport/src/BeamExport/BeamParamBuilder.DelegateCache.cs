@@ -273,10 +273,10 @@ namespace BeamExport {
 			internal bool IsChanged(DiffReport.DiffRecords.BuzaiChange g) {
 				return g.State == EnumState.変更;
 			}
-			internal string GetChangeOldValue(DiffReport.DiffRecords.BuzaiChange g) {
+			internal string GetChangeName(DiffReport.DiffRecords.BuzaiChange g) {
 				return g.Name;
 			}
-			internal bool IsUnchanged(DiffReport.DiffRecords.BuzaiChange g) {
+			internal bool NameEqualsCode(DiffReport.DiffRecords.BuzaiChange g) {
 				// Holds when the name text equals the code text; it does not look at State.
 				return g.Name == g.Code;
 			}
@@ -302,7 +302,7 @@ namespace BeamExport {
 			internal bool IsMemberTypeParam(BeamParamBuilder.ParamEntry g) {
 				return g.ParamName == StringTable.Ή();
 			}
-			internal List<BeamParamBuilder.ParamEntry> GetPolyParams(DiffBuilder.DiffMember g) {
+			internal List<BeamParamBuilder.ParamEntry> GetMemberParams(DiffBuilder.DiffMember g) {
 				return g.ParameterList;
 			}
 			internal int GetPolyIndex(DiffBuilder.DiffMember g) {
@@ -321,13 +321,13 @@ namespace BeamExport {
 			internal string GetNote(BeamParamBuilder.ElementData2 g) {
 				return g.Note;
 			}
-			internal bool IsBraPolygon(DiffBuilder.DiffMember g) {
+			internal bool IsBraceMember(DiffBuilder.DiffMember g) {
 				return g.IsBrace;
 			}
-			internal bool IsSlabPolygon(DiffBuilder.DiffMember g) {
+			internal bool IsSlabMember(DiffBuilder.DiffMember g) {
 				return g.IsSlab;
 			}
-			internal bool IsWallPolygon(DiffBuilder.DiffMember g) {
+			internal bool IsWallMember(DiffBuilder.DiffMember g) {
 				return g.IsWall;
 			}
 			internal BeamParamBuilder.ElementData2 IdentityElement(BeamParamBuilder.ElementData2 g) {
@@ -339,7 +339,7 @@ namespace BeamExport {
 			internal ValueTuple<BeamParamBuilder.ElementData2, int> PairElementWithIndex(BeamParamBuilder.ElementData2 g, int h) {
 				return new ValueTuple<BeamParamBuilder.ElementData2, int>(g, h);
 			}
-			internal bool IsKisPolygon(DiffBuilder.DiffMember g) {
+			internal bool IsFoundationMember(DiffBuilder.DiffMember g) {
 				return g.IsFoundation;
 			}
 			internal ValueTuple<BeamParamBuilder.ElementData2[], int> PairArrayWithIndex(BeamParamBuilder.ElementData2[] g, int h) {
@@ -381,7 +381,7 @@ namespace BeamExport {
 			internal string GetHandle(BeamParamBuilder.ElementData2 g) {
 				return g.Id;
 			}
-			internal bool IsNotChanged(DiffReport.DiffRecords.BuzaiChange g) {
+			internal bool HasActiveParams(DiffReport.DiffRecords.BuzaiChange g) {
 				// True when the change has at least one active parameter, which is the negation of
 				// HasNoActiveParams.
 				return !g.HasNoActiveParams();

@@ -14,7 +14,7 @@ namespace BeamExport
 		private static void BuildDiffEntries()
 		{
 			EnumBuzaiType eBuzaiType = EnumBuzaiType.基礎;
-			List<DiffBuilder.DiffMember> list = DiffBuilder.MemberList.Where(new Func<DiffBuilder.DiffMember, bool>(DelegateCache.Instance.IsKisPolygon)).ToList<DiffBuilder.DiffMember>();
+			List<DiffBuilder.DiffMember> list = DiffBuilder.MemberList.Where(new Func<DiffBuilder.DiffMember, bool>(DelegateCache.Instance.IsFoundationMember)).ToList<DiffBuilder.DiffMember>();
 			List<ElementData2[]> list2 = BeamParamBuilder.CachedSets.FoundationGroups.Select(new Func<ElementData2[], ElementData2[]>(DelegateCache.Instance.ArrayIdentity)).ToList<ElementData2[]>();
 			// When foundation comparison is off, the old groups are only added to the viewer and
 			// no change records are produced.
@@ -361,7 +361,7 @@ namespace BeamExport
 			}
 			else
 			{
-				result = DiffRecords.ChangeRecords.Any(new Func<DiffRecords.BuzaiChange, bool>(DelegateCache.Instance.IsNotChanged));
+				result = DiffRecords.ChangeRecords.Any(new Func<DiffRecords.BuzaiChange, bool>(DelegateCache.Instance.HasActiveParams));
 			}
 			return result;
 		}

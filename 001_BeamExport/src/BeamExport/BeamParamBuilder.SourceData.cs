@@ -91,14 +91,14 @@ namespace BeamExport
             var compairTargets = DiffRecords.ChangeRecords.Where(DelegateCache.Instance.IsChanged).ToList();
 
             // 差分対象の部材名でグループ分けする
-            foreach (var buzaiName in compairTargets.Select(DelegateCache.Instance.GetChangeOldValue).Distinct().ToList())
+            foreach (var buzaiName in compairTargets.Select(DelegateCache.Instance.GetChangeName).Distinct().ToList())
             {
                 try
                 {
                     // 差分対象部材で、
                     var preInformation = compairTargets.Where(new ElementNameMatcher { TargetName = buzaiName }.MatchesName).ToList();
                     // かつ、集計ではない方
-                    var information = preInformation.Where(DelegateCache.Instance.IsUnchanged).ToList();
+                    var information = preInformation.Where(DelegateCache.Instance.NameEqualsCode).ToList();
                     // Names that have only summary records produce no entry.
                     if (information.Count == 0)
                         continue;
