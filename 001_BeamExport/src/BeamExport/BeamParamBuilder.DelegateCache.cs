@@ -51,7 +51,7 @@ namespace BeamExport {
 			}
 		}
 		/// <summary>
-		/// Holds one shared instance plus static delegate fields that are filled on first use and
+		/// Holds one shared instance plus a static delegate field that is filled on first use and
 		/// then reused, so a lambda is not allocated again on every call.
 		/// </summary>
 		[Serializable]
@@ -61,133 +61,9 @@ namespace BeamExport {
 			/// their argument.
 			/// </summary>
 			public static readonly BeamParamBuilder.DelegateCache Instance = new BeamParamBuilder.DelegateCache();
-			public static Func<BeamParamBuilder.ElementData2, bool> ElementBoolCache01;
-			public static Func<BeamParamBuilder.ElementData2, bool> ElementBoolCache02;
-			public static Func<BeamParamBuilder.ElementData2, bool> ElementBoolCache03;
-			public static Func<BeamParamBuilder.ElementData2, bool> ElementBoolCache04;
-			public static Func<BeamParamBuilder.ElementData2, bool> ElementBoolCache05;
-			public static Func<BeamParamBuilder.ElementData2, bool> ElementBoolCache06;
-			public static Func<BeamParamBuilder.ElementData2, bool> ElementBoolCache07;
-			public static Func<SlabPoint, Vector3> SlabPointToXyzCache01;
-			public static Func<BeamParamBuilder.ElementData2, string> ElementStringCache01;
-			public static Func<BeamParamBuilder.ElementData2, bool> ElementBoolCache08;
-			public static Func<BeamParamBuilder.ElementData2, bool> ElementBoolCache09;
+			public static Predicate<BeamParamBuilder.ParamEntry> MemberTypeParamPredicate;
 			/// <summary>
-			/// Predicate fields serve List.Find and similar calls, while the Func fields serve LINQ
-			/// queries.
-			/// </summary>
-			public static Predicate<BeamParamBuilder.ParamEntry> ParamPredicateCache01;
-			public static Predicate<BeamParamBuilder.ParamEntry> ParamPredicateCache02;
-			public static Predicate<BeamParamBuilder.ParamEntry> ParamPredicateCache03;
-			public static Predicate<BeamParamBuilder.ParamEntry> ParamPredicateCache04;
-			public static Func<BeamParamBuilder.ElementData2, string> ElementStringCache02;
-			public static Func<BeamParamBuilder.ElementData2, bool> ElementBoolCache10;
-			public static Func<BeamParamBuilder.ElementData2, bool> ElementBoolCache11;
-			public static Func<BeamParamBuilder.ElementData2, ValueTuple<BeamParamBuilder.ElementData2, List<BeamParamBuilder.ElementData2>>> ElementGroupCache;
-			public static Predicate<BeamParamBuilder.ParamEntry> ParamPredicateCache05;
-			public static Func<ValueTuple<string, double>, string> NameDistanceStringCache01;
-			public static Func<ValueTuple<string, double>, string> NameDistanceStringCache02;
-			public static Func<ValueTuple<string, double>, double> NameDistanceValueCache;
-			public static Func<ValueTuple<string, double>, string> NameDistanceStringCache03;
-			public static Func<DiffBuilder.MemberEnd, Vector3> PolyPointToXyzCache01;
-			public static Func<Vector3, Vector3> XyzCache01;
-			public static Func<DiffReport.DiffRecords.BuzaiChange, bool> ChangeBoolCache01;
-			public static Func<DiffReport.DiffRecords.BuzaiChange, string> ChangeStringCache;
-			public static Func<DiffReport.DiffRecords.BuzaiChange, bool> ChangeBoolCache02;
-			public static Predicate<DiffReport.DiffRecords.BuzaiChange> ChangePredicateCache;
-			public static Predicate<DiffReport.DiffRecords.ParamEntry> ChangeParamPredicateCache01;
-			public static Predicate<DiffReport.DiffRecords.ParamEntry> ChangeParamPredicateCache02;
-			public static Func<DiffReport.DiffRecords.ParamEntry, bool> ChangeParamBoolCache01;
-			public static Func<DiffReport.DiffRecords.ParamEntry, bool> ChangeParamBoolCache02;
-			public static Func<DiffReport.DiffRecords.ParamEntry, bool> ChangeParamBoolCache03;
-			public static Func<DiffReport.DiffRecords.ParamEntry, bool> ChangeParamBoolCache04;
-			public static Func<BeamParamBuilder.ElementData2[], BeamParamBuilder.ElementData2[]> ElementArrayCache01;
-			public static Func<BeamParamBuilder.ElementData2[], BeamParamBuilder.ElementData2[]> ElementArrayCache02;
-			public static Func<BeamParamBuilder.ElementData2[], BeamParamBuilder.ElementData2[]> ElementArrayCache03;
-			public static Predicate<BeamParamBuilder.ParamEntry> ParamPredicateCache06;
-			public static Func<Vector3, Vector3> XyzCache02;
-			public static Func<DiffBuilder.DiffMember, List<BeamParamBuilder.ParamEntry>> PolygonParamsCache;
-			public static Func<DiffBuilder.DiffMember, int> PolygonIndexCache01;
-			public static Func<BeamParamBuilder.ElementData2[], BeamParamBuilder.ElementData2> ElementArrayFirstCache01;
-			public static Func<BeamParamBuilder.ElementData2[], int, ValueTuple<BeamParamBuilder.ElementData2[], int>> ElementArrayIndexCache01;
-			public static Func<Vector3, Vector3> XyzCache03;
-			public static Func<BeamParamBuilder.ElementData2, List<BeamParamBuilder.ParamEntry>> ElementParamsCache01;
-			public static Func<BeamParamBuilder.ElementData2, string> ElementStringCache03;
-			public static Func<DiffBuilder.DiffMember, int> PolygonIndexCache02;
-			public static Func<Vector3, Vector3> XyzCache04;
-			public static Func<BeamParamBuilder.ElementData2, List<BeamParamBuilder.ParamEntry>> ElementParamsCache02;
-			public static Func<BeamParamBuilder.ElementData2, string> ElementStringCache04;
-			public static Func<DiffBuilder.DiffMember, bool> PolygonBoolCache01;
-			public static Func<DiffBuilder.DiffMember, bool> PolygonBoolCache02;
-			public static Func<DiffBuilder.DiffMember, bool> PolygonBoolCache03;
-			public static Func<BeamParamBuilder.ElementData2, BeamParamBuilder.ElementData2> ElementIdentityCache01;
-			public static Func<BeamParamBuilder.ElementData2, BeamParamBuilder.ElementData2> ElementIdentityCache02;
-			public static Func<BeamParamBuilder.ElementData2, BeamParamBuilder.ElementData2> ElementIdentityCache03;
-			public static Func<Vector3, Vector3> XyzCache05;
-			public static Predicate<BeamParamBuilder.ParamEntry> ParamPredicateCache07;
-			public static Func<BeamParamBuilder.ElementData2, int, ValueTuple<BeamParamBuilder.ElementData2, int>> ElementIndexTupleCache;
-			public static Func<Vector3, Vector3> XyzCache06;
-			public static Func<DiffBuilder.MemberEnd, Vector3> PolyPointToXyzCache02;
-			public static Func<Vector3, Vector3> XyzCache07;
-			public static Func<DiffBuilder.DiffMember, bool> PolygonBoolCache04;
-			public static Func<BeamParamBuilder.ElementData2[], BeamParamBuilder.ElementData2[]> ElementArrayCache04;
-			public static Func<Vector3, Vector3> XyzCache08;
-			public static Func<BeamParamBuilder.ElementData2[], BeamParamBuilder.ElementData2> ElementArrayFirstCache02;
-			public static Func<BeamParamBuilder.ElementData2[], int, ValueTuple<BeamParamBuilder.ElementData2[], int>> ElementArrayIndexCache02;
-			public static Func<Vector3, Vector3> XyzCache09;
-			public static Func<BeamParamBuilder.ElementData2, List<BeamParamBuilder.ParamEntry>> ElementParamsCache03;
-			public static Func<BeamParamBuilder.ElementData2, string> ElementStringCache05;
-			public static Func<Vector3, Vector3> XyzCache10;
-			public static Func<BeamParamBuilder.ElementData2, List<BeamParamBuilder.ParamEntry>> ElementParamsCache04;
-			public static Func<BeamParamBuilder.ElementData2, string> ElementStringCache06;
-			public static Func<BeamParamBuilder.ParamEntry, int, ValueTuple<BeamParamBuilder.ParamEntry, int>> ParamIndexTupleCache;
-			public static Func<ValueTuple<BeamParamBuilder.ParamEntry, int>, bool> ParamIndexTupleBoolCache;
-			public static Predicate<BeamParamBuilder.ParamEntry> ParamPredicateCache08;
-			public static Predicate<BeamParamBuilder.ParamEntry> ParamPredicateCache09;
-			public static Func<BeamParamBuilder.ParamEntry, bool> ParamBoolCache01;
-			public static Func<BeamParamBuilder.ParamEntry, bool> ParamBoolCache02;
-			public static Func<BeamParamBuilder.ParamEntry, bool> ParamBoolCache03;
-			public static Func<BeamParamBuilder.ParamEntry, bool> ParamBoolCache04;
-			public static Func<BeamParamBuilder.ParamEntry, ValueTuple<EnumParamType, string, EnumKind>> ParamKindTupleCache;
-			public static Func<DiffBuilder.MemberEnd, int> PolyIndexIntCache01;
-			public static Func<DiffBuilder.MemberEnd, int> PolyIndexIntCache02;
-			public static Func<DiffBuilder.MemberEnd, int> PolyIndexIntCache03;
-			public static Func<DiffBuilder.MemberEnd, int> PolyIndexIntCache04;
-			public static Func<DiffBuilder.MemberEnd, int> PolyIndexIntCache05;
-			public static Func<DiffBuilder.MemberEnd, int> PolyIndexIntCache06;
-			public static Func<DiffBuilder.MemberEnd, int> PolyIndexIntCache07;
-			public static Func<DiffBuilder.MemberEnd, int> PolyIndexIntCache08;
-			public static Func<DiffBuilder.MemberEnd, int> PolyIndexIntCache09;
-			public static Func<DiffBuilder.MemberEnd, int> PolyIndexIntCache10;
-			public static Func<BeamParamBuilder.ElementData2, string> ElementStringCache07;
-			public static Func<DiffReport.DiffRecords.BuzaiChange, bool> ChangeBoolCache03;
-			public static Func<DiffBuilder.MemberEnd, int> PolyIndexIntCache11;
-			public static Func<DiffBuilder.MemberEnd, int> PolyIndexIntCache12;
-			public static Func<DiffBuilder.MemberEnd, int> PolyIndexIntCache13;
-			public static Func<DiffBuilder.MemberEnd, int> PolyIndexIntCache14;
-			public static Func<DiffBuilder.MemberEnd, int> PolyIndexIntCache15;
-			public static Func<Polygon3DArrayxStructure.Polygon3DPoint, double> Polygon3DZCache01;
-			public static Func<Polygon3DArrayxStructure.Polygon3DPoint, double> Polygon3DZCache02;
-			public static Func<Polygon3DArrayxStructure.Polygon3DPoint, Vector3> Polygon3DPointToXyzCache01;
-			public static Func<Vector3, int, bool> XyzIndexBoolCache01;
-			public static Func<Vector3, double> XyzDoubleCache01;
-			public static Func<Vector3, int, bool> XyzIndexBoolCache02;
-			public static Func<Vector3, double> XyzDoubleCache02;
-			public static Func<Vector3, int, bool> XyzIndexBoolCache03;
-			public static Func<Vector3, double> XyzDoubleCache03;
-			public static Func<Vector3, int, bool> XyzIndexBoolCache04;
-			public static Func<Vector3, double> XyzDoubleCache04;
-			public static Func<DiffBuilder.MemberEnd, bool> PolyPointBoolCache;
-			public static Func<DiffBuilder.MemberEnd, int> PolyIndexIntCache16;
-			public static Func<Vector3, Vector3> XyzCache11;
-			public static Func<DiffBuilder.MemberEnd, int> PolyIndexIntCache17;
-			public static Func<Vector3, Vector3> XyzCache12;
-			public static Func<Vector3, Vector3> XyzCache13;
-			public static Func<SlabPoint, Vector3> SlabPointToXyzCache02;
-			public static Func<Polygon3DArrayxStructure.Polygon3DPoint, Vector3> Polygon3DPointToXyzCache02;
-			/// <summary>
-			/// The methods below are tiny selectors and filters handed to LINQ or List calls
-			/// through the cached fields above.
+			/// The methods below are tiny selectors and filters handed to LINQ or List calls.
 			/// </summary>
 			internal bool IsColumn(BeamParamBuilder.ElementData2 g) {
 				return g.BuzaiType == EnumBuzaiType.柱;
@@ -480,7 +356,7 @@ namespace BeamExport {
 			internal bool MatchesBuzaiText(BeamParamBuilder.ElementData2[] f) {
 				// Compares with the Value of the first matching parameter of the group's first
 				// element; Find returns null when none matches, and reading .Value then throws.
-				return this.buzaiText == (string)f[0].Params.Find(((BeamParamBuilder.DelegateCache.ParamPredicateCache06 == null) ? (BeamParamBuilder.DelegateCache.ParamPredicateCache06 = new Predicate<BeamParamBuilder.ParamEntry>(BeamParamBuilder.DelegateCache.Instance.IsMemberTypeParam)) : BeamParamBuilder.DelegateCache.ParamPredicateCache06)).Value;
+				return this.buzaiText == (string)f[0].Params.Find(((BeamParamBuilder.DelegateCache.MemberTypeParamPredicate == null) ? (BeamParamBuilder.DelegateCache.MemberTypeParamPredicate = new Predicate<BeamParamBuilder.ParamEntry>(BeamParamBuilder.DelegateCache.Instance.IsMemberTypeParam)) : BeamParamBuilder.DelegateCache.MemberTypeParamPredicate)).Value;
 			}
 		}
 		private sealed class PolygonArrayMatcher {
