@@ -338,43 +338,36 @@ namespace DiffReport
             return inverse;
         }
         /// <summary>
-        /// Builds a 1-based 4x4 rigid view transform (index 0 unused). Row 3 is the first vector
-        /// crossed with the second, row 2 is row 3 crossed with the first, and row 1 is row 2
+        /// Builds a 1-based 4x4 rigid view transform (index 0 unused). Row 3 is the axis vector
+        /// crossed with the up vector, row 2 is row 3 crossed with the axis, and row 1 is row 2
         /// crossed with row 3. Each row is then normalised, so it fails with NaN if the inputs are
-        /// parallel or zero. The translation sends the point (i, j, k) to the origin.
+        /// parallel or zero. The translation sends the centre point to the origin.
         /// </summary>
-        internal static double[,] BuildViewMatrix(double c, double d, double e, double f, double g, double h, double i, double j, double k)
+        internal static double[,] BuildViewMatrix(double axisX, double axisY, double axisZ, double upX, double upY, double upZ, double centerX, double centerY, double centerZ)
         {
-            double num = Convert.ToDouble(c);
-            double num2 = Convert.ToDouble(d);
-            double num3 = Convert.ToDouble(e);
-            double num4 = Convert.ToDouble(f);
-            double num5 = Convert.ToDouble(g);
-            double num6 = Convert.ToDouble(h);
-            double[,] array = new double[5, 5];
-            array[3, 1] = num2 * num6 - num3 * num5;
-            array[3, 2] = num3 * num4 - num * num6;
-            array[3, 3] = num * num5 - num2 * num4;
-            array[2, 1] = array[3, 2] * num3 - array[3, 3] * num2;
-            array[2, 2] = array[3, 3] * num - array[3, 1] * num3;
-            array[2, 3] = array[3, 1] * num2 - array[3, 2] * num;
-            array[1, 1] = array[2, 2] * array[3, 3] - array[2, 3] * array[3, 2];
-            array[1, 2] = array[2, 3] * array[3, 1] - array[2, 1] * array[3, 3];
-            array[1, 3] = array[2, 1] * array[3, 2] - array[2, 2] * array[3, 1];
-            int num7 = 3;
-            for (int num8 = 1; num8 <= num7; num8++)
+            double[,] matrix = new double[5, 5];
+            matrix[3, 1] = axisY * upZ - axisZ * upY;
+            matrix[3, 2] = axisZ * upX - axisX * upZ;
+            matrix[3, 3] = axisX * upY - axisY * upX;
+            matrix[2, 1] = matrix[3, 2] * axisZ - matrix[3, 3] * axisY;
+            matrix[2, 2] = matrix[3, 3] * axisX - matrix[3, 1] * axisZ;
+            matrix[2, 3] = matrix[3, 1] * axisY - matrix[3, 2] * axisX;
+            matrix[1, 1] = matrix[2, 2] * matrix[3, 3] - matrix[2, 3] * matrix[3, 2];
+            matrix[1, 2] = matrix[2, 3] * matrix[3, 1] - matrix[2, 1] * matrix[3, 3];
+            matrix[1, 3] = matrix[2, 1] * matrix[3, 2] - matrix[2, 2] * matrix[3, 1];
+            for (int row = 1; row <= 3; row++)
             {
                 // Divides by the row length; a zero length (parallel inputs) gives NaN and nothing
                 // visible is drawn.
-                double num9 = Math.Sqrt(array[num8, 1] * array[num8, 1] + array[num8, 2] * array[num8, 2] + array[num8, 3] * array[num8, 3]);
-                array[num8, 1] /= num9;
-                array[num8, 2] /= num9;
-                array[num8, 3] /= num9;
+                double length = Math.Sqrt(matrix[row, 1] * matrix[row, 1] + matrix[row, 2] * matrix[row, 2] + matrix[row, 3] * matrix[row, 3]);
+                matrix[row, 1] /= length;
+                matrix[row, 2] /= length;
+                matrix[row, 3] /= length;
             }
-            array[1, 4] = -(i * array[1, 1] + j * array[1, 2] + k * array[1, 3]);
-            array[2, 4] = -(i * array[2, 1] + j * array[2, 2] + k * array[2, 3]);
-            array[3, 4] = -(i * array[3, 1] + j * array[3, 2] + k * array[3, 3]);
-            return array;
+            matrix[1, 4] = -(centerX * matrix[1, 1] + centerY * matrix[1, 2] + centerZ * matrix[1, 3]);
+            matrix[2, 4] = -(centerX * matrix[2, 1] + centerY * matrix[2, 2] + centerZ * matrix[2, 3]);
+            matrix[3, 4] = -(centerX * matrix[3, 1] + centerY * matrix[3, 2] + centerZ * matrix[3, 3]);
+            return matrix;
         }
         internal static Vector3 TransformPoint(Vector3 point, double[,] matrix)
         {
