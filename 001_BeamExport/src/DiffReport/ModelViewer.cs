@@ -407,42 +407,42 @@ namespace DiffReport
         /// point. The point counts as inside only when every edge has the same non-zero sign, so it
         /// works only for convex polygons, and a point on an edge line counts as outside.
         /// </summary>
-        internal static bool IsPointInPolygon(Vector3[] c, double d, double e)
+        internal static bool IsPointInPolygon(Vector3[] polygon, double x, double y)
         {
             bool result = false;
-            int num = 0;
-            int num2 = c.Length;
-            Vector3 xyz = new Vector3(d, e, 0.0);
-            int num3 = num2 - 1;
-            for (int i = 0; i <= num3; i++)
+            int signSum = 0;
+            int count = polygon.Length;
+            Vector3 point = new Vector3(x, y, 0.0);
+            int lastIndex = count - 1;
+            for (int i = 0; i <= lastIndex; i++)
             {
-                Vector3 zyx = new Vector3(0.0, 0.0, 0.0);
-                Vector3 zyx2 = new Vector3(0.0, 0.0, 0.0);
-                if (i == num2 - 1)
+                Vector3 edge = new Vector3(0.0, 0.0, 0.0);
+                Vector3 toPoint = new Vector3(0.0, 0.0, 0.0);
+                if (i == count - 1)
                 {
-                    zyx = c[0] - c[i];
-                    zyx2 = xyz - c[0];
+                    edge = polygon[0] - polygon[i];
+                    toPoint = point - polygon[0];
                 }
                 else
                 {
-                    zyx = c[i + 1] - c[i];
-                    zyx2 = xyz - c[i + 1];
+                    edge = polygon[i + 1] - polygon[i];
+                    toPoint = point - polygon[i + 1];
                 }
-                double num4 = zyx.X * zyx2.Y - zyx.Y * zyx2.X;
-                int num5;
-                if (num4 == 0.0)
+                double cross = edge.X * toPoint.Y - edge.Y * toPoint.X;
+                int sign;
+                if (cross == 0.0)
                 {
-                    num5 = 0;
+                    sign = 0;
                 }
                 else
                 {
-                    num5 = ((Math.Sign(num4) > 0) ? 1 : -1);
+                    sign = ((Math.Sign(cross) > 0) ? 1 : -1);
                 }
-                num += num5;
+                signSum += sign;
             }
-            // A point counts as inside only when all num2 signs agree; for example, a square gives
+            // A point counts as inside only when all edge signs agree; for example, a square gives
             // ±4.
-            if (num2 == Math.Abs(num))
+            if (count == Math.Abs(signSum))
             {
                 result = true;
             }
