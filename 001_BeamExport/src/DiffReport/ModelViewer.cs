@@ -522,111 +522,109 @@ namespace DiffReport
             maxCorner += new Vector3(5000.0, 5000.0, 5000.0);
             minCorner -= new Vector3(5000.0, 5000.0, 5000.0);
         }
-        internal static void ComputeViewMatrices(double c, int d, out double[,] e, out double[,] f, System.Collections.Generic.List<ModelViewer.Element> g, ModelViewer.DrawEnum h, string i)
+        internal static void ComputeViewMatrices(double rotationDegrees, int elevationDegrees, out double[,] viewMatrix, out double[,] inverseMatrix, System.Collections.Generic.List<ModelViewer.Element> members, ModelViewer.DrawEnum viewAxis, string selectedName)
         {
-            Vector3 xyz = ModelViewer.GetCenterOfElements(g, h, i);
-            Vector3 xyz2 = new Vector3(0.0, 0.0, 0.0);
-            // Atan(1) is pi/4, so Atan(1)/45*c converts degrees to radians. The branch compares
-            // |tan(c)| with pi/4 (about 0.785), not with 1, so the switch between the two
+            Vector3 center = ModelViewer.GetCenterOfElements(members, viewAxis, selectedName);
+            Vector3 eye = new Vector3(0.0, 0.0, 0.0);
+            // Atan(1) is pi/4, so Atan(1)/45*rotationDegrees converts degrees to radians. The branch compares
+            // |tan(rotationDegrees)| with pi/4 (about 0.785), not with 1, so the switch between the two
             // parametrisations happens near 38 degrees rather than 45; both branches still give a
             // direction in the same line as the requested angle.
-            if (Math.Abs(Math.Tan(Math.Atan(1.0) / 45.0 * c)) <= Math.Atan(1.0))
+            if (Math.Abs(Math.Tan(Math.Atan(1.0) / 45.0 * rotationDegrees)) <= Math.Atan(1.0))
             {
-                int num = 100;
-                // The horizontal eye direction is built with a fixed X of 100 and Y = 100*tan(c);
-                // e.g. c = 30 gives (100, 57.7, 0).
-                double num2 = (double)num * Math.Tan(c * Math.Atan(1.0) / 45.0);
-                xyz2 = new Vector3((double)num, num2, 0.0);
+                // The horizontal eye direction is built with a fixed X of 100 and Y = 100*tan(rotationDegrees);
+                // e.g. rotationDegrees = 30 gives (100, 57.7, 0).
+                double eyeY = 100.0 * Math.Tan(rotationDegrees * Math.Atan(1.0) / 45.0);
+                eye = new Vector3(100.0, eyeY, 0.0);
                 // Tan repeats every 180 degrees, so the vector is flipped for angles between 90
                 // and 270 to face the right half-plane. The single & evaluates both comparisons,
                 // which is harmless here.
-                if (90.0 < c % 360.0 & c % 360.0 < 270.0)
+                if (90.0 < rotationDegrees % 360.0 & rotationDegrees % 360.0 < 270.0)
                 {
-                    xyz2 = -xyz2;
+                    eye = -eye;
                 }
             }
             else
             {
-                int num3 = 100;
                 // Near 90 and 270 degrees tan grows without bound, so this branch fixes Y at 100
-                // and divides by tan instead; e.g. c = 90 gives X about 0 and Y = 100.
-                xyz2 = new Vector3((double)num3 / Math.Tan(c * Math.Atan(1.0) / 45.0), (double)num3, 0.0);
-                if (180.0 < c % 360.0)
+                // and divides by tan instead; e.g. rotationDegrees = 90 gives X about 0 and Y = 100.
+                eye = new Vector3(100.0 / Math.Tan(rotationDegrees * Math.Atan(1.0) / 45.0), 100.0, 0.0);
+                if (180.0 < rotationDegrees % 360.0)
                 {
-                    xyz2 = -xyz2;
+                    eye = -eye;
                 }
             }
             // Elevation is folded into -90..90: 100 becomes 80 and -100 becomes -80, so going over
             // the top mirrors the tilt instead of wrapping.
-            int num4 = d;
-            if (num4 < -90)
+            int elevation = elevationDegrees;
+            if (elevation < -90)
             {
-                num4 = -(90 + (num4 + 90));
+                elevation = -(90 + (elevation + 90));
             }
-            if (num4 > 90)
+            if (elevation > 90)
             {
-                num4 = 90 - (num4 - 90);
+                elevation = 90 - (elevation - 90);
             }
-            Vector3 xyz3 = new Vector3(0.0, 0.0, 0.0);
-            // The branches test the unfolded d, while the tilt itself uses the folded num4.
-            if (Math.Abs(d) <= 45)
+            Vector3 up = new Vector3(0.0, 0.0, 0.0);
+            // The branches test the unfolded elevationDegrees, while the tilt itself uses the folded elevation.
+            if (Math.Abs(elevationDegrees) <= 45)
             {
                 // Up to 45 degrees the eye is raised by horizontal length times tan(elevation) and
                 // world Z is kept as the up hint; e.g. 30 degrees over a horizontal length of
                 // 115.5 gives Z of about 66.7.
-                xyz2.Z = Math.Sqrt(xyz2.X * xyz2.X + xyz2.Y * xyz2.Y) * Math.Tan((double)num4 * Math.Atan(1.0) / 45.0);
-                xyz3 = new Vector3(0.0, 0.0, 1000.0);
+                eye.Z = Math.Sqrt(eye.X * eye.X + eye.Y * eye.Y) * Math.Tan((double)elevation * Math.Atan(1.0) / 45.0);
+                up = new Vector3(0.0, 0.0, 1000.0);
             }
-            else if (Math.Abs(d) > 45 & Math.Abs(d) <= 90)
+            else if (Math.Abs(elevationDegrees) > 45 & Math.Abs(elevationDegrees) <= 90)
             {
                 // Above 45 degrees world Z would come close to the view direction, so the up hint
                 // becomes the horizontal direction (reversed when looking down) and the eye's
                 // horizontal part is rebuilt from a fixed Z of ±100 to keep the cross products
                 // well conditioned.
-                if (num4 > 0)
+                if (elevation > 0)
                 {
-                    xyz2.Z = 100.0;
-                    xyz3 = new Vector3(-xyz2.X, -xyz2.Y, 0.0);
+                    eye.Z = 100.0;
+                    up = new Vector3(-eye.X, -eye.Y, 0.0);
                 }
                 else
                 {
-                    xyz2.Z = -100.0;
-                    xyz3 = new Vector3(xyz2.X, xyz2.Y, 0.0);
+                    eye.Z = -100.0;
+                    up = new Vector3(eye.X, eye.Y, 0.0);
                 }
                 // The horizontal length is Z*tan(90 - |elevation|); e.g. elevation 60 and Z 100
                 // gives about 57.7, and at exactly 90 it is about 0, leaving the eye straight up.
-                double num5 = xyz2.Z * Math.Tan((90.0 - Math.Abs((double)num4)) * Math.Atan(1.0) / 45.0);
-                double num6 = 0.0;
-                double num7 = 0.0;
-                ModelViewer.OffsetPointAlongSegment(0.0, 0.0, 0.0, 0.0, xyz3.X, xyz3.Y, -num5, ref num6, ref num7);
-                xyz2 = new Vector3(num6, num7, xyz2.Z);
+                double horizontalLength = eye.Z * Math.Tan((90.0 - Math.Abs((double)elevation)) * Math.Atan(1.0) / 45.0);
+                double eyeX = 0.0;
+                double eyeY = 0.0;
+                ModelViewer.OffsetPointAlongSegment(0.0, 0.0, 0.0, 0.0, up.X, up.Y, -horizontalLength, ref eyeX, ref eyeY);
+                eye = new Vector3(eyeX, eyeY, eye.Z);
             }
-            else if (Math.Abs(d) > 90)
+            else if (Math.Abs(elevationDegrees) > 90)
             {
-                if (num4 > 0)
+                if (elevation > 0)
                 {
-                    xyz2.Z = 100.0;
-                    xyz3 = new Vector3(-xyz2.X, -xyz2.Y, 0.0);
+                    eye.Z = 100.0;
+                    up = new Vector3(-eye.X, -eye.Y, 0.0);
                 }
                 else
                 {
-                    xyz2.Z = -100.0;
-                    xyz3 = new Vector3(xyz2.X, xyz2.Y, 0.0);
+                    eye.Z = -100.0;
+                    up = new Vector3(eye.X, eye.Y, 0.0);
                 }
-                double num8 = xyz2.Z * Math.Tan((90.0 - Math.Abs((double)num4)) * Math.Atan(1.0) / 45.0);
-                double num9 = 0.0;
-                double num10 = 0.0;
-                ModelViewer.OffsetPointAlongSegment(0.0, 0.0, 0.0, 0.0, xyz3.X, xyz3.Y, num8, ref num9, ref num10);
-                xyz2 = new Vector3(num9, num10, xyz2.Z);
+                double horizontalLength = eye.Z * Math.Tan((90.0 - Math.Abs((double)elevation)) * Math.Atan(1.0) / 45.0);
+                double eyeX = 0.0;
+                double eyeY = 0.0;
+                ModelViewer.OffsetPointAlongSegment(0.0, 0.0, 0.0, 0.0, up.X, up.Y, horizontalLength, ref eyeX, ref eyeY);
+                eye = new Vector3(eyeX, eyeY, eye.Z);
             }
-            // The two cross products re-orthogonalise: xyz4 is the screen X axis, and xyz3 becomes
-            // a true up vector at right angles to the eye direction xyz2.
-            Vector3 xyz4 = xyz3.Cross(xyz2);
-            xyz3 = xyz2.Cross(xyz4);
+            // The two cross products re-orthogonalise: xAxis is the screen X axis, and up becomes
+            // a true up vector at right angles to the eye direction.
+            Vector3 xAxis = up.Cross(eye);
+            up = eye.Cross(xAxis);
             // Rows of the matrix are X axis, up, and view direction; the model centre becomes the
             // origin of view space.
-            e = ModelViewer.BuildViewMatrix(xyz4.X, xyz4.Y, xyz4.Z, xyz3.X, xyz3.Y, xyz3.Z, xyz.X, xyz.Y, xyz.Z);
-            f = ModelViewer.InvertTransform(e);
+            viewMatrix = ModelViewer.BuildViewMatrix(xAxis.X, xAxis.Y, xAxis.Z, up.X, up.Y, up.Z, center.X, center.Y, center.Z);
+            inverseMatrix = ModelViewer.InvertTransform(viewMatrix);
         }
         /// <summary>
         /// Fits the model box into the picture box when fit is set. Scale is model units per pixel,
