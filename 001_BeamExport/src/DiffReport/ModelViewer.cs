@@ -863,92 +863,92 @@ namespace DiffReport
         /// </summary>
         internal static void DrawOrientationAxes(Graphics graphics, ModelViewer.ViewBounds bounds, double[,] matrix, double[,] inverse, int width)
         {
-            double num = 0.0;
-            double num2 = 0.0;
-            double num3 = 0.0;
+            double corner3X = 0.0;
+            double corner3Y = 0.0;
+            double corner3Z = 0.0;
             Color black = Color.Black;
             Color lightSlateGray = Color.LightSlateGray;
             Pen pen = new Pen(black, 1f);
             Font font = new Font(StringTable.Fragment247(), 10f, GraphicsUnit.Pixel);
             SolidBrush solidBrush = new SolidBrush(black);
-            int num4 = width / 60;
-            int num5 = width / 200;
-            Vector3 xyz = ModelViewer.TransformPoint(new Vector3(bounds.MinX + 40.0 * bounds.Scale, bounds.MinY + 40.0 * bounds.Scale, 0.0), inverse);
-            double ho = xyz.X;
-            double hp = xyz.Y;
-            double hq = xyz.Z;
-            Point[] array = new Point[4];
-            Vector3 xyz2 = xyz;
-            Vector3 xyz3 = xyz2 + bounds.Scale * (double)num4 * new Vector3(1.0, 0.0, 0.0);
-            Vector3 right = ModelViewer.TransformPoint(xyz2, matrix);
-            double num6 = ModelViewer.ToScreenX(right.X, bounds);
-            double num7 = ModelViewer.ToScreenY(right.Y, bounds);
-            Vector3 right2 = ModelViewer.TransformPoint(xyz3, matrix);
-            double num8 = ModelViewer.ToScreenX(right2.X, bounds);
-            double num9 = ModelViewer.ToScreenY(right2.Y, bounds);
-            array[0].X = (int)num6;
-            array[0].Y = (int)num7;
-            array[1].X = (int)num8;
-            array[1].Y = (int)num9;
-            double num10 = ho + bounds.Scale * (double)num4;
-            double num11 = hp + bounds.Scale * (double)num4;
-            double num12 = hq;
-            num = ho;
-            num2 = hp + bounds.Scale * (double)num4;
-            num3 = hq;
-            Vector3 right3 = ModelViewer.TransformPoint(new Vector3(num10, num11, num12), matrix);
-            double num13 = ModelViewer.ToScreenX(right3.X, bounds);
-            double num14 = ModelViewer.ToScreenY(right3.Y, bounds);
-            Vector3 right4 = ModelViewer.TransformPoint(new Vector3(num, num2, num3), matrix);
-            double num15 = ModelViewer.ToScreenX(right4.X, bounds);
-            double num16 = ModelViewer.ToScreenY(right4.Y, bounds);
-            array[2].X = (int)num13;
-            array[2].Y = (int)num14;
-            array[3].X = (int)num15;
-            array[3].Y = (int)num16;
+            int size = width / 60;
+            int headSize = width / 200;
+            Vector3 anchor = ModelViewer.TransformPoint(new Vector3(bounds.MinX + 40.0 * bounds.Scale, bounds.MinY + 40.0 * bounds.Scale, 0.0), inverse);
+            double anchorX = anchor.X;
+            double anchorY = anchor.Y;
+            double anchorZ = anchor.Z;
+            Point[] square = new Point[4];
+            Vector3 modelPoint = anchor;
+            Vector3 modelPoint2 = modelPoint + bounds.Scale * size * new Vector3(1.0, 0.0, 0.0);
+            Vector3 viewCorner0 = ModelViewer.TransformPoint(modelPoint, matrix);
+            double screen0X = ModelViewer.ToScreenX(viewCorner0.X, bounds);
+            double screen0Y = ModelViewer.ToScreenY(viewCorner0.Y, bounds);
+            Vector3 viewCorner1 = ModelViewer.TransformPoint(modelPoint2, matrix);
+            double screen1X = ModelViewer.ToScreenX(viewCorner1.X, bounds);
+            double screen1Y = ModelViewer.ToScreenY(viewCorner1.Y, bounds);
+            square[0].X = (int)screen0X;
+            square[0].Y = (int)screen0Y;
+            square[1].X = (int)screen1X;
+            square[1].Y = (int)screen1Y;
+            double corner2X = anchorX + bounds.Scale * size;
+            double corner2Y = anchorY + bounds.Scale * size;
+            double corner2Z = anchorZ;
+            corner3X = anchorX;
+            corner3Y = anchorY + bounds.Scale * size;
+            corner3Z = anchorZ;
+            Vector3 viewCorner2 = ModelViewer.TransformPoint(new Vector3(corner2X, corner2Y, corner2Z), matrix);
+            double screen2X = ModelViewer.ToScreenX(viewCorner2.X, bounds);
+            double screen2Y = ModelViewer.ToScreenY(viewCorner2.Y, bounds);
+            Vector3 viewCorner3 = ModelViewer.TransformPoint(new Vector3(corner3X, corner3Y, corner3Z), matrix);
+            double screen3X = ModelViewer.ToScreenX(viewCorner3.X, bounds);
+            double screen3Y = ModelViewer.ToScreenY(viewCorner3.Y, bounds);
+            square[2].X = (int)screen2X;
+            square[2].Y = (int)screen2Y;
+            square[3].X = (int)screen3X;
+            square[3].Y = (int)screen3Y;
             SolidBrush brush = new SolidBrush(lightSlateGray);
-            graphics.FillPolygon(brush, array, FillMode.Alternate);
-            num4 = width / 30;
-            xyz2 = new Vector3(ho + bounds.Scale * (double)num4, hp, hq);
-            xyz3 = new Vector3(ho, hp, hq);
-            Vector3 xyz4 = ModelViewer.TransformToScreen(xyz2, matrix, bounds);
-            Vector3 xyz5 = ModelViewer.TransformToScreen(xyz3, matrix, bounds);
-            Vector3 right6;
+            graphics.FillPolygon(brush, square, FillMode.Alternate);
+            size = width / 30;
+            modelPoint = new Vector3(anchorX + bounds.Scale * size, anchorY, anchorZ);
+            modelPoint2 = new Vector3(anchorX, anchorY, anchorZ);
+            Vector3 screenPoint = ModelViewer.TransformToScreen(modelPoint, matrix, bounds);
+            Vector3 screenPoint2 = ModelViewer.TransformToScreen(modelPoint2, matrix, bounds);
+            Vector3 headPoint;
             // An axis seen end-on collapses to a point, so its arrow and label are skipped.
-            if ((xyz5 - xyz4).Length() > 0.01)
+            if ((screenPoint2 - screenPoint).Length() > 0.01)
             {
-                graphics.DrawLine(pen, xyz4.ToPointF(), xyz5.ToPointF());
-                graphics.DrawString(StringTable.Ш(), font, solidBrush, xyz4.ToPointF());
-                right6 = ModelViewer.TransformToScreen(xyz2 + new Vector3(-bounds.Scale * (double)num5, -bounds.Scale * (double)num5, 0.0), matrix, bounds);
-                graphics.DrawLine(pen, xyz4.ToPointF(), right6.ToPointF());
-                right6 = ModelViewer.TransformToScreen(xyz2 + new Vector3(-bounds.Scale * (double)num5, bounds.Scale * (double)num5, 0.0), matrix, bounds);
-                graphics.DrawLine(pen, xyz4.ToPointF(), right6.ToPointF());
+                graphics.DrawLine(pen, screenPoint.ToPointF(), screenPoint2.ToPointF());
+                graphics.DrawString(StringTable.Ш(), font, solidBrush, screenPoint.ToPointF());
+                headPoint = ModelViewer.TransformToScreen(modelPoint + new Vector3(-bounds.Scale * headSize, -bounds.Scale * headSize, 0.0), matrix, bounds);
+                graphics.DrawLine(pen, screenPoint.ToPointF(), headPoint.ToPointF());
+                headPoint = ModelViewer.TransformToScreen(modelPoint + new Vector3(-bounds.Scale * headSize, bounds.Scale * headSize, 0.0), matrix, bounds);
+                graphics.DrawLine(pen, screenPoint.ToPointF(), headPoint.ToPointF());
             }
-            xyz2 = new Vector3(ho, hp + bounds.Scale * (double)num4, hq);
-            xyz3 = new Vector3(ho, hp, hq);
-            xyz4 = ModelViewer.TransformToScreen(xyz2, matrix, bounds);
-            xyz5 = ModelViewer.TransformToScreen(xyz3, matrix, bounds);
-            if ((xyz5 - xyz4).Length() > 0.01)
+            modelPoint = new Vector3(anchorX, anchorY + bounds.Scale * size, anchorZ);
+            modelPoint2 = new Vector3(anchorX, anchorY, anchorZ);
+            screenPoint = ModelViewer.TransformToScreen(modelPoint, matrix, bounds);
+            screenPoint2 = ModelViewer.TransformToScreen(modelPoint2, matrix, bounds);
+            if ((screenPoint2 - screenPoint).Length() > 0.01)
             {
-                graphics.DrawLine(pen, xyz4.ToPointF(), xyz5.ToPointF());
-                graphics.DrawString(StringTable.Ч(), font, solidBrush, xyz4.ToPointF());
-                right6 = ModelViewer.TransformToScreen(xyz2 + new Vector3(-bounds.Scale * (double)num5, -bounds.Scale * (double)num5, 0.0), matrix, bounds);
-                graphics.DrawLine(pen, xyz4.ToPointF(), right6.ToPointF());
-                right6 = ModelViewer.TransformToScreen(xyz2 + new Vector3(bounds.Scale * (double)num5, -bounds.Scale * (double)num5, 0.0), matrix, bounds);
-                graphics.DrawLine(pen, xyz4.ToPointF(), right6.ToPointF());
+                graphics.DrawLine(pen, screenPoint.ToPointF(), screenPoint2.ToPointF());
+                graphics.DrawString(StringTable.Ч(), font, solidBrush, screenPoint.ToPointF());
+                headPoint = ModelViewer.TransformToScreen(modelPoint + new Vector3(-bounds.Scale * headSize, -bounds.Scale * headSize, 0.0), matrix, bounds);
+                graphics.DrawLine(pen, screenPoint.ToPointF(), headPoint.ToPointF());
+                headPoint = ModelViewer.TransformToScreen(modelPoint + new Vector3(bounds.Scale * headSize, -bounds.Scale * headSize, 0.0), matrix, bounds);
+                graphics.DrawLine(pen, screenPoint.ToPointF(), headPoint.ToPointF());
             }
-            xyz3 = new Vector3(ho, hp, hq);
-            xyz2 = xyz3 + new Vector3(0.0, 0.0, bounds.Scale * (double)num4);
-            xyz4 = ModelViewer.TransformToScreen(xyz2, matrix, bounds);
-            xyz5 = ModelViewer.TransformToScreen(xyz3, matrix, bounds);
-            if ((xyz5 - xyz4).Length() > 0.01)
+            modelPoint2 = new Vector3(anchorX, anchorY, anchorZ);
+            modelPoint = modelPoint2 + new Vector3(0.0, 0.0, bounds.Scale * size);
+            screenPoint = ModelViewer.TransformToScreen(modelPoint, matrix, bounds);
+            screenPoint2 = ModelViewer.TransformToScreen(modelPoint2, matrix, bounds);
+            if ((screenPoint2 - screenPoint).Length() > 0.01)
             {
-                graphics.DrawLine(pen, xyz4.ToPointF(), xyz5.ToPointF());
-                graphics.DrawString(StringTable.Fragment330(), font, solidBrush, xyz4.ToPointF());
-                right6 = ModelViewer.TransformToScreen(xyz2 + new Vector3(-bounds.Scale * (double)num5, 0.0, -bounds.Scale * (double)num5), matrix, bounds);
-                graphics.DrawLine(pen, xyz4.ToPointF(), right6.ToPointF());
-                right6 = ModelViewer.TransformToScreen(xyz2 + new Vector3(bounds.Scale * (double)num5, 0.0, -bounds.Scale * (double)num5), matrix, bounds);
-                graphics.DrawLine(pen, xyz4.ToPointF(), right6.ToPointF());
+                graphics.DrawLine(pen, screenPoint.ToPointF(), screenPoint2.ToPointF());
+                graphics.DrawString(StringTable.Fragment330(), font, solidBrush, screenPoint.ToPointF());
+                headPoint = ModelViewer.TransformToScreen(modelPoint + new Vector3(-bounds.Scale * headSize, 0.0, -bounds.Scale * headSize), matrix, bounds);
+                graphics.DrawLine(pen, screenPoint.ToPointF(), headPoint.ToPointF());
+                headPoint = ModelViewer.TransformToScreen(modelPoint + new Vector3(bounds.Scale * headSize, 0.0, -bounds.Scale * headSize), matrix, bounds);
+                graphics.DrawLine(pen, screenPoint.ToPointF(), headPoint.ToPointF());
             }
         }
         internal static void DrawViewLabel(Graphics graphics, ModelViewer.DrawEnum axis, string name, EnumDrawType drawType)
