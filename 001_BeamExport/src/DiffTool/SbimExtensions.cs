@@ -390,10 +390,10 @@ namespace DiffTool
             {
                 // Points are taken by position 1..4 and 5..8, so index 0 is skipped. An empty
                 // group makes Average throw.
-                var list1 = poly.Solids[1].Points.ToList().Where((c, d) => 1 <= d && d <= 4).Select(c => c.ToXYZ()).ToList();
-                p1 = new Vector3(list1.Average(c => c.X), list1.Average(c => c.Y), list1.Average(c => c.Z));
-                var list2 = poly.Solids[1].Points.ToList().Where((c, d) => 5 <= d && d <= 8).Select(c => c.ToXYZ()).ToList();
-                p2 = new Vector3(list2.Average(c => c.X), list2.Average(c => c.Y), list2.Average(c => c.Z));
+                var p1Points = poly.Solids[1].Points.ToList().Where((point, index) => 1 <= index && index <= 4).Select(c => c.ToXYZ()).ToList();
+                p1 = new Vector3(p1Points.Average(c => c.X), p1Points.Average(c => c.Y), p1Points.Average(c => c.Z));
+                var p2Points = poly.Solids[1].Points.ToList().Where((point, index) => 5 <= index && index <= 8).Select(c => c.ToXYZ()).ToList();
+                p2 = new Vector3(p2Points.Average(c => c.X), p2Points.Average(c => c.Y), p2Points.Average(c => c.Z));
             }
             // Puts the lower end first, so p1 is always the end with the smaller Z after this
             // call.
@@ -467,59 +467,59 @@ namespace DiffTool
             // of each group gives the centre of that end.
             if (shapeKind == EnumShapeClmS.H || shapeKind == EnumShapeClmS.B)
             {
-                var list1 = new List<Vector3>();
-                var list2 = new List<Vector3>();
+                var p1Points = new List<Vector3>();
+                var p2Points = new List<Vector3>();
                 for (int i = tp.startNum; i <= tp.endNum; i++)
                 {
-                    list1 = list1.Concat(poly.Solids[i].Points.Where((c, d) => 1 <= d && d <= 4).Select(c => c.ToXYZ())).ToList();
-                    list2 = list2.Concat(poly.Solids[i].Points.Where((c, d) => 5 <= d && d <= 8).Select(c => c.ToXYZ())).ToList();
+                    p1Points = p1Points.Concat(poly.Solids[i].Points.Where((point, index) => 1 <= index && index <= 4).Select(c => c.ToXYZ())).ToList();
+                    p2Points = p2Points.Concat(poly.Solids[i].Points.Where((point, index) => 5 <= index && index <= 8).Select(c => c.ToXYZ())).ToList();
                 }
-                p1 = new Vector3(list1.Average(c => c.X), list1.Average(c => c.Y), list1.Average(c => c.Z));
-                p2 = new Vector3(list2.Average(c => c.X), list2.Average(c => c.Y), list2.Average(c => c.Z));
+                p1 = new Vector3(p1Points.Average(c => c.X), p1Points.Average(c => c.Y), p1Points.Average(c => c.Z));
+                p2 = new Vector3(p2Points.Average(c => c.X), p2Points.Average(c => c.Y), p2Points.Average(c => c.Z));
             }
             else if (shapeKind == EnumShapeClmS.P)
             {
                 // The position in Solids is compared with startNum and endNum, so solid index 0 is
                 // never taken; points 1 and 2 are the two ends of each piece.
-                var list1 = poly.Solids.Where((a, d) => tp.startNum <= d && d <= tp.endNum).Select(c => c.Points[1].ToXYZ()).ToList();
-                var list2 = poly.Solids.Where((a, d) => tp.startNum <= d && d <= tp.endNum).Select(c => c.Points[2].ToXYZ()).ToList();
-                p1 = new Vector3(list1.Average(a => a.X), list1.Average(a => a.Y), list1.Average(a => a.Z));
-                p2 = new Vector3(list2.Average(a => a.X), list2.Average(a => a.Y), list2.Average(a => a.Z));
+                var p1Points = poly.Solids.Where((solid, index) => tp.startNum <= index && index <= tp.endNum).Select(c => c.Points[1].ToXYZ()).ToList();
+                var p2Points = poly.Solids.Where((solid, index) => tp.startNum <= index && index <= tp.endNum).Select(c => c.Points[2].ToXYZ()).ToList();
+                p1 = new Vector3(p1Points.Average(a => a.X), p1Points.Average(a => a.Y), p1Points.Average(a => a.Z));
+                p2 = new Vector3(p2Points.Average(a => a.X), p2Points.Average(a => a.Y), p2Points.Average(a => a.Z));
             }
             else if (shapeKind == EnumShapeClmS.T)
             {
-                var list1 = new List<Vector3>();
-                var list2 = new List<Vector3>();
+                var p1Points = new List<Vector3>();
+                var p2Points = new List<Vector3>();
                 // The last two solids of the T group are left out of the averages, so only the
                 // first nowSolidNum - 2 solids of the range count.
                 for (int i = tp.startNum; i <= tp.endNum - 2; i++)
                 {
-                    list1 = list1.Concat(poly.Solids[i].Points.Where((c, d) => 1 <= d && d <= 4).Select(c => c.ToXYZ())).ToList();
-                    list2 = list2.Concat(poly.Solids[i].Points.Where((c, d) => 5 <= d && d <= 8).Select(c => c.ToXYZ())).ToList();
+                    p1Points = p1Points.Concat(poly.Solids[i].Points.Where((point, index) => 1 <= index && index <= 4).Select(c => c.ToXYZ())).ToList();
+                    p2Points = p2Points.Concat(poly.Solids[i].Points.Where((point, index) => 5 <= index && index <= 8).Select(c => c.ToXYZ())).ToList();
                 }
-                p1 = new Vector3(list1.Average(a => a.X), list1.Average(a => a.Y), list1.Average(a => a.Z));
-                p2 = new Vector3(list2.Average(a => a.X), list2.Average(a => a.Y), list2.Average(a => a.Z));
+                p1 = new Vector3(p1Points.Average(a => a.X), p1Points.Average(a => a.Y), p1Points.Average(a => a.Z));
+                p2 = new Vector3(p2Points.Average(a => a.X), p2Points.Average(a => a.Y), p2Points.Average(a => a.Z));
             }
             else if (shapeKind == EnumShapeClmS.C)
             {
-                var list1 = new List<Vector3>();
-                var list2 = new List<Vector3>();
+                var p1Points = new List<Vector3>();
+                var p2Points = new List<Vector3>();
                 for (int i = tp.startNum; i <= tp.endNum; i++)
                 {
-                    list1 = list1.Concat(poly.Solids[i].Points.Where((c, d) => 1 <= d && d <= 4).Select(c => c.ToXYZ())).ToList();
-                    list2 = list2.Concat(poly.Solids[i].Points.Where((c, d) => 5 <= d && d <= 8).Select(c => c.ToXYZ())).ToList();
+                    p1Points = p1Points.Concat(poly.Solids[i].Points.Where((point, index) => 1 <= index && index <= 4).Select(c => c.ToXYZ())).ToList();
+                    p2Points = p2Points.Concat(poly.Solids[i].Points.Where((point, index) => 5 <= index && index <= 8).Select(c => c.ToXYZ())).ToList();
                 }
                 // Only the X and Y extents are used here; the bounding-box middle gives the
                 // centre, so uneven point spacing across the section doesn't pull it sideways.
-                Vector3 p1max = new Vector3(list1.Max(c => c.X), list1.Max(c => c.Y), 0); //p1side
-                Vector3 p1min = new Vector3(list1.Min(c => c.X), list1.Min(c => c.Y), 0);
-                Vector3 p2max = new Vector3(list2.Max(c => c.X), list2.Max(c => c.Y), 0); //p2side
-                Vector3 p2min = new Vector3(list2.Min(c => c.X), list2.Min(c => c.Y), 0);
+                Vector3 p1max = new Vector3(p1Points.Max(c => c.X), p1Points.Max(c => c.Y), 0); //p1side
+                Vector3 p1min = new Vector3(p1Points.Min(c => c.X), p1Points.Min(c => c.Y), 0);
+                Vector3 p2max = new Vector3(p2Points.Max(c => c.X), p2Points.Max(c => c.Y), 0); //p2side
+                Vector3 p2min = new Vector3(p2Points.Min(c => c.X), p2Points.Min(c => c.Y), 0);
 
                 // Depth is the plain average of Z over the same face, taken apart from the X/Y box
                 // centre.
-                double p1Depth = list1.Average(c => c.Z);
-                double p2Depth = list2.Average(c => c.Z);
+                double p1Depth = p1Points.Average(c => c.Z);
+                double p2Depth = p2Points.Average(c => c.Z);
 
                 p1 = new Vector3((p1max.X + p1min.X) / 2, (p1max.Y + p1min.Y) / 2, p1Depth);//p1Center
                 p2 = new Vector3((p2max.X + p2min.X) / 2, (p2max.Y + p2min.Y) / 2, p2Depth);
@@ -541,15 +541,15 @@ namespace DiffTool
             }
             else
             {
-                var list1 = new List<Vector3>();
-                var list2 = new List<Vector3>();
+                var p1Points = new List<Vector3>();
+                var p2Points = new List<Vector3>();
                 for (int i = 1; i <= poly.SolidNum; i++)
                 {
-                    list1 = list1.Concat(poly.Solids[i].Points.Where((c, d) => 1 <= d && d <= 4).Select(a => a.ToXYZ()).ToList()).ToList();
-                    list2 = list2.Concat(poly.Solids[i].Points.Where((c, d) => 5 <= d && d <= 8).Select(a => a.ToXYZ()).ToList()).ToList();
+                    p1Points = p1Points.Concat(poly.Solids[i].Points.Where((point, index) => 1 <= index && index <= 4).Select(a => a.ToXYZ()).ToList()).ToList();
+                    p2Points = p2Points.Concat(poly.Solids[i].Points.Where((point, index) => 5 <= index && index <= 8).Select(a => a.ToXYZ()).ToList()).ToList();
                 }
-                p1 = new Vector3(list1.Average(c => c.X), list1.Average(c => c.Y), list1.Average(c => c.Z));
-                p2 = new Vector3(list2.Average(c => c.X), list2.Average(c => c.Y), list2.Average(c => c.Z));
+                p1 = new Vector3(p1Points.Average(c => c.X), p1Points.Average(c => c.Y), p1Points.Average(c => c.Z));
+                p2 = new Vector3(p2Points.Average(c => c.X), p2Points.Average(c => c.Y), p2Points.Average(c => c.Z));
             }
         }
         /// <summary>
