@@ -481,15 +481,15 @@ namespace DiffTool
 		/// <summary>
 		/// 始点と終点を格納
 		/// </summary>
-		/// <param name="a">始点</param>
-		/// <param name="b">終点</param>
+		/// <param name="start">始点</param>
+		/// <param name="end">終点</param>
 		/// <returns></returns>
-		private bool _setData(Vector3 a, Vector3 b)
+		private bool _setData(Vector3 start, Vector3 end)
 		{
 			// The points are stored as given; the return value tells the callers which way to pair
 			// the offsets.
-			this.start = a;
-			this.end = b;
+			this.start = start;
+			this.end = end;
 			return true;
 		}
 

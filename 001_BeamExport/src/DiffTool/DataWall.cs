@@ -191,47 +191,47 @@ namespace DiffTool
 		/// 座標を並べ替えて格納
 		/// XYの最小値に近い側を始点とする
 		/// </summary>
-		/// <param name="a"></param>
-		/// <param name="b"></param>
-		/// <param name="c"></param>
-		/// <param name="d"></param>
-		private void _setData(Vector3 a, Vector3 b, Vector3 c, Vector3 d)
+		/// <param name="startLow"></param>
+		/// <param name="endLow"></param>
+		/// <param name="startHigh"></param>
+		/// <param name="endHigh"></param>
+		private void _setData(Vector3 startLow, Vector3 endLow, Vector3 startHigh, Vector3 endHigh)
 		{
-			// MaxValue never wins the Min, so minX and minY are just the smaller X and Y of a and
-			// b.
+			// MaxValue never wins the Min, so minX and minY are just the smaller X and Y of startLow
+			// and endLow.
 			double distance_Left = double.MaxValue;
 			double distance_Right = double.MaxValue;
 
-			double distance_sub_y;
-			double distance_sub_x;
-			Vector3 temp_a = new Vector3(a.X, a.Y, 0);
-			Vector3 temp_b = new Vector3(b.X, b.Y, 0);
+			double distanceEnd;
+			double distanceStart;
+			Vector3 planarStart = new Vector3(startLow.X, startLow.Y, 0);
+			Vector3 planarEnd = new Vector3(endLow.X, endLow.Y, 0);
 
-			double minX = Math.Min(distance_Left, Math.Min(a.X, b.X));
-			double minY = Math.Min(distance_Right, Math.Min(a.Y, b.Y));
-			Vector3 temp_c = new Vector3(minX, minY, 0);
+			double minX = Math.Min(distance_Left, Math.Min(startLow.X, endLow.X));
+			double minY = Math.Min(distance_Right, Math.Min(startLow.Y, endLow.Y));
+			Vector3 minCorner = new Vector3(minX, minY, 0);
 			// 2D図なので、Zを0で計算
-			distance_sub_x = Math.Abs(temp_c.DistanceTo(temp_a));
-			distance_sub_y = Math.Abs(temp_c.DistanceTo(temp_b));
+			distanceStart = Math.Abs(minCorner.DistanceTo(planarStart));
+			distanceEnd = Math.Abs(minCorner.DistanceTo(planarEnd));
 
 			// The end nearer the bounding-box minimum corner becomes the start, and ties keep the
-			// given order. For example, with a=(10,0) and b=(0,0) the corner is (0,0), so b
-			// becomes the start and the flag is set. The high points c and d are swapped together
-			// with the low points.
-			if (distance_sub_x <= distance_sub_y)
+			// given order. For example, with startLow=(10,0) and endLow=(0,0) the corner is (0,0), so
+			// endLow becomes the start and the flag is set. The high points startHigh and endHigh are
+			// swapped together with the low points.
+			if (distanceStart <= distanceEnd)
 			{
-				this.startLow = a;
-				this.endLow = b;
-				this.startHigh = c;
-				this.endHigh = d;
+				this.startLow = startLow;
+				this.endLow = endLow;
+				this.startHigh = startHigh;
+				this.endHigh = endHigh;
 				this.normalSwapFlag = false;
 			}
 			else
 			{
-				this.startLow = b;
-				this.endLow = a;
-				this.startHigh = d;
-				this.endHigh = c;
+				this.startLow = endLow;
+				this.endLow = startLow;
+				this.startHigh = endHigh;
+				this.endHigh = startHigh;
 				this.normalSwapFlag = true;
 			}
 		}

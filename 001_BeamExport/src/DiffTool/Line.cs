@@ -65,11 +65,11 @@ namespace DiffTool
 		/// become 5e-8 first. That value then rounds away from zero to 1e-7, so the two points
 		/// count as different.
 		/// </summary>
-		private double RoundDistance(double a)
+		private double RoundDistance(double distance)
 		{
-			a = System.Math.Round(a, 9, MidpointRounding.AwayFromZero);
-			a = System.Math.Round(a, 7, MidpointRounding.AwayFromZero);
-			return a;
+			distance = System.Math.Round(distance, 9, MidpointRounding.AwayFromZero);
+			distance = System.Math.Round(distance, 7, MidpointRounding.AwayFromZero);
+			return distance;
 		}
 	}
 }
