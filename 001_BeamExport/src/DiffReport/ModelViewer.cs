@@ -841,15 +841,15 @@ namespace DiffReport
         private static bool IsNearPoint(Vector3 point, Vector3 clickPoint, out double distance)
         {
             distance = (point - clickPoint).Length();
-            return distance < 3.0;
+            return distance < ModelViewer.PointHitRadius;
         }
         private static bool IsNearSegment(Vector3 start, Vector3 end, Vector3 clickPoint, out double distance)
         {
-            Vector3 xyz;
-            double num;
+            Vector3 projection;
+            double mu;
             // The trailing false is passed through to TryProjectOnLine. The hit also requires the
             // projection distance to be under 8 px.
-            return Vector3.TryProjectOnLine(clickPoint, start, end, out distance, out xyz, out num, false) && distance < 8.0;
+            return Vector3.TryProjectOnLine(clickPoint, start, end, out distance, out projection, out mu, false) && distance < ModelViewer.SegmentHitRadius;
         }
         private static bool IsInsidePolygon(Vector3[] polygon, Vector3 clickPoint)
         {
