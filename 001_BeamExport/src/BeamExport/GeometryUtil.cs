@@ -98,8 +98,8 @@ namespace BeamExport
             cos = Math.Cos(angle * radPerDegree);
             newX = centerX + (pointX - centerX) * cos - (pointY - centerY) * sin;
             newY = centerY + (pointX - centerX) * sin + (pointY - centerY) * cos;
-            point.X = RoundTo(newX, 3);
-            point.Y = RoundTo(newY, 3);
+            point.X = RoundTo(newX, DecimalDigits);
+            point.Y = RoundTo(newY, DecimalDigits);
         }
 
         internal static double RoundTo(double value, int digits)
