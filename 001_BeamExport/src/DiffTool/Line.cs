@@ -68,7 +68,7 @@ namespace DiffTool
 		private double RoundDistance(double distance)
 		{
 			distance = System.Math.Round(distance, 9, MidpointRounding.AwayFromZero);
-			distance = System.Math.Round(distance, 7, MidpointRounding.AwayFromZero);
+			distance = System.Math.Round(distance, Precision, MidpointRounding.AwayFromZero);
 			return distance;
 		}
 	}
