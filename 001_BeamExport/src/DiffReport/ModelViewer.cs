@@ -453,29 +453,29 @@ namespace DiffReport
         /// filter. Max and Min throw on an empty list, so the filter must match at least one
         /// member; RenderView swallows that exception.
         /// </summary>
-        internal static Vector3 GetCenterOfElements(System.Collections.Generic.List<ModelViewer.Element> c, ModelViewer.DrawEnum d, string e)
+        internal static Vector3 GetCenterOfElements(System.Collections.Generic.List<ModelViewer.Element> members, ModelViewer.DrawEnum viewAxis, string selectedName)
         {
             ModelViewer.ElementFilter filter = new ModelViewer.ElementFilter();
-            filter.SelFrmXYZ = d;
-            filter.Name2 = e;
-            List<ModelViewer.Element> list = (from v in c
+            filter.SelFrmXYZ = viewAxis;
+            filter.Name2 = selectedName;
+            List<ModelViewer.Element> shown = (from v in members
                                               where filter.MatchesFilter(v)
                                               select v).ToList<ModelViewer.Element>();
-            double num = list.Max((ModelViewer.Element v) => Accessors.Instance.GetMaxXOfElement(v));
+            double maxX = shown.Max((ModelViewer.Element v) => Accessors.Instance.GetMaxXOfElement(v));
 
-            double num2 = list.Max((ModelViewer.Element v) => Accessors.Instance.GetMaxYOfElement(v));
+            double maxY = shown.Max((ModelViewer.Element v) => Accessors.Instance.GetMaxYOfElement(v));
 
-            double num3 = list.Max((ModelViewer.Element v) => Accessors.Instance.GetMaxZOfElement(v));
+            double maxZ = shown.Max((ModelViewer.Element v) => Accessors.Instance.GetMaxZOfElement(v));
 
-            Vector3 xyz = new Vector3(num, num2, num3);
-            double num4 = list.Min((ModelViewer.Element v) => Accessors.Instance.GetMinXOfElement(v));
+            Vector3 maxCorner = new Vector3(maxX, maxY, maxZ);
+            double minX = shown.Min((ModelViewer.Element v) => Accessors.Instance.GetMinXOfElement(v));
 
-            double num5 = list.Min((ModelViewer.Element v) => Accessors.Instance.GetMinYOfElement(v));
+            double minY = shown.Min((ModelViewer.Element v) => Accessors.Instance.GetMinYOfElement(v));
 
-            double num6 = list.Min((ModelViewer.Element v) => Accessors.Instance.GetMinZOfElement(v));
+            double minZ = shown.Min((ModelViewer.Element v) => Accessors.Instance.GetMinZOfElement(v));
 
-            Vector3 right = new Vector3(num4, num5, num6);
-            return (xyz + right) / 2.0;
+            Vector3 minCorner = new Vector3(minX, minY, minZ);
+            return (maxCorner + minCorner) / 2.0;
         }
         internal static bool MatchesViewFilter(ModelViewer.Element element, ModelViewer.DrawEnum axis, string name)
         {
