@@ -513,11 +513,11 @@ namespace DiffReport
                                     select transform.TransformPoint(k)).ToList<Vector3>()).ToList<Vector3>();
             }
 
-            double max = list.Max((Vector3 k) => Accessors.Instance.GetXCoordinate(k));
-            double max2 = list.Max((Vector3 k) => Accessors.Instance.GetYCoordinate(k));
+            double max = list.Max((Vector3 k) => Accessors.Instance.GetX(k));
+            double max2 = list.Max((Vector3 k) => Accessors.Instance.GetY(k));
             maxCorner = new Vector3(max, max2, 0.0);
-            double min = list.Min((Vector3 k) => Accessors.Instance.GetXPosition(k));
-            double min2 = list.Min((Vector3 k) => Accessors.Instance.GetYPosition(k));
+            double min = list.Min((Vector3 k) => Accessors.Instance.GetX(k));
+            double min2 = list.Min((Vector3 k) => Accessors.Instance.GetY(k));
             minCorner = new Vector3(min, min2, 0.0);
             maxCorner += new Vector3(5000.0, 5000.0, 5000.0);
             minCorner -= new Vector3(5000.0, 5000.0, 5000.0);
@@ -722,7 +722,7 @@ namespace DiffReport
                 pen.Width += 2f;
             }
             System.Collections.Generic.List<PointF> list = (from p in element.GetScreenPoints(matrix, bounds)
-                                                            select ModelViewer.Accessors.Instance.ToPointFOne(p)).ToList<PointF>();
+                                                            select ModelViewer.Accessors.Instance.ToPointF(p)).ToList<PointF>();
             checked
             {
                 graphics.DrawLine(pen, list[0], list[1]);
@@ -737,7 +737,7 @@ namespace DiffReport
             // Alpha 51 is about 20% opacity; the outline reuses the fill colour darkened to 75%.
             SolidBrush solidBrush = new SolidBrush(Color.FromArgb(51, element.Color));
             PointF[] array = (from v in element.GetScreenPoints(matrix, bounds)
-                              select ModelViewer.Accessors.Instance.ToPointFTwo(v)).ToArray<PointF>();
+                              select ModelViewer.Accessors.Instance.ToPointF(v)).ToArray<PointF>();
             graphics.FillPolygon(solidBrush, array, FillMode.Alternate);
             double num = 0.75;
             Color color = Color.FromArgb((int)solidBrush.Color.A, (int)((double)solidBrush.Color.R * num), (int)((double)solidBrush.Color.G * num), (int)((double)solidBrush.Color.B * num));
@@ -766,7 +766,7 @@ namespace DiffReport
             }
             SolidBrush solidBrush = new SolidBrush(element.IsHighlighted ? Color.Red : element.Color);
             PointF p = (from v in element.GetScreenPoints(matrix, bounds)
-                        select ModelViewer.Accessors.Instance.ToPointFThree(v)).First<PointF>();
+                        select ModelViewer.Accessors.Instance.ToPointF(v)).First<PointF>();
             // The dot is 8 px, or 16 px when highlighted, centred on the first point.
             int num = element.IsHighlighted ? 16 : 8;
             graphics.FillEllipse(solidBrush, (int)(p.X - num / 2), (int)(p.Y - num / 2), num, num);
@@ -1613,9 +1613,9 @@ namespace DiffReport
         private static System.Drawing.Color PartialCheckColor = System.Drawing.Color.LightGray;
         internal static void RefreshElementColors()
         {
-            Members.ForEach(new System.Action<ModelViewer.Element>(ModelViewer.Accessors.Instance.ResetColorOfElement));
+            Members.ForEach(new System.Action<ModelViewer.Element>(ModelViewer.Accessors.Instance.UpdateColorOf));
 
-            SecondaryMembers.ForEach(new System.Action<ModelViewer.Element>(ModelViewer.Accessors.Instance.RefreshColorOfElement));
+            SecondaryMembers.ForEach(new System.Action<ModelViewer.Element>(ModelViewer.Accessors.Instance.UpdateColorOf));
         }
 
 
@@ -1624,7 +1624,7 @@ namespace DiffReport
             Members.ForEach(new System.Action<ModelViewer.Element>(ModelViewer.Accessors.Instance.ClearHighlight));
 
 
-            SecondaryMembers.ForEach(new System.Action<ModelViewer.Element>(ModelViewer.Accessors.Instance.ClearHighlightAlt));
+            SecondaryMembers.ForEach(new System.Action<ModelViewer.Element>(ModelViewer.Accessors.Instance.ClearHighlight));
 
 
         }
@@ -1676,52 +1676,17 @@ namespace DiffReport
 
             internal double GetMinXOfElement(ModelViewer.Element e)
             {
-                return e.Points.Min((Vector3 p) => Instance.GetXValue(p));
-            }
-
-            internal double GetXValue(Vector3 e)
-            {
-                return e.X;
+                return e.Points.Min((Vector3 p) => Instance.GetX(p));
             }
 
             internal double GetMinYOfElement(ModelViewer.Element e)
             {
-                return e.Points.Min((Vector3 p) => Instance.GetYValue(p));
-            }
-
-            internal double GetYValue(Vector3 e)
-            {
-                return e.Y;
+                return e.Points.Min((Vector3 p) => Instance.GetY(p));
             }
 
             internal double GetMinZOfElement(ModelViewer.Element e)
             {
-                return e.Points.Min((Vector3 p) => Instance.GetZValue(p));
-            }
-
-            internal double GetZValue(Vector3 e)
-            {
-                return e.Z;
-            }
-
-            internal double GetXCoordinate(Vector3 e)
-            {
-                return e.X;
-            }
-
-            internal double GetYCoordinate(Vector3 e)
-            {
-                return e.Y;
-            }
-
-            internal double GetXPosition(Vector3 e)
-            {
-                return e.X;
-            }
-
-            internal double GetYPosition(Vector3 e)
-            {
-                return e.Y;
+                return e.Points.Min((Vector3 p) => Instance.GetZ(p));
             }
 
             internal bool IsPlaneElement(ModelViewer.Element e)
@@ -1739,37 +1704,17 @@ namespace DiffReport
                 return e.IsTen;
             }
 
-            internal PointF ToPointFOne(Vector3 e)
+            internal PointF ToPointF(Vector3 e)
             {
                 return e.ToPointF();
             }
 
-            internal PointF ToPointFTwo(Vector3 e)
-            {
-                return e.ToPointF();
-            }
-
-            internal PointF ToPointFThree(Vector3 e)
-            {
-                return e.ToPointF();
-            }
-
-            internal void ResetColorOfElement(ModelViewer.Element e)
-            {
-                e.UpdateColor();
-            }
-
-            internal void RefreshColorOfElement(ModelViewer.Element e)
+            internal void UpdateColorOf(ModelViewer.Element e)
             {
                 e.UpdateColor();
             }
 
             internal void ClearHighlight(ModelViewer.Element e)
-            {
-                e.IsHighlighted = false;
-            }
-
-            internal void ClearHighlightAlt(ModelViewer.Element e)
             {
                 e.IsHighlighted = false;
             }
