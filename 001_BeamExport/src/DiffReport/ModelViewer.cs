@@ -1514,7 +1514,7 @@ namespace DiffReport
             filter.FloorName = floorName;
             filter.CheckFlg = isChecked;
             sirbimMembers.Where(new Func<ModelViewer.Element, bool>(filter.MatchesTypeAndFloor)).ToList<ModelViewer.Element>().ForEach(new Action<ModelViewer.Element>(filter.ApplyCheck));
-            acMembers.Where(new Func<ModelViewer.Element, bool>(filter.MatchesTypeAndFloorAlt)).ToList<ModelViewer.Element>().ForEach(new Action<ModelViewer.Element>(filter.ApplyCheckAlt));
+            acMembers.Where(new Func<ModelViewer.Element, bool>(filter.MatchesTypeAndFloor)).ToList<ModelViewer.Element>().ForEach(new Action<ModelViewer.Element>(filter.ApplyCheck));
         }
         /// <summary>
         /// Floor node labels wrap the floor name in a prefix and suffix; these are stripped so the
@@ -1886,18 +1886,6 @@ namespace DiffReport
 
 
             internal void ApplyCheck(ModelViewer.Element c)
-            {
-                c.IsChecked = this.CheckFlg;
-            }
-
-
-            internal bool MatchesTypeAndFloorAlt(ModelViewer.Element c)
-            {
-                return this.buzai == ExtEnumText.ToText(c.Type) && c.FloorName2 == this.FloorName;
-            }
-
-
-            internal void ApplyCheckAlt(ModelViewer.Element c)
             {
                 c.IsChecked = this.CheckFlg;
             }
