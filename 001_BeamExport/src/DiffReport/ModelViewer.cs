@@ -504,21 +504,21 @@ namespace DiffReport
         {
             ModelViewer.PointTransform transform = new ModelViewer.PointTransform();
             transform.Qmat = matrix;
-            List<Vector3> list = new List<Vector3>();
+            List<Vector3> viewPoints = new List<Vector3>();
             foreach (ModelViewer.Element element in members)
             {
                 // This rebuilds the list for each member, so the cost is quadratic in the point
                 // count.
-                list = list.Concat((from k in element.Points
+                viewPoints = viewPoints.Concat((from k in element.Points
                                     select transform.TransformPoint(k)).ToList<Vector3>()).ToList<Vector3>();
             }
 
-            double max = list.Max((Vector3 k) => Accessors.Instance.GetX(k));
-            double max2 = list.Max((Vector3 k) => Accessors.Instance.GetY(k));
-            maxCorner = new Vector3(max, max2, 0.0);
-            double min = list.Min((Vector3 k) => Accessors.Instance.GetX(k));
-            double min2 = list.Min((Vector3 k) => Accessors.Instance.GetY(k));
-            minCorner = new Vector3(min, min2, 0.0);
+            double maxX = viewPoints.Max((Vector3 k) => Accessors.Instance.GetX(k));
+            double maxY = viewPoints.Max((Vector3 k) => Accessors.Instance.GetY(k));
+            maxCorner = new Vector3(maxX, maxY, 0.0);
+            double minX = viewPoints.Min((Vector3 k) => Accessors.Instance.GetX(k));
+            double minY = viewPoints.Min((Vector3 k) => Accessors.Instance.GetY(k));
+            minCorner = new Vector3(minX, minY, 0.0);
             maxCorner += new Vector3(5000.0, 5000.0, 5000.0);
             minCorner -= new Vector3(5000.0, 5000.0, 5000.0);
         }
