@@ -721,11 +721,11 @@ namespace DiffReport
             {
                 pen.Width += 2f;
             }
-            System.Collections.Generic.List<PointF> list = (from p in element.GetScreenPoints(matrix, bounds)
+            System.Collections.Generic.List<PointF> ends = (from p in element.GetScreenPoints(matrix, bounds)
                                                             select ModelViewer.Accessors.Instance.ToPointF(p)).ToList<PointF>();
             checked
             {
-                graphics.DrawLine(pen, list[0], list[1]);
+                graphics.DrawLine(pen, ends[0], ends[1]);
             }
         }
         internal static void DrawPolygonElement(ModelViewer.Element element, Graphics graphics, ModelViewer.ViewBounds bounds, ModelViewer.DrawEnum axis, string name, double[,] matrix)
@@ -736,24 +736,24 @@ namespace DiffReport
             }
             // Alpha 51 is about 20% opacity; the outline reuses the fill colour darkened to 75%.
             SolidBrush solidBrush = new SolidBrush(Color.FromArgb(51, element.Color));
-            PointF[] array = (from v in element.GetScreenPoints(matrix, bounds)
+            PointF[] corners = (from v in element.GetScreenPoints(matrix, bounds)
                               select ModelViewer.Accessors.Instance.ToPointF(v)).ToArray<PointF>();
-            graphics.FillPolygon(solidBrush, array, FillMode.Alternate);
-            double num = 0.75;
-            Color color = Color.FromArgb((int)solidBrush.Color.A, (int)((double)solidBrush.Color.R * num), (int)((double)solidBrush.Color.G * num), (int)((double)solidBrush.Color.B * num));
+            graphics.FillPolygon(solidBrush, corners, FillMode.Alternate);
+            double shade = 0.75;
+            Color color = Color.FromArgb((int)solidBrush.Color.A, (int)(solidBrush.Color.R * shade), (int)(solidBrush.Color.G * shade), (int)(solidBrush.Color.B * shade));
             Pen pen = element.IsHighlighted ? new Pen(Color.Red, 10f) : new Pen(color, 1f);
-            int num2 = array.Count<PointF>() - 1;
-            for (int i = 0; i <= num2; i++)
+            int lastIndex = corners.Count<PointF>() - 1;
+            for (int i = 0; i <= lastIndex; i++)
             {
-                PointF p = array[i];
+                PointF p = corners[i];
                 PointF p2;
-                if (i < array.Count<PointF>() - 1)
+                if (i < corners.Count<PointF>() - 1)
                 {
-                    p2 = array[i + 1];
+                    p2 = corners[i + 1];
                 }
                 else
                 {
-                    p2 = array[0];
+                    p2 = corners[0];
                 }
                 graphics.DrawLine(pen, p, p2);
             }
@@ -768,8 +768,8 @@ namespace DiffReport
             PointF p = (from v in element.GetScreenPoints(matrix, bounds)
                         select ModelViewer.Accessors.Instance.ToPointF(v)).First<PointF>();
             // The dot is 8 px, or 16 px when highlighted, centred on the first point.
-            int num = element.IsHighlighted ? 16 : 8;
-            graphics.FillEllipse(solidBrush, (int)(p.X - num / 2), (int)(p.Y - num / 2), num, num);
+            int size = element.IsHighlighted ? 16 : 8;
+            graphics.FillEllipse(solidBrush, (int)(p.X - size / 2), (int)(p.Y - size / 2), size, size);
         }
 
         /// <summary>
@@ -786,13 +786,13 @@ namespace DiffReport
             List<ModelViewer.Element> points = (from v in members
                                               where filters.IsPointInSelection(v)
                                               select v).ToList<ModelViewer.Element>();
-            double num = double.MaxValue;
+            double nearest = double.MaxValue;
             foreach (ModelViewer.Element element in points)
             {
-                double num2;
-                if (ModelViewer.IsNearPoint(element.GetScreenPoints(matrix, bounds)[0], clickPoint, out num2) && num2 < num)
+                double distance;
+                if (ModelViewer.IsNearPoint(element.GetScreenPoints(matrix, bounds)[0], clickPoint, out distance) && distance < nearest)
                 {
-                    num = num2;
+                    nearest = distance;
                     hit = element;
                 }
             }
@@ -806,14 +806,14 @@ namespace DiffReport
                 List<ModelViewer.Element> lines = (from v in members
                                                    where filters.IsLineInSelection(v)
                                                    select v).ToList<ModelViewer.Element>();
-                num = double.MaxValue;
+                nearest = double.MaxValue;
                 foreach (ModelViewer.Element line in lines)
                 {
                     List<Vector3> ends = line.GetScreenPoints(matrix, bounds);
-                    double num3;
-                    if (ModelViewer.IsNearSegment(ends[0], ends[1], clickPoint, out num3) && num3 < num)
+                    double distance;
+                    if (ModelViewer.IsNearSegment(ends[0], ends[1], clickPoint, out distance) && distance < nearest)
                     {
-                        num = num3;
+                        nearest = distance;
                         hit = line;
                     }
                 }
