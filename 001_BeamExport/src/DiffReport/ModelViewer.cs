@@ -151,32 +151,30 @@ namespace DiffReport
             /// corresponding points lies less than 0.1 apart, in order; reversed point order counts
             /// as different.
             /// </summary>
-            internal bool IsSameGeometry(Element c)
+            internal bool IsSameGeometry(Element other)
             {
                 checked
                 {
                     bool result;
-                    if (this.Points.Count != c.Points.Count)
+                    if (this.Points.Count != other.Points.Count)
                     {
                         result = false;
                     }
                     else
                     {
-                        int num = this.Points.Count - 1;
-                        int num2 = 0;
+                        int lastIndex = this.Points.Count - 1;
+                        int index = 0;
                         for (; ; )
                         {
-                            int num3 = num2;
-                            int num4 = num;
-                            if (num3 > num4)
+                            if (index > lastIndex)
                             {
                                 break;
                             }
-                            if (this.Points[num2].DistanceTo(c.Points[num2]) >= 0.1)
+                            if (this.Points[index].DistanceTo(other.Points[index]) >= 0.1)
                             {
                                 return false;
                             }
-                            num2++;
+                            index++;
                         }
                         result = true;
                     }
@@ -1530,29 +1528,27 @@ namespace DiffReport
             }
             ModelViewer.ApplyElementCheck(floorText, buzaiName, isChecked, sirbimMembers, acMembers);
         }
-        internal static void SetChildrenChecked(TreeNode c)
+        internal static void SetChildrenChecked(TreeNode node)
         {
-            if (c.Nodes == null || c.Nodes.Count == 0)
+            if (node.Nodes == null || node.Nodes.Count == 0)
             {
                 return;
             }
             checked
             {
-                int num = c.Nodes.Count - 1;
+                int lastIndex = node.Nodes.Count - 1;
 
-                int num2 = 0;
+                int index = 0;
 
                 while (true)
                 {
-                    int num3 = num2;
-                    int num4 = num;
-                    if (num3 > num4)
+                    if (index > lastIndex)
                     {
                         break;
                     }
-                    c.Nodes[num2].Checked = c.Checked;
-                    ModelViewer.SetChildrenChecked(c.Nodes[num2]);
-                    num2++;
+                    node.Nodes[index].Checked = node.Checked;
+                    ModelViewer.SetChildrenChecked(node.Nodes[index]);
+                    index++;
                 }
             }
         }
@@ -1560,55 +1556,54 @@ namespace DiffReport
         /// Walks up to the root. A parent with all or some children checked counts as checked, and
         /// a partial state is shown by a grey background rather than a tri-state box.
         /// </summary>
-        internal static void UpdateParentCheck(TreeNode c)
+        internal static void UpdateParentCheck(TreeNode node)
         {
-            if (c.Parent != null)
+            if (node.Parent != null)
             {
-                c.Parent.BackColor = Color.White;
-                int num = ModelViewer.CountCheckedChildren(c.Parent);
-                if (num == 0)
+                node.Parent.BackColor = Color.White;
+                int checkedCount = ModelViewer.CountCheckedChildren(node.Parent);
+                if (checkedCount == 0)
                 {
-                    c.Parent.Checked = false;
+                    node.Parent.Checked = false;
                 }
-                else if (num == c.Parent.Nodes.Count)
+                else if (checkedCount == node.Parent.Nodes.Count)
                 {
-                    c.Parent.Checked = true;
+                    node.Parent.Checked = true;
                 }
                 else
                 {
-                    c.Parent.Checked = true;
-                    c.Parent.BackColor = ModelViewer.PartialCheckColor;
+                    node.Parent.Checked = true;
+                    node.Parent.BackColor = ModelViewer.PartialCheckColor;
                 }
-                ModelViewer.UpdateParentCheck(c.Parent);
+                ModelViewer.UpdateParentCheck(node.Parent);
             }
         }
-        internal static int CountCheckedChildren(TreeNode c)
+        internal static int CountCheckedChildren(TreeNode node)
         {
-            int num = 0;
-            int num2 = c.Nodes.Count - 1;
+            int count = 0;
+            int lastIndex = node.Nodes.Count - 1;
             checked
             {
-                for (int i = 0; i <= num2; i++)
+                for (int i = 0; i <= lastIndex; i++)
                 {
-                    if (c.Nodes[i].Checked)
+                    if (node.Nodes[i].Checked)
                     {
-                        num++;
+                        count++;
                     }
                 }
-                return num;
+                return count;
             }
         }
         /// <summary>
         /// Returns the top-level ancestor's text, or the node's own text when it has no parent.
         /// </summary>
-        internal static string GetRootNodeText(TreeNode c)
+        internal static string GetRootNodeText(TreeNode node)
         {
-            if (c.Parent != null)
+            if (node.Parent != null)
             {
-                string result = ModelViewer.GetRootNodeText(c.Parent);
-                return result;
+                return ModelViewer.GetRootNodeText(node.Parent);
             }
-            return c.Text;
+            return node.Text;
         }
         private static System.Drawing.Color PartialCheckColor = System.Drawing.Color.LightGray;
         internal static void RefreshElementColors()
