@@ -1015,11 +1015,11 @@ namespace DiffReport
             {
                 return;
             }
-            Vector3 ctrl = new Vector3((double)e.X, (double)e.Y, 0.0);
-            System.Collections.Generic.List<ModelViewer.Element> list = context.clickSirFlg ? sirbimMembers : acMembers;
-            if (ModelViewer.HitTestElement(ctrl, list, out context.ClickedElement, view.ViewAxis, view.SelectedName, view.ViewMatrix, bounds))
+            Vector3 clickPoint = new Vector3(e.X, e.Y, 0.0);
+            System.Collections.Generic.List<ModelViewer.Element> clickedMembers = context.clickSirFlg ? sirbimMembers : acMembers;
+            if (ModelViewer.HitTestElement(clickPoint, clickedMembers, out context.ClickedElement, view.ViewAxis, view.SelectedName, view.ViewMatrix, bounds))
             {
-                context.ClickPtIndex = list.FindIndex(context.MatchesClickedElement);
+                context.ClickPtIndex = clickedMembers.FindIndex(context.MatchesClickedElement);
                 if (linkSelection)
                 {
                     int richRow_Pre = DiffRecords.BuzaiRecords.FindIndex(context.MatchesSelectedPoint);
@@ -1394,16 +1394,16 @@ namespace DiffReport
             }
             else
             {
-                string text = e.Node.Parent.Text;
-                if (text == StringTable.Fragment199())
+                string parentText = e.Node.Parent.Text;
+                if (parentText == StringTable.Fragment199())
                 {
                     view.ViewAxis = ModelViewer.DrawEnum.Z;
                 }
-                else if (text == StringTable.Fragment322())
+                else if (parentText == StringTable.Fragment322())
                 {
                     view.ViewAxis = ModelViewer.DrawEnum.X;
                 }
-                else if (text == StringTable.Fragment323())
+                else if (parentText == StringTable.Fragment323())
                 {
                     view.ViewAxis = ModelViewer.DrawEnum.Y;
                 }
@@ -1423,19 +1423,18 @@ namespace DiffReport
             // floor"; each floor node lists only the types present on that floor.
             ModelViewer.AddBuzaiTypeNodes(rootNode, members, "");
             tree.Nodes.Add(rootNode);
-            foreach (string text in floorNames)
+            foreach (string floorName in floorNames)
             {
-                TreeNode floorNode = new TreeNode(StringTable.Fragment320() + text + StringTable.Fragment321())
+                TreeNode floorNode = new TreeNode(StringTable.Fragment320() + floorName + StringTable.Fragment321())
                 {
                     Checked = true
                 };
-                ModelViewer.AddBuzaiTypeNodes(floorNode, members, text);
+                ModelViewer.AddBuzaiTypeNodes(floorNode, members, floorName);
                 tree.Nodes.Add(floorNode);
             }
             tree.SelectedNode = tree.Nodes[0];
             tree.ExpandAll();
-            TreeNode nodes = tree.Nodes[0];
-            nodes.EnsureVisible();
+            tree.Nodes[0].EnsureVisible();
         }
         private static void AddBuzaiTypeNodes(TreeNode parent, System.Collections.Generic.List<ModelViewer.Element> members, string floorName = "")
         {
