@@ -951,27 +951,27 @@ namespace DiffReport
         }
         internal static void DrawViewLabel(Graphics graphics, ModelViewer.DrawEnum axis, string name, EnumDrawType drawType)
         {
-            string text = "";
+            string label = "";
             switch (axis)
             {
                 case ModelViewer.DrawEnum.全体:
-                    text = StringTable.Fragment324();
+                    label = StringTable.Fragment324();
                     break;
                 case ModelViewer.DrawEnum.X:
                     // X and Y frames share the same prefix and suffix; only the tree tells them
                     // apart.
-                    text = StringTable.Fragment325() + name + StringTable.Fragment326();
+                    label = StringTable.Fragment325() + name + StringTable.Fragment326();
                     break;
                 case ModelViewer.DrawEnum.Y:
-                    text = StringTable.Fragment325() + name + StringTable.Fragment326();
+                    label = StringTable.Fragment325() + name + StringTable.Fragment326();
                     break;
                 case ModelViewer.DrawEnum.Z:
-                    text = StringTable.Fragment327() + name + StringTable.Fragment328();
+                    label = StringTable.Fragment327() + name + StringTable.Fragment328();
                     break;
             }
-            text += StringTable.Fragment329();
-            text += ExtEnumText.ToText(drawType);
-            graphics.DrawString(text, ModelViewer.LabelFont, ModelViewer.LabelBrush, new PointF(30f, 20f));
+            label += StringTable.Fragment329();
+            label += ExtEnumText.ToText(drawType);
+            graphics.DrawString(label, ModelViewer.LabelFont, ModelViewer.LabelBrush, new PointF(30f, 20f));
         }
 
         /// <summary>
