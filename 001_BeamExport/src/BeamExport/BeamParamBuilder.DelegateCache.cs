@@ -281,7 +281,7 @@ namespace BeamExport {
 			/// inclusive, that is the second block of four in the sequence; the vector itself is
 			/// ignored.
 			/// </summary>
-			internal bool IsWithinRangeFive(Vector3 point, int index) {
+			internal bool IsIndexFiveToEight(Vector3 point, int index) {
 				return 5 <= index && index <= 8;
 			}
 			internal double GetX(Vector3 point) {
@@ -293,7 +293,7 @@ namespace BeamExport {
 			/// <summary>
 			/// Keeps positions 1 to 4 inclusive, that is the first block of four after index 0.
 			/// </summary>
-			internal bool IsWithinRangeOne(Vector3 point, int index) {
+			internal bool IsIndexOneToFour(Vector3 point, int index) {
 				return 1 <= index && index <= 4;
 			}
 			/// <summary>
