@@ -151,32 +151,30 @@ namespace DiffReport
             /// corresponding points lies less than 0.1 apart, in order; reversed point order counts
             /// as different.
             /// </summary>
-            internal bool IsSameGeometry(Element c)
+            internal bool IsSameGeometry(Element other)
             {
                 checked
                 {
                     bool result;
-                    if (this.Points.Count != c.Points.Count)
+                    if (this.Points.Count != other.Points.Count)
                     {
                         result = false;
                     }
                     else
                     {
-                        int num = this.Points.Count - 1;
-                        int num2 = 0;
+                        int lastIndex = this.Points.Count - 1;
+                        int index = 0;
                         for (; ; )
                         {
-                            int num3 = num2;
-                            int num4 = num;
-                            if (num3 > num4)
+                            if (index > lastIndex)
                             {
                                 break;
                             }
-                            if (this.Points[num2].DistanceTo(c.Points[num2]) >= 0.1)
+                            if (this.Points[index].DistanceTo(other.Points[index]) >= 0.1)
                             {
                                 return false;
                             }
-                            num2++;
+                            index++;
                         }
                         result = true;
                     }
@@ -338,43 +336,36 @@ namespace DiffReport
             return inverse;
         }
         /// <summary>
-        /// Builds a 1-based 4x4 rigid view transform (index 0 unused). Row 3 is the first vector
-        /// crossed with the second, row 2 is row 3 crossed with the first, and row 1 is row 2
+        /// Builds a 1-based 4x4 rigid view transform (index 0 unused). Row 3 is the axis vector
+        /// crossed with the up vector, row 2 is row 3 crossed with the axis, and row 1 is row 2
         /// crossed with row 3. Each row is then normalised, so it fails with NaN if the inputs are
-        /// parallel or zero. The translation sends the point (i, j, k) to the origin.
+        /// parallel or zero. The translation sends the centre point to the origin.
         /// </summary>
-        internal static double[,] BuildViewMatrix(double c, double d, double e, double f, double g, double h, double i, double j, double k)
+        internal static double[,] BuildViewMatrix(double axisX, double axisY, double axisZ, double upX, double upY, double upZ, double centerX, double centerY, double centerZ)
         {
-            double num = Convert.ToDouble(c);
-            double num2 = Convert.ToDouble(d);
-            double num3 = Convert.ToDouble(e);
-            double num4 = Convert.ToDouble(f);
-            double num5 = Convert.ToDouble(g);
-            double num6 = Convert.ToDouble(h);
-            double[,] array = new double[5, 5];
-            array[3, 1] = num2 * num6 - num3 * num5;
-            array[3, 2] = num3 * num4 - num * num6;
-            array[3, 3] = num * num5 - num2 * num4;
-            array[2, 1] = array[3, 2] * num3 - array[3, 3] * num2;
-            array[2, 2] = array[3, 3] * num - array[3, 1] * num3;
-            array[2, 3] = array[3, 1] * num2 - array[3, 2] * num;
-            array[1, 1] = array[2, 2] * array[3, 3] - array[2, 3] * array[3, 2];
-            array[1, 2] = array[2, 3] * array[3, 1] - array[2, 1] * array[3, 3];
-            array[1, 3] = array[2, 1] * array[3, 2] - array[2, 2] * array[3, 1];
-            int num7 = 3;
-            for (int num8 = 1; num8 <= num7; num8++)
+            double[,] matrix = new double[5, 5];
+            matrix[3, 1] = axisY * upZ - axisZ * upY;
+            matrix[3, 2] = axisZ * upX - axisX * upZ;
+            matrix[3, 3] = axisX * upY - axisY * upX;
+            matrix[2, 1] = matrix[3, 2] * axisZ - matrix[3, 3] * axisY;
+            matrix[2, 2] = matrix[3, 3] * axisX - matrix[3, 1] * axisZ;
+            matrix[2, 3] = matrix[3, 1] * axisY - matrix[3, 2] * axisX;
+            matrix[1, 1] = matrix[2, 2] * matrix[3, 3] - matrix[2, 3] * matrix[3, 2];
+            matrix[1, 2] = matrix[2, 3] * matrix[3, 1] - matrix[2, 1] * matrix[3, 3];
+            matrix[1, 3] = matrix[2, 1] * matrix[3, 2] - matrix[2, 2] * matrix[3, 1];
+            for (int row = 1; row <= 3; row++)
             {
                 // Divides by the row length; a zero length (parallel inputs) gives NaN and nothing
                 // visible is drawn.
-                double num9 = Math.Sqrt(array[num8, 1] * array[num8, 1] + array[num8, 2] * array[num8, 2] + array[num8, 3] * array[num8, 3]);
-                array[num8, 1] /= num9;
-                array[num8, 2] /= num9;
-                array[num8, 3] /= num9;
+                double length = Math.Sqrt(matrix[row, 1] * matrix[row, 1] + matrix[row, 2] * matrix[row, 2] + matrix[row, 3] * matrix[row, 3]);
+                matrix[row, 1] /= length;
+                matrix[row, 2] /= length;
+                matrix[row, 3] /= length;
             }
-            array[1, 4] = -(i * array[1, 1] + j * array[1, 2] + k * array[1, 3]);
-            array[2, 4] = -(i * array[2, 1] + j * array[2, 2] + k * array[2, 3]);
-            array[3, 4] = -(i * array[3, 1] + j * array[3, 2] + k * array[3, 3]);
-            return array;
+            matrix[1, 4] = -(centerX * matrix[1, 1] + centerY * matrix[1, 2] + centerZ * matrix[1, 3]);
+            matrix[2, 4] = -(centerX * matrix[2, 1] + centerY * matrix[2, 2] + centerZ * matrix[2, 3]);
+            matrix[3, 4] = -(centerX * matrix[3, 1] + centerY * matrix[3, 2] + centerZ * matrix[3, 3]);
+            return matrix;
         }
         internal static Vector3 TransformPoint(Vector3 point, double[,] matrix)
         {
@@ -414,42 +405,42 @@ namespace DiffReport
         /// point. The point counts as inside only when every edge has the same non-zero sign, so it
         /// works only for convex polygons, and a point on an edge line counts as outside.
         /// </summary>
-        internal static bool IsPointInPolygon(Vector3[] c, double d, double e)
+        internal static bool IsPointInPolygon(Vector3[] polygon, double x, double y)
         {
             bool result = false;
-            int num = 0;
-            int num2 = c.Length;
-            Vector3 xyz = new Vector3(d, e, 0.0);
-            int num3 = num2 - 1;
-            for (int i = 0; i <= num3; i++)
+            int signSum = 0;
+            int count = polygon.Length;
+            Vector3 point = new Vector3(x, y, 0.0);
+            int lastIndex = count - 1;
+            for (int i = 0; i <= lastIndex; i++)
             {
-                Vector3 zyx = new Vector3(0.0, 0.0, 0.0);
-                Vector3 zyx2 = new Vector3(0.0, 0.0, 0.0);
-                if (i == num2 - 1)
+                Vector3 edge = new Vector3(0.0, 0.0, 0.0);
+                Vector3 toPoint = new Vector3(0.0, 0.0, 0.0);
+                if (i == count - 1)
                 {
-                    zyx = c[0] - c[i];
-                    zyx2 = xyz - c[0];
+                    edge = polygon[0] - polygon[i];
+                    toPoint = point - polygon[0];
                 }
                 else
                 {
-                    zyx = c[i + 1] - c[i];
-                    zyx2 = xyz - c[i + 1];
+                    edge = polygon[i + 1] - polygon[i];
+                    toPoint = point - polygon[i + 1];
                 }
-                double num4 = zyx.X * zyx2.Y - zyx.Y * zyx2.X;
-                int num5;
-                if (num4 == 0.0)
+                double cross = edge.X * toPoint.Y - edge.Y * toPoint.X;
+                int sign;
+                if (cross == 0.0)
                 {
-                    num5 = 0;
+                    sign = 0;
                 }
                 else
                 {
-                    num5 = ((Math.Sign(num4) > 0) ? 1 : -1);
+                    sign = ((Math.Sign(cross) > 0) ? 1 : -1);
                 }
-                num += num5;
+                signSum += sign;
             }
-            // A point counts as inside only when all num2 signs agree; for example, a square gives
+            // A point counts as inside only when all edge signs agree; for example, a square gives
             // ±4.
-            if (num2 == Math.Abs(num))
+            if (count == Math.Abs(signSum))
             {
                 result = true;
             }
@@ -460,29 +451,29 @@ namespace DiffReport
         /// filter. Max and Min throw on an empty list, so the filter must match at least one
         /// member; RenderView swallows that exception.
         /// </summary>
-        internal static Vector3 GetCenterOfElements(System.Collections.Generic.List<ModelViewer.Element> c, ModelViewer.DrawEnum d, string e)
+        internal static Vector3 GetCenterOfElements(System.Collections.Generic.List<ModelViewer.Element> members, ModelViewer.DrawEnum viewAxis, string selectedName)
         {
             ModelViewer.ElementFilter filter = new ModelViewer.ElementFilter();
-            filter.SelFrmXYZ = d;
-            filter.Name2 = e;
-            List<ModelViewer.Element> list = (from v in c
+            filter.SelFrmXYZ = viewAxis;
+            filter.Name2 = selectedName;
+            List<ModelViewer.Element> shown = (from v in members
                                               where filter.MatchesFilter(v)
                                               select v).ToList<ModelViewer.Element>();
-            double num = list.Max((ModelViewer.Element v) => Accessors.Instance.GetMaxXOfElement(v));
+            double maxX = shown.Max((ModelViewer.Element v) => Accessors.Instance.GetMaxXOfElement(v));
 
-            double num2 = list.Max((ModelViewer.Element v) => Accessors.Instance.GetMaxYOfElement(v));
+            double maxY = shown.Max((ModelViewer.Element v) => Accessors.Instance.GetMaxYOfElement(v));
 
-            double num3 = list.Max((ModelViewer.Element v) => Accessors.Instance.GetMaxZOfElement(v));
+            double maxZ = shown.Max((ModelViewer.Element v) => Accessors.Instance.GetMaxZOfElement(v));
 
-            Vector3 xyz = new Vector3(num, num2, num3);
-            double num4 = list.Min((ModelViewer.Element v) => Accessors.Instance.GetMinXOfElement(v));
+            Vector3 maxCorner = new Vector3(maxX, maxY, maxZ);
+            double minX = shown.Min((ModelViewer.Element v) => Accessors.Instance.GetMinXOfElement(v));
 
-            double num5 = list.Min((ModelViewer.Element v) => Accessors.Instance.GetMinYOfElement(v));
+            double minY = shown.Min((ModelViewer.Element v) => Accessors.Instance.GetMinYOfElement(v));
 
-            double num6 = list.Min((ModelViewer.Element v) => Accessors.Instance.GetMinZOfElement(v));
+            double minZ = shown.Min((ModelViewer.Element v) => Accessors.Instance.GetMinZOfElement(v));
 
-            Vector3 right = new Vector3(num4, num5, num6);
-            return (xyz + right) / 2.0;
+            Vector3 minCorner = new Vector3(minX, minY, minZ);
+            return (maxCorner + minCorner) / 2.0;
         }
         internal static bool MatchesViewFilter(ModelViewer.Element element, ModelViewer.DrawEnum axis, string name)
         {
@@ -511,129 +502,127 @@ namespace DiffReport
         {
             ModelViewer.PointTransform transform = new ModelViewer.PointTransform();
             transform.Qmat = matrix;
-            List<Vector3> list = new List<Vector3>();
+            List<Vector3> viewPoints = new List<Vector3>();
             foreach (ModelViewer.Element element in members)
             {
                 // This rebuilds the list for each member, so the cost is quadratic in the point
                 // count.
-                list = list.Concat((from k in element.Points
+                viewPoints = viewPoints.Concat((from k in element.Points
                                     select transform.TransformPoint(k)).ToList<Vector3>()).ToList<Vector3>();
             }
 
-            double max = list.Max((Vector3 k) => Accessors.Instance.GetXCoordinate(k));
-            double max2 = list.Max((Vector3 k) => Accessors.Instance.GetYCoordinate(k));
-            maxCorner = new Vector3(max, max2, 0.0);
-            double min = list.Min((Vector3 k) => Accessors.Instance.GetXPosition(k));
-            double min2 = list.Min((Vector3 k) => Accessors.Instance.GetYPosition(k));
-            minCorner = new Vector3(min, min2, 0.0);
+            double maxX = viewPoints.Max((Vector3 k) => Accessors.Instance.GetX(k));
+            double maxY = viewPoints.Max((Vector3 k) => Accessors.Instance.GetY(k));
+            maxCorner = new Vector3(maxX, maxY, 0.0);
+            double minX = viewPoints.Min((Vector3 k) => Accessors.Instance.GetX(k));
+            double minY = viewPoints.Min((Vector3 k) => Accessors.Instance.GetY(k));
+            minCorner = new Vector3(minX, minY, 0.0);
             maxCorner += new Vector3(5000.0, 5000.0, 5000.0);
             minCorner -= new Vector3(5000.0, 5000.0, 5000.0);
         }
-        internal static void ComputeViewMatrices(double c, int d, out double[,] e, out double[,] f, System.Collections.Generic.List<ModelViewer.Element> g, ModelViewer.DrawEnum h, string i)
+        internal static void ComputeViewMatrices(double rotationDegrees, int elevationDegrees, out double[,] viewMatrix, out double[,] inverseMatrix, System.Collections.Generic.List<ModelViewer.Element> members, ModelViewer.DrawEnum viewAxis, string selectedName)
         {
-            Vector3 xyz = ModelViewer.GetCenterOfElements(g, h, i);
-            Vector3 xyz2 = new Vector3(0.0, 0.0, 0.0);
-            // Atan(1) is pi/4, so Atan(1)/45*c converts degrees to radians. The branch compares
-            // |tan(c)| with pi/4 (about 0.785), not with 1, so the switch between the two
+            Vector3 center = ModelViewer.GetCenterOfElements(members, viewAxis, selectedName);
+            Vector3 eye = new Vector3(0.0, 0.0, 0.0);
+            // Atan(1) is pi/4, so Atan(1)/45*rotationDegrees converts degrees to radians. The branch compares
+            // |tan(rotationDegrees)| with pi/4 (about 0.785), not with 1, so the switch between the two
             // parametrisations happens near 38 degrees rather than 45; both branches still give a
             // direction in the same line as the requested angle.
-            if (Math.Abs(Math.Tan(Math.Atan(1.0) / 45.0 * c)) <= Math.Atan(1.0))
+            if (Math.Abs(Math.Tan(Math.Atan(1.0) / 45.0 * rotationDegrees)) <= Math.Atan(1.0))
             {
-                int num = 100;
-                // The horizontal eye direction is built with a fixed X of 100 and Y = 100*tan(c);
-                // e.g. c = 30 gives (100, 57.7, 0).
-                double num2 = (double)num * Math.Tan(c * Math.Atan(1.0) / 45.0);
-                xyz2 = new Vector3((double)num, num2, 0.0);
+                // The horizontal eye direction is built with a fixed X of 100 and Y = 100*tan(rotationDegrees);
+                // e.g. rotationDegrees = 30 gives (100, 57.7, 0).
+                double eyeY = 100.0 * Math.Tan(rotationDegrees * Math.Atan(1.0) / 45.0);
+                eye = new Vector3(100.0, eyeY, 0.0);
                 // Tan repeats every 180 degrees, so the vector is flipped for angles between 90
                 // and 270 to face the right half-plane. The single & evaluates both comparisons,
                 // which is harmless here.
-                if (90.0 < c % 360.0 & c % 360.0 < 270.0)
+                if (90.0 < rotationDegrees % 360.0 & rotationDegrees % 360.0 < 270.0)
                 {
-                    xyz2 = -xyz2;
+                    eye = -eye;
                 }
             }
             else
             {
-                int num3 = 100;
                 // Near 90 and 270 degrees tan grows without bound, so this branch fixes Y at 100
-                // and divides by tan instead; e.g. c = 90 gives X about 0 and Y = 100.
-                xyz2 = new Vector3((double)num3 / Math.Tan(c * Math.Atan(1.0) / 45.0), (double)num3, 0.0);
-                if (180.0 < c % 360.0)
+                // and divides by tan instead; e.g. rotationDegrees = 90 gives X about 0 and Y = 100.
+                eye = new Vector3(100.0 / Math.Tan(rotationDegrees * Math.Atan(1.0) / 45.0), 100.0, 0.0);
+                if (180.0 < rotationDegrees % 360.0)
                 {
-                    xyz2 = -xyz2;
+                    eye = -eye;
                 }
             }
             // Elevation is folded into -90..90: 100 becomes 80 and -100 becomes -80, so going over
             // the top mirrors the tilt instead of wrapping.
-            int num4 = d;
-            if (num4 < -90)
+            int elevation = elevationDegrees;
+            if (elevation < -90)
             {
-                num4 = -(90 + (num4 + 90));
+                elevation = -(90 + (elevation + 90));
             }
-            if (num4 > 90)
+            if (elevation > 90)
             {
-                num4 = 90 - (num4 - 90);
+                elevation = 90 - (elevation - 90);
             }
-            Vector3 xyz3 = new Vector3(0.0, 0.0, 0.0);
-            // The branches test the unfolded d, while the tilt itself uses the folded num4.
-            if (Math.Abs(d) <= 45)
+            Vector3 up = new Vector3(0.0, 0.0, 0.0);
+            // The branches test the unfolded elevationDegrees, while the tilt itself uses the folded elevation.
+            if (Math.Abs(elevationDegrees) <= 45)
             {
                 // Up to 45 degrees the eye is raised by horizontal length times tan(elevation) and
                 // world Z is kept as the up hint; e.g. 30 degrees over a horizontal length of
                 // 115.5 gives Z of about 66.7.
-                xyz2.Z = Math.Sqrt(xyz2.X * xyz2.X + xyz2.Y * xyz2.Y) * Math.Tan((double)num4 * Math.Atan(1.0) / 45.0);
-                xyz3 = new Vector3(0.0, 0.0, 1000.0);
+                eye.Z = Math.Sqrt(eye.X * eye.X + eye.Y * eye.Y) * Math.Tan((double)elevation * Math.Atan(1.0) / 45.0);
+                up = new Vector3(0.0, 0.0, 1000.0);
             }
-            else if (Math.Abs(d) > 45 & Math.Abs(d) <= 90)
+            else if (Math.Abs(elevationDegrees) > 45 & Math.Abs(elevationDegrees) <= 90)
             {
                 // Above 45 degrees world Z would come close to the view direction, so the up hint
                 // becomes the horizontal direction (reversed when looking down) and the eye's
                 // horizontal part is rebuilt from a fixed Z of ±100 to keep the cross products
                 // well conditioned.
-                if (num4 > 0)
+                if (elevation > 0)
                 {
-                    xyz2.Z = 100.0;
-                    xyz3 = new Vector3(-xyz2.X, -xyz2.Y, 0.0);
+                    eye.Z = 100.0;
+                    up = new Vector3(-eye.X, -eye.Y, 0.0);
                 }
                 else
                 {
-                    xyz2.Z = -100.0;
-                    xyz3 = new Vector3(xyz2.X, xyz2.Y, 0.0);
+                    eye.Z = -100.0;
+                    up = new Vector3(eye.X, eye.Y, 0.0);
                 }
                 // The horizontal length is Z*tan(90 - |elevation|); e.g. elevation 60 and Z 100
                 // gives about 57.7, and at exactly 90 it is about 0, leaving the eye straight up.
-                double num5 = xyz2.Z * Math.Tan((90.0 - Math.Abs((double)num4)) * Math.Atan(1.0) / 45.0);
-                double num6 = 0.0;
-                double num7 = 0.0;
-                ModelViewer.OffsetPointAlongSegment(0.0, 0.0, 0.0, 0.0, xyz3.X, xyz3.Y, -num5, ref num6, ref num7);
-                xyz2 = new Vector3(num6, num7, xyz2.Z);
+                double horizontalLength = eye.Z * Math.Tan((90.0 - Math.Abs((double)elevation)) * Math.Atan(1.0) / 45.0);
+                double eyeX = 0.0;
+                double eyeY = 0.0;
+                ModelViewer.OffsetPointAlongSegment(0.0, 0.0, 0.0, 0.0, up.X, up.Y, -horizontalLength, ref eyeX, ref eyeY);
+                eye = new Vector3(eyeX, eyeY, eye.Z);
             }
-            else if (Math.Abs(d) > 90)
+            else if (Math.Abs(elevationDegrees) > 90)
             {
-                if (num4 > 0)
+                if (elevation > 0)
                 {
-                    xyz2.Z = 100.0;
-                    xyz3 = new Vector3(-xyz2.X, -xyz2.Y, 0.0);
+                    eye.Z = 100.0;
+                    up = new Vector3(-eye.X, -eye.Y, 0.0);
                 }
                 else
                 {
-                    xyz2.Z = -100.0;
-                    xyz3 = new Vector3(xyz2.X, xyz2.Y, 0.0);
+                    eye.Z = -100.0;
+                    up = new Vector3(eye.X, eye.Y, 0.0);
                 }
-                double num8 = xyz2.Z * Math.Tan((90.0 - Math.Abs((double)num4)) * Math.Atan(1.0) / 45.0);
-                double num9 = 0.0;
-                double num10 = 0.0;
-                ModelViewer.OffsetPointAlongSegment(0.0, 0.0, 0.0, 0.0, xyz3.X, xyz3.Y, num8, ref num9, ref num10);
-                xyz2 = new Vector3(num9, num10, xyz2.Z);
+                double horizontalLength = eye.Z * Math.Tan((90.0 - Math.Abs((double)elevation)) * Math.Atan(1.0) / 45.0);
+                double eyeX = 0.0;
+                double eyeY = 0.0;
+                ModelViewer.OffsetPointAlongSegment(0.0, 0.0, 0.0, 0.0, up.X, up.Y, horizontalLength, ref eyeX, ref eyeY);
+                eye = new Vector3(eyeX, eyeY, eye.Z);
             }
-            // The two cross products re-orthogonalise: xyz4 is the screen X axis, and xyz3 becomes
-            // a true up vector at right angles to the eye direction xyz2.
-            Vector3 xyz4 = xyz3.Cross(xyz2);
-            xyz3 = xyz2.Cross(xyz4);
+            // The two cross products re-orthogonalise: xAxis is the screen X axis, and up becomes
+            // a true up vector at right angles to the eye direction.
+            Vector3 xAxis = up.Cross(eye);
+            up = eye.Cross(xAxis);
             // Rows of the matrix are X axis, up, and view direction; the model centre becomes the
             // origin of view space.
-            e = ModelViewer.BuildViewMatrix(xyz4.X, xyz4.Y, xyz4.Z, xyz3.X, xyz3.Y, xyz3.Z, xyz.X, xyz.Y, xyz.Z);
-            f = ModelViewer.InvertTransform(e);
+            viewMatrix = ModelViewer.BuildViewMatrix(xAxis.X, xAxis.Y, xAxis.Z, up.X, up.Y, up.Z, center.X, center.Y, center.Z);
+            inverseMatrix = ModelViewer.InvertTransform(viewMatrix);
         }
         /// <summary>
         /// Fits the model box into the picture box when fit is set. Scale is model units per pixel,
@@ -730,11 +719,11 @@ namespace DiffReport
             {
                 pen.Width += 2f;
             }
-            System.Collections.Generic.List<PointF> list = (from p in element.GetScreenPoints(matrix, bounds)
-                                                            select ModelViewer.Accessors.Instance.ToPointFOne(p)).ToList<PointF>();
+            System.Collections.Generic.List<PointF> ends = (from p in element.GetScreenPoints(matrix, bounds)
+                                                            select ModelViewer.Accessors.Instance.ToPointF(p)).ToList<PointF>();
             checked
             {
-                graphics.DrawLine(pen, list[0], list[1]);
+                graphics.DrawLine(pen, ends[0], ends[1]);
             }
         }
         internal static void DrawPolygonElement(ModelViewer.Element element, Graphics graphics, ModelViewer.ViewBounds bounds, ModelViewer.DrawEnum axis, string name, double[,] matrix)
@@ -745,24 +734,24 @@ namespace DiffReport
             }
             // Alpha 51 is about 20% opacity; the outline reuses the fill colour darkened to 75%.
             SolidBrush solidBrush = new SolidBrush(Color.FromArgb(51, element.Color));
-            PointF[] array = (from v in element.GetScreenPoints(matrix, bounds)
-                              select ModelViewer.Accessors.Instance.ToPointFTwo(v)).ToArray<PointF>();
-            graphics.FillPolygon(solidBrush, array, FillMode.Alternate);
-            double num = 0.75;
-            Color color = Color.FromArgb((int)solidBrush.Color.A, (int)((double)solidBrush.Color.R * num), (int)((double)solidBrush.Color.G * num), (int)((double)solidBrush.Color.B * num));
+            PointF[] corners = (from v in element.GetScreenPoints(matrix, bounds)
+                              select ModelViewer.Accessors.Instance.ToPointF(v)).ToArray<PointF>();
+            graphics.FillPolygon(solidBrush, corners, FillMode.Alternate);
+            double shade = 0.75;
+            Color color = Color.FromArgb((int)solidBrush.Color.A, (int)(solidBrush.Color.R * shade), (int)(solidBrush.Color.G * shade), (int)(solidBrush.Color.B * shade));
             Pen pen = element.IsHighlighted ? new Pen(Color.Red, 10f) : new Pen(color, 1f);
-            int num2 = array.Count<PointF>() - 1;
-            for (int i = 0; i <= num2; i++)
+            int lastIndex = corners.Count<PointF>() - 1;
+            for (int i = 0; i <= lastIndex; i++)
             {
-                PointF p = array[i];
+                PointF p = corners[i];
                 PointF p2;
-                if (i < array.Count<PointF>() - 1)
+                if (i < corners.Count<PointF>() - 1)
                 {
-                    p2 = array[i + 1];
+                    p2 = corners[i + 1];
                 }
                 else
                 {
-                    p2 = array[0];
+                    p2 = corners[0];
                 }
                 graphics.DrawLine(pen, p, p2);
             }
@@ -775,10 +764,10 @@ namespace DiffReport
             }
             SolidBrush solidBrush = new SolidBrush(element.IsHighlighted ? Color.Red : element.Color);
             PointF p = (from v in element.GetScreenPoints(matrix, bounds)
-                        select ModelViewer.Accessors.Instance.ToPointFThree(v)).First<PointF>();
+                        select ModelViewer.Accessors.Instance.ToPointF(v)).First<PointF>();
             // The dot is 8 px, or 16 px when highlighted, centred on the first point.
-            int num = element.IsHighlighted ? 16 : 8;
-            graphics.FillEllipse(solidBrush, (int)(p.X - num / 2), (int)(p.Y - num / 2), num, num);
+            int size = element.IsHighlighted ? 16 : 8;
+            graphics.FillEllipse(solidBrush, (int)(p.X - size / 2), (int)(p.Y - size / 2), size, size);
         }
 
         /// <summary>
@@ -795,13 +784,13 @@ namespace DiffReport
             List<ModelViewer.Element> points = (from v in members
                                               where filters.IsPointInSelection(v)
                                               select v).ToList<ModelViewer.Element>();
-            double num = double.MaxValue;
+            double nearest = double.MaxValue;
             foreach (ModelViewer.Element element in points)
             {
-                double num2;
-                if (ModelViewer.IsNearPoint(element.GetScreenPoints(matrix, bounds)[0], clickPoint, out num2) && num2 < num)
+                double distance;
+                if (ModelViewer.IsNearPoint(element.GetScreenPoints(matrix, bounds)[0], clickPoint, out distance) && distance < nearest)
                 {
-                    num = num2;
+                    nearest = distance;
                     hit = element;
                 }
             }
@@ -815,14 +804,14 @@ namespace DiffReport
                 List<ModelViewer.Element> lines = (from v in members
                                                    where filters.IsLineInSelection(v)
                                                    select v).ToList<ModelViewer.Element>();
-                num = double.MaxValue;
+                nearest = double.MaxValue;
                 foreach (ModelViewer.Element line in lines)
                 {
                     List<Vector3> ends = line.GetScreenPoints(matrix, bounds);
-                    double num3;
-                    if (ModelViewer.IsNearSegment(ends[0], ends[1], clickPoint, out num3) && num3 < num)
+                    double distance;
+                    if (ModelViewer.IsNearSegment(ends[0], ends[1], clickPoint, out distance) && distance < nearest)
                     {
-                        num = num3;
+                        nearest = distance;
                         hit = line;
                     }
                 }
@@ -850,15 +839,15 @@ namespace DiffReport
         private static bool IsNearPoint(Vector3 point, Vector3 clickPoint, out double distance)
         {
             distance = (point - clickPoint).Length();
-            return distance < 3.0;
+            return distance < ModelViewer.PointHitRadius;
         }
         private static bool IsNearSegment(Vector3 start, Vector3 end, Vector3 clickPoint, out double distance)
         {
-            Vector3 xyz;
-            double num;
+            Vector3 projection;
+            double mu;
             // The trailing false is passed through to TryProjectOnLine. The hit also requires the
             // projection distance to be under 8 px.
-            return Vector3.TryProjectOnLine(clickPoint, start, end, out distance, out xyz, out num, false) && distance < 8.0;
+            return Vector3.TryProjectOnLine(clickPoint, start, end, out distance, out projection, out mu, false) && distance < ModelViewer.SegmentHitRadius;
         }
         private static bool IsInsidePolygon(Vector3[] polygon, Vector3 clickPoint)
         {
@@ -872,117 +861,117 @@ namespace DiffReport
         /// </summary>
         internal static void DrawOrientationAxes(Graphics graphics, ModelViewer.ViewBounds bounds, double[,] matrix, double[,] inverse, int width)
         {
-            double num = 0.0;
-            double num2 = 0.0;
-            double num3 = 0.0;
+            double corner3X = 0.0;
+            double corner3Y = 0.0;
+            double corner3Z = 0.0;
             Color black = Color.Black;
             Color lightSlateGray = Color.LightSlateGray;
             Pen pen = new Pen(black, 1f);
             Font font = new Font(StringTable.Fragment247(), 10f, GraphicsUnit.Pixel);
             SolidBrush solidBrush = new SolidBrush(black);
-            int num4 = width / 60;
-            int num5 = width / 200;
-            Vector3 xyz = ModelViewer.TransformPoint(new Vector3(bounds.MinX + 40.0 * bounds.Scale, bounds.MinY + 40.0 * bounds.Scale, 0.0), inverse);
-            double ho = xyz.X;
-            double hp = xyz.Y;
-            double hq = xyz.Z;
-            Point[] array = new Point[4];
-            Vector3 xyz2 = xyz;
-            Vector3 xyz3 = xyz2 + bounds.Scale * (double)num4 * new Vector3(1.0, 0.0, 0.0);
-            Vector3 right = ModelViewer.TransformPoint(xyz2, matrix);
-            double num6 = ModelViewer.ToScreenX(right.X, bounds);
-            double num7 = ModelViewer.ToScreenY(right.Y, bounds);
-            Vector3 right2 = ModelViewer.TransformPoint(xyz3, matrix);
-            double num8 = ModelViewer.ToScreenX(right2.X, bounds);
-            double num9 = ModelViewer.ToScreenY(right2.Y, bounds);
-            array[0].X = (int)num6;
-            array[0].Y = (int)num7;
-            array[1].X = (int)num8;
-            array[1].Y = (int)num9;
-            double num10 = ho + bounds.Scale * (double)num4;
-            double num11 = hp + bounds.Scale * (double)num4;
-            double num12 = hq;
-            num = ho;
-            num2 = hp + bounds.Scale * (double)num4;
-            num3 = hq;
-            Vector3 right3 = ModelViewer.TransformPoint(new Vector3(num10, num11, num12), matrix);
-            double num13 = ModelViewer.ToScreenX(right3.X, bounds);
-            double num14 = ModelViewer.ToScreenY(right3.Y, bounds);
-            Vector3 right4 = ModelViewer.TransformPoint(new Vector3(num, num2, num3), matrix);
-            double num15 = ModelViewer.ToScreenX(right4.X, bounds);
-            double num16 = ModelViewer.ToScreenY(right4.Y, bounds);
-            array[2].X = (int)num13;
-            array[2].Y = (int)num14;
-            array[3].X = (int)num15;
-            array[3].Y = (int)num16;
+            int size = width / 60;
+            int headSize = width / 200;
+            Vector3 anchor = ModelViewer.TransformPoint(new Vector3(bounds.MinX + 40.0 * bounds.Scale, bounds.MinY + 40.0 * bounds.Scale, 0.0), inverse);
+            double anchorX = anchor.X;
+            double anchorY = anchor.Y;
+            double anchorZ = anchor.Z;
+            Point[] square = new Point[4];
+            Vector3 modelPoint = anchor;
+            Vector3 modelPoint2 = modelPoint + bounds.Scale * size * new Vector3(1.0, 0.0, 0.0);
+            Vector3 viewCorner0 = ModelViewer.TransformPoint(modelPoint, matrix);
+            double screen0X = ModelViewer.ToScreenX(viewCorner0.X, bounds);
+            double screen0Y = ModelViewer.ToScreenY(viewCorner0.Y, bounds);
+            Vector3 viewCorner1 = ModelViewer.TransformPoint(modelPoint2, matrix);
+            double screen1X = ModelViewer.ToScreenX(viewCorner1.X, bounds);
+            double screen1Y = ModelViewer.ToScreenY(viewCorner1.Y, bounds);
+            square[0].X = (int)screen0X;
+            square[0].Y = (int)screen0Y;
+            square[1].X = (int)screen1X;
+            square[1].Y = (int)screen1Y;
+            double corner2X = anchorX + bounds.Scale * size;
+            double corner2Y = anchorY + bounds.Scale * size;
+            double corner2Z = anchorZ;
+            corner3X = anchorX;
+            corner3Y = anchorY + bounds.Scale * size;
+            corner3Z = anchorZ;
+            Vector3 viewCorner2 = ModelViewer.TransformPoint(new Vector3(corner2X, corner2Y, corner2Z), matrix);
+            double screen2X = ModelViewer.ToScreenX(viewCorner2.X, bounds);
+            double screen2Y = ModelViewer.ToScreenY(viewCorner2.Y, bounds);
+            Vector3 viewCorner3 = ModelViewer.TransformPoint(new Vector3(corner3X, corner3Y, corner3Z), matrix);
+            double screen3X = ModelViewer.ToScreenX(viewCorner3.X, bounds);
+            double screen3Y = ModelViewer.ToScreenY(viewCorner3.Y, bounds);
+            square[2].X = (int)screen2X;
+            square[2].Y = (int)screen2Y;
+            square[3].X = (int)screen3X;
+            square[3].Y = (int)screen3Y;
             SolidBrush brush = new SolidBrush(lightSlateGray);
-            graphics.FillPolygon(brush, array, FillMode.Alternate);
-            num4 = width / 30;
-            xyz2 = new Vector3(ho + bounds.Scale * (double)num4, hp, hq);
-            xyz3 = new Vector3(ho, hp, hq);
-            Vector3 xyz4 = ModelViewer.TransformToScreen(xyz2, matrix, bounds);
-            Vector3 xyz5 = ModelViewer.TransformToScreen(xyz3, matrix, bounds);
-            Vector3 right6;
+            graphics.FillPolygon(brush, square, FillMode.Alternate);
+            size = width / 30;
+            modelPoint = new Vector3(anchorX + bounds.Scale * size, anchorY, anchorZ);
+            modelPoint2 = new Vector3(anchorX, anchorY, anchorZ);
+            Vector3 screenPoint = ModelViewer.TransformToScreen(modelPoint, matrix, bounds);
+            Vector3 screenPoint2 = ModelViewer.TransformToScreen(modelPoint2, matrix, bounds);
+            Vector3 headPoint;
             // An axis seen end-on collapses to a point, so its arrow and label are skipped.
-            if ((xyz5 - xyz4).Length() > 0.01)
+            if ((screenPoint2 - screenPoint).Length() > 0.01)
             {
-                graphics.DrawLine(pen, xyz4.ToPointF(), xyz5.ToPointF());
-                graphics.DrawString(StringTable.Ш(), font, solidBrush, xyz4.ToPointF());
-                right6 = ModelViewer.TransformToScreen(xyz2 + new Vector3(-bounds.Scale * (double)num5, -bounds.Scale * (double)num5, 0.0), matrix, bounds);
-                graphics.DrawLine(pen, xyz4.ToPointF(), right6.ToPointF());
-                right6 = ModelViewer.TransformToScreen(xyz2 + new Vector3(-bounds.Scale * (double)num5, bounds.Scale * (double)num5, 0.0), matrix, bounds);
-                graphics.DrawLine(pen, xyz4.ToPointF(), right6.ToPointF());
+                graphics.DrawLine(pen, screenPoint.ToPointF(), screenPoint2.ToPointF());
+                graphics.DrawString(StringTable.Ш(), font, solidBrush, screenPoint.ToPointF());
+                headPoint = ModelViewer.TransformToScreen(modelPoint + new Vector3(-bounds.Scale * headSize, -bounds.Scale * headSize, 0.0), matrix, bounds);
+                graphics.DrawLine(pen, screenPoint.ToPointF(), headPoint.ToPointF());
+                headPoint = ModelViewer.TransformToScreen(modelPoint + new Vector3(-bounds.Scale * headSize, bounds.Scale * headSize, 0.0), matrix, bounds);
+                graphics.DrawLine(pen, screenPoint.ToPointF(), headPoint.ToPointF());
             }
-            xyz2 = new Vector3(ho, hp + bounds.Scale * (double)num4, hq);
-            xyz3 = new Vector3(ho, hp, hq);
-            xyz4 = ModelViewer.TransformToScreen(xyz2, matrix, bounds);
-            xyz5 = ModelViewer.TransformToScreen(xyz3, matrix, bounds);
-            if ((xyz5 - xyz4).Length() > 0.01)
+            modelPoint = new Vector3(anchorX, anchorY + bounds.Scale * size, anchorZ);
+            modelPoint2 = new Vector3(anchorX, anchorY, anchorZ);
+            screenPoint = ModelViewer.TransformToScreen(modelPoint, matrix, bounds);
+            screenPoint2 = ModelViewer.TransformToScreen(modelPoint2, matrix, bounds);
+            if ((screenPoint2 - screenPoint).Length() > 0.01)
             {
-                graphics.DrawLine(pen, xyz4.ToPointF(), xyz5.ToPointF());
-                graphics.DrawString(StringTable.Ч(), font, solidBrush, xyz4.ToPointF());
-                right6 = ModelViewer.TransformToScreen(xyz2 + new Vector3(-bounds.Scale * (double)num5, -bounds.Scale * (double)num5, 0.0), matrix, bounds);
-                graphics.DrawLine(pen, xyz4.ToPointF(), right6.ToPointF());
-                right6 = ModelViewer.TransformToScreen(xyz2 + new Vector3(bounds.Scale * (double)num5, -bounds.Scale * (double)num5, 0.0), matrix, bounds);
-                graphics.DrawLine(pen, xyz4.ToPointF(), right6.ToPointF());
+                graphics.DrawLine(pen, screenPoint.ToPointF(), screenPoint2.ToPointF());
+                graphics.DrawString(StringTable.Ч(), font, solidBrush, screenPoint.ToPointF());
+                headPoint = ModelViewer.TransformToScreen(modelPoint + new Vector3(-bounds.Scale * headSize, -bounds.Scale * headSize, 0.0), matrix, bounds);
+                graphics.DrawLine(pen, screenPoint.ToPointF(), headPoint.ToPointF());
+                headPoint = ModelViewer.TransformToScreen(modelPoint + new Vector3(bounds.Scale * headSize, -bounds.Scale * headSize, 0.0), matrix, bounds);
+                graphics.DrawLine(pen, screenPoint.ToPointF(), headPoint.ToPointF());
             }
-            xyz3 = new Vector3(ho, hp, hq);
-            xyz2 = xyz3 + new Vector3(0.0, 0.0, bounds.Scale * (double)num4);
-            xyz4 = ModelViewer.TransformToScreen(xyz2, matrix, bounds);
-            xyz5 = ModelViewer.TransformToScreen(xyz3, matrix, bounds);
-            if ((xyz5 - xyz4).Length() > 0.01)
+            modelPoint2 = new Vector3(anchorX, anchorY, anchorZ);
+            modelPoint = modelPoint2 + new Vector3(0.0, 0.0, bounds.Scale * size);
+            screenPoint = ModelViewer.TransformToScreen(modelPoint, matrix, bounds);
+            screenPoint2 = ModelViewer.TransformToScreen(modelPoint2, matrix, bounds);
+            if ((screenPoint2 - screenPoint).Length() > 0.01)
             {
-                graphics.DrawLine(pen, xyz4.ToPointF(), xyz5.ToPointF());
-                graphics.DrawString(StringTable.Fragment330(), font, solidBrush, xyz4.ToPointF());
-                right6 = ModelViewer.TransformToScreen(xyz2 + new Vector3(-bounds.Scale * (double)num5, 0.0, -bounds.Scale * (double)num5), matrix, bounds);
-                graphics.DrawLine(pen, xyz4.ToPointF(), right6.ToPointF());
-                right6 = ModelViewer.TransformToScreen(xyz2 + new Vector3(bounds.Scale * (double)num5, 0.0, -bounds.Scale * (double)num5), matrix, bounds);
-                graphics.DrawLine(pen, xyz4.ToPointF(), right6.ToPointF());
+                graphics.DrawLine(pen, screenPoint.ToPointF(), screenPoint2.ToPointF());
+                graphics.DrawString(StringTable.Fragment330(), font, solidBrush, screenPoint.ToPointF());
+                headPoint = ModelViewer.TransformToScreen(modelPoint + new Vector3(-bounds.Scale * headSize, 0.0, -bounds.Scale * headSize), matrix, bounds);
+                graphics.DrawLine(pen, screenPoint.ToPointF(), headPoint.ToPointF());
+                headPoint = ModelViewer.TransformToScreen(modelPoint + new Vector3(bounds.Scale * headSize, 0.0, -bounds.Scale * headSize), matrix, bounds);
+                graphics.DrawLine(pen, screenPoint.ToPointF(), headPoint.ToPointF());
             }
         }
         internal static void DrawViewLabel(Graphics graphics, ModelViewer.DrawEnum axis, string name, EnumDrawType drawType)
         {
-            string text = "";
+            string label = "";
             switch (axis)
             {
                 case ModelViewer.DrawEnum.全体:
-                    text = StringTable.Fragment324();
+                    label = StringTable.Fragment324();
                     break;
                 case ModelViewer.DrawEnum.X:
                     // X and Y frames share the same prefix and suffix; only the tree tells them
                     // apart.
-                    text = StringTable.Fragment325() + name + StringTable.Fragment326();
+                    label = StringTable.Fragment325() + name + StringTable.Fragment326();
                     break;
                 case ModelViewer.DrawEnum.Y:
-                    text = StringTable.Fragment325() + name + StringTable.Fragment326();
+                    label = StringTable.Fragment325() + name + StringTable.Fragment326();
                     break;
                 case ModelViewer.DrawEnum.Z:
-                    text = StringTable.Fragment327() + name + StringTable.Fragment328();
+                    label = StringTable.Fragment327() + name + StringTable.Fragment328();
                     break;
             }
-            text += StringTable.Fragment329();
-            text += ExtEnumText.ToText(drawType);
-            graphics.DrawString(text, ModelViewer.LabelFont, ModelViewer.LabelBrush, new PointF(30f, 20f));
+            label += StringTable.Fragment329();
+            label += ExtEnumText.ToText(drawType);
+            graphics.DrawString(label, ModelViewer.LabelFont, ModelViewer.LabelBrush, new PointF(30f, 20f));
         }
 
         /// <summary>
@@ -1026,11 +1015,11 @@ namespace DiffReport
             {
                 return;
             }
-            Vector3 ctrl = new Vector3((double)e.X, (double)e.Y, 0.0);
-            System.Collections.Generic.List<ModelViewer.Element> list = context.clickSirFlg ? sirbimMembers : acMembers;
-            if (ModelViewer.HitTestElement(ctrl, list, out context.ClickedElement, view.ViewAxis, view.SelectedName, view.ViewMatrix, bounds))
+            Vector3 clickPoint = new Vector3(e.X, e.Y, 0.0);
+            System.Collections.Generic.List<ModelViewer.Element> clickedMembers = context.clickSirFlg ? sirbimMembers : acMembers;
+            if (ModelViewer.HitTestElement(clickPoint, clickedMembers, out context.ClickedElement, view.ViewAxis, view.SelectedName, view.ViewMatrix, bounds))
             {
-                context.ClickPtIndex = list.FindIndex(context.MatchesClickedElement);
+                context.ClickPtIndex = clickedMembers.FindIndex(context.MatchesClickedElement);
                 if (linkSelection)
                 {
                     int richRow_Pre = DiffRecords.BuzaiRecords.FindIndex(context.MatchesSelectedPoint);
@@ -1405,16 +1394,16 @@ namespace DiffReport
             }
             else
             {
-                string text = e.Node.Parent.Text;
-                if (text == StringTable.Fragment199())
+                string parentText = e.Node.Parent.Text;
+                if (parentText == StringTable.Fragment199())
                 {
                     view.ViewAxis = ModelViewer.DrawEnum.Z;
                 }
-                else if (text == StringTable.Fragment322())
+                else if (parentText == StringTable.Fragment322())
                 {
                     view.ViewAxis = ModelViewer.DrawEnum.X;
                 }
-                else if (text == StringTable.Fragment323())
+                else if (parentText == StringTable.Fragment323())
                 {
                     view.ViewAxis = ModelViewer.DrawEnum.Y;
                 }
@@ -1434,19 +1423,18 @@ namespace DiffReport
             // floor"; each floor node lists only the types present on that floor.
             ModelViewer.AddBuzaiTypeNodes(rootNode, members, "");
             tree.Nodes.Add(rootNode);
-            foreach (string text in floorNames)
+            foreach (string floorName in floorNames)
             {
-                TreeNode floorNode = new TreeNode(StringTable.Fragment320() + text + StringTable.Fragment321())
+                TreeNode floorNode = new TreeNode(StringTable.Fragment320() + floorName + StringTable.Fragment321())
                 {
                     Checked = true
                 };
-                ModelViewer.AddBuzaiTypeNodes(floorNode, members, text);
+                ModelViewer.AddBuzaiTypeNodes(floorNode, members, floorName);
                 tree.Nodes.Add(floorNode);
             }
             tree.SelectedNode = tree.Nodes[0];
             tree.ExpandAll();
-            TreeNode nodes = tree.Nodes[0];
-            nodes.EnsureVisible();
+            tree.Nodes[0].EnsureVisible();
         }
         private static void AddBuzaiTypeNodes(TreeNode parent, System.Collections.Generic.List<ModelViewer.Element> members, string floorName = "")
         {
@@ -1523,7 +1511,7 @@ namespace DiffReport
             filter.FloorName = floorName;
             filter.CheckFlg = isChecked;
             sirbimMembers.Where(new Func<ModelViewer.Element, bool>(filter.MatchesTypeAndFloor)).ToList<ModelViewer.Element>().ForEach(new Action<ModelViewer.Element>(filter.ApplyCheck));
-            acMembers.Where(new Func<ModelViewer.Element, bool>(filter.MatchesTypeAndFloorAlt)).ToList<ModelViewer.Element>().ForEach(new Action<ModelViewer.Element>(filter.ApplyCheckAlt));
+            acMembers.Where(new Func<ModelViewer.Element, bool>(filter.MatchesTypeAndFloor)).ToList<ModelViewer.Element>().ForEach(new Action<ModelViewer.Element>(filter.ApplyCheck));
         }
         /// <summary>
         /// Floor node labels wrap the floor name in a prefix and suffix; these are stripped so the
@@ -1539,29 +1527,27 @@ namespace DiffReport
             }
             ModelViewer.ApplyElementCheck(floorText, buzaiName, isChecked, sirbimMembers, acMembers);
         }
-        internal static void SetChildrenChecked(TreeNode c)
+        internal static void SetChildrenChecked(TreeNode node)
         {
-            if (c.Nodes == null || c.Nodes.Count == 0)
+            if (node.Nodes == null || node.Nodes.Count == 0)
             {
                 return;
             }
             checked
             {
-                int num = c.Nodes.Count - 1;
+                int lastIndex = node.Nodes.Count - 1;
 
-                int num2 = 0;
+                int index = 0;
 
                 while (true)
                 {
-                    int num3 = num2;
-                    int num4 = num;
-                    if (num3 > num4)
+                    if (index > lastIndex)
                     {
                         break;
                     }
-                    c.Nodes[num2].Checked = c.Checked;
-                    ModelViewer.SetChildrenChecked(c.Nodes[num2]);
-                    num2++;
+                    node.Nodes[index].Checked = node.Checked;
+                    ModelViewer.SetChildrenChecked(node.Nodes[index]);
+                    index++;
                 }
             }
         }
@@ -1569,62 +1555,61 @@ namespace DiffReport
         /// Walks up to the root. A parent with all or some children checked counts as checked, and
         /// a partial state is shown by a grey background rather than a tri-state box.
         /// </summary>
-        internal static void UpdateParentCheck(TreeNode c)
+        internal static void UpdateParentCheck(TreeNode node)
         {
-            if (c.Parent != null)
+            if (node.Parent != null)
             {
-                c.Parent.BackColor = Color.White;
-                int num = ModelViewer.CountCheckedChildren(c.Parent);
-                if (num == 0)
+                node.Parent.BackColor = Color.White;
+                int checkedCount = ModelViewer.CountCheckedChildren(node.Parent);
+                if (checkedCount == 0)
                 {
-                    c.Parent.Checked = false;
+                    node.Parent.Checked = false;
                 }
-                else if (num == c.Parent.Nodes.Count)
+                else if (checkedCount == node.Parent.Nodes.Count)
                 {
-                    c.Parent.Checked = true;
+                    node.Parent.Checked = true;
                 }
                 else
                 {
-                    c.Parent.Checked = true;
-                    c.Parent.BackColor = ModelViewer.PartialCheckColor;
+                    node.Parent.Checked = true;
+                    node.Parent.BackColor = ModelViewer.PartialCheckColor;
                 }
-                ModelViewer.UpdateParentCheck(c.Parent);
+                ModelViewer.UpdateParentCheck(node.Parent);
             }
         }
-        internal static int CountCheckedChildren(TreeNode c)
+        internal static int CountCheckedChildren(TreeNode node)
         {
-            int num = 0;
-            int num2 = c.Nodes.Count - 1;
+            int count = 0;
+            int lastIndex = node.Nodes.Count - 1;
             checked
             {
-                for (int i = 0; i <= num2; i++)
+                for (int i = 0; i <= lastIndex; i++)
                 {
-                    if (c.Nodes[i].Checked)
+                    if (node.Nodes[i].Checked)
                     {
-                        num++;
+                        count++;
                     }
                 }
-                return num;
+                return count;
             }
         }
         /// <summary>
         /// Returns the top-level ancestor's text, or the node's own text when it has no parent.
         /// </summary>
-        internal static string GetRootNodeText(TreeNode c)
+        internal static string GetRootNodeText(TreeNode node)
         {
-            if (c.Parent != null)
+            if (node.Parent != null)
             {
-                string result = ModelViewer.GetRootNodeText(c.Parent);
-                return result;
+                return ModelViewer.GetRootNodeText(node.Parent);
             }
-            return c.Text;
+            return node.Text;
         }
         private static System.Drawing.Color PartialCheckColor = System.Drawing.Color.LightGray;
         internal static void RefreshElementColors()
         {
-            Members.ForEach(new System.Action<ModelViewer.Element>(ModelViewer.Accessors.Instance.ResetColorOfElement));
+            Members.ForEach(new System.Action<ModelViewer.Element>(ModelViewer.Accessors.Instance.UpdateColorOf));
 
-            SecondaryMembers.ForEach(new System.Action<ModelViewer.Element>(ModelViewer.Accessors.Instance.RefreshColorOfElement));
+            SecondaryMembers.ForEach(new System.Action<ModelViewer.Element>(ModelViewer.Accessors.Instance.UpdateColorOf));
         }
 
 
@@ -1633,7 +1618,7 @@ namespace DiffReport
             Members.ForEach(new System.Action<ModelViewer.Element>(ModelViewer.Accessors.Instance.ClearHighlight));
 
 
-            SecondaryMembers.ForEach(new System.Action<ModelViewer.Element>(ModelViewer.Accessors.Instance.ClearHighlightAlt));
+            SecondaryMembers.ForEach(new System.Action<ModelViewer.Element>(ModelViewer.Accessors.Instance.ClearHighlight));
 
 
         }
@@ -1685,52 +1670,17 @@ namespace DiffReport
 
             internal double GetMinXOfElement(ModelViewer.Element e)
             {
-                return e.Points.Min((Vector3 p) => Instance.GetXValue(p));
-            }
-
-            internal double GetXValue(Vector3 e)
-            {
-                return e.X;
+                return e.Points.Min((Vector3 p) => Instance.GetX(p));
             }
 
             internal double GetMinYOfElement(ModelViewer.Element e)
             {
-                return e.Points.Min((Vector3 p) => Instance.GetYValue(p));
-            }
-
-            internal double GetYValue(Vector3 e)
-            {
-                return e.Y;
+                return e.Points.Min((Vector3 p) => Instance.GetY(p));
             }
 
             internal double GetMinZOfElement(ModelViewer.Element e)
             {
-                return e.Points.Min((Vector3 p) => Instance.GetZValue(p));
-            }
-
-            internal double GetZValue(Vector3 e)
-            {
-                return e.Z;
-            }
-
-            internal double GetXCoordinate(Vector3 e)
-            {
-                return e.X;
-            }
-
-            internal double GetYCoordinate(Vector3 e)
-            {
-                return e.Y;
-            }
-
-            internal double GetXPosition(Vector3 e)
-            {
-                return e.X;
-            }
-
-            internal double GetYPosition(Vector3 e)
-            {
-                return e.Y;
+                return e.Points.Min((Vector3 p) => Instance.GetZ(p));
             }
 
             internal bool IsPlaneElement(ModelViewer.Element e)
@@ -1748,37 +1698,17 @@ namespace DiffReport
                 return e.IsTen;
             }
 
-            internal PointF ToPointFOne(Vector3 e)
+            internal PointF ToPointF(Vector3 e)
             {
                 return e.ToPointF();
             }
 
-            internal PointF ToPointFTwo(Vector3 e)
-            {
-                return e.ToPointF();
-            }
-
-            internal PointF ToPointFThree(Vector3 e)
-            {
-                return e.ToPointF();
-            }
-
-            internal void ResetColorOfElement(ModelViewer.Element e)
-            {
-                e.UpdateColor();
-            }
-
-            internal void RefreshColorOfElement(ModelViewer.Element e)
+            internal void UpdateColorOf(ModelViewer.Element e)
             {
                 e.UpdateColor();
             }
 
             internal void ClearHighlight(ModelViewer.Element e)
-            {
-                e.IsHighlighted = false;
-            }
-
-            internal void ClearHighlightAlt(ModelViewer.Element e)
             {
                 e.IsHighlighted = false;
             }
@@ -1950,18 +1880,6 @@ namespace DiffReport
 
 
             internal void ApplyCheck(ModelViewer.Element c)
-            {
-                c.IsChecked = this.CheckFlg;
-            }
-
-
-            internal bool MatchesTypeAndFloorAlt(ModelViewer.Element c)
-            {
-                return this.buzai == ExtEnumText.ToText(c.Type) && c.FloorName2 == this.FloorName;
-            }
-
-
-            internal void ApplyCheckAlt(ModelViewer.Element c)
             {
                 c.IsChecked = this.CheckFlg;
             }
