@@ -50,7 +50,7 @@ Partial Friend Class PolygonBuilder2
                         If GarroLor.FileFormat.ColumnCoreHatch.Joint.Flag = 0 Then
                             Continue For
                         End If
-                        If GarroLor.FileFormat.ColumnCoreHatch.Joint.Pos <= GarroLor.FileFormat.BasePlateSettings.ANKSB Then
+                        If GarroLor.FileFormat.BasePlateSettings IsNot Nothing AndAlso GarroLor.FileFormat.ColumnCoreHatch.Joint.Pos <= GarroLor.FileFormat.BasePlateSettings.ANKSB Then
                             Continue For
                         End If
                     Case 2
@@ -98,11 +98,11 @@ Partial Friend Class PolygonBuilder2
                 partSize(part) = cnt
                 total = total + cnt
                 rowNo = rowNo + 1
-                ' If ofs has reached the last source row, step back by the previous part's size so
-                ' this part reads the previous block again. Keep this identical to the step-back
-                ' in the fill loop.
+                ' If ofs has reached the last source row, step back by the previous included part's
+                ' size so this part reads the previous block again. Keep this identical to the
+                ' step-back in the fill loop.
                 If ofs >= srcX.GetUpperBound(0) Then
-                    ofs = ofs - partSize(part - 1)
+                    ofs = ofs - LastPartSize(partSize, part)
                 End If
                 ' Column 0 of each part's first source row holds its corner-column count, and -1
                 ' is counted as 4. The widest count sets the table width.
@@ -142,9 +142,9 @@ Partial Friend Class PolygonBuilder2
                     ' Same step-back as in the sizing loop, so this pass reads the same source
                     ' block for each part as the pass that sized the table. Changing either copy
                     ' alone misaligns parts and rows. At part 0 ofs is 0 and the upper bound is
-                    ' above 0, so partSize(part - 1) is only reached from part 1 on.
+                    ' above 0, so the step-back is only reached from part 1 on.
                     If ofs >= srcX.GetUpperBound(0) Then
-                        ofs = ofs - partSize(part - 1)
+                        ofs = ofs - LastPartSize(partSize, part)
                     End If
                     ' Column 0 carries the part's column count in outX and the part number 0, 1 or
                     ' 2 in outY.
@@ -643,6 +643,16 @@ Partial Friend Class PolygonBuilder2
             Loop Until part >= 3
         End If
     End Sub
+
+    Private Shared Function LastPartSize(ByVal partSize As Integer(), ByVal part As Integer) As Integer
+        Dim i%
+        For i = part - 1 To 0 Step -1
+            If partSize(i) <> 0 Then
+                Return partSize(i)
+            End If
+        Next
+        Return 0
+    End Function
 
 End Class
 End Namespace
