@@ -440,7 +440,7 @@ Namespace App.Geometry
                                                 ' Mid(..., 2) drops the first character of the
                                                 ' diameter code. Each bar is a line from the origin
                                                 ' along x of length ex1, not at a model position.
-                                                Joint(h).TypeName = Mid(FileFormat.ColumnCoreSettings.BHABA.KEI, 2)
+                                                Joint(h).TypeName = Mid(SKEI, 2)
                                                 Joint(h).Nblock = 0
                                                 Joint(h).BarMat = ""
                                                 Joint(h).Layer = JobCls.Layers(I2)
@@ -465,7 +465,7 @@ Namespace App.Geometry
                                                 Joint(h) = New BarElement
                                                 Joint(h).ID = BRNPID + 4
                                                 Joint(h).TkeiMark = "D"
-                                                Joint(h).TypeName = Mid(FileFormat.ColumnCoreSettings.BHABA.KEI, 2)
+                                                Joint(h).TypeName = Mid(SKEI, 2)
                                                 Joint(h).Nblock = 0
                                                 Joint(h).BarMat = ""
                                                 Joint(h).Layer = JobCls.Layers(I2)
@@ -1015,7 +1015,7 @@ Namespace App.Geometry
                             para = Math.Sqrt((EdX1 - StX1) * (EdX1 - StX1) + (EdY1 - StY1) * (EdY1 - StY1) + (EdZ1 - StZ1) * (EdZ1 - StZ1))
                             ' A zone shorter than one pitch gets Ft 1 and KoutenKei 1, so at most
                             ' its two end stations are drawn.
-                            If (para < LnX1) Then
+                            If (para < LnX1 Or LnX1 <= 0) Then
                                 Ft = 1
                                 KoutenKei = 1
                             Else
@@ -1026,14 +1026,14 @@ Namespace App.Geometry
                                     Ft = 1
                                     KoutenKei = 1
                                 End If
-                                ' KoutenKei keeps the rounded station count that divides para for
-                                ' station positions, while Ft is recomputed as the smallest count
-                                ' with Ft × pitch ≥ para and bounds the station loop. With para
-                                ' 1000 and pitch 200 both are 5, giving 6 stations 200 apart.
+                                ' Ft is recomputed as the smallest count with Ft × pitch ≥ para,
+                                ' and KoutenKei, which divides para for station positions, is set
+                                ' to the same count. With para 1000 and pitch 300 both are 4.
                                 Ft = 1
                                 Do While (para > (LnX1 * Ft))
                                     Ft = Ft + 1
                                 Loop
+                                KoutenKei = Ft
                             End If
                             ' HoopLL sums the zone lengths of all sets and feeds the count of the
                             ' diameter 10 bars after the loop.
@@ -1110,7 +1110,7 @@ Namespace App.Geometry
                                 Dim WTFLG As Integer = 0
                                 ' KMBGH and KMENH record h at stations 0 and Ft, and each stays 0
                                 ' when trimming skipped that station. The tie loop below runs once
-                                ' per value from KMBGH to KMENH and uses neither as an index.
+                                ' per station from KMBG to KMEN.
                                 If i121 = 0 Then
                                     KMBGH = h
                                 End If
@@ -1231,7 +1231,7 @@ Namespace App.Geometry
                                 Dim HST As Integer = JobData.DetailArray(I3).HoopStps(I4).Type2 - 2
                                 If HST > 0 Then
                                     If JobData.DetailArray(I3).HoopStps(I4).SpFlag = 1 Then
-                                        For i121 = KMBGH To KMENH
+                                        For i121 = KMBG To KMEN
                                             For i121b = 1 To HST
                                                 h = h + 1
                                                 ReDim Preserve Joint(h)
@@ -1257,7 +1257,7 @@ Namespace App.Geometry
                                             Next
                                         Next
                                     Else
-                                        For i121 = KMBGH To KMENH
+                                        For i121 = KMBG To KMEN
                                             For i121b = 1 To HST
                                                 h = h + 1
                                                 ReDim Preserve Joint(h)
