@@ -170,11 +170,11 @@ Partial Module BlockBuilder
                             nb = 1 : dv = 1
                         Else
                             nb = CInt(Fix(dtkei / pith + 0.5)) : dv = nb : If nb < 1 Then nb = 1 : dv = 1
-                            ' nb is rebuilt as the ceiling of dtkei / pith, while dv keeps the
-                            ' rounded count from the line above, so the two can differ. For dtkei
-                            ' 1000 and pith 300, dv is 3 and nb is 4. PIT must be positive, or the
-                            ' division and this loop never end normally.
+                            ' nb is rebuilt as the ceiling of dtkei / pith, and dv is then set to
+                            ' the same count. For dtkei 1000 and pith 300, dv and nb are both 4.
+                            ' PIT must be positive, or the division and this loop never end normally.
                             nb = 1 : Do While dtkei > pith * nb : nb += 1 : Loop
+                            dv = nb
                         End If
                         Dim spflg As Integer = 0, mont As Double = 0.0!, ostp As Double = 0.0!
                         Dim jisonf As Integer = 0, ndv As Integer = nb
