@@ -650,15 +650,15 @@ Namespace App.Geometry
                     If LW > 0 Then
                         If srcLP = 0 Then
                             For SP = 1 To sno
-                                CalcMove3D(Oeffx(NM1, SP + sno), _
-                                           Oeffy(NM1, SP + sno), _
-                                           Oeffz(NM1, SP + sno), _
-                                           Oeffx(NM1, SP), _
-                                           Oeffy(NM1, SP), _
-                                           Oeffz(NM1, SP), _
-                                           Oeffx(NM1, SP + sno), _
-                                           Oeffy(NM1, SP + sno), _
-                                           Oeffz(NM1, SP + sno), _
+                                CalcMove3D(Oeffx(OFNo, SP + sno), _
+                                           Oeffy(OFNo, SP + sno), _
+                                           Oeffz(OFNo, SP + sno), _
+                                           Oeffx(OFNo, SP), _
+                                           Oeffy(OFNo, SP), _
+                                           Oeffz(OFNo, SP), _
+                                           Oeffx(OFNo, SP + sno), _
+                                           Oeffy(OFNo, SP + sno), _
+                                           Oeffz(OFNo, SP + sno), _
                                            LW, _
                                            paX, paY, paZ)
 
@@ -669,15 +669,15 @@ Namespace App.Geometry
                             Next
                         Else
                             For SP = 1 To sno
-                                CalcMove3D(Oeffx(NM1, SP), _
-                                           Oeffy(NM1, SP), _
-                                           Oeffz(NM1, SP), _
-                                           Oeffx(NM1, SP + sno), _
-                                           Oeffy(NM1, SP + sno), _
-                                           Oeffz(NM1, SP + sno), _
-                                           Oeffx(NM1, SP), _
-                                           Oeffy(NM1, SP), _
-                                           Oeffz(NM1, SP), _
+                                CalcMove3D(Oeffx(OFNo, SP), _
+                                           Oeffy(OFNo, SP), _
+                                           Oeffz(OFNo, SP), _
+                                           Oeffx(OFNo, SP + sno), _
+                                           Oeffy(OFNo, SP + sno), _
+                                           Oeffz(OFNo, SP + sno), _
+                                           Oeffx(OFNo, SP), _
+                                           Oeffy(OFNo, SP), _
+                                           Oeffz(OFNo, SP), _
                                            LW, _
                                            paX, paY, paZ)
 
@@ -695,15 +695,15 @@ Namespace App.Geometry
                     If RW > 0 Then
                         If srcLP = 0 Then
                             For SP = 1 To sno
-                                CalcMove3D(Oeffx(NM1, SP), _
-                                           Oeffy(NM1, SP), _
-                                           Oeffz(NM1, SP), _
-                                           Oeffx(NM1, SP + sno), _
-                                           Oeffy(NM1, SP + sno), _
-                                           Oeffz(NM1, SP + sno), _
-                                           Oeffx(NM1, SP), _
-                                           Oeffy(NM1, SP), _
-                                           Oeffz(NM1, SP), _
+                                CalcMove3D(Oeffx(OFNo, SP), _
+                                           Oeffy(OFNo, SP), _
+                                           Oeffz(OFNo, SP), _
+                                           Oeffx(OFNo, SP + sno), _
+                                           Oeffy(OFNo, SP + sno), _
+                                           Oeffz(OFNo, SP + sno), _
+                                           Oeffx(OFNo, SP), _
+                                           Oeffy(OFNo, SP), _
+                                           Oeffz(OFNo, SP), _
                                            RW, _
                                            paX, paY, paZ)
                                 Oeffx(OFNo, SP) = paX
@@ -712,15 +712,15 @@ Namespace App.Geometry
                             Next
                         Else
                             For SP = 1 To sno
-                                CalcMove3D(Oeffx(NM1, SP + sno), _
-                                            Oeffy(NM1, SP + sno), _
-                                            Oeffz(NM1, SP + sno), _
-                                            Oeffx(NM1, SP), _
-                                            Oeffy(NM1, SP), _
-                                            Oeffz(NM1, SP), _
-                                            Oeffx(NM1, SP + sno), _
-                                            Oeffy(NM1, SP + sno), _
-                                            Oeffz(NM1, SP + sno), _
+                                CalcMove3D(Oeffx(OFNo, SP + sno), _
+                                            Oeffy(OFNo, SP + sno), _
+                                            Oeffz(OFNo, SP + sno), _
+                                            Oeffx(OFNo, SP), _
+                                            Oeffy(OFNo, SP), _
+                                            Oeffz(OFNo, SP), _
+                                            Oeffx(OFNo, SP + sno), _
+                                            Oeffy(OFNo, SP + sno), _
+                                            Oeffz(OFNo, SP + sno), _
                                             RW, _
                                             paX, paY, paZ)
 
