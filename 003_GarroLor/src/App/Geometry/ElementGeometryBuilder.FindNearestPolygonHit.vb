@@ -117,6 +117,7 @@ Partial Friend Class ElementGeometryBuilder
                                             Dim rotated As Point3D
                                             rotated = New Point3D(corners(cornerIdx))
                                             AxisRotate(corners(cornerIdx), bottomCenter, topCenter, angle, rotated)
+                                            corners(cornerIdx) = rotated
                                         Next
                                     Else
                                         For cornerIdx = 1 To 8
