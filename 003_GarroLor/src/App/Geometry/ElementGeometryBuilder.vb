@@ -397,6 +397,7 @@ Namespace App.Geometry
             Next
 
             cns1 = CalcSub.BuildPolygonConnections(CPtr, basePoly, 0)
+            cns2 = cns1
             ' Edges wrap, so the last vertex pairs with vertex 0. The edge number passed is
             ' 1-based.
             For I1 = 0 To points.Count - 1
