@@ -270,18 +270,22 @@ Partial Friend Class GaugeForm2
                 Try
                     ' Overwrite is True, so a copy with the same file name left in the temp folder
                     ' from an earlier run is replaced. Jobs with the same file name in different
-                    ' folders share one temp path.
-                    File.Copy(strFile, strNewPath, True)
+                    ' folders share one temp path. A job already at that path is used as it is,
+                    ' because a file cannot be copied onto itself.
+                    If Path.GetFullPath(strFile) <> Path.GetFullPath(strNewPath) Then File.Copy(strFile, strNewPath, True)
                     If File.Exists(strNewPath) Then
                         ' The path moves to the copy only when the copy really exists. If
-                        ' File.Copy throws, the catch drops the exception and JobFilePath stays on
-                        ' the original file. The database writes below then go to that original.
+                        ' File.Copy throws, the catch shows the error and the function returns
+                        ' before any database write, so the original file is left untouched.
                         JobFilePath = strNewPath
                     Else
                         MessageBox.Show("copyファイルなし1")
                     End If
 
                 Catch ex As Exception
+                    MessageBox.Show(ex.Message)
+                    GaugeBox.Visible = False
+                    Return result
                 End Try
             Else
                 '無い時
@@ -292,6 +296,9 @@ Partial Friend Class GaugeForm2
                         JobFilePath = strNewPath
                     End If
                 Catch ex As Exception
+                    MessageBox.Show(ex.Message)
+                    GaugeBox.Visible = False
+                    Return result
                 End Try
 
             End If
