@@ -171,12 +171,14 @@ Partial Class GaugeForm2
         If JobData.WWhai.Length >= 2 Then
             For Each wall In JobData.WWhai
                 CheckBox11.Enabled = wall.Open.Length >= 2
+                If CheckBox11.Enabled Then Exit For
             Next
         End If
         ' The XWhai openings are checked only when WWhai did not already enable CheckBox11.
         If Not CheckBox11.Enabled And JobData.XWhai.Length >= 2 Then
             For Each xwall In JobData.XWhai
                 CheckBox11.Enabled = xwall.Open.Length >= 2
+                If CheckBox11.Enabled Then Exit For
             Next
         End If
         CheckBox12.Enabled = JobData.BRAThai.Length >= 2
