@@ -293,7 +293,9 @@ Partial Friend Class GaugeForm2
         ' font height of 15 give CInt(2.5) = 2, because CInt rounds halves to even.
         If e.Index > -1 Then
             ' 繪出選項文字
-            e.Graphics.DrawString(box.Items(e.Index), e.Font, New SolidBrush(e.ForeColor), itemBounds.Left, itemBounds.Top + CInt((itemBounds.Height - e.Font.Height) / 2))
+            Using textBrush As New SolidBrush(e.ForeColor)
+                e.Graphics.DrawString(box.Items(e.Index), e.Font, textBrush, itemBounds.Left, itemBounds.Top + CInt((itemBounds.Height - e.Font.Height) / 2))
+            End Using
         End If
     End Sub
     ' 選獲得控制項集合
@@ -335,15 +337,15 @@ Partial Friend Class GaugeForm2
             Label1.Enabled = isEnabled
             TextBox1.Enabled = isEnabled
             Button1.Enabled = isEnabled
-            Label2.Enabled = isEnabled
+            Label31.Enabled = isEnabled
             TextBox2.Enabled = isEnabled
             Button6.Enabled = isEnabled
             ' 鎖定申請表上方架構
             RadioButton1.Enabled = isEnabled
             RadioButton2.Enabled = isEnabled
             If isEnabled = True AndAlso RadioButton2.Checked = False Then
-                ' Label2 was already set from isEnabled above. This later assignment decides its
-                ' final state, so when enabling it follows RadioButton2 like the scheme dropdowns.
+                ' Label2 labels the scheme dropdowns, so when enabling it follows RadioButton2 like
+                ' the scheme dropdowns.
                 Label2.Enabled = False
                 ComboBox1.Enabled = False
                 Label3.Enabled = False
@@ -487,12 +489,12 @@ Partial Friend Class GaugeForm2
             Label16.Enabled = isEnabled
             ' 統一單位
             GroupBox3.Enabled = isEnabled
-            CheckBox18.Enabled = isEnabled
+            CheckBox18.Enabled = isEnabled AndAlso GarroLor.BasicTool.SoftwareCenterFlag
             ' When enabling, the unit controls in the Else branch are not set here; their state
-            ' comes from UpdateUnifyUnitControls.
+            ' comes from UpdateUnifyUnitControls, or stays locked while the software-center flag is off.
             If isEnabled = True Then
                 ' 統一單位
-                UpdateUnifyUnitControls()
+                If GarroLor.BasicTool.SoftwareCenterFlag Then UpdateUnifyUnitControls()
             Else
                 ' 顯示單位
                 RadioButton3.Enabled = isEnabled
@@ -536,7 +538,7 @@ Partial Friend Class GaugeForm2
                 ComboBox16.Enabled = isEnabled
             End If
             ' 系統設定
-            GroupBox4.Enabled = isEnabled
+            GroupBox4.Enabled = isEnabled AndAlso GarroLor.BasicTool.SoftwareCenterFlag
             Button4.Enabled = isEnabled
             Button5.Enabled = isEnabled
         End If
