@@ -276,9 +276,9 @@ Module JobFileWriter
                             ElseIf xi = GarroLor.JobData.Nspx + 2 Then
                                 xName = "(" & (GarroLor.JobData.Nspx + 2).ToString & ")"
                             Else
-                                ' Interior names are read from JikuName, so JikuName must be set
-                                ' whenever a node matches an interior line.
-                                xName = GarroLor.JobData.JikuName.Xname(xi)
+                                ' Interior names are read from JikuName, or default to "X" and the
+                                ' index when JikuName is Nothing, as in the axis-name writer.
+                                xName = If(GarroLor.JobData.JikuName Is Nothing, "X" & xi.ToString, GarroLor.JobData.JikuName.Xname(xi))
                             End If
 
                             If yi = 0 Then
@@ -286,7 +286,7 @@ Module JobFileWriter
                             ElseIf yi = GarroLor.JobData.Nspy + 2 Then
                                 yName = "(" & (GarroLor.JobData.Nspy + 2).ToString & ")"
                             Else
-                                yName = GarroLor.JobData.JikuName.Yname(yi)
+                                yName = If(GarroLor.JobData.JikuName Is Nothing, "Y" & yi.ToString, GarroLor.JobData.JikuName.Yname(yi))
                             End If
 
                             If zi = 0 Then
@@ -294,7 +294,7 @@ Module JobFileWriter
                             ElseIf zi = GarroLor.JobData.Nspz + 2 Then
                                 zName = "(" & (GarroLor.JobData.Nspz + 2).ToString & ")"
                             Else
-                                zName = GarroLor.JobData.JikuName.Zname(zi)
+                                zName = If(GarroLor.JobData.JikuName Is Nothing, "Z" & zi.ToString, GarroLor.JobData.JikuName.Zname(zi))
                             End If
 
                             Dim nodeId As Integer = GarroLor.JobData.KeiNode(nodeIndex).ID
@@ -1382,6 +1382,7 @@ Module JobFileWriter
         fileNo = FreeFile()
 
         FileOpen(fileNo, fileName, OpenMode.Binary)
+        Try
 
         Dim position As Long = 1
         ' The count is the array size minus one. The loop below writes a record only for entries
@@ -1479,7 +1480,9 @@ Module JobFileWriter
 
         Next
 
-        FileClose(fileNo)
+        Finally
+            FileClose(fileNo)
+        End Try
 
         percents(index) = 100
         GarroLor.BasicTool.GaugeProgress.GaugePercent(percents(index), captions(index))
@@ -1658,7 +1661,7 @@ Module JobFileWriter
                     End Select
                     If key <> "" Then
                         If keys.Contains(key) = False Then
-                            material = GarroLor.JobData.GetMateRebar(nodeRecords(GarroLor.JobData.FChai(i).NodeID).Z - 1, 3, kind, 0, key)
+                            material = GarroLor.JobData.GetMateRebar(nodeRecords(GarroLor.JobData.FChai(i).NodeID).Z - 1, 4, kind, 0, key)
                             ReDim Preserve keys(keys.Length)
                             keys(keys.Length - 1) = key
                             ReDim Preserve materials(materials.Length)
@@ -3433,23 +3436,28 @@ Module JobFileWriter
     End Sub
 
     ''' <summary>
-    ''' Writes exactly length characters so every record keeps its fixed layout. Longer text is cut,
+    ''' Writes exactly length bytes so every record keeps its fixed layout. Longer text is cut,
     ''' shorter text is padded with spaces, and Nothing becomes all spaces.
     ''' </summary>
     Private Sub PutString(ByVal fileNo As Integer, ByVal length As Integer, ByVal text As String, ByRef position As Long)
 
         If text IsNot Nothing Then
             ' Text at least as long as the field is cut. "D13A" in a 3-character field becomes
-            ' "D13".
-            If length <= Len(text) Then
-                Dim fixedText As String = text.Substring(0, length)
+            ' "D13". Widths are counted in bytes of the system code page, where a double-byte
+            ' character takes two.
+            If length <= System.Text.Encoding.Default.GetByteCount(text) Then
+                Dim fixedText As String = text.Substring(0, Math.Min(length, text.Length))
+                Do While System.Text.Encoding.Default.GetByteCount(fixedText) > length
+                    fixedText = fixedText.Substring(0, fixedText.Length - 1)
+                Loop
+                fixedText &= StrDup(length - System.Text.Encoding.Default.GetByteCount(fixedText), " ")
                 ' The True argument writes the characters with no length prefix, so the field is
                 ' exactly as wide as the text.
                 FilePut(fileNo, fixedText, position, True)
             Else
                 ' Shorter text is padded on the right. "D1" in a 3-character field becomes "D1 ".
                 ' An empty string takes this path and becomes all spaces.
-                Dim fixedText As String = text & StrDup(length - Len(text), " ")
+                Dim fixedText As String = text & StrDup(length - System.Text.Encoding.Default.GetByteCount(text), " ")
                 FilePut(fileNo, fixedText, position, True)
             End If
             ' The position moves by the field width, whatever text went in.
