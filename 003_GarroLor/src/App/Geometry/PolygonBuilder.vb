@@ -161,7 +161,7 @@ Namespace App.Geometry
                                 signFloor = lowerFloor
                                 If signFloor < JobData.Nspz + 1 Then signFloor += 1
                                 FileFormat.SignPlusGroup = Poly3D.SectionGrid(col, row, signFloor).Clone()
-                                If Poly3D.ColumnLinkGrid(col, row, signFloor).CCJStaIndex > 0 Then
+                                If Poly3D.ColumnLinkGrid(col, row, lowerFloor).CCJStaIndex > 0 Then
                                     FileFormat.ColumnJointT = JobData.JointStarts(Poly3D.ColumnLinkGrid(col, row, lowerFloor).CCJStaIndex).Clone()
                                 Else
                                     FileFormat.ColumnJointT = New FileFormat.CJTSTAxStructure
@@ -406,7 +406,7 @@ Namespace App.Geometry
                     FileFormat.GirderGroupHatch = New FileFormat.GGGHAIxStructure()
                     For idx As Integer = 1 To UBound(JobData.GGhai)
                         If Poly3D.ColumnLinkGrid(col, row, floor).GirderInfo(girderIdx).GGGHaiGID = JobData.GGhai(idx).GroupId6 Then
-                            FileFormat.GirderGroupHatch = JobData.GGhai(idx)
+                            FileFormat.GirderGroupHatch = JobData.GGhai(idx).Clone()
                             Exit For
                         End If
                     Next idx
