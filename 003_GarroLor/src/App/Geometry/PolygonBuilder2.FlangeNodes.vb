@@ -36,7 +36,7 @@ Partial Friend Class PolygonBuilder2
                 X2 = CenterX + Radius + ANKE2
                 Y2 = CenterY
             Case 2
-                X1 = CenterX + Radius + (ANKE2 + ANKE2)
+                X1 = CenterX + Radius + (ANKE1 + ANKE2)
                 Y1 = CenterY
         End Select
 
