@@ -93,6 +93,7 @@ Partial Class PolygonBuilder2
 #End Region
 #Region "BPLSTA"
         If kind = "BPLSTA" AndAlso BasePlateSettings.ANKSB > 0 Then
+            limHb = p2m.z + BasePlateSettings.ANKSB
             Dim ssz2 As New CoordTool.Plane3D(0, 0, limHb, 1000, 0, limHb, 0, 1000, limHb)
             Dim ics2 As New CoordTool.Point3D
             If CalcCrossLinePlane(p2m, p3m, ssz2, ics2) <> -1 Then
