@@ -164,7 +164,7 @@ Partial Friend Class PolygonBuilder2
                 End If
 
                 If yKind = "H" OrElse yKind = "BH" OrElse yKind = "HY" OrElse yKind = "SH" Then
-                    xOffset1 = xHeight
+                    If Not (xKind = "H" OrElse xKind = "BH" OrElse xKind = "HY" OrElse xKind = "SH") Then xOffset1 = xHeight
                     Dim yPolyAX(4) As Double
                     Dim yPolyAY(4) As Double
                     Dim yPolyBX(4) As Double
