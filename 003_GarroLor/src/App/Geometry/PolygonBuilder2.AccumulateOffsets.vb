@@ -644,8 +644,8 @@ Partial Friend Class PolygonBuilder2
                 SZ(SegCnt, Pa1 + ofs) = PZ(F1, Pa1 + ofs)
                 ' Corner Pb1 is where the line from Pa2 to Pc2 on face F2 meets the plane of F1. A
                 ' return of -1 clears the flag.
-                If GarroLor.CoordTool.CalcCrossLinePlane(PX(F2, Pa2), PY(F2, Pa2), PZ(F2, Pa2),
-                                                        PX(F2, Pc2), PY(F2, Pc2), PZ(F2, Pc2),
+                If GarroLor.CoordTool.CalcCrossLinePlane(PX(F2, Pa2 + ofs), PY(F2, Pa2 + ofs), PZ(F2, Pa2 + ofs),
+                                                        PX(F2, Pc2 + ofs), PY(F2, Pc2 + ofs), PZ(F2, Pc2 + ofs),
                                                         NA, NB, NC, ND, CPx, CPy, CPz) <> -1 Then
                     SX(SegCnt, Pb1 + ofs) = CPx
                     SY(SegCnt, Pb1 + ofs) = CPy
@@ -671,8 +671,8 @@ Partial Friend Class PolygonBuilder2
                 SX(SegCnt, Pd1 + ofs) = PX(F1, Pd1 + ofs)
                 SY(SegCnt, Pd1 + ofs) = PY(F1, Pd1 + ofs)
                 SZ(SegCnt, Pd1 + ofs) = PZ(F1, Pd1 + ofs)
-                If GarroLor.CoordTool.CalcCrossLinePlane(PX(F2, Pb2), PY(F2, Pb2), PZ(F2, Pb2),
-                                                        PX(F2, Pd2), PY(F2, Pd2), PZ(F2, Pd2),
+                If GarroLor.CoordTool.CalcCrossLinePlane(PX(F2, Pb2 + ofs), PY(F2, Pb2 + ofs), PZ(F2, Pb2 + ofs),
+                                                        PX(F2, Pd2 + ofs), PY(F2, Pd2 + ofs), PZ(F2, Pd2 + ofs),
                                                         NA, NB, NC, ND, CPx, CPy, CPz) <> -1 Then
                     SX(SegCnt, Pa1 + ofs) = CPx
                     SY(SegCnt, Pa1 + ofs) = CPy
