@@ -528,7 +528,7 @@ Namespace App.Geometry
         ''' bolt axis.
         ''' </summary>
         Private Shared Sub AddBoltRows(ByRef XYZC As Integer, ByRef XXXN(,) As Double, ByRef YYYN(,) As Double, ByRef ZZZN(,) As Double, ByVal yhc() As Integer, ByVal kaidan As Integer, ByVal xt As Double, ByVal yt As Double, ByVal zt As Double, ByVal xn As Double, ByVal yn As Double, ByVal zn As Double, ByVal a As Integer, ByVal xfj(,) As Double, ByVal yfj(,) As Double, ByVal zfj(,) As Double, ByVal a1 As Integer, ByVal a2 As Integer, ByVal aaw As Double, ByVal aw As Double, ByVal ss As Double, ByVal zkyori1 As Double, ByVal zkyori2 As Double, ByVal strc As Double)
-            If XYZC + 1 <= UBound(XXXN, 1) Then
+            If XYZC + 2 * (kaidan + 1 - yhc.Sum()) <= UBound(XXXN, 1) Then
                 ' xti is the first entry this call adds, so the final loop touches only the new
                 ' bolts.
                 Dim xti As Integer = XYZC + 1
