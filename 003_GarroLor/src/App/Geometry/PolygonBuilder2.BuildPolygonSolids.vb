@@ -100,7 +100,7 @@ Namespace App.Geometry
                     Dim useDiaphragm As Boolean = BasicTool.DevelopmentFlag.DiaphragmFlag
                     ' Diaphragm alignment needs rows levelRow and levelRow+1. Otherwise it falls
                     ' back to rows 1 and 2.
-                    If UBound(nodeZ) < 1 + levelRow Then useDiaphragm = False
+                    If levelRow = 0 OrElse UBound(nodeZ) < 1 + levelRow Then useDiaphragm = False
                     If useDiaphragm = False Then
                         px(plateCount, 1) = nodeX(1, 1) : py(plateCount, 1) = nodeY(1, 1) : pz(plateCount, 1) = nodeZ(1, 1)
                         px(plateCount, 2) = nodeX(1, 2) : py(plateCount, 2) = nodeY(1, 2) : pz(plateCount, 2) = nodeZ(1, 2)
@@ -142,7 +142,7 @@ Namespace App.Geometry
                     Next corner
                 Case "B"
                     Dim useDiaphragm As Boolean = BasicTool.DevelopmentFlag.DiaphragmFlag
-                    If UBound(nodeZ) < 1 + levelRow Then useDiaphragm = False
+                    If levelRow = 0 OrElse UBound(nodeZ) < 1 + levelRow Then useDiaphragm = False
                     If useDiaphragm = False Then
                         px(plateCount, 1) = nodeX(1, 1) : py(plateCount, 1) = nodeY(1, 1) : pz(plateCount, 1) = nodeZ(1, 1)
                         px(plateCount, 2) = nodeX(1, 2) : py(plateCount, 2) = nodeY(1, 2) : pz(plateCount, 2) = nodeZ(1, 2)
@@ -193,7 +193,7 @@ Namespace App.Geometry
                     Dim useDiaphragm As Boolean = BasicTool.DevelopmentFlag.DiaphragmFlag
                     ' The T layout reads rows up to levelRow+3, so diaphragm mode is dropped when
                     ' they don't exist.
-                    If UBound(nodeZ) < 3 + levelRow Then useDiaphragm = False
+                    If levelRow = 0 OrElse UBound(nodeZ) < 3 + levelRow Then useDiaphragm = False
                     For pointNo As Integer = 1 To 6
                         If useDiaphragm = False Then
                             If flip = 0 Then
@@ -257,7 +257,7 @@ Namespace App.Geometry
                     Dim useDiaphragm As Boolean = BasicTool.DevelopmentFlag.DiaphragmFlag
                     ' The C layout reads rows up to levelRow+4, so diaphragm mode is dropped when
                     ' they don't exist.
-                    If UBound(nodeZ) < 4 + levelRow Then useDiaphragm = False
+                    If levelRow = 0 OrElse UBound(nodeZ) < 4 + levelRow Then useDiaphragm = False
                     For pointNo As Integer = 1 To 8
                         If useDiaphragm = False Then
                             Select Case pointNo
