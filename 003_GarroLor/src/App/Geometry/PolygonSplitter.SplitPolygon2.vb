@@ -37,11 +37,13 @@ Friend Partial Class PolygonSplitter
                     ReDim ptX(0, 0), ptY(0, 0), ptZ(0, 0), pairX(0, 0), pairY(0, 0), pairZ(0, 0)
 
                     Dim hatchIdx As Integer
+                    Dim hatchFound As Boolean = False
                     ' If no KOBAhai record has a GID equal to polygon.HaiRec, KobanHatch keeps
-                    ' whatever value it held before this call.
+                    ' whatever value it held before this call, and no edit is made.
                     For hatchIdx = 1 To UBound(Poly3D.AllData.KOBAhai)
                         If Poly3D.AllData.KOBAhai(hatchIdx).GID = polygon.HaiRec Then
                             KobanHatch = SetDataClass.SetKOBAhai(Poly3D.AllData.KOBAhai(hatchIdx))
+                            hatchFound = True
                             Exit For
                         End If
                     Next
@@ -53,7 +55,7 @@ Friend Partial Class PolygonSplitter
 
                     ' A node ID of 0 stops all editing, and only an empty result is merged.
                     Dim startNode As FileFormat.KEINODExStructure = CalcSub.GetPolyNode(KobanHatch.SNodeID)
-                    If startNode.ID <> 0 Then
+                    If hatchFound AndAlso startNode.ID <> 0 Then
                         Dim endNode As FileFormat.KEINODExStructure = CalcSub.GetPolyNode(KobanHatch.ENodeID)
                         If endNode.ID <> 0 Then
                             Dim startX As Integer, startY As Integer, startZ As Integer, endX As Integer, endY As Integer, endZ As Integer
