@@ -466,8 +466,8 @@ Namespace App.Geometry
                                         Dim IntK As Integer = itemHaihoNO(i2)
                                         Dim K1 As Integer = CInt(balkaiHaihunList(IntK, 0))
                                         If K1 = -1 Then
-                                            If CoordTool.PointPointDist3D(polygon3d.Solids(IntK).Points(1).x, polygon3d.Solids(IntK).Points(1).y, polygon3d.Solids(IntK).Points(1).z,
-                                                               balkaiHaihunList(IntK, 1), balkaiHaihvnList(IntK, 1), balkaiHaihwnList(IntK, 1)) > CalcSub.Tolerance Then GoTo nextConnect3
+                                            If CoordTool.PointPointDist3D(polygon3d.Solids(IntK).Points(2).x, polygon3d.Solids(IntK).Points(2).y, polygon3d.Solids(IntK).Points(2).z,
+                                                               balkaiHaihunList(IntK, 2), balkaiHaihvnList(IntK, 2), balkaiHaihwnList(IntK, 2)) > CalcSub.Tolerance Then GoTo nextConnect3
                                         Else
                                             For iiiii As Integer = 7 To 8
                                                 If CoordTool.PointPointDist3D(polygon3d.Solids(IntK).Points(iiiii).x, polygon3d.Solids(IntK).Points(iiiii).y, polygon3d.Solids(IntK).Points(iiiii).z,
