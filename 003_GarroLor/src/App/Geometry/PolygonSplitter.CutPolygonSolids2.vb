@@ -233,9 +233,6 @@ Partial Class PolygonSplitter
                                                     ' point.
                                                     If PointPointDist(amr81, amr82, cx, dx) <= WDEM OrElse PointPointDist(amr84, amr85, cx, dx) <= WDEM Then
                                                         Subok1 = True
-                                                        ' The plane is taken here unconditionally, and wHAIt
-                                                        ' is raised only if the hit is higher.
-                                                        wSIP = sip : wSIR = sir : wSIX = six : wSIY = siy
                                                         If ex > wHAIt Then
                                                             wSIP = sip : wSIR = sir : wSIX = six : wSIY = siy : wHAIt = ex
                                                         End If
