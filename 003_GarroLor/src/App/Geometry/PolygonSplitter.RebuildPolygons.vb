@@ -323,12 +323,11 @@ Partial Friend Class PolygonSplitter
                                                     Case Else
 
                                                 End Select
-                                                ' Exit For here leaves the whole connection loop,
-                                                ' not just this beam. Once one beam's settings fail
-                                                ' to match its hatch Fugo, every beam after it in
-                                                ' Connect gets no side, no solution row and no cut.
+                                                ' A beam whose settings fail to match its hatch
+                                                ' Fugo is skipped, and the loop goes on to the next
+                                                ' connection in Connect.
                                                 If FileFormat.GirderGroupSettings.Fugo <> FileFormat.GirderGroupHatch.Fugo Then
-                                                    Exit For
+                                                    Continue For
                                                 End If
 
                                                 Dim startNode As FileFormat.KEINODExStructure =
