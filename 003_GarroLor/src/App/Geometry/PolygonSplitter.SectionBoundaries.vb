@@ -159,7 +159,7 @@ Partial Friend Class PolygonSplitter
         Call CoordTool.CalcMove3D(X1, Y1, Z1, SideX1, SideY1, SideZ1, SideX2, SideY2, SideZ2, Dist, TmpX, TmpY, TmpZ)
         Call CoordTool.CalcMove3D(TmpX, TmpY, TmpZ, RotX1, RotY1, RotZ1, RotX2, RotY2, RotZ2, Dist, CornerX(2), CornerY(2), CornerZ(2))
         Call CoordTool.CalcMove3D(X1, Y1, Z1, SideX2, SideY2, SideZ2, SideX1, SideY1, SideZ1, Dist, TmpX, TmpY, TmpZ)
-        Call CoordTool.CalcMove3D(TmpX, TmpY, TmpZ, RotX1, RotY1, RotZ1, RotX2, RotY2, RotZ1, Dist, CornerX(3), CornerY(3), CornerZ(3))
+        Call CoordTool.CalcMove3D(TmpX, TmpY, TmpZ, RotX1, RotY1, RotZ1, RotX2, RotY2, RotZ2, Dist, CornerX(3), CornerY(3), CornerZ(3))
         Call CoordTool.CalcMove3D(X1, Y1, Z1, SideX2, SideY2, SideZ2, SideX1, SideY1, SideZ1, Dist, TmpX, TmpY, TmpZ)
         Call CoordTool.CalcMove3D(TmpX, TmpY, TmpZ, RotX2, RotY2, RotZ2, RotX1, RotY1, RotZ1, Dist, CornerX(4), CornerY(4), CornerZ(4))
         Call CoordTool.CalcMove3D(X2, Y2, Z2, SideX1, SideY1, SideZ1, SideX2, SideY2, SideZ2, Dist, TmpX, TmpY, TmpZ)
@@ -167,7 +167,7 @@ Partial Friend Class PolygonSplitter
         Call CoordTool.CalcMove3D(X2, Y2, Z2, SideX1, SideY1, SideZ1, SideX2, SideY2, SideZ2, Dist, TmpX, TmpY, TmpZ)
         Call CoordTool.CalcMove3D(TmpX, TmpY, TmpZ, RotX1, RotY1, RotZ1, RotX2, RotY2, RotZ2, Dist, CornerX(6), CornerY(6), CornerZ(6))
         Call CoordTool.CalcMove3D(X2, Y2, Z2, SideX2, SideY2, SideZ2, SideX1, SideY1, SideZ1, Dist, TmpX, TmpY, TmpZ)
-        Call CoordTool.CalcMove3D(TmpX, TmpY, TmpZ, RotX1, RotY1, RotZ1, RotX2, RotY2, RotZ1, Dist, CornerX(7), CornerY(7), CornerZ(7))
+        Call CoordTool.CalcMove3D(TmpX, TmpY, TmpZ, RotX1, RotY1, RotZ1, RotX2, RotY2, RotZ2, Dist, CornerX(7), CornerY(7), CornerZ(7))
         Call CoordTool.CalcMove3D(X2, Y2, Z2, SideX2, SideY2, SideZ2, SideX1, SideY1, SideZ1, Dist, TmpX, TmpY, TmpZ)
         Call CoordTool.CalcMove3D(TmpX, TmpY, TmpZ, RotX2, RotY2, RotZ2, RotX1, RotY1, RotZ1, Dist, CornerX(8), CornerY(8), CornerZ(8))
 
@@ -207,14 +207,14 @@ Partial Friend Class PolygonSplitter
 
             PointGan = FileFormat.ColumnCoreSettings.TPat
             KEI = FileFormat.ColumnCoreSettings.TXShape
-            PmKEI = FileFormat.ColumnCoreSettings.TXShape
+            PmKEI = FileFormat.ColumnCoreSettings.TYShape
             PitV7 = FileFormat.ColumnCoreHatch.OffsetRC.TX
             PitV8 = FileFormat.ColumnCoreHatch.OffsetRC.TY
         Else
 
             PointGan = FileFormat.ColumnCoreSettings.BPat
             KEI = FileFormat.ColumnCoreSettings.BXShape
-            PmKEI = FileFormat.ColumnCoreSettings.BXShape
+            PmKEI = FileFormat.ColumnCoreSettings.BYShape
             PitV7 = FileFormat.ColumnCoreHatch.OffsetRC.BX
             PitV8 = FileFormat.ColumnCoreHatch.OffsetRC.BY
         End If
