@@ -15,10 +15,10 @@ Partial Friend Class PolygonSplitter
         ' outputs is left as it was.
         If UBound(solX, 1) = 0 Then Exit Sub
         Dim rowIndex As Integer = 2
-        ' A -1 count in row 2 marks the compact form, and row 1 is then copied in full, columns 0
+        ' A -1 count in row 1 marks the compact form, and row 1 is then copied in full, columns 0
         ' to 4. Otherwise row 2 column 0 holds the point count, so columns 0 to count are copied
         ' and the out arrays need that many columns.
-        If solX(rowIndex, 0) = -1 Then
+        If solX(1, 0) = -1 Then
             rowIndex = 1
             For col As Integer = 0 To UBound(solX, 2)
                 outX(side, col) = solX(rowIndex, col)
