@@ -71,7 +71,14 @@ Namespace App.Geometry
             End If
         End Function
         Private Shared Function ClassifyBuildLevel(ByVal Wwwha As WWWHAIxStructure, ByVal Keinod_Non As KEINODExStructure, ByVal Keinod_Res1 As KEINODExStructure, ByVal Keinod_Res2 As KEINODExStructure, ByVal Keinod_Res3 As KEINODExStructure) As Integer
-            ClassifyBuildLevel = 1
+            Select Case Wwwha.BuildingId
+                Case 1
+                    ClassifyBuildLevel = 2
+                Case 2
+                    ClassifyBuildLevel = 3
+                Case Else
+                    ClassifyBuildLevel = 1
+            End Select
 
             ' When both nodes are the same, the offset signs are tested directly. Otherwise
             ' heights are compared against the tolerance.
@@ -95,14 +102,6 @@ Namespace App.Geometry
                 End If
 
             End If
-            Select Case Wwwha.BuildingId
-                Case 1
-                    ClassifyBuildLevel = 2
-                Case 2
-                    ClassifyBuildLevel = 3
-                Case Else
-                    ClassifyBuildLevel = 1
-            End Select
         End Function
         Private Shared Sub ExpandBoundingBox(ByVal pX(,) As Double, ByVal pY(,) As Double, ByVal pZ(,) As Double, ByRef lsBox As CoordTool.BoundingBox3D)
             ' A new box replaces whatever the caller passed in.
