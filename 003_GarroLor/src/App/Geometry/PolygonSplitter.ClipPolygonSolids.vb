@@ -236,11 +236,11 @@ Namespace App.Geometry
                                             Dim crossX As Double, crossY As Double, crossZ As Double
                                             If CoordTool.CalcCrossLinePlane(startX, startY, startZ, endX, endY, endZ, planeA, planeB, planeC, planeD, crossX, crossY, crossZ) <> -1 Then
                                                 pairPolygon.Solids(1).Points(1).x = crossX
-                                                pointX(1, 1) = crossX
+                                                pairX(1, 1) = crossX
                                                 pairPolygon.Solids(1).Points(1).y = crossY
-                                                pointY(1, 1) = crossY
+                                                pairY(1, 1) = crossY
                                                 pairPolygon.Solids(1).Points(1).z = crossZ
-                                                pointZ(1, 1) = crossZ
+                                                pairZ(1, 1) = crossZ
                                             End If
                                         Else
                                             For pointNo As Integer = 1 To 4
@@ -254,11 +254,11 @@ Namespace App.Geometry
                                                 Dim crossX As Double, crossY As Double, crossZ As Double
                                                 If CoordTool.CalcCrossLinePlane(startX, startY, startZ, endX, endY, endZ, planeA, planeB, planeC, planeD, crossX, crossY, crossZ) <> -1 Then
                                                     pairPolygon.Solids(1).Points(pointNo).x = crossX
-                                                    pointX(1, pointNo) = crossX
+                                                    pairX(1, pointNo) = crossX
                                                     pairPolygon.Solids(1).Points(pointNo).y = crossY
-                                                    pointY(1, pointNo) = crossY
+                                                    pairY(1, pointNo) = crossY
                                                     pairPolygon.Solids(1).Points(pointNo).z = crossZ
-                                                    pointZ(1, pointNo) = crossZ
+                                                    pairZ(1, pointNo) = crossZ
                                                 End If
                                             Next pointNo
                                         End If
