@@ -490,7 +490,7 @@ ContinueLLHJL1:
                 Next
                 If DaiIndex > 0 Then
                     For i = 1 To UBound(DaiPoly.Solids)
-                        If DaiPoly.Solids(1).PointNum = -1 Then
+                        If DaiPoly.Solids(i).PointNum = -1 Then
                             If CoordTool.CalcCrossLinePlane(DaiPoly.Solids(i).Points(1).x, DaiPoly.Solids(i).Points(1).y, DaiPoly.Solids(i).Points(1).z,
                                 DaiPoly.Solids(i).Points(2).x, DaiPoly.Solids(i).Points(2).y, DaiPoly.Solids(i).Points(2).z,
                                 Shari2aMNa, Shari2aMNb, Shari2aMNc, Shari2aMNd,
