@@ -681,7 +681,7 @@ Namespace App.Geometry
                                         If CInt(solids1(b2, 0)) = -1 Then
                                             ' The end end uses its own limit check on its own row
                                             ' b2, with corners 7 and 8 for a box.
-                                            If CoordTool.PointPointDist3D(polygon.Solids(b2).Points(1).x, polygon.Solids(b2).Points(1).y, polygon.Solids(b2).Points(1).z, solids1(b2, 1), solids2(b2, 1), solids3(b2, 1)) <= p3dDEHaNo Then
+                                            If CoordTool.PointPointDist3D(polygon.Solids(b2).Points(2).x, polygon.Solids(b2).Points(2).y, polygon.Solids(b2).Points(2).z, solids1(b2, 2), solids2(b2, 2), solids3(b2, 2)) <= p3dDEHaNo Then
 
                                             Else
                                                 GoTo ShinheidomenEnd  '破壊面を越える場合は、ここで終了
