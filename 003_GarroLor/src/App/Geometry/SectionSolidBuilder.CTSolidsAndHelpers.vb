@@ -286,10 +286,9 @@ Namespace App.Geometry
                 layerMax = 1
             End If
 
-            ' rowCount is an Integer, so the Double quotient is rounded to even, not truncated.
-            ' Example: 12 solids at stride 4 give 3 rows, and 5 solids at stride 3 give 1.67,
-            ' stored as 2.
-            rowCount = (endIndex - startIndex + 1) / stride
+            ' rowCount is the quotient rounded up, matching the number of loop passes.
+            ' Example: 12 solids at stride 4 give 3 rows, and 5 solids at stride 3 give 2.
+            rowCount = (endIndex - startIndex + stride) \ stride
             ' The first solid's PointNum decides the grid width. -1 selects the line branch.
             pointCount = srcX(startIndex, 0)
 
@@ -330,14 +329,6 @@ Namespace App.Geometry
                 gridX(rowCount, 0) = &H8
                 gridY(rowCount, 0) = srcY(startIndex, 0)
                 offset = gridY(rowCount, 0)
-                ' p1 and p2 are read once from the first solid and are not reloaded inside the
-                ' loop.
-                p1X = srcX(startIndex, 1)
-                p1Y = srcY(startIndex, 1)
-                p1Z = srcZ(startIndex, 1)
-                p2X = srcX(startIndex, 2)
-                p2Y = srcY(startIndex, 2)
-                p2Z = srcZ(startIndex, 2)
                 row = 0
 
                 ' Every row is a square box of side 2 × offset around the p1–p2 line. Each corner
@@ -345,6 +336,13 @@ Namespace App.Geometry
                 For polyIndex = startIndex To endIndex Step stride
                     '
                     row = row + 1
+                    ' p1 and p2 are read from the row's own solid.
+                    p1X = srcX(polyIndex, 1)
+                    p1Y = srcY(polyIndex, 1)
+                    p1Z = srcZ(polyIndex, 1)
+                    p2X = srcX(polyIndex, 2)
+                    p2Y = srcY(polyIndex, 2)
+                    p2Z = srcZ(polyIndex, 2)
                     '
                     AxisRotate(p2X, p2Y, p1Z, p1X, p1Y, p1Z - 1000, p1X, p1Y, p1Z + 1000, -90, rotA1X, rotA1Y, rotA1Z)
                     AxisRotate(p2X, p2Y, p1Z, p1X, p1Y, p1Z - 1000, p1X, p1Y, p1Z + 1000, 90, rotB1X, rotB1Y, rotB1Z)
