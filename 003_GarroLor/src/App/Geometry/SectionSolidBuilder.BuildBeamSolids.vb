@@ -273,6 +273,7 @@ Partial Friend Class SectionSolidBuilder
                                 BU_nakami = New GarroLor.CoordTool.Point3D(rand(vv))
 
                                 GarroLor.CoordTool.AxisRotate(rand(vv), jhi1, jhi2, lineDX, BU_nakami)
+                                rand(vv) = New GarroLor.CoordTool.Point3D(BU_nakami)
                             Next vv
 
                         Else
