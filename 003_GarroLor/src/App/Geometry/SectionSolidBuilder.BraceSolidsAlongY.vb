@@ -144,14 +144,14 @@ Namespace App.Geometry
 
                         Case 2
                             strC = SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.LShape.KEI)
-                            ' nNext is never changed in this method, so nBefore and nLRBefore
-                            ' always come out as 1.
-                            nBefore = nNext + 1
+                            ' nBefore and nLRBefore are the index that the end piece's first
+                            ' solid will take, one past the solids built so far.
+                            nBefore = UBound(sp3ds) + 1
                             nLRNext = 1
 
                         Case 3
                             strC = SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.RShape.KEI)
-                            nLRBefore = nNext + 1
+                            nLRBefore = UBound(sp3ds) + 1
                             nLRNext = 2
                     End Select
 
