@@ -284,12 +284,12 @@ Partial Class SectionSolidBuilder
                 ' In the example above the web runs from -5 to 5 for "R" and for any other
                 ' non-blank value. For a blank value lr is 0, so it runs from -200 to -190.
                 If KobanHatch.OsaeS = "R" Then
-                    ' In this branch corner 1 lies at the larger offset, so the web corners run in
-                    ' the opposite direction to the flange corners built in this method.
-                    CalcSub.TransformPointOffset(qx, qy, qz, bb1 + lr, -hh2 + tf, mainAxis.x, mainAxis.y, mainAxis.z, upAxis.x, upAxis.y, upAxis.z, dw(1 + ends * 4).x, dw(1 + ends * 4).y, dw(1 + ends * 4).z)
-                    CalcSub.TransformPointOffset(qx, qy, qz, bb1 + lr - tw, -hh2 + tf, mainAxis.x, mainAxis.y, mainAxis.z, upAxis.x, upAxis.y, upAxis.z, dw(2 + ends * 4).x, dw(2 + ends * 4).y, dw(2 + ends * 4).z)
-                    CalcSub.TransformPointOffset(qx, qy, qz, bb1 + lr - tw, hh1 - tf, mainAxis.x, mainAxis.y, mainAxis.z, upAxis.x, upAxis.y, upAxis.z, dw(3 + ends * 4).x, dw(3 + ends * 4).y, dw(3 + ends * 4).z)
-                    CalcSub.TransformPointOffset(qx, qy, qz, bb1 + lr, hh1 - tf, mainAxis.x, mainAxis.y, mainAxis.z, upAxis.x, upAxis.y, upAxis.z, dw(4 + ends * 4).x, dw(4 + ends * 4).y, dw(4 + ends * 4).z)
+                    ' In this branch corner 1 lies at the smaller offset, so the web corners run in
+                    ' the same direction as the flange corners built in this method.
+                    CalcSub.TransformPointOffset(qx, qy, qz, bb1 + lr - tw, -hh2 + tf, mainAxis.x, mainAxis.y, mainAxis.z, upAxis.x, upAxis.y, upAxis.z, dw(1 + ends * 4).x, dw(1 + ends * 4).y, dw(1 + ends * 4).z)
+                    CalcSub.TransformPointOffset(qx, qy, qz, bb1 + lr, -hh2 + tf, mainAxis.x, mainAxis.y, mainAxis.z, upAxis.x, upAxis.y, upAxis.z, dw(2 + ends * 4).x, dw(2 + ends * 4).y, dw(2 + ends * 4).z)
+                    CalcSub.TransformPointOffset(qx, qy, qz, bb1 + lr, hh1 - tf, mainAxis.x, mainAxis.y, mainAxis.z, upAxis.x, upAxis.y, upAxis.z, dw(3 + ends * 4).x, dw(3 + ends * 4).y, dw(3 + ends * 4).z)
+                    CalcSub.TransformPointOffset(qx, qy, qz, bb1 + lr - tw, hh1 - tf, mainAxis.x, mainAxis.y, mainAxis.z, upAxis.x, upAxis.y, upAxis.z, dw(4 + ends * 4).x, dw(4 + ends * 4).y, dw(4 + ends * 4).z)
                 Else
                     CalcSub.TransformPointOffset(qx, qy, qz, -bb1 + lr, -hh2 + tf, mainAxis.x, mainAxis.y, mainAxis.z, upAxis.x, upAxis.y, upAxis.z, dw(1 + ends * 4).x, dw(1 + ends * 4).y, dw(1 + ends * 4).z)
                     CalcSub.TransformPointOffset(qx, qy, qz, -bb1 + lr + tw, -hh2 + tf, mainAxis.x, mainAxis.y, mainAxis.z, upAxis.x, upAxis.y, upAxis.z, dw(2 + ends * 4).x, dw(2 + ends * 4).y, dw(2 + ends * 4).z)
@@ -298,10 +298,10 @@ Partial Class SectionSolidBuilder
                 End If
             Else
                 If KobanHatch.OsaeS = "R" Then
-                    CalcSub.TransformPointReversed(qx, qy, qz, bb1 + lr, -hh2 + tf, altAxis.x, altAxis.y, altAxis.z, upAxis.x, upAxis.y, upAxis.z, dw(1 + ends * 4).x, dw(1 + ends * 4).y, dw(1 + ends * 4).z)
-                    CalcSub.TransformPointReversed(qx, qy, qz, bb1 + lr - tw, -hh2 + tf, altAxis.x, altAxis.y, altAxis.z, upAxis.x, upAxis.y, upAxis.z, dw(2 + ends * 4).x, dw(2 + ends * 4).y, dw(2 + ends * 4).z)
-                    CalcSub.TransformPointReversed(qx, qy, qz, bb1 + lr - tw, hh1 - tf, altAxis.x, altAxis.y, altAxis.z, upAxis.x, upAxis.y, upAxis.z, dw(3 + ends * 4).x, dw(3 + ends * 4).y, dw(3 + ends * 4).z)
-                    CalcSub.TransformPointReversed(qx, qy, qz, bb1 + lr, hh1 - tf, altAxis.x, altAxis.y, altAxis.z, upAxis.x, upAxis.y, upAxis.z, dw(4 + ends * 4).x, dw(4 + ends * 4).y, dw(4 + ends * 4).z)
+                    CalcSub.TransformPointReversed(qx, qy, qz, bb1 + lr - tw, -hh2 + tf, altAxis.x, altAxis.y, altAxis.z, upAxis.x, upAxis.y, upAxis.z, dw(1 + ends * 4).x, dw(1 + ends * 4).y, dw(1 + ends * 4).z)
+                    CalcSub.TransformPointReversed(qx, qy, qz, bb1 + lr, -hh2 + tf, altAxis.x, altAxis.y, altAxis.z, upAxis.x, upAxis.y, upAxis.z, dw(2 + ends * 4).x, dw(2 + ends * 4).y, dw(2 + ends * 4).z)
+                    CalcSub.TransformPointReversed(qx, qy, qz, bb1 + lr, hh1 - tf, altAxis.x, altAxis.y, altAxis.z, upAxis.x, upAxis.y, upAxis.z, dw(3 + ends * 4).x, dw(3 + ends * 4).y, dw(3 + ends * 4).z)
+                    CalcSub.TransformPointReversed(qx, qy, qz, bb1 + lr - tw, hh1 - tf, altAxis.x, altAxis.y, altAxis.z, upAxis.x, upAxis.y, upAxis.z, dw(4 + ends * 4).x, dw(4 + ends * 4).y, dw(4 + ends * 4).z)
                 Else
                     CalcSub.TransformPointReversed(qx, qy, qz, -bb1 + lr, -hh2 + tf, altAxis.x, altAxis.y, altAxis.z, upAxis.x, upAxis.y, upAxis.z, dw(1 + ends * 4).x, dw(1 + ends * 4).y, dw(1 + ends * 4).z)
                     CalcSub.TransformPointReversed(qx, qy, qz, -bb1 + lr + tw, -hh2 + tf, altAxis.x, altAxis.y, altAxis.z, upAxis.x, upAxis.y, upAxis.z, dw(2 + ends * 4).x, dw(2 + ends * 4).y, dw(2 + ends * 4).z)
