@@ -1051,7 +1051,14 @@ Namespace App.Geometry
                     End If
                     ' Corners are put in counter-clockwise order before the collinear and crossing
                     ' checks.
+                    Dim firstX As Double = corners(1).x
+                    Dim firstY As Double = corners(1).y
                     ReverseIfClockwise(nodes, corners)
+                    If corners(1).x <> firstX Or corners(1).y <> firstY Then
+                        For p As Integer = 1 To FileFormat.SLABH.Corner \ 2
+                            CoordTool.SwapValue(autoFlags(p), autoFlags(FileFormat.SLABH.Corner - p + 1))
+                        Next
+                    End If
                 End If
 
                 ' RemoveCollinearPoints fails when fewer than three turning corners remain, and
@@ -1532,6 +1539,7 @@ Namespace App.Geometry
                     CoordTool.SwapValue(xs(j), xs(UBound(xs, 1) - j + 1))
                     CoordTool.SwapValue(ys(j), ys(UBound(xs, 1) - j + 1))
                     Dim q As Integer = UBound(nodes, 1) - j + 1
+                    CoordTool.SwapValue(corners(j).z, corners(q).z)
                     CoordTool.SwapValue(nodes(j).GroupID, nodes(q).GroupID)
                     CoordTool.SwapValue(nodes(j).HorizontalLinkId, nodes(q).HorizontalLinkId)
                     CoordTool.SwapValue(nodes(j).ID, nodes(q).ID)
@@ -1716,6 +1724,17 @@ Namespace App.Geometry
                                 upperLine(n).x = corners(n).x
                                 upperLine(n).y = corners(n).y
                                 upperLine(n).z = corners(n).z
+                            Next
+                    End Select
+                ElseIf fixCount > 0 Then
+                    Select Case l
+                        Case 1
+                            For n As Integer = 1 To UBound(lowerLine, 1)
+                                lowerLine(n) = New CoordTool.Point3D(pts(n))
+                            Next
+                        Case 2
+                            For n As Integer = 1 To UBound(upperLine, 1)
+                                upperLine(n) = New CoordTool.Point3D(pts(n))
                             Next
                     End Select
                 End If
