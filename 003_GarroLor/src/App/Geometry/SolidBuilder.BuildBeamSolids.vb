@@ -122,8 +122,12 @@ Partial Friend Class SolidBuilder
                 BeamS = New Point3D(MoveP)
             End If
             If BRATH.Sigu.E = 1 Then
-                CalcMove3D(BeamE, BeamE, BeamS, PinAki, MoveP)
-                BeamE = New Point3D(MoveP)
+                If BRATH.Sigu.S = 1 AndAlso PointPointDist3D(BeamS, BeamE) <= PinAki Then
+                    BeamE = New Point3D(BeamS)
+                Else
+                    CalcMove3D(BeamE, BeamE, BeamS, PinAki, MoveP)
+                    BeamE = New Point3D(MoveP)
+                End If
             End If
 
             ' If the clearances use up the whole length, nothing is written to poly.
