@@ -134,8 +134,8 @@ Partial Class SolidBuilder
                            P1.Solids(1).Points(6).x, P1.Solids(1).Points(6).y, P1.Solids(1).Points(6).z,
                            FileFormat.BRACS.Shape.P1, P1_3.x, P1_3.y, P1_3.z)
                 FEMP03ELM00(6) = New Point3D(P1_3.x, P1_3.y, P1_3.z)
-                FEMP03ELM00(7) = New Point3D(P1.Solids(1).Points(7).x, P1.Solids(1).Points(7).y, P1.Solids(2).Points(7).z)
-                FEMP03ELM00(8) = New Point3D(P1.Solids(1).Points(8).x, P1.Solids(1).Points(8).y, P1.Solids(2).Points(8).z)
+                FEMP03ELM00(7) = New Point3D(P1.Solids(1).Points(7).x, P1.Solids(1).Points(7).y, P1.Solids(1).Points(7).z)
+                FEMP03ELM00(8) = New Point3D(P1.Solids(1).Points(8).x, P1.Solids(1).Points(8).y, P1.Solids(1).Points(8).z)
             Case "FB"
                 ' All eight corners come straight from points 1 to 8 of solid 1.
                 FEMP03ELM00(1) = New Point3D(P1.Solids(1).Points(1).x, P1.Solids(1).Points(1).y, P1.Solids(1).Points(1).z)
