@@ -170,17 +170,17 @@ Namespace App.Geometry
                 Tokuten(KSS, 0) = 8            '節点数セット
                 ReTokuX(KSS, 0) = WPN(S1, 0)
                 BAIASITL = ReTokuX(KSS, 0)
-                ' P1 and P2 are read once from polygon S1, so every row W gets the same eight
-                ' corners.
-                AX1 = WP(S1, 1)                         'P1
-                AY1 = WPN(S1, 1)                         'P1
-                AZ1 = WPF(S1, 1)                         'P1
-                AX2 = WP(S1, 2)                         'P2
-                AY2 = WPN(S1, 2)                         'P2
-                AZ2 = WPF(S1, 2)                         'P2
+                ' P1 and P2 are read from polygon JJJ at each loop step, so each row W gets the
+                ' corners of its own element.
                 W = 0
                 For JJJ = S1 To S2 Step IYU
                     W = W + 1
+                    AX1 = WP(JJJ, 1)                         'P1
+                    AY1 = WPN(JJJ, 1)                         'P1
+                    AZ1 = WPF(JJJ, 1)                         'P1
+                    AX2 = WP(JJJ, 2)                         'P2
+                    AY2 = WPN(JJJ, 2)                         'P2
+                    AZ2 = WPF(JJJ, 2)                         'P2
                     ' B1 and B2 are P2, dropped to P1's height, turned -90° and +90° about the
                     ' vertical through P1. The ±1000 only gives that axis two distinct points.
                     ' Both sit level with P1, one on each side, each at the plan length of P1-P2.
