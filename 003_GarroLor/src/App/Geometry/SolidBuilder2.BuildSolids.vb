@@ -291,7 +291,8 @@ ContinuePtn:
                     ' The end counts as inner if a collected member crosses the beam within 45
                     ' degrees of its axis, in either direction.
                     If (-180 <= Kakudo And Kakudo <= -135) Or (-45 <= Kakudo And Kakudo <= 0) Or (0 <= Kakudo And Kakudo <= 45) Or (135 <= Kakudo And Kakudo <= 180) Then
-                        LInOut = 1 : Exit For
+                        If LKnown = False Then LInOut = 1
+                        Exit For
                     End If
                 Next
                 ReDim DefKey(0)
@@ -304,7 +305,8 @@ ContinuePtn:
                 For i1 As Integer = 1 To UBound(DefRec)
                     Kakudo = LineLineDegree(PtS.x, PtS.y, PtE.x, PtE.y, DefPt1(i1).x, DefPt1(i1).y, DefPt2(i1).x, DefPt2(i1).y)
                     If (-180 <= Kakudo And Kakudo <= -135) Or (-45 <= Kakudo And Kakudo <= 0) Or (0 <= Kakudo And Kakudo <= 45) Or (135 <= Kakudo And Kakudo <= 180) Then
-                        RInOut = 1 : Exit For
+                        If RKnown = False Then RInOut = 1
+                        Exit For
                     End If
                 Next
             End If
