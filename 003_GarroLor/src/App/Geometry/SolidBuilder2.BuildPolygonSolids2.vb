@@ -43,8 +43,8 @@ Partial Friend Class SolidBuilder2
 				Case 1
 					' Shortening the centre by the left and right lengths leaves room for the side
 					' parts.
-					If section.LeftLengthRc > 0 Then CalcMove3D(startPoint, startPoint, endPoint, section.LeftLengthRc, movedPoint) : partStart = New Point3D(movedPoint)
-					If section.RightLengthRc > 0 Then CalcMove3D(endPoint, endPoint, startPoint, section.RightLengthRc, movedPoint) : partEnd = New Point3D(movedPoint)
+					If section.TypeRC <> "A" And section.LeftLengthRc > 0 Then CalcMove3D(startPoint, startPoint, endPoint, section.LeftLengthRc, movedPoint) : partStart = New Point3D(movedPoint)
+					If section.TypeRC <> "A" And section.RightLengthRc > 0 Then CalcMove3D(endPoint, endPoint, startPoint, section.RightLengthRc, movedPoint) : partEnd = New Point3D(movedPoint)
 					rightWidth = section.CenterBottomWidth / 2 : leftWidth = rightWidth : upperDepth = section.CenterDeckDepth / 2 : lowerDepth = upperDepth : faceFlag = 2
 				Case 2
 					partEnd.x = partStart.x : partEnd.y = partStart.y : partEnd.z = partStart.z : partStart.x = startPoint.x : partStart.y = startPoint.y : partStart.z = startPoint.z
