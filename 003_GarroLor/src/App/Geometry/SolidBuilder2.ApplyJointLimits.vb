@@ -572,17 +572,17 @@ Partial Friend Class SolidBuilder2
 					End If
 				End If
 			Next
-			If shape.CShape.KEI <> "B" AndAlso shape.CShape.KEI <> "P" Then
+			If RemoveSpaces(shape.CShape.KEI) <> "B" AndAlso RemoveSpaces(shape.CShape.KEI) <> "P" Then
 
 				Dim trimKubun As Integer = 0
 
 				' When the offset lies within the end length, the end section alone stands for the
 				' member. Any other offset skips straight to the DM marking below.
-				If frame.DeLengS > 0 And Math.Abs(frame.DeLengS) <= shape.LeftLengthS Then
+				If frame.DeLengS > 0 And Math.Abs(frame.DeLengS) < shape.LeftLengthS Then
 
 					trimKubun = 3
 
-				ElseIf frame.DeLengS < 0 And Math.Abs(frame.DeLengS) <= shape.RightLengthS Then
+				ElseIf frame.DeLengS < 0 And Math.Abs(frame.DeLengS) < shape.RightLengthS Then
 
 					trimKubun = 4
 
