@@ -329,10 +329,10 @@ Namespace App.Geometry
                                     If BoxCheck2 < z Then BoxCheck2 = z
                                     BoxCheck1 = True
                                 Else
-                                    ' l4 is the rise along the girder at the foot of the
+                                    ' l4 is the girder height at the foot of the
                                     ' perpendicular from the column point. For example, z=0,
                                     ' z2=300, l2=6000 and l3=2000 give 2000*300/6000 = 100.
-                                    Dim l4 As Double = l3 * l1 / l2
+                                    Dim l4 As Double = z + l3 * l1 / l2
                                     If BoxCheck2 < l4 Then BoxCheck2 = l4
                                     BoxCheck1 = True
                                 End If
