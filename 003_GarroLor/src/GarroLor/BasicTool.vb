@@ -139,10 +139,10 @@ Public Class BasicTool
     Friend Shared Property DataPath() As String
         Get
             InitialSetDataInfo()
-            ' Only Nothing takes the fallback under the user's Documents folder. A trailing
+            ' A missing or empty value takes the fallback under the user's Documents folder. A trailing
             ' backslash is always added, so callers can append a file name directly.
             Dim Path As String = LoadDataInfo.DataPath
-            If Path Is Nothing Then
+            If String.IsNullOrEmpty(Path) Then
                 Path = Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\SIRBIM\Data\"
             End If
             If Not Path.EndsWith("\") Then
@@ -812,13 +812,14 @@ Public Class BasicTool
                     Dim Fonts As Font = New Font(cGaugeFont, cGaugeFontSize, FontStyle.Regular)
                     Dim strDot As StringFormat = Drawing.StringFormat.GenericDefault
 
-                    If BarStrOld <> BarStr(j) Then
+                    If BarStrOld <> BarStr(iBox) Then
                         BarStrOld = ""
                         DotOld = -1
                     End If
-                    Select Case HaderStr(j)
+                    Select Case HaderStr(iBox)
                         Case 0
-                            If HaderStr(j) < DotOld Then
+                            per = 0
+                            If HaderStr(iBox) < DotOld Then
                                 DotOld = -1
                             End If
                         Case Is < 0
@@ -826,7 +827,7 @@ Public Class BasicTool
                         Case Is > 100
                             per = 100
                         Case Else
-                            per = HaderStr(j)
+                            per = HaderStr(iBox)
                     End Select
 
                     Box = BarStr(iBox)
@@ -835,7 +836,7 @@ Public Class BasicTool
                     End If
                     If BarStrOld <> Box Or per > DotOld Then
                         b_ReDraw = True
-                    ElseIf BarStr(j) = "" Then
+                    ElseIf BarStr(iBox) = "" Then
                         b_ReDraw = True
                     Else
                         b_ReDraw = False
