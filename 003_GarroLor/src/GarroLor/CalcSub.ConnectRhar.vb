@@ -650,7 +650,7 @@ Partial Public Class CalcSub
                                                 ' points at that height.
                                                 CalcMartinNewell(0, 0, gZa2, 1000, 0, gZa2, 0, 1000, gZa2, pa3, pb3, pc3, pd3)
                                                 Dim gXa20, gYa20, gZa20 As Double
-                                                If CalcCrossLinePlane(cx1, sy10, cz1, cx2, cy2, cz2, pa3, pb3, pc3, pd3, gXa20, gYa20, gZa20) <> -1 Then
+                                                If CalcCrossLinePlane(cx1, cy1, cz1, cx2, cy2, cz2, pa3, pb3, pc3, pd3, gXa20, gYa20, gZa20) <> -1 Then
                                                     sSSx20(1) = gXa20 - Semi3
                                                     sSSy20(1) = gYa20 - Semi3
                                                     sSSx20(2) = gXa20 + Semi3
@@ -663,7 +663,7 @@ Partial Public Class CalcSub
                                                     If Math.Abs(gx10) > 0.00001 Then
                                                         For l As Integer = 1 To 4
                                                             Dim tx, ty, tz As Double
-                                                            AxisRotate(sSSx20(l), sSSy20(l), 0,
+                                                            AxisRotate(sSSx20(l), sSSy20(l), gZa2,
                                                                        cx1, cy1, cz1,
                                                                        cx2, cy2, cz2, gx10, tx, ty, tz)
                                                             sSSx20(l) = tx
@@ -684,6 +684,9 @@ Partial Public Class CalcSub
                                                                           pa3, pb3, pc3, pd3, gXa20, gYa20, gZa20) <> -1 Then
                                                         sSSx20(l) = gXa20
                                                         sSSy20(l) = gYa20
+                                                    Else
+                                                        sSSx20(l) = SinS2(j, l)
+                                                        sSSy20(l) = SinE2(j, l)
                                                     End If
                                                 Next
                                             End If
