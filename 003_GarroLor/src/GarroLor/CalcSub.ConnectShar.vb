@@ -137,6 +137,9 @@ Partial Public Class CalcSub
                                 Exit For
                             End If
                         Next i
+                        If SCCH(hno) = 0 Then
+                            Continue For
+                        End If
 
                         PrevHNO = FileFormat.ColumnCoreHatch.TNodeID
                         NextHNO = FileFormat.ColumnCoreHatch.BNodeID
@@ -211,6 +214,9 @@ Partial Public Class CalcSub
                             ' filters run here, so the same hno reach this line. The first pass
                             ' only exits early when both ends are found, and then this pass is
                             ' skipped, so every hno here was visited before.
+                            If SCCH(hno) = 0 Then
+                                Continue For
+                            End If
                             FileFormat.ColumnCoreHatch = SetDataClass.SetCCChai(CCH(SCCH(hno)))
                             PrevHNO = FileFormat.ColumnCoreHatch.TNodeID
                             NextHNO = FileFormat.ColumnCoreHatch.BNodeID
