@@ -86,7 +86,7 @@ Partial Public Class CalcSub
                                             Exit For
                                         End If
                                     Next
-                                    If near = False Then Exit For
+                                    If near = False Then Continue For
                                     Dim corners(8) As CoordTool.Point3D
                                     ' A PointNum of -1 marks a cylinder. Points 1 and 2 are its
                                     ' axis ends, and PointFlag holds its radius.
