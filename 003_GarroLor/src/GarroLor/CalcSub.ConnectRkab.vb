@@ -176,6 +176,7 @@ Partial Public Class CalcSub
                             For i2 As Integer = 1 To 8
                                 Dim pRot As CoordTool.Point3D = New CoordTool.Point3D(pS(i2))
                                 Call CoordTool.AxisRotate(pS(i2), pp1, pp2, r, pRot)
+                                pS(i2) = pRot
                             Next
                         Else
                             For i2 As Integer = 1 To 8
