@@ -313,11 +313,12 @@ Partial Public Class CalcSub
                                                     'OK線形で回転している
                                                     If Abs(Rad) > 0.00001 Then
                                                         For z1 As Integer = 1 To 4
-                                                            ' Z is passed as 0 and only the rotated X and Y are
-                                                            ' kept, because the section is tested in plan. Tx,
-                                                            ' Ty and Tz are reused as outputs, so the centre
-                                                            ' found above is overwritten here.
-                                                            CoordTool.AxisRotate(xxt(z1), xyt(z1), 0, ax, ay, az, bx, by, bz, Rad, Tx, Ty, Tz)
+                                                            ' Z is passed as the section height Jz and only the
+                                                            ' rotated X and Y are kept, because the section is
+                                                            ' tested in plan. Tx, Ty and Tz are reused as
+                                                            ' outputs, so the centre found above is overwritten
+                                                            ' here.
+                                                            CoordTool.AxisRotate(xxt(z1), xyt(z1), Jz, ax, ay, az, bx, by, bz, Rad, Tx, Ty, Tz)
                                                             xxt(z1) = Tx
                                                             xyt(z1) = Ty
                                                         Next
@@ -335,6 +336,9 @@ Partial Public Class CalcSub
                                                     If CoordTool.CalcCrossLinePlane(xx(j, z1), xy(j, z1), xz(j, z1), xx(j, ii + z1), xy(j, ii + z1), xz(j, ii + z1), pa, pb, pc, pd, Tx, Ty, Tz) <> -1 Then
                                                         xxt(z1) = Tx
                                                         xyt(z1) = Ty
+                                                    Else
+                                                        xxt(z1) = xx(j, z1)
+                                                        xyt(z1) = xy(j, z1)
                                                     End If
                                                 Next
                                             End If
