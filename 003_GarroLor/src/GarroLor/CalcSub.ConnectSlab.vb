@@ -371,10 +371,11 @@ Partial Public Class CalcSub
                     Next
                     If (bestCount(side) < count) Then
                         If bestConnect(side) > 0 Then
-                            sideList(listIdx) = 0
+                            sideList(bestConnect(side)) = 0
                         End If
                         bestConnect(side) = listIdx
-                    ElseIf count = 0 Then
+                        bestCount(side) = count
+                    Else
                         sideList(listIdx) = 0
                     End If
                 End If
