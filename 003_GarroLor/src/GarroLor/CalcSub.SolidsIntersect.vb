@@ -328,6 +328,7 @@ Partial Public Class CalcSub
         ' IdxHai 0 means CChai is searched for the first GroupId3 equal to Poly.HaiRec; any other
         ' value is used directly as an index.
         If IdxHai = 0 Then
+            FileFormat.ColumnCoreHatch = Nothing
             For i = 1 To UBound(CChai)
                 If CChai(i).GroupId3 = Poly.HaiRec Then
                     FileFormat.ColumnCoreHatch = SetCCChai(CChai(i))
