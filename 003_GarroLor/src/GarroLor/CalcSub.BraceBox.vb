@@ -241,6 +241,7 @@ Partial Public Class CalcSub
                     Exit For
                 End If
             Else
+                PS = New CoordTool.BoundingBox3D
                 For PointNum = 1 To Poly3D.AllData.PolygonArray(n).Solids(HenNum).PointNum
                     CoordTool.MinMax3D(New CoordTool.Point3D(Poly3D.AllData.PolygonArray(n).Solids(HenNum).Points(PointNum).x,
                                        Poly3D.AllData.PolygonArray(n).Solids(HenNum).Points(PointNum).y, Poly3D.AllData.PolygonArray(n).Solids(HenNum).Points(PointNum).z),
