@@ -79,7 +79,7 @@ Partial Public Class CalcSub
                 Case CadLineID.SharID, CadLineID.SkobID
 
                     '階の範囲が重なる場合だけチェックする
-                    If Pd.FloorFrom <= Poly3D.AllData.PolygonArray(ao).FloorFrom And Poly3D.AllData.PolygonArray(ao).FloorFrom <= Pd.FloorTo Or Pd.FloorFrom <= Poly3D.AllData.PolygonArray(ao).FloorTo And Poly3D.AllData.PolygonArray(ao).FloorTo <= Pd.FloorTo Then
+                    If Pd.FloorFrom <= Poly3D.AllData.PolygonArray(ao).FloorTo And Poly3D.AllData.PolygonArray(ao).FloorFrom <= Pd.FloorTo Then
 
                         '判定する線分組の座標
                         Dim PoSx(0, 0), PoSy(0, 0), PoSz(0, 0) As Double
