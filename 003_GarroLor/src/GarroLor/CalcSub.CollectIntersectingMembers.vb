@@ -164,7 +164,7 @@ Partial Public Class CalcSub
                         ReDim Preserve HHaiList(UBound(HHaiList) + 1)
                         ReDim Preserve PESTTList(UBound(PESTTList) + 1)
                         ReDim Preserve PEENDList(UBound(PEENDList) + 1)
-                        HList(UBound(HList)) = "FFFHAI"
+                        HList(UBound(HList)) = "FCCHAI"
                         HGIDList(UBound(HGIDList)) = Poly3D.AllData.FChai(i).GID
                         HHaiList(UBound(HHaiList)) = i
                         PESTTList(UBound(PESTTList)) = gkoord1
