@@ -1245,9 +1245,9 @@ Public Class CoordTool
             x1s = L1x1 + t * L1x2
             y1s = L1y1 + t * L1y2
             z1s = L1z1 + t * L1z2
-            x2s = L2x1 + s * L1x2
-            y2s = L2y1 + s * L1y2
-            z2s = L2z1 + s * L1z2
+            x2s = L2x1 + s * L2x2
+            y2s = L2y1 + s * L2y2
+            z2s = L2z1 + s * L2z2
 
             ' Only here does the loop result reach the outputs. Q1 and Q2 keep the two separate
             ' loop points rather than their average.
@@ -2460,7 +2460,7 @@ Public Class CoordTool
     End Sub
 
     Public Shared Sub CalcVertical(ByVal P As CoordTool.Point2D, ByVal Line As CoordTool.Line2D, ByVal PVc As CoordTool.Point2D)
-        PVc = New CoordTool.Point2D
+        If PVc Is Nothing Then PVc = New CoordTool.Point2D
         Call CalcVertical(P.x, P.y, Line.sx, Line.sy, Line.ex, Line.ey, PVc.x, PVc.y)
     End Sub
 
@@ -2608,13 +2608,13 @@ Public Class CoordTool
                     x = (Math.Pow(Cr1, 2) + Math.Pow(d, 2) - Math.Pow(Cr2, 2)) / (2 * Cr1 * d)
 
                     If x = 0 Then
-                        Exit Function
+                        theta1 = thetapai / 2
+                    Else
+                        ' Atan of sqrt(1 - x^2) / x, plus PI when negative, is arccos(x), in the range
+                        ' 0 to PI.
+                        theta1 = System.Math.Atan(Math.Sqrt(1 - Math.Pow(x, 2)) / x)
+                        If theta1 < 0 Then theta1 = theta1 + thetapai
                     End If
-
-                    ' Atan of sqrt(1 - x^2) / x, plus PI when negative, is arccos(x), in the range
-                    ' 0 to PI.
-                    theta1 = System.Math.Atan(Math.Sqrt(1 - Math.Pow(x, 2)) / x)
-                    If theta1 < 0 Then theta1 = theta1 + thetapai
                     x = Cx2 - Cx1
                     y = Cy2 - Cy1
 
@@ -2624,6 +2624,8 @@ Public Class CoordTool
                     Else
                         If y > 0 Then
                             theta0 = thetapai / 2
+                        Else
+                            theta0 = thetapai * 3 / 2
                         End If
 
                     End If
@@ -2796,7 +2798,7 @@ Public Class CoordTool
             Exit Function
         End If
 
-        A = Math.Abs(CoordTool.LinePointDistArea(Px1, Py1, Px2, Py2, Px3, Py3)) '３点目と２点の線との距離
+        A = CoordTool.PointPointDist((Px1 + Px2) / 2, (Py1 + Py2) / 2, Px3, Py3) '２点の中点と３点目との距離
         If A <> Double.MaxValue AndAlso Math.Abs(A - CoordTool.PointPointDist(Px1, Py1, Px2, Py2) / 2) <= 0.0001 Then
             '２点の中点が中心となる場合の半径
             RR = A
@@ -2807,7 +2809,7 @@ Public Class CoordTool
         End If
 
         If Math.Abs(Py2 - Py3) < 0.0001 Then
-            A = Px1 - Px3
+            A = Px2 - Px3
         ElseIf (Px2 - Px3) * (Py1 - Py3) = 0 Then
             A = Px1 - Px3
         Else
@@ -2819,7 +2821,7 @@ Public Class CoordTool
 
 
         If Math.Abs(Py2 - Py3) < 0.0001 Then
-            C = 1
+            C = B - (Math.Pow(Px3, 2) - Math.Pow(Px2, 2) + Math.Pow(Py3, 2) - Math.Pow(Py2, 2))
         Else
             C = ((Math.Pow(Px3, 2) - Math.Pow(Px2, 2) + _
                 Math.Pow(Py3, 2) - Math.Pow(Py2, 2)) * (Py1 - Py3)) / _
@@ -2829,7 +2831,7 @@ Public Class CoordTool
         D = (B - C) / A
         A = Math.Pow(Px3, 2) - Math.Pow(Px2, 2) + Math.Pow(Py3, 2) - Math.Pow(Py2, 2)
         If Math.Abs(Py2 - Py3) < 0.0001 Then
-            B = 1
+            B = (Math.Pow(Px3, 2) - Math.Pow(Px1, 2) + Math.Pow(Py3, 2) - Math.Pow(Py1, 2) - (D * (Px1 - Px3))) / (Py1 - Py3)
         Else
             B = (A - (D * (Px2 - Px3))) / (Py2 - Py3)
         End If
