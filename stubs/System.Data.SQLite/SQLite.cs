@@ -272,7 +272,7 @@ namespace System.Data.SQLite
     }
 
     /// <summary>The rows a query returns, read forward one at a time.</summary>
-    public class SQLiteDataReader
+    public class SQLiteDataReader : IDisposable
     {
         private readonly SqliteDataReader _inner;
 
@@ -309,9 +309,16 @@ namespace System.Data.SQLite
             return SQLiteException.Run(() => _inner.IsDBNull(i));
         }
 
+        public bool IsClosed => _inner.IsClosed;
+
         public void Close()
         {
             _inner.Close();
+        }
+
+        public void Dispose()
+        {
+            _inner.Dispose();
         }
     }
 }

@@ -37,8 +37,8 @@ Partial Public Class Database
         Dim errno As Integer
         Dim strsql As String
         strsql = "Select * FROM " & TableName
+        Dim reader As SQLiteDataReader = Nothing
         Try
-            Dim reader As SQLiteDataReader
             _command.CommandText = strsql
             reader = _command.ExecuteReader()
             ' Rc is reused as the row cursor, so each row goes into the slot after the previous
@@ -83,6 +83,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             errno = 10000
+        Finally
+            If reader IsNot Nothing AndAlso Not reader.IsClosed Then reader.Close()
         End Try
 
         ' On any failure the caller gets the full default set, never a partly read array.
@@ -183,11 +185,12 @@ Partial Public Class Database
         ' or NULL, which marks the old schema that needs the extra columns.
         Dim lastVersion As Integer = 1
         Dim flgTable As Boolean = False
+        Dim reader As SQLiteDataReader = Nothing
         Try
             Dim strComm As String
             strComm = "Select * FROM " & TableName
             _command.CommandText = strComm
-            Dim reader As SQLiteDataReader = _command.ExecuteReader()
+            reader = _command.ExecuteReader()
             ' Reset only after the SELECT succeeded. An existing but empty table leaves flgTable
             ' False and so counts as version 1.
             lastVersion = 0
@@ -208,6 +211,8 @@ Partial Public Class Database
             reader.Close()
         Catch ex As Exception
             lastVersion = 0
+        Finally
+            If reader IsNot Nothing AndAlso Not reader.IsClosed Then reader.Close()
         End Try
         If flgTable = False Then lastVersion = 1 'テーブル自体の新規作成
 
@@ -274,8 +279,8 @@ Partial Public Class Database
         Dim errno As Integer
         Dim strsql As String
         strsql = "Select * FROM " & TableName
+        Dim reader As SQLiteDataReader = Nothing
         Try
-            Dim reader As SQLiteDataReader
             _command.CommandText = strsql
             reader = _command.ExecuteReader()
             Rc = 0
@@ -308,9 +313,10 @@ Partial Public Class Database
             Else
                 errno = 0
                 For ix = 1 To Rc
-                    ' Each control row's settings are loaded by its TableId. errno keeps only the
-                    ' code of the last call, so an earlier non-zero code is overwritten.
+                    ' Each control row's settings are loaded by its TableId. The loop stops at the
+                    ' first row that fails, and that row's code is returned.
                     errno = ReadEstOutDxf2(EstOutDxfCtrl(ix).TableId, EstOutDxfCtrl(ix).DxfSettings, SystemFlag)
+                    If errno <> 0 Then Exit For
                 Next
             End If
 
@@ -319,6 +325,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             errno = 10000
+        Finally
+            If reader IsNot Nothing AndAlso Not reader.IsClosed Then reader.Close()
         End Try
 
         If errno <> 0 Then
@@ -355,8 +363,8 @@ Partial Public Class Database
         ' Only the first row flagged UseFlag '1' is used, and any further flagged rows are
         ' ignored.
         strsql &= " WHERE UseFlag='1'"
+        Dim reader As SQLiteDataReader = Nothing
         Try
-            Dim reader As SQLiteDataReader
             _command.CommandText = strsql
             reader = _command.ExecuteReader()
             reader.Read()
@@ -388,6 +396,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             errno = 10000
+        Finally
+            If reader IsNot Nothing AndAlso Not reader.IsClosed Then reader.Close()
         End Try
 
         If errno <> 0 Then
@@ -474,6 +484,7 @@ Partial Public Class Database
         'テーブルのバージョン（過去との互換性を確保するため）
         Dim lastVersion As Integer = 1
         Dim flgTable As Boolean = False
+        Dim reader As SQLiteDataReader = Nothing
         Try
             Dim strComm As String
             ' The schema version is taken from the control table's row in use, not from its first
@@ -481,7 +492,7 @@ Partial Public Class Database
             strComm = "Select * FROM " & TableName(1)
             strComm &= " WHERE UseFlag='1'"
             _command.CommandText = strComm
-            Dim reader As SQLiteDataReader = _command.ExecuteReader()
+            reader = _command.ExecuteReader()
             lastVersion = 0
             reader.Read()
             If reader.HasRows = True Then
@@ -500,6 +511,8 @@ Partial Public Class Database
             reader.Close()
         Catch ex As Exception
             lastVersion = 0
+        Finally
+            If reader IsNot Nothing AndAlso Not reader.IsClosed Then reader.Close()
         End Try
         If flgTable = False Then lastVersion = 1 'テーブル自体の新規作成
 
@@ -593,6 +606,7 @@ Partial Public Class Database
                 ' errno is overwritten by the settings insert, so the control-row insert only
                 ' affects the result when it throws.
                 errno = InsertEstOutDxf(ix, EstOutDxfCtrl(ix).DxfSettings, SystemFlag)
+                If errno <> 0 Then Exit For
 
             Next
 
