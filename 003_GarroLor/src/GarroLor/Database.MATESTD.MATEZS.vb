@@ -114,7 +114,7 @@ Partial Public Class Database
         Dim Buzai As Integer
         Dim FcShu As String = String.Empty
         Dim Fc As Double
-        Dim reader As SQLiteDataReader
+        Dim reader As SQLiteDataReader = Nothing
 
         rdata = New FileFormat.MATESTDxStructure()
 
@@ -189,6 +189,8 @@ Partial Public Class Database
             '例外が発生した時
             _lastErrorMessage = ex.Message
             errcode = 10000
+        Finally
+            If reader IsNot Nothing AndAlso Not reader.IsClosed Then reader.Close()
         End Try
 
         If errcode <> 0 Then _succeeded = False
@@ -386,7 +388,7 @@ Partial Public Class Database
             ' The floor index i goes straight into the Sou column. With INSERT OR REPLACE on the
             ' key (Sou, Buzai), floors beyond UBound(wdata) keep any rows from an earlier write,
             ' and those rows still count in ReadMATEZS.
-            For i = 0 To UBound(wdata)
+            For i = 0 To If(wdata Is Nothing, -1, UBound(wdata))
                 If wdata(i).Grade01 IsNot Nothing Then errcode = ExecuteMatezsInsert(sqlstr, i, 1, wdata(i).Grade01.FcShu, wdata(i).Grade01.Fc)
                 If wdata(i).Grade02 IsNot Nothing Then errcode = ExecuteMatezsInsert(sqlstr, i, 2, wdata(i).Grade02.FcShu, wdata(i).Grade02.Fc)
                 If wdata(i).Grade03 IsNot Nothing Then errcode = ExecuteMatezsInsert(sqlstr, i, 3, wdata(i).Grade03.FcShu, wdata(i).Grade03.Fc)
@@ -481,7 +483,7 @@ Partial Public Class Database
         Dim Buzai As Integer
         Dim FcShu As String = String.Empty
         Dim Fc As Double
-        Dim reader As SQLiteDataReader
+        Dim reader As SQLiteDataReader = Nothing
         Dim maxSou As Integer
 
         ' Start values for the no-data case: a one-entry floor array and an empty base set.
@@ -521,13 +523,12 @@ Partial Public Class Database
             Call Open()
         End If
 
-        ' Each floor stores 20 rows (Buzai 1 to 20), and the Sou = -1 base set takes one more
-        ' block of 20, so one block is subtracted. Example: 60 rows give 60 / 20 - 1 = 2 floors,
-        ' indexes 0 and 1.
-        cnt = CInt(GetRecordNumber("MATEZS", "") / 20 - 1)
-        ' With an empty table the count is 0 / 20 - 1 = -1, so the method returns early and rdata
+        ' Each floor stores up to 20 rows (Buzai 1 to 20) and the Sou = -1 base set is optional,
+        ' so the floor array is sized from the largest stored Sou.
+        cnt = GetRecordNumber("MATEZS", "")
+        ' With an empty table the method returns early and rdata
         ' keeps the per-floor copies of the active preset built above.
-        If cnt < 0 Then
+        If cnt < 1 Then
             '自動処理の場合
             If Me.AutoAccess = True Then
                 '--- Close
@@ -536,7 +537,8 @@ Partial Public Class Database
             Return 0
         End If
 
-        maxSou = cnt - 1
+        _command.CommandText = "SELECT MAX(Sou) FROM MATEZS"
+        maxSou = CInt(_command.ExecuteScalar())
         ' ReDim without Preserve drops those preset copies; from here each floor starts from a new
         ' structure and gets only the values stored in MATEZS.
         ReDim rdata(maxSou)
@@ -589,6 +591,8 @@ Partial Public Class Database
             '例外が発生した時
             _lastErrorMessage = ex.Message
             errcode = 10000
+        Finally
+            If reader IsNot Nothing AndAlso Not reader.IsClosed Then reader.Close()
         End Try
 
         If errcode <> 0 Then _succeeded = False
