@@ -48,7 +48,7 @@ Partial Public Class Database
 
 
                 '共通規格
-                If DAN(i).StandardRebar IsNot Nothing Then
+                If DBError = 0 AndAlso DAN(i).StandardRebar IsNot Nothing Then
                     '材料
                     DBError = ExecuteTableCommand(
                     DBCommand,
@@ -58,7 +58,7 @@ Partial Public Class Database
                     )
                 End If
 
-                If DAN(i).RebarSet01 IsNot Nothing Then
+                If DBError = 0 AndAlso DAN(i).RebarSet01 IsNot Nothing Then
                     '材料
                     DBError = ExecuteTableCommand(
                     DBCommand,
@@ -68,7 +68,7 @@ Partial Public Class Database
                     )
                 End If
 
-                If DAN(i).RebarSet02 IsNot Nothing Then
+                If DBError = 0 AndAlso DAN(i).RebarSet02 IsNot Nothing Then
                     '材料
                     DBError = ExecuteTableCommand(
                     DBCommand,
@@ -78,7 +78,7 @@ Partial Public Class Database
                     )
                 End If
 
-                If DAN(i).RebarSet03 IsNot Nothing Then
+                If DBError = 0 AndAlso DAN(i).RebarSet03 IsNot Nothing Then
                     '材料
                     DBError = ExecuteTableCommand(
                     DBCommand,
@@ -88,7 +88,7 @@ Partial Public Class Database
                     )
                 End If
 
-                If DAN(i).RebarSet04 IsNot Nothing Then
+                If DBError = 0 AndAlso DAN(i).RebarSet04 IsNot Nothing Then
                     '材料
                     DBError = ExecuteTableCommand(
                     DBCommand,
@@ -98,7 +98,7 @@ Partial Public Class Database
                     )
                 End If
 
-                If DAN(i).RebarSet05 IsNot Nothing Then
+                If DBError = 0 AndAlso DAN(i).RebarSet05 IsNot Nothing Then
                     '材料
                     DBError = ExecuteTableCommand(
                     DBCommand,
@@ -108,7 +108,7 @@ Partial Public Class Database
                     )
                 End If
 
-                If DAN(i).RebarSet06 IsNot Nothing Then
+                If DBError = 0 AndAlso DAN(i).RebarSet06 IsNot Nothing Then
                     '材料
                     DBError = ExecuteTableCommand(
                     DBCommand,
@@ -118,7 +118,7 @@ Partial Public Class Database
                     )
                 End If
 
-                If DAN(i).RebarSet07 IsNot Nothing Then
+                If DBError = 0 AndAlso DAN(i).RebarSet07 IsNot Nothing Then
                     '材料
                     DBError = ExecuteTableCommand(
                     DBCommand,
@@ -128,7 +128,7 @@ Partial Public Class Database
                     )
                 End If
 
-                If DAN(i).DirectionalSet01 IsNot Nothing Then
+                If DBError = 0 AndAlso DAN(i).DirectionalSet01 IsNot Nothing Then
                     '材料
                     DBError = ExecuteTableCommand(
                     DBCommand,
@@ -138,7 +138,7 @@ Partial Public Class Database
                     )
                 End If
 
-                If DAN(i).DirectionalSet02 IsNot Nothing Then
+                If DBError = 0 AndAlso DAN(i).DirectionalSet02 IsNot Nothing Then
                     '材料
                     DBError = ExecuteTableCommand(
                     DBCommand,
@@ -148,7 +148,7 @@ Partial Public Class Database
                     )
                 End If
 
-                If DAN(i).DirectionalSet03 IsNot Nothing Then
+                If DBError = 0 AndAlso DAN(i).DirectionalSet03 IsNot Nothing Then
                     '材料
                     DBError = ExecuteTableCommand(
                     DBCommand,
@@ -158,7 +158,7 @@ Partial Public Class Database
                     )
                 End If
 
-                If DAN(i).DirectionalSet04 IsNot Nothing Then
+                If DBError = 0 AndAlso DAN(i).DirectionalSet04 IsNot Nothing Then
                     '材料
                     DBError = ExecuteTableCommand(
                     DBCommand,
@@ -168,7 +168,7 @@ Partial Public Class Database
                     )
                 End If
 
-                If DAN(i).DirectionalSet05 IsNot Nothing Then
+                If DBError = 0 AndAlso DAN(i).DirectionalSet05 IsNot Nothing Then
                     '材料
                     DBError = ExecuteTableCommand(
                     DBCommand,
@@ -178,7 +178,7 @@ Partial Public Class Database
                     )
                 End If
 
-                If DAN(i).DirectionalSet06 IsNot Nothing Then
+                If DBError = 0 AndAlso DAN(i).DirectionalSet06 IsNot Nothing Then
                     '材料
                     DBError = ExecuteTableCommand(
                     DBCommand,
@@ -188,7 +188,7 @@ Partial Public Class Database
                     )
                 End If
 
-                If DAN(i).DirectionalSet07 IsNot Nothing Then
+                If DBError = 0 AndAlso DAN(i).DirectionalSet07 IsNot Nothing Then
                     '材料
                     DBError = ExecuteTableCommand(
                     DBCommand,
@@ -199,7 +199,7 @@ Partial Public Class Database
                 End If
 
 
-                If DAN(i).DirectionalSet08 IsNot Nothing Then
+                If DBError = 0 AndAlso DAN(i).DirectionalSet08 IsNot Nothing Then
                     '材料
                     DBError = ExecuteTableCommand(
                     DBCommand,
@@ -212,7 +212,7 @@ Partial Public Class Database
                 ' RebarSet08 and RebarSet09 take codes 16 and 17 because 8 to 15 belong to
                 ' DirectionalSet01 to DirectionalSet08. The codes go into the Buzai column and are
                 ' passed back to SetBarValues on load, so they must not be renumbered or reused.
-                If DAN(i).RebarSet08 IsNot Nothing Then
+                If DBError = 0 AndAlso DAN(i).RebarSet08 IsNot Nothing Then
                     '材料
                     DBError = ExecuteTableCommand(
                     DBCommand,
@@ -222,7 +222,7 @@ Partial Public Class Database
                     )
                 End If
 
-                If DAN(i).RebarSet09 IsNot Nothing Then
+                If DBError = 0 AndAlso DAN(i).RebarSet09 IsNot Nothing Then
                     '材料
                     DBError = ExecuteTableCommand(
                     DBCommand,
@@ -233,7 +233,7 @@ Partial Public Class Database
                 End If
 
 
-                If DAN(i).Spec01 IsNot Nothing Then
+                If DBError = 0 AndAlso DAN(i).Spec01 IsNot Nothing Then
                     '材料
                     DBError = ExecuteTableCommand(
                     DBCommand,
@@ -244,7 +244,7 @@ Partial Public Class Database
                 End If
 
 
-                If DAN(i).Spec02 IsNot Nothing Then
+                If DBError = 0 AndAlso DAN(i).Spec02 IsNot Nothing Then
                     '材料
                     DBError = ExecuteTableCommand(
                     DBCommand,
@@ -253,7 +253,7 @@ Partial Public Class Database
                     DAN(i)
                     )
                 End If
-                If DAN(i).VOID IsNot Nothing Then
+                If DBError = 0 AndAlso DAN(i).VOID IsNot Nothing Then
                     '材料
                     DBError = ExecuteTableCommand(
                     DBCommand,
@@ -317,7 +317,7 @@ Partial Public Class Database
 
 
                 '共通規格
-                If DAN(i).StandardRebar IsNot Nothing Then
+                If DBError = 0 AndAlso DAN(i).StandardRebar IsNot Nothing Then
                     '材料
                     DBError = ExecuteTableCommand(
                     DBCommand,
@@ -327,7 +327,7 @@ Partial Public Class Database
                     )
                 End If
 
-                If DAN(i).RebarSet01 IsNot Nothing Then
+                If DBError = 0 AndAlso DAN(i).RebarSet01 IsNot Nothing Then
                     '材料
                     DBError = ExecuteTableCommand(
                     DBCommand,
@@ -337,7 +337,7 @@ Partial Public Class Database
                     )
                 End If
 
-                If DAN(i).RebarSet02 IsNot Nothing Then
+                If DBError = 0 AndAlso DAN(i).RebarSet02 IsNot Nothing Then
                     '材料
                     DBError = ExecuteTableCommand(
                     DBCommand,
@@ -347,7 +347,7 @@ Partial Public Class Database
                     )
                 End If
 
-                If DAN(i).RebarSet03 IsNot Nothing Then
+                If DBError = 0 AndAlso DAN(i).RebarSet03 IsNot Nothing Then
                     '材料
                     DBError = ExecuteTableCommand(
                     DBCommand,
@@ -357,7 +357,7 @@ Partial Public Class Database
                     )
                 End If
 
-                If DAN(i).RebarSet04 IsNot Nothing Then
+                If DBError = 0 AndAlso DAN(i).RebarSet04 IsNot Nothing Then
                     '材料
                     DBError = ExecuteTableCommand(
                     DBCommand,
@@ -367,7 +367,7 @@ Partial Public Class Database
                     )
                 End If
 
-                If DAN(i).RebarSet05 IsNot Nothing Then
+                If DBError = 0 AndAlso DAN(i).RebarSet05 IsNot Nothing Then
                     '材料
                     DBError = ExecuteTableCommand(
                     DBCommand,
@@ -377,7 +377,7 @@ Partial Public Class Database
                     )
                 End If
 
-                If DAN(i).RebarSet06 IsNot Nothing Then
+                If DBError = 0 AndAlso DAN(i).RebarSet06 IsNot Nothing Then
                     '材料
                     DBError = ExecuteTableCommand(
                     DBCommand,
@@ -387,7 +387,7 @@ Partial Public Class Database
                     )
                 End If
 
-                If DAN(i).RebarSet07 IsNot Nothing Then
+                If DBError = 0 AndAlso DAN(i).RebarSet07 IsNot Nothing Then
                     '材料
                     DBError = ExecuteTableCommand(
                     DBCommand,
@@ -397,7 +397,7 @@ Partial Public Class Database
                     )
                 End If
 
-                If DAN(i).DirectionalSet01 IsNot Nothing Then
+                If DBError = 0 AndAlso DAN(i).DirectionalSet01 IsNot Nothing Then
                     '材料
                     DBError = ExecuteTableCommand(
                     DBCommand,
@@ -407,7 +407,7 @@ Partial Public Class Database
                     )
                 End If
 
-                If DAN(i).DirectionalSet02 IsNot Nothing Then
+                If DBError = 0 AndAlso DAN(i).DirectionalSet02 IsNot Nothing Then
                     '材料
                     DBError = ExecuteTableCommand(
                     DBCommand,
@@ -417,7 +417,7 @@ Partial Public Class Database
                     )
                 End If
 
-                If DAN(i).DirectionalSet03 IsNot Nothing Then
+                If DBError = 0 AndAlso DAN(i).DirectionalSet03 IsNot Nothing Then
                     '材料
                     DBError = ExecuteTableCommand(
                     DBCommand,
@@ -427,7 +427,7 @@ Partial Public Class Database
                     )
                 End If
 
-                If DAN(i).DirectionalSet04 IsNot Nothing Then
+                If DBError = 0 AndAlso DAN(i).DirectionalSet04 IsNot Nothing Then
                     '材料
                     DBError = ExecuteTableCommand(
                     DBCommand,
@@ -437,7 +437,7 @@ Partial Public Class Database
                     )
                 End If
 
-                If DAN(i).DirectionalSet05 IsNot Nothing Then
+                If DBError = 0 AndAlso DAN(i).DirectionalSet05 IsNot Nothing Then
                     '材料
                     DBError = ExecuteTableCommand(
                     DBCommand,
@@ -447,7 +447,7 @@ Partial Public Class Database
                     )
                 End If
 
-                If DAN(i).DirectionalSet06 IsNot Nothing Then
+                If DBError = 0 AndAlso DAN(i).DirectionalSet06 IsNot Nothing Then
                     '材料
                     DBError = ExecuteTableCommand(
                     DBCommand,
@@ -457,7 +457,7 @@ Partial Public Class Database
                     )
                 End If
 
-                If DAN(i).DirectionalSet07 IsNot Nothing Then
+                If DBError = 0 AndAlso DAN(i).DirectionalSet07 IsNot Nothing Then
                     '材料
                     DBError = ExecuteTableCommand(
                     DBCommand,
@@ -468,7 +468,7 @@ Partial Public Class Database
                 End If
 
 
-                If DAN(i).DirectionalSet08 IsNot Nothing Then
+                If DBError = 0 AndAlso DAN(i).DirectionalSet08 IsNot Nothing Then
                     '材料
                     DBError = ExecuteTableCommand(
                     DBCommand,
@@ -478,7 +478,7 @@ Partial Public Class Database
                     )
                 End If
 
-                If DAN(i).RebarSet08 IsNot Nothing Then
+                If DBError = 0 AndAlso DAN(i).RebarSet08 IsNot Nothing Then
                     '材料
                     DBError = ExecuteTableCommand(
                     DBCommand,
@@ -488,7 +488,7 @@ Partial Public Class Database
                     )
                 End If
 
-                If DAN(i).RebarSet09 IsNot Nothing Then
+                If DBError = 0 AndAlso DAN(i).RebarSet09 IsNot Nothing Then
                     '材料
                     DBError = ExecuteTableCommand(
                     DBCommand,
@@ -499,7 +499,7 @@ Partial Public Class Database
                 End If
 
 
-                If DAN(i).Spec01 IsNot Nothing Then
+                If DBError = 0 AndAlso DAN(i).Spec01 IsNot Nothing Then
                     '材料
                     DBError = ExecuteTableCommand(
                     DBCommand,
@@ -510,7 +510,7 @@ Partial Public Class Database
                 End If
 
 
-                If DAN(i).Spec02 IsNot Nothing Then
+                If DBError = 0 AndAlso DAN(i).Spec02 IsNot Nothing Then
                     '材料
                     DBError = ExecuteTableCommand(
                     DBCommand,
@@ -519,7 +519,7 @@ Partial Public Class Database
                     DAN(i)
                     )
                 End If
-                If DAN(i).VOID IsNot Nothing Then
+                If DBError = 0 AndAlso DAN(i).VOID IsNot Nothing Then
                     '材料
                     DBError = ExecuteTableCommand(
                     DBCommand,
@@ -551,7 +551,7 @@ Partial Public Class Database
     ''' <remarks></remarks>
     Private Function LoadTableRecords(ByVal TblID As Integer, ByRef DANx() As FileFormat.MATETKSTDxStructure) As Integer
         Dim DBCommand As String
-        Dim DBReader As SQLiteDataReader
+        Dim DBReader As SQLiteDataReader = Nothing
         Dim RecNum As Integer = 0
         Dim DBError As Integer = 0
         Dim i As Integer
@@ -802,6 +802,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             DBError = 10000
+        Finally
+            If DBReader IsNot Nothing Then DBReader.Close()
         End Try
 
         ' Any failure, including a SQLiteException, discards everything read so far: _succeeded is
@@ -830,7 +832,7 @@ Partial Public Class Database
     ''' <remarks></remarks>
     Private Function LoadRecords(ByVal TblID As Integer, ByRef DANx() As FileFormat.MATETKSTDxStructure) As Integer
         Dim DBCommand As String
-        Dim DBReader As SQLiteDataReader
+        Dim DBReader As SQLiteDataReader = Nothing
         Dim RecNum As Integer = 0
         Dim DBError As Integer = 0
         Dim i As Integer
@@ -1064,6 +1066,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             DBError = 10000
+        Finally
+            If DBReader IsNot Nothing Then DBReader.Close()
         End Try
 
         ' On any failure the partly filled DANx is discarded and rebuilt from the defaults, and
