@@ -146,7 +146,7 @@ Partial Public Class Database
         Dim lsSQL As String
         Dim lsCondition As String
         Dim liRecNo As Integer
-        Dim lrDR As SQLiteDataReader
+        Dim lrDR As SQLiteDataReader = Nothing
         Dim liInd As Integer
         Dim liRetVal As Integer = 0
 
@@ -240,6 +240,10 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             liRetVal = 10000
+        Finally
+            If lrDR IsNot Nothing AndAlso Not lrDR.IsClosed Then
+                lrDR.Close()
+            End If
         End Try
 
         LoadRebarTable = liRetVal
