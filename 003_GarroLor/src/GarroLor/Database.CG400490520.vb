@@ -158,7 +158,7 @@ Partial Public Class Database
 
         Dim Row As Integer
         Dim sql As String
-        Dim myReader As SQLiteDataReader
+        Dim myReader As SQLiteDataReader = Nothing
         Dim defDataL As FileFormat.CG400490520xStructure()
 
         ReadTblCG400490520 = 0
@@ -271,6 +271,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             ReadTblCG400490520 = 10000
+        Finally
+            If myReader IsNot Nothing AndAlso Not myReader.IsClosed Then myReader.Close()
         End Try
 
 
