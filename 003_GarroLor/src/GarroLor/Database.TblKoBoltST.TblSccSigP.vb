@@ -28,8 +28,8 @@ Partial Public Class Database
         For i = 1 To n : rdata(i) = New FileFormat.CG400490520xStructure : Next
 
         Dim stt As String = "SELECT * FROM " & TblName
+        Dim rs As SQLiteDataReader = Nothing
         Try
-            Dim rs As SQLiteDataReader
             _command.CommandText = stt
             rs = _command.ExecuteReader()
 
@@ -83,6 +83,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             ReadCG400490520 = 10000
+        Finally
+            If rs IsNot Nothing AndAlso Not rs.IsClosed Then rs.Close()
         End Try
 
         ' This only ever clears the flag; nothing in this region sets it back to True.
@@ -260,8 +262,8 @@ Partial Public Class Database
         For i = 1 To n : KOBOLTSTdata(i) = New FileFormat.KOBOLTSTxStructure : Next
 
         Dim stt As String = "SELECT * FROM TblKoBoltST"
+        Dim rs As SQLiteDataReader = Nothing
         Try
-            Dim rs As SQLiteDataReader
             _command.CommandText = stt
             rs = _command.ExecuteReader()
 
@@ -292,6 +294,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             ReadTblKoBoltST = 10000
+        Finally
+            If rs IsNot Nothing AndAlso Not rs.IsClosed Then rs.Close()
         End Try
 
         If ReadTblKoBoltST <> 0 Then _succeeded = False
@@ -401,8 +405,8 @@ Partial Public Class Database
         For i = 1 To n : SCCSIGPdata(i) = New FileFormat.SCCSIGPxStructure : Next
 
         Dim stt As String = "SELECT * FROM TblSccSigP"
+        Dim rs As SQLiteDataReader = Nothing
         Try
-            Dim rs As SQLiteDataReader
             _command.CommandText = stt
             rs = _command.ExecuteReader()
 
@@ -434,6 +438,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             ReadTblSccSigP = 10000
+        Finally
+            If rs IsNot Nothing AndAlso Not rs.IsClosed Then rs.Close()
         End Try
 
         If ReadTblSccSigP <> 0 Then _succeeded = False
