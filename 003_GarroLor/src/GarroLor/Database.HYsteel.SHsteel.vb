@@ -104,7 +104,7 @@ Partial Public Class Database
         Dim sSQl As String
         Dim ErrCode As Integer = 0
         Dim i As Integer
-        Dim objRecord As SQLiteDataReader
+        Dim objRecord As SQLiteDataReader = Nothing
         Dim FieldName As String
 
         '配列の初期化
@@ -188,6 +188,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             ErrCode = 10000
+        Finally
+            If objRecord IsNot Nothing AndAlso Not objRecord.IsClosed Then objRecord.Close()
         End Try
 
         If Not ErrCode = 0 Then
@@ -358,7 +360,7 @@ Partial Public Class Database
         Dim sSQl As String
         Dim ErrCode As Integer = 0
         Dim i As Integer
-        Dim objRecord As SQLiteDataReader
+        Dim objRecord As SQLiteDataReader = Nothing
         Dim FieldName As String
 
         '配列の初期化
@@ -437,6 +439,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             ErrCode = 10000
+        Finally
+            If objRecord IsNot Nothing AndAlso Not objRecord.IsClosed Then objRecord.Close()
         End Try
 
         If Not ErrCode = 0 Then
@@ -537,7 +541,7 @@ Partial Public Class Database
         Dim sSQl As String
         Dim ErrCode As Integer = 0
         Dim i As Integer
-        Dim objRecord As SQLiteDataReader
+        Dim objRecord As SQLiteDataReader = Nothing
         Dim FieldName As String
 
         '配列の初期化
@@ -610,6 +614,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             ErrCode = 10000
+        Finally
+            If objRecord IsNot Nothing AndAlso Not objRecord.IsClosed Then objRecord.Close()
         End Try
 
         If Not ErrCode = 0 Then
@@ -694,7 +700,7 @@ Partial Public Class Database
         Dim RecordCount As Integer
         Dim sSQL As String
 
-        Dim objRecord As SQLiteDataReader
+        Dim objRecord As SQLiteDataReader = Nothing
 
         Dim ErrCode As Integer
         Dim FieldName As String = ""
@@ -774,9 +780,10 @@ Partial Public Class Database
             Else
                 ErrCode = 0  'OK
                 For i = 1 To RecordCount
-                    ' Each call overwrites ErrCode, so the code returned is that of the last entry
-                    ' only; an earlier entry's result is not carried forward.
+                    ' The loop stops at the first entry that fails, and that entry's code is
+                    ' returned.
                     ErrCode = ReadEstMoji2(EstMojiCtrl(i).TblID, EstMojiCtrl(i).Moji, SystemFlag)
+                    If ErrCode <> 0 Then Exit For
                 Next
             End If
 
@@ -786,6 +793,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             ErrCode = 10000
+        Finally
+            If objRecord IsNot Nothing AndAlso Not objRecord.IsClosed Then objRecord.Close()
         End Try
 
         If Not ErrCode = 0 Then
@@ -807,7 +816,7 @@ Partial Public Class Database
 
         Dim sSQL As String
 
-        Dim objRecord As SQLiteDataReader
+        Dim objRecord As SQLiteDataReader = Nothing
 
         Dim ErrCode As Integer
         Dim FieldName As String = ""
@@ -879,6 +888,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             ErrCode = 10000
+        Finally
+            If objRecord IsNot Nothing AndAlso Not objRecord.IsClosed Then objRecord.Close()
         End Try
 
         If Not ErrCode = 0 Then
