@@ -86,6 +86,7 @@ Partial Public Class Database
                 ' into success code 0.
                 If ReturnCode > 0 Then ReturnCode = 0
                 ReturnCode = WriteEstMoji(i, EstMojiCtrl(i).Moji, SystemFlag)
+                If ReturnCode <> 0 Then Exit For
             Next
         Catch ex As SQLiteException
             ' SQLite failures return SQLite's own error code. Any other exception returns 10000
@@ -606,6 +607,7 @@ Partial Public Class Database
                 ReturnCode = _command.ExecuteNonQuery()
                 If ReturnCode > 0 Then ReturnCode = 0
                 ReturnCode = SaveTmarks(i, EstTmarkCtrl(i).Diameter, SystemFlag)
+                If ReturnCode <> 0 Then Exit For
             Next
         Catch ex As SQLiteException
             ReturnCode = ex.ErrorCode
