@@ -11,7 +11,7 @@ Partial Public Class Database
     '図面要素 -----------------
     Private Function LoadEstZumenCommon(ByVal TblID As Integer, ByRef common As FileFormat.EstZumenCommonxStructure, fSTD As Boolean) As Integer
         Dim buf As String, where As String
-        Dim dr As SQLiteDataReader
+        Dim dr As SQLiteDataReader = Nothing
         Dim fn As String
         Dim fFind As Boolean = False
 
@@ -81,6 +81,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             LoadEstZumenCommon = 10000
+        Finally
+            If dr IsNot Nothing AndAlso Not dr.IsClosed Then dr.Close()
         End Try
 
     End Function
@@ -91,7 +93,7 @@ Partial Public Class Database
     ''' </summary>
     Private Function LoadEstZumenHariPosName(ByVal TblID As Integer, ByRef hariPosName As FileFormat.EstZumenHariPosNamexStructure, fSTD As Boolean) As Integer
         Dim buf As String, where As String
-        Dim dr As SQLiteDataReader
+        Dim dr As SQLiteDataReader = Nothing
         Dim fn As String
         Dim fFind As Boolean = False
 
@@ -147,6 +149,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             LoadEstZumenHariPosName = 10000
+        Finally
+            If dr IsNot Nothing AndAlso Not dr.IsClosed Then dr.Close()
         End Try
 
     End Function
