@@ -12,7 +12,7 @@ Partial Public Class Database
     ''' </summary>
     Private Function LoadZumenList(ByVal pTBLID As Integer, ByRef vEstZumenListFFF As FileFormat.EstZumenListFFFxStructure, ByVal vTemp As Boolean) As Integer
         Dim sqlstr As String
-        Dim reader As SQLiteDataReader
+        Dim reader As SQLiteDataReader = Nothing
         Dim sqlstr_tbl_name, sqlstr_cond As String
         Dim returnval As Integer = 0
         Dim alreadyReaded As Boolean = False
@@ -108,6 +108,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message  '共通エラー表示先へ.
             returnval = 10000
+        Finally
+            If reader IsNot Nothing Then reader.Close()
         End Try
         Return returnval
     End Function
