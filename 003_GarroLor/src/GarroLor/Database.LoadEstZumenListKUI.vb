@@ -11,7 +11,7 @@ Namespace GarroLor
             LoadZumenList = 0
             Dim sSql As String
             Dim sWhere As String
-            Dim dr As System.Data.SQLite.SQLiteDataReader
+            Dim dr As System.Data.SQLite.SQLiteDataReader = Nothing
             Dim fieldCount As Integer
             Dim tbName As String
             Dim readFlg As Boolean = False
@@ -235,6 +235,10 @@ Namespace GarroLor
                 _lastErrorMessage = ex.Message
                 LoadZumenList = 10000
                 Exit Function
+            Finally
+                If dr IsNot Nothing AndAlso Not dr.IsClosed Then
+                    dr.Close()
+                End If
             End Try
         End Function
     End Class
