@@ -297,8 +297,8 @@ Partial Public Class Database
 
             End If
 
-            ' The reader is closed only when no exception was thrown. The error paths return
-            ' without reaching this line.
+            ' The reader is closed here when no exception was thrown. The error paths close it in
+            ' the Finally block.
             myReader.Close()
 
             'データ読込失敗
@@ -318,6 +318,8 @@ Partial Public Class Database
             ' missing row. Only this path records the message in _lastErrorMessage, so callers
             ' must check that message to tell the two apart.
             rtn = 10000
+        Finally
+            If myReader IsNot Nothing AndAlso Not myReader.IsClosed Then myReader.Close()
         End Try
 
         ' The results are 0 when loaded, 10000 when there is no row or a general error, and the
