@@ -15,7 +15,7 @@ Partial Public Class Database
         ' TblID is an Integer, so the clause holds only its digits; e.g. 42 gives " WHERE
         ' TblID=42".
         Dim wWHERE As String
-        Dim dr As SQLiteDataReader
+        Dim dr As SQLiteDataReader = Nothing
         Dim TblName As String
         ' Set only after a row is read, so an empty result turns into 10000 rather than 0.
         Dim exist As Boolean = False
@@ -145,6 +145,8 @@ Partial Public Class Database
             'エラー
             _lastErrorMessage = ex.Message
             Index = 10000
+        Finally
+            If dr IsNot Nothing AndAlso Not dr.IsClosed Then dr.Close()
         End Try
 
         '戻り値=0  正常終了
@@ -161,7 +163,7 @@ Partial Public Class Database
         Dim Index As Integer = 0
         Dim wSQL As String
         Dim wWHERE As String
-        Dim dr As SQLiteDataReader
+        Dim dr As SQLiteDataReader = Nothing
         Dim TblName As String
         ' Set only after a row is read, so an empty result becomes 10000.
         Dim exist As Boolean = False
@@ -290,6 +292,8 @@ Partial Public Class Database
             'エラー
             _lastErrorMessage = ex.Message
             Index = 10000
+        Finally
+            If dr IsNot Nothing AndAlso Not dr.IsClosed Then dr.Close()
         End Try
 
         '戻り値=0  正常終了
