@@ -12,7 +12,7 @@ Partial Public Class Database
 
         ' Stays 0, meaning success, unless one of the Return statements below runs.
         LoadPage = 0
-        Dim MyRedaer As SQLite.SQLiteDataReader
+        Dim MyRedaer As SQLite.SQLiteDataReader = Nothing
         Dim SQL As String
 
         Dim bFind As Boolean = False
@@ -184,6 +184,10 @@ Partial Public Class Database
             ' This uses the same code as the no-row case, so only _lastErrorMessage tells the two
             ' apart.
             Return 10000
+        Finally
+            If MyRedaer IsNot Nothing AndAlso Not MyRedaer.IsClosed Then
+                MyRedaer.Close()
+            End If
         End Try
 
 
