@@ -15,7 +15,7 @@ Namespace GarroLor
             Dim result As Integer = 0
             Dim sql As String
             Dim whereClause As String
-            Dim reader As SQLite.SQLiteDataReader
+            Dim reader As SQLite.SQLiteDataReader = Nothing
             Dim tableName As String
             Dim found As Boolean = False
 
@@ -184,6 +184,10 @@ Namespace GarroLor
                 ' missing row.
                 _lastErrorMessage = ex.Message
                 result = 10000
+            Finally
+                If reader IsNot Nothing AndAlso Not reader.IsClosed Then
+                    reader.Close()
+                End If
             End Try
             Return result
         End Function
