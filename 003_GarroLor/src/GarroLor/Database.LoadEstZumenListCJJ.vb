@@ -17,7 +17,7 @@ Partial Public Class Database
         Dim ret As Integer = 0
         Dim sql As String
         Dim where As String
-        Dim reader As SQLiteDataReader
+        Dim reader As SQLiteDataReader = Nothing
         Dim table As String
         Dim bRet As Boolean = False
 
@@ -167,6 +167,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             ret = 10000
+        Finally
+            If reader IsNot Nothing Then reader.Close()
         End Try
 
         Return ret
