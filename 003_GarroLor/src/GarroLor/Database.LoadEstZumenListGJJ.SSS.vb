@@ -19,7 +19,7 @@ Partial Public Class Database
         Dim intRet As Integer = 0
         Dim strSQL As String
         Dim strWhere As String
-        Dim stREC As SQLiteDataReader
+        Dim stREC As SQLiteDataReader = Nothing
         Dim strTBL As String
         Dim bolREAD As Boolean = False
         ' 初期化
@@ -113,6 +113,8 @@ Partial Public Class Database
             ' A value that cannot convert to its field's type throws and ends up here. It is then
             ' reported as 10000, the same code as a missing record, and only its message is kept.
             intRet = 10000           '   "レコードがありません"
+        Finally
+            If stREC IsNot Nothing AndAlso Not stREC.IsClosed Then stREC.Close()
         End Try
         Return intRet
     End Function
@@ -126,7 +128,7 @@ Partial Public Class Database
         Dim intRet As Integer = 0
         Dim strSQL As String
         Dim strWhere As String
-        Dim stREC As SQLiteDataReader
+        Dim stREC As SQLiteDataReader = Nothing
         Dim strTBL As String
         Dim bolREAD As Boolean = False
 
@@ -194,6 +196,8 @@ Partial Public Class Database
             ' Conversion and other non-SQLite failures share the missing-record code, so only
             ' _lastErrorMessage tells them apart.
             intRet = 10000           '   "レコードがありません"
+        Finally
+            If stREC IsNot Nothing AndAlso Not stREC.IsClosed Then stREC.Close()
         End Try
         Return intRet
     End Function
