@@ -15,7 +15,7 @@ Partial Public Class Database
     Private Function LoadEstMojiListCommon(ByVal tableId As Integer, ByRef data As FileFormat.EstMojiListCommonxStructure, ByVal useTemplate As Boolean) As Integer
         LoadEstMojiListCommon = 0
 
-        Dim reader As SQLiteDataReader
+        Dim reader As SQLiteDataReader = Nothing
         Dim sql As String, whereClause As String, tableName As String
 
         Dim found As Boolean = False
@@ -93,6 +93,8 @@ Partial Public Class Database
             ' message stays in place.
             _lastErrorMessage = ex.Message()
             LoadEstMojiListCommon = 10000
+        Finally
+            If reader IsNot Nothing Then reader.Close()
         End Try
 
     End Function
@@ -104,7 +106,7 @@ Partial Public Class Database
     Private Function LoadEstMojiListHariPosName(ByVal tableId As Integer, ByRef data As FileFormat.EstMojiListHariPosNamexStructure, ByVal useTemplate As Boolean) As Integer
         LoadEstMojiListHariPosName = 0
 
-        Dim reader As SQLiteDataReader
+        Dim reader As SQLiteDataReader = Nothing
         Dim sql As String, whereClause As String, tableName As String
 
         Dim found As Boolean = False
@@ -183,6 +185,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message()
             LoadEstMojiListHariPosName = 10000
+        Finally
+            If reader IsNot Nothing Then reader.Close()
         End Try
 
     End Function
@@ -194,7 +198,7 @@ Partial Public Class Database
     Private Function LoadEstMojiListTekkinName(ByVal tableId As Integer, ByRef data As FileFormat.EstMojiListTekkinNamexStructure, ByVal useTemplate As Boolean) As Integer
         LoadEstMojiListTekkinName = 0
 
-        Dim reader As SQLiteDataReader
+        Dim reader As SQLiteDataReader = Nothing
         Dim sql As String, whereClause As String, tableName As String
 
         Dim found As Boolean = False
@@ -260,6 +264,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message()
             LoadEstMojiListTekkinName = 10000
+        Finally
+            If reader IsNot Nothing Then reader.Close()
         End Try
 
     End Function
@@ -270,7 +276,7 @@ Partial Public Class Database
     Private Function LoadEstMojiListCCC(ByVal tableId As Integer, ByRef data As FileFormat.EstMojiListCCCxStructure, ByVal useTemplate As Boolean) As Integer
         LoadEstMojiListCCC = 0
 
-        Dim reader As SQLiteDataReader
+        Dim reader As SQLiteDataReader = Nothing
         Dim sql As String, whereClause As String, tableName As String
 
         Dim found As Boolean = False
@@ -344,6 +350,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message()
             LoadEstMojiListCCC = 10000
+        Finally
+            If reader IsNot Nothing Then reader.Close()
         End Try
 
     End Function
