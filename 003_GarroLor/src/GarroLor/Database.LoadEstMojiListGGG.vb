@@ -132,6 +132,10 @@ Partial Public Class Database
 			' Only non-SQLite exceptions record a message.
 			_lastErrorMessage = ex.Message
 			nRet = 10000
+		Finally
+			If cR IsNot Nothing AndAlso Not cR.IsClosed Then
+				cR.Close()
+			End If
 		End Try
 
 		' 0 means a row was found and every listed non-NULL column converted.
@@ -221,6 +225,10 @@ Partial Public Class Database
 		Catch ex As Exception
 			_lastErrorMessage = ex.Message
 			nRet = 10000
+		Finally
+			If cR IsNot Nothing AndAlso Not cR.IsClosed Then
+				cR.Close()
+			End If
 		End Try
 
 		Return nRet
@@ -333,6 +341,10 @@ Partial Public Class Database
 		Catch ex As Exception
 			_lastErrorMessage = ex.Message
 			nRet = 10000
+		Finally
+			If cR IsNot Nothing AndAlso Not cR.IsClosed Then
+				cR.Close()
+			End If
 		End Try
 
 		Return nRet
@@ -433,6 +445,10 @@ Partial Public Class Database
 		Catch ex As Exception
 			_lastErrorMessage = ex.Message
 			nRet = 10000
+		Finally
+			If cR IsNot Nothing AndAlso Not cR.IsClosed Then
+				cR.Close()
+			End If
 		End Try
 
 		Return nRet
