@@ -76,6 +76,7 @@ Partial Public Class Database
                 _command.Parameters.Clear()
                 _command.Parameters.Add("@Sou", DbType.Int16).Value = i
                 _command.Parameters.Add("@Buzai", DbType.Int16).Value = 2
+                _command.Parameters.Add("@Way", DbType.Int16).Value = DBNull.Value
                 _command.Parameters.Add("@JointType", DbType.Int16).Value = wdata(i).Post.JointType
                 _command.Parameters.Add("@L1", DbType.Int16).Value = wdata(i).Post.L1
                 _command.CommandText = Sql
@@ -87,6 +88,7 @@ Partial Public Class Database
                 _command.Parameters.Clear()
                 _command.Parameters.Add("@Sou", DbType.Int16).Value = i
                 _command.Parameters.Add("@Buzai", DbType.Int16).Value = 3
+                _command.Parameters.Add("@Way", DbType.Int16).Value = DBNull.Value
                 _command.Parameters.Add("@JointType", DbType.Int16).Value = wdata(i).Wall.JointType
                 _command.Parameters.Add("@L1", DbType.Int16).Value = wdata(i).Wall.L1
                 _command.CommandText = Sql
@@ -98,6 +100,7 @@ Partial Public Class Database
                 _command.Parameters.Clear()
                 _command.Parameters.Add("@Sou", DbType.Int16).Value = i
                 _command.Parameters.Add("@Buzai", DbType.Int16).Value = 4
+                _command.Parameters.Add("@Way", DbType.Int16).Value = DBNull.Value
                 _command.Parameters.Add("@JointType", DbType.Int16).Value = wdata(i).Girder.JointType
                 _command.Parameters.Add("@L1", DbType.Int16).Value = wdata(i).Girder.L1
                 _command.CommandText = Sql
@@ -110,6 +113,7 @@ Partial Public Class Database
                 _command.Parameters.Clear()
                 _command.Parameters.Add("@Sou", DbType.Int16).Value = i
                 _command.Parameters.Add("@Buzai", DbType.Int16).Value = 5
+                _command.Parameters.Add("@Way", DbType.Int16).Value = DBNull.Value
                 _command.Parameters.Add("@JointType", DbType.Int16).Value = wdata(i).Beam.JointType
                 _command.Parameters.Add("@L1", DbType.Int16).Value = wdata(i).Beam.L1
                 _command.CommandText = Sql
@@ -121,6 +125,7 @@ Partial Public Class Database
                 _command.Parameters.Clear()
                 _command.Parameters.Add("@Sou", DbType.Int16).Value = i
                 _command.Parameters.Add("@Buzai", DbType.Int16).Value = 6
+                _command.Parameters.Add("@Way", DbType.Int16).Value = DBNull.Value
                 _command.Parameters.Add("@JointType", DbType.Int16).Value = wdata(i).Slab.JointType
                 _command.Parameters.Add("@L1", DbType.Int16).Value = wdata(i).Slab.L1
                 _command.CommandText = Sql
@@ -132,6 +137,7 @@ Partial Public Class Database
                 _command.Parameters.Clear()
                 _command.Parameters.Add("@Sou", DbType.Int16).Value = i
                 _command.Parameters.Add("@Buzai", DbType.Int16).Value = 7
+                _command.Parameters.Add("@Way", DbType.Int16).Value = DBNull.Value
                 _command.Parameters.Add("@JointType", DbType.Int16).Value = wdata(i).Kiso.JointType
                 _command.Parameters.Add("@L1", DbType.Int16).Value = wdata(i).Kiso.L1
                 _command.CommandText = Sql
@@ -192,7 +198,7 @@ Partial Public Class Database
         Next i
 
         Dim astr As String
-        Dim SQRead As SQLiteDataReader
+        Dim SQRead As SQLiteDataReader = Nothing
 
         Sql = "SELECT * FROM BARJOINT"
         Try
@@ -209,10 +215,11 @@ Partial Public Class Database
             ' the reader returned no row, and that case is reported as 10000.
             iCon = 1
             iBuzaiColumnJ = 0
-            ' The only exit from this loop is HasRows turning False. The Boolean returned by Read
-            ' is not used.
+            ' The loop exits when Read returns False or HasRows is False.
             Do
-                SQRead.Read()
+                If SQRead.Read() = False Then
+                    Exit Do
+                End If
 
                 If SQRead.HasRows = False Then
                     Exit Do
@@ -280,6 +287,10 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             count = 10000
+        Finally
+            If SQRead IsNot Nothing AndAlso SQRead.IsClosed = False Then
+                SQRead.Close()
+            End If
         End Try
         If count <> 0 Then
             _succeeded = False
@@ -506,7 +517,7 @@ Partial Public Class Database
         Next i
 
         Dim astr As String
-        Dim SQRead As SQLiteDataReader
+        Dim SQRead As SQLiteDataReader = Nothing
 
         Sql = "SELECT * FROM GBTMANC"
         Try
@@ -520,7 +531,9 @@ Partial Public Class Database
             ' reader returned no row, and that case is reported as 10000.
             iCon = 1
             Do
-                SQRead.Read()
+                If SQRead.Read() = False Then
+                    Exit Do
+                End If
                 If SQRead.HasRows = False Then
                     Exit Do
                 End If
@@ -567,6 +580,10 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             count = 10000
+        Finally
+            If SQRead IsNot Nothing AndAlso SQRead.IsClosed = False Then
+                SQRead.Close()
+            End If
         End Try
         If count <> 0 Then
             _succeeded = False
