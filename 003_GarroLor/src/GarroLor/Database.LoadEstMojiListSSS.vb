@@ -18,7 +18,7 @@ Partial Public Class Database
         Dim errNum As Integer = 0
         Dim sQL As String
         Dim sWhere As String
-        Dim dR As SQLiteDataReader
+        Dim dR As SQLiteDataReader = Nothing
         Dim fld As String
         Dim existsData As Boolean = False
 
@@ -89,6 +89,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             errNum = 10000
+        Finally
+            If dR IsNot Nothing Then dR.Close()
         End Try
 
         Return errNum
@@ -104,7 +106,7 @@ Partial Public Class Database
         Dim errNum As Integer = 0
         Dim sQL As String
         Dim sWhere As String
-        Dim dR As SQLiteDataReader
+        Dim dR As SQLiteDataReader = Nothing
         Dim fld As String
         Dim existsData As Boolean = False
 
@@ -153,6 +155,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             errNum = 10000
+        Finally
+            If dR IsNot Nothing Then dR.Close()
         End Try
 
         Return errNum
@@ -168,7 +172,7 @@ Partial Public Class Database
         Dim errNum As Integer = 0
         Dim sQL As String
         Dim sWhere As String
-        Dim dR As SQLiteDataReader
+        Dim dR As SQLiteDataReader = Nothing
         Dim fld As String
         Dim existsData As Boolean = False
 
@@ -215,6 +219,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             errNum = 10000
+        Finally
+            If dR IsNot Nothing Then dR.Close()
         End Try
 
         Return errNum
@@ -229,7 +235,7 @@ Partial Public Class Database
         Dim errNum As Integer = 0
         Dim sQL As String
         Dim sWhere As String
-        Dim dR As SQLiteDataReader
+        Dim dR As SQLiteDataReader = Nothing
         Dim fld As String
         Dim existsData As Boolean = False
 
@@ -276,6 +282,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             errNum = 10000
+        Finally
+            If dR IsNot Nothing Then dR.Close()
         End Try
 
         Return errNum
@@ -290,7 +298,7 @@ Partial Public Class Database
         Dim errNum As Integer = 0
         Dim sQL As String
         Dim sWhere As String
-        Dim dR As SQLiteDataReader
+        Dim dR As SQLiteDataReader = Nothing
         Dim fld As String
         Dim existsData As Boolean = False
 
@@ -336,6 +344,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             errNum = 10000
+        Finally
+            If dR IsNot Nothing Then dR.Close()
         End Try
 
         Return errNum
