@@ -424,7 +424,7 @@ Partial Public Class Database
 
         Dim ReturnParam As Integer
         Dim StrSQL As String
-        Dim SQLRd As SQLiteDataReader
+        Dim SQLRd As SQLiteDataReader = Nothing
         Dim TblName As String
 
         ' Built before any database access, so every failure path falls back to the same default
@@ -472,8 +472,7 @@ Partial Public Class Database
             RecCnt = 0
 
             Do
-                SQLRd.Read()
-                If Not SQLRd.HasRows = True Then Exit Do
+                If Not SQLRd.Read() Then Exit Do
                 RecCnt += 1
 
                 With SQLRd
@@ -525,6 +524,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             ReturnParam = 10000
+        Finally
+            If SQLRd IsNot Nothing AndAlso Not SQLRd.IsClosed Then SQLRd.Close()
         End Try
 
         ' The whole object is replaced rather than patched, so fields filled from a partly read
