@@ -27,7 +27,7 @@ Partial Public Class Database
 
         Dim Sel_Where As String
         Dim SqlSel As String            'SQL文（SELECT）
-        Dim myReader As SQLiteDataReader
+        Dim myReader As SQLiteDataReader = Nothing
         Dim i As Integer
         Dim FoundFlag As Boolean        'レコード取得フラグ
         Dim DataName As String
@@ -152,6 +152,10 @@ Partial Public Class Database
             ' Only non-SQLite failures record a message.
             _lastErrorMessage = ex.Message
             ReadEstOutDxf2 = 10000
+
+        Finally
+
+            If myReader IsNot Nothing AndAlso Not myReader.IsClosed Then myReader.Close()
 
         End Try
 
