@@ -50,9 +50,9 @@ Partial Public Class Database
             Dim defEstOutDxf() As FileFormat.EstOutDxfCtrlxStructure = DefaultDataSet.SetDefaultEstOutDxf()
             ' Reading and merging share one handler, so a failure at any step returns a code
             ' instead of throwing to the caller.
+            Dim reader As SQLite.SQLiteDataReader = Nothing
             Try
                 Dim fName As String
-                Dim reader As SQLite.SQLiteDataReader
                 _command.CommandText = SQLstr
 
                 reader = _command.ExecuteReader()
@@ -64,8 +64,7 @@ Partial Public Class Database
                 Dim dxfLayer As FileFormat.EstOutDxfLayerxStructure
 
                 Do
-                    reader.Read()
-                    If reader.HasRows = False Then
+                    If reader.Read() = False Then
                         Exit Do
                     End If
                     recCount += 1
@@ -589,6 +588,10 @@ Partial Public Class Database
                 ' returns 10000. The message is kept in _lastErrorMessage.
                 _lastErrorMessage = ex.Message
                 nRet = 10000
+            Finally
+                If reader IsNot Nothing AndAlso Not reader.IsClosed Then
+                    reader.Close()
+                End If
             End Try
             ' The branch with no stored rows sets 0 above and never reaches this.
             LoadEstOutDxfLayers = nRet
