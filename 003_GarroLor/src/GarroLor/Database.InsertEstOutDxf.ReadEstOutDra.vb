@@ -203,7 +203,7 @@ Partial Public Class Database
         Dim iRecNum As Integer
         Dim sSQL As String
         Dim sTable As String
-        Dim dR As SQLiteDataReader
+        Dim dR As SQLiteDataReader = Nothing
         Dim i As Integer
         Dim str As String
         Dim DefaultOutDra() As FileFormat.EstOutDraCtrlxStructure
@@ -256,8 +256,7 @@ Partial Public Class Database
 
             Do
 
-                dR.Read()
-                If Not dR.HasRows Then Exit Do
+                If Not dR.Read() Then Exit Do
                 iRecNum = iRecNum + 1
                 For i = 0 To dR.FieldCount - 1
                     ' NULL columns are skipped, so those fields keep the values from New. Columns
@@ -289,9 +288,10 @@ Partial Public Class Database
                 'ここでメンバーのデータを読む
                 'まずは、実行
                 For j = 1 To iRecNum
-                    ' iRet is overwritten on each pass, so only the last record's detail result
+                    ' The first record whose detail load fails stops the loop, and its result
                     ' decides whether the defaults replace the whole array.
                     iRet = LoadEstOutDraDetail(EstOutDraCtrl(j).TblID, EstOutDraCtrl(j).OutDra, SystemFlag)
+                    If iRet <> 0 Then Exit For
                 Next
             End If
         Catch ex As SQLiteException
@@ -299,6 +299,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             iRet = 10000
+        Finally
+            If dR IsNot Nothing AndAlso Not dR.IsClosed Then dR.Close()
         End Try
 
         ' Any nonzero result discards every record read so far, including ones that loaded without
