@@ -72,9 +72,8 @@ Partial Public Class Database
             recordCount = 0
             Do
                 'レコードを読み込む
-                myReader.Read()
                 'データがなければ終了
-                If myReader.HasRows = False Then
+                If myReader.Read() = False Then
                     Exit Do
                 End If
                 recordCount = recordCount + 1
@@ -371,6 +370,10 @@ Partial Public Class Database
             ' Any other failure, including a bad conversion in CStr or CInt, is reported as 10000
             ' with its message kept.
             ErrorCode = 10000
+        Finally
+            If myReader IsNot Nothing AndAlso Not myReader.IsClosed Then
+                myReader.Close()
+            End If
         End Try
 
         LoadLayers = ErrorCode
