@@ -82,6 +82,7 @@ Partial Public Class Database
                 If er > 0 Then er = 0
 
                 er = WriteEstOutDraRecord(i, EstOutDraCtrl(i).OutDra, SystemFlag)
+                If er <> 0 Then Exit For
 
             Next i
         Catch ex As SQLiteException
@@ -500,8 +501,7 @@ Partial Public Class Database
             RecNum = 0
 
             Do
-                dR.Read()
-                If dR.HasRows = False Then Exit Do
+                If dR.Read() = False Then Exit Do
                 RecNum = RecNum + 1
                 For i As Integer = 0 To dR.FieldCount - 1
                     If dR.IsDBNull(i) = False Then
@@ -528,6 +528,7 @@ Partial Public Class Database
                 er = 0
                 For i As Integer = 1 To RecNum
                     er = LoadEstOutJwcad(EstOutJwcCtrl(i).TableId, EstOutJwcCtrl(i).OutputJwc, SystemFlag)
+                    If er <> 0 Then Exit For
                 Next i
             End If
 
