@@ -16,10 +16,9 @@ Partial Public Class Database
         Else
             TableName = "EstOutJwcadCtrl"
         End If
-        ' And binds tighter than Or, so this reads as (SystemFlag And DBname = "") Or Not
-        ' DBname.Contains(".sirSys"). Any DBname without ".sirSys" is switched to
-        ' BasicTool.TableFile, whatever SystemFlag is.
-        If SystemFlag And DBname = "" Or Not DBname.Contains(".sirSys") Then
+        ' Only a system write switches to BasicTool.TableFile, and only when DBname is empty or
+        ' lacks ".sirSys".
+        If SystemFlag And (DBname = "" Or Not DBname.Contains(".sirSys")) Then
             DBname = BasicTool.TableFile
         End If
         If AutoAccess Then Call Open()
@@ -64,9 +63,10 @@ Partial Public Class Database
                 ' that 0 always means success.
                 If WriteEstOutJwcAll > 0 Then WriteEstOutJwcAll = 0
 
-                ' This overwrites the insert's result, so each value returned is that of the last
-                ' call made.
+                ' This overwrites the insert's result. The first nonzero result ends the loop and is
+                ' returned.
                 WriteEstOutJwcAll = WriteEstOutJwcRecord(lngCnt1, EstOutJwcCtrl(lngCnt1).OutputJwc, SystemFlag)
+                If WriteEstOutJwcAll <> 0 Then Exit For
             Next lngCnt1
         Catch ex As SQLiteException
             ' Error convention: an SQLite failure returns its ErrorCode, and any other failure
@@ -345,7 +345,7 @@ Partial Public Class Database
             TableName = "EstDrawBaseKozo"
         End If
 
-        If SystemFlag And DBname = "" Or Not DBname.Contains(".sirSys") Then
+        If SystemFlag And (DBname = "" Or Not DBname.Contains(".sirSys")) Then
             DBname = BasicTool.TableFile
         End If
 
@@ -397,11 +397,11 @@ Partial Public Class Database
                 ReadEstDrawBaseKozoAll = 0
                 For lngCnt = 1 To recCnt
                     ' All four lists are read under the same TblID, told apart by the kind name.
-                    ' Only the last call's result is kept.
-                    ReadEstDrawBaseKozoAll = ReadDrawList(EstDrawBaseKozo(lngCnt).TblID, EstDrawBaseKozo(lngCnt).DrawBaseKozoCommon, "KozoCommon", SystemFlag)
-                    ReadEstDrawBaseKozoAll = ReadDrawList(EstDrawBaseKozo(lngCnt).TblID, EstDrawBaseKozo(lngCnt).DrawBaseKozoFuse, "KozoFusezu", SystemFlag)
-                    ReadEstDrawBaseKozoAll = ReadDrawList(EstDrawBaseKozo(lngCnt).TblID, EstDrawBaseKozo(lngCnt).DrawBaseKozoJiku, "KozoJikugumizu", SystemFlag)
-                    ReadEstDrawBaseKozoAll = ReadDrawList(EstDrawBaseKozo(lngCnt).TblID, EstDrawBaseKozo(lngCnt).DrawBaseKozoShosai, "KozoShosaizu", SystemFlag)
+                    ' A call is made only while the result is still 0, so the first failure is kept.
+                    If ReadEstDrawBaseKozoAll = 0 Then ReadEstDrawBaseKozoAll = ReadDrawList(EstDrawBaseKozo(lngCnt).TblID, EstDrawBaseKozo(lngCnt).DrawBaseKozoCommon, "KozoCommon", SystemFlag)
+                    If ReadEstDrawBaseKozoAll = 0 Then ReadEstDrawBaseKozoAll = ReadDrawList(EstDrawBaseKozo(lngCnt).TblID, EstDrawBaseKozo(lngCnt).DrawBaseKozoFuse, "KozoFusezu", SystemFlag)
+                    If ReadEstDrawBaseKozoAll = 0 Then ReadEstDrawBaseKozoAll = ReadDrawList(EstDrawBaseKozo(lngCnt).TblID, EstDrawBaseKozo(lngCnt).DrawBaseKozoJiku, "KozoJikugumizu", SystemFlag)
+                    If ReadEstDrawBaseKozoAll = 0 Then ReadEstDrawBaseKozoAll = ReadDrawList(EstDrawBaseKozo(lngCnt).TblID, EstDrawBaseKozo(lngCnt).DrawBaseKozoShosai, "KozoShosaizu", SystemFlag)
                 Next lngCnt
             End If
         Catch ex As SQLiteException
@@ -443,7 +443,7 @@ Partial Public Class Database
             TableName = "EstDrawBaseKozo"
         End If
 
-        If SystemFlag And DBname = "" Or Not DBname.Contains(".sirSys") Then
+        If SystemFlag And (DBname = "" Or Not DBname.Contains(".sirSys")) Then
             DBname = BasicTool.TableFile
         End If
 
@@ -475,9 +475,9 @@ Partial Public Class Database
                 ReadEstDrawBaseKozo = 10000 'エラーコードセット
             Else
                 ReadEstDrawBaseKozo = ReadDrawList(lngID, EstDrawBaseKozo.DrawBaseKozoCommon, "KozoCommon", SystemFlag)
-                ReadEstDrawBaseKozo = ReadDrawList(lngID, EstDrawBaseKozo.DrawBaseKozoFuse, "KozoFusezu", SystemFlag)
-                ReadEstDrawBaseKozo = ReadDrawList(lngID, EstDrawBaseKozo.DrawBaseKozoJiku, "KozoJikugumizu", SystemFlag)
-                ReadEstDrawBaseKozo = ReadDrawList(lngID, EstDrawBaseKozo.DrawBaseKozoShosai, "KozoShosaizu", SystemFlag)
+                If ReadEstDrawBaseKozo = 0 Then ReadEstDrawBaseKozo = ReadDrawList(lngID, EstDrawBaseKozo.DrawBaseKozoFuse, "KozoFusezu", SystemFlag)
+                If ReadEstDrawBaseKozo = 0 Then ReadEstDrawBaseKozo = ReadDrawList(lngID, EstDrawBaseKozo.DrawBaseKozoJiku, "KozoJikugumizu", SystemFlag)
+                If ReadEstDrawBaseKozo = 0 Then ReadEstDrawBaseKozo = ReadDrawList(lngID, EstDrawBaseKozo.DrawBaseKozoShosai, "KozoShosaizu", SystemFlag)
             End If
         Catch ex As SQLiteException
             ReadEstDrawBaseKozo = ex.ErrorCode
@@ -508,7 +508,7 @@ Partial Public Class Database
         Else
             TableName = "EstDrawBaseKozo"
         End If
-        If SystemFlag And DBname = "" Or Not DBname.Contains(".sirSys") Then
+        If SystemFlag And (DBname = "" Or Not DBname.Contains(".sirSys")) Then
             DBname = BasicTool.TableFile
         End If
         If AutoAccess Then Call Open()
@@ -549,9 +549,10 @@ Partial Public Class Database
                 ' Each list is stored under the parent's TblID and a kind name. The reads use the
                 ' same four names, so these must stay in step.
                 WriteEstDrawBaseKozoAll = InsertDrawList(lngCnt1, EstDrawBaseKozo(lngCnt1).DrawBaseKozoCommon, "KozoCommon", SystemFlag)
-                WriteEstDrawBaseKozoAll = InsertDrawList(lngCnt1, EstDrawBaseKozo(lngCnt1).DrawBaseKozoFuse, "KozoFusezu", SystemFlag)
-                WriteEstDrawBaseKozoAll = InsertDrawList(lngCnt1, EstDrawBaseKozo(lngCnt1).DrawBaseKozoJiku, "KozoJikugumizu", SystemFlag)
-                WriteEstDrawBaseKozoAll = InsertDrawList(lngCnt1, EstDrawBaseKozo(lngCnt1).DrawBaseKozoShosai, "KozoShosaizu", SystemFlag)
+                If WriteEstDrawBaseKozoAll = 0 Then WriteEstDrawBaseKozoAll = InsertDrawList(lngCnt1, EstDrawBaseKozo(lngCnt1).DrawBaseKozoFuse, "KozoFusezu", SystemFlag)
+                If WriteEstDrawBaseKozoAll = 0 Then WriteEstDrawBaseKozoAll = InsertDrawList(lngCnt1, EstDrawBaseKozo(lngCnt1).DrawBaseKozoJiku, "KozoJikugumizu", SystemFlag)
+                If WriteEstDrawBaseKozoAll = 0 Then WriteEstDrawBaseKozoAll = InsertDrawList(lngCnt1, EstDrawBaseKozo(lngCnt1).DrawBaseKozoShosai, "KozoShosaizu", SystemFlag)
+                If WriteEstDrawBaseKozoAll <> 0 Then Exit For
 
             Next lngCnt1
         Catch ex As SQLiteException
