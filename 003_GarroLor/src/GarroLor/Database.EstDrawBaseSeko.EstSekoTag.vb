@@ -72,8 +72,7 @@ Partial Public Class Database
 
             TableCount = 0
             Do While True
-                myOleDbDataReader.Read()
-                If Not myOleDbDataReader.HasRows Then
+                If Not myOleDbDataReader.Read() Then
                     Exit Do
                 End If
                 TableCount = TableCount + 1
@@ -103,10 +102,10 @@ Partial Public Class Database
                 ret = 0
                 For i = 1 To TableCount
                     ' Child lists are looked up by the stored TblID, which the write methods set
-                    ' to the array index. Each call overwrites ret, so ret holds only the result
-                    ' of the last call made.
-                    ret = ReadDrawList(EstDrawBaseSeko(i).TblID, EstDrawBaseSeko(i).DrawBaseSekoFuse, "SekoFusezu", SystemFlag)
-                    ret = ReadDrawList(EstDrawBaseSeko(i).TblID, EstDrawBaseSeko(i).DrawBaseSekoDanmen, "SekoDanmenzu", SystemFlag)
+                    ' to the array index. A call is made only while ret is still 0, so ret keeps
+                    ' the first failure.
+                    If ret = 0 Then ret = ReadDrawList(EstDrawBaseSeko(i).TblID, EstDrawBaseSeko(i).DrawBaseSekoFuse, "SekoFusezu", SystemFlag)
+                    If ret = 0 Then ret = ReadDrawList(EstDrawBaseSeko(i).TblID, EstDrawBaseSeko(i).DrawBaseSekoDanmen, "SekoDanmenzu", SystemFlag)
                 Next
             End If
 
@@ -117,6 +116,10 @@ Partial Public Class Database
         Catch excp As Exception
             _lastErrorMessage = excp.Message
             ret = 10000
+        Finally
+            If myOleDbDataReader IsNot Nothing AndAlso Not myOleDbDataReader.IsClosed Then
+                myOleDbDataReader.Close()
+            End If
         End Try
 
         ' Any nonzero result replaces the whole output, including entries already read, with the
@@ -191,7 +194,7 @@ Partial Public Class Database
                 ret = 10000
             Else
                 ret = ReadDrawList(TableID, EstDrawBaseSeko.DrawBaseSekoFuse, "SekoFusezu", SystemFlag)
-                ret = ReadDrawList(TableID, EstDrawBaseSeko.DrawBaseSekoDanmen, "SekoDanmenzu", SystemFlag)
+                If ret = 0 Then ret = ReadDrawList(TableID, EstDrawBaseSeko.DrawBaseSekoDanmen, "SekoDanmenzu", SystemFlag)
             End If
 
         Catch OleDbExcept As SQLiteException
@@ -282,7 +285,8 @@ Partial Public Class Database
                 ' The child rows take the same index i as the parent TblID, which is the key the
                 ' read methods use to find them.
                 ret = InsertDrawList(i, EstDrawBaseSeko(i).DrawBaseSekoFuse, "SekoFusezu", SystemFlag)
-                ret = InsertDrawList(i, EstDrawBaseSeko(i).DrawBaseSekoDanmen, "SekoDanmenzu", SystemFlag)
+                If ret = 0 Then ret = InsertDrawList(i, EstDrawBaseSeko(i).DrawBaseSekoDanmen, "SekoDanmenzu", SystemFlag)
+                If ret <> 0 Then Exit For
             Next
 
         Catch OleDbExcept As SQLiteException
@@ -367,8 +371,7 @@ Partial Public Class Database
 
             TableCount = 0
             Do While True
-                myOleDbDataReader.Read()
-                If Not myOleDbDataReader.HasRows Then
+                If Not myOleDbDataReader.Read() Then
                     Exit Do
                 End If
                 TableCount = TableCount + 1
@@ -393,12 +396,12 @@ Partial Public Class Database
                 ret = 0
                 For i = 1 To TableCount
                     ' Each record set is keyed by the parent TblID and its kind number.
-                    ret = LoadRecord(EstSekoTagCtrl(i).TblID, EstSekoTagCtrl(i).TagKiso, 1, SystemFlag)
-                    ret = LoadRecord(EstSekoTagCtrl(i).TblID, EstSekoTagCtrl(i).TagRcHari, 2, SystemFlag)
-                    ret = LoadRecord(EstSekoTagCtrl(i).TblID, EstSekoTagCtrl(i).TagSHari, 3, SystemFlag)
-                    ret = LoadRecord(EstSekoTagCtrl(i).TblID, EstSekoTagCtrl(i).TagSlab, 4, SystemFlag)
-                    ret = LoadRecord(EstSekoTagCtrl(i).TblID, EstSekoTagCtrl(i).TagTeiban, 5, SystemFlag)
-                    ret = LoadRecord(EstSekoTagCtrl(i).TblID, EstSekoTagCtrl(i).TagKaiko, 6, SystemFlag)
+                    If ret = 0 Then ret = LoadRecord(EstSekoTagCtrl(i).TblID, EstSekoTagCtrl(i).TagKiso, 1, SystemFlag)
+                    If ret = 0 Then ret = LoadRecord(EstSekoTagCtrl(i).TblID, EstSekoTagCtrl(i).TagRcHari, 2, SystemFlag)
+                    If ret = 0 Then ret = LoadRecord(EstSekoTagCtrl(i).TblID, EstSekoTagCtrl(i).TagSHari, 3, SystemFlag)
+                    If ret = 0 Then ret = LoadRecord(EstSekoTagCtrl(i).TblID, EstSekoTagCtrl(i).TagSlab, 4, SystemFlag)
+                    If ret = 0 Then ret = LoadRecord(EstSekoTagCtrl(i).TblID, EstSekoTagCtrl(i).TagTeiban, 5, SystemFlag)
+                    If ret = 0 Then ret = LoadRecord(EstSekoTagCtrl(i).TblID, EstSekoTagCtrl(i).TagKaiko, 6, SystemFlag)
                 Next
             End If
 
@@ -407,6 +410,10 @@ Partial Public Class Database
         Catch excp As Exception
             _lastErrorMessage = excp.Message
             ret = 10000
+        Finally
+            If myOleDbDataReader IsNot Nothing AndAlso Not myOleDbDataReader.IsClosed Then
+                myOleDbDataReader.Close()
+            End If
         End Try
 
         If ret <> 0 Then
@@ -476,11 +483,11 @@ Partial Public Class Database
                 ret = 10000
             Else
                 ret = LoadRecord(TableID, EstSekoTag.TagKiso, 1, SystemFlag)
-                ret = LoadRecord(TableID, EstSekoTag.TagRcHari, 2, SystemFlag)
-                ret = LoadRecord(TableID, EstSekoTag.TagSHari, 3, SystemFlag)
-                ret = LoadRecord(TableID, EstSekoTag.TagSlab, 4, SystemFlag)
-                ret = LoadRecord(TableID, EstSekoTag.TagTeiban, 5, SystemFlag)
-                ret = LoadRecord(TableID, EstSekoTag.TagKaiko, 6, SystemFlag)
+                If ret = 0 Then ret = LoadRecord(TableID, EstSekoTag.TagRcHari, 2, SystemFlag)
+                If ret = 0 Then ret = LoadRecord(TableID, EstSekoTag.TagSHari, 3, SystemFlag)
+                If ret = 0 Then ret = LoadRecord(TableID, EstSekoTag.TagSlab, 4, SystemFlag)
+                If ret = 0 Then ret = LoadRecord(TableID, EstSekoTag.TagTeiban, 5, SystemFlag)
+                If ret = 0 Then ret = LoadRecord(TableID, EstSekoTag.TagKaiko, 6, SystemFlag)
             End If
 
         Catch OleDbExcept As SQLiteException
@@ -559,11 +566,12 @@ Partial Public Class Database
                 ' These kind numbers must stay in step with ReadEstSekoTagAll and
                 ' ReadEstSekoTagOne.
                 ret = InsertRecord(i, EstSekoTagCtrl(i).TagKiso, 1, SystemFlag)
-                ret = InsertRecord(i, EstSekoTagCtrl(i).TagRcHari, 2, SystemFlag)
-                ret = InsertRecord(i, EstSekoTagCtrl(i).TagSHari, 3, SystemFlag)
-                ret = InsertRecord(i, EstSekoTagCtrl(i).TagSlab, 4, SystemFlag)
-                ret = InsertRecord(i, EstSekoTagCtrl(i).TagTeiban, 5, SystemFlag)
-                ret = InsertRecord(i, EstSekoTagCtrl(i).TagKaiko, 6, SystemFlag)
+                If ret = 0 Then ret = InsertRecord(i, EstSekoTagCtrl(i).TagRcHari, 2, SystemFlag)
+                If ret = 0 Then ret = InsertRecord(i, EstSekoTagCtrl(i).TagSHari, 3, SystemFlag)
+                If ret = 0 Then ret = InsertRecord(i, EstSekoTagCtrl(i).TagSlab, 4, SystemFlag)
+                If ret = 0 Then ret = InsertRecord(i, EstSekoTagCtrl(i).TagTeiban, 5, SystemFlag)
+                If ret = 0 Then ret = InsertRecord(i, EstSekoTagCtrl(i).TagKaiko, 6, SystemFlag)
+                If ret <> 0 Then Exit For
             Next
 
         Catch OleDbExcept As SQLiteException
