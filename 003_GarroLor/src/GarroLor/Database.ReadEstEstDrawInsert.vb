@@ -35,17 +35,17 @@ Namespace GarroLor
             ' same rows.
             If BaseKind <> 0 Then w1 = w1 & sql
 
+            Dim dr As SQLiteDataReader = Nothing
             Try
                 _command.CommandText = w1
-                Dim dr As SQLiteDataReader = _command.ExecuteReader
+                dr = _command.ExecuteReader
                 ' cnt now counts the rows read, starting at 1. After the loop, a value below 2
                 ' means no row was read.
                 cnt = 1
 
                 Do
 
-                    dr.Read()
-                    If Not dr.HasRows Then
+                    If Not dr.Read() Then
                         Exit Do
                     End If
                     For i As Integer = 0 To dr.FieldCount - 1
@@ -126,6 +126,8 @@ Namespace GarroLor
             Catch ex As Exception
                 _lastErrorMessage = ex.Message
                 ret = 10000
+            Finally
+                If dr IsNot Nothing AndAlso Not dr.IsClosed Then dr.Close()
             End Try
             ' Any nonzero result clears _succeeded. A zero result leaves it unchanged.
             If ret <> 0 Then _succeeded = False
