@@ -320,13 +320,38 @@ Partial Public Class Database
                     End If
                 Next
                 srec = True
+            Else
+                ' An empty table has no version value, so the layout is judged from its columns.
+                Dim hasVer As Boolean = False
+                Dim hasBox As Boolean = False
+                Dim hasHid As Boolean = False
+                For i As Integer = 0 To dr.FieldCount - 1
+                    Select Case dr.GetName(i)
+                        Case "TableVersion"
+                            hasVer = True
+                        Case "BoxROnOff"
+                            hasBox = True
+                        Case "NotDrawHidden"
+                            hasHid = True
+                    End Select
+                Next
+                If Not hasVer Then
+                    tableVersion = 0
+                ElseIf Not hasBox Then
+                    tableVersion = 1
+                ElseIf Not hasHid Then
+                    tableVersion = 2
+                Else
+                    tableVersion = DefaultVersion
+                End If
+                srec = True
             End If
             dr.Close()
         Catch ex As Exception
             tableVersion = 0
 
         End Try
-        ' With no rows, or a failed read such as a missing table, there is nothing to upgrade. The
+        ' With a failed read such as a missing table, there is nothing to upgrade. The
         ' version is assumed current (3), so no columns are added.
         If Not srec Then
             tableVersion = DefaultVersion
