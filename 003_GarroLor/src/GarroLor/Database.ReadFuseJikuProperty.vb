@@ -199,6 +199,7 @@ Partial Public Class Database
                 ' above.
                 For i As Integer = 1 To rCount
                     errcode = ReadFuseJikuPropDrawData(i, ZumenProp(i).DrawData)
+                    If errcode <> 0 Then Exit For
                 Next
             End If
 
