@@ -30,14 +30,12 @@ Partial Public Class Database
             Dim sql As String = "Select * FROM " & TableName & " WHERE PropID=" & PropID
             _command.CommandText = sql
 
-            Dim dtrView As SQLiteDataReader = _command.ExecuteReader
+            Using dtrView As SQLiteDataReader = _command.ExecuteReader
 
             Do
 
-                dtrView.Read()
-
                 ' When this PropID has no rows, the list stays empty and no error is recorded.
-                If Not dtrView.HasRows Then
+                If Not dtrView.Read() Then
                     Exit Do
                 End If
 
@@ -77,6 +75,7 @@ Partial Public Class Database
             Loop
 
             dtrView.Close()
+            End Using
 
         Catch ex As SQLiteException
             ' Codes are combined with Or, not added, so the result is a union of bits rather than
@@ -99,13 +98,11 @@ Partial Public Class Database
             Dim sql As String = "Select * FROM " & TableName & " WHERE PropID=" & PropID
             _command.CommandText = sql
 
-            Dim dtrView As SQLiteDataReader = _command.ExecuteReader
+            Using dtrView As SQLiteDataReader = _command.ExecuteReader
 
             Do
 
-                dtrView.Read()
-
-                If Not dtrView.HasRows Then
+                If Not dtrView.Read() Then
                     Exit Do
                 End If
 
@@ -146,6 +143,7 @@ Partial Public Class Database
             Loop
 
             dtrView.Close()
+            End Using
 
         Catch ex As SQLiteException
             ret = ret Or ex.ErrorCode
@@ -161,13 +159,11 @@ Partial Public Class Database
             Dim sql As String = "Select * FROM " & TableName & " WHERE PropID=" & PropID
             _command.CommandText = sql
 
-            Dim dtrView As SQLiteDataReader = _command.ExecuteReader
+            Using dtrView As SQLiteDataReader = _command.ExecuteReader
 
             Do
 
-                dtrView.Read()
-
-                If Not dtrView.HasRows Then
+                If Not dtrView.Read() Then
                     Exit Do
                 End If
 
@@ -204,6 +200,7 @@ Partial Public Class Database
             Loop
 
             dtrView.Close()
+            End Using
 
         Catch ex As SQLiteException
             ret = ret Or ex.ErrorCode
@@ -219,13 +216,11 @@ Partial Public Class Database
             Dim sql As String = "Select * FROM " & TableName & " WHERE PropID=" & PropID
             _command.CommandText = sql
 
-            Dim dtrView As SQLiteDataReader = _command.ExecuteReader
+            Using dtrView As SQLiteDataReader = _command.ExecuteReader
 
             Do
 
-                dtrView.Read()
-
-                If Not dtrView.HasRows Then
+                If Not dtrView.Read() Then
                     Exit Do
                 End If
 
@@ -282,6 +277,7 @@ Partial Public Class Database
             Loop
 
             dtrView.Close()
+            End Using
 
         Catch ex As SQLiteException
             ret = ret Or ex.ErrorCode
@@ -297,7 +293,7 @@ Partial Public Class Database
             Dim sql As String = "Select * FROM " & TableName & " WHERE PropID=" & PropID
             _command.CommandText = sql
 
-            Dim dtrView As SQLiteDataReader = _command.ExecuteReader
+            Using dtrView As SQLiteDataReader = _command.ExecuteReader
 
             ' TagNo is assigned only after all blocks have been read, so tag items are loaded once
             ' per block in list order.
@@ -305,9 +301,7 @@ Partial Public Class Database
 
             Do
 
-                dtrView.Read()
-
-                If Not dtrView.HasRows Then
+                If Not dtrView.Read() Then
                     Exit Do
                 End If
 
@@ -367,6 +361,7 @@ Partial Public Class Database
                 ' handlers below. Its own return code is merged in with Or.
                 ret = ret Or LoadPropTagItems(PropID, TagNo, DrawData.SekoTagBlock(j))
             Next
+            End Using
 
         Catch ex As SQLiteException
             ret = ret Or ex.ErrorCode
