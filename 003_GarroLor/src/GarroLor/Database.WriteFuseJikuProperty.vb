@@ -25,7 +25,7 @@ Partial Public Class Database
         Dim ret As Integer = 0
         Dim SelectSQL As String         'SQL文
         Dim Where As String = ""        'Where句編集用
-        Dim rdr As SQLiteDataReader
+        Dim rdr As SQLiteDataReader = Nothing
         Dim Dim_tbl2 As String = "FuseJikuPropTagItem"
 
         Dim Tvs As Integer              'レコード数
@@ -78,10 +78,8 @@ Partial Public Class Database
 
             Do
                 ' 次のデータを取り出す
-                rdr.Read()
-
-                ' データが1件もなかった場合は、FALSEが返る
-                If rdr.HasRows = False Then
+                ' データがなくなった場合は、FALSEが返る
+                If rdr.Read() = False Then
                     Exit Do
                 End If
 
@@ -117,6 +115,8 @@ Partial Public Class Database
             ' branch.
             _lastErrorMessage = ex.Message
             ret = ret Or 10000
+        Finally
+            If rdr IsNot Nothing AndAlso Not rdr.IsClosed Then rdr.Close()
         End Try
 
         'エラーのときは
@@ -374,19 +374,20 @@ Partial Public Class Database
                 End If
 
                 '	FuseJikuPropLineテーブルへデータを書き込む
-                ret = WriteFuseJikuPropLine(i, ZumenProp(i).DrawData.LineItem)
+                ret = ret Or WriteFuseJikuPropLine(i, ZumenProp(i).DrawData.LineItem)
 
                 '	FuseJikuPropCircleテーブルへデータを書き込む
-                ret = WriteFuseJikuPropCircle(i, ZumenProp(i).DrawData.CircleItem)
+                ret = ret Or WriteFuseJikuPropCircle(i, ZumenProp(i).DrawData.CircleItem)
 
                 '	FuseJikuPropTextテーブルへデータを書き込む
-                ret = WriteFuseJikuPropText(i, ZumenProp(i).DrawData.TextItem)
+                ret = ret Or WriteFuseJikuPropText(i, ZumenProp(i).DrawData.TextItem)
 
                 '	FuseJikuPropSunpoテーブルへデータを書き込む
-                ret = WriteFuseJikuPropSunpo(i, ZumenProp(i).DrawData.SunpoItem)
+                ret = ret Or WriteFuseJikuPropSunpo(i, ZumenProp(i).DrawData.SunpoItem)
 
                 '   FuseJikuPropSekoTagテーブルへデータを書き込む
-                ret = WriteFuseJikuPropSekoTag(i, ZumenProp(i).DrawData.SekoTagBlock)
+                ret = ret Or WriteFuseJikuPropSekoTag(i, ZumenProp(i).DrawData.SekoTagBlock)
+                If ret <> 0 Then Exit For
 
             Next
 
