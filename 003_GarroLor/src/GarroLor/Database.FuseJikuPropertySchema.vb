@@ -252,9 +252,9 @@ Partial Public Class Database
             EndFlag = False
             Try
                 rdr = _command.ExecuteReader
-                ' The version is reset to 0 once the table can be read. It stays 0 unless the
-                ' first row holds a non-null TableVersion, so a row from before that column
-                ' existed gets every upgrade step.
+                ' The version is reset to 0 once the table can be read. With rows, it stays 0 unless
+                ' the first row holds a non-null TableVersion, so a row from before that column
+                ' existed gets every upgrade step. Without rows, it follows the columns present.
                 TblVer = 0
                 rdr.Read()
                 If rdr.HasRows = True Then
@@ -271,13 +271,22 @@ Partial Public Class Database
                         End If
                     Next
                     EndFlag = True
+                Else
+                    c = rdr.FieldCount
+                    For i = 0 To c - 1 Step 1
+                        fname = rdr.GetName(i)
+                        If fname = "TableVersion" AndAlso TblVer < 1 Then TblVer = 1
+                        If fname = "BoxROnOff" AndAlso TblVer < 2 Then TblVer = 2
+                        If fname = "MinAkiL" Then TblVer = 3
+                    Next
+                    EndFlag = True
                 End If
                 rdr.Close()
             Catch ex As Exception
                 TblVer = 0
             End Try
-            ' If the probe failed or the table had no rows, EndFlag stays False and the version
-            ' becomes 3, the newest. An empty or unreadable table therefore gets no added columns.
+            ' If the probe failed, EndFlag stays False and the version becomes 3, the newest. An
+            ' unreadable table therefore gets no added columns.
             If EndFlag = False Then TblVer = 3
 
 
