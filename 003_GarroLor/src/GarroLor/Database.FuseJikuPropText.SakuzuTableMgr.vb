@@ -211,6 +211,7 @@ Partial Public Class Database
     Public Function WriteFuseJikuPropSekoTag(ByVal PropID As Integer, ByVal SekoTagBlocks As List(Of FileFormat.FuseJikuPropSekoTagxStructure)) As Integer
         Dim errValue As Integer
         Dim KeyValue As Integer
+        Dim itemErrValue As Integer = 0
 
         errValue = 0
         If SekoTagBlocks Is Nothing Then
@@ -285,9 +286,10 @@ Partial Public Class Database
                 errValue = Me._command.ExecuteNonQuery()
                 If errValue > 0 Then errValue = 0
                 ' The tag's own ID (KeyValue) becomes the TagID of its items, so items link to the
-                ' tag row by PropID and this sequence number. The item write's result replaces the
-                ' row result, and a nonzero code from it does not stop the loop.
+                ' tag row by PropID and this sequence number. The first nonzero code from an item
+                ' write is kept as the result, and it does not stop the loop.
                 errValue = WriteFuseJikuPropSekoTagItem(PropID, KeyValue, stData.Item)
+                If errValue <> 0 AndAlso itemErrValue = 0 Then itemErrValue = errValue
             Next stData
         Catch ex As SQLiteException
             errValue = ex.ErrorCode
@@ -295,6 +297,7 @@ Partial Public Class Database
             Me._lastErrorMessage = ex.Message
             errValue = 10000
         End Try
+        If errValue = 0 Then errValue = itemErrValue
         WriteFuseJikuPropSekoTag = errValue
 
     End Function
@@ -368,7 +371,7 @@ Partial Public Class Database
         Dim errValue As Integer
         Dim c As Integer
         Dim SQLstr As String
-        Dim rd As SQLite.SQLiteDataReader
+        Dim rd As SQLite.SQLiteDataReader = Nothing
         Dim TName As String
 
         ' Defaults are built first so that every fallback (no rows counted, no rows read,
@@ -413,8 +416,7 @@ Partial Public Class Database
             rd = Me._command.ExecuteReader()
             c = 0
             Do
-                rd.Read()
-                If rd.HasRows = False Then Exit Do
+                If rd.Read() = False Then Exit Do
                 c += 1
                 For fLp As Integer = 0 To rd.FieldCount - 1
                     If rd.IsDBNull(fLp) = False Then
@@ -472,6 +474,8 @@ Partial Public Class Database
         Catch ex As Exception
             Me._lastErrorMessage = ex.Message
             errValue = 10000
+        Finally
+            If rd IsNot Nothing AndAlso Not rd.IsClosed Then rd.Close()
         End Try
         ' On any error the caller gets the defaults, never a partial read, and _succeeded is
         ' cleared. A successful read does not set it back to True.
