@@ -38,6 +38,9 @@ Partial Public Class Database
             Do
                 r.Read()
                 If r.HasRows = False Then Exit Do
+                KousaName = String.Empty
+                BuzaiKey = String.Empty
+                Comment = String.Empty
                 ' Columns are matched by name, not position, so the column order of DEFKEY does
                 ' not matter. NULL columns are skipped.
                 For ColNo = 0 To r.FieldCount - 1
