@@ -204,14 +204,17 @@ Partial Public Class CalcSub
                                     Dim i9 As Integer
                                     ' Each edge from corner k to corner k + 4 is cut at the
                                     ' crossing height to give the plan section. When an edge gives
-                                    ' no crossing, that corner keeps its previous value, which may
-                                    ' come from corners 1 to 4 or from an earlier face.
+                                    ' no crossing, that corner takes back its value from corners 1
+                                    ' to 4.
                                     For i9 = 1 To bitCount
                                         If CoordTool.CalcCrossLinePlane(sx1(i9), sy1(i9), sz1(i9), sx1(panelYouso + i9),
                                                               sy1(panelYouso + i9), sz1(panelYouso + i9), iWx, iWy,
                                                               iWz, iDz, Px, Py, Pz) <> -1 Then
                                             BarArray(i9) = Px
                                             BarArray2(i9) = Py
+                                        Else
+                                            BarArray(i9) = sx1(i9)
+                                            BarArray2(i9) = sy1(i9)
                                         End If
                                     Next
                                 End If
