@@ -218,6 +218,8 @@ Partial Public Class CalcSub
                                             '交点が合ったら
                                             If KKS <> -1 Then
                                                 PX(ng) = SKx1 : PY(ng) = SKy21
+                                            Else
+                                                PX(ng) = CBX(ng) : PY(ng) = CBY(ng)
                                             End If
                                         Next
                                     End If
