@@ -140,6 +140,7 @@ Partial Friend Class SolidBuilder2
                                     For SLJ = 1 To 8
                                         Dim TempSLO As New CoordTool.Point3D(PolySolid(SLJ))
                                         CoordTool.AxisRotate(PolySolid(SLJ), axisStart, axisEnd, degree1, TempSLO)
+                                        PolySolid(SLJ) = TempSLO
                                     Next
                                 Else
                                     For SLJ = 1 To 8
