@@ -158,6 +158,7 @@ Partial Friend Class ElementGeometryBuilder
                                         For soind As Integer = 1 To 8
                                             Dim SolidSpPoint As New Point3D(SolidPoint(soind))
                                             AxisRotate(SolidPoint(soind), Ec, Ez, WVector, SolidSpPoint)
+                                            SolidPoint(soind) = SolidSpPoint
                                         Next
                                     Else
                                         For soind As Integer = 1 To 8
