@@ -65,10 +65,8 @@ Partial Public Class CalcSub
 
                 '******** Module  4.3.5.2 １方向外形との接続情報抽出
                 Case CadLineID.RharID, CadLineID.RkobID
-                    ' VB's And binds tighter than Or, so this reads (neighbour FloorFrom in range)
-                    ' Or (neighbour FloorTo in range), both bounds inclusive.
-                    If poly.FloorFrom <= Poly3D.AllData.PolygonArray(iA).FloorFrom And Poly3D.AllData.PolygonArray(iA).FloorFrom <= poly.FloorTo Or
-                        poly.FloorFrom <= Poly3D.AllData.PolygonArray(iA).FloorTo And Poly3D.AllData.PolygonArray(iA).FloorTo <= poly.FloorTo Then
+                    ' The floor ranges must overlap, both bounds inclusive.
+                    If poly.FloorFrom <= Poly3D.AllData.PolygonArray(iA).FloorTo And Poly3D.AllData.PolygonArray(iA).FloorFrom <= poly.FloorTo Then
                     Else
                         Continue For
                     End If
