@@ -1,0 +1,18 @@
+Imports GarroLor
+Imports GarroLor.FileFormat
+
+Public Class JobMaterialTests
+    ' SmallJob with concrete strengths stored per floor (MATEZS, floors 0 and 1, all 20 grades) and
+    ' no base set: ReadAllJobData takes each floor's strengths as stored.
+    <Fact>
+    Public Sub PerFloorConcreteWithoutBaseSet()
+        Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "SmallJobMatezs.sirDB")
+        SmallJob.Write(path)
+        Dim floors() As MATESTDxStructure = {New MATESTDxStructure, New MATESTDxStructure}
+        floors(0).Grade01.Fc = 30
+        floors(1).Grade01.Fc = 36
+        Assert.Equal(0, New Database(path, "").WriteMATEZS(floors))
+        Assert.True(JobData.ReadAllJobData(path, "", 0, -1))
+        Assert.Equal({30.0, 36.0}, JobData.MateFcZs.Select(Function(f) f.Grade01.Fc))
+    End Sub
+End Class
