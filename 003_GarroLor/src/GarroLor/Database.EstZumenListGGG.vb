@@ -8,7 +8,7 @@ Partial Public Class Database
         ' exception occurred, otherwise the SQLite error code.
         Dim iRet As Integer = 0
         Dim SQLstring, sWhere As String
-        Dim dr As System.Data.SQLite.SQLiteDataReader
+        Dim dr As System.Data.SQLite.SQLiteDataReader = Nothing
         Dim strTableName As String
         ' Set only after a matching row has been copied, so it separates a hit from an empty
         ' result.
@@ -282,6 +282,8 @@ Partial Public Class Database
             ' failure from an empty result by the code alone.
             iRet = 10000
             GoTo SQL_ERROR
+        Finally
+            If dr IsNot Nothing AndAlso Not dr.IsClosed Then dr.Close()
         End Try
 
 ' Both Catch blocks jump here, and the normal path falls through to it, so every outcome returns
