@@ -442,10 +442,11 @@ Partial Public Class Database
                 SaveTmarks = _command.ExecuteNonQuery()
                 If SaveTmarks > 0 Then SaveTmarks = 0
 
-                ' Each call here overwrites the code from the step before. Unless an exception is
-                ' caught, the result is whatever the last SaveTmarkCircles call returned.
+                ' The first failing child save stops the loop and its code is returned.
                 SaveTmarks = SaveTmarkLines(TblID, j, udtEstTmarkx(j).Line, bStdDB)
+                If SaveTmarks <> 0 Then Exit For
                 SaveTmarks = SaveTmarkCircles(TblID, j, udtEstTmarkx(j).Circle, bStdDB)
+                If SaveTmarks <> 0 Then Exit For
 
             Next
         Catch ex As SQLite.SQLiteException
