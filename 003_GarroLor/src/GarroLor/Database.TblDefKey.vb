@@ -436,9 +436,7 @@ Partial Public Class Database
         Dim ErrorCode As Integer = 0
         Dim SqlCommand As String
         Dim i, count As Integer
-        ' These are declared outside the row loop and keep their last value. A NULL column
-        ' therefore leaves in place the value read from the previous row, or String.Empty for the
-        ' first row.
+        ' These are reset for each row, so a NULL column gives String.Empty.
         Dim BuzaiName As String = String.Empty
         Dim BuzaiKey As String = String.Empty
         Dim Comment As String = String.Empty
@@ -472,6 +470,9 @@ Partial Public Class Database
             count = 1
             While (True)
                 If (dataReader.Read() = False) Then Exit While
+                BuzaiName = String.Empty
+                BuzaiKey = String.Empty
+                Comment = String.Empty
 
                 For i = 0 To dataReader.FieldCount - 1
                     If (dataReader.IsDBNull(i) = False) Then
