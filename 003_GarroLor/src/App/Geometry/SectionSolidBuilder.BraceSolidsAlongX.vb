@@ -112,13 +112,13 @@ Partial Class SectionSolidBuilder
                         End If
                     Case 2
                         KEI1 = RemoveSpaces(GarroLor.FileFormat.GirderGroupSettings.LShape.KEI)
-                        ' solidBase stays 0 in this method, so leftFirstSolid here and rightFirstSolid below are both 1. The
-                        ' extension's solids are then read from index 1, the same start as st1.
-                        leftFirstSolid = solidBase + 1
+                        ' leftFirstSolid here and rightFirstSolid below are the index that the
+                        ' extension's first solid will take, one past the solids built so far.
+                        leftFirstSolid = UBound(solids) + 1
                         KEI2 = 1
                     Case 3
                         KEI1 = RemoveSpaces(GarroLor.FileFormat.GirderGroupSettings.RShape.KEI)
-                        rightFirstSolid = solidBase + 1
+                        rightFirstSolid = UBound(solids) + 1
                         KEI2 = 2
                 End Select
 
