@@ -541,15 +541,15 @@ Partial Friend Class SolidBuilder2
             End If
         Next i
 
-        If sta.CShape.KEI <> "B" AndAlso sta.CShape.KEI <> "P" Then
+        If SCLib4.RemoveSpaces(sta.CShape.KEI) <> "B" AndAlso SCLib4.RemoveSpaces(sta.CShape.KEI) <> "P" Then
             '2005.9.29
             Dim handan3D As Integer = 0
 
-            ' This test uses <= but the branch choice above uses <. When the offset equals the
-            ' haunch length, both the Case Else sections and this copy run.
-            If hai.DeLengS > 0 And Math.Abs(hai.DeLengS) <= sta.LeftLengthS Then
+            ' This test uses < like the branch choice above, so the copy runs only when that
+            ' choice built the end section right after the body.
+            If hai.DeLengS > 0 And Math.Abs(hai.DeLengS) < sta.LeftLengthS Then
                 handan3D = 3
-            ElseIf hai.DeLengS < 0 And Math.Abs(hai.DeLengS) <= sta.RightLengthS Then
+            ElseIf hai.DeLengS < 0 And Math.Abs(hai.DeLengS) < sta.RightLengthS Then
                 handan3D = 4
             End If
 
