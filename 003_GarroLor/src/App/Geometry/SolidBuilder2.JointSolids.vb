@@ -20,7 +20,7 @@ Partial Friend Class SolidBuilder2
 		' Skip unless at least one end is active (flag 1 with a nonzero length), there are at
 		' least three frames (the loops below read frames 1 to 3), and KEI is neither "B" nor "P".
 		If ((GGGHAI.Joint.SF <> 1 Or GGGHAI.Joint.SL = 0) And (GGGHAI.Joint.EF <> 1 Or GGGHAI.Joint.EL = 0)) OrElse
-		   UBound(oArray3D) <= 2 OrElse GGGSTA.CShape.KEI = "B" OrElse GGGSTA.CShape.KEI = "P" Then
+		   UBound(oArray3D) <= 2 OrElse SCLib4.RemoveSpaces(GGGSTA.CShape.KEI) = "B" OrElse SCLib4.RemoveSpaces(GGGSTA.CShape.KEI) = "P" Then
 			Exit Sub
 		End If
 
