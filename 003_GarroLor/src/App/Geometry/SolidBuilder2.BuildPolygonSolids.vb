@@ -71,12 +71,12 @@ Partial Friend Class SolidBuilder2
                 Case 1
                     ' The centre segment is shortened at each end by that end's widened length,
                     ' which leaves room for segments 2 and 3.
-                    If sta.LeftLengthRc > 0.0# Then
+                    If sta.TypeRC <> "A" And sta.LeftLengthRc > 0.0# Then
                         Call CalcMove3D(ptStart, ptStart, ptEnd, sta.LeftLengthRc, bfStCenter)
                         lastPoint1 = New Point3D(bfStCenter)
                     End If
 
-                    If sta.RightLengthRc > 0.0# Then
+                    If sta.TypeRC <> "A" And sta.RightLengthRc > 0.0# Then
                         Call CalcMove3D(ptEnd, ptEnd, ptStart, sta.RightLengthRc, bfStCenter)
                         lastPoint2 = New Point3D(bfStCenter)
                     End If
