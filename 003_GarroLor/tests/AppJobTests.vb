@@ -82,18 +82,6 @@ Public Class AppJobTests
     End Sub
 
     <Fact>
-    Public Sub JobRead_DefKeyRowWithNullComment_KeepsNoOtherRowsComment()
-        Dim job As String = Path.Combine(Dir, "job.sirDB")
-        SmallJob.Write(job)
-        ' Rows are written in member order: 基礎 (comment 基礎), then 基礎柱 with a NULL comment.
-        Dim keys As New FileFormat.DEFKEYxStructure
-        keys.FoundationColumn.Comment = Nothing
-        Assert.Equal(0, New Database(job, "").WriteDEFKEY(keys))
-        Assert.True(JobData.ReadAllJobData(job))
-        Assert.Equal("", JobData.DefKeyFugo.FoundationColumn.Comment)
-    End Sub
-
-    <Fact>
     Public Sub S2_Ok_WritesResultAndChoices()
         SmallJob.Write(Path.Combine(Dir, "job.sirDB"))
         RunChild("S2:out.txt/job.sirDB/1 2 3 4", "")

@@ -1,7 +1,7 @@
 Imports GarroLor
 Imports GarroLor.FileFormat
 
-Public Class JobMaterialTests
+Public Class JobReadTests
     ' SmallJob with concrete strengths stored per floor (MATEZS, floors 0 and 1, all 20 grades) and
     ' no base set: ReadAllJobData takes each floor's strengths as stored.
     <Fact>
@@ -14,5 +14,18 @@ Public Class JobMaterialTests
         Assert.Equal(0, New Database(path, "").WriteMATEZS(floors))
         Assert.True(JobData.ReadAllJobData(path, "", 0, -1))
         Assert.Equal({30.0, 36.0}, JobData.MateFcZs.Select(Function(f) f.Grade01.Fc))
+    End Sub
+
+    ' Rows are written in member order: 基礎 (comment 基礎), then 基礎柱 with a NULL comment, which
+    ' reads back empty, not as the row before's comment.
+    <Fact>
+    Public Sub DefKeyRowWithNullComment()
+        Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "SmallJobDefKey.sirDB")
+        SmallJob.Write(path)
+        Dim keys As New DEFKEYxStructure
+        keys.FoundationColumn.Comment = Nothing
+        Assert.Equal(0, New Database(path, "").WriteDEFKEY(keys))
+        Assert.True(JobData.ReadAllJobData(path, "", 0, -1))
+        Assert.Equal("", JobData.DefKeyFugo.FoundationColumn.Comment)
     End Sub
 End Class
