@@ -1051,14 +1051,7 @@ Namespace App.Geometry
                     End If
                     ' Corners are put in counter-clockwise order before the collinear and crossing
                     ' checks.
-                    Dim firstX As Double = corners(1).x
-                    Dim firstY As Double = corners(1).y
-                    ReverseIfClockwise(nodes, corners)
-                    If corners(1).x <> firstX Or corners(1).y <> firstY Then
-                        For p As Integer = 1 To FileFormat.SLABH.Corner \ 2
-                            CoordTool.SwapValue(autoFlags(p), autoFlags(FileFormat.SLABH.Corner - p + 1))
-                        Next
-                    End If
+                    ReverseIfClockwise(nodes, corners, autoFlags)
                 End If
 
                 ' RemoveCollinearPoints fails when fewer than three turning corners remain, and
@@ -1335,11 +1328,11 @@ Namespace App.Geometry
         ''' <summary>
         ''' 角点の並びが時計回りの場合は反転する
         ''' </summary>
-        Private Shared Sub ReverseIfClockwise(ByRef nodes() As FileFormat.KEINODExStructure, ByRef corners() As CoordTool.Point3D)
+        Private Shared Sub ReverseIfClockwise(ByRef nodes() As FileFormat.KEINODExStructure, ByRef corners() As CoordTool.Point3D, ByRef autoFlags() As Integer)
 
             ' Signed area by a fan from corner 1. A negative sum means clockwise, and then the
-            ' order is reversed, nodes included. Example: (0,0),(0,1),(1,1),(1,0) sums to -2 and
-            ' is reversed. The loop bound is SLABH.Corner, so it must match the array size.
+            ' order is reversed, nodes and autoFlags included. Example: (0,0),(0,1),(1,1),(1,0)
+            ' sums to -2 and is reversed. The loop bound is SLABH.Corner, so it must match the array size.
             Dim x0 As Double = corners(1).x
             Dim y0 As Double = corners(1).y
             Dim area As Double = 0
@@ -1361,6 +1354,7 @@ Namespace App.Geometry
                     CoordTool.SwapValue(corners(p).x, corners(q).x)
                     CoordTool.SwapValue(corners(p).y, corners(q).y)
                     CoordTool.SwapValue(corners(p).z, corners(q).z)
+                    CoordTool.SwapValue(autoFlags(p), autoFlags(q))
                     CoordTool.SwapValue(nodes(p).GroupID, nodes(q).GroupID)
                     CoordTool.SwapValue(nodes(p).HorizontalLinkId, nodes(q).HorizontalLinkId)
                     CoordTool.SwapValue(nodes(p).ID, nodes(q).ID)
