@@ -260,7 +260,7 @@ Partial Public Class Database
     '
     Public Function ReadLayoutList(ByRef LayoutListdata() As LayoutListxStructure) As Integer
         Dim SelectStr As String
-        Dim reader As SQLiteDataReader
+        Dim reader As SQLiteDataReader = Nothing
         Dim ErrorCode As Integer
         ErrorCode = 0
 
@@ -340,9 +340,10 @@ Partial Public Class Database
             reader.Close()
             For i As Integer = 1 To iCount - 1
                 If UBound(LayoutListdata(i).ZumenList) > 0 Then
-                    ' Each call overwrites ErrorCode, and the child loads run only after the
+                    ' A failing call sets ErrorCode, and the child loads run only after the
                     ' layout reader is closed.
-                    ErrorCode = LoadZumenList(layoutID(i), LayoutListdata(i).ZumenList)
+                    Dim zumenCode As Integer = LoadZumenList(layoutID(i), LayoutListdata(i).ZumenList)
+                    If zumenCode <> 0 Then ErrorCode = zumenCode
                 End If
             Next
         Catch ex As SQLiteException
@@ -350,6 +351,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             ErrorCode = 10000
+        Finally
+            If reader IsNot Nothing AndAlso Not reader.IsClosed Then reader.Close()
         End Try
 
         If ErrorCode <> 0 Then _succeeded = False
@@ -367,7 +370,7 @@ Partial Public Class Database
     '
     Private Function LoadZumenList(LayoutID As Integer, ByRef ZumenList() As LayoutListxStructure.ZumenListxStructure) As Integer
         Dim SelectStr As String
-        Dim reader As SQLiteDataReader
+        Dim reader As SQLiteDataReader = Nothing
         Dim ErrorCode As Integer
         ErrorCode = 0
 
@@ -458,12 +461,14 @@ Partial Public Class Database
             For i As Integer = 1 To iCount - 1
                 '   記号データの読み込み
                 If UBound(ZumenList(i).FugoData) > 0 Then
-                    ' The Kai load below runs after this call and overwrites ErrorCode.
-                    ErrorCode = LoadFugoDataList(LayoutID, Zno(i), ZumenList(i).FugoData)
+                    ' The Kai load below runs after this call; only a failing load sets ErrorCode.
+                    Dim fugoCode As Integer = LoadFugoDataList(LayoutID, Zno(i), ZumenList(i).FugoData)
+                    If fugoCode <> 0 Then ErrorCode = fugoCode
                 End If
                 '   加筆データの読み込み
                 If UBound(ZumenList(i).KaiData) > 0 Then
-                    ErrorCode = LoadKaiData(LayoutID, Zno(i), ZumenList(i).KaiData)
+                    Dim kaiCode As Integer = LoadKaiData(LayoutID, Zno(i), ZumenList(i).KaiData)
+                    If kaiCode <> 0 Then ErrorCode = kaiCode
                 End If
             Next
         Catch ex As SQLiteException
@@ -471,6 +476,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             ErrorCode = 10000
+        Finally
+            If reader IsNot Nothing AndAlso Not reader.IsClosed Then reader.Close()
         End Try
 
         If ErrorCode <> 0 Then _succeeded = False
@@ -488,7 +495,7 @@ Partial Public Class Database
     '
     Private Function LoadFugoDataList(LayoutID As Integer, ZumenNo As Integer, ByRef FugoData() As LayoutListxStructure.ZumenListxStructure.FugoDataxStructure) As Integer
         Dim SelectStr As String
-        Dim reader As SQLiteDataReader
+        Dim reader As SQLiteDataReader = Nothing
         Dim ErrorCode As Integer
         ErrorCode = 0
 
@@ -548,6 +555,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             ErrorCode = 10000
+        Finally
+            If reader IsNot Nothing AndAlso Not reader.IsClosed Then reader.Close()
         End Try
 
         If ErrorCode <> 0 Then _succeeded = False
