@@ -163,6 +163,7 @@ Partial Public Class Database
             ' position i as their ID.
             For i As Integer = 1 To UBound(LayoutListdata)
                 RecNo = SaveZumenList(i, LayoutListdata(i).ZumenList)
+                If (RecNo <> 0) Then Exit For
             Next
         Catch ex As SQLiteException
             RecNo = ex.ErrorCode
@@ -262,9 +263,11 @@ Partial Public Class Database
             ' Grid labels and floor rows are keyed by the same (ID, ZumenNo) pair as their drawing
             ' row.
             For i As Integer = 1 To UBound(ZumenList)
-                ' RecNo keeps only the result of whichever call ran last.
+                ' The first failing call stops the loop and its result is kept in RecNo.
                 RecNo = SaveFugoData(LayoutListID, i, ZumenList(i).FugoData)
+                If (RecNo <> 0) Then Exit For
                 RecNo = SaveKaiData(LayoutListID, i, ZumenList(i).KaiData)
+                If (RecNo <> 0) Then Exit For
             Next
         Catch ex As SQLiteException
             RecNo = ex.ErrorCode
