@@ -251,10 +251,15 @@ Partial Public Class Database
             ' Child rows are written after the sheet row and keyed by the same id and sheet index
             ' i. All of them run on the shared command.
             RecCount = WriteFuseJikuZumenLine(id, i, ZdArray(i).DrawData.LineItem)
+            If RecCount <> 0 Then Exit For
             RecCount = WriteFuseJikuZumenCircle(id, i, ZdArray(i).DrawData.CircleItem)
+            If RecCount <> 0 Then Exit For
             RecCount = WriteFuseJikuZumenText(id, i, ZdArray(i).DrawData.TextItem)
+            If RecCount <> 0 Then Exit For
             RecCount = WriteFuseJikuZumenSunpo(id, i, ZdArray(i).DrawData.SunpoItem)
+            If RecCount <> 0 Then Exit For
             RecCount = WriteFuseJikuZumenSekoTag(id, i, ZdArray(i).DrawData.SekoTagBlock)
+            If RecCount <> 0 Then Exit For
          Next i
       Catch ex As SQLiteException
          ' The loop stops at the first exception, so later sheets and their child rows are not
