@@ -217,6 +217,7 @@ Namespace GarroLor
                     If errcode > 0 Then errcode = 0
                     'タグアイテム情報を書き込む
                     errcode = WriteFuseJikuPropSekoTagItem(ID, ZumenNo, seqno, SekoTagBlock.Item)
+                    If errcode <> 0 Then Exit For
                 Next
             Catch SQLITEERR As SQLiteException      'SQLITE感知エラー
                 errcode = SQLITEERR.ErrorCode       'エラーコードを返す
@@ -304,7 +305,7 @@ Namespace GarroLor
 
             Dim errcode As Integer = 0
             Dim sqlstr As String            'SQL命令文
-            Dim dr As SQLiteDataReader      'データリーダー
+            Dim dr As SQLiteDataReader = Nothing      'データリーダー
             Dim i, maxline As Integer
             Dim fieldName As String         'フィールド名
             Dim zcount As Integer
@@ -393,9 +394,10 @@ Namespace GarroLor
 
                 For i = 1 To maxline - 1
                     If UBound(LayoutFuseJikudata(i).ZumenFuseJiku) > 0 Then
-                        ' errcode takes the result of each layout's load in turn, so the value
-                        ' returned is that of the last layout loaded.
+                        ' errcode takes the result of each layout's load in turn, and the loop
+                        ' stops at the first layout that fails.
                         errcode = LoadZumenFuseJiku(layoutID(i), LayoutFuseJikudata(i).ZumenFuseJiku)
+                        If errcode <> 0 Then Exit For
                     End If
                 Next i
 
@@ -404,6 +406,8 @@ Namespace GarroLor
             Catch ex As Exception
                 _lastErrorMessage = ex.Message      'エラーメッセージを記録
                 errcode = 10000                     '例外エラーコードを返す
+            Finally
+                If dr IsNot Nothing AndAlso Not dr.IsClosed Then dr.Close()
             End Try
             'エラーチェック
             If errcode <> 0 Then
