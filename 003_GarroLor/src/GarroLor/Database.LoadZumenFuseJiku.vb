@@ -13,7 +13,7 @@ Partial Public Class Database
     ''' </summary>
     Private Function LoadZumenFuseJiku(ByVal DBfilename As Integer, ByRef ZumenFuseJikuxx() As FileFormat.LayoutFuseJikuxStructure.ZumenFuseJikuxStructure) As Integer
         Dim sSQL As String
-        Dim SQL_Reader As SQLiteDataReader
+        Dim SQL_Reader As SQLiteDataReader = Nothing
         Dim ErrorCode As Integer
         Dim ZumenNoArry() As Integer
 
@@ -161,10 +161,11 @@ Partial Public Class Database
             If nzumen > 0 Then
                 ErrorCode = 0
                 Dim i1 As Integer
-                ' Drawing data is read for slots 1 to nzumen - 1. Each call overwrites ErrorCode,
-                ' so only the last sheet's result is returned.
+                ' Drawing data is read for slots 1 to nzumen - 1. Reading stops at the first
+                ' sheet that fails, and that sheet's result is returned.
                 For i1 = 1 To nzumen - 1
                     ErrorCode = ReadFuseJikuZumenDrawData(DBfilename, ZumenNoArry(i1), ZumenFuseJikuxx(i1).DrawData)
+                    If ErrorCode <> 0 Then Exit For
                 Next i1
             End If
 
@@ -175,6 +176,11 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             ErrorCode = 10000
+
+        Finally
+            If SQL_Reader IsNot Nothing AndAlso Not SQL_Reader.IsClosed Then
+                SQL_Reader.Close()
+            End If
 
         End Try
 
