@@ -22,7 +22,7 @@ Partial Public Class Database
         Dim ret As Integer
         Dim DrawtableName As String
         Dim sql As String
-        Dim rs As SQLiteDataReader
+        Dim rs As SQLiteDataReader = Nothing
 
         ret = 0
         ' DrawData is replaced at once, so nothing the caller passed in survives, even when every
@@ -95,6 +95,8 @@ Partial Public Class Database
             ' 10000 marks any failure that is not a SQLiteException and is Or'ed into the same
             ' result as the SQLite codes.
             ret = ret Or 10000
+        Finally
+            If rs IsNot Nothing AndAlso Not rs.IsClosed Then rs.Close()
         End Try
         '------------------------------------------------------------
 
@@ -152,6 +154,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             ret = ret Or 10000
+        Finally
+            If rs IsNot Nothing AndAlso Not rs.IsClosed Then rs.Close()
         End Try
         '------------------------------------------------------------
 
@@ -203,6 +207,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             ret = ret Or 10000
+        Finally
+            If rs IsNot Nothing AndAlso Not rs.IsClosed Then rs.Close()
         End Try
         '------------------------------------------------------------
 
@@ -276,6 +282,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             ret = ret Or 10000
+        Finally
+            If rs IsNot Nothing AndAlso Not rs.IsClosed Then rs.Close()
         End Try
         '------------------------------------------------------------
 
@@ -348,6 +356,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             ret = ret Or 10000
+        Finally
+            If rs IsNot Nothing AndAlso Not rs.IsClosed Then rs.Close()
         End Try
         '------------------------------------------------------------
 
