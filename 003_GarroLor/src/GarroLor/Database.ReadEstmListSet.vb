@@ -13,7 +13,7 @@ Partial Public Class Database
         ' 0 means success; 10000 marks a failure that is not an SQLite error. Otherwise this holds
         ' the SQLite error code.
         Dim ErrorCode As Integer = 0
-        Dim rs As SQLiteDataReader
+        Dim rs As SQLiteDataReader = Nothing
         Dim Sql As String
         Dim rNumber As Integer
         Dim sts As Integer
@@ -123,6 +123,8 @@ Partial Public Class Database
             _lastErrorMessage = ex.Message
             ErrorCode = 10000
             _succeeded = False
+        Finally
+            If rs IsNot Nothing AndAlso Not rs.IsClosed Then rs.Close()
         End Try
 
         If AutoAccess Then Close()
