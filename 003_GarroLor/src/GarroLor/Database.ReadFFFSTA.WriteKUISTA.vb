@@ -13,7 +13,7 @@ Partial Public Class Database
         Dim maxR As Integer
         Dim i As Integer
         Dim rcnt As Integer
-        Dim rDb As SQLiteDataReader
+        Dim rDb As SQLiteDataReader = Nothing
 
         Dim rValue As Integer = 0
 
@@ -108,6 +108,8 @@ Partial Public Class Database
         Catch Ex As Exception
             _lastErrorMessage = Ex.Message
             rValue = 10000
+        Finally
+            If (rDb IsNot Nothing) AndAlso (rDb.IsClosed = False) Then rDb.Close()
         End Try
 
 
