@@ -12,7 +12,7 @@ Partial Public Class Database
         ' out, the trailing slots keep freshly constructed default records.
         Dim i, cnt As Integer
         Dim ferr As Integer = 0
-        Dim dr As SQLiteDataReader
+        Dim dr As SQLiteDataReader = Nothing
         Dim tablename As String = "EstmSteel"
 
         ' The caller always gets a non-null array, even when the table is empty or the read fails.
@@ -154,6 +154,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             ferr = 10000
+        Finally
+            If dr IsNot Nothing AndAlso Not dr.IsClosed Then dr.Close()
         End Try
         ' This method only ever clears _succeeded and never sets it back to True, so an earlier
         ' failure stays recorded through later successful reads.
