@@ -262,7 +262,7 @@ Partial Public Class Database
 		Dim length As Integer
         Dim i, j As Integer
         Dim FieldName As String     'フィールド名
-        Dim dr As SQLiteDataReader
+        Dim dr As SQLiteDataReader = Nothing
 
         ' rdatas is reset to a single empty slot first, so every early exit hands back an array
         ' with no data rows.
@@ -360,6 +360,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             errcode = 10000
+        Finally
+            If dr IsNot Nothing AndAlso Not dr.IsClosed Then dr.Close()
         End Try
 
         If errcode <> 0 Then
