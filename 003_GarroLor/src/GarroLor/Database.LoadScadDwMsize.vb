@@ -23,7 +23,7 @@ Partial Public Class Database
         ' number, never other SQL.
         Dim strSQL_Select As String = ""  'SQL 'select'句
         Dim strSQL_Where As String = ""   'SQL 'where'句
-        Dim sqlData As SQLiteDataReader
+        Dim sqlData As SQLiteDataReader = Nothing
         ' This stays False unless a row was actually read. The check after the reader closes
         ' relies on that to return 10000.
         Dim rowExist As Boolean = False  'True=行あり, False=なし
@@ -413,6 +413,11 @@ Partial Public Class Database
             ' Any failure other than one from SQLite, such as a value that cannot be converted, is
             ' reported with the same code as a missing row.
             LoadDwMsize = 10000
+
+        Finally
+            If sqlData IsNot Nothing AndAlso Not sqlData.IsClosed Then
+                sqlData.Close()
+            End If
 
         End Try
 
