@@ -25,7 +25,7 @@ Partial Public Class Database
         Dim strtable As String = ""
         Dim strCmd As String = ""
         Dim strWhere As String = ""
-        Dim rsTblData As System.Data.SQLite.SQLiteDataReader
+        Dim rsTblData As System.Data.SQLite.SQLiteDataReader = Nothing
         Dim blnDataIsExist As Boolean = False
 
         ' The working table and the temporary table are read by the same column mapping, so both
@@ -291,6 +291,8 @@ Partial Public Class Database
             ' The same 10000 used for "no record" is reused here. The two cases can only be told
             ' apart by _lastErrorMessage, which is set only on this path.
             intRC = 10000
+        Finally
+            If rsTblData IsNot Nothing AndAlso Not rsTblData.IsClosed Then rsTblData.Close()
         End Try
 
         ' The structure may already be partly filled when a non-zero code is returned, because
