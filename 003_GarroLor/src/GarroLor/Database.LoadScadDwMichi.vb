@@ -264,7 +264,7 @@ Partial Public Class Database
         Dim TblName As String = ""
         Dim SQLstring As String = ""
         Dim Where_Str As String = ""
-        Dim SQLreader As SQLiteDataReader
+        Dim SQLreader As SQLiteDataReader = Nothing
         Dim i As Integer
         Dim lRecordNum As Integer
 
@@ -330,6 +330,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             RtnVal = 10000
+        Finally
+            If SQLreader IsNot Nothing AndAlso Not SQLreader.IsClosed Then SQLreader.Close()
         End Try
         Return RtnVal
     End Function
