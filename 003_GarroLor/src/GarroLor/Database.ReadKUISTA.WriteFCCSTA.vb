@@ -26,7 +26,7 @@ Namespace GarroLor
             Dim dtcol As Integer                        'フィールド番号格納用
             Dim Sname As String                         'フィールド名格納用
             Dim lmax As Integer                         'レコード数
-            Dim dr As SQLiteDataReader                  'データリーダ
+            Dim dr As SQLiteDataReader = Nothing        'データリーダ
             '
             ErCode = 0
             ' The array is reset first so that an empty table or an early return leaves the caller
@@ -138,6 +138,10 @@ Namespace GarroLor
             Catch ex As Exception
                 _lastErrorMessage = ex.Message
                 ErCode = 10000                     'キャッチ例外
+            Finally
+                If dr IsNot Nothing AndAlso Not dr.IsClosed Then
+                    dr.Close()
+                End If
             End Try
             '
             'データ異常時の処理
