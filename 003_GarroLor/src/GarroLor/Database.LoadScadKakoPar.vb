@@ -25,7 +25,7 @@ Partial Public Class Database
         Dim strSQL As String = ""
         Dim strWhere As String = ""
 
-        Dim sqlReader As System.Data.SQLite.SQLiteDataReader
+        Dim sqlReader As System.Data.SQLite.SQLiteDataReader = Nothing
         Dim blnDef As Boolean = False
 
         '一時テーブルか判定
@@ -193,6 +193,10 @@ Partial Public Class Database
             ' Any non-SQLite failure also returns 10000, the same code as "no record", so only
             ' _lastErrorMessage tells the two apart.
             LoadParameterRow = 10000
+        Finally
+            If sqlReader IsNot Nothing AndAlso sqlReader.IsClosed = False Then
+                sqlReader.Close()
+            End If
         End Try
 
     End Function
