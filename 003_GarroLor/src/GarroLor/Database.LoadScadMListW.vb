@@ -14,7 +14,7 @@ Partial Public Class Database
         Dim selectbase As String = ""
         Dim selectcommand As String = ""
         Dim wherecommand As String = ""
-        Dim Reader As System.Data.SQLite.SQLiteDataReader
+        Dim Reader As System.Data.SQLite.SQLiteDataReader = Nothing
         Dim FoundOne As Boolean = False
         Dim i As Integer
         ' Both tables must carry the same column names, because the same name-based mapping below
@@ -258,6 +258,8 @@ Partial Public Class Database
         Catch generalexc As Exception
             _lastErrorMessage = generalexc.Message
             ErrorCode = 10000
+        Finally
+            If Reader IsNot Nothing AndAlso Not Reader.IsClosed Then Reader.Close()
         End Try
 
         Return ErrorCode
