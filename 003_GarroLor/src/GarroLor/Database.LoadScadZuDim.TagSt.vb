@@ -21,7 +21,7 @@ Partial Public Class Database
         Dim SQLString As String
         Dim COND As String
         Dim tblNAME As String
-        Dim Reader As SQLiteDataReader
+        Dim Reader As SQLiteDataReader = Nothing
         Dim RecordNum As Integer
         Dim ColName As String
 
@@ -156,6 +156,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             ret = 10000
+        Finally
+            If Reader IsNot Nothing AndAlso Not Reader.IsClosed Then Reader.Close()
         End Try
 
         LoadZuDimRecords = ret
@@ -163,7 +165,7 @@ Partial Public Class Database
     End Function
     ''' <summary>
     ''' Loads the tag-style control rows with TblID equal to kid, then the six member tag styles of
-    ''' each row. Return codes follow LoadZuDimRecords, except that the tag-style loads replace ret.
+    ''' each row. Return codes follow LoadZuDimRecords, except that the first failing tag-style load sets ret.
     ''' </summary>
     Private Function LoadTagStCtrlRecords(ByVal kid As Integer, ByRef RData() As ScadTagStCtrlxStructure, Optional ByVal TempFlag As Boolean = False) As Integer
 
@@ -174,7 +176,7 @@ Partial Public Class Database
         Dim SQLString As String
         Dim COND As String
         Dim tblNAME As String
-        Dim Reader As SQLiteDataReader
+        Dim Reader As SQLiteDataReader = Nothing
         Dim RecordNum As Integer
         Dim ColName As String
 
@@ -249,22 +251,29 @@ Partial Public Class Database
                 ret = 10000
             Else
                 ' Each control row gets six tag styles, Kind 1 to 6, for foundation, column, beam,
-                ' slab, curtain wall and opening. ret is overwritten by every call, so the value
-                ' returned is only the result of the Kind 6 load for the last row. A 10000 or
-                ' SQLite code from an earlier load is not kept.
+                ' slab, curtain wall and opening. ret keeps the first nonzero result of these
+                ' calls, so a 10000 or SQLite code from an earlier load is returned even when
+                ' later loads succeed.
+                Dim rc As Integer
                 For w = 1 To COUNTER
                     '基礎　TagStStructure
-                    ret = LoadTagStRecord(RData(w).TblID, RData(w).TableNo, 1, RData(w).TagKiso, TempFlag)
+                    rc = LoadTagStRecord(RData(w).TblID, RData(w).TableNo, 1, RData(w).TagKiso, TempFlag)
+                    If ret = 0 Then ret = rc
                     '柱　TagStStructure
-                    ret = LoadTagStRecord(RData(w).TblID, RData(w).TableNo, 2, RData(w).TagRChari, TempFlag)
+                    rc = LoadTagStRecord(RData(w).TblID, RData(w).TableNo, 2, RData(w).TagRChari, TempFlag)
+                    If ret = 0 Then ret = rc
                     '梁　TagStStructure
-                    ret = LoadTagStRecord(RData(w).TblID, RData(w).TableNo, 3, RData(w).TagShari, TempFlag)
+                    rc = LoadTagStRecord(RData(w).TblID, RData(w).TableNo, 3, RData(w).TagShari, TempFlag)
+                    If ret = 0 Then ret = rc
                     'スラブ　TagStStructure
-                    ret = LoadTagStRecord(RData(w).TblID, RData(w).TableNo, 4, RData(w).TagSlab, TempFlag)
+                    rc = LoadTagStRecord(RData(w).TblID, RData(w).TableNo, 4, RData(w).TagSlab, TempFlag)
+                    If ret = 0 Then ret = rc
                     '帳壁　TagStStructure
-                    ret = LoadTagStRecord(RData(w).TblID, RData(w).TableNo, 5, RData(w).TagTeiban, TempFlag)
+                    rc = LoadTagStRecord(RData(w).TblID, RData(w).TableNo, 5, RData(w).TagTeiban, TempFlag)
+                    If ret = 0 Then ret = rc
                     '開口　TagStStructure
-                    ret = LoadTagStRecord(RData(w).TblID, RData(w).TableNo, 6, RData(w).TagKaiko, TempFlag)
+                    rc = LoadTagStRecord(RData(w).TblID, RData(w).TableNo, 6, RData(w).TagKaiko, TempFlag)
+                    If ret = 0 Then ret = rc
                 Next
 
             End If
@@ -274,6 +283,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             ret = 10000
+        Finally
+            If Reader IsNot Nothing AndAlso Not Reader.IsClosed Then Reader.Close()
         End Try
 
         LoadTagStCtrlRecords = ret
@@ -291,7 +302,7 @@ Partial Public Class Database
         Dim SQLString As String
         Dim COND As String
         Dim tblNAME As String
-        Dim Reader As SQLiteDataReader
+        Dim Reader As SQLiteDataReader = Nothing
         Dim FileExist As Boolean
         Dim ColName As String
 
@@ -408,6 +419,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             ret = 10000
+        Finally
+            If Reader IsNot Nothing AndAlso Not Reader.IsClosed Then Reader.Close()
         End Try
 
 
