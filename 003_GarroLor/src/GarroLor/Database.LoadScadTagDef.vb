@@ -22,7 +22,7 @@ Namespace GarroLor
             ' The ID order sets which index each parameter line lands in.
             whereClause = " WHERE TblID=" & tableId & " ORDER BY ID ASC"
             sql = "Select * FROM " & tableName & whereClause
-            Dim reader As SQLiteDataReader
+            Dim reader As SQLiteDataReader = Nothing
             Dim count As Integer = GetRecordNumber(tableName, whereClause)
             If count < 1 Then
                 ' An empty table entry still counts as success and leaves a single unused slot.
@@ -60,6 +60,8 @@ Namespace GarroLor
                 Catch ex As Exception
                     _lastErrorMessage = ex.Message
                     errorCode = 10000
+                Finally
+                    If reader IsNot Nothing Then reader.Close()
                 End Try
 
                 result = errorCode
