@@ -42,7 +42,7 @@ Partial Public Class Database
 
         sql = "Select * FROM " & tableName & jyoken
 
-        Dim SQLDR As SQLiteDataReader
+        Dim SQLDR As SQLiteDataReader = Nothing
 
         ' This count sets the upper bound of records. Rows are written to indices 1 through this
         ' value.
@@ -425,6 +425,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             line = 10000
+        Finally
+            If SQLDR IsNot Nothing AndAlso Not SQLDR.IsClosed Then SQLDR.Close()
         End Try
 
         ' On success line is still 0. The only non-zero values are 10000 and an SQLite error code.
