@@ -94,7 +94,7 @@ Partial Public Class Database
         Dim tableName As String = ""
         Dim sql As String = ""
         Dim whereClause As String = ""
-        Dim reader As SQLiteDataReader
+        Dim reader As SQLiteDataReader = Nothing
         Dim count As Integer
 
         If useTblTable = True Then
@@ -172,6 +172,8 @@ Partial Public Class Database
             Catch ex As Exception
                 _lastErrorMessage = ex.Message
                 errorCode = 10000
+            Finally
+                If reader IsNot Nothing Then reader.Close()
             End Try
             result = errorCode
         End If
