@@ -176,7 +176,7 @@ Partial Public Class Database
         Dim sql As String = ""
         Dim sqlWhere As String = ""
         Dim records As Integer
-        Dim reader As SQLiteDataReader
+        Dim reader As SQLiteDataReader = Nothing
 
         If TblOnly Then
             TblName = "TblScadLayerCtrl"
@@ -252,6 +252,8 @@ Partial Public Class Database
         Catch exp As Exception
             _lastErrorMessage = exp.Message
             LoadLayerControls = 10000
+        Finally
+            If reader IsNot Nothing Then reader.Close()
         End Try
     End Function
 
