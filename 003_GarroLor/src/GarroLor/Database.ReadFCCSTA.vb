@@ -47,7 +47,7 @@ Partial Public Class Database
             Dim da As Integer = 1       '連番
             Dim i As Integer            '列数
             _command.CommandText = whereinfo
-            Dim dtrd As SQLiteDataReader = _command.ExecuteReader
+            Using dtrd As SQLiteDataReader = _command.ExecuteReader
             While True
                 dtrd.Read()
                 If dtrd.HasRows = False Then
@@ -191,6 +191,7 @@ Partial Public Class Database
                 ra = 10000
             End If
             dtrd.Close()
+            End Using
         Catch se As SQLiteException
             ' For SQLite errors only the code is returned; _lastErrorMessage is not updated.
             ra = se.ErrorCode
