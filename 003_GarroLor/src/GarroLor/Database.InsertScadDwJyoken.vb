@@ -598,9 +598,9 @@ Partial Public Class Database
         sql += "@TableName ,"
         sql += "@UseFlag )"
         Try
-            ' The loop does not stop when InsertScadTekkin returns a nonzero value. A later pass
-            ' overwrites ret, so only the last record's result reaches the caller unless an
-            ' exception ends the loop.
+            ' The loop stops when InsertScadTekkin returns a nonzero value, so that value reaches
+            ' the caller. Otherwise the last record's result is returned unless an exception ends
+            ' the loop.
             For idx = 1 To UBound(records)
                 ' Cleared on every pass because the same four names are added again, and the call
                 ' at the end of the loop may leave other parameters on the shared command.
@@ -623,6 +623,9 @@ Partial Public Class Database
                 ' TableNo of the control row just inserted. The row count from ExecuteNonQuery is
                 ' overwritten by this result, so only this call's result is kept for each pass.
                 ret = InsertScadTekkin(tblId, idx, records(idx), isTable)
+                If ret <> 0 Then
+                    Exit For
+                End If
             Next idx
         Catch ex As SQLiteException
             ' Ends the loop at the first SQLite error and returns its code. Control rows and
