@@ -67,6 +67,7 @@ Partial Public Class Database
                 End If
 
                 ret = InsertLayerRows(tableID, i, data(i).Layer, byTable)
+                If ret <> 0 Then Exit For
 
             Next
         Catch e4 As SQLiteException
