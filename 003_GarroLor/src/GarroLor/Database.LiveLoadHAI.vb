@@ -147,6 +147,7 @@ Partial Public Class Database
                 ' The points are keyed by the header's GID. That value becomes the result for this
                 ' header, replacing the header insert's result.
                 RetCode = SaveLiveLoadHaiPoints(wdata(R).GID, wdata(R).Point)
+                If RetCode <> 0 Then Exit For
 
             Next
         Catch ex As SQLite.SQLiteException
