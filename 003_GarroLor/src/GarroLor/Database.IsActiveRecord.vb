@@ -785,7 +785,7 @@ ReadSkip:
         End If
         zToriName = DBD(1).Zname
 
-        Return False
+        Return True
     End Function
 
     Public Function GetHVID(ByVal Flag As Integer _
