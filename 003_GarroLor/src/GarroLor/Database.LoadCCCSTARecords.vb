@@ -25,6 +25,7 @@ Partial Public Class Database
         Dim rs As SQLiteDataReader     'ÉfÅ[É^é˚ì¸ÉèÅ[Éã
 
         intRet = 0
+        rs = Nothing
         ' This gives the caller a valid array with only slot 0, even when the method returns early
         ' because the table is empty.
         ReDim ShapeYoung(0)
@@ -234,8 +235,6 @@ Partial Public Class Database
                 intRet = 10000
             End If
 
-            rs.Close()
-
         Catch ex As SQLiteException
             ' A database error returns SQLite's own code and does not set _lastErrorMessage.
             intRet = ex.ErrorCode
@@ -244,6 +243,10 @@ Partial Public Class Database
             ' the message and returns 10000.
             _lastErrorMessage = ex.Message
             intRet = 10000
+        Finally
+            If rs IsNot Nothing Then
+                rs.Close()
+            End If
         End Try
 
         ' This method only ever clears _succeeded. A zero result leaves it as it was.
