@@ -17,7 +17,7 @@ Partial Public Class Database
         Dim i As Integer, j As Integer
         Dim sKIND As String = "GGG"
         Dim kErr As Integer = 0
-        Dim SQLdr As SQLiteDataReader
+        Dim SQLdr As SQLiteDataReader = Nothing
 
         ' Callers always get a fresh array, even on the early return below.
         ReDim GGG(0)
@@ -512,6 +512,9 @@ Partial Public Class Database
         Catch oExcept3 As Exception
             _lastErrorMessage = oExcept3.Message
             kErr = 10000
+
+        Finally
+            If SQLdr IsNot Nothing Then SQLdr.Close()
 
         End Try
 
