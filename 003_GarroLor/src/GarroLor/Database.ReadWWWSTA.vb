@@ -16,7 +16,7 @@ Partial Public Class Database
         Dim MaxWAC As Integer
         Dim sKIND As String = "", sSQL As String, sWhere As String = ""
         Dim i As Integer
-        Dim rc As SQLiteDataReader
+        Dim rc As SQLiteDataReader = Nothing
         Dim ErrorNo As Integer = 0
 
         ' Index 0 is never filled and data starts at 1. This early ReDim means callers get a
@@ -248,6 +248,10 @@ Partial Public Class Database
             ' of rdata when more rows come back than were counted.
             _lastErrorMessage = ex.Message
             ErrorNo = 10000
+        Finally
+            If rc IsNot Nothing AndAlso Not rc.IsClosed Then
+                rc.Close()
+            End If
         End Try
         If ErrorNo <> 0 Then
             ' This method only ever clears _succeeded and never sets it to True.
