@@ -38,7 +38,7 @@ Partial Public Class Database
             ReDim rdata(rcnt)
         End If
 
-        Dim rd As SQLiteDataReader
+        Dim rd As SQLiteDataReader = Nothing
         ' Every slot, including 0, gets a fresh instance first, so a row lacking a column still
         ' yields a usable record.
         For i = 0 To rcnt
@@ -239,6 +239,10 @@ Partial Public Class Database
             ' 10000.
             _lastErrorMessage = ex.Message
             err = 10000
+        Finally
+            If rd IsNot Nothing AndAlso Not rd.IsClosed Then
+                rd.Close()
+            End If
         End Try
 
         ' A failure clears _succeeded, but this method never sets it back to True.
