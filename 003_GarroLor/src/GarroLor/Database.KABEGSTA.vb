@@ -221,24 +221,28 @@ Partial Public Class Database
                     .Parameters.Add("@NSBB", DbType.Int16).Value = wdata(i).SubPartCount
                     .Parameters.Add("@NBRA", DbType.Int16).Value = wdata(i).NBRA
                     .CommandText = wSql
-                    ' wret holds only the latest result. Each WriteParts call below, and the next
-                    ' layout, replaces it.
+                    ' wret holds the latest result, and the loop stops at the first one that
+                    ' is not 0.
                     wret = .ExecuteNonQuery()
                     If wret > 0 Then
                         wret = 0
                     Else
                         wret = 10000
                     End If
+                    If wret <> 0 Then Exit For
                     ' The counts decide whether parts are written, but WriteParts writes every
                     ' entry from 1 to the array's upper bound, not just that many.
                     If wdata(i).MainPartCount > 0 Then
                         wret = WriteParts("SPP", wdata(i).Fugo, wdata(i).MABAH)
+                        If wret <> 0 Then Exit For
                     End If
                     If wdata(i).SubPartCount > 0 Then
                         wret = WriteParts("SBB", wdata(i).Fugo, wdata(i).SubParts)
+                        If wret <> 0 Then Exit For
                     End If
                     If wdata(i).NBRA > 0 Then
                         wret = WriteParts("BRA", wdata(i).Fugo, wdata(i).VerticalParts)
+                        If wret <> 0 Then Exit For
                     End If
 
                 Next i
