@@ -104,9 +104,10 @@ Partial Public Class Database
             ' WriteHAIGID runs with AutoAccess off so it uses the connection opened above and does
             ' not open or close it on its own. The table then holds a single row with GIDMAX 0,
             ' and this call reports success.
+            Dim savedAutoAccess As Boolean = AutoAccess
             AutoAccess = False
             WriteHAIGID(rdata)
-            AutoAccess = True
+            AutoAccess = savedAutoAccess
 
             ' オートアクセスの場合、データベースを閉じる
             If AutoAccess Then Close()
