@@ -168,7 +168,7 @@ Partial Public Class Database
     Public Function ReadNNNHAI(ByRef rdatas() As FileFormat.NNNHAIxStructure, Optional whereinfo As String = "SELECT * FROM NNNHAI") As Integer
 
         Dim rtn As Integer = 0
-        Dim records As System.Data.SQLite.SQLiteDataReader
+        Dim records As System.Data.SQLite.SQLiteDataReader = Nothing
         Dim R_CNT As Integer
         Dim COL_CNT As Integer
         ' The caller always gets a valid array, even when 0 is returned early for an empty table.
@@ -284,6 +284,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             rtn = 10000
+        Finally
+            If records IsNot Nothing AndAlso records.IsClosed = False Then records.Close()
         End Try
 
         If rtn <> 0 Then
