@@ -43,7 +43,7 @@ Namespace GarroLor
             End If
 
             sqlst = "SELECT * FROM KEI001"
-            Dim r As SQLiteDataReader                           'データリーダー
+            Dim r As SQLiteDataReader = Nothing                 'データリーダー
 
             Try
                 '読込処理
@@ -113,6 +113,8 @@ Namespace GarroLor
                 _lastErrorMessage = ex.Message
                 ret = 10000
                 _succeeded = False
+            Finally
+                If r IsNot Nothing AndAlso Not r.IsClosed Then r.Close()
             End Try
 
             If (AutoAccess = True) Then
@@ -615,7 +617,7 @@ Namespace GarroLor
             End If
 
             sqlst = "SELECT * FROM DWTNAME"
-            Dim r As SQLiteDataReader                           'データリーダー
+            Dim r As SQLiteDataReader = Nothing                 'データリーダー
 
             Try
                 '読込処理
@@ -678,6 +680,8 @@ Namespace GarroLor
                 _lastErrorMessage = ex.Message
                 ret = 10000
                 _succeeded = False
+            Finally
+                If r IsNot Nothing AndAlso Not r.IsClosed Then r.Close()
             End Try
 
             If (AutoAccess = True) Then
