@@ -11,7 +11,7 @@ Partial Public Class Database
     ''' <returns>エラーコード = 0:正常終了</returns>
     Public Function ReadCCCHAI(ByRef rdata() As CCCHAIxStructure, Optional ByVal whereinfo As String = "SELECT * FROM CCCHAI") As Integer
         'SQL文を設定する
-        Dim dr As SQLiteDataReader
+        Dim dr As SQLiteDataReader = Nothing
         Dim errorcode As Integer = 0
         Dim aryCount As Integer
         Dim ri As Integer
@@ -26,7 +26,7 @@ Partial Public Class Database
         End If
 
         ' The count covers the whole table and ignores whereinfo. The array is sized from this
-        ' count, so a filtered query leaves unused fresh instances at the end. A query returning
+        ' count and trimmed to the rows read, when there are any. A query returning
         ' more rows than the table count runs past the array bound and ends with &H2710.
         aryCount = Me.GetRecordNumber("CCCHAI", "")
         If aryCount < 1 Then
@@ -270,6 +270,8 @@ Partial Public Class Database
             ' This is reported as &H2710, whereas an empty table returns 0.
             If ri < 2 Then
                 errorcode = &H2710
+            Else
+                ReDim Preserve rdata(ri - 1)
             End If
 
             dr.Close()
@@ -282,6 +284,10 @@ Partial Public Class Database
             ' Conversion errors and out-of-range row indexes also end up here.
             _lastErrorMessage = ex.Message
             errorcode = &H2710
+        Finally
+            If dr IsNot Nothing AndAlso Not dr.IsClosed Then
+                dr.Close()
+            End If
         End Try
         ' _succeeded is only ever cleared here, never set back to True.
         If errorcode <> 0 Then
