@@ -130,10 +130,11 @@ Partial Public Class Database
                 ' differs.
                 sql = "SELECT * FROM CCCSTA WHERE Fugo = '" & newColumn.Fugo.Replace("'", "''") & "' AND Bkai<=" & bottomZ & " AND TKai>=" & bottomZ & " AND Bkai<=" & topZ & " AND TKai>=" & topZ
                 Dim newSections(0) As FileFormat.CCCSTAxStructure
-                ' This read's code overwrites the one from the old-side read, so only the new-side
-                ' read decides whether the sections are compared below. A failure in the first
-                ' read alone does not stop the comparison.
-                result = ReadCCCSTA(newSections, sql)
+                ' This read runs only when the old-side read returned 0 or 10000, so a failure in
+                ' either read stops the comparison below and its code stays in result.
+                If result = 0 Or result = 10000 Then
+                    result = ReadCCCSTA(newSections, sql)
+                End If
                 '修正で該当する階データが無い場合考えておく
                 If result = 10000 Then
                     ' Same clearing for the new side, so a symbol with no section at these floors
