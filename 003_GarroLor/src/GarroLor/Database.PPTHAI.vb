@@ -168,7 +168,7 @@ Partial Public Class Database
     Public Function ReadPPTHAI(ByRef rdatas() As FileFormat.PPTHAIxStructure, Optional ByVal whereinfo As String = "SELECT * FROM PPTHAI") As Integer
         ReadPPTHAI = 0
 
-        Dim dr As SQLite.SQLiteDataReader
+        Dim dr As SQLite.SQLiteDataReader = Nothing
 
         ' Makes sure the caller gets a valid array holding only slot 0 when the method returns
         ' early.
@@ -291,6 +291,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             ReadPPTHAI = 10000
+        Finally
+            If dr IsNot Nothing AndAlso Not dr.IsClosed Then dr.Close()
         End Try
         If ReadPPTHAI <> 0 Then
             _succeeded = False
