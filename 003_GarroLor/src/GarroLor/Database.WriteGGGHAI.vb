@@ -114,11 +114,13 @@ Partial Public Class Database
                         x2 = 0
                         For j2 = 1 To y
                             ' A stored beam counts as kept when its GID matches, or when its node
-                            ' pair matches in the same direction only. Unlike the lookup query, a
-                            ' reversed pair is not treated as a match here.
+                            ' pair matches in either direction. As in the lookup query, a
+                            ' reversed pair is treated as a match here.
                             If JobData.GGhai(x).GroupId6 = wdata(j2).GroupId6 Or _
                                ((JobData.GGhai(x).SNodeID = wdata(j2).SNodeID) And _
-                               (JobData.GGhai(x).ENodeID = wdata(j2).ENodeID)) Then
+                               (JobData.GGhai(x).ENodeID = wdata(j2).ENodeID)) Or _
+                               ((JobData.GGhai(x).SNodeID = wdata(j2).ENodeID) And _
+                               (JobData.GGhai(x).ENodeID = wdata(j2).SNodeID)) Then
                                 ' x2 is a found flag, set to 1 as soon as any input record
                                 ' matches.
                                 x2 = 1
