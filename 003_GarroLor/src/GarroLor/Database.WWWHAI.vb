@@ -159,12 +159,14 @@ Partial Public Class Database
                     WriteWWWHAI = 0
                 Else
                     WriteWWWHAI = 10000
+                    Exit For
                 End If
 
 
                 ' Points are stored under this wall's GroupId11, which ReadWWWHAI later uses to
                 ' load them back.
                 WriteWWWHAI = WritePoints(wdata(i).GroupId11, wdata(i).Point)
+                If Not WriteWWWHAI = 0 Then Exit For
 
             Next
 
