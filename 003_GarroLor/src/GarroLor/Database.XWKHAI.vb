@@ -283,7 +283,7 @@ Partial Public Class Database
     ''' <returns></returns>
     Private Function LoadWalls(ByRef xKHAI() As FileFormat.XWKHAIxStructure, Optional ByVal xSQL As String = "Select * FROM XWKHAI") As Integer
 
-        Dim rd As SQLiteDataReader
+        Dim rd As SQLiteDataReader = Nothing
         Dim xErrCode As Integer
         Dim i As Integer
         Dim xCnt As Integer
@@ -395,6 +395,10 @@ Partial Public Class Database
             _lastErrorMessage = ex.Message
             xErrCode = 10000
             ReDim xKHAI(0)
+        Finally
+            If rd IsNot Nothing AndAlso Not rd.IsClosed Then
+                rd.Close()
+            End If
         End Try
 
         '戻り値の設定
