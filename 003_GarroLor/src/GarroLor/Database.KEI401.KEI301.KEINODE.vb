@@ -16,7 +16,7 @@ Partial Public Class Database
 
 
         If AutoAccess Then Open()
-        Dim MyReader As SQLiteDataReader
+        Dim MyReader As SQLiteDataReader = Nothing
 
 
         ' Axes and storeys are numbered from 1, so slot 0 is not set.
@@ -102,6 +102,8 @@ Partial Public Class Database
             _lastErrorMessage = ex.Message
             err = 10000
             _succeeded = False
+        Finally
+            If MyReader IsNot Nothing AndAlso Not MyReader.IsClosed Then MyReader.Close()
         End Try
 
 
@@ -337,8 +339,8 @@ Partial Public Class Database
             rdata(i) = New FileFormat.KEI401xStructure()
         Next
 
+        Dim MyReader As SQLiteDataReader = Nothing
         Try
-            Dim MyReader As SQLiteDataReader
 
             _command.CommandText = cmdTEXT
             MyReader = _command.ExecuteReader
@@ -393,6 +395,8 @@ Partial Public Class Database
             _lastErrorMessage = ex.Message
             err = 10000
             _succeeded = False
+        Finally
+            If MyReader IsNot Nothing AndAlso Not MyReader.IsClosed Then MyReader.Close()
         End Try
 
 
@@ -489,8 +493,8 @@ Partial Public Class Database
         cmdTEXT = "SELECT * FROM KEI301"
 
 
+        Dim MyReader As SQLiteDataReader = Nothing
         Try
-            Dim MyReader As SQLiteDataReader
 
             _command.CommandText = cmdTEXT
             MyReader = _command.ExecuteReader
@@ -529,6 +533,8 @@ Partial Public Class Database
             _lastErrorMessage = ex.Message
             err = 10000
             _succeeded = False
+        Finally
+            If MyReader IsNot Nothing AndAlso Not MyReader.IsClosed Then MyReader.Close()
         End Try
 
         If AutoAccess Then Close()
