@@ -259,11 +259,13 @@ Partial Public Class Database
                     ret = 0
                 Else
                     ret = 10000
+                    Exit For
                 End If
 
                 '-----------------------------------------
                 'ポイント情報を書き込む
                 ret = WriteSlbPoints(wdata(i).GID, wdata(i).Point)
+                If ret <> 0 Then Exit For
                 '-----------------------------------------
 
             Next i
