@@ -107,12 +107,17 @@ Partial Public Class Database
         ' No transaction is opened here. If a row fails, the loop stops and the rows inserted
         ' before it stay in the table.
         Try
+            ' IDs continue after the highest ID already stored, so rows kept for other member
+            ' types do not clash with the new rows.
+            _command.Parameters.Clear()
+            _command.CommandText = "SELECT IFNULL(MAX(ID), 0) FROM JTBOLT"
+            Dim lngIdBase As Integer = CInt(_command.ExecuteScalar())
             For lngCount1 = 1 To UBound(JTBOLTdata)
 
                 _command.Parameters.Clear()
 
                 '***項目のセット
-                _command.Parameters.Add("@ID", DbType.Int16).Value = lngCount1
+                _command.Parameters.Add("@ID", DbType.Int16).Value = lngIdBase + lngCount1
 
                 ' A non-empty BuzaiType overrides every element's own Buzai. This keeps the
                 ' inserted rows in step with the rows that CreateJtBoltTable deleted for that
