@@ -40,10 +40,11 @@ Partial Public Class Database
         ' SELECT * is safe to reorder because each value is matched by column name below, not by
         ' position.
         Dim strSql As String = "SELECT * FROM CJJPLAN"
+        Dim sdr As SQLite.SQLiteDataReader = Nothing
         Try
             _command.CommandText = strSql
 
-            Dim sdr As SQLite.SQLiteDataReader = _command.ExecuteReader
+            sdr = _command.ExecuteReader
 
             'フィールドの値を取得できるようにする
             Dim rowcnt As Integer = 1
@@ -219,6 +220,8 @@ Partial Public Class Database
             ' Conversion failures and array index errors end up here as 10000, and records filled
             ' before the failure stay in the array.
             errFlg = 10000
+        Finally
+            If sdr IsNot Nothing AndAlso Not sdr.IsClosed Then sdr.Close()
         End Try
 
         ' This method only ever clears _succeeded, so a True value seen after a call comes from
