@@ -45,12 +45,13 @@ Partial Public Class Database
 
         ' The query has no ORDER BY, so array order follows the order SQLite returns rows in.
         Dim sqlstr As String = "SELECT * FROM CJJSTA"
+        Dim r As SQLiteDataReader = Nothing
         Try
 
             ' The shared command object is reused, so its previous CommandText is overwritten
             ' here.
             _command.CommandText = sqlstr
-            Dim r As SQLiteDataReader = _command.ExecuteReader()
+            r = _command.ExecuteReader()
 
             ' The counter is reused as the write index, starting at slot 1. The array was sized
             ' from the count taken before this query, so it holds only as many rows as that count.
@@ -316,6 +317,8 @@ Partial Public Class Database
             ' The same 10000 is returned when no row was read, so the stored message is what tells
             ' the two cases apart.
             intRet = 10000
+        Finally
+            If r IsNot Nothing AndAlso Not r.IsClosed Then r.Close()
         End Try
 
         ' This method only ever clears _succeeded and never sets it back to True, so one failure
