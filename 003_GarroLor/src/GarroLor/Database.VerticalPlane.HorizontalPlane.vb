@@ -17,7 +17,7 @@ Partial Public Class Database
     Private Function ReadNodeRecords(ByVal TableName As String, ByRef Data() As KEINODExStructure, Optional ByVal WhereInfo As String = "") As Integer
         Dim i, n As Integer
         Dim szSQL As String
-        Dim di As SQLiteDataReader
+        Dim di As SQLiteDataReader = Nothing
         Dim ret, cnt As Integer
 
         ret = 0
@@ -127,6 +127,8 @@ Partial Public Class Database
             ret = 10000
             _succeeded = False
             Exit Try
+        Finally
+            If di IsNot Nothing AndAlso Not di.IsClosed Then di.Close()
         End Try
 
         If AutoAccess Then Call Close()
