@@ -38,8 +38,8 @@ Partial Public Class Database
 
         Dim strSQL As String
         strSQL = "SELECT * FROM CJTSTA"
+        Dim SQLite As SQLiteDataReader = Nothing
         Try
-            Dim SQLite As SQLiteDataReader
             _command.CommandText = strSQL
             SQLite = _command.ExecuteReader
 
@@ -221,7 +221,6 @@ Partial Public Class Database
             ' iCnt still at 1 means no row was read even though the count was at least 1, and that
             ' is reported as failure.
             If iCnt < 2 Then stat = 10000
-            SQLite.Close()
         Catch ex As SQLiteException
             ' Only the SQLite error code is kept on this path. _lastErrorMessage is set only by
             ' the general catch below.
@@ -229,6 +228,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             stat = 10000
+        Finally
+            If SQLite IsNot Nothing Then SQLite.Close()
         End Try
         ' This method only ever sets _succeeded to False and never sets it back to True.
         If stat <> 0 Then _succeeded = False
