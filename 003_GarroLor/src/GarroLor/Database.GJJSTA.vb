@@ -204,7 +204,7 @@ Partial Public Class Database
     ''' table has no rows, the SQLite error code on a database error, and 10000 otherwise.
     ''' </summary>
     Public Function ReadGJJSTA(ByRef GJJSTAdata() As FileFormat.GJJSTAxStructure) As Integer
-        Dim dbr As SQLiteDataReader
+        Dim dbr As SQLiteDataReader = Nothing
         Dim sqlcmd As String
         Dim ix As Integer
         Dim rno As Integer
@@ -345,6 +345,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             result = 10000
+        Finally
+            If dbr IsNot Nothing AndAlso Not dbr.IsClosed Then dbr.Close()
         End Try
 
         If Not result = 0 Then
