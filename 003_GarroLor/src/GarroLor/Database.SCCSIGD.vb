@@ -219,7 +219,7 @@ Partial Public Class Database
         Dim errn As Integer = 0
         Dim lsd As Integer
         Dim sql As String
-        Dim rs As SQLiteDataReader
+        Dim rs As SQLiteDataReader = Nothing
         Dim FieldName As String
         Dim rc As Integer
 
@@ -365,6 +365,8 @@ Partial Public Class Database
         Catch exn As System.Exception
             _lastErrorMessage = exn.Message
             errn = 10000
+        Finally
+            If rs IsNot Nothing AndAlso Not rs.IsClosed Then rs.Close()
         End Try
 
         If errn <> 0 Then _succeeded = False
