@@ -52,12 +52,13 @@ Partial Public Class Database
         ' table does not matter.
         Dim query As String = "SELECT * FROM CCCHP"
 
+        Dim dr As SQLiteDataReader = Nothing
         Try
 
             ' This uses the shared command object. In auto-open mode it runs on the connection
             ' opened at the top of this function.
             _command.CommandText = query
-            Dim dr As SQLiteDataReader = _command.ExecuteReader()
+            dr = _command.ExecuteReader()
 
             ' The row counter is reused as a 1-based write index. After the loop it equals the
             ' number of rows read plus 1.
@@ -354,6 +355,8 @@ Partial Public Class Database
         Catch e0 As Exception
             _lastErrorMessage = e0.Message
             ReadCCCHP = 10000
+        Finally
+            If dr IsNot Nothing AndAlso Not dr.IsClosed Then dr.Close()
         End Try
         ' This only ever clears _succeeded, so a failure recorded by an earlier call stays
         ' recorded after a successful read.
