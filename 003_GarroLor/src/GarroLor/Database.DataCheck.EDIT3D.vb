@@ -151,7 +151,7 @@ Partial Public Class Database
     ''' <param name="DataCheckData">読込みデータの構造体</param>
     Public Function ReadDataCheck(ByRef DataCheckData As FileFormat.DataCheckxStructure) As Integer
         Dim SQL As String
-        Dim Dr As SQLiteDataReader
+        Dim Dr As SQLiteDataReader = Nothing
         Dim s As Integer
         ReadDataCheck = 0
 
@@ -218,6 +218,8 @@ Partial Public Class Database
             _lastErrorMessage = CStr(ex.Message())
             ReadDataCheck = 10000
 
+        Finally
+            If Dr IsNot Nothing AndAlso Not Dr.IsClosed Then Dr.Close()
         End Try
 
         If ReadDataCheck Then _succeeded = False
@@ -375,7 +377,7 @@ Partial Public Class Database
     ''' <param name="EDIT3Ddata">読込みデータの構造体</param>
     Public Function ReadEDIT3D(ByRef EDIT3Ddata As FileFormat.EDIT3DxStructure) As Integer
         Dim SQL As String
-        Dim Dr As SQLiteDataReader
+        Dim Dr As SQLiteDataReader = Nothing
         Dim s, s2 As Integer
         ReadEDIT3D = 0
 
@@ -468,6 +470,8 @@ Partial Public Class Database
             _lastErrorMessage = CStr(ex.Message())
             ReadEDIT3D = 10000
 
+        Finally
+            If Dr IsNot Nothing AndAlso Not Dr.IsClosed Then Dr.Close()
         End Try
 
         If ReadEDIT3D Then _succeeded = False
