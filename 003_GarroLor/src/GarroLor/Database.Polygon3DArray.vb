@@ -123,7 +123,9 @@ Partial Public Class Database
                     iRet = 0
                 End If
                 iRet = SaveSolids(m, Polygon3Ddata(m).Solids)
+                If iRet <> 0 Then Exit For
                 iRet = SaveConnects(m, Polygon3Ddata(m).Connect)
+                If iRet <> 0 Then Exit For
             Next m
         Catch se As SQLiteException
             ' A SQLite failure returns its own error code, and any other exception returns 10000
@@ -159,8 +161,8 @@ Partial Public Class Database
         End If
         Dim i As Integer
         Dim sqlstr As String
-        Dim reader As SQLiteDataReader
-        Dim ReadCount As Integer
+        Dim reader As SQLiteDataReader = Nothing
+        Dim ReadCount, subRet As Integer
 
         Dim ReadID() As Integer
 
@@ -266,9 +268,11 @@ Partial Public Class Database
                     For j = 1 To Polygon3Ddata(i).SolidNum
                         Polygon3Ddata(i).Solids(j) = New FileFormat.Polygon3DArrayxStructure.Polygon3DSolid
                     Next j
-                    iRet = LoadSolids(ReadID(i), Polygon3Ddata(i).Solids)
+                    subRet = LoadSolids(ReadID(i), Polygon3Ddata(i).Solids)
+                    If iRet = 0 Then iRet = subRet
                 End If
-                iRet = LoadConnects(i, Polygon3Ddata(i).Connect)
+                subRet = LoadConnects(i, Polygon3Ddata(i).Connect)
+                If iRet = 0 Then iRet = subRet
             Next i
 
         Catch se As SQLiteException
@@ -276,6 +280,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             iRet = 10000
+        Finally
+            If reader IsNot Nothing AndAlso Not reader.IsClosed Then reader.Close()
         End Try
 
         If iRet <> 0 Then
@@ -484,6 +490,7 @@ Partial Public Class Database
 
                 ' The points of solid k are written under the same RecID and SolID k.
                 SaveSolids = SavePoints(RecID, k, take3Ddata(k).Points)
+                If SaveSolids <> 0 Then Exit For
             Next k
         Catch se As SQLiteException
             SaveSolids = se.ErrorCode
