@@ -83,7 +83,7 @@ Partial Public Class Database
         Dim retInt As Integer = 0
         Dim sql As String
         Dim myReader As SQLiteDataReader
-        Dim rNum, fNum, i, pNum As Integer
+        Dim rNum, fNum, i, pNum, pRet As Integer
         Dim fName As String
 
         sql = "Select * FROM Polygon3DSolid WHERE RecID=" & RecID
@@ -134,9 +134,10 @@ Partial Public Class Database
                     For fNum = 1 To pNum
                         Polygon3DSolid(i).Points(fNum) = New FileFormat.Polygon3DArrayxStructure.Polygon3DPoint
                     Next
-                    ' This replaces retInt on every call. The value returned is the result of the
-                    ' last LoadPoints call, which can also replace the 10000 set above.
-                    retInt = LoadPoints(RecID, i, Polygon3DSolid(i).Points)
+                    ' The first nonzero LoadPoints result is kept in retInt. Later calls do not
+                    ' replace it.
+                    pRet = LoadPoints(RecID, i, Polygon3DSolid(i).Points)
+                    If retInt = 0 Then retInt = pRet
                 End If
             Next
 
@@ -157,7 +158,7 @@ Partial Public Class Database
     Private Function LoadPoints(RecID As Integer, SolId As Integer, ByRef Polygon3DPoint() As FileFormat.Polygon3DArrayxStructure.Polygon3DPoint) As Integer
         Dim retInt As Integer = 0
         Dim sql As String
-        Dim myReader As SQLiteDataReader
+        Dim myReader As SQLiteDataReader = Nothing
         Dim rNum, fNum As Integer
         Dim fName As String
 
@@ -198,6 +199,10 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             retInt = 10000
+        Finally
+            If myReader IsNot Nothing Then
+                myReader.Close()
+            End If
         End Try
 
         Return retInt
@@ -259,6 +264,7 @@ Partial Public Class Database
         End If
 
         Dim strSql As String
+        Dim errInt As Integer = 0
 
         strSql = "INSERT INTO Detail3DArray("
         strSql = strSql & "RecID,"
@@ -401,25 +407,30 @@ Partial Public Class Database
                 retInt = _command.ExecuteNonQuery()
                 If retInt > 0 Then retInt = 0
 
-                ' Each child insert replaces retInt, so only the most recent result reaches the
-                ' checks below.
+                ' Each child insert replaces retInt. The first nonzero result is kept in errInt
+                ' for the checks below.
                 If Detail3Ddata(num).HoopStps IsNot Nothing Then
                     retInt = InsertHoopStps(Detail3Ddata(num).BzType, num, "HoopStps", Detail3Ddata(num).HoopStps)
+                    If errInt = 0 Then errInt = retInt
                 End If
                 If Detail3Ddata(num).Shukins IsNot Nothing Then
                     retInt = InsertShukins(Detail3Ddata(num).BzType, num, Detail3Ddata(num).Shukins)
+                    If errInt = 0 Then errInt = retInt
                 End If
                 If Detail3Ddata(num).SubHoopStp IsNot Nothing Then
                     retInt = InsertSubHoopStps(Detail3Ddata(num).BzType, num, Detail3Ddata(num).SubHoopStp)
+                    If errInt = 0 Then errInt = retInt
                 End If
                 If Detail3Ddata(num).Panels IsNot Nothing Then
                     ' Panels share InsertHoopStps with hoops. The "Panels" argument tells them
                     ' apart.
                     retInt = InsertHoopStps(Detail3Ddata(num).BzType, num, "Panels", Detail3Ddata(num).Panels)
+                    If errInt = 0 Then errInt = retInt
                 End If
                 If Detail3Ddata(num).Teks IsNot Nothing Then
                     ' Unlike the other child inserts, this one does not receive BzType.
                     retInt = InsertKisoKuiSubs(num, Detail3Ddata(num).Teks)
+                    If errInt = 0 Then errInt = retInt
                 End If
             Next
 
@@ -429,6 +440,7 @@ Partial Public Class Database
             _lastErrorMessage = ex.Message
             retInt = 10000
         End Try
+        If retInt = 0 Then retInt = errInt
 
         ' _succeeded is only ever cleared here and never set to True.
         If retInt <> 0 Then
