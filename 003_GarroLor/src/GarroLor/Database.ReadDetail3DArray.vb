@@ -14,7 +14,7 @@ Namespace GarroLor
 
             Dim Retu As Integer
             Dim SqlCmd3 As String
-            Dim DBDR3 As SQLiteDataReader
+            Dim DBDR3 As SQLiteDataReader = Nothing
             Dim Rn As Integer
             Dim FieldCount As Integer
             Dim i As Integer, Kn As Integer
@@ -198,6 +198,8 @@ Namespace GarroLor
             Catch ex As Exception
                 _lastErrorMessage = ex.Message
                 Retu = 10000
+            Finally
+                If DBDR3 IsNot Nothing AndAlso Not DBDR3.IsClosed Then DBDR3.Close()
             End Try
 
             ' This only ever clears _succeeded; nothing in this method sets it back to True.
