@@ -389,10 +389,11 @@ Partial Public Class Database
                 End If
 
                 ' Nested saves run after this row's insert and before the next row is built. They
-                ' catch their own errors, so a failing child does not stop this loop, but its
-                ' return code overwrites result.
+                ' catch their own errors, and a failing child ends this loop with its return
+                ' code kept in result.
                 If hoopStps(i).Solids IsNot Nothing Then
                     result = InsertSolids(bzType, parentName, recId, i, hoopStps(i).Solids)
+                    If result <> 0 Then Exit For
                 End If
 
 
@@ -407,9 +408,7 @@ Partial Public Class Database
 
         End Try
 
-        ' Returns 0 on success, a SQLite error code, or 10000 for any other exception. Each
-        ' statement and child call overwrites result, so the last one in the loop decides the
-        ' value.
+        ' Returns 0 on success, a SQLite error code, or 10000 for any other exception.
         Return result
     End Function
 
@@ -503,6 +502,7 @@ Partial Public Class Database
                     ' Main bar points are passed with the table name as owner and 1 as the last
                     ' index.
                     result = SavePoints(bzType, "Detail3DShukin", recId, i, 1, shukins(i).MainPoints)
+                    If result <> 0 Then Exit For
                 End If
 
 
@@ -511,16 +511,20 @@ Partial Public Class Database
                 ' colliding on the key.
                 If shukins(i).TeiSolid1 IsNot Nothing Then
                     result = InsertSolids(bzType, "TeiSolid1", recId, i, shukins(i).TeiSolid1)
+                    If result <> 0 Then Exit For
                 End If
                 If shukins(i).TeiSolid2 IsNot Nothing Then
                     result = InsertSolids(bzType, "TeiSolid2", recId, i, shukins(i).TeiSolid2)
+                    If result <> 0 Then Exit For
                 End If
                 If shukins(i).Plate1 IsNot Nothing Then
                     result = SavePlates(bzType, "Plate1", recId, i, shukins(i).Plate1)
+                    If result <> 0 Then Exit For
                 End If
 
                 If shukins(i).Plate2 IsNot Nothing Then
                     result = SavePlates(bzType, "Plate2", recId, i, shukins(i).Plate2)
+                    If result <> 0 Then Exit For
                 End If
             Next
 
