@@ -46,6 +46,7 @@ Partial Public Class Database
         Try
             Dim i As Integer, n As Integer = UBound(Plate)
             For i = 1 To n
+                _command.Parameters.Clear()
                 _command.Parameters.Add("@RecID", DbType.Int32).Value = RecID
                 _command.Parameters.Add("@TekID", DbType.Int16).Value = TekID
                 _command.Parameters.Add("@ParentName", DbType.String).Value = ParentName
@@ -68,6 +69,7 @@ Partial Public Class Database
                     ' example "Floor" becomes "FloorDetail3DPlate") and with SolID = i. These two
                     ' values link the points to this plate.
                     rt = SavePoints(BzType, ParentName & "Detail3DPlate", RecID, TekID, i, Plate(i).Points)
+                    If rt <> 0 Then Exit For
                 End If
             Next
         Catch ex As SQLiteException
@@ -164,7 +166,7 @@ Partial Public Class Database
         For i As Integer = 1 To recN
             hpstp(i) = New Detail3DHoopStpxStructure
         Next
-        Dim dr As SQLiteDataReader
+        Dim dr As SQLiteDataReader = Nothing
         Dim fieldnum As Integer, n As Integer
         Dim fieldname As String
 
@@ -245,6 +247,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             rt = 10000
+        Finally
+            If dr IsNot Nothing AndAlso Not dr.IsClosed Then dr.Close()
         End Try
         Return rt
     End Function
