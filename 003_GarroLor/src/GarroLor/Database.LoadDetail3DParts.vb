@@ -26,7 +26,7 @@ Partial Public Class Database
 
         ReDim 図形情報(intNumberOfData)
         Dim IDData(intNumberOfData) As Integer
-        Dim r As SQLiteDataReader
+        Dim r As SQLiteDataReader = Nothing
         ' Every slot gets an instance first, so a NULL column leaves that field at its default.
         For i As Integer = 1 To intNumberOfData
             図形情報(i) = New FileFormat.Detail3DShukinxStructure
@@ -109,6 +109,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             ReadError = 10000
+        Finally
+            If r IsNot Nothing AndAlso Not r.IsClosed Then r.Close()
         End Try
         Return ReadError
     End Function
@@ -132,7 +134,7 @@ Partial Public Class Database
 
         ReDim FukuzokuFigure(intNumberOfData)
         Dim IDData(intNumberOfData) As Integer
-        Dim r As SQLiteDataReader
+        Dim r As SQLiteDataReader = Nothing
         For i As Integer = 1 To intNumberOfData
             FukuzokuFigure(i) = New FileFormat.Detail3DSubHoopStpxStructure
         Next
@@ -181,6 +183,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             ReadError = 10000
+        Finally
+            If r IsNot Nothing AndAlso Not r.IsClosed Then r.Close()
         End Try
         Return ReadError
     End Function
@@ -204,7 +208,7 @@ Partial Public Class Database
 
         ReDim FixFigure(intNumberOfData)
         Dim IDData(intNumberOfData) As Integer
-        Dim r As SQLiteDataReader
+        Dim r As SQLiteDataReader = Nothing
         For i As Integer = 1 To intNumberOfData
             FixFigure(i) = New FileFormat.Detail3DKisoKuiSubxStructure
         Next
@@ -246,6 +250,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             ReadError = 10000
+        Finally
+            If r IsNot Nothing AndAlso Not r.IsClosed Then r.Close()
         End Try
         Return ReadError
     End Function
@@ -270,7 +276,7 @@ Partial Public Class Database
         ' Kept apart from Fig because the points of each block are keyed by both TekID and
         ' BlockID.
         Dim BlockID(intNumberOfData) As Integer
-        Dim r As SQLiteDataReader
+        Dim r As SQLiteDataReader = Nothing
         For i As Integer = 1 To intNumberOfData
             Fig(i) = New FileFormat.Detail3DKisoKuiSubxStructure.Detail3DKisoKuiSubxBlock
         Next
@@ -322,6 +328,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             ReadError = 10000
+        Finally
+            If r IsNot Nothing AndAlso Not r.IsClosed Then r.Close()
         End Try
         Return ReadError
 
