@@ -103,6 +103,7 @@ Partial Public Class Database
         Dim Q As String
         Dim Er As Integer = 0
         Dim i As Integer
+        Dim c As Integer
 
         ' A Nothing array, or one holding only slot 0, counts as nothing to save and returns 0.
         If REFLAYER Is Nothing OrElse UBound(REFLAYER) < 1 Then
@@ -132,16 +133,21 @@ Partial Public Class Database
                 _command.CommandText = Q
                 ' ExecuteNonQuery returns the number of rows inserted. Any positive count is
                 ' turned into the success code 0.
-                Er = _command.ExecuteNonQuery()
-                If Er > 0 Then
-                    Er = 0
+                c = _command.ExecuteNonQuery()
+                If c > 0 Then
+                    c = 0
                 End If
-                ' Each call below assigns Er in turn. With no exception, the value returned is the
-                ' InsertTexts result for the last layer.
-                Er = InsertLines(RefID, i, REFLAYER(i).Line)
-                Er = InsertCircles(RefID, i, REFLAYER(i).Circle)
-                Er = InsertPoints(RefID, i, REFLAYER(i).Point)
-                Er = InsertTexts(RefID, i, REFLAYER(i).Text)
+                If Er = 0 Then Er = c
+                ' Er keeps the first nonzero code returned by the insert above or the calls below,
+                ' across all layers.
+                c = InsertLines(RefID, i, REFLAYER(i).Line)
+                If Er = 0 Then Er = c
+                c = InsertCircles(RefID, i, REFLAYER(i).Circle)
+                If Er = 0 Then Er = c
+                c = InsertPoints(RefID, i, REFLAYER(i).Point)
+                If Er = 0 Then Er = c
+                c = InsertTexts(RefID, i, REFLAYER(i).Text)
+                If Er = 0 Then Er = c
             Next
         Catch ex As SQLiteException
             Er = ex.ErrorCode
@@ -385,7 +391,7 @@ Partial Public Class Database
         ReDim REFLAYER(0)
         Dim Q As String
         Dim fc As Integer
-        Dim rc As System.Data.SQLite.SQLiteDataReader
+        Dim rc As System.Data.SQLite.SQLiteDataReader = Nothing
         Dim Er As Integer
         Dim N As Integer
         Dim g As Integer
@@ -467,6 +473,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             Er = 10000
+        Finally
+            If rc IsNot Nothing AndAlso Not rc.IsClosed Then rc.Close()
         End Try
 
         Return Er
@@ -478,7 +486,7 @@ Partial Public Class Database
     Private Function LoadLines(ByVal RefID As Integer, ByVal LayerID As Integer, ByRef REFLINE() As REFLINExStructure) As Integer
         Dim Q As String
         Dim fc As Integer
-        Dim rc As System.Data.SQLite.SQLiteDataReader
+        Dim rc As System.Data.SQLite.SQLiteDataReader = Nothing
         Dim Er As Integer = 0
         Dim N As Integer
         Dim g As Integer
@@ -548,6 +556,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             Er = 10000
+        Finally
+            If rc IsNot Nothing AndAlso Not rc.IsClosed Then rc.Close()
         End Try
 
         Return Er
@@ -559,7 +569,7 @@ Partial Public Class Database
     Private Function LoadCircles(ByVal RefID As Integer, ByVal LayerID As Integer, ByRef REFCIRCLE() As REFCIRCLExStructure) As Integer
         Dim Q As String
         Dim fc As Integer
-        Dim rc As System.Data.SQLite.SQLiteDataReader
+        Dim rc As System.Data.SQLite.SQLiteDataReader = Nothing
         Dim Er As Integer = 0
         Dim N As Integer
         Dim g As Integer
@@ -620,6 +630,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             Er = 10000
+        Finally
+            If rc IsNot Nothing AndAlso Not rc.IsClosed Then rc.Close()
         End Try
 
         Return Er
@@ -630,7 +642,7 @@ Partial Public Class Database
     Private Function LoadPoints(ByVal RefID As Integer, ByVal LayerID As Integer, ByRef REFPOINT() As REFPOINTxStructure) As Integer
         Dim Q As String
         Dim fc As Integer
-        Dim rc As System.Data.SQLite.SQLiteDataReader
+        Dim rc As System.Data.SQLite.SQLiteDataReader = Nothing
         Dim Er As Integer = 0
         Dim N As Integer
         Dim g As Integer
@@ -685,6 +697,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             Er = 10000
+        Finally
+            If rc IsNot Nothing AndAlso Not rc.IsClosed Then rc.Close()
         End Try
 
         Return Er
