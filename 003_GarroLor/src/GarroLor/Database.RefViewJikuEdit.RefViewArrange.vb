@@ -141,10 +141,13 @@ Partial Public Class Database
                     WriteRefViewJikuEdit = 0
                 Else
                     WriteRefViewJikuEdit = 10000
+                    Exit For
                 End If
 
                 WriteRefViewJikuEdit = SaveFrameRefs(i, wdata(i).ViewRefID)
+                If WriteRefViewJikuEdit <> 0 Then Exit For
                 WriteRefViewJikuEdit = SaveLayers(i, wdata(i).ViewLayer)
+                If WriteRefViewJikuEdit <> 0 Then Exit For
             Next i
 
         Catch [er] As SQLiteException
@@ -414,7 +417,7 @@ Partial Public Class Database
     End Function
     ''' <summary>
     ''' Loads the ViewRefID values of one view into frameRefs(1..n). When the view has no rows, this
-    ''' returns 10000 and frameRefs holds only slot 0. Slots whose column is NULL stay 0.
+    ''' returns 0 and frameRefs holds only slot 0. Slots whose column is NULL stay 0.
     ''' </summary>
     Private Function LoadFrameRefs(ByVal viewId As Integer, ByRef frameRefs() As Integer) As Integer
 
@@ -427,7 +430,7 @@ Partial Public Class Database
         ReDim frameRefs(0)
         count = GetRecordNumber("REFVIEWJIKUEDITFRAME", " WHERE ViewID=" & viewId)
         If count < 1 Then
-            LoadFrameRefs = 10000
+            LoadFrameRefs = 0
             Exit Function
         End If
 
@@ -471,7 +474,7 @@ Partial Public Class Database
     End Function
     ''' <summary>
     ''' Uses the same scheme as LoadFrameRefs for layer names. NULL entries stay "", and a view with
-    ''' no rows returns 10000.
+    ''' no rows returns 0.
     ''' </summary>
     Private Function LoadLayers(ByVal viewId As Integer, ByRef layers() As String) As Integer
 
@@ -484,7 +487,7 @@ Partial Public Class Database
         ReDim layers(0)
         count = GetRecordNumber("REFVIEWJIKUEDITLAYER", " WHERE ViewID=" & viewId)
         If count < 1 Then
-            LoadLayers = 10000
+            LoadLayers = 0
             Exit Function
         End If
         ReDim layers(count)
