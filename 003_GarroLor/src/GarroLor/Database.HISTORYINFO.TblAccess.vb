@@ -122,7 +122,7 @@ Namespace GarroLor
             Dim i As Integer
             Dim ErrorStatus As Integer
             Dim SQLcom As String
-            Dim reader As SQLiteDataReader
+            Dim reader As SQLiteDataReader = Nothing
             Dim NameStr As String
             ErrorStatus = 0
             ' Reset first so the caller never keeps a previous view's array, even on the early
@@ -175,6 +175,8 @@ Namespace GarroLor
             Catch sysex As Exception
                 _lastErrorMessage = sysex.Message
                 ErrorStatus = 10000
+            Finally
+                If reader IsNot Nothing AndAlso Not reader.IsClosed Then reader.Close()
             End Try
             Return ErrorStatus
         End Function
@@ -186,7 +188,7 @@ Namespace GarroLor
             Dim i As Integer
             Dim ErrorStatus As Integer
             Dim SQLcom As String
-            Dim reader As SQLiteDataReader
+            Dim reader As SQLiteDataReader = Nothing
             Dim NameStr As String
             ErrorStatus = 0
             ReDim ViewLayer(0)
@@ -232,6 +234,8 @@ Namespace GarroLor
             Catch sysex As Exception
                 _lastErrorMessage = sysex.Message
                 ErrorStatus = 10000
+            Finally
+                If reader IsNot Nothing AndAlso Not reader.IsClosed Then reader.Close()
             End Try
             Return ErrorStatus
         End Function
@@ -387,7 +391,7 @@ Namespace GarroLor
             Dim i As Integer
             Dim SQLcom As String
             Dim ErrorStatus As Integer
-            Dim reader As SQLiteDataReader
+            Dim reader As SQLiteDataReader = Nothing
             Dim NameStr As String
             ErrorStatus = 0
             ' Replaced on entry, so fields missing from the database keep the structure's
@@ -453,6 +457,8 @@ Namespace GarroLor
             Catch sysex As Exception
                 _lastErrorMessage = sysex.Message
                 ErrorStatus = 10000
+            Finally
+                If reader IsNot Nothing AndAlso Not reader.IsClosed Then reader.Close()
             End Try
 
             If ErrorStatus <> 0 Then
@@ -479,7 +485,7 @@ Namespace GarroLor
             SQLcom += "UpdateDateTime TEXT(20) ,"
             SQLcom += "UpDateUserName TEXT(50) ,"
             SQLcom += "TableVersion Integer(3) ,"
-            SQLcom += "Title TXET(50) ,"
+            SQLcom += "Title TEXT(50) ,"
             SQLcom += "Comment TEXT(100) )"
 
             Try
@@ -589,7 +595,7 @@ Namespace GarroLor
             Dim i As Integer
             Dim SQLcom As String
             Dim ErrorStatus As Integer
-            Dim reader As SQLiteDataReader
+            Dim reader As SQLiteDataReader = Nothing
             Dim NameStr As String
             Dim SelectCon As String
             ErrorStatus = 0
@@ -660,6 +666,8 @@ Namespace GarroLor
             Catch sysex As Exception
                 _lastErrorMessage = sysex.Message
                 ErrorStatus = 10000
+            Finally
+                If reader IsNot Nothing AndAlso Not reader.IsClosed Then reader.Close()
             End Try
 
             If ErrorStatus <> 0 Then
