@@ -201,7 +201,7 @@ Partial Public Class Database
         Dim RetValue As Integer = 0
         Dim Str As String
         Dim SQLstr As String
-        Dim Record As SQLite.SQLiteDataReader
+        Dim Record As SQLite.SQLiteDataReader = Nothing
         Dim colCount As Integer, i As Integer, recCount As Integer, BuzaiCode As Integer
         Dim tmpBuuzai As Integer = -1
         Dim st1, st2, st3, st4, Ret1, Ret2, Ret3, Ret4 As Integer
@@ -326,6 +326,7 @@ Partial Public Class Database
             _lastErrorMessage = ex.Message
             RetValue = 10000
         Finally
+            If Record IsNot Nothing AndAlso Not Record.IsClosed Then Record.Close()
         End Try
         Return RetValue
     End Function
