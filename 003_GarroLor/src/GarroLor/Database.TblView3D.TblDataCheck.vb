@@ -35,9 +35,9 @@ Namespace GarroLor
             ' NULL keep the structure's defaults.
             VIEW3Ddata = New FileFormat.VIEW3DxStructure
             Sqlstr = "Select * FROM TblView3D"
+            Dim SReader As SQLiteDataReader = Nothing
             Try
                 Me._command.CommandText = Sqlstr
-                Dim SReader As SQLiteDataReader
                 SReader = Me._command.ExecuteReader()
 
                 Dim Count As Integer, i As Integer
@@ -130,6 +130,8 @@ Namespace GarroLor
             Catch ex As Exception
                 _lastErrorMessage = ex.Message
                 EndFlg = 10000
+            Finally
+                If SReader IsNot Nothing AndAlso Not SReader.IsClosed Then SReader.Close()
             End Try
 
             ' _succeeded is only ever cleared here, never set back to True, so one failure stays
@@ -283,9 +285,9 @@ Namespace GarroLor
                 Exit Function
             End If
             Sqlstr = "Select * FROM TblDataCheck"
+            Dim SReader As SQLiteDataReader = Nothing
             Try
                 Me._command.CommandText = Sqlstr
-                Dim SReader As SQLiteDataReader
                 SReader = Me._command.ExecuteReader()
 
                 Dim Count As Integer, i As Integer
@@ -320,6 +322,8 @@ Namespace GarroLor
                 _lastErrorMessage = ex.Message
                 EndFlg = 10000
 
+            Finally
+                If SReader IsNot Nothing AndAlso Not SReader.IsClosed Then SReader.Close()
             End Try
             If EndFlg <> 0 Then
                 _succeeded = False
