@@ -86,7 +86,7 @@ Partial Public Class Database
 
         Dim SQLstr As String
         Dim DBerr As Integer = 0
-        Dim DBtbl As System.Data.SQLite.SQLiteDataReader
+        Dim DBtbl As System.Data.SQLite.SQLiteDataReader = Nothing
         Dim i As Integer, j As Integer
         Dim DefData(57) As FileFormat.HIGHBARxStructure
 
@@ -163,6 +163,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             DBerr = 10000
+        Finally
+            If DBtbl IsNot Nothing AndAlso DBtbl.IsClosed = False Then DBtbl.Close()
         End Try
         If DBerr <> 0 Then _succeeded = False
         If AutoAccess = True Then Close() 'データベース切断
@@ -317,7 +319,7 @@ Partial Public Class Database
 
         Dim SQLstr As String
         Dim DBerr As Integer = 0
-        Dim DBtbl As System.Data.SQLite.SQLiteDataReader
+        Dim DBtbl As System.Data.SQLite.SQLiteDataReader = Nothing
         Dim i As Integer, j As Integer
         Dim DefData(58) As FileFormat.KOZAIxStructure
 
@@ -458,6 +460,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             DBerr = 10000
+        Finally
+            If DBtbl IsNot Nothing AndAlso DBtbl.IsClosed = False Then DBtbl.Close()
         End Try
         If DBerr <> 0 Then _succeeded = False
         If AutoAccess = True Then Close() 'データベース切断
