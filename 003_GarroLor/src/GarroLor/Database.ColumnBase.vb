@@ -20,7 +20,7 @@ Partial Public Class Database
         Dim ret As Integer = 0
         Dim i, lastIndex As Integer, recNo As Integer
         Dim defaults(1345) As ColumnBasexStructure
-        Dim reader As System.Data.SQLite.SQLiteDataReader
+        Dim reader As System.Data.SQLite.SQLiteDataReader = Nothing
         Dim sqlError As SQLiteException
         Dim generalError As System.Exception
 
@@ -146,6 +146,8 @@ Partial Public Class Database
             generalError = exGeneral
             _lastErrorMessage = generalError.Message
             ret = 10000
+        Finally
+            If reader IsNot Nothing AndAlso Not reader.IsClosed Then reader.Close()
         End Try
 
         If ret <> 0 Then
