@@ -14,7 +14,7 @@ Partial Public Class Database
         Dim idx As Integer                      'record index
         Dim i As Integer
         Dim sqlstr As String
-        Dim reader As SQLiteDataReader
+        Dim reader As SQLiteDataReader = Nothing
 
         Dim defdat() As FileFormat.ColumnBasexStructure
         Dim fs As String
@@ -135,6 +135,8 @@ Partial Public Class Database
         Catch excpt As Exception
             _lastErrorMessage = excpt.Message
             ReadColumnBase = 10000
+        Finally
+            If reader IsNot Nothing AndAlso Not reader.IsClosed Then reader.Close()
         End Try
         '2012.10.03
         If (ReadColumnBase <> 0) Then
