@@ -145,6 +145,7 @@ Partial Public Class Database
                 ErrCode = 0
                 For i = 1 To No
                     ErrCode = LoadRolLRecords(RolLCtrl(i).TblID, RolLCtrl(i).TblRolL, SystemFlag)
+                    If ErrCode <> 0 Then Exit For
                 Next
             End If
         Catch ex As SQLiteException
@@ -180,9 +181,7 @@ Partial Public Class Database
         If AutoAccess = True Then
             Open()
         End If
-        ' Existing rows are cleared only when the CREATE statement reports a negative count.
-        ' Otherwise the inserts go into rows that are already there, and a repeated TblID breaks
-        ' the primary key and ends the loop with the SQLiteException code.
+        ' The create calls clear any existing rows, so the inserts below replace the stored list.
         CreateRolLCtrlTable(SystemFlag)
         CreateRolLTable(SystemFlag)
 
@@ -213,6 +212,7 @@ Partial Public Class Database
                     ErrCode = 0
                 End If
                 ErrCode = SaveRolLRecords(i, RolLCtrl(i).TblRolL, SystemFlag)
+                If ErrCode <> 0 Then Exit For
             Next
         Catch ex As SQLiteException
             ErrCode = ex.ErrorCode
@@ -326,9 +326,8 @@ Partial Public Class Database
         Msg &= "UseFlag TEXT(1) )"
         Try
             _command.CommandText = Msg
-            If _command.ExecuteNonQuery() < 0 Then
-                ClearTable(BufTblName)
-            End If
+            _command.ExecuteNonQuery()
+            ClearTable(BufTblName)
         Catch ex As Exception
             Result = False
         End Try
@@ -355,14 +354,13 @@ Partial Public Class Database
         Msg &= "R1 REAL ,"
         Msg &= "R2 REAL ,"
         Msg &= "MM Integer(3) ,"
-        ' The key pair is the table number plus the row position inside that table. Saving the
-        ' same table number twice breaks this key.
+        ' The key pair is the table number plus the row position inside that table. The table is
+        ' cleared first, so a table number saved again does not break this key.
         Msg &= "Primary Key(TblID,ID))"
         Try
             _command.CommandText = Msg
-            If _command.ExecuteNonQuery() < 0 Then
-                ClearTable(BufTblName)
-            End If
+            _command.ExecuteNonQuery()
+            ClearTable(BufTblName)
         Catch ex As Exception
             Result = False
         End Try
@@ -564,6 +562,7 @@ Partial Public Class Database
                         ErrCode = 0
                     End If
                     ErrCode = InsertTblMateFcRows(i, TblMateFcCtrlData(i).MateFC)
+                    If ErrCode <> 0 Then Exit For
                 Next i
             End With
         Catch ex As SQLiteException
