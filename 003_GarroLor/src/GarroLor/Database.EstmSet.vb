@@ -20,7 +20,7 @@ Namespace GarroLor
             Dim RecordNum As Integer
             Dim SQL As String
             Dim SqlResult As Integer = 0
-            Dim Reader As SQLite.SQLiteDataReader
+            Dim Reader As SQLite.SQLiteDataReader = Nothing
             Dim MaxLoop As Integer
             Dim FldIndex As Integer
             Dim FldName As String
@@ -180,6 +180,8 @@ Namespace GarroLor
                 _lastErrorMessage = ex.Message
                 SqlResult = 10000
                 _succeeded = False
+            Finally
+                If Reader IsNot Nothing AndAlso Not Reader.IsClosed Then Reader.Close()
             End Try
 
 
