@@ -12,7 +12,7 @@ Partial Public Class Database
         Dim result As Integer = 0
         Dim sql As String
         Dim whereClause As String
-        Dim reader As SQLite.SQLiteDataReader
+        Dim reader As SQLite.SQLiteDataReader = Nothing
         Dim tableName As String
         Dim found As Boolean = False
 
@@ -87,11 +87,15 @@ Partial Public Class Database
                 result = 10000 'NO DATA
             End If
         Catch dExcept As SQLite.SQLiteException
-            ' If an exception is thrown after ExecuteReader, the Close call above is skipped.
+            ' If an exception is thrown after ExecuteReader, the Finally block below closes the reader.
             result = dExcept.ErrorCode
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             result = 10000
+        Finally
+            If reader IsNot Nothing AndAlso Not reader.IsClosed Then
+                reader.Close()
+            End If
         End Try
         Return result
 
