@@ -17,7 +17,7 @@ Partial Public Class Database
         Dim i As Integer
         Dim reccnt As Integer
         Dim sqlColName As String
-        Dim sqlValue As SQLiteDataReader
+        Dim sqlValue As SQLiteDataReader = Nothing
 
         ' Any array the caller passed in is discarded. Even on the early return, the caller gets a
         ' one-element array, and its only slot is never filled.
@@ -58,6 +58,10 @@ Partial Public Class Database
             Do
                 sqlValue.Read()
                 If sqlValue.HasRows = False Then Exit Do
+                If cnt_r > UBound(rdatas) Then
+                    ReDim Preserve rdatas(cnt_r)
+                    rdatas(cnt_r) = New FileFormat.GGGHAIxStructure()
+                End If
                 ' Under Option Strict Off, each Item value is converted when assigned. A value
                 ' that cannot convert to the field's type throws, and the general handler reports
                 ' it as 10000.
@@ -323,6 +327,8 @@ Partial Public Class Database
             ' but the query returned none.
             If cnt_r < 2 Then
                 result = 10000
+            Else
+                ReDim Preserve rdatas(cnt_r - 1)
             End If
         Catch ex As SQLiteException
             ' Only the error code is kept here. _lastErrorMessage is set only by the general
@@ -331,6 +337,8 @@ Partial Public Class Database
         Catch ex2 As Exception
             _lastErrorMessage = ex2.Message
             result = 10000
+        Finally
+            If sqlValue IsNot Nothing AndAlso Not sqlValue.IsClosed Then sqlValue.Close()
         End Try
         ' _succeeded is only ever set to False here and is never reset to True, so after a
         ' successful read it keeps its previous value.
