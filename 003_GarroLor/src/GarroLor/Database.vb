@@ -253,6 +253,8 @@ Partial Public Class Database
         tmpQuerySQL = "VACUUM"
         _command.CommandText = tmpQuerySQL
         Try
+            _command.Transaction.Commit()
+            _command.Transaction = Nothing
             _command.ExecuteNonQuery()
         Catch ex As SQLiteException
             result = ex.ErrorCode
@@ -260,6 +262,7 @@ Partial Public Class Database
             _lastErrorMessage = ex2.Message
             result = 10000
         End Try
+        If _command.Transaction Is Nothing Then BeginTransaction()
         Return result
     End Function
 #End Region
@@ -392,8 +395,7 @@ Partial Public Class Database
         Try
             _command.CommandText = tmpQuerySQL
             If Not _command.ExecuteNonQuery() = 0 Then bRet = False
-            _command.CommandText = "VACUUM"
-            If _command.ExecuteNonQuery() <> 0 Then bRet = False
+            If VACUUM() <> 0 Then bRet = False
         Catch ex As Exception
             bRet = False
         End Try
