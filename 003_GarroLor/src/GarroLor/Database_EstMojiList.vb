@@ -17,7 +17,7 @@ Partial Public Class Database
         Dim sql As String, where As String = ""
         Dim sql_where As String = ""
         Dim I As Integer, ii As Integer
-        Dim myreader As SQLiteDataReader
+        Dim myreader As SQLiteDataReader = Nothing
         Dim args As String
         Dim TableName As String = "EstDanGListSlabKaburi"
         ReDim rdata(0)
@@ -141,6 +141,8 @@ Partial Public Class Database
                 _lastErrorMessage = ex.Message
                 myState = 10000
                 'Set error
+            Finally
+                If myreader IsNot Nothing AndAlso Not myreader.IsClosed Then myreader.Close()
             End Try
 
         End With
@@ -165,7 +167,7 @@ Partial Public Class Database
         Dim I As Integer, ii As Integer
         Dim myState As Integer
         Dim sql As String
-        Dim myreader As SQLiteDataReader
+        Dim myreader As SQLiteDataReader = Nothing
         Dim args As String
         Dim TableName As String
         Dim DefData() As FileFormat.EstMojiListCtrlxStructure = DefaultDataSet.SetDefaultEstMojiList()
@@ -245,19 +247,19 @@ Partial Public Class Database
                     ' Each list is loaded by the TableId read from its own control row, so the
                     ' child rows must be stored under that ID.
                     For ii = 1 To I
-                        myState = LoadEstMojiListCommon(EstMojiListCtrl(ii).TableId, EstMojiListCtrl(ii).Common, SystemFlag)
-                        myState = LoadEstMojiListHariPosName(EstMojiListCtrl(ii).TableId, EstMojiListCtrl(ii).HariPosName, SystemFlag)
-                        myState = LoadEstMojiListTekkinName(EstMojiListCtrl(ii).TableId, EstMojiListCtrl(ii).TekName, SystemFlag)
-                        myState = LoadEstMojiListCCC(EstMojiListCtrl(ii).TableId, EstMojiListCtrl(ii).ListCCC, SystemFlag)
-                        myState = LoadEstMojiListGGG(EstMojiListCtrl(ii).TableId, EstMojiListCtrl(ii).ListGGG, SystemFlag)
-                        myState = LoadEstMojiListBRA(EstMojiListCtrl(ii).TableId, EstMojiListCtrl(ii).ListBRA, SystemFlag)
-                        myState = LoadEstMojiListWWW(EstMojiListCtrl(ii).TableId, EstMojiListCtrl(ii).ListWWW, SystemFlag)
-                        myState = LoadEstMojiListBWW(EstMojiListCtrl(ii).TableId, EstMojiListCtrl(ii).ListBWW, SystemFlag)
-                        myState = LoadEstMojiListSSS(EstMojiListCtrl(ii).TableId, EstMojiListCtrl(ii).ListSSS, SystemFlag)
-                        myState = LoadEstMojiListKUI(EstMojiListCtrl(ii).TableId, EstMojiListCtrl(ii).ListKUI, SystemFlag)
-                        myState = LoadEstMojiListKUS(EstMojiListCtrl(ii).TableId, EstMojiListCtrl(ii).ListKUS, SystemFlag)
-                        myState = LoadEstMojiListCJJ(EstMojiListCtrl(ii).TableId, EstMojiListCtrl(ii).ListCJJ, SystemFlag)
-                        myState = LoadEstMojiListGJJ(EstMojiListCtrl(ii).TableId, EstMojiListCtrl(ii).ListGJJ, SystemFlag)
+                        If myState = 0 Then myState = LoadEstMojiListCommon(EstMojiListCtrl(ii).TableId, EstMojiListCtrl(ii).Common, SystemFlag)
+                        If myState = 0 Then myState = LoadEstMojiListHariPosName(EstMojiListCtrl(ii).TableId, EstMojiListCtrl(ii).HariPosName, SystemFlag)
+                        If myState = 0 Then myState = LoadEstMojiListTekkinName(EstMojiListCtrl(ii).TableId, EstMojiListCtrl(ii).TekName, SystemFlag)
+                        If myState = 0 Then myState = LoadEstMojiListCCC(EstMojiListCtrl(ii).TableId, EstMojiListCtrl(ii).ListCCC, SystemFlag)
+                        If myState = 0 Then myState = LoadEstMojiListGGG(EstMojiListCtrl(ii).TableId, EstMojiListCtrl(ii).ListGGG, SystemFlag)
+                        If myState = 0 Then myState = LoadEstMojiListBRA(EstMojiListCtrl(ii).TableId, EstMojiListCtrl(ii).ListBRA, SystemFlag)
+                        If myState = 0 Then myState = LoadEstMojiListWWW(EstMojiListCtrl(ii).TableId, EstMojiListCtrl(ii).ListWWW, SystemFlag)
+                        If myState = 0 Then myState = LoadEstMojiListBWW(EstMojiListCtrl(ii).TableId, EstMojiListCtrl(ii).ListBWW, SystemFlag)
+                        If myState = 0 Then myState = LoadEstMojiListSSS(EstMojiListCtrl(ii).TableId, EstMojiListCtrl(ii).ListSSS, SystemFlag)
+                        If myState = 0 Then myState = LoadEstMojiListKUI(EstMojiListCtrl(ii).TableId, EstMojiListCtrl(ii).ListKUI, SystemFlag)
+                        If myState = 0 Then myState = LoadEstMojiListKUS(EstMojiListCtrl(ii).TableId, EstMojiListCtrl(ii).ListKUS, SystemFlag)
+                        If myState = 0 Then myState = LoadEstMojiListCJJ(EstMojiListCtrl(ii).TableId, EstMojiListCtrl(ii).ListCJJ, SystemFlag)
+                        If myState = 0 Then myState = LoadEstMojiListGJJ(EstMojiListCtrl(ii).TableId, EstMojiListCtrl(ii).ListGJJ, SystemFlag)
 
                     Next
                 End If
@@ -270,6 +272,8 @@ Partial Public Class Database
                 _lastErrorMessage = ex.Message
                 myState = 10000
                 'Set error
+            Finally
+                If myreader IsNot Nothing AndAlso Not myreader.IsClosed Then myreader.Close()
             End Try
         End With
 
@@ -295,7 +299,7 @@ Partial Public Class Database
         Dim ii As Integer
         Dim myState As Integer
         Dim sql As String
-        Dim myreader As SQLiteDataReader
+        Dim myreader As SQLiteDataReader = Nothing
         Dim args As String
         Dim TableName As String
         Dim tblID As Integer = 0
@@ -352,18 +356,18 @@ Partial Public Class Database
                     myState = 10000
                 Else
                     myState = LoadEstMojiListCommon(tblID, EstMojiList.Common, SystemFlag)
-                    myState = LoadEstMojiListHariPosName(tblID, EstMojiList.HariPosName, SystemFlag)
-                    myState = LoadEstMojiListTekkinName(tblID, EstMojiList.TekName, SystemFlag)
-                    myState = LoadEstMojiListCCC(tblID, EstMojiList.ListCCC, SystemFlag)
-                    myState = LoadEstMojiListGGG(tblID, EstMojiList.ListGGG, SystemFlag)
-                    myState = LoadEstMojiListBRA(tblID, EstMojiList.ListBRA, SystemFlag)
-                    myState = LoadEstMojiListWWW(tblID, EstMojiList.ListWWW, SystemFlag)
-                    myState = LoadEstMojiListBWW(tblID, EstMojiList.ListBWW, SystemFlag)
-                    myState = LoadEstMojiListSSS(tblID, EstMojiList.ListSSS, SystemFlag)
-                    myState = LoadEstMojiListKUI(tblID, EstMojiList.ListKUI, SystemFlag)
-                    myState = LoadEstMojiListKUS(tblID, EstMojiList.ListKUS, SystemFlag)
-                    myState = LoadEstMojiListCJJ(tblID, EstMojiList.ListCJJ, SystemFlag)
-                    myState = LoadEstMojiListGJJ(tblID, EstMojiList.ListGJJ, SystemFlag)
+                    If myState = 0 Then myState = LoadEstMojiListHariPosName(tblID, EstMojiList.HariPosName, SystemFlag)
+                    If myState = 0 Then myState = LoadEstMojiListTekkinName(tblID, EstMojiList.TekName, SystemFlag)
+                    If myState = 0 Then myState = LoadEstMojiListCCC(tblID, EstMojiList.ListCCC, SystemFlag)
+                    If myState = 0 Then myState = LoadEstMojiListGGG(tblID, EstMojiList.ListGGG, SystemFlag)
+                    If myState = 0 Then myState = LoadEstMojiListBRA(tblID, EstMojiList.ListBRA, SystemFlag)
+                    If myState = 0 Then myState = LoadEstMojiListWWW(tblID, EstMojiList.ListWWW, SystemFlag)
+                    If myState = 0 Then myState = LoadEstMojiListBWW(tblID, EstMojiList.ListBWW, SystemFlag)
+                    If myState = 0 Then myState = LoadEstMojiListSSS(tblID, EstMojiList.ListSSS, SystemFlag)
+                    If myState = 0 Then myState = LoadEstMojiListKUI(tblID, EstMojiList.ListKUI, SystemFlag)
+                    If myState = 0 Then myState = LoadEstMojiListKUS(tblID, EstMojiList.ListKUS, SystemFlag)
+                    If myState = 0 Then myState = LoadEstMojiListCJJ(tblID, EstMojiList.ListCJJ, SystemFlag)
+                    If myState = 0 Then myState = LoadEstMojiListGJJ(tblID, EstMojiList.ListGJJ, SystemFlag)
                 End If
 
             Catch myException As SQLiteException
@@ -374,6 +378,8 @@ Partial Public Class Database
                 _lastErrorMessage = ex.Message
                 myState = 10000
                 'Set error
+            Finally
+                If myreader IsNot Nothing AndAlso Not myreader.IsClosed Then myreader.Close()
             End Try
         End With
 
@@ -459,19 +465,20 @@ Partial Public Class Database
                     ' is turned into the success code 0.
                     If myState > 0 Then myState = 0
 
-                    myState = InsertEstMojiListCommon(i, EstMojiListCtrl(i).Common, SystemFlag)
-                    myState = InsertEstMojiListHariPosName(i, EstMojiListCtrl(i).HariPosName, SystemFlag)
-                    myState = InsertEstMojiListTekkinName(i, EstMojiListCtrl(i).TekName, SystemFlag)
-                    myState = InsertEstMojiListCCC(i, EstMojiListCtrl(i).ListCCC, SystemFlag)
-                    myState = InsertEstMojiListGGG(i, EstMojiListCtrl(i).ListGGG, SystemFlag)
-                    myState = InsertEstMojiListBRA(i, EstMojiListCtrl(i).ListBRA, SystemFlag)
-                    myState = InsertEstMojiListWWW(i, EstMojiListCtrl(i).ListWWW, SystemFlag)
-                    myState = InsertEstMojiListBWW(i, EstMojiListCtrl(i).ListBWW, SystemFlag)
-                    myState = InsertEstMojiListSSS(i, EstMojiListCtrl(i).ListSSS, SystemFlag)
-                    myState = InsertEstMojiListKUI(i, EstMojiListCtrl(i).ListKUI, SystemFlag)
-                    myState = InsertEstMojiListKUS(i, EstMojiListCtrl(i).ListKUS, SystemFlag)
-                    myState = InsertEstMojiListCJJ(i, EstMojiListCtrl(i).ListCJJ, SystemFlag)
-                    myState = InsertEstMojiListGJJ(i, EstMojiListCtrl(i).ListGJJ, SystemFlag)
+                    If myState = 0 Then myState = InsertEstMojiListCommon(i, EstMojiListCtrl(i).Common, SystemFlag)
+                    If myState = 0 Then myState = InsertEstMojiListHariPosName(i, EstMojiListCtrl(i).HariPosName, SystemFlag)
+                    If myState = 0 Then myState = InsertEstMojiListTekkinName(i, EstMojiListCtrl(i).TekName, SystemFlag)
+                    If myState = 0 Then myState = InsertEstMojiListCCC(i, EstMojiListCtrl(i).ListCCC, SystemFlag)
+                    If myState = 0 Then myState = InsertEstMojiListGGG(i, EstMojiListCtrl(i).ListGGG, SystemFlag)
+                    If myState = 0 Then myState = InsertEstMojiListBRA(i, EstMojiListCtrl(i).ListBRA, SystemFlag)
+                    If myState = 0 Then myState = InsertEstMojiListWWW(i, EstMojiListCtrl(i).ListWWW, SystemFlag)
+                    If myState = 0 Then myState = InsertEstMojiListBWW(i, EstMojiListCtrl(i).ListBWW, SystemFlag)
+                    If myState = 0 Then myState = InsertEstMojiListSSS(i, EstMojiListCtrl(i).ListSSS, SystemFlag)
+                    If myState = 0 Then myState = InsertEstMojiListKUI(i, EstMojiListCtrl(i).ListKUI, SystemFlag)
+                    If myState = 0 Then myState = InsertEstMojiListKUS(i, EstMojiListCtrl(i).ListKUS, SystemFlag)
+                    If myState = 0 Then myState = InsertEstMojiListCJJ(i, EstMojiListCtrl(i).ListCJJ, SystemFlag)
+                    If myState = 0 Then myState = InsertEstMojiListGJJ(i, EstMojiListCtrl(i).ListGJJ, SystemFlag)
+                    If myState <> 0 Then Exit For
 
                 Next
 
