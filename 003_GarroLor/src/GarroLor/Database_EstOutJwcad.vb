@@ -22,7 +22,7 @@ Partial Public Class Database
         Dim WhereJwcad_Sql As String
         Dim Jwcad_Sql As String
 
-        Dim dr As SQLiteDataReader
+        Dim dr As SQLiteDataReader = Nothing
 
         ' Creating the structure first means the caller gets defaults even when nothing is found
         ' or an error occurs.
@@ -101,6 +101,11 @@ Partial Public Class Database
             ' only the stored message tells them apart.
             _lastErrorMessage = ex.Message
             Return 10000
+
+        Finally
+            If dr IsNot Nothing AndAlso Not dr.IsClosed Then
+                dr.Close()
+            End If
 
         End Try
 
