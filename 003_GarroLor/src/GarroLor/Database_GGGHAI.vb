@@ -133,12 +133,12 @@ Partial Public Class Database
                 ' heights, so both sections are taken from the same level span.
                 Sql = "SELECT * FROM GGGSTA WHERE Fugo='" & Gdata.Fugo.Replace("'", "''") & "' AND Bkai<=" & tSTZ & " AND TKai>=" & tSTZ & " AND Bkai<=" & tENZ & " AND TKai>=" & tENZ
                 Dim ChildGGGSTAData(1) As FileFormat.GGGSTAxStructure
-                ' This assignment replaces the code from the first lookup. From here on, only the
-                ' second lookup's code decides whether the section comparison runs.
-                RecordBeamChanges = ReadGGGSTA(0, ChildGGGSTAData, Sql)
+                ' The second lookup runs only when the first returned 0 or 10000; any other code
+                ' from the first lookup stays as the result.
+                If RecordBeamChanges = 0 Or RecordBeamChanges = 10000 Then RecordBeamChanges = ReadGGGSTA(0, ChildGGGSTAData, Sql)
                 If RecordBeamChanges = 10000 Then ChildGGGSTAData(1) = Nothing
                 If RecordBeamChanges = 10000 Then ChildGGGSTAData(1) = Nothing
-                ' The section comparison runs only when the second lookup returned 0 or 10000. Any
+                ' The section comparison runs only when both lookups returned 0 or 10000. Any
                 ' other code skips it and stays as the result until a later changed field resets
                 ' it.
                 If RecordBeamChanges = 0 Or RecordBeamChanges = 10000 Then
@@ -319,7 +319,7 @@ Partial Public Class Database
                 HISTORYINFOxData(HISTORYINFOxCnt).ENZ = tENZ
                 HISTORYINFOxData(HISTORYINFOxCnt).TableName = "GGGHAI"
                 HISTORYINFOxData(HISTORYINFOxCnt).ColumnName = "OffsetRC_EY"
-                HISTORYINFOxData(HISTORYINFOxCnt).Comment = "終点オフセット 　相対座標 SY(㎜)"
+                HISTORYINFOxData(HISTORYINFOxCnt).Comment = "終点オフセット 　相対座標 EY(㎜)"
                 HISTORYINFOxData(HISTORYINFOxCnt).UpdateDate = pUpdateDate
                 HISTORYINFOxData(HISTORYINFOxCnt).PcName = System.Environment.MachineName
                 HISTORYINFOxData(HISTORYINFOxCnt).NickName = System.Environment.UserName
