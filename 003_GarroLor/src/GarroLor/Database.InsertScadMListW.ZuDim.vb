@@ -556,14 +556,15 @@ Partial Public Class Database
                 ' to 6 in the order Kiso, RChari, Shari, Slab, Teiban, Kaiko. Reordering these
                 ' calls changes the number each group is saved under. The groups are keyed by the
                 ' array index i, not by data(i).TableNo, so they follow the element's position in
-                ' the array. Each call assigns result in turn, so the value that reaches the
-                ' caller comes from the last call made.
+                ' the array. A nonzero result skips the remaining calls and ends the loop, so
+                ' that code reaches the caller.
                 result = InsertScadTagStx(tblId, i, 1, data(i).TagKiso, useTblTable)
-                result = InsertScadTagStx(tblId, i, 2, data(i).TagRChari, useTblTable)
-                result = InsertScadTagStx(tblId, i, 3, data(i).TagShari, useTblTable)
-                result = InsertScadTagStx(tblId, i, 4, data(i).TagSlab, useTblTable)
-                result = InsertScadTagStx(tblId, i, 5, data(i).TagTeiban, useTblTable)
-                result = InsertScadTagStx(tblId, i, 6, data(i).TagKaiko, useTblTable)
+                If result = 0 Then result = InsertScadTagStx(tblId, i, 2, data(i).TagRChari, useTblTable)
+                If result = 0 Then result = InsertScadTagStx(tblId, i, 3, data(i).TagShari, useTblTable)
+                If result = 0 Then result = InsertScadTagStx(tblId, i, 4, data(i).TagSlab, useTblTable)
+                If result = 0 Then result = InsertScadTagStx(tblId, i, 5, data(i).TagTeiban, useTblTable)
+                If result = 0 Then result = InsertScadTagStx(tblId, i, 6, data(i).TagKaiko, useTblTable)
+                If result <> 0 Then Exit For
             Next
         Catch ex As SQLiteException
             ' A SQLite failure in any control-row insert ends the loop and returns its error code.
