@@ -504,7 +504,7 @@ Partial Public Class DetailBeam
                                     tatekou_kinri = LookupDimension(max_kei_s)
                                     syutenkan_space = 150
                                     space = 5 '主筋の間隔
-                                    max_num = CInt(IIf(max_up > max_dn, max_up, max_dn))
+                                    max_num = UBound(kei_s1, 1)
                                     For count_hosuu As Integer = 1 To 2
                                         bbb_beam_hf = 0
                                         bbb_beam_rfx = syutenkan_space
