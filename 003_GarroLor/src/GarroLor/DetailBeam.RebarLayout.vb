@@ -557,6 +557,7 @@ NoChange1:
                             ElseIf slot = rowCount Then
                                 mainBars(3, newIndex) = Math.Sign(mainBars(3, newIndex)) * (Math.Abs(mainBars(3, newIndex)) + 20)
                             End If
+                            mainBars(3, newIndex) = Math.Sign(mainBars(3, newIndex)) * (Math.Abs(mainBars(3, newIndex)) + 1000 * rowCount)
 
                             If level = 1 Then
                                 FillNextSlot(edge, slot, maxCount, Detail3D.ToLargerBarSize(cornerSize), subSlot, subPositions)
