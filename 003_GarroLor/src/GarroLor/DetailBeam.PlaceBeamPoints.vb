@@ -230,8 +230,10 @@ Partial Public Class DetailBeam
                         If slotCount = 4 Then
                             positions(rowIndex, 2) = layout(0, first)
                             layout(flagRow, first) = 2
-                            positions(rowIndex, 3) = layout(0, third)
-                            layout(flagRow, third) = 3
+                            If third > 0 Then
+                                positions(rowIndex, 3) = layout(0, third)
+                                layout(flagRow, third) = 3
+                            End If
                         End If
                 End Select
             End If
@@ -563,7 +565,7 @@ Partial Public Class DetailBeam
                 ' A far face that is not opposite the near face is replaced by the opposite one.
                 ' Faces 0 and 5 pair with each other; side faces pair 1 with 3 and 2 with 4, from
                 ' cnt1 + 2 wrapped past 4.
-                If cnt1 <> 0 And cnt2 <> 0 Then
+                If nrg1 <> Double.MaxValue And nrg2 <> Double.MinValue Then
                     If cnt1 = 0 Or cnt1 = 5 Then
                         If Math.Abs(cnt2 - cnt1) <> 5 Then
                             If cnt1 = 0 Then cnt2 = 5
