@@ -251,7 +251,7 @@ Partial Public Class DetailColumn
                 pt2Y += 2 * _cornerPlate.M
                 t1t2X = (pt2X - _cornerPlate.M - cShoki) * 2
                 t1t2Y = t1t2X
-                plusX = pt2X - 2 * FileFormat.ColumnCoreSettings.TSIN.Dsx + Detail3D.ToLargerBarSize(BS_KEI)
+                plusX = pt2X - 2 * If(ksn = 0, FileFormat.ColumnCoreSettings.BSIN.Dsx, FileFormat.ColumnCoreSettings.TSIN.Dsx) + Detail3D.ToLargerBarSize(BS_KEI)
                 plusY = plusX
             Else
                 pt2X += _cornerPlate.L + _cornerPlate.R
@@ -263,8 +263,8 @@ Partial Public Class DetailColumn
 
                 ' plusX keeps the plate widths added above. For example, pt2X 700 after the
                 ' addition, Dsx 60 and a rounded bar size of 25 give 700 - 120 + 25 = 605.
-                plusX = pt2X - 2 * FileFormat.ColumnCoreSettings.TSIN.Dsx + Detail3D.ToLargerBarSize(BS_KEI)
-                plusY = pt2Y - 2 * FileFormat.ColumnCoreSettings.TSIN.Dsy + Detail3D.ToLargerBarSize(BS_KEI)
+                plusX = pt2X - 2 * If(ksn = 0, FileFormat.ColumnCoreSettings.BSIN.Dsx, FileFormat.ColumnCoreSettings.TSIN.Dsx) + Detail3D.ToLargerBarSize(BS_KEI)
+                plusY = pt2Y - 2 * If(ksn = 0, FileFormat.ColumnCoreSettings.BSIN.Dsy, FileFormat.ColumnCoreSettings.TSIN.Dsy) + Detail3D.ToLargerBarSize(BS_KEI)
             End If
 
             kk = BS_XFUTO + BS_XHOSO
@@ -1103,13 +1103,13 @@ Partial Public Class DetailColumn
                         J01 += 2
                         Xc = X1
                         Yc = Y1
-                        dirX = 0
+                        dirX = -1
                         dirY = 1
                         posCode = 12
                         AppendContourNode(dirX, dirY, ksn, x2hoso, Xc, Yc, pt1X, pt1Y, ST_PX, ST_PY, add2, posCode, CTMODE1, NTMODE1)
                         Xc = X2
                         Yc = Y2
-                        dirX = 0
+                        dirX = 1
                         dirY = -1
                         posCode = 3
                         AppendContourNode(dirX, dirY, ksn, x2hoso, Xc, Yc, pt1X, pt1Y, ST_PX, ST_PY, add2, posCode, CTMODE1, NTMODE1)
