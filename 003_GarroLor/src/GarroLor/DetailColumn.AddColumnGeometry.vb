@@ -237,6 +237,7 @@ Partial Public Class DetailColumn
         Dim _tkei As Double = Val(_hogn)
         Dim _plateKind As Integer
         Dim _lowerWidth, _upperWidth, _plateParam, _upperHeight, _totalHeight, _plateExtra, _dx, _dy, _dz As Double
+        _sz = Double.MaxValue
 
         If shapeType > 0 Then
             If pileType > 0 Then
@@ -549,8 +550,8 @@ Partial Public Class DetailColumn
             End If
         End If
         ' minZ keeps the lowest _sz seen across calls. _sz is the cut point in the plate branch
-        ' and the tail end after a hook. It is still 0 when nothing set it (shapeType below 0, or
-        ' MainOrgDataBui = -1), which brings minZ down to 0 if it was above.
+        ' and the tail end after a hook. It stays at Double.MaxValue when nothing set it (shapeType
+        ' below 0, or MainOrgDataBui = -1), which leaves minZ as it was.
         If minZ > _sz Then minZ = _sz
     End Sub
 End Class
