@@ -104,7 +104,7 @@ Partial Public Class DetailColumn
 
           points(endPointNum) = New ColumnElement() With {.CCDanmeFlag = 1, .Kind = 11, .Thickness = tekNo, .TekMark = tekMark, .PointNum = 2, .Det3DRec = DetRec, .ShukinRec = shukiRec, .ShukinNo = _detailStructure.Shukins(shukiRec).MainPointFlag}
           ReDim points(endPointNum).Points(2)
-          points(endPointNum).Points(1) = New CoordTool.Point3D With {.x = ptx1, .y = sikiY1, .z = ptz1}
+          points(endPointNum).Points(1) = New CoordTool.Point3D With {.x = ptx1, .y = pty1, .z = ptz1}
           points(endPointNum).Points(2) = New CoordTool.Point3D With {.x = sikiX1, .y = sikiY1, .z = sikiZ1}
         End If
       Else
@@ -141,7 +141,7 @@ Partial Public Class DetailColumn
 
           points(endPointNum) = New ColumnElement() With {.CCDanmeFlag = 1, .Kind = 11, .Thickness = tekNo, .TekMark = tekMark, .PointNum = 2, .Det3DRec = DetRec, .ShukinRec = shukiRec, .ShukinNo = _detailStructure.Shukins(shukiRec).MainPointFlag}
           ReDim points(endPointNum).Points(2)
-          points(endPointNum).Points(1) = New CoordTool.Point3D With {.x = ptx1, .y = sikiY1, .z = ptz1}
+          points(endPointNum).Points(1) = New CoordTool.Point3D With {.x = ptx1, .y = pty1, .z = ptz1}
           points(endPointNum).Points(2) = New CoordTool.Point3D With {.x = sikiX1, .y = sikiY1, .z = sikiZ1}
 
           'スラブラインの長さ求める
@@ -280,7 +280,7 @@ Partial Public Class DetailColumn
           ReDim Preserve points(endPointNum)
           points(endPointNum) = New ColumnElement() With {.CCDanmeFlag = 1, .Kind = 11, .Thickness = tekNo, .TekMark = tekMark, .PointNum = 2, .Det3DRec = DetRec, .ShukinRec = shukiRec, .ShukinNo = _detailStructure.Shukins(shukiRec).MainPointFlag}
           ReDim points(endPointNum).Points(2)
-          points(endPointNum).Points(1) = New CoordTool.Point3D With {.x = ptx1, .y = sikiY1, .z = ptz1}
+          points(endPointNum).Points(1) = New CoordTool.Point3D With {.x = ptx1, .y = pty1, .z = ptz1}
           points(endPointNum).Points(2) = New CoordTool.Point3D With {.x = sikiX1, .y = sikiY1, .z = sikiZ1}
 
           endPointNum = UBound(points) + 1
@@ -432,7 +432,7 @@ Partial Public Class DetailColumn
             ReDim Preserve points(endPointNum)
             points(endPointNum) = New ColumnElement() With {.CCDanmeFlag = 1, .Kind = 11, .Thickness = tekNo, .TekMark = tekMark, .PointNum = 2, .Det3DRec = DetRec, .ShukinRec = shukiRec, .ShukinNo = _detailStructure.Shukins(shukiRec).MainPointFlag}
             ReDim points(endPointNum).Points(2)
-            points(endPointNum).Points(1) = New CoordTool.Point3D With {.x = ptx1, .y = sikiY1, .z = ptz1}
+            points(endPointNum).Points(1) = New CoordTool.Point3D With {.x = ptx1, .y = pty1, .z = ptz1}
             points(endPointNum).Points(2) = New CoordTool.Point3D With {.x = sikiX1, .y = sikiY1, .z = sikiZ1}
           End If
         Else
@@ -459,7 +459,7 @@ Partial Public Class DetailColumn
             ReDim Preserve points(endPointNum)
             points(endPointNum) = New ColumnElement() With {.CCDanmeFlag = 1, .Kind = 11, .Thickness = tekNo, .TekMark = tekMark, .PointNum = 2, .Det3DRec = DetRec, .ShukinRec = shukiRec, .ShukinNo = _detailStructure.Shukins(shukiRec).MainPointFlag}
             ReDim points(endPointNum).Points(2)
-            points(endPointNum).Points(1) = New CoordTool.Point3D With {.x = ptx1, .y = sikiY1, .z = ptz1}
+            points(endPointNum).Points(1) = New CoordTool.Point3D With {.x = ptx1, .y = pty1, .z = ptz1}
             points(endPointNum).Points(2) = New CoordTool.Point3D With {.x = sikiX1, .y = sikiY1, .z = sikiZ1}
 
             'スラブラインの長さ求める
