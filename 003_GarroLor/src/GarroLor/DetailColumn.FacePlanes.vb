@@ -73,6 +73,7 @@ Partial Public Class DetailColumn
                     ReDim Preserve PolyX(SolidNum, PolygonArray(ConnectNo).Solids(sn).PointNum)
                     ReDim Preserve PolyY(SolidNum, PolygonArray(ConnectNo).Solids(sn).PointNum)
                     ReDim Preserve PolyZ(SolidNum, PolygonArray(ConnectNo).Solids(sn).PointNum)
+                    PolyX(sn, 0) = PolygonArray(ConnectNo).Solids(sn).PointNum
 
                     For pi As Integer = 1 To PolygonArray(ConnectNo).Solids(sn).PointNum
                         PolyX(sn, pi) = PolygonArray(ConnectNo).Solids(sn).Points(pi).x
