@@ -247,11 +247,11 @@ Partial Public Class DetailColumn
 				ExtractDelimitedValue = ExtractDelimitedValue & Left(text, pos - 1)
 				text = Mid(text, pos + sepLen)
 			Else
-				ExtractDelimitedValue = text
+				ExtractDelimitedValue = ExtractDelimitedValue & text
 				text = ""
 			End If
 
-			If pos < quoteEnd Then
+			If pos <> 0 And pos < quoteEnd Then
 				' quoteEnd is shifted so it stays relative to the shortened text.
 				quoteEnd = quoteEnd - pos
 				ExtractDelimitedValue = ExtractDelimitedValue & sep
@@ -265,7 +265,7 @@ Partial Public Class DetailColumn
 		Return ExtractDelimitedValue
 	End Function
 
-	Private Shared Sub FillPointCoordinates(ByVal poly As FileFormat.Polygon3DArrayxStructure, ByVal px(,) As Double, ByVal py(,) As Double, ByVal pz(,) As Double)
+	Private Shared Sub FillPointCoordinates(ByVal poly As FileFormat.Polygon3DArrayxStructure, ByRef px(,) As Double, ByRef py(,) As Double, ByRef pz(,) As Double)
 		Dim flag As Integer
 		Dim pntNum As Integer
 		Dim solNum, solI, pntI As Integer
@@ -281,6 +281,8 @@ Partial Public Class DetailColumn
 			If pntNum = -1 Then
 				flag = -1
 				pntNum = 4
+			Else
+				flag = 0
 			End If
 			If UBound(px, 2) < pntNum Then
 				ReDim Preserve px(solNum, pntNum), py(solNum, pntNum), pz(solNum, pntNum)
