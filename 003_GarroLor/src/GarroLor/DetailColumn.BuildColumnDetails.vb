@@ -1034,7 +1034,7 @@ Namespace GarroLor
                         ' distance between the bottom limit and the joint bottom; for example,
                         ' limit 150 and bottom 100 give 50.
                         If jointBottomZ <> Double.MinValue Then
-                            If bottomFaceLimit <> Double.MinValue Then
+                            If bottomFaceLimit <> Double.MaxValue Then
                                 bottomFaceCover = Math.Abs(bottomFaceLimit - jointBottomZ)
                             End If
                             ' minSpan starts at MaxValue and is passed to AddColumnGeometry for
@@ -1321,25 +1321,25 @@ Namespace GarroLor
                                             anchorLength = spanLength * MinRatio
                                         End If
                                         anchorBottomZ = jointTopZ - anchorLength
+                                    End If
 
-                                        ' The element is added only when the joint bottom lies
-                                        ' below the column start. Points 1 to 4 are the corners at
-                                        ' the anchor bottom and points 5 to 8 are the same corners
-                                        ' at the column start height.
-                                        If jointBottomZ < centerStartZ Then
-                                            elementCount += 1
-                                            ReDim Preserve elements(elementCount)
-                                            elements(elementCount) = New ColumnElement With {.CCDanmeFlag = 2, .Kind = 13, .TekMark = hoopType, .PIT = CInt(hoopPitch), .Typ = hoopMark, .Thickness = Val(hoopSize), .PointNum = 8, .Det3DRec = det3DRec, .ShukinRec = 1, .ShukinNo = CInt(_detailStructure.Shukins(1).MainPointFlag), .Mate = hoopMate}
-                                            elements(elementCount).Points = New CoordTool.Point3D(8) {}
-                                            For corner As Integer = 1 To 4
-                                                elements(elementCount).Points(corner + 0) = New CoordTool.Point3D With {.x = cornerPoints(corner).X, .y = cornerPoints(corner).Y, .z = anchorBottomZ}
-                                                elements(elementCount).Points(corner + 4) = New CoordTool.Point3D With {.x = cornerPoints(corner).X, .y = cornerPoints(corner).Y, .z = centerStartZ}
-                                            Next
-                                            ' HNum is one less than CountSegments of the hoop
-                                            ' height and the integer pitch.
-                                            hoopCount = CountSegments(Math.Abs(elements(elementCount).Points(1).z - elements(elementCount).Points(5).z), CInt(hoopPitch)) - 1
-                                            elements(elementCount).HNum = hoopCount
-                                        End If
+                                    ' The element is added only when the joint bottom lies
+                                    ' below the column start. Points 1 to 4 are the corners at
+                                    ' the anchor bottom and points 5 to 8 are the same corners
+                                    ' at the column start height.
+                                    If jointBottomZ < centerStartZ Then
+                                        elementCount += 1
+                                        ReDim Preserve elements(elementCount)
+                                        elements(elementCount) = New ColumnElement With {.CCDanmeFlag = 2, .Kind = 13, .TekMark = hoopType, .PIT = CInt(hoopPitch), .Typ = hoopMark, .Thickness = Val(hoopSize), .PointNum = 8, .Det3DRec = det3DRec, .ShukinRec = 1, .ShukinNo = CInt(_detailStructure.Shukins(1).MainPointFlag), .Mate = hoopMate}
+                                        elements(elementCount).Points = New CoordTool.Point3D(8) {}
+                                        For corner As Integer = 1 To 4
+                                            elements(elementCount).Points(corner + 0) = New CoordTool.Point3D With {.x = cornerPoints(corner).X, .y = cornerPoints(corner).Y, .z = anchorBottomZ}
+                                            elements(elementCount).Points(corner + 4) = New CoordTool.Point3D With {.x = cornerPoints(corner).X, .y = cornerPoints(corner).Y, .z = centerStartZ}
+                                        Next
+                                        ' HNum is one less than CountSegments of the hoop
+                                        ' height and the integer pitch.
+                                        hoopCount = CountSegments(Math.Abs(elements(elementCount).Points(1).z - elements(elementCount).Points(5).z), CInt(hoopPitch)) - 1
+                                        elements(elementCount).HNum = hoopCount
                                     End If
                                 End If
                             End If
@@ -1792,6 +1792,7 @@ Namespace GarroLor
                     If Math.Abs(jointTopZ - Double.MaxValue) < 0.00001 Then
                         jointTopZ = centerEndZ
                         spanLength = -1
+                        jointMaxZ = jointTopZ - _outerOffset
                     Else
                         spanLength = jointTopZ - jointBottomZ
                         anchorLength = 12 * minBarSize
@@ -1891,7 +1892,7 @@ Namespace GarroLor
                         If anchorValue <> 0 Then Exit For
                     Next
 
-                    If checkedCount = _detailStructure.ShukinN Then hasAnchor = False
+                    If checkedCount = _detailStructure.ShukinN AndAlso anchorValue = 0 Then hasAnchor = False
 
                     ' FCCHAI always takes the first branch, because its forced Teichaku values
                     ' make every anchor lookup return 0. The other branches place the top at the
@@ -1902,7 +1903,8 @@ Namespace GarroLor
                             jointTopZ = centerEndZ
                         End If
                         ' jointMaxZ is set here to the same level because the rectangular top hoop
-                        ' ends on that plane. Outside this branch it keeps the girder scan value.
+                        ' ends on that plane. Without a head girder it was already set to this
+                        ' level above; otherwise, outside this branch it keeps the girder scan value.
                         anchorTopZ = jointTopZ - _outerOffset
                         jointMaxZ = jointTopZ - _outerOffset
                     ElseIf Math.Abs(jointTopZ - Double.MaxValue) < 0.00001 Then
