@@ -1114,9 +1114,9 @@ Partial Public Class DetailColumn
                             _detailResult.HoopStps(hoopNo2).Type2 = CInt(Format$(FileFormat.ColumnCoreSettings.BHOOP.XNUM, "00") & Format$(FileFormat.ColumnCoreSettings.BHOOP.YNUM, "00"))
                             _detailResult.HoopStps(hoopNo2).SpFlag = CInt(IIf(FileFormat.ColumnCoreSettings.BHOOP.TYPS = "S", 1, 0))
                             _detailResult.HoopStps(hoopNo2).Pitch4 = CInt(FileFormat.ColumnCoreSettings.BHOOP.PIT)
-                            ' The moved ends feed work and planeD here, but lowerX/Y/Z and
-                            ' upperX/Y/Z are overwritten just below with the local coordinates of
-                            ' the unmoved low and high points.
+                            ' The moved ends feed work and planeD here, and lowerX/Y/Z and
+                            ' upperX/Y/Z are then turned into the local coordinates of the moved
+                            ' low and high points.
                             If Math.Sqrt((endX - startX) ^ 2 + (endY - startY) ^ 2 + (endZ - startZ) ^ 2) > DefaultColumnHeight Then
                                 CoordTool.CalcMove3D(lowX, lowY, lowZ, startX, startY, startZ, endX, endY, endZ, _originOffset, workX, workY, workZ)
                                 lowerX = workX
@@ -1134,8 +1134,8 @@ Partial Public Class DetailColumn
                                 planeD = -(axisMatrix(3, 1) * upperX + axisMatrix(3, 2) * upperY + axisMatrix(3, 3) * upperZ)
 
                                 hoopPoints = New Detail3D.Polygon3DStructure_Dbl(7) {}
-                                CoordTool.Observation(lowX, lowY, lowZ, axisMatrix, lowerX, lowerY, lowerZ)
-                                CoordTool.Observation(highX, highY, highZ, axisMatrix, upperX, upperY, upperZ)
+                                CoordTool.Observation((lowerX), (lowerY), (lowerZ), axisMatrix, lowerX, lowerY, lowerZ)
+                                CoordTool.Observation((upperX), (upperY), (upperZ), axisMatrix, upperX, upperY, upperZ)
 
                                 ' Corners go (-,-), (+,-), (+,+), (-,+) in local X/Y. Indexes 0-3
                                 ' are at the low level and 4-7 are the same corners at the high
