@@ -748,6 +748,7 @@ Namespace GarroLor
                             cornerType = 2
                         End If
                         If cornerType = 1 Then
+                            barDia = mainDia
                             ' The inner ring is set in from each face by 1.5 × ToLargerBarSize(d)
                             ' + 1.5 × d, where d is the diameter being used.
                             leftX = centerX - sizeX / 2 + 1.5 * Detail3D.ToLargerBarSize(mainDia) + 1.5 * mainDia
@@ -758,6 +759,7 @@ Namespace GarroLor
                             x2Main = x2Main - 2
                             y2Main = y2Main - 2
                         Else
+                            barDia = subDia
                             leftX = centerX - sizeX / 2 + 1.5 * Detail3D.ToLargerBarSize(subDia) + 1.5 * subDia
                             rightX = centerX + sizeX / 2 - 1.5 * Detail3D.ToLargerBarSize(subDia) - 1.5 * subDia
                             lowY = centerY - sizeY / 2 + 1.5 * Detail3D.ToLargerBarSize(subDia) + 1.5 * subDia
