@@ -2064,9 +2064,9 @@ Namespace GarroLor
                                     nMz = g0(0, 0).ENZ - g0(0, 0).STZ
                                     CoordTool.CalcMove3D(nLx, nLy, nLz, nEx, nEy, nEz, nLx, nLy, nLz, rightSpan - Val(rebarPos), movX, movY, movZ)
                                 Else
-                                    nMx = face1X
-                                    nMy = face1Y
-                                    nMz = face1Z
+                                    nMx = face2X
+                                    nMy = face2Y
+                                    nMz = face2Z
                                     nMz = 0.0
                                     CoordTool.CalcCrossLinePlane(nLx, nLy, nLz, nLx + nMx, nLy + nMy, nLz + nMz, face2X, face2Y, face2Z, face2D, ptX, ptY, ptZ)
                                     CoordTool.CalcMove3D(ptX, ptY, ptZ, 0.0, 0.0, 0.0, face2X, face2Y, face2Z, rebarPos, movX, movY, movZ)
