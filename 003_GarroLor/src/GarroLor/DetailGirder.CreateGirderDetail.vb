@@ -200,13 +200,13 @@ Partial Public Class DetailGirder
             Exit Function
         End If
 
-        ' These are the values from before NormalizeEndConnections. Each neighbour lookup below
+        NormalizeEndConnections(poly, FileFormat.GirderGroupHatch, FileFormat.GirderGroupSettings)
+
+        ' These are the values from after NormalizeEndConnections. Each neighbour lookup below
         ' puts them back into the shared fields, so once a neighbour has been examined, the main
         ' girder's shared settings are these saved ones.
         savedGGS = FileFormat.GirderGroupSettings.Clone()
         savedGGH = FileFormat.GirderGroupHatch.Clone()
-
-        NormalizeEndConnections(poly, FileFormat.GirderGroupHatch, FileFormat.GirderGroupSettings)
 
         ' The thousands digit of PointFlag, from the first eight-point solid that has one, picks a
         ' side to leave out: 1 skips the end-side support search and 2 the start side. PointFlag
@@ -273,10 +273,9 @@ Partial Public Class DetailGirder
                             FileFormat.GirderGroupHatch = savedGGH.Clone()
                             FileFormat.GirderGroupSettings = savedGGS.Clone()
 
-                            ' These lookups reuse startNode, endNode, the node coordinates and
-                            ' girderZ. When this point is reached, girderZ holds the neighbour's
-                            ' level from then on, and that value feeds the end-side
-                            ' IsDetailAllowed call and every later span index.
+                            ' These lookups reuse startNode, endNode and the node coordinates.
+                            ' The neighbour's level goes to startGGH.Z, and girderZ keeps this
+                            ' girder's own level.
                             startNode = CalcSub.GetPolyNode(startGGH.SNodeID)
                             endNode = CalcSub.GetPolyNode(startGGH.ENodeID)
                             If (startNode.ID = 0) Then
@@ -297,13 +296,11 @@ Partial Public Class DetailGirder
                                 CreateGirderDetail = False
                                 Exit Function
                             End If
-                            girderZ = Math.Min(nodeSZ, nodeEZ)
-
                             startGGH.StartX = nodeSX
                             startGGH.StartY = nodeSY
                             startGGH.EndX = nodeEX
                             startGGH.EndY = nodeEY
-                            startGGH.Z = girderZ
+                            startGGH.Z = Math.Min(nodeSZ, nodeEZ)
 
                             If (startGGH.StartX = startGGH.EndX) Then
                                 startGGH.Correction = 1
@@ -334,7 +331,7 @@ Partial Public Class DetailGirder
         endStaFile = ""
         If (IsDetailAllowed(direction, girderZ, 2) = True) Then
             ' Mirror of the start-side search over end-side (BUI = 2) connections. The first
-            ' qualifying neighbour wins, and girderZ is overwritten again when one is reached.
+            ' qualifying neighbour wins, and its level goes to endGGH.Z.
             For ci As Integer = 1 To UBound(poly.Connect)
                 If (poly.Connect(ci).BUI = 2) Then
                     connRec = poly.Connect(ci).ConnectHaiRec
@@ -392,13 +389,11 @@ Partial Public Class DetailGirder
                                 CreateGirderDetail = False
                                 Exit Function
                             End If
-                            girderZ = Math.Min(nodeSZ, nodeEZ)
-
                             endGGH.StartX = nodeSX
                             endGGH.StartY = nodeSY
                             endGGH.EndX = nodeEX
                             endGGH.EndY = nodeEY
-                            endGGH.Z = girderZ
+                            endGGH.Z = Math.Min(nodeSZ, nodeEZ)
 
                             If (endGGH.StartX = endGGH.EndX) Then
                                 endGGH.Correction = 1
