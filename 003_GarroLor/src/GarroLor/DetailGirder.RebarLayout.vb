@@ -409,6 +409,7 @@ Partial Public Class DetailGirder
                             ElseIf barIndex = posCount Then
                                 mainWork(3, lastNo) = Math.Sign(mainWork(3, lastNo)) * (Math.Abs(mainWork(3, lastNo)) + 20)
                             End If
+                            mainWork(3, lastNo) = Math.Sign(mainWork(3, lastNo)) * (Math.Abs(mainWork(3, lastNo)) + 1000 * posCount)
                             If layer = 1 Then Call MarkNodeMidpoint(face, barIndex, maxCount, Detail3D.ToLargerBarSize(subSize), markNo, markers)
                             barIndex = barIndex + 1
                         Next
@@ -854,9 +855,8 @@ Partial Public Class DetailGirder
                             ' side 1 is raised to at least the cut-off.
                             depth = startLocalZ + (endLocalZ - startLocalZ) * 2 / 3 + Math.Sign(endLocalZ - startLocalZ) * 15 * sizes(sizeNo)
                             If sideZ0 < depth Then
-                                ' The jump adds no entry for this bar. The two assignments after
-                                ' label 3190 still run, against whatever entry is currently last
-                                ' in Shukins.
+                                ' The jump adds no entry for this bar and skips the two
+                                ' assignments to the last entry in Shukins.
                                 GoTo 3190
                             End If
                             If sideZ1 < depth Then
@@ -982,9 +982,9 @@ Partial Public Class DetailGirder
                             DetailTemplate.Shukins(DetailTemplate.ShukinN).MainPoints(3).x = Math.Sign(DetailTemplate.Shukins(DetailTemplate.ShukinN).MainPoints(3).x) * (Math.Abs(DetailTemplate.Shukins(DetailTemplate.ShukinN).MainPoints(3).x) + 100)
                         End If
                     End If
-3190:
                     DetailTemplate.Shukins(DetailTemplate.ShukinN).TeiIndex = 0
                     DetailTemplate.Shukins(DetailTemplate.ShukinN).TeiDanmenFlag = sectionFlag
+3190:
                 End If
             Next barNo
         Next sizeNo
