@@ -283,10 +283,10 @@ Partial Public Class DetailGirder
                     KNA(nh, j) = Knh.Solids(nh).Points(j).x
                     KNB(nh, j) = Knh.Solids(nh).Points(j).y
                     KNC2(nh, j) = Knh.Solids(nh).Points(j).z
-                    If zMin > KNC2(nh, j) Then
+                    If (nh = 1 And j = 1) OrElse zMin > KNC2(nh, j) Then
                         zMin = KNC2(nh, j)
                     End If
-                    If zMax < KNC2(nh, j) Then
+                    If (nh = 1 And j = 1) OrElse zMax < KNC2(nh, j) Then
                         zMax = KNC2(nh, j)
                     End If
                     ' The beam centre is the average of the first half of beam solid 1's points.
