@@ -87,12 +87,12 @@ Partial Public Class FileFormat
             JikuDetail.W.Tate = 2.3
         End Sub
 
-        Public Function Clone() As ScadDwMichixItemxStructure
+        Public Function Clone() As ScadDwMichixStructure
             Using ms As New System.IO.MemoryStream()
                 Dim bf As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter()
                 bf.Serialize(ms, Me)
                 ms.Position = 0
-                Return CType(bf.Deserialize(ms), ScadDwMichixItemxStructure)
+                Return CType(bf.Deserialize(ms), ScadDwMichixStructure)
             End Using
         End Function
     End Class
