@@ -251,7 +251,7 @@ Partial Public Class FileFormat
             ParamCsv(7) = ",,,,,,LINE,,,,,,,0.00000,6.50000,16.00000,6.50000"
             ParamCsv(8) = ",,,,,,LINE,,,,,,,0.00000,0.00000,0.00000,6.50000"
             ParamCsv(9) = ",,,,,,LINE,,,,,,,6.00000,0.00000,6.00000,6.50000"
-            ParamCsv(EstZumenCtrlxTableVersion) = ",,,,,,LINE,,,,,,,16.00000,0.00000,16.00000,6.50000"
+            ParamCsv(10) = ",,,,,,LINE,,,,,,,16.00000,0.00000,16.00000,6.50000"
             ' A row of 17 empty fields separates one definition from the next.
             ParamCsv(11) = ",,,,,,,,,,,,,,,,"
             'HARI-1,梁,8,,,,HARI,一般の梁記号,,,CONTINUOUS,,,0.00000,0.00000,26.00000,9.75000
