@@ -317,6 +317,7 @@ Namespace GarroLor
             Public KEI401() As FileFormat.KEI401xStructure
             Public KEI402() As FileFormat.KEI401xStructure
             Public JikuName As FileFormat.DWTNAMExStructure
+            Public JikuHide As FileFormat.DWTHIDExStructure
             Public DummyFloor() As FileFormat.KEI301xStructure
             Public KeiTori() As FileFormat.KEINODExStructure
             Public KeiNode() As FileFormat.KEINODExStructure
@@ -426,9 +427,7 @@ Namespace GarroLor
                 ReDim KEI402(0)
                 KEI402(0) = New FileFormat.KEI401xStructure()
                 JikuName = New FileFormat.DWTNAMExStructure()
-                ' JikuHide is reached through the class name, so one value is shared by all
-                ' instances; creating any StockData resets it.
-                JobData.JikuHide = New FileFormat.DWTHIDExStructure()
+                JikuHide = New FileFormat.DWTHIDExStructure()
                 ReDim DummyFloor(0)
                 DummyFloor(0) = New FileFormat.KEI301xStructure()
                 ReDim KeiTori(0)

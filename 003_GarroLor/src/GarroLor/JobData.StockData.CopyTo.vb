@@ -113,8 +113,8 @@ Partial Public Class JobData
             If JikuName IsNot Nothing Then
                 JobData.JikuName = JikuName.Clone
             End If
-            If JobData.JikuHide IsNot Nothing Then
-                JobData.JikuHide = JobData.JikuHide.Clone
+            If JikuHide IsNot Nothing Then
+                JobData.JikuHide = JikuHide.Clone
             End If
             If DummyFloor IsNot Nothing Then
                 ReDim JobData.DummyFloor(UBound(DummyFloor))
