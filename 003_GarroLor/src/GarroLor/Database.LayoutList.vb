@@ -16,7 +16,7 @@ Partial Public Class Database
     '読み込み（階データ）
     Private Function LoadKaiData(ByVal LayoutListID As Integer, ByVal ZumenNo As Integer, ByRef KaiData() As LayoutListxStructure.ZumenListxStructure.KaiDataxStructure) As Integer
         Dim sql As String
-        Dim MyReader As SQLiteDataReader
+        Dim MyReader As SQLiteDataReader = Nothing
         Dim RecNo As Integer = 0
         ' Arrays here are 1-based. Slot 0 is never filled, so UBound is the record count, and an
         ' array with only slot 0 means no records.
@@ -82,6 +82,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             RecNo = 10000
+        Finally
+            If (MyReader IsNot Nothing) AndAlso (MyReader.IsClosed = False) Then MyReader.Close()
         End Try
 
         ' _succeeded is only ever set to False here. A later success does not reset it.
