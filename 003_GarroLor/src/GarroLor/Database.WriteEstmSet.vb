@@ -23,7 +23,7 @@ Partial Public Class Database
         Dim jyoken As String = ""
         Dim recNum As Integer
         Dim i As Integer
-        Dim reader As SQLiteDataReader
+        Dim reader As SQLiteDataReader = Nothing
         Dim tableName As String = "FuseJikuZumenTagItem"
 
 
@@ -116,6 +116,9 @@ Partial Public Class Database
             'SQL関連のエラー以外
             _lastErrorMessage = ex.Message()
             errcode = errcode Or 10000
+
+        Finally
+            If reader IsNot Nothing AndAlso Not reader.IsClosed Then reader.Close()
 
         End Try
 
