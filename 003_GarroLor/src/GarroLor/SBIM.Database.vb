@@ -388,10 +388,11 @@ CreateTables_1:
                 If rtnCode > 0 Then rtnCode = 0
             Next ii
 
-            ' Drawings are written only after every layout row is in. Each call overwrites
-            ' rtnCode, so only the last layout's result is returned.
+            ' Drawings are written only after every layout row is in. The first layout whose
+            ' drawings fail stops the loop, and its result is returned.
             For ii = 1 To UBound(LayoutFuseJikudata)
                 rtnCode = Me.WriteFuseJikuZumenRows(ii, LayoutFuseJikudata(ii).ZumenFuseJiku)
+                If rtnCode <> 0 Then Exit For
             Next ii
 
         Catch ex As SQLiteException
