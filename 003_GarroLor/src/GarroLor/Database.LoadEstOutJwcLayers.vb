@@ -16,7 +16,7 @@ Partial Public Class Database
         Dim retstatus As Integer
         Dim Str1, Str2 As String
         Dim sql As String
-        Dim rd As SQLiteDataReader
+        Dim rd As SQLiteDataReader = Nothing
         Dim clayer As FileFormat.EstOutJwcLayerxStructure
         Dim LayerNameList() As FileFormat.EstOutJwcCtrlxStructure
         Dim j, k As Integer
@@ -383,6 +383,8 @@ Partial Public Class Database
             ' result above.
             _lastErrorMessage = ex.Message
             retstatus = 10000
+        Finally
+            If rd IsNot Nothing AndAlso Not rd.IsClosed Then rd.Close()
         End Try
         result = retstatus
         Return result
