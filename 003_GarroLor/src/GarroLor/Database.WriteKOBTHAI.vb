@@ -304,9 +304,13 @@ Partial Public Class Database
                         'Ver1.4.2_Plus(89)
                         '二次部材計算
                         result = SaveBeamPoints(wdata(i).GID, wdata(i).LoadCase.LoadPoint)
+                        If result <> 0 Then Exit For
                         result = InsertBeamLineLoads(wdata(i).GID, wdata(i).LoadCase.LoadLine)
+                        If result <> 0 Then Exit For
                         result = InsertBeamTriangleLoads(wdata(i).GID, wdata(i).LoadCase.LoadTriangle)
+                        If result <> 0 Then Exit For
                         result = InsertBeamTrapezoidLoads(wdata(i).GID, wdata(i).LoadCase.LoadTrapezoid)
+                        If result <> 0 Then Exit For
                     End If
                 Next
             Catch ex As SQLiteException
