@@ -588,29 +588,35 @@ Partial Public Class Database
                 ' sub hoop index and 1, so only the name separates them.
                 If subHoopStps(i).StartPoints1 IsNot Nothing Then
                     result = SavePoints(bzType, "ST_XYZ1", recId, i, 1, subHoopStps(i).StartPoints1)
+                    If result <> 0 Then Exit For
                 End If
 
 
                 If subHoopStps(i).EndPoints1 IsNot Nothing Then
                     result = SavePoints(bzType, "ED_XYZ1", recId, i, 1, subHoopStps(i).EndPoints1)
+                    If result <> 0 Then Exit For
                 End If
 
                 If subHoopStps(i).Info_XYZ1 IsNot Nothing Then
                     result = SavePoints(bzType, "Info_XYZ1", recId, i, 1, subHoopStps(i).Info_XYZ1)
+                    If result <> 0 Then Exit For
                 End If
 
 
                 If subHoopStps(i).StartPoints2 IsNot Nothing Then
                     result = SavePoints(bzType, "ST_XYZ2", recId, i, 1, subHoopStps(i).StartPoints2)
+                    If result <> 0 Then Exit For
                 End If
 
 
                 If subHoopStps(i).EndPoints2 IsNot Nothing Then
                     result = SavePoints(bzType, "ED_XYZ2", recId, i, 1, subHoopStps(i).EndPoints2)
+                    If result <> 0 Then Exit For
                 End If
 
                 If subHoopStps(i).Info_XYZ2 IsNot Nothing Then
                     result = SavePoints(bzType, "Info_XYZ2", recId, i, 1, subHoopStps(i).Info_XYZ2)
+                    If result <> 0 Then Exit For
                 End If
             Next
 
@@ -678,6 +684,7 @@ Partial Public Class Database
                     ' The sub's position i becomes the TekID of its blocks, so reordering subs
                     ' changes the keys of their blocks.
                     result = InsertKisoKuiBlocks(recId, i, subs(i).Blocks)
+                    If result <> 0 Then Exit For
                 End If
 
             Next
@@ -781,6 +788,7 @@ Partial Public Class Database
                     ' The block's own BzType is passed on with its points, together with the sub
                     ' index and the block index.
                     result = SavePoints(blocks(i).BzType, "Detail3DKisoKuiBlock", recId, tekId, i, blocks(i).Points)
+                    If result <> 0 Then Exit For
                 End If
 
             Next
@@ -850,6 +858,7 @@ Partial Public Class Database
                     ' The owner name passed for points joins the parent name and the table name,
                     ' for example "TeiSolid1" gives "TeiSolid1Detail3DSolid".
                     result = SavePoints(bzType, parentName & "Detail3DSolid", recId, tekId, i, solids(i).Points)
+                    If result <> 0 Then Exit For
                 End If
 
             Next
