@@ -575,10 +575,13 @@ Partial Public Class Database
                     WriteRefViewArrange = 0
                 Else
                     WriteRefViewArrange = 10000
+                    Exit For
                 End If
 
                 WriteRefViewArrange = WriteFrameRefs(i, wdata(i).ViewRefID)
+                If WriteRefViewArrange <> 0 Then Exit For
                 WriteRefViewArrange = WriteLayerRefs(i, wdata(i).ViewLayer)
+                If WriteRefViewArrange <> 0 Then Exit For
             Next i
 
         Catch [er] As SQLiteException
