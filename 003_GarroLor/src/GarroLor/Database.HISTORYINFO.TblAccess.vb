@@ -114,8 +114,8 @@ Namespace GarroLor
         End Function
 
         ''' <summary>
-        ''' Result is 1-based: ViewRefID(0) is unused and rows go into 1..n. Returns 10000 when the
-        ''' view has no rows, leaving only slot 0.
+        ''' Result is 1-based: ViewRefID(0) is unused and rows go into 1..n. Returns 0 when the view
+        ''' has no rows, leaving only slot 0.
         ''' </summary>
         Private Function ReadFrameRefs(ByVal ViewID As Integer, ByRef ViewRefID() As Integer) As Integer
             Dim nd As Integer
@@ -133,7 +133,7 @@ Namespace GarroLor
             ' statement.
             nd = GetRecordNumber("REFVIEWARRANGEFRAME", " WHERE ViewID=" & ViewID)
             If (nd < 1) Then
-                Return 10000
+                Return 0
             Else
                 ReDim ViewRefID(nd)
                 ' Pre-filling with 0 means a row whose ViewRefID is NULL leaves 0 in its slot.
@@ -195,7 +195,7 @@ Namespace GarroLor
 
             nd = GetRecordNumber("REFVIEWARRANGELAYER", " WHERE ViewID=" & ViewID)
             If (nd < 1) Then
-                Return 10000
+                Return 0
             Else
                 ReDim ViewLayer(nd)
                 For i = 1 To nd
@@ -383,8 +383,7 @@ Namespace GarroLor
             Exit Function
         End Function
         ''' <summary>
-        ''' Returns 0 with an empty new structure when the table has no rows, unlike the ref
-        ''' readers, which return 10000 for that case.
+        ''' Returns 0 with an empty new structure when the table has no rows.
         ''' </summary>
         Public Function ReadTblAccess(ByRef TblAccessData As FileFormat.TblAccessxStructure) As Integer
             Dim nd As Integer
