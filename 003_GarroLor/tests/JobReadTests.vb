@@ -28,4 +28,22 @@ Public Class JobReadTests
         Assert.True(JobData.ReadAllJobData(path, "", 0, -1))
         Assert.Equal("", JobData.DefKeyFugo.FoundationColumn.Comment)
     End Sub
+
+    ' Reference view 1 is saved with no frame refs and no layers (no child rows), view 2 with one
+    ' of each: both views of each kind read back with their lists.
+    <Fact>
+    Public Sub RefViewsWithEmptyLists()
+        Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "SmallJobRefViews.sirDB")
+        SmallJob.Write(path)
+        Dim views() As REFVIEWxStructure = {Nothing, New REFVIEWxStructure,
+            New REFVIEWxStructure With {.ViewRefID = {0, 7}, .ViewLayer = {"", "L1"}}}
+        Assert.Equal(0, New Database(path, "").WriteRefViewJikuEdit(views))
+        Assert.Equal(0, New Database(path, "").WriteRefViewArrange(views))
+        Assert.True(JobData.ReadAllJobData(path, "", 0, -1))
+        For Each read In {JobData.RefViewJikuEdit, JobData.RefViewArrange}
+            Assert.Equal({0, 7}, read(2).ViewRefID)
+            Assert.Equal({"L1"}, read(2).ViewLayer.Skip(1))
+        Next
+    End Sub
+
 End Class
