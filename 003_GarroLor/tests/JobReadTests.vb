@@ -46,4 +46,13 @@ Public Class JobReadTests
         Next
     End Sub
 
+    ' ReadAllJobData stores the default wall rebar tables (RolL) in a job that has none; writing
+    ' them again replaces them.
+    <Fact>
+    Public Sub RolLTablesRewritten()
+        Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "SmallJobRolL.sirDB")
+        SmallJob.Write(path)
+        Assert.True(JobData.ReadAllJobData(path, "", 0, -1))
+        Assert.Equal(0, New Database(path, "").WriteRolLCtrl(DefaultDataSet.SetDefaultRolL(), False))
+    End Sub
 End Class
