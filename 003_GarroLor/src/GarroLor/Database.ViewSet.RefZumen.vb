@@ -377,6 +377,7 @@ NextField:
                     End If
 
                     result = InsertLayers(wdata(index).RefID, wdata(index).Layer)
+                    If result <> 0 Then Exit For
                 Next index
             End With
         Catch sqlEx As SQLiteException
