@@ -16,7 +16,7 @@ Partial Public Class Database
         Dim retInt As Integer = 0
         Dim NumOfDB As Integer
         Dim sql As String
-        Dim myReader As SQLiteDataReader
+        Dim myReader As SQLiteDataReader = Nothing
         Dim rNum, fNum As Integer
         Dim fName As String
 
@@ -70,6 +70,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             retInt = 10000
+        Finally
+            If myReader IsNot Nothing AndAlso Not myReader.IsClosed Then myReader.Close()
         End Try
 
         Return retInt
@@ -82,7 +84,7 @@ Partial Public Class Database
     Private Function LoadSolids(RecID As Integer, ByRef Polygon3DSolid() As FileFormat.Polygon3DArrayxStructure.Polygon3DSolid) As Integer
         Dim retInt As Integer = 0
         Dim sql As String
-        Dim myReader As SQLiteDataReader
+        Dim myReader As SQLiteDataReader = Nothing
         Dim rNum, fNum, i, pNum, pRet As Integer
         Dim fName As String
 
@@ -146,6 +148,8 @@ Partial Public Class Database
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             retInt = 10000
+        Finally
+            If myReader IsNot Nothing AndAlso Not myReader.IsClosed Then myReader.Close()
         End Try
 
         Return retInt
