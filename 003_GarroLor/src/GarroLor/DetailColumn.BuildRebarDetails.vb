@@ -991,7 +991,7 @@ Partial Public Class DetailColumn
                     ' Foot bars and the foot hoop are built only when some lower level was found.
                     ' Without a footing, a girder or a nearest solid, the foot gets nothing.
                     If lowerZ <> Double.MinValue Then
-                        If lowerLimit <> Double.MinValue Then
+                        If lowerLimit <> Double.MaxValue Then
                             ' lowerOffset becomes the distance between the foot level and its
                             ' limit. For example, lowerZ 0 and lowerLimit 95 give 95.
                             lowerOffset = Math.Abs(lowerLimit - lowerZ)
