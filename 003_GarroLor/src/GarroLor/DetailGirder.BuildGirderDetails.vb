@@ -219,12 +219,12 @@ Namespace GarroLor
                 Return False
             End If
 
-            ' NormalizeEndConnections and the neighbour loops change the shared settings. These
-            ' clones restore them before each neighbour is compared.
+            NormalizeEndConnections(h, FileFormat.GirderGroupHatch, FileFormat.GirderGroupSettings)
+
+            ' The neighbour loops change the shared settings. These clones, taken after
+            ' NormalizeEndConnections, restore them before each neighbour is compared.
             ggsta_Tmp = FileFormat.GirderGroupSettings.Clone()
             gghai_Tmp = FileFormat.GirderGroupHatch.Clone()
-
-            NormalizeEndConnections(h, FileFormat.GirderGroupHatch, FileFormat.GirderGroupSettings)
 
             ' Only the first 8-point solid with PointFlag \ 1000 above 0 counts. Example: 2005
             ' gives 2. A value of 1 suppresses the right end and 2 the left end.
@@ -299,16 +299,11 @@ Namespace GarroLor
                                     '始点、終点の座標取得
                                     If CalcSub.GetNodeCoordinates(startNode, stX, stY, stZ, "", "", "") Then
                                         If CalcSub.GetNodeCoordinates(endNode, enX, enY, enZ, "", "", "") Then
-                                            ' sz is overwritten with the neighbour's level here.
-                                            ' The right-end test and everything after the searches
-                                            ' read this value.
-                                            sz = Math.Min(stZ, enZ)
-
                                             leftHai.StartX = stX
                                             leftHai.StartY = stY
                                             leftHai.EndX = enX
                                             leftHai.EndY = enY
-                                            leftHai.Z = sz
+                                            leftHai.Z = Math.Min(stZ, enZ)
                                             If leftHai.StartX = leftHai.EndX Then
                                                 leftHai.Correction = 1
                                             Else
@@ -389,13 +384,11 @@ Namespace GarroLor
                                     '始点、終点の座標取得
                                     If CalcSub.GetNodeCoordinates(startNode, stX, stY, stZ, "", "", "") Then
                                         If CalcSub.GetNodeCoordinates(endNode, enX, enY, enZ, "", "", "") Then
-                                            sz = Math.Min(stZ, enZ)
-
                                             rightHai.StartX = stX
                                             rightHai.StartY = stY
                                             rightHai.EndX = enX
                                             rightHai.EndY = enY
-                                            rightHai.Z = sz
+                                            rightHai.Z = Math.Min(stZ, enZ)
                                             If rightHai.StartX = rightHai.EndX Then
                                                 rightHai.Correction = 1
                                             Else
