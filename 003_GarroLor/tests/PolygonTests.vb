@@ -1,3 +1,4 @@
+Imports System.Data.SQLite
 Imports GarroLor
 Imports GarroLor.FileFormat
 
@@ -29,6 +30,27 @@ Public Class PolygonTests
         AssertBox({500, 5500, -175, 175, 2800, 3500}, polygon(2402, 5))
         AssertBox({5825, 6175, 500, 4500, 2800, 3500}, polygon(2402, 6))
         Assert.Equal(12, UBound(polys))
+    End Sub
+
+    ' SmallJob with the girders' section G9 left undefined, so its columns have no girder, and
+    ' the top nuts chosen (BLDSTD PlateNutUse 1): the details are built, and each C0 column's top
+    ' hoop, with no girder at its head, ends 50 below the column top (3500).
+    <Fact>
+    Public Sub ColumnsWithoutGirdersGetTopHoops()
+        Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "SmallJobNoGirder.sirDB")
+        SmallJob.Write(path, "G9")
+        Using cn As New SQLiteConnection("data source=" & path & ";password=<password>")
+            cn.Open()
+            Call New SQLiteCommand(cn) With {.CommandText = "CREATE TABLE BLDSTD (ItemName TEXT, Value TEXT, ValueType TEXT, Comment TEXT); INSERT INTO BLDSTD VALUES ('PlateNutUse', '1', 'Integer', '')"}.ExecuteNonQuery()
+        End Using
+        ColorTool.Init(True)
+        Detail3D.MakeDetail3D(path, False, 0)
+
+        Dim columns = JobData.DetailArray.Skip(1).Where(Function(d) d.Fugo = "C0").ToList()
+        Assert.Equal(4, columns.Count)
+        For Each column In columns
+            Assert.Equal(3450.0, column.Panels(column.PanelN).Points.Skip(1).Max(Function(q) q.z), 3)
+        Next
     End Sub
 
     ''' <summary>Checks the box (x from, x to, y from, y to, z from, z to) round all the solids' points.</summary>
