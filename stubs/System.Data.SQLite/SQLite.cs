@@ -180,6 +180,8 @@ namespace System.Data.SQLite
         public SQLiteParameter Add(string parameterName, DbType dbType)
         {
             var parameter = new SqliteParameter { ParameterName = parameterName, DbType = dbType, Value = DBNull.Value };
+            // A name added again binds the later value, as callers add their values anew for each row.
+            if (_inner.Contains(parameterName)) _inner.RemoveAt(parameterName);
             _inner.Add(parameter);
             return new SQLiteParameter(parameter);
         }
