@@ -1,4 +1,3 @@
-Imports System.Data.SQLite
 Imports GarroLor
 Imports GarroLor.FileFormat
 
@@ -39,10 +38,8 @@ Public Class PolygonTests
     Public Sub ColumnsWithoutGirdersGetTopHoops()
         Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "SmallJobNoGirder.sirDB")
         SmallJob.Write(path, "G9")
-        Using cn As New SQLiteConnection("data source=" & path & ";password=<password>")
-            cn.Open()
-            Call New SQLiteCommand(cn) With {.CommandText = "CREATE TABLE BLDSTD (ItemName TEXT, Value TEXT, ValueType TEXT, Comment TEXT); INSERT INTO BLDSTD VALUES ('PlateNutUse', '1', 'Integer', '')"}.ExecuteNonQuery()
-        End Using
+        Dim settings As New BLDSTDxStructure With {.PlateNutUse = 1}
+        Assert.Equal(0, New Database(path, "").WriteBLDSTD(settings))
         ColorTool.Init(True)
         Detail3D.MakeDetail3D(path, False, 0)
 
