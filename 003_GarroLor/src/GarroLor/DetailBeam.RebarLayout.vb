@@ -1190,8 +1190,8 @@ NoChange1:
                             ' depth short of it is raised to it.
                             cutoff = startDepth + (endDepth - startDepth) * 2 / 3 + Math.Sign(endDepth - startDepth) * 15 * sizes(sizeIndex)
                             If startFaceDepth < cutoff Then
-                                ' The jump skips creating a record for this bar. The lines after
-                                ' NextWork then act on whatever record is latest.
+                                ' The jump adds no record for this bar and skips the two
+                                ' assignments to the latest record.
                                 GoTo NextWork
                             End If
                             If endFaceDepth < cutoff Then
@@ -1260,11 +1260,10 @@ NoChange1:
                             SourceDetail.Shukins(SourceDetail.ShukinN).MainPoints(3).x = Math.Sign(SourceDetail.Shukins(SourceDetail.ShukinN).MainPoints(3).x) * (Math.Abs(SourceDetail.Shukins(SourceDetail.ShukinN).MainPoints(3).x) + 100)
                         End If
                     End If
-NextWork:
-                    ' These two fields are written to the latest record (ShukinN), whichever
-                    ' branch ran.
+                    ' These two fields are written to the record the branch above added.
                     SourceDetail.Shukins(SourceDetail.ShukinN).TeiIndex = 0
                     SourceDetail.Shukins(SourceDetail.ShukinN).TeiDanmenFlag = sectionCode
+NextWork:
 
                 End If
             Next barIndex
