@@ -31,6 +31,25 @@ Public Class PolygonTests
         Assert.Equal(12, UBound(polys))
     End Sub
 
+    ' SmallJob with the girders' section G9 left undefined, so its columns have no girder, and
+    ' the top nuts chosen (BLDSTD PlateNutUse 1): the details are built, and each C0 column's top
+    ' hoop, with no girder at its head, ends 50 below the column top (3500).
+    <Fact>
+    Public Sub ColumnsWithoutGirdersGetTopHoops()
+        Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "SmallJobNoGirder.sirDB")
+        SmallJob.Write(path, "G9")
+        Dim settings As New BLDSTDxStructure With {.PlateNutUse = 1}
+        Assert.Equal(0, New Database(path, "").WriteBLDSTD(settings))
+        ColorTool.Init(True)
+        Detail3D.MakeDetail3D(path, False, 0)
+
+        Dim columns = JobData.DetailArray.Skip(1).Where(Function(d) d.Fugo = "C0").ToList()
+        Assert.Equal(4, columns.Count)
+        For Each column In columns
+            Assert.Equal(3450.0, column.Panels(column.PanelN).Points.Skip(1).Max(Function(q) q.z), 3)
+        Next
+    End Sub
+
     ''' <summary>Checks the box (x from, x to, y from, y to, z from, z to) round all the solids' points.</summary>
     Private Shared Sub AssertBox(expected() As Double, poly As Polygon3DArrayxStructure)
         Dim pts = Enumerable.Range(1, poly.SolidNum).SelectMany(Function(s) poly.Solids(s).Points.Skip(1).Take(poly.Solids(s).PointNum)).ToList()

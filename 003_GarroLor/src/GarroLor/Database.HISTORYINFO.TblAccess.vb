@@ -114,15 +114,15 @@ Namespace GarroLor
         End Function
 
         ''' <summary>
-        ''' Result is 1-based: ViewRefID(0) is unused and rows go into 1..n. Returns 10000 when the
-        ''' view has no rows, leaving only slot 0.
+        ''' Result is 1-based: ViewRefID(0) is unused and rows go into 1..n. Returns 0 when the view
+        ''' has no rows, leaving only slot 0.
         ''' </summary>
         Private Function ReadFrameRefs(ByVal ViewID As Integer, ByRef ViewRefID() As Integer) As Integer
             Dim nd As Integer
             Dim i As Integer
             Dim ErrorStatus As Integer
             Dim SQLcom As String
-            Dim reader As SQLiteDataReader
+            Dim reader As SQLiteDataReader = Nothing
             Dim NameStr As String
             ErrorStatus = 0
             ' Reset first so the caller never keeps a previous view's array, even on the early
@@ -133,7 +133,7 @@ Namespace GarroLor
             ' statement.
             nd = GetRecordNumber("REFVIEWARRANGEFRAME", " WHERE ViewID=" & ViewID)
             If (nd < 1) Then
-                Return 10000
+                Return 0
             Else
                 ReDim ViewRefID(nd)
                 ' Pre-filling with 0 means a row whose ViewRefID is NULL leaves 0 in its slot.
@@ -175,6 +175,8 @@ Namespace GarroLor
             Catch sysex As Exception
                 _lastErrorMessage = sysex.Message
                 ErrorStatus = 10000
+            Finally
+                If reader IsNot Nothing AndAlso Not reader.IsClosed Then reader.Close()
             End Try
             Return ErrorStatus
         End Function
@@ -186,14 +188,14 @@ Namespace GarroLor
             Dim i As Integer
             Dim ErrorStatus As Integer
             Dim SQLcom As String
-            Dim reader As SQLiteDataReader
+            Dim reader As SQLiteDataReader = Nothing
             Dim NameStr As String
             ErrorStatus = 0
             ReDim ViewLayer(0)
 
             nd = GetRecordNumber("REFVIEWARRANGELAYER", " WHERE ViewID=" & ViewID)
             If (nd < 1) Then
-                Return 10000
+                Return 0
             Else
                 ReDim ViewLayer(nd)
                 For i = 1 To nd
@@ -232,6 +234,8 @@ Namespace GarroLor
             Catch sysex As Exception
                 _lastErrorMessage = sysex.Message
                 ErrorStatus = 10000
+            Finally
+                If reader IsNot Nothing AndAlso Not reader.IsClosed Then reader.Close()
             End Try
             Return ErrorStatus
         End Function
@@ -379,15 +383,14 @@ Namespace GarroLor
             Exit Function
         End Function
         ''' <summary>
-        ''' Returns 0 with an empty new structure when the table has no rows, unlike the ref
-        ''' readers, which return 10000 for that case.
+        ''' Returns 0 with an empty new structure when the table has no rows.
         ''' </summary>
         Public Function ReadTblAccess(ByRef TblAccessData As FileFormat.TblAccessxStructure) As Integer
             Dim nd As Integer
             Dim i As Integer
             Dim SQLcom As String
             Dim ErrorStatus As Integer
-            Dim reader As SQLiteDataReader
+            Dim reader As SQLiteDataReader = Nothing
             Dim NameStr As String
             ErrorStatus = 0
             ' Replaced on entry, so fields missing from the database keep the structure's
@@ -453,6 +456,8 @@ Namespace GarroLor
             Catch sysex As Exception
                 _lastErrorMessage = sysex.Message
                 ErrorStatus = 10000
+            Finally
+                If reader IsNot Nothing AndAlso Not reader.IsClosed Then reader.Close()
             End Try
 
             If ErrorStatus <> 0 Then
@@ -479,7 +484,7 @@ Namespace GarroLor
             SQLcom += "UpdateDateTime TEXT(20) ,"
             SQLcom += "UpDateUserName TEXT(50) ,"
             SQLcom += "TableVersion Integer(3) ,"
-            SQLcom += "Title TXET(50) ,"
+            SQLcom += "Title TEXT(50) ,"
             SQLcom += "Comment TEXT(100) )"
 
             Try
@@ -589,7 +594,7 @@ Namespace GarroLor
             Dim i As Integer
             Dim SQLcom As String
             Dim ErrorStatus As Integer
-            Dim reader As SQLiteDataReader
+            Dim reader As SQLiteDataReader = Nothing
             Dim NameStr As String
             Dim SelectCon As String
             ErrorStatus = 0
@@ -660,6 +665,8 @@ Namespace GarroLor
             Catch sysex As Exception
                 _lastErrorMessage = sysex.Message
                 ErrorStatus = 10000
+            Finally
+                If reader IsNot Nothing AndAlso Not reader.IsClosed Then reader.Close()
             End Try
 
             If ErrorStatus <> 0 Then

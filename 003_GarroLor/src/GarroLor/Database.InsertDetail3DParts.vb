@@ -389,10 +389,11 @@ Partial Public Class Database
                 End If
 
                 ' Nested saves run after this row's insert and before the next row is built. They
-                ' catch their own errors, so a failing child does not stop this loop, but its
-                ' return code overwrites result.
+                ' catch their own errors, and a failing child ends this loop with its return
+                ' code kept in result.
                 If hoopStps(i).Solids IsNot Nothing Then
                     result = InsertSolids(bzType, parentName, recId, i, hoopStps(i).Solids)
+                    If result <> 0 Then Exit For
                 End If
 
 
@@ -407,9 +408,7 @@ Partial Public Class Database
 
         End Try
 
-        ' Returns 0 on success, a SQLite error code, or 10000 for any other exception. Each
-        ' statement and child call overwrites result, so the last one in the loop decides the
-        ' value.
+        ' Returns 0 on success, a SQLite error code, or 10000 for any other exception.
         Return result
     End Function
 
@@ -503,6 +502,7 @@ Partial Public Class Database
                     ' Main bar points are passed with the table name as owner and 1 as the last
                     ' index.
                     result = SavePoints(bzType, "Detail3DShukin", recId, i, 1, shukins(i).MainPoints)
+                    If result <> 0 Then Exit For
                 End If
 
 
@@ -511,16 +511,20 @@ Partial Public Class Database
                 ' colliding on the key.
                 If shukins(i).TeiSolid1 IsNot Nothing Then
                     result = InsertSolids(bzType, "TeiSolid1", recId, i, shukins(i).TeiSolid1)
+                    If result <> 0 Then Exit For
                 End If
                 If shukins(i).TeiSolid2 IsNot Nothing Then
                     result = InsertSolids(bzType, "TeiSolid2", recId, i, shukins(i).TeiSolid2)
+                    If result <> 0 Then Exit For
                 End If
                 If shukins(i).Plate1 IsNot Nothing Then
                     result = SavePlates(bzType, "Plate1", recId, i, shukins(i).Plate1)
+                    If result <> 0 Then Exit For
                 End If
 
                 If shukins(i).Plate2 IsNot Nothing Then
                     result = SavePlates(bzType, "Plate2", recId, i, shukins(i).Plate2)
+                    If result <> 0 Then Exit For
                 End If
             Next
 
@@ -584,29 +588,35 @@ Partial Public Class Database
                 ' sub hoop index and 1, so only the name separates them.
                 If subHoopStps(i).StartPoints1 IsNot Nothing Then
                     result = SavePoints(bzType, "ST_XYZ1", recId, i, 1, subHoopStps(i).StartPoints1)
+                    If result <> 0 Then Exit For
                 End If
 
 
                 If subHoopStps(i).EndPoints1 IsNot Nothing Then
                     result = SavePoints(bzType, "ED_XYZ1", recId, i, 1, subHoopStps(i).EndPoints1)
+                    If result <> 0 Then Exit For
                 End If
 
                 If subHoopStps(i).Info_XYZ1 IsNot Nothing Then
                     result = SavePoints(bzType, "Info_XYZ1", recId, i, 1, subHoopStps(i).Info_XYZ1)
+                    If result <> 0 Then Exit For
                 End If
 
 
                 If subHoopStps(i).StartPoints2 IsNot Nothing Then
                     result = SavePoints(bzType, "ST_XYZ2", recId, i, 1, subHoopStps(i).StartPoints2)
+                    If result <> 0 Then Exit For
                 End If
 
 
                 If subHoopStps(i).EndPoints2 IsNot Nothing Then
                     result = SavePoints(bzType, "ED_XYZ2", recId, i, 1, subHoopStps(i).EndPoints2)
+                    If result <> 0 Then Exit For
                 End If
 
                 If subHoopStps(i).Info_XYZ2 IsNot Nothing Then
                     result = SavePoints(bzType, "Info_XYZ2", recId, i, 1, subHoopStps(i).Info_XYZ2)
+                    If result <> 0 Then Exit For
                 End If
             Next
 
@@ -674,6 +684,7 @@ Partial Public Class Database
                     ' The sub's position i becomes the TekID of its blocks, so reordering subs
                     ' changes the keys of their blocks.
                     result = InsertKisoKuiBlocks(recId, i, subs(i).Blocks)
+                    If result <> 0 Then Exit For
                 End If
 
             Next
@@ -777,6 +788,7 @@ Partial Public Class Database
                     ' The block's own BzType is passed on with its points, together with the sub
                     ' index and the block index.
                     result = SavePoints(blocks(i).BzType, "Detail3DKisoKuiBlock", recId, tekId, i, blocks(i).Points)
+                    If result <> 0 Then Exit For
                 End If
 
             Next
@@ -846,6 +858,7 @@ Partial Public Class Database
                     ' The owner name passed for points joins the parent name and the table name,
                     ' for example "TeiSolid1" gives "TeiSolid1Detail3DSolid".
                     result = SavePoints(bzType, parentName & "Detail3DSolid", recId, tekId, i, solids(i).Points)
+                    If result <> 0 Then Exit For
                 End If
 
             Next
