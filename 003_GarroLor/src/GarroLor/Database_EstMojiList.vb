@@ -247,19 +247,7 @@ Partial Public Class Database
                     ' Each list is loaded by the TableId read from its own control row, so the
                     ' child rows must be stored under that ID.
                     For ii = 1 To I
-                        If myState = 0 Then myState = LoadEstMojiListCommon(EstMojiListCtrl(ii).TableId, EstMojiListCtrl(ii).Common, SystemFlag)
-                        If myState = 0 Then myState = LoadEstMojiListHariPosName(EstMojiListCtrl(ii).TableId, EstMojiListCtrl(ii).HariPosName, SystemFlag)
-                        If myState = 0 Then myState = LoadEstMojiListTekkinName(EstMojiListCtrl(ii).TableId, EstMojiListCtrl(ii).TekName, SystemFlag)
-                        If myState = 0 Then myState = LoadEstMojiListCCC(EstMojiListCtrl(ii).TableId, EstMojiListCtrl(ii).ListCCC, SystemFlag)
-                        If myState = 0 Then myState = LoadEstMojiListGGG(EstMojiListCtrl(ii).TableId, EstMojiListCtrl(ii).ListGGG, SystemFlag)
-                        If myState = 0 Then myState = LoadEstMojiListBRA(EstMojiListCtrl(ii).TableId, EstMojiListCtrl(ii).ListBRA, SystemFlag)
-                        If myState = 0 Then myState = LoadEstMojiListWWW(EstMojiListCtrl(ii).TableId, EstMojiListCtrl(ii).ListWWW, SystemFlag)
-                        If myState = 0 Then myState = LoadEstMojiListBWW(EstMojiListCtrl(ii).TableId, EstMojiListCtrl(ii).ListBWW, SystemFlag)
-                        If myState = 0 Then myState = LoadEstMojiListSSS(EstMojiListCtrl(ii).TableId, EstMojiListCtrl(ii).ListSSS, SystemFlag)
-                        If myState = 0 Then myState = LoadEstMojiListKUI(EstMojiListCtrl(ii).TableId, EstMojiListCtrl(ii).ListKUI, SystemFlag)
-                        If myState = 0 Then myState = LoadEstMojiListKUS(EstMojiListCtrl(ii).TableId, EstMojiListCtrl(ii).ListKUS, SystemFlag)
-                        If myState = 0 Then myState = LoadEstMojiListCJJ(EstMojiListCtrl(ii).TableId, EstMojiListCtrl(ii).ListCJJ, SystemFlag)
-                        If myState = 0 Then myState = LoadEstMojiListGJJ(EstMojiListCtrl(ii).TableId, EstMojiListCtrl(ii).ListGJJ, SystemFlag)
+                        If myState = 0 Then myState = LoadEstMojiListItems(EstMojiListCtrl(ii).TableId, EstMojiListCtrl(ii), SystemFlag)
 
                     Next
                 End If
@@ -355,19 +343,7 @@ Partial Public Class Database
                 If Not ExistFlag Or tblID = 0 Then
                     myState = 10000
                 Else
-                    myState = LoadEstMojiListCommon(tblID, EstMojiList.Common, SystemFlag)
-                    If myState = 0 Then myState = LoadEstMojiListHariPosName(tblID, EstMojiList.HariPosName, SystemFlag)
-                    If myState = 0 Then myState = LoadEstMojiListTekkinName(tblID, EstMojiList.TekName, SystemFlag)
-                    If myState = 0 Then myState = LoadEstMojiListCCC(tblID, EstMojiList.ListCCC, SystemFlag)
-                    If myState = 0 Then myState = LoadEstMojiListGGG(tblID, EstMojiList.ListGGG, SystemFlag)
-                    If myState = 0 Then myState = LoadEstMojiListBRA(tblID, EstMojiList.ListBRA, SystemFlag)
-                    If myState = 0 Then myState = LoadEstMojiListWWW(tblID, EstMojiList.ListWWW, SystemFlag)
-                    If myState = 0 Then myState = LoadEstMojiListBWW(tblID, EstMojiList.ListBWW, SystemFlag)
-                    If myState = 0 Then myState = LoadEstMojiListSSS(tblID, EstMojiList.ListSSS, SystemFlag)
-                    If myState = 0 Then myState = LoadEstMojiListKUI(tblID, EstMojiList.ListKUI, SystemFlag)
-                    If myState = 0 Then myState = LoadEstMojiListKUS(tblID, EstMojiList.ListKUS, SystemFlag)
-                    If myState = 0 Then myState = LoadEstMojiListCJJ(tblID, EstMojiList.ListCJJ, SystemFlag)
-                    If myState = 0 Then myState = LoadEstMojiListGJJ(tblID, EstMojiList.ListGJJ, SystemFlag)
+                    myState = LoadEstMojiListItems(tblID, EstMojiList, SystemFlag)
                 End If
 
             Catch myException As SQLiteException
@@ -394,6 +370,28 @@ Partial Public Class Database
         If AutoAccess Then Close()
         Return myState
 
+    End Function
+
+    ''' <summary>
+    ''' Loads the 13 lists of one control entry stored under TableId. It stops at the first
+    ''' failing load and returns its code.
+    ''' </summary>
+    Private Function LoadEstMojiListItems(TableId As Integer, EstMojiList As FileFormat.EstMojiListCtrlxStructure, SystemFlag As Boolean) As Integer
+        Dim myState As Integer
+        myState = LoadEstMojiListCommon(TableId, EstMojiList.Common, SystemFlag)
+        If myState = 0 Then myState = LoadEstMojiListHariPosName(TableId, EstMojiList.HariPosName, SystemFlag)
+        If myState = 0 Then myState = LoadEstMojiListTekkinName(TableId, EstMojiList.TekName, SystemFlag)
+        If myState = 0 Then myState = LoadEstMojiListCCC(TableId, EstMojiList.ListCCC, SystemFlag)
+        If myState = 0 Then myState = LoadEstMojiListGGG(TableId, EstMojiList.ListGGG, SystemFlag)
+        If myState = 0 Then myState = LoadEstMojiListBRA(TableId, EstMojiList.ListBRA, SystemFlag)
+        If myState = 0 Then myState = LoadEstMojiListWWW(TableId, EstMojiList.ListWWW, SystemFlag)
+        If myState = 0 Then myState = LoadEstMojiListBWW(TableId, EstMojiList.ListBWW, SystemFlag)
+        If myState = 0 Then myState = LoadEstMojiListSSS(TableId, EstMojiList.ListSSS, SystemFlag)
+        If myState = 0 Then myState = LoadEstMojiListKUI(TableId, EstMojiList.ListKUI, SystemFlag)
+        If myState = 0 Then myState = LoadEstMojiListKUS(TableId, EstMojiList.ListKUS, SystemFlag)
+        If myState = 0 Then myState = LoadEstMojiListCJJ(TableId, EstMojiList.ListCJJ, SystemFlag)
+        If myState = 0 Then myState = LoadEstMojiListGJJ(TableId, EstMojiList.ListGJJ, SystemFlag)
+        Return myState
     End Function
 
     ''' <summary>
