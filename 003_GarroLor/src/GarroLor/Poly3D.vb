@@ -2486,6 +2486,11 @@ NextI:
         Next
         If AddCnt > 0 Then
             Dim NowUbound As Integer = UBound(rPolygonArray)
+            If NowUbound < 0 Then
+                NowUbound = 0
+                ReDim rPolygonArray(0)
+                rPolygonArray(0) = New FileFormat.Polygon3DArrayxStructure
+            End If
             ReDim Preserve rPolygonArray(NowUbound + AddCnt)
             For i As Integer = 1 To AddCnt
                 rPolygonArray(NowUbound + i) = PolygonArray(AddIndex(i)).Clone
