@@ -32,4 +32,16 @@ Public Class JointPlateTests
             Assert.True(z.SequenceEqual({3478.0, 3500.0}) OrElse z.SequenceEqual({2900.0, 2922.0}), String.Join(" ", z))
         Next
     End Sub
+
+    ' The upper-column joint record is looked up by the column's top shapes: a record that differs
+    ' from the top Y shape in web thickness alone is passed over for the one that matches.
+    <Fact>
+    Public Sub ColumnJointMatchesTopShape()
+        ColumnCoreSettings = New CCCSTAxStructure
+        ColumnCoreSettings.TYShape.TW = 9
+        Dim match As New CJJSTAxStructure
+        match.YShape.TW = 9
+        JobData.CjjStarts = {Nothing, New CJJSTAxStructure, match}
+        Assert.Equal(2, SetDataClass.SetCJJstaData(0))
+    End Sub
 End Class

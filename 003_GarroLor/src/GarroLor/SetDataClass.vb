@@ -2182,6 +2182,7 @@ Public Class SetDataClass
                            SCLib4.RemoveSpaces(JobData.CjjStarts(i).YShape.KEI) <> SCLib4.RemoveSpaces(FileFormat.ColumnCoreSettings.TYShape.KEI) OrElse
                                JobData.CjjStarts(i).YShape.HH <> FileFormat.ColumnCoreSettings.TYShape.HH OrElse
                                 JobData.CjjStarts(i).YShape.BB <> FileFormat.ColumnCoreSettings.TYShape.BB OrElse
+                                JobData.CjjStarts(i).YShape.TW <> FileFormat.ColumnCoreSettings.TYShape.TW OrElse
                                 JobData.CjjStarts(i).YShape.TF <> FileFormat.ColumnCoreSettings.TYShape.TF Then
                             Continue For
                         End If
