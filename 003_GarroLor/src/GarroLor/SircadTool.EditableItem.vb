@@ -918,7 +918,7 @@ Partial Public Class SircadTool
                             ' />" check sees the real end of the line.
                             Dim tTrimLin As String = s.ReadLine().Trim()
 
-                            If tLine.Equals("</ScadSakuzuTableEditItem>", StringComparison.CurrentCultureIgnoreCase) Then
+                            If tTrimLin.Equals("</ScadSakuzuTableEditItem>", StringComparison.CurrentCultureIgnoreCase) Then
                                 Exit Do
                             End If
                             '# 形式以外の行はすべて無視する
