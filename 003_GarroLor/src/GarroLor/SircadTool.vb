@@ -83,7 +83,7 @@ Partial Public Class SircadTool
             ' The file begins with a 192-byte header: 64 title bytes, then 128 comment bytes.
             ' Everything after it is the CAB payload, so in a 1,000-byte file the payload starts
             ' at offset 192.
-            Dim st3Bin(CInt(New System.IO.FileInfo(ST3).Length) - TitleLength - CommentLength) As Byte
+            Dim st3Bin(CInt(New System.IO.FileInfo(ST3).Length) - TitleLength - CommentLength - 1) As Byte
 
             Dim fs As New FileStream(ST3, FileMode.Open, FileAccess.Read)
             fs.Read(StTit, 0, StTit.Length)
@@ -219,42 +219,45 @@ Partial Public Class SircadTool
         Dim na(), nb() As String
         Dim ex As Integer
         Dim ExTypeName As String = ""
-        Do While sr.Peek() >= 0
-            DmakeString = sr.ReadLine
-            ' Each data line needs at least seven comma-separated fields. Fields 0, 5 and 6 must
-            ' parse as integers, otherwise Integer.Parse throws out of this method.
-            na = DmakeString.Split(","c)
-            ' The counter skips the first line, which is treated as a header row.
-            If ex > 0 Then
-                Dim tmp As New OutputLayerCAD With {.ID = Integer.Parse(na(0)),
-                                                .DataType = Trim(na(1)),
-                                                .DataKind = Trim(na(2)),
-                                                .Attribute = Trim(na(3))}
-                'CADのグループ情報を含む[GroupNo.][:][LayerName]のテキストを処理する
-                If na(4).Contains(":") Then
-                    ' The text is split as GroupNo:LayerName, and only the first two pieces are
-                    ' kept. A second colon cuts the layer name short.
-                    nb = na(4).Split(":"c)
-                    tmp.GroupName = Trim(nb(0))
-                    tmp.LayerName = Trim(nb(1))
-                    ' The type name is set once, by the first grouped entry. If no line has a
-                    ' colon, an empty string is returned.
-                    If ExTypeName = "" Then
-                        ExTypeName = "jw_cad"
+        Try
+            Do While sr.Peek() >= 0
+                DmakeString = sr.ReadLine
+                ' Each data line needs at least seven comma-separated fields. Fields 0, 5 and 6 must
+                ' parse as integers, otherwise Integer.Parse throws out of this method.
+                na = DmakeString.Split(","c)
+                ' The counter skips the first line, which is treated as a header row.
+                If ex > 0 Then
+                    Dim tmp As New OutputLayerCAD With {.ID = Integer.Parse(na(0)),
+                                                    .DataType = Trim(na(1)),
+                                                    .DataKind = Trim(na(2)),
+                                                    .Attribute = Trim(na(3))}
+                    'CADのグループ情報を含む[GroupNo.][:][LayerName]のテキストを処理する
+                    If na(4).Contains(":") Then
+                        ' The text is split as GroupNo:LayerName, and only the first two pieces are
+                        ' kept. A second colon cuts the layer name short.
+                        nb = na(4).Split(":"c)
+                        tmp.GroupName = Trim(nb(0))
+                        tmp.LayerName = Trim(nb(1))
+                        ' The type name is set once, by the first grouped entry. If no line has a
+                        ' colon, an empty string is returned.
+                        If ExTypeName = "" Then
+                            ExTypeName = "jw_cad"
+                        End If
+                    Else
+                        tmp.LayerName = Trim(na(4))
                     End If
-                Else
-                    tmp.LayerName = Trim(na(4))
-                End If
-                tmp.LineNo = Integer.Parse(na(5))
-                tmp.ColorNo = Integer.Parse(na(6))
+                    tmp.LineNo = Integer.Parse(na(5))
+                    tmp.ColorNo = Integer.Parse(na(6))
 
-                ' Rows are appended, so the caller must pass an empty list to avoid duplicates.
-                LayerList.Add(tmp)
-            End If
-            ex += 1
-        Loop
-        sr.Close()
-        sr.Dispose()
+                    ' Rows are appended, so the caller must pass an empty list to avoid duplicates.
+                    LayerList.Add(tmp)
+                End If
+                ex += 1
+            Loop
+        Finally
+            sr.Close()
+            sr.Dispose()
+        End Try
 
         Return ExTypeName
     End Function
