@@ -423,8 +423,8 @@ Partial Public Class JobData
                             ' for the grip thickness. Example: flange 16 plus plates 9 and 12
                             ' gives a grip of 37.
                             If fx.KubiL <= 30.0 Then
-                                Dim chum As Double = CCCSTA(f).TXShape.TF + fx.OutsideThickness + fx.InsideThickness
-                                Dim bli As Double = GetBoltEdgeDistance(JointStarts(i).BoltMate, JointStarts(i).BoltKEI, chum)
+                                Dim grip As Double = CCCSTA(f).TXShape.TF + fx.OutsideThickness + fx.InsideThickness
+                                Dim bli As Double = GetBoltEdgeDistance(JointStarts(i).BoltMate, JointStarts(i).BoltKEI, grip)
                                 cjj.XJOIN.FlaBH = bli
                             End If
 
@@ -478,8 +478,8 @@ Partial Public Class JobData
                                 ' The web grip is the web thickness plus a plate on each side,
                                 ' e.g. 10 + 2 × 9 = 28.
                                 If wx.KubiL <= 30.0 Then
-                                    Dim chum As Double = CCCSTA(f).TXShape.TW + cjj.XJOIN.W1T3 * 2.0
-                                    Dim bli As Double = GetBoltEdgeDistance(JointStarts(i).BoltMate, JointStarts(i).BoltKEI, chum)
+                                    Dim grip As Double = CCCSTA(f).TXShape.TW + cjj.XJOIN.W1T3 * 2.0
+                                    Dim bli As Double = GetBoltEdgeDistance(JointStarts(i).BoltMate, JointStarts(i).BoltKEI, grip)
                                     cjj.XJOIN.Web1BH = bli
                                 End If
                             End If
@@ -517,8 +517,8 @@ Partial Public Class JobData
                                 cjj.XJOIN.Web2PE = wx4.EdgeDistance
                                 cjj.XJOIN.Web2PES = RoundToGrid(wx4.PlateLength / 2.0 - wx4.EdgeDistance - Val(cjj.XJOIN.Web2PN) * cjj.XJOIN.Web2PP, 0)
                                 If wx4.KubiL <= 30.0 Then
-                                    Dim chum As Double = CCCSTA(f).TXShape.TW + cjj.XJOIN.W2T4 * 2.0
-                                    Dim bli As Double = GetBoltEdgeDistance(JointStarts(i).BoltMate, JointStarts(i).BoltKEI, chum)
+                                    Dim grip As Double = CCCSTA(f).TXShape.TW + cjj.XJOIN.W2T4 * 2.0
+                                    Dim bli As Double = GetBoltEdgeDistance(JointStarts(i).BoltMate, JointStarts(i).BoltKEI, grip)
                                     cjj.XJOIN.Web2BH = bli
                                 End If
                             Else
@@ -563,8 +563,8 @@ Partial Public Class JobData
                             cjj.YJOIN.FlaGE = (fy.OutsideWidth - fy.g1) / 2.0 - cjj.YJOIN.FlaGN * Val(fy.g2)
 
                             If fy.KubiL <= 30.0 Then
-                                Dim chum As Double = CCCSTA(f).TYShape.TF + fy.OutsideThickness + fy.InsideThickness
-                                Dim bli As Double = GetBoltEdgeDistance(JointStarts(i).BoltMate, JointStarts(i).BoltKEI, chum)
+                                Dim grip As Double = CCCSTA(f).TYShape.TF + fy.OutsideThickness + fy.InsideThickness
+                                Dim bli As Double = GetBoltEdgeDistance(JointStarts(i).BoltMate, JointStarts(i).BoltKEI, grip)
                                 cjj.YJOIN.FlaBH = bli
                             End If
 
@@ -603,8 +603,8 @@ Partial Public Class JobData
                                 cjj.YJOIN.Web1PE = wy.EdgeDistance
                                 cjj.YJOIN.Web1PES = RoundToGrid(wy.PlateLength / 2.0 - wy.EdgeDistance - Val(cjj.YJOIN.Web1PN) * cjj.YJOIN.Web1PP, 0)
                                 If wy.KubiL <= 30.0 Then
-                                    Dim chum As Double = CCCSTA(f).TXShape.TW + cjj.YJOIN.W1T3 * 2.0
-                                    Dim bli As Double = GetBoltEdgeDistance(JointStarts(i).BoltMate, JointStarts(i).BoltKEI, chum)
+                                    Dim grip As Double = CCCSTA(f).TXShape.TW + cjj.YJOIN.W1T3 * 2.0
+                                    Dim bli As Double = GetBoltEdgeDistance(JointStarts(i).BoltMate, JointStarts(i).BoltKEI, grip)
                                     cjj.YJOIN.Web1BH = bli
                                 End If
                             End If
@@ -643,8 +643,8 @@ Partial Public Class JobData
                                 cjj.YJOIN.Web2PE = wy4.EdgeDistance
                                 cjj.YJOIN.Web2PES = RoundToGrid(wy4.PlateLength / 2.0 - wy4.EdgeDistance - Val(cjj.YJOIN.Web2PN) * cjj.YJOIN.Web2PP, 0)
                                 If wy4.KubiL <= 30.0 Then
-                                    Dim chum As Double = CCCSTA(f).TXShape.TW + cjj.YJOIN.W2T4 * 2.0
-                                    Dim bli As Double = GetBoltEdgeDistance(JointStarts(i).BoltMate, JointStarts(i).BoltKEI, chum)
+                                    Dim grip As Double = CCCSTA(f).TXShape.TW + cjj.YJOIN.W2T4 * 2.0
+                                    Dim bli As Double = GetBoltEdgeDistance(JointStarts(i).BoltMate, JointStarts(i).BoltKEI, grip)
                                     cjj.YJOIN.Web2BH = bli
                                 End If
                             Else
