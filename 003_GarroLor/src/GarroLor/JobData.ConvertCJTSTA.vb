@@ -424,8 +424,8 @@ Partial Public Class JobData
                             ' gives a grip of 37.
                             If fx.KubiL <= 30.0 Then
                                 Dim grip As Double = CCCSTA(f).TXShape.TF + fx.OutsideThickness + fx.InsideThickness
-                                Dim bli As Double = GetBoltEdgeDistance(JointStarts(i).BoltMate, JointStarts(i).BoltKEI, grip)
-                                cjj.XJOIN.FlaBH = bli
+                                Dim bh As Double = GetBoltEdgeDistance(JointStarts(i).BoltMate, JointStarts(i).BoltKEI, grip)
+                                cjj.XJOIN.FlaBH = bh
                             End If
 
                             ' Web plate values are filled only when the web has at least one bolt
@@ -479,8 +479,8 @@ Partial Public Class JobData
                                 ' e.g. 10 + 2 × 9 = 28.
                                 If wx.KubiL <= 30.0 Then
                                     Dim grip As Double = CCCSTA(f).TXShape.TW + cjj.XJOIN.W1T3 * 2.0
-                                    Dim bli As Double = GetBoltEdgeDistance(JointStarts(i).BoltMate, JointStarts(i).BoltKEI, grip)
-                                    cjj.XJOIN.Web1BH = bli
+                                    Dim bh As Double = GetBoltEdgeDistance(JointStarts(i).BoltMate, JointStarts(i).BoltKEI, grip)
+                                    cjj.XJOIN.Web1BH = bh
                                 End If
                             End If
                             If wx4.mw >= 1 Then
@@ -518,8 +518,8 @@ Partial Public Class JobData
                                 cjj.XJOIN.Web2PES = RoundToGrid(wx4.PlateLength / 2.0 - wx4.EdgeDistance - Val(cjj.XJOIN.Web2PN) * cjj.XJOIN.Web2PP, 0)
                                 If wx4.KubiL <= 30.0 Then
                                     Dim grip As Double = CCCSTA(f).TXShape.TW + cjj.XJOIN.W2T4 * 2.0
-                                    Dim bli As Double = GetBoltEdgeDistance(JointStarts(i).BoltMate, JointStarts(i).BoltKEI, grip)
-                                    cjj.XJOIN.Web2BH = bli
+                                    Dim bh As Double = GetBoltEdgeDistance(JointStarts(i).BoltMate, JointStarts(i).BoltKEI, grip)
+                                    cjj.XJOIN.Web2BH = bh
                                 End If
                             Else
                                 ' The plate depth is recorded even when that web has no bolts.
@@ -564,8 +564,8 @@ Partial Public Class JobData
 
                             If fy.KubiL <= 30.0 Then
                                 Dim grip As Double = CCCSTA(f).TYShape.TF + fy.OutsideThickness + fy.InsideThickness
-                                Dim bli As Double = GetBoltEdgeDistance(JointStarts(i).BoltMate, JointStarts(i).BoltKEI, grip)
-                                cjj.YJOIN.FlaBH = bli
+                                Dim bh As Double = GetBoltEdgeDistance(JointStarts(i).BoltMate, JointStarts(i).BoltKEI, grip)
+                                cjj.YJOIN.FlaBH = bh
                             End If
 
                             If wy.mw >= 1 Then
@@ -604,8 +604,8 @@ Partial Public Class JobData
                                 cjj.YJOIN.Web1PES = RoundToGrid(wy.PlateLength / 2.0 - wy.EdgeDistance - Val(cjj.YJOIN.Web1PN) * cjj.YJOIN.Web1PP, 0)
                                 If wy.KubiL <= 30.0 Then
                                     Dim grip As Double = CCCSTA(f).TXShape.TW + cjj.YJOIN.W1T3 * 2.0
-                                    Dim bli As Double = GetBoltEdgeDistance(JointStarts(i).BoltMate, JointStarts(i).BoltKEI, grip)
-                                    cjj.YJOIN.Web1BH = bli
+                                    Dim bh As Double = GetBoltEdgeDistance(JointStarts(i).BoltMate, JointStarts(i).BoltKEI, grip)
+                                    cjj.YJOIN.Web1BH = bh
                                 End If
                             End If
                             If wy4.mw >= 1 Then
@@ -644,8 +644,8 @@ Partial Public Class JobData
                                 cjj.YJOIN.Web2PES = RoundToGrid(wy4.PlateLength / 2.0 - wy4.EdgeDistance - Val(cjj.YJOIN.Web2PN) * cjj.YJOIN.Web2PP, 0)
                                 If wy4.KubiL <= 30.0 Then
                                     Dim grip As Double = CCCSTA(f).TXShape.TW + cjj.YJOIN.W2T4 * 2.0
-                                    Dim bli As Double = GetBoltEdgeDistance(JointStarts(i).BoltMate, JointStarts(i).BoltKEI, grip)
-                                    cjj.YJOIN.Web2BH = bli
+                                    Dim bh As Double = GetBoltEdgeDistance(JointStarts(i).BoltMate, JointStarts(i).BoltKEI, grip)
+                                    cjj.YJOIN.Web2BH = bh
                                 End If
                             Else
                                 cjj.YJOIN.W2H4 = dh4
