@@ -7,7 +7,7 @@ Partial Public Class SircadTool
     ''' _xlayer must not be Nothing. Each Find keeps only the first match, so any later duplicate is
     ''' ignored.
     ''' </summary>
-    Private Shared Sub GatherPrimaryLayers(ByVal _xlayer As List(Of OutputLayerCAD), ByRef _layerOUT As List(Of OutputLayerCAD))
+    Private Shared Sub GatherCccLayers(ByVal _xlayer As List(Of OutputLayerCAD), ByRef _layerOUT As List(Of OutputLayerCAD))
         ' The base layer is searched in all of _xlayer, the rest only within this subset. FindAll
         ' yields an empty list, not Nothing, when none match.
         Dim lstBC = _xlayer.FindAll(AddressOf PredicateCache.Instance.IsColumnListTypeD)
@@ -26,7 +26,7 @@ Partial Public Class SircadTool
         }
     End Sub
 
-    Private Shared Sub GatherSecondaryLayers(ByVal _xlayer As List(Of OutputLayerCAD), ByRef _layerOUT As List(Of OutputLayerCAD))
+    Private Shared Sub GatherGggLayers(ByVal _xlayer As List(Of OutputLayerCAD), ByRef _layerOUT As List(Of OutputLayerCAD))
         Dim lstBC = _xlayer.FindAll(AddressOf PredicateCache.Instance.IsBeamListType)
         ' Same fixed-slot rule as above: a missing layer stays in place as the default value,
         ' giving nine entries every time.
@@ -43,7 +43,7 @@ Partial Public Class SircadTool
         }
     End Sub
 
-    Private Shared Sub GatherTertiaryLayers(ByVal _xlayer As List(Of OutputLayerCAD), ByRef _layerOUT As List(Of OutputLayerCAD))
+    Private Shared Sub GatherBbbLayers(ByVal _xlayer As List(Of OutputLayerCAD), ByRef _layerOUT As List(Of OutputLayerCAD))
         Dim lstBC = _xlayer.FindAll(AddressOf PredicateCache.Instance.IsBeamListTypeB)
         _layerOUT = New List(Of OutputLayerCAD) From {
             _xlayer.Find(AddressOf PredicateCache.Instance.IsId2301),
@@ -58,7 +58,7 @@ Partial Public Class SircadTool
         }
     End Sub
 
-    Private Shared Sub GatherQuaternaryLayers(ByVal _xlayer As List(Of OutputLayerCAD), ByRef _layerOUT As List(Of OutputLayerCAD))
+    Private Shared Sub GatherWwwLayers(ByVal _xlayer As List(Of OutputLayerCAD), ByRef _layerOUT As List(Of OutputLayerCAD))
         Dim lstBC = _xlayer.FindAll(AddressOf PredicateCache.Instance.IsWallListType)
         ' Five entries in fixed order: the base layer first, then four taken from the wall subset.
         _layerOUT = New List(Of OutputLayerCAD) From {
@@ -70,7 +70,7 @@ Partial Public Class SircadTool
         }
     End Sub
 
-    Private Shared Sub GatherQuinaryLayers(ByVal _xlayer As List(Of OutputLayerCAD), ByRef _layerOUT As List(Of OutputLayerCAD))
+    Private Shared Sub GatherKuiLayers(ByVal _xlayer As List(Of OutputLayerCAD), ByRef _layerOUT As List(Of OutputLayerCAD))
         Dim lstBC = _xlayer.FindAll(AddressOf PredicateCache.Instance.IsPileListType)
         ' Unlike the other kinds, no base layer comes from _xlayer here. All three entries are
         ' taken from the pile subset.
@@ -81,7 +81,7 @@ Partial Public Class SircadTool
         }
     End Sub
 
-    Private Shared Sub GatherAuxiliaryLayers(ByVal _xlayer As List(Of OutputLayerCAD), ByRef _layerOUT As List(Of OutputLayerCAD))
+    Private Shared Sub GatherBraLayers(ByVal _xlayer As List(Of OutputLayerCAD), ByRef _layerOUT As List(Of OutputLayerCAD))
         Dim lstBC = _xlayer.FindAll(AddressOf PredicateCache.Instance.IsBraceListType)
         _layerOUT = New List(Of OutputLayerCAD) From {
             _xlayer.Find(AddressOf PredicateCache.Instance.IsId3301),
@@ -89,7 +89,7 @@ Partial Public Class SircadTool
         }
     End Sub
 
-    Private Shared Sub GatherBaseLayers(ByVal _xlayer As List(Of OutputLayerCAD), ByRef _layerOUT As List(Of OutputLayerCAD))
+    Private Shared Sub GatherJointLayers(ByVal _xlayer As List(Of OutputLayerCAD), ByRef _layerOUT As List(Of OutputLayerCAD))
         ' No kind filter applies, so each entry is the first match in the whole of _xlayer.
         _layerOUT = New List(Of OutputLayerCAD) From {
             _xlayer.Find(AddressOf PredicateCache.Instance.IsId3501),
@@ -98,7 +98,7 @@ Partial Public Class SircadTool
         }
     End Sub
 
-    Private Shared Sub GatherOverlayLayers(ByVal _xlayer As List(Of OutputLayerCAD), ByRef _layerOUT As List(Of OutputLayerCAD))
+    Private Shared Sub GatherSlbLayers(ByVal _xlayer As List(Of OutputLayerCAD), ByRef _layerOUT As List(Of OutputLayerCAD))
         _layerOUT = New List(Of OutputLayerCAD) From {
             _xlayer.Find(AddressOf PredicateCache.Instance.IsId2501),
             _xlayer.Find(AddressOf PredicateCache.Instance.IsId2502)

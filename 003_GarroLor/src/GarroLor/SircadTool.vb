@@ -293,14 +293,14 @@ Partial Public Class SircadTool
         CollectFccLayers(DXFList, LayerFCC)
         CollectNemakiLayers(DXFList, LayerNemaki)
         CollectColBaseLayers(DXFList, LayerColBase)
-        GatherPrimaryLayers(DXFList, LayerCCC)
-        GatherSecondaryLayers(DXFList, LayerGGG)
-        GatherTertiaryLayers(DXFList, LayerBBB)
-        GatherQuaternaryLayers(DXFList, LayerWWW)
-        GatherQuinaryLayers(DXFList, LayerKUI)
-        GatherAuxiliaryLayers(DXFList, LayerBRA)
-        GatherBaseLayers(DXFList, LayerJoint)
-        GatherOverlayLayers(DXFList, LayerSLB)
+        GatherCccLayers(DXFList, LayerCCC)
+        GatherGggLayers(DXFList, LayerGGG)
+        GatherBbbLayers(DXFList, LayerBBB)
+        GatherWwwLayers(DXFList, LayerWWW)
+        GatherKuiLayers(DXFList, LayerKUI)
+        GatherBraLayers(DXFList, LayerBRA)
+        GatherJointLayers(DXFList, LayerJoint)
+        GatherSlbLayers(DXFList, LayerSLB)
     End Sub
 
     Private Shared Sub CollectCommonLayers(ByVal DXFList As List(Of OutputLayerCAD),
