@@ -296,13 +296,13 @@ Partial Public Module DefaultDataSet
     ''' or G section table. Any other name, including Nothing, matches no case and returns the
     ''' one-element array as first built.
     ''' </summary>
-    Friend Function ResolveCgTable(ByVal ee As String) As FileFormat.CG400490520xStructure()
+    Friend Function ResolveCgTable(ByVal TblName As String) As FileFormat.CG400490520xStructure()
         Dim tblret(0) As FileFormat.CG400490520xStructure
 
         ' Element 0 is created before the dispatch, unlike the other tables here, so an unmatched
         ' name still returns a non-null element at index 0.
         tblret(0) = New FileFormat.CG400490520xStructure()
-        Select Case ee
+        Select Case TblName
             Case "TblC400", "C400"
                 FillC400(tblret)
             Case "TblC490", "C490"
