@@ -1092,7 +1092,7 @@ Public Class BasicTool
                 End If
                 If blnMultiMsg Then
                     Dim DotPen As Pen = New Pen(Brushfill)
-                    Dim Brishesing As Brush = New SolidBrush(Color.LawnGreen)
+                    Dim brushCurrent As Brush = New SolidBrush(Color.LawnGreen)
 
                     Dim DotSize As Single = cGaugeDotSize
                     ' Dots are 6 px wide at an 8 px pitch and end 2 px before the right edge. With
@@ -1108,14 +1108,14 @@ Public Class BasicTool
                         If ValueList(i) = 100 Then
                             G.FillEllipse(Brushfill, Width, Height, DotSize, DotSize)
                         ElseIf i = Index Then
-                            G.FillEllipse(Brishesing, Width, Height, DotSize, DotSize)
+                            G.FillEllipse(brushCurrent, Width, Height, DotSize, DotSize)
                         End If
 
                         G.DrawEllipse(DotPen, Width, Height, DotSize, DotSize)
                         Width = Width + 8
                     Next
                     DotPen.Dispose()
-                    Brishesing.Dispose()
+                    brushCurrent.Dispose()
                 End If
 
                 brushBackGroudColor.Dispose()
