@@ -1387,8 +1387,7 @@ Public Class BasicTool
 
         Public Shared ReadOnly Property BeamConSpecSTA As Boolean
             Get
-                Dim flag As Boolean = SoftwareCenterFlag
-                Return flag
+                Return SoftwareCenterFlag
             End Get
         End Property
 
