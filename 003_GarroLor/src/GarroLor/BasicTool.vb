@@ -918,7 +918,7 @@ Public Class BasicTool
             ' Room for the dot row drawn by GaugePercent: 6 px per dot plus 2 px gaps. For
             ' example, 5 labels need 6*5 + 2*6 = 42 px. The form only widens past 300 px from 38
             ' labels on (6*38 + 2*39 = 306).
-            TxtLength = 6 * Usize + 2 * (Usize + 1)
+            TxtLength = cGaugeDotSize * Usize + cGaugeMargin * (Usize + 1)
 
             If GaugeWidth < TxtLength Then
                 msgWidth = TxtLength
