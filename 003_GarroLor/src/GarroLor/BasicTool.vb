@@ -647,8 +647,8 @@ Public Class BasicTool
         ''' Example: 20 labels with Row 15 give 2 columns, a height of 38*15 + 2*14 = 598 and a
         ''' width of 300*2 + 5 = 605, plus 10 px each way.
         ''' </summary>
-        Public Shared Sub GaugeShow_old(ByVal txt() As String, Optional ByVal OwnerForm As Form = Nothing, Optional Row As Integer = 15)
-            Dim GaugeMargineH As Integer = 2
+        Public Shared Sub GaugeShow_old(ByVal txt() As String, Optional ByVal OwnerForm As Form = Nothing, Optional Row As Integer = cGaugeRowCount)
+            Dim GaugeMargineH As Integer = cGaugeMargin
             Dim Gauges() As PictureBox
             Dim Col As Integer
             Dim intNum As Integer = Row
