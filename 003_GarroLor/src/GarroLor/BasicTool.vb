@@ -824,8 +824,8 @@ Public Class BasicTool
                             End If
                         Case Is < 0
                             per = 0
-                        Case Is > 100
-                            per = 100
+                        Case Is > MaxPercent
+                            per = MaxPercent
                         Case Else
                             per = HaderStr(iBox)
                     End Select
@@ -1018,8 +1018,8 @@ Public Class BasicTool
                     End If
                 Case Is < 0
                     per2 = 0
-                Case Is > 100
-                    per2 = 100
+                Case Is > MaxPercent
+                    per2 = MaxPercent
                 Case Else
                     per2 = Per
             End Select
