@@ -328,7 +328,7 @@ Partial Public Class FileFormat
             LiveLoadSeismic = 0.0
             Comment = ""
             ' New records start at table version 1.
-            TableVersion = 1
+            TableVersion = LiveLoadSTAxTableVersion
         End Sub
 
         Public Function Clone() As LiveLoadSTAxStructure
@@ -362,7 +362,7 @@ Partial Public Class FileFormat
             ReDim Point(Corner)
             Point(Corner) = New LiveLoadHAIPOINTxStructure
             UpDown = 0
-            TableVersion = 1
+            TableVersion = LiveLoadHAIxTableVersion
         End Sub
 
         Public Sub New(ncorner As Integer)
@@ -379,7 +379,7 @@ Partial Public Class FileFormat
                 Point(i) = New LiveLoadHAIPOINTxStructure
             Next
             UpDown = 0
-            TableVersion = 1
+            TableVersion = LiveLoadHAIxTableVersion
         End Sub
 
         ''' <summary>
@@ -434,7 +434,7 @@ Partial Public Class FileFormat
         Public TableVersion As Integer 'Versionごとにテーブル追加と変更
 
         Public Sub New()
-            L = 0.0 : P = 0.0 : Comment = "" : TableVersion = 1
+            L = 0.0 : P = 0.0 : Comment = "" : TableVersion = LoadCaseBeamPointxTableVersion
         End Sub
 
         Public Function Clone() As LoadCaseBeamPointxStructure
@@ -456,7 +456,7 @@ Partial Public Class FileFormat
         Public TableVersion As Integer 'Versionごとにテーブル追加と変更
 
         Public Sub New()
-            LoadIntensity = 0.0 : Comment = "" : TableVersion = 1
+            LoadIntensity = 0.0 : Comment = "" : TableVersion = LoadCaseBeamLinexTableVersion
         End Sub
 
         Public Function Clone() As LoadCaseBeamLinexStructure
@@ -481,7 +481,7 @@ Partial Public Class FileFormat
         Public TableVersion As Integer 'Versionごとにテーブル追加と変更
 
         Public Sub New()
-            Ls = 0.0 : Le = 0.0 : A = 0.0 : W = 0.0 : Comment = "" : TableVersion = 1
+            Ls = 0.0 : Le = 0.0 : A = 0.0 : W = 0.0 : Comment = "" : TableVersion = LoadCaseBeamTrianglexTableVersion
         End Sub
 
         Public Function Clone() As LoadCaseBeamTrianglexStructure
@@ -507,7 +507,7 @@ Partial Public Class FileFormat
         Public TableVersion As Integer 'Versionごとにテーブル追加と変更
 
         Public Sub New()
-            Ls = 0.0 : Le = 0.0 : A = 0.0 : W = 0.0 : Comment = "" : TableVersion = 1
+            Ls = 0.0 : Le = 0.0 : A = 0.0 : W = 0.0 : Comment = "" : TableVersion = LoadCaseBeamTrapezoidxTableVersion
         End Sub
 
         Public Function Clone() As LoadCaseBeamTrapezoidxStructure
