@@ -295,7 +295,7 @@ Partial Public Class FileFormat
             ' table for new jobs. The other constructor sets TableVersion to 0 unless one is
             ' passed and leaves NewJobSakuzuTableName empty, so the choice of constructor changes
             ' both values.
-            TableVersion = 2
+            TableVersion = SakuzuTableMgrxTableVersion
             MgrTableName = ""
             Comment = ""
             UseFlag = ""
