@@ -255,7 +255,7 @@ Partial Public Module DefaultDataSet
                                                           "標準作図設定管理",
                                                           "出荷時の作図設定",
                                                           "1",
-                                                          2)
+                                                          FileFormat.SakuzuTableMgrxTableVersion)
         ' Each UseName* holds a table title. The Kozo, Seko and SekoTag names equal the titles
         ' given to the tables built in this module, so change them together. UseNameEstTmark names
         ' "営繕協会テーブル", which no function here creates.
