@@ -14,7 +14,7 @@ Partial Public Module DefaultDataSet
         ' so the entry stored at index 1 also carries 1. The two stay in step only while both use
         ' NAME.
         Dim NAME As Integer = 1
-        StndEst(NAME) = New FileFormat.EstOutDxfCtrlxStructure(NAME, "標準テーブル", "1", 1)
+        StndEst(NAME) = New FileFormat.EstOutDxfCtrlxStructure(NAME, "標準テーブル", "1", FileFormat.EstDxfCtrlxTableVersion)
 
         ' CONTINUOUS is the solid line type that DXF always defines. DOT2, CENTER2, PHANTOM2 and
         ' HIDDEN draw as patterns only when a definition under exactly that name is available, so
