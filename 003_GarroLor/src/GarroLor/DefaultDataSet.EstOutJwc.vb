@@ -17,7 +17,7 @@ Partial Public Module DefaultDataSet
 
         ' The table passes i as its own index, so the number stored in the entry matches its slot
         ' in Out.
-        Out(i) = New FileFormat.EstOutJwcCtrlxStructure(i, "標準テーブル", "1", 1)
+        Out(i) = New FileFormat.EstOutJwcCtrlxStructure(i, "標準テーブル", "1", FileFormat.EstJwcCtrlxTableVersion)
 
         Out(i).OutputJwc.PARAM1 = 1.1
         Out(i).OutputJwc.PARAM2 = 0.9
