@@ -19,7 +19,7 @@ Partial Public Module DefaultDataSet
         ' them. The same i is both the first constructor argument and the slot, so the two match
         ' only while both use i. After this line each assignment writes its own field, so the
         ' order of the assignments has no effect.
-        r(i) = New FileFormat.EstZumenCtrlxStructure(i, "標準テーブル", "1", 10)
+        r(i) = New FileFormat.EstZumenCtrlxStructure(i, "標準テーブル", "1", FileFormat.EstZumenCtrlxTableVersion)
         '共通項目
         r(i).Common.TitleOnOff = 1                                  '図面名表示オンオフ(0:off,1:on)
         r(i).Common.TitleHeight = 15.0#                             '図面名文字サイズ
