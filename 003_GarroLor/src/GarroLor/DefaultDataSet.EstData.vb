@@ -420,7 +420,7 @@ Partial Public Module DefaultDataSet
         'テーブル種類　標準
         Dim i As Integer = 1
 
-        MojiList(i) = New EstMojiListCtrlxStructure(i, "標準テーブル", "1", 2)
+        MojiList(i) = New EstMojiListCtrlxStructure(i, "標準テーブル", "1", EstMojiListCtrlxTableVersion)
 
         'タイトル設定
         MojiList(i).Common.TitleOnOff = 1
