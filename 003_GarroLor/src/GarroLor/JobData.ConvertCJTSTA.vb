@@ -444,27 +444,27 @@ Partial Public Class JobData
                                 cjj.XJOIN.Web1GE = wx.EdgeDistance
                                 cjj.XJOIN.Web1BH = wx.KubiL
 
-                                Dim ees As Double = 0.0
-                                ' ees is the distance from the plate edge line to the bolts. It
+                                Dim edgeSpacing As Double = 0.0
+                                ' edgeSpacing is the distance from the plate edge line to the bolts. It
                                 ' depends on whether both plate depths exist. Example (H, both
                                 ' present): dh3 500, plate width 300, tf 16, tw 10, edge 40 gives
                                 ' (500 - 300 - 16 - 5) / 2 + 40 + 16 = 145.5.
                                 If kei = "H" Then
                                     If dh3 > 0.0 And dh4 > 0.0 Then
-                                        ees = (dh3 - wx.PlateWidth - tf - tw / 2.0) / 2.0 + wx.EdgeDistance + tf
+                                        edgeSpacing = (dh3 - wx.PlateWidth - tf - tw / 2.0) / 2.0 + wx.EdgeDistance + tf
                                     Else
-                                        ees = (dh3 - wx.PlateWidth - 2.0 * tf) / 2.0 + wx.EdgeDistance + tf
+                                        edgeSpacing = (dh3 - wx.PlateWidth - 2.0 * tf) / 2.0 + wx.EdgeDistance + tf
                                     End If
                                 Else
                                     If dh3 > 0.0 And dh4 > 0.0 Then
-                                        ees = (dh3 - wx.PlateWidth - tf - tw / 2.0) / 2.0 + wx.EdgeDistance + tf
+                                        edgeSpacing = (dh3 - wx.PlateWidth - tf - tw / 2.0) / 2.0 + wx.EdgeDistance + tf
                                     Else
-                                        ees = (dh3 - wx.PlateWidth - tf) / 2.0 + wx.EdgeDistance + tf
+                                        edgeSpacing = (dh3 - wx.PlateWidth - tf) / 2.0 + wx.EdgeDistance + tf
                                     End If
                                 End If
                                 ' This value is passed through RoundToGrid with 1, whereas most
                                 ' others here use 0.
-                                cjj.XJOIN.Web1GES = RoundToGrid(ees, 1)	'作図はこれを使用
+                                cjj.XJOIN.Web1GES = RoundToGrid(edgeSpacing, 1)	'作図はこれを使用
                                 ' With zero bolt columns, Web1PN and Web1PP keep their defaults,
                                 ' and those defaults feed Web1PES below.
                                 If wx.BoltColumnCount >= 1 Then
@@ -495,21 +495,21 @@ Partial Public Class JobData
                                 cjj.XJOIN.Web2GE = wx4.EdgeDistance
                                 cjj.XJOIN.Web2BH = wx4.KubiL
 
-                                Dim ees As Double = 0.0
+                                Dim edgeSpacing As Double = 0.0
                                 If kei = "H" Then
                                     If dh3 > 0.0 And dh4 > 0.0 Then
-                                        ees = (dh4 - wx4.PlateWidth - tf - tw / 2.0) / 2.0 + wx4.EdgeDistance + tf
+                                        edgeSpacing = (dh4 - wx4.PlateWidth - tf - tw / 2.0) / 2.0 + wx4.EdgeDistance + tf
                                     Else
-                                        ees = (dh4 - wx4.PlateWidth - 2.0 * tf) / 2.0 + wx4.EdgeDistance + tf
+                                        edgeSpacing = (dh4 - wx4.PlateWidth - 2.0 * tf) / 2.0 + wx4.EdgeDistance + tf
                                     End If
                                 Else
                                     If dh3 > 0.0 And dh4 > 0.0 Then
-                                        ees = (dh4 - wx4.PlateWidth - tw / 2.0) / 2.0 + wx4.EdgeDistance
+                                        edgeSpacing = (dh4 - wx4.PlateWidth - tw / 2.0) / 2.0 + wx4.EdgeDistance
                                     Else
-                                        ees = (dh4 - wx4.PlateWidth - tf) / 2.0 + wx4.EdgeDistance + tf
+                                        edgeSpacing = (dh4 - wx4.PlateWidth - tf) / 2.0 + wx4.EdgeDistance + tf
                                     End If
                                 End If
-                                cjj.XJOIN.Web2GES = RoundToGrid(ees, 1)	'作図はこれを使用
+                                cjj.XJOIN.Web2GES = RoundToGrid(edgeSpacing, 1)	'作図はこれを使用
                                 If wx4.BoltColumnCount >= 1 Then
                                     cjj.XJOIN.Web2PN = wx4.BoltColumnCount - 1
                                     cjj.XJOIN.Web2PP = wx4.pL
@@ -580,21 +580,21 @@ Partial Public Class JobData
                                 cjj.YJOIN.Web1GE = wy.EdgeDistance
                                 cjj.YJOIN.Web1BH = wy.KubiL
 
-                                Dim ees As Double = 0.0
+                                Dim edgeSpacing As Double = 0.0
                                 If kei = "H" Then
                                     If dh3 > 0.0 And dh4 > 0.0 Then
-                                        ees = (dh3 - wy.PlateWidth - tf - tw / 2.0) / 2.0 + wy.EdgeDistance + tf
+                                        edgeSpacing = (dh3 - wy.PlateWidth - tf - tw / 2.0) / 2.0 + wy.EdgeDistance + tf
                                     Else
-                                        ees = (dh3 - wy.PlateWidth - 2.0 * tf) / 2.0 + wy.EdgeDistance + tf
+                                        edgeSpacing = (dh3 - wy.PlateWidth - 2.0 * tf) / 2.0 + wy.EdgeDistance + tf
                                     End If
                                 Else
                                     If dh3 > 0.0 And dh4 > 0.0 Then
-                                        ees = (dh3 - wy.PlateWidth - tf - tw / 2.0) / 2.0 + wy.EdgeDistance + tf
+                                        edgeSpacing = (dh3 - wy.PlateWidth - tf - tw / 2.0) / 2.0 + wy.EdgeDistance + tf
                                     Else
-                                        ees = (dh3 - wy.PlateWidth - tf) / 2.0 + wy.EdgeDistance + tf
+                                        edgeSpacing = (dh3 - wy.PlateWidth - tf) / 2.0 + wy.EdgeDistance + tf
                                     End If
                                 End If
-                                cjj.YJOIN.Web1GES = RoundToGrid(ees, 1)	'作図はこれを使用
+                                cjj.YJOIN.Web1GES = RoundToGrid(edgeSpacing, 1)	'作図はこれを使用
 
                                 If wy.BoltColumnCount >= 1 Then
                                     cjj.YJOIN.Web1PN = wy.BoltColumnCount - 1
@@ -620,21 +620,21 @@ Partial Public Class JobData
                                 cjj.YJOIN.Web2GE = wy4.EdgeDistance
                                 cjj.YJOIN.Web2BH = wy4.KubiL
 
-                                Dim ees As Double = 0.0
+                                Dim edgeSpacing As Double = 0.0
                                 If kei = "H" Then
                                     If dh3 > 0.0 And dh4 > 0.0 Then
-                                        ees = (dh4 - wy4.PlateWidth - tf - tw / 2.0) / 2.0 + wy4.EdgeDistance + tf
+                                        edgeSpacing = (dh4 - wy4.PlateWidth - tf - tw / 2.0) / 2.0 + wy4.EdgeDistance + tf
                                     Else
-                                        ees = (dh4 - wy4.PlateWidth - 2.0 * tf) / 2.0 + wy4.EdgeDistance + tf
+                                        edgeSpacing = (dh4 - wy4.PlateWidth - 2.0 * tf) / 2.0 + wy4.EdgeDistance + tf
                                     End If
                                 Else
                                     If dh3 > 0.0 And dh4 > 0.0 Then
-                                        ees = (dh4 - wy4.PlateWidth - tw / 2.0) / 2.0 + wy4.EdgeDistance
+                                        edgeSpacing = (dh4 - wy4.PlateWidth - tw / 2.0) / 2.0 + wy4.EdgeDistance
                                     Else
-                                        ees = (dh4 - wy4.PlateWidth - tf) / 2.0 + wy4.EdgeDistance + tf
+                                        edgeSpacing = (dh4 - wy4.PlateWidth - tf) / 2.0 + wy4.EdgeDistance + tf
                                     End If
                                 End If
-                                cjj.YJOIN.Web2GES = RoundToGrid(ees, 1)	'作図はこれを使用
+                                cjj.YJOIN.Web2GES = RoundToGrid(edgeSpacing, 1)	'作図はこれを使用
 
                                 If wy4.BoltColumnCount >= 1 Then
                                     cjj.YJOIN.Web2PN = wy4.BoltColumnCount - 1
