@@ -4,12 +4,12 @@ Partial Public Class Database
 
     ''' <summary>梁間隠蔽方向データ取得(DWTHIDE)</summary><param name="Xnum">梁間軸数</param><param name="Ynum">桁行軸数</param><param name="Znum">層数</param><param name="rdata">取得データ</param><returns>エラーコード(0=正常)</returns>
     Public Function ReadDWTHIDE(ByVal Xnum As Integer, ByVal Ynum As Integer, ByVal Znum As Integer, ByRef rdata As FileFormat.DWTHIDExStructure) As Integer
-        Dim andex As Integer
+        Dim fieldIndex As Integer
         Dim reccnt As Integer
         Dim xyzflg As Integer
         Dim No As Integer
         Dim Hide As Integer
-        Dim xyzdata As String
+        Dim sql As String
         Dim err As Integer = 0
         Dim i As Integer
         Dim errdata As New FileFormat.DWTHIDExStructure(Xnum, Ynum, Znum)
@@ -39,21 +39,21 @@ Partial Public Class Database
             Return 0
         End If
 
-        xyzdata = "SELECT * FROM DWTHIDE"
+        sql = "SELECT * FROM DWTHIDE"
 
 
         Try
 
-            _command.CommandText = xyzdata
+            _command.CommandText = sql
             MyReader = _command.ExecuteReader
             reccnt = 1
             Do While True
                 MyReader.Read()
                 If MyReader.HasRows = False Then Exit Do
 
-                For andex = 0 To MyReader.FieldCount - 1
-                    If MyReader.IsDBNull(andex) = False Then
-                        Dim fieldname As String = MyReader.GetName(andex)
+                For fieldIndex = 0 To MyReader.FieldCount - 1
+                    If MyReader.IsDBNull(fieldIndex) = False Then
+                        Dim fieldname As String = MyReader.GetName(fieldIndex)
 
                         ' Columns arrive in table order XYZ, No, JikuHide, so the direction flag
                         ' and the number are already set when JikuHide is applied. A NULL XYZ or
