@@ -4,7 +4,7 @@ Partial Public Class Database
     ' 見積コンクリート設定テーブル
     Public Function ReadEstmConc(ByRef rdatas() As FileFormat.EstmConcxStructure, Optional whereinfo As String = "SELECT * FROM EstmConc") As Integer
 
-        Dim y As Integer = 0
+        Dim result As Integer = 0
         Dim index As Integer, rcy As Integer
         Dim tablename As String
 
@@ -144,20 +144,20 @@ Partial Public Class Database
             ' rcy ends one past the last filled slot; e.g. 3 rows read gives rcy = 4, so below 2
             ' means the query matched no rows.
             If rcy < 2 Then
-                y = 10000
+                result = 10000
             Else
 
-                Dim dbcy As Integer
-                For dbcy = 1 To rcy - 1
-                    Dim bstr As String = "SELECT * FROM EstmConcOpen WHERE ConcID=" & rdatas(dbcy).ID
+                Dim row As Integer
+                For row = 1 To rcy - 1
+                    Dim bstr As String = "SELECT * FROM EstmConcOpen WHERE ConcID=" & rdatas(row).ID
                     ' The return code is ignored, so a member with no openings does not make this
                     ' read fail.
-                    Call ReadEstmConcOpen(rdatas(dbcy).Open, bstr)
+                    Call ReadEstmConcOpen(rdatas(row).Open, bstr)
                 Next
 
-                For dbcy = 1 To rcy - 1
-                    Dim bstr As String = "SELECT * FROM EstmConcDupF WHERE ConcID=" & rdatas(dbcy).ID
-                    Call ReadConcDupFRecords(rdatas(dbcy).Volume_.DupFFF, bstr)
+                For row = 1 To rcy - 1
+                    Dim bstr As String = "SELECT * FROM EstmConcDupF WHERE ConcID=" & rdatas(row).ID
+                    Call ReadConcDupFRecords(rdatas(row).Volume_.DupFFF, bstr)
                 Next
 
             End If
@@ -165,21 +165,21 @@ Partial Public Class Database
         Catch ex As System.Data.SQLite.SQLiteException
             ' Only the SQLite error code is kept here; _lastErrorMessage is set just for other
             ' exceptions.
-            y = ex.ErrorCode
+            result = ex.ErrorCode
         Catch ex As Exception
             _lastErrorMessage = ex.Message
-            y = 10000
+            result = 10000
         End Try
 
         ' Only cleared here; success never sets it back to True.
-        If y <> 0 Then
+        If result <> 0 Then
             _succeeded = False
         End If
 
         '自動的にCloseする場合
         If AutoAccess Then Call Close()
 
-        Return y
+        Return result
     End Function
 
     ' 見積コンクリート開口テーブル
