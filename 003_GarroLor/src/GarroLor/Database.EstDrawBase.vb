@@ -264,7 +264,7 @@ Namespace GarroLor
         ''' </summary>
         Private Function ReadDrawList(ByVal tblid As Integer, ByRef blinfo As FileFormat.EstDrawBasexStructure, ByVal wtab As String, ByVal dtable As Boolean) As Integer
 
-            Dim az As Integer = 0
+            Dim result As Integer = 0
             Dim sqlstr As String
             Dim rdr As SQLiteDataReader
             Dim s1 As String
@@ -374,21 +374,21 @@ Namespace GarroLor
                 ' non-SQLite error whose text is kept in _lastErrorMessage. Any other value is the
                 ' SQLite error code.
                 If flag = False Then
-                    az = 10000
+                    result = 10000
                 End If
 
             Catch ex As SQLiteException
 
-                az = ex.ErrorCode
+                result = ex.ErrorCode
 
             Catch ex As Exception
 
                 Me._lastErrorMessage = ex.Message
-                az = 10000
+                result = 10000
 
             End Try
 
-            Return az
+            Return result
 
         End Function
 
@@ -401,7 +401,7 @@ Namespace GarroLor
         ''' </summary>
         Private Function InsertDrawList(ByVal tblid As Integer, ByVal blinfo As FileFormat.EstDrawBasexStructure, ByVal wtab As String, ByVal dtable As Boolean) As Integer
 
-            Dim az As Integer = 0
+            Dim result As Integer = 0
             Dim sqlstr As String
 
             If dtable = True Then
@@ -413,7 +413,7 @@ Namespace GarroLor
             ' A Nothing structure returns 0 and inserts nothing, the same code as a successful
             ' insert.
             If blinfo Is Nothing = True Then
-                Return az
+                Return result
             End If
 
             sqlstr = "INSERT INTO " & wtab & "("
@@ -524,22 +524,22 @@ Namespace GarroLor
 
                 Me._command.CommandText = sqlstr
 
-                az = Me._command.ExecuteNonQuery()
+                result = Me._command.ExecuteNonQuery()
                 ' The affected row count is folded to 0, so the caller sees 0 on success, a SQLite
                 ' error code, or 10000. A TblID that already exists breaks the primary key and
                 ' comes back as the SQLite error code.
-                If az > 0 Then
-                    az = 0
+                If result > 0 Then
+                    result = 0
                 End If
 
             Catch ex As SQLiteException
-                az = ex.ErrorCode
+                result = ex.ErrorCode
             Catch ex As Exception
                 Me._lastErrorMessage = ex.Message
-                az = 10000
+                result = 10000
             End Try
 
-            Return az
+            Return result
 
         End Function
 
