@@ -187,7 +187,7 @@ Partial Public Class Database
 
         ' Has no AutoAccess handling, so the connection must already be open, as it is when called
         ' from ReadEstmConc.
-        Dim y As Integer = 0
+        Dim result As Integer = 0
         Dim index As Integer, rcy As Integer
         Dim tablename As String
 
@@ -248,21 +248,21 @@ Partial Public Class Database
             oReader.Close()
 
             If rcy < 2 Then
-                y = 10000
+                result = 10000
             End If
 
         Catch ex As System.Data.SQLite.SQLiteException
-            y = ex.ErrorCode
+            result = ex.ErrorCode
             ' On failure the array is reset to the single unused slot so no half-filled rows reach
             ' the caller.
             ReDim rdatas(0)
         Catch ex As Exception
             _lastErrorMessage = ex.Message
-            y = 10000
+            result = 10000
             ReDim rdatas(0)
         End Try
 
-        Return y
+        Return result
     End Function
 
 End Class
