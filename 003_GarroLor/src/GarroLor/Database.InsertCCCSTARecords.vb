@@ -27,7 +27,7 @@ Partial Public Class Database
         Dim n As Integer
         Dim cnt As Integer
         Dim si As Integer
-        Dim zisd As String
+        Dim updateDate As String
 
         ' 2005.07.07 Add Start
         If sdCCCSTA Is Nothing Then
@@ -62,7 +62,7 @@ Partial Public Class Database
         Select Case DBName
             Case "CCCSTA"
                 ' Taken once, so every history entry from this call carries the same time stamp.
-                zisd = DateTime.Now.ToString
+                updateDate = DateTime.Now.ToString
                 For n = 1 To n_end
                     If cnt < 1 Then
                         sdOldCCCSTA(1) = Nothing
@@ -81,7 +81,7 @@ Partial Public Class Database
                     ' Any other read error skips the comparison for this record, and the loop goes
                     ' on with the next one.
                     If ErrorCode = 0 Or ErrorCode = 10000 Then
-                        ErrorCode = AppendColumnChanges("CCCSTA", zisd, sdOldCCCSTA(1), sdCCCSTA(n), sdAddHistory, si, 0, 0, 0, 0, 0, 0, 0)
+                        ErrorCode = AppendColumnChanges("CCCSTA", updateDate, sdOldCCCSTA(1), sdCCCSTA(n), sdAddHistory, si, 0, 0, 0, 0, 0, 0, 0)
                     End If
                 Next n
                 ' History is written in a single call after all records are compared, and only
