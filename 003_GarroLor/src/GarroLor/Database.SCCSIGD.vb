@@ -27,7 +27,7 @@ Partial Public Class Database
             Return WriteSCCSIGD
         End If
 
-        Dim lsd As Integer
+        Dim i As Integer
 
         sql = "INSERT INTO SCCSIGD("
         sql += "X,"
@@ -117,52 +117,52 @@ Partial Public Class Database
 
         Try
 
-            For lsd = 1 To UBound(SCCSIGDdata)
+            For i = 1 To UBound(SCCSIGDdata)
 
                 ' The same command and parameter names are reused for every row, so the previous
                 ' row's parameters must be cleared or the names would be added twice.
                 _command.Parameters.Clear()
-                _command.Parameters.Add("@X", DbType.Int16).Value = SCCSIGDdata(lsd).X
-                _command.Parameters.Add("@Y", DbType.Int16).Value = SCCSIGDdata(lsd).Y
-                _command.Parameters.Add("@Z", DbType.Int16).Value = SCCSIGDdata(lsd).Z
-                _command.Parameters.Add("@Pat", DbType.String).Value = SCCSIGDdata(lsd).Pat
-                _command.Parameters.Add("@TOSI", DbType.Int16).Value = SCCSIGDdata(lsd).TOSI
-                _command.Parameters.Add("@Ghou", DbType.Int16).Value = SCCSIGDdata(lsd).Ghou
-                _command.Parameters.Add("@SJIN", DbType.Int16).Value = SCCSIGDdata(lsd).SJIN
-                _command.Parameters.Add("@TPTp", DbType.Int16).Value = SCCSIGDdata(lsd).TPTp
-                _command.Parameters.Add("@TpTT", DbType.Double).Value = SCCSIGDdata(lsd).TpTT
-                _command.Parameters.Add("@TPMM", DbType.Int16).Value = SCCSIGDdata(lsd).TPMM
-                _command.Parameters.Add("@HU", DbType.Double).Value = SCCSIGDdata(lsd).HU
-                _command.Parameters.Add("@HL", DbType.Double).Value = SCCSIGDdata(lsd).HL
-                _command.Parameters.Add("@P1F", DbType.String).Value = SCCSIGDdata(lsd).P1F
-                _command.Parameters.Add("@P1TT", DbType.Double).Value = SCCSIGDdata(lsd).P1TT
-                _command.Parameters.Add("@P1MM", DbType.Int16).Value = SCCSIGDdata(lsd).P1MM
-                _command.Parameters.Add("@P1PU", DbType.Double).Value = SCCSIGDdata(lsd).P1PU
-                _command.Parameters.Add("@P1PL", DbType.Double).Value = SCCSIGDdata(lsd).P1PL
-                _command.Parameters.Add("@P2XTT", DbType.Double).Value = SCCSIGDdata(lsd).P2XTT
-                _command.Parameters.Add("@P2XMM", DbType.Int16).Value = SCCSIGDdata(lsd).P2XMM
-                _command.Parameters.Add("@P2YTT", DbType.Double).Value = SCCSIGDdata(lsd).P2YTT
-                _command.Parameters.Add("@P2YMM", DbType.Int16).Value = SCCSIGDdata(lsd).P2YMM
-                _command.Parameters.Add("@SFTp", DbType.Int16).Value = SCCSIGDdata(lsd).SFTp
-                _command.Parameters.Add("@SFMM", DbType.Int16).Value = SCCSIGDdata(lsd).SFMM
-                _command.Parameters.Add("@SFXW", DbType.Double).Value = SCCSIGDdata(lsd).SFXW
-                _command.Parameters.Add("@SFYW", DbType.Double).Value = SCCSIGDdata(lsd).SFYW
-                _command.Parameters.Add("@SFR", DbType.Double).Value = SCCSIGDdata(lsd).SFR
-                _command.Parameters.Add("@SFE", DbType.Double).Value = SCCSIGDdata(lsd).SFE
-                _command.Parameters.Add("@SDa", DbType.Double).Value = SCCSIGDdata(lsd).SpanDistanceA
-                _command.Parameters.Add("@SDb", DbType.Double).Value = SCCSIGDdata(lsd).SpanDistanceB
-                _command.Parameters.Add("@SDc", DbType.Double).Value = SCCSIGDdata(lsd).SpanDistanceC
-                _command.Parameters.Add("@SDd", DbType.Double).Value = SCCSIGDdata(lsd).SpanDistanceD
-                _command.Parameters.Add("@SDe", DbType.Double).Value = SCCSIGDdata(lsd).SpanDistanceE
-                _command.Parameters.Add("@SDf", DbType.Double).Value = SCCSIGDdata(lsd).SpanDistanceF
-                _command.Parameters.Add("@SDg", DbType.Double).Value = SCCSIGDdata(lsd).SpanDistanceG
-                _command.Parameters.Add("@SDh", DbType.Double).Value = SCCSIGDdata(lsd).SpanDistanceH
-                _command.Parameters.Add("@SDMM", DbType.Int16).Value = SCCSIGDdata(lsd).SDMM
-                _command.Parameters.Add("@SFXTT", DbType.Double).Value = SCCSIGDdata(lsd).SFXTT
-                _command.Parameters.Add("@SFXMM", DbType.Int16).Value = SCCSIGDdata(lsd).SFXMM
-                _command.Parameters.Add("@SFYTT", DbType.Double).Value = SCCSIGDdata(lsd).SFYTT
-                _command.Parameters.Add("@SFYMM", DbType.Int16).Value = SCCSIGDdata(lsd).SFYMM
-                _command.Parameters.Add("@GUID", DbType.String).Value = SCCSIGDdata(lsd).GUID
+                _command.Parameters.Add("@X", DbType.Int16).Value = SCCSIGDdata(i).X
+                _command.Parameters.Add("@Y", DbType.Int16).Value = SCCSIGDdata(i).Y
+                _command.Parameters.Add("@Z", DbType.Int16).Value = SCCSIGDdata(i).Z
+                _command.Parameters.Add("@Pat", DbType.String).Value = SCCSIGDdata(i).Pat
+                _command.Parameters.Add("@TOSI", DbType.Int16).Value = SCCSIGDdata(i).TOSI
+                _command.Parameters.Add("@Ghou", DbType.Int16).Value = SCCSIGDdata(i).Ghou
+                _command.Parameters.Add("@SJIN", DbType.Int16).Value = SCCSIGDdata(i).SJIN
+                _command.Parameters.Add("@TPTp", DbType.Int16).Value = SCCSIGDdata(i).TPTp
+                _command.Parameters.Add("@TpTT", DbType.Double).Value = SCCSIGDdata(i).TpTT
+                _command.Parameters.Add("@TPMM", DbType.Int16).Value = SCCSIGDdata(i).TPMM
+                _command.Parameters.Add("@HU", DbType.Double).Value = SCCSIGDdata(i).HU
+                _command.Parameters.Add("@HL", DbType.Double).Value = SCCSIGDdata(i).HL
+                _command.Parameters.Add("@P1F", DbType.String).Value = SCCSIGDdata(i).P1F
+                _command.Parameters.Add("@P1TT", DbType.Double).Value = SCCSIGDdata(i).P1TT
+                _command.Parameters.Add("@P1MM", DbType.Int16).Value = SCCSIGDdata(i).P1MM
+                _command.Parameters.Add("@P1PU", DbType.Double).Value = SCCSIGDdata(i).P1PU
+                _command.Parameters.Add("@P1PL", DbType.Double).Value = SCCSIGDdata(i).P1PL
+                _command.Parameters.Add("@P2XTT", DbType.Double).Value = SCCSIGDdata(i).P2XTT
+                _command.Parameters.Add("@P2XMM", DbType.Int16).Value = SCCSIGDdata(i).P2XMM
+                _command.Parameters.Add("@P2YTT", DbType.Double).Value = SCCSIGDdata(i).P2YTT
+                _command.Parameters.Add("@P2YMM", DbType.Int16).Value = SCCSIGDdata(i).P2YMM
+                _command.Parameters.Add("@SFTp", DbType.Int16).Value = SCCSIGDdata(i).SFTp
+                _command.Parameters.Add("@SFMM", DbType.Int16).Value = SCCSIGDdata(i).SFMM
+                _command.Parameters.Add("@SFXW", DbType.Double).Value = SCCSIGDdata(i).SFXW
+                _command.Parameters.Add("@SFYW", DbType.Double).Value = SCCSIGDdata(i).SFYW
+                _command.Parameters.Add("@SFR", DbType.Double).Value = SCCSIGDdata(i).SFR
+                _command.Parameters.Add("@SFE", DbType.Double).Value = SCCSIGDdata(i).SFE
+                _command.Parameters.Add("@SDa", DbType.Double).Value = SCCSIGDdata(i).SpanDistanceA
+                _command.Parameters.Add("@SDb", DbType.Double).Value = SCCSIGDdata(i).SpanDistanceB
+                _command.Parameters.Add("@SDc", DbType.Double).Value = SCCSIGDdata(i).SpanDistanceC
+                _command.Parameters.Add("@SDd", DbType.Double).Value = SCCSIGDdata(i).SpanDistanceD
+                _command.Parameters.Add("@SDe", DbType.Double).Value = SCCSIGDdata(i).SpanDistanceE
+                _command.Parameters.Add("@SDf", DbType.Double).Value = SCCSIGDdata(i).SpanDistanceF
+                _command.Parameters.Add("@SDg", DbType.Double).Value = SCCSIGDdata(i).SpanDistanceG
+                _command.Parameters.Add("@SDh", DbType.Double).Value = SCCSIGDdata(i).SpanDistanceH
+                _command.Parameters.Add("@SDMM", DbType.Int16).Value = SCCSIGDdata(i).SDMM
+                _command.Parameters.Add("@SFXTT", DbType.Double).Value = SCCSIGDdata(i).SFXTT
+                _command.Parameters.Add("@SFXMM", DbType.Int16).Value = SCCSIGDdata(i).SFXMM
+                _command.Parameters.Add("@SFYTT", DbType.Double).Value = SCCSIGDdata(i).SFYTT
+                _command.Parameters.Add("@SFYMM", DbType.Int16).Value = SCCSIGDdata(i).SFYMM
+                _command.Parameters.Add("@GUID", DbType.String).Value = SCCSIGDdata(i).GUID
 
                 _command.CommandText = sql
                 ' ExecuteNonQuery returns the number of rows affected, not an error code, so any
