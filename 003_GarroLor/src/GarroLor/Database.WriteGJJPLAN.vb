@@ -18,7 +18,7 @@ Partial Public Class Database
         Dim errCode As Integer
         Dim sql As String
 
-        Dim ow As Integer
+        Dim i As Integer
 
         errCode = 0
 
@@ -145,67 +145,67 @@ Partial Public Class Database
         sql = sql & "@JGFugo)"  'JGFugo
 
         Try
-            For ow = 1 To UBound(GJJPLANdata)
+            For i = 1 To UBound(GJJPLANdata)
                 'パラメータに書き込むデータを設定する.
                 _command.Parameters.Clear()
 
                 ' ID is the array position, not a field of the structure. For example,
                 ' GJJPLANdata(3) is stored with ID 3. The parameters are cleared for each row so
                 ' the same names are not added twice.
-                _command.Parameters.Add("@ID", DbType.Int16).Value = ow
-                _command.Parameters.Add("@KaiName", DbType.String).Value = GJJPLANdata(ow).KaiName
-                _command.Parameters.Add("@Fugo", DbType.String).Value = GJJPLANdata(ow).Fugo
-                _command.Parameters.Add("@prnFlag", DbType.Int16).Value = GJJPLANdata(ow).prnFlag
-                _command.Parameters.Add("@lockFlag", DbType.Int16).Value = GJJPLANdata(ow).lockFlag
+                _command.Parameters.Add("@ID", DbType.Int16).Value = i
+                _command.Parameters.Add("@KaiName", DbType.String).Value = GJJPLANdata(i).KaiName
+                _command.Parameters.Add("@Fugo", DbType.String).Value = GJJPLANdata(i).Fugo
+                _command.Parameters.Add("@prnFlag", DbType.Int16).Value = GJJPLANdata(i).prnFlag
+                _command.Parameters.Add("@lockFlag", DbType.Int16).Value = GJJPLANdata(i).lockFlag
 
-                _command.Parameters.Add("@Shape_KEI", DbType.String).Value = GJJPLANdata(ow).Shape.KEI
-                _command.Parameters.Add("@Shape_HH", DbType.Double).Value = GJJPLANdata(ow).Shape.HH
-                _command.Parameters.Add("@Shape_BB", DbType.Double).Value = GJJPLANdata(ow).Shape.BB
-                _command.Parameters.Add("@Shape_TW", DbType.Double).Value = GJJPLANdata(ow).Shape.TW
-                _command.Parameters.Add("@Shape_TF", DbType.Double).Value = GJJPLANdata(ow).Shape.TF
-                _command.Parameters.Add("@Shape_RR", DbType.Double).Value = GJJPLANdata(ow).Shape.RR
-                _command.Parameters.Add("@Shape_MM", DbType.Int16).Value = GJJPLANdata(ow).Shape.MM
-                _command.Parameters.Add("@Shape_BltMei", DbType.String).Value = GJJPLANdata(ow).Shape.BltMei
-                _command.Parameters.Add("@Mritu", DbType.Double).Value = GJJPLANdata(ow).Mritu
+                _command.Parameters.Add("@Shape_KEI", DbType.String).Value = GJJPLANdata(i).Shape.KEI
+                _command.Parameters.Add("@Shape_HH", DbType.Double).Value = GJJPLANdata(i).Shape.HH
+                _command.Parameters.Add("@Shape_BB", DbType.Double).Value = GJJPLANdata(i).Shape.BB
+                _command.Parameters.Add("@Shape_TW", DbType.Double).Value = GJJPLANdata(i).Shape.TW
+                _command.Parameters.Add("@Shape_TF", DbType.Double).Value = GJJPLANdata(i).Shape.TF
+                _command.Parameters.Add("@Shape_RR", DbType.Double).Value = GJJPLANdata(i).Shape.RR
+                _command.Parameters.Add("@Shape_MM", DbType.Int16).Value = GJJPLANdata(i).Shape.MM
+                _command.Parameters.Add("@Shape_BltMei", DbType.String).Value = GJJPLANdata(i).Shape.BltMei
+                _command.Parameters.Add("@Mritu", DbType.Double).Value = GJJPLANdata(i).Mritu
                 ' SoeZai, BltZai and JGFugo take their values from differently named fields:
                 ' ReinforcingMaterial, BoltMaterialName and MemberName.
-                _command.Parameters.Add("@SoeZai", DbType.Int16).Value = GJJPLANdata(ow).ReinforcingMaterial
+                _command.Parameters.Add("@SoeZai", DbType.Int16).Value = GJJPLANdata(i).ReinforcingMaterial
 
-                _command.Parameters.Add("@BltZai", DbType.String).Value = GJJPLANdata(ow).BoltMaterialName
+                _command.Parameters.Add("@BltZai", DbType.String).Value = GJJPLANdata(i).BoltMaterialName
 
-                _command.Parameters.Add("@Fran_Blt_nf", DbType.Int16).Value = GJJPLANdata(ow).Fran.Blt_nf
-                _command.Parameters.Add("@Fran_Blt_mf", DbType.Int16).Value = GJJPLANdata(ow).Fran.Blt_mf
-                _command.Parameters.Add("@Fran_KubiLen", DbType.Double).Value = GJJPLANdata(ow).Fran.KubiLen
-                _command.Parameters.Add("@Fran_g1", DbType.Double).Value = GJJPLANdata(ow).Fran.g1
-                _command.Parameters.Add("@Fran_g2", DbType.Double).Value = GJJPLANdata(ow).Fran.g2
-                _command.Parameters.Add("@Fran_PIT", DbType.Double).Value = GJJPLANdata(ow).Fran.PIT
-                _command.Parameters.Add("@Fran_Aki", DbType.Double).Value = GJJPLANdata(ow).Fran.Aki
-                _command.Parameters.Add("@Fran_chidori", DbType.Int16).Value = GJJPLANdata(ow).Fran.chidori
-                _command.Parameters.Add("@Fran_pl_Atu1", DbType.Double).Value = GJJPLANdata(ow).Fran.pl_Atu1
-                _command.Parameters.Add("@Fran_pl_Wid1", DbType.Double).Value = GJJPLANdata(ow).Fran.pl_Wid1
-                _command.Parameters.Add("@Fran_pl_Len1", DbType.Double).Value = GJJPLANdata(ow).Fran.pl_Len1
-                _command.Parameters.Add("@Fran_pl_Atu2", DbType.Double).Value = GJJPLANdata(ow).Fran.pl_Atu2
-                _command.Parameters.Add("@Fran_pl_Wid2", DbType.Double).Value = GJJPLANdata(ow).Fran.pl_Wid2
-                _command.Parameters.Add("@Fran_pl_Len2", DbType.Double).Value = GJJPLANdata(ow).Fran.pl_Len2
+                _command.Parameters.Add("@Fran_Blt_nf", DbType.Int16).Value = GJJPLANdata(i).Fran.Blt_nf
+                _command.Parameters.Add("@Fran_Blt_mf", DbType.Int16).Value = GJJPLANdata(i).Fran.Blt_mf
+                _command.Parameters.Add("@Fran_KubiLen", DbType.Double).Value = GJJPLANdata(i).Fran.KubiLen
+                _command.Parameters.Add("@Fran_g1", DbType.Double).Value = GJJPLANdata(i).Fran.g1
+                _command.Parameters.Add("@Fran_g2", DbType.Double).Value = GJJPLANdata(i).Fran.g2
+                _command.Parameters.Add("@Fran_PIT", DbType.Double).Value = GJJPLANdata(i).Fran.PIT
+                _command.Parameters.Add("@Fran_Aki", DbType.Double).Value = GJJPLANdata(i).Fran.Aki
+                _command.Parameters.Add("@Fran_chidori", DbType.Int16).Value = GJJPLANdata(i).Fran.chidori
+                _command.Parameters.Add("@Fran_pl_Atu1", DbType.Double).Value = GJJPLANdata(i).Fran.pl_Atu1
+                _command.Parameters.Add("@Fran_pl_Wid1", DbType.Double).Value = GJJPLANdata(i).Fran.pl_Wid1
+                _command.Parameters.Add("@Fran_pl_Len1", DbType.Double).Value = GJJPLANdata(i).Fran.pl_Len1
+                _command.Parameters.Add("@Fran_pl_Atu2", DbType.Double).Value = GJJPLANdata(i).Fran.pl_Atu2
+                _command.Parameters.Add("@Fran_pl_Wid2", DbType.Double).Value = GJJPLANdata(i).Fran.pl_Wid2
+                _command.Parameters.Add("@Fran_pl_Len2", DbType.Double).Value = GJJPLANdata(i).Fran.pl_Len2
 
-                _command.Parameters.Add("@Web_Blt_mw", DbType.Int16).Value = GJJPLANdata(ow).Web.Blt_mw
-                _command.Parameters.Add("@Web_Blt_nw", DbType.Int16).Value = GJJPLANdata(ow).Web.Blt_nw
-                _command.Parameters.Add("@Web_KubiLen", DbType.Double).Value = GJJPLANdata(ow).Web.KubiLen
-                _command.Parameters.Add("@Web_pc", DbType.Int16).Value = GJJPLANdata(ow).Web.Pc
-                _command.Parameters.Add("@Web_pL", DbType.Double).Value = GJJPLANdata(ow).Web.pL
-                _command.Parameters.Add("@Web_Aki", DbType.Double).Value = GJJPLANdata(ow).Web.Aki
-                _command.Parameters.Add("@Web_Aki0", DbType.Double).Value = GJJPLANdata(ow).Web.Aki0
-                _command.Parameters.Add("@Web_pl_Atu", DbType.Double).Value = GJJPLANdata(ow).Web.pl_Atu
-                _command.Parameters.Add("@Web_pl_Wid", DbType.Double).Value = GJJPLANdata(ow).Web.pl_Wid
-                _command.Parameters.Add("@Web_pl_Len", DbType.Double).Value = GJJPLANdata(ow).Web.pl_Len
+                _command.Parameters.Add("@Web_Blt_mw", DbType.Int16).Value = GJJPLANdata(i).Web.Blt_mw
+                _command.Parameters.Add("@Web_Blt_nw", DbType.Int16).Value = GJJPLANdata(i).Web.Blt_nw
+                _command.Parameters.Add("@Web_KubiLen", DbType.Double).Value = GJJPLANdata(i).Web.KubiLen
+                _command.Parameters.Add("@Web_pc", DbType.Int16).Value = GJJPLANdata(i).Web.Pc
+                _command.Parameters.Add("@Web_pL", DbType.Double).Value = GJJPLANdata(i).Web.pL
+                _command.Parameters.Add("@Web_Aki", DbType.Double).Value = GJJPLANdata(i).Web.Aki
+                _command.Parameters.Add("@Web_Aki0", DbType.Double).Value = GJJPLANdata(i).Web.Aki0
+                _command.Parameters.Add("@Web_pl_Atu", DbType.Double).Value = GJJPLANdata(i).Web.pl_Atu
+                _command.Parameters.Add("@Web_pl_Wid", DbType.Double).Value = GJJPLANdata(i).Web.pl_Wid
+                _command.Parameters.Add("@Web_pl_Len", DbType.Double).Value = GJJPLANdata(i).Web.pl_Len
 
-                _command.Parameters.Add("@CalFlag", DbType.Boolean).Value = GJJPLANdata(ow).CalFlag
-                _command.Parameters.Add("@H97flag", DbType.Int16).Value = GJJPLANdata(ow).H97Flag
-                _command.Parameters.Add("@MrituHosei", DbType.Double).Value = GJJPLANdata(ow).MrituHosei
-                _command.Parameters.Add("@AlfaJ", DbType.Double).Value = GJJPLANdata(ow).AlfaJ
-                _command.Parameters.Add("@Hantei", DbType.Boolean).Value = GJJPLANdata(ow).Hantei
-                _command.Parameters.Add("@ActiveFlag", DbType.Int16).Value = GJJPLANdata(ow).ActiveFlag
-                _command.Parameters.Add("@JGFugo", DbType.String).Value = GJJPLANdata(ow).MemberName
+                _command.Parameters.Add("@CalFlag", DbType.Boolean).Value = GJJPLANdata(i).CalFlag
+                _command.Parameters.Add("@H97flag", DbType.Int16).Value = GJJPLANdata(i).H97Flag
+                _command.Parameters.Add("@MrituHosei", DbType.Double).Value = GJJPLANdata(i).MrituHosei
+                _command.Parameters.Add("@AlfaJ", DbType.Double).Value = GJJPLANdata(i).AlfaJ
+                _command.Parameters.Add("@Hantei", DbType.Boolean).Value = GJJPLANdata(i).Hantei
+                _command.Parameters.Add("@ActiveFlag", DbType.Int16).Value = GJJPLANdata(i).ActiveFlag
+                _command.Parameters.Add("@JGFugo", DbType.String).Value = GJJPLANdata(i).MemberName
 
                 'SQL文の設定
                 _command.CommandText = sql
@@ -220,7 +220,7 @@ Partial Public Class Database
                     errCode = 0
                 End If
 
-            Next ow
+            Next i
 
         Catch ex As SQLiteException
             ' The first exception ends the loop, so rows after the failing one are not inserted.
