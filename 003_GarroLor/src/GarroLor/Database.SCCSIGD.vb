@@ -217,7 +217,7 @@ Partial Public Class Database
     Public Function ReadSCCSIGD(ByRef SCCSIGDdata() As FileFormat.SCCSIGDxStructure) As Integer
 
         Dim errn As Integer = 0
-        Dim lsd As Integer
+        Dim i As Integer
         Dim sql As String
         Dim rs As SQLiteDataReader = Nothing
         Dim FieldName As String
@@ -242,8 +242,8 @@ Partial Public Class Database
         End If
 
         ReDim SCCSIGDdata(rc)
-        For lsd = 1 To rc
-            SCCSIGDdata(lsd) = New FileFormat.SCCSIGDxStructure
+        For i = 1 To rc
+            SCCSIGDdata(i) = New FileFormat.SCCSIGDxStructure
         Next
 
         sql = "SELECT * FROM SCCSIGD"
@@ -258,10 +258,10 @@ Partial Public Class Database
                 If Not rs.HasRows Then Exit Do
                 ' Columns are matched by name, so their order in the table does not matter and
                 ' unknown columns are ignored.
-                For lsd = 0 To rs.FieldCount - 1
+                For i = 0 To rs.FieldCount - 1
                     ' NULL columns are skipped, leaving that field at the value set by New above.
-                    If Not rs.IsDBNull(lsd) Then
-                        FieldName = rs.GetName(lsd)
+                    If Not rs.IsDBNull(i) Then
+                        FieldName = rs.GetName(i)
                         Select Case FieldName
                             Case "X"
                                 ' Option Strict is off, so each Object from the reader is
