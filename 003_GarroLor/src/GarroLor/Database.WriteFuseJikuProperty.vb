@@ -28,7 +28,7 @@ Partial Public Class Database
         Dim rdr As SQLiteDataReader = Nothing
         Dim Dim_tbl2 As String = "FuseJikuPropTagItem"
 
-        Dim Tvs As Integer              'レコード数
+        Dim rowCount As Integer              'レコード数
         Dim jj As Integer
         Dim st As String
 
@@ -44,9 +44,9 @@ Partial Public Class Database
         Where &= " AND TagID=" & tagId   'タグのインデックス
 
         '全レコード数の取得(PropID毎 - FuseJikuPropTagItem)
-        Tvs = GetRecordNumber(Dim_tbl2, Where)
+        rowCount = GetRecordNumber(Dim_tbl2, Where)
         ' No matching rows is not an error: 0 is returned and Item holds only the unused slot 0.
-        If Tvs < 1 Then
+        If rowCount < 1 Then
             If ret <> 0 Then _succeeded = False
             If AutoAccess Then Close()
             LoadPropTagItems = 0
@@ -54,11 +54,11 @@ Partial Public Class Database
         End If
 
         '配列再設定
-        NumberItem.ItemNum = Tvs
-        ' The array is 1-based with slot 0 unused. For example, Tvs = 3 gives Item(0..3) with data
+        NumberItem.ItemNum = rowCount
+        ' The array is 1-based with slot 0 unused. For example, rowCount = 3 gives Item(0..3) with data
         ' in 1..3, and ItemNum = 3.
-        ReDim NumberItem.Item(Tvs)
-        For i As Integer = 1 To Tvs
+        ReDim NumberItem.Item(rowCount)
+        For i As Integer = 1 To rowCount
             NumberItem.Item(i) = New FileFormat.FuseJikuPropTagItemxStructure
         Next
 
@@ -73,8 +73,8 @@ Partial Public Class Database
             ' SQL実行
             rdr = _command.ExecuteReader
 
-            ' Tvs is reused from here on as the 1-based write position into Item.
-            Tvs = 0  'レコードの並び
+            ' rowCount is reused from here on as the 1-based write position into Item.
+            rowCount = 0  'レコードの並び
 
             Do
                 ' 次のデータを取り出す
@@ -84,16 +84,16 @@ Partial Public Class Database
                 End If
 
                 'タグのインデックス読出し
-                Tvs = Tvs + 1
+                rowCount = rowCount + 1
                 ' Columns are matched by name and all others are ignored. A NULL Tag or Value is
                 ' skipped, so that field keeps the value it got from the new structure above.
                 For jj = 0 To rdr.FieldCount - 1
                     If Not rdr.IsDBNull(jj) Then
                         st = rdr.GetName(jj)
                         If st = "Tag" Then
-                            NumberItem.Item(Tvs).Tag = rdr("Tag")
+                            NumberItem.Item(rowCount).Tag = rdr("Tag")
                         ElseIf st = "Value" Then
-                            NumberItem.Item(Tvs).Value = rdr("Value")
+                            NumberItem.Item(rowCount).Value = rdr("Value")
                         End If
                     End If
                 Next
@@ -103,7 +103,7 @@ Partial Public Class Database
 
             ' The count query found rows but the reader returned none, which is reported as error
             ' 10000.
-            If Tvs = 0 Then
+            If rowCount = 0 Then
                 ret = 10000
             End If
         Catch ex As SQLiteException
