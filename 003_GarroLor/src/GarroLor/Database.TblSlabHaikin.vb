@@ -15,7 +15,7 @@ Partial Public Class Database
         Dim ReadSQLdr As SQLiteDataReader
         Dim Wc As String
         Dim ErrCode As Integer = 0
-        Dim TTN As String
+        Dim fieldName As String
 
         Dim i As Integer
 
@@ -41,8 +41,8 @@ Partial Public Class Database
                 End If
                 For i = 0 To ReadSQLdr.FieldCount - 1
                     If ReadSQLdr.IsDBNull(i) = False Then
-                        TTN = ReadSQLdr.GetName(i)
-                        Select Case TTN
+                        fieldName = ReadSQLdr.GetName(i)
+                        Select Case fieldName
                             Case "Fugo"
                                 TblWallHaikinx(Reccount).Fugo = ReadSQLdr.Item("Fugo")
                             Case "OIB"
