@@ -97,11 +97,10 @@ Partial Public Class Database
             If ret > 0 Then ret = 0
 
         Catch ex As System.Data.SQLite.SQLiteException
-            Dim scSQLE As System.Data.SQLite.SQLiteException = CType(ex, System.Data.SQLite.SQLiteException)
             ' SQLite failures return the library's result code, such as a constraint or
             ' missing-table code, as the function result. _lastErrorMessage is not touched on this
             ' path, so it may still hold the message of an earlier, unrelated failure.
-            ret = scSQLE.ErrorCode
+            ret = ex.ErrorCode
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             ' 10000 stands for any failure that is not a SQLiteException, including an unset
@@ -200,8 +199,7 @@ Partial Public Class Database
             If ret > 0 Then ret = 0
 
         Catch ex As System.Data.SQLite.SQLiteException
-            Dim scSQLE As System.Data.SQLite.SQLiteException = CType(ex, System.Data.SQLite.SQLiteException)
-            ret = scSQLE.ErrorCode
+            ret = ex.ErrorCode
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             ret = 10000
@@ -283,8 +281,7 @@ Partial Public Class Database
             If ret > 0 Then ret = 0
 
         Catch ex As System.Data.SQLite.SQLiteException
-            Dim scSQLE As System.Data.SQLite.SQLiteException = CType(ex, System.Data.SQLite.SQLiteException)
-            ret = scSQLE.ErrorCode
+            ret = ex.ErrorCode
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             ret = 10000
@@ -371,8 +368,7 @@ Partial Public Class Database
             If ret > 0 Then ret = 0
 
         Catch ex As System.Data.SQLite.SQLiteException
-            Dim scSQLE As System.Data.SQLite.SQLiteException = CType(ex, System.Data.SQLite.SQLiteException)
-            ret = scSQLE.ErrorCode
+            ret = ex.ErrorCode
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             ret = 10000
@@ -478,8 +474,7 @@ Partial Public Class Database
             If ret > 0 Then ret = 0
 
         Catch ex As System.Data.SQLite.SQLiteException
-            Dim scSQLE As System.Data.SQLite.SQLiteException = CType(ex, System.Data.SQLite.SQLiteException)
-            ret = scSQLE.ErrorCode
+            ret = ex.ErrorCode
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             ret = 10000
@@ -537,8 +532,7 @@ Partial Public Class Database
             If ret > 0 Then ret = 0
 
         Catch ex As System.Data.SQLite.SQLiteException
-            Dim scSQLE As System.Data.SQLite.SQLiteException = CType(ex, System.Data.SQLite.SQLiteException)
-            ret = scSQLE.ErrorCode
+            ret = ex.ErrorCode
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             ret = 10000
@@ -633,8 +627,7 @@ Partial Public Class Database
             If ret > 0 Then ret = 0
 
         Catch ex As System.Data.SQLite.SQLiteException
-            Dim scSQLE As System.Data.SQLite.SQLiteException = CType(ex, System.Data.SQLite.SQLiteException)
-            ret = scSQLE.ErrorCode
+            ret = ex.ErrorCode
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             ret = 10000
@@ -717,8 +710,7 @@ Partial Public Class Database
             If ret > 0 Then ret = 0
 
         Catch ex As System.Data.SQLite.SQLiteException
-            Dim scSQLE As System.Data.SQLite.SQLiteException = CType(ex, System.Data.SQLite.SQLiteException)
-            ret = scSQLE.ErrorCode
+            ret = ex.ErrorCode
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             ret = 10000
