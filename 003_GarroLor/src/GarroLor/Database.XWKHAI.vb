@@ -50,7 +50,7 @@ Partial Public Class Database
             ' The upgrade branch runs only when ExecuteNonQuery returns a negative value. Each
             ' AddColumn failure is swallowed, so a column that already exists does not stop the
             ' rest.
-            If CType(_command.ExecuteNonQuery(), Integer) < 0 Then
+            If _command.ExecuteNonQuery() < 0 Then
                 'テーブル作成失敗？
                 Dim xTName As String
                 xTName = "XWWHAI"
@@ -108,7 +108,7 @@ Partial Public Class Database
         '「XWWPOINT」テーブルが存在しない場合は作成する
         Try
             _command.CommandText = xSQL
-            If CType(_command.ExecuteNonQuery(), Integer) < 0 Then
+            If _command.ExecuteNonQuery() < 0 Then
                 'テーブル作成失敗？
                 ClearTable("XWWPOINT")
             End If
@@ -445,7 +445,7 @@ Partial Public Class Database
         '「XWKHAI」テーブルが存在しない場合は作成する
         Try
             _command.CommandText = xSQL
-            If CType(_command.ExecuteNonQuery(), Integer) < 0 Then
+            If _command.ExecuteNonQuery() < 0 Then
                 'テーブル作成失敗？
                 ClearTable("XWKHAI")
             End If
