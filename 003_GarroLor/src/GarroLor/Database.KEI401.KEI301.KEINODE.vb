@@ -306,7 +306,7 @@ Partial Public Class Database
 
         Dim cmdTEXT As String
         Dim i As Integer
-        Dim andex As Integer
+        Dim fieldIndex As Integer
         Dim reccnt As Integer
         Dim err As Integer = 0
 
@@ -349,9 +349,9 @@ Partial Public Class Database
                 MyReader.Read()
                 If MyReader.HasRows = False Then Exit Do
 
-                For andex = 0 To MyReader.FieldCount - 1
-                    If MyReader.IsDBNull(andex) = False Then
-                        Dim fieldname As String = MyReader.GetName(andex)
+                For fieldIndex = 0 To MyReader.FieldCount - 1
+                    If MyReader.IsDBNull(fieldIndex) = False Then
+                        Dim fieldname As String = MyReader.GetName(fieldIndex)
 
                         ' The ID column is not read back; records fill slots 1, 2, 3 and so on in
                         ' the order SQLite returns them.
@@ -469,7 +469,7 @@ Partial Public Class Database
     Public Function ReadKEI301(ByRef rdata() As FileFormat.KEI301xStructure) As Integer
         Dim cmdTEXT As String
         Dim i As Integer
-        Dim andex As Integer
+        Dim fieldIndex As Integer
         Dim reccnt As Integer
         Dim Z As Integer
         Dim ConnectZ As String = String.Empty
@@ -503,9 +503,9 @@ Partial Public Class Database
                 MyReader.Read()
                 If MyReader.HasRows = False Then Exit Do
 
-                For andex = 0 To MyReader.FieldCount - 1
-                    If MyReader.IsDBNull(andex) = False Then
-                        Dim fieldname As String = MyReader.GetName(andex)
+                For fieldIndex = 0 To MyReader.FieldCount - 1
+                    If MyReader.IsDBNull(fieldIndex) = False Then
+                        Dim fieldname As String = MyReader.GetName(fieldIndex)
 
                         Select Case fieldname
                             Case "Z"
