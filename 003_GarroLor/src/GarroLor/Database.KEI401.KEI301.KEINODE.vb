@@ -117,20 +117,20 @@ Partial Public Class Database
 
     Private Function CreateDwthideTable() As Boolean
 
-        Dim xyzData As String
+        Dim sql As String
         Dim err As Boolean
         err = True
 
 
-        xyzData = "CREATE TABLE  IF NOT EXISTS DWTHIDE( "
-        xyzData = xyzData & "XYZ TEXT(1),"
-        xyzData = xyzData & "No INTEGER(3),"
-        xyzData = xyzData & "JikuHide INTEGER(1),"
+        sql = "CREATE TABLE  IF NOT EXISTS DWTHIDE( "
+        sql = sql & "XYZ TEXT(1),"
+        sql = sql & "No INTEGER(3),"
+        sql = sql & "JikuHide INTEGER(1),"
         ' The key pairs direction and number, so each axis or storey holds one hide value.
-        xyzData = xyzData & "Primary Key(XYZ,No))"
+        sql = sql & "Primary Key(XYZ,No))"
 
         Try
-            _command.CommandText = xyzData
+            _command.CommandText = sql
 
             ' A negative result from ExecuteNonQuery clears the table's rows. The function returns
             ' False only when the statement throws.
@@ -543,15 +543,15 @@ Partial Public Class Database
 
     Private Function CreateKei301Table() As Boolean
 
-        Dim xyzData As String
+        Dim sql As String
         Dim err As Boolean = True
 
-        xyzData = "CREATE TABLE  IF NOT EXISTS KEI301( "
+        sql = "CREATE TABLE  IF NOT EXISTS KEI301( "
         ' Z is the key, so each storey holds one connection record.
-        xyzData = xyzData & "Z INTEGER(4) Primary Key,"
-        xyzData = xyzData & "ConnectZ TEXT(1) )"
+        sql = sql & "Z INTEGER(4) Primary Key,"
+        sql = sql & "ConnectZ TEXT(1) )"
         Try
-            _command.CommandText = xyzData
+            _command.CommandText = sql
 
             If _command.ExecuteNonQuery < 0 Then
                 Call ClearTable("KEI301")
@@ -594,21 +594,21 @@ Partial Public Class Database
 
     Private Function CreateKeitoriTable() As Boolean
 
-        Dim xyzData As String
+        Dim sql As String
         Dim err As Boolean = True
 
 
-        xyzData = "CREATE TABLE  IF NOT EXISTS KEITORI( "
-        xyzData = xyzData & "ID INTEGER(8) Primary Key,"
-        xyzData = xyzData & "VID1 INTEGER(8) ,"
-        xyzData = xyzData & "VID2 INTEGER(8) ,"
-        xyzData = xyzData & "HID INTEGER(8) ,"
-        xyzData = xyzData & "X REAL ,"
-        xyzData = xyzData & "Y REAL ,"
-        xyzData = xyzData & "Z REAL )"
+        sql = "CREATE TABLE  IF NOT EXISTS KEITORI( "
+        sql = sql & "ID INTEGER(8) Primary Key,"
+        sql = sql & "VID1 INTEGER(8) ,"
+        sql = sql & "VID2 INTEGER(8) ,"
+        sql = sql & "HID INTEGER(8) ,"
+        sql = sql & "X REAL ,"
+        sql = sql & "Y REAL ,"
+        sql = sql & "Z REAL )"
 
         Try
-            _command.CommandText = xyzData
+            _command.CommandText = sql
 
             If _command.ExecuteNonQuery < 0 Then
                 Call ClearTable("KEITORI")
@@ -622,21 +622,21 @@ Partial Public Class Database
 
     Private Function CreateKeinodeTable() As Boolean
 
-        Dim xyzData As String
+        Dim sql As String
         Dim err As Boolean = True
 
 
-        xyzData = "CREATE TABLE  IF NOT EXISTS KEINODE( "
-        xyzData = xyzData & "ID INTEGER(8) Primary Key,"
-        xyzData = xyzData & "VID1 INTEGER(8) ,"
-        xyzData = xyzData & "VID2 INTEGER(8) ,"
-        xyzData = xyzData & "HID INTEGER(8) ,"
-        xyzData = xyzData & "X REAL ,"
-        xyzData = xyzData & "Y REAL ,"
-        xyzData = xyzData & "Z REAL ,"
-        xyzData = xyzData & "GroupID INTEGER(8) )"
+        sql = "CREATE TABLE  IF NOT EXISTS KEINODE( "
+        sql = sql & "ID INTEGER(8) Primary Key,"
+        sql = sql & "VID1 INTEGER(8) ,"
+        sql = sql & "VID2 INTEGER(8) ,"
+        sql = sql & "HID INTEGER(8) ,"
+        sql = sql & "X REAL ,"
+        sql = sql & "Y REAL ,"
+        sql = sql & "Z REAL ,"
+        sql = sql & "GroupID INTEGER(8) )"
         Try
-            _command.CommandText = xyzData
+            _command.CommandText = sql
 
             If _command.ExecuteNonQuery < 0 Then
                 Call ClearTable("KEINODE")
