@@ -20,7 +20,7 @@ Partial Public Class Database
     '　備考：標準説明図(橋脚)のデータから読み込みを行う
     '***************************************************************************************
     Public Function ReadBPLSTA(ByRef rdata() As FileFormat.BPLSTAxStructure) As Integer
-        Dim udata As Integer
+        Dim row As Integer
         Dim Command As String
         Dim Retu As Integer = 0
         ReDim rdata(0)
@@ -41,8 +41,8 @@ Partial Public Class Database
         ReDim rdata(nr)
 
         Dim Sdr As SQLiteDataReader
-        For udata = 1 To nr
-            rdata(udata) = New FileFormat.BPLSTAxStructure
+        For row = 1 To nr
+            rdata(row) = New FileFormat.BPLSTAxStructure
         Next
 
         'BPLSTAテーブルからデータの読み込みを行うコマンドを作成する
@@ -51,7 +51,7 @@ Partial Public Class Database
         Try
             _command.CommandText = Command                '実行するコマンドをセット
             Sdr = _command.ExecuteReader()                '命令の実行
-            udata = 1
+            row = 1
             Do
                 Sdr.Read()                              '読込み行があれば読込む
                 If Sdr.HasRows = False Then Exit Do     '読込み行がなくなったら抜ける
@@ -62,30 +62,30 @@ Partial Public Class Database
                         Dim FieldName = Sdr.GetName(I)                      '項目名の取得
                         '項目に対応する変数に読込みデータをセット
                         Select Case FieldName
-                            Case "Kai" : rdata(udata).Kai = Sdr("Kai")
-                            Case "Fugo" : rdata(udata).Fugo = Sdr("Fugo")
-                            Case "Pat" : rdata(udata).Pat = Sdr("Pat")
-                            Case "Typ" : rdata(udata).Type = Sdr("Typ")
-                            Case "TT" : rdata(udata).TT = Sdr("TT")
-                            Case "MM" : rdata(udata).MM = Sdr("MM")
-                            Case "LV" : rdata(udata).LV = Sdr("LV")
-                            Case "ANKDD" : rdata(udata).ANKDD = Sdr("ANKDD")
-                            Case "ANKMM" : rdata(udata).ANKMM = Sdr("ANKMM")
-                            Case "ANKLL" : rdata(udata).ANKLL = Sdr("ANKLL")
-                            Case "ANKE1" : rdata(udata).ANKE1 = Sdr("ANKE1")
-                            Case "ANKE2" : rdata(udata).ANKE2 = Sdr("ANKE2")
-                            Case "ANKN1" : rdata(udata).ANKN1 = Sdr("ANKN1")
-                            Case "ANKN2" : rdata(udata).ANKN2 = Sdr("ANKN2")
-                            Case "ANKL1" : rdata(udata).ANKL1 = Sdr("ANKL1")
-                            Case "ANKL2" : rdata(udata).ANKL2 = Sdr("ANKL2")
-                            Case "Sibori" : rdata(udata).ANKSB = Sdr("Sibori")
-                            Case "ActiveFlag" : rdata(udata).ActiveFlag = Sdr("ActiveFlag")
+                            Case "Kai" : rdata(row).Kai = Sdr("Kai")
+                            Case "Fugo" : rdata(row).Fugo = Sdr("Fugo")
+                            Case "Pat" : rdata(row).Pat = Sdr("Pat")
+                            Case "Typ" : rdata(row).Type = Sdr("Typ")
+                            Case "TT" : rdata(row).TT = Sdr("TT")
+                            Case "MM" : rdata(row).MM = Sdr("MM")
+                            Case "LV" : rdata(row).LV = Sdr("LV")
+                            Case "ANKDD" : rdata(row).ANKDD = Sdr("ANKDD")
+                            Case "ANKMM" : rdata(row).ANKMM = Sdr("ANKMM")
+                            Case "ANKLL" : rdata(row).ANKLL = Sdr("ANKLL")
+                            Case "ANKE1" : rdata(row).ANKE1 = Sdr("ANKE1")
+                            Case "ANKE2" : rdata(row).ANKE2 = Sdr("ANKE2")
+                            Case "ANKN1" : rdata(row).ANKN1 = Sdr("ANKN1")
+                            Case "ANKN2" : rdata(row).ANKN2 = Sdr("ANKN2")
+                            Case "ANKL1" : rdata(row).ANKL1 = Sdr("ANKL1")
+                            Case "ANKL2" : rdata(row).ANKL2 = Sdr("ANKL2")
+                            Case "Sibori" : rdata(row).ANKSB = Sdr("Sibori")
+                            Case "ActiveFlag" : rdata(row).ActiveFlag = Sdr("ActiveFlag")
                         End Select
                     End If
                 Next
-                udata += 1
+                row += 1
             Loop
-            If udata < 2 Then Retu = 10000        'データが存在しない場合、エラーとする
+            If row < 2 Then Retu = 10000        'データが存在しない場合、エラーとする
             Sdr.Close()
         Catch ex As SQLiteException
             Retu = ex.ErrorCode
@@ -149,7 +149,7 @@ Partial Public Class Database
     '***************************************************************************************
     Public Function WriteCBPSTA(ByVal wdata() As FileFormat.CBPSTAxStructure, Optional ByVal HistoryFlag As Boolean = False) As Integer
         Dim Command As String
-        Dim udata As Integer
+        Dim row As Integer
         Dim Retu As Integer = 0
         '接続オープン
         If AutoAccess Then
@@ -223,37 +223,37 @@ Partial Public Class Database
         Command = Command & "@ActiveFlag)"    '項目（アクティブフラグ）
 
         Try
-            For udata = 1 To UBound(wdata)
+            For row = 1 To UBound(wdata)
                 'パラメータをクリア
                 _command.Parameters.Clear()
                 'パラメータの追加、値の設定
-                _command.Parameters.Add("@ID", DbType.Int16).Value = udata
-                _command.Parameters.Add("@Kai", DbType.Int16).Value = wdata(udata).Kai
-                _command.Parameters.Add("@Fugo", DbType.String).Value = wdata(udata).Fugo
-                _command.Parameters.Add("@ProductName", DbType.String).Value = wdata(udata).ProductName
-                _command.Parameters.Add("@ModelName", DbType.String).Value = wdata(udata).ModelName
-                _command.Parameters.Add("@LV", DbType.Double).Value = wdata(udata).LV
-                _command.Parameters.Add("@Pat", DbType.String).Value = wdata(udata).Pat
-                _command.Parameters.Add("@BPLType", DbType.String).Value = wdata(udata).Plate.Type
-                _command.Parameters.Add("@BPLBx", DbType.Double).Value = wdata(udata).Plate.Bx
-                _command.Parameters.Add("@BPLBy", DbType.Double).Value = wdata(udata).Plate.By
-                _command.Parameters.Add("@BPLTT", DbType.Double).Value = wdata(udata).Plate.TT
-                _command.Parameters.Add("@BPLdx", DbType.Double).Value = wdata(udata).Plate.dx
-                _command.Parameters.Add("@BPLdy", DbType.Double).Value = wdata(udata).Plate.dy
-                _command.Parameters.Add("@BPLex", DbType.Double).Value = wdata(udata).Plate.ex
-                _command.Parameters.Add("@BPLey", DbType.Double).Value = wdata(udata).Plate.ey
-                _command.Parameters.Add("@BPLMM", DbType.String).Value = wdata(udata).Plate.MM
-                _command.Parameters.Add("@ANKex1", DbType.Double).Value = wdata(udata).Bolt.ex1
-                _command.Parameters.Add("@ANKex2", DbType.Double).Value = wdata(udata).Bolt.ex2
-                _command.Parameters.Add("@ANKex3", DbType.Double).Value = wdata(udata).Bolt.ex3
-                _command.Parameters.Add("@ANKey1", DbType.Double).Value = wdata(udata).Bolt.ey1
-                _command.Parameters.Add("@ANKey2", DbType.Double).Value = wdata(udata).Bolt.ey2
-                _command.Parameters.Add("@ANKey3", DbType.Double).Value = wdata(udata).Bolt.ey3
-                _command.Parameters.Add("@ANKAB", DbType.String).Value = wdata(udata).Bolt.AB
-                _command.Parameters.Add("@ANKLL", DbType.Double).Value = wdata(udata).Bolt.LL
-                _command.Parameters.Add("@ANKLT", DbType.Double).Value = wdata(udata).Bolt.LT
-                _command.Parameters.Add("@ANKMM", DbType.String).Value = wdata(udata).Bolt.MM
-                _command.Parameters.Add("@ActiveFlag", DbType.Int16).Value = wdata(udata).ActiveFlag
+                _command.Parameters.Add("@ID", DbType.Int16).Value = row
+                _command.Parameters.Add("@Kai", DbType.Int16).Value = wdata(row).Kai
+                _command.Parameters.Add("@Fugo", DbType.String).Value = wdata(row).Fugo
+                _command.Parameters.Add("@ProductName", DbType.String).Value = wdata(row).ProductName
+                _command.Parameters.Add("@ModelName", DbType.String).Value = wdata(row).ModelName
+                _command.Parameters.Add("@LV", DbType.Double).Value = wdata(row).LV
+                _command.Parameters.Add("@Pat", DbType.String).Value = wdata(row).Pat
+                _command.Parameters.Add("@BPLType", DbType.String).Value = wdata(row).Plate.Type
+                _command.Parameters.Add("@BPLBx", DbType.Double).Value = wdata(row).Plate.Bx
+                _command.Parameters.Add("@BPLBy", DbType.Double).Value = wdata(row).Plate.By
+                _command.Parameters.Add("@BPLTT", DbType.Double).Value = wdata(row).Plate.TT
+                _command.Parameters.Add("@BPLdx", DbType.Double).Value = wdata(row).Plate.dx
+                _command.Parameters.Add("@BPLdy", DbType.Double).Value = wdata(row).Plate.dy
+                _command.Parameters.Add("@BPLex", DbType.Double).Value = wdata(row).Plate.ex
+                _command.Parameters.Add("@BPLey", DbType.Double).Value = wdata(row).Plate.ey
+                _command.Parameters.Add("@BPLMM", DbType.String).Value = wdata(row).Plate.MM
+                _command.Parameters.Add("@ANKex1", DbType.Double).Value = wdata(row).Bolt.ex1
+                _command.Parameters.Add("@ANKex2", DbType.Double).Value = wdata(row).Bolt.ex2
+                _command.Parameters.Add("@ANKex3", DbType.Double).Value = wdata(row).Bolt.ex3
+                _command.Parameters.Add("@ANKey1", DbType.Double).Value = wdata(row).Bolt.ey1
+                _command.Parameters.Add("@ANKey2", DbType.Double).Value = wdata(row).Bolt.ey2
+                _command.Parameters.Add("@ANKey3", DbType.Double).Value = wdata(row).Bolt.ey3
+                _command.Parameters.Add("@ANKAB", DbType.String).Value = wdata(row).Bolt.AB
+                _command.Parameters.Add("@ANKLL", DbType.Double).Value = wdata(row).Bolt.LL
+                _command.Parameters.Add("@ANKLT", DbType.Double).Value = wdata(row).Bolt.LT
+                _command.Parameters.Add("@ANKMM", DbType.String).Value = wdata(row).Bolt.MM
+                _command.Parameters.Add("@ActiveFlag", DbType.Int16).Value = wdata(row).ActiveFlag
 
                 'コマンドをセットする
                 _command.CommandText = Command
