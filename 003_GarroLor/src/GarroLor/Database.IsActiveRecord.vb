@@ -35,7 +35,7 @@ Partial Public Class Database
                                      ) As Boolean
 
         ' Stays False on every path that reaches ReadSkip while the search is on.
-        Dim dummy As Boolean = False
+        Dim isActive As Boolean = False
 
 
         ' When arrange search is off, every record counts as active. When it is on, a failed read,
@@ -501,11 +501,11 @@ Partial Public Class Database
 
             End If
         Else
-            dummy = True
+            isActive = True
 
         End If
 ReadSkip:
-        IsActiveRecord2N = dummy
+        IsActiveRecord2N = isActive
 
     End Function
 
@@ -571,7 +571,7 @@ ReadSkip:
 
 
 
-        Dim dummy As Boolean = False
+        Dim isActive As Boolean = False
 
 
 
@@ -662,11 +662,11 @@ ReadSkip:
 
             End Select
         Else
-            dummy = True
+            isActive = True
 
         End If
 ReadSkip:
-        IsActiveRecordN = dummy
+        IsActiveRecordN = isActive
 
     End Function
 
