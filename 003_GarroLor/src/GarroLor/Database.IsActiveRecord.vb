@@ -677,45 +677,45 @@ ReadSkip:
     ''' <remarks></remarks>
     Public Function GetToriNoFromNodeID(ByVal NodeId As Integer, ByRef xj As Integer, ByRef yj As Integer, ByRef zj As Integer) As Integer
 
-        Dim dummy As Integer = -1
+        Dim result As Integer = -1
 
         Dim DNODE(1) As FileFormat.KEINODExStructure
 
         Dim DBK1(1) As FileFormat.VerticalPlanexStructure
         Dim DBD(1) As FileFormat.HorizontalPlanexStructure
 
-        Dim bak As Boolean
+        Dim savedAutoAccess As Boolean
         ' AutoAccess is saved and set False for the reads, then restored so the caller's mode is
         ' unchanged.
-        bak = Me.AutoAccess
+        savedAutoAccess = Me.AutoAccess
         Me.AutoAccess = False
 
 
         '縦枠１が見つかったら縦枠２検索
-        dummy = Me.ReadKEINODE(DNODE, " WHERE ID=" & NodeId)
-        If (dummy = 0 And UBound(DNODE) > 0) Then
+        result = Me.ReadKEINODE(DNODE, " WHERE ID=" & NodeId)
+        If (result = 0 And UBound(DNODE) > 0) Then
             ' VerticalLinkId1 is looked up only as an X line (Syu=1) and VerticalLinkId2 only as a
             ' Y line (Syu=2). A plane of the other kind leaves that output unchanged.
-            dummy = Me.ReadVerticalPlane(DBK1, " WHERE VID=" & DNODE(1).VerticalLinkId1 & " AND Syu=1")
-            If (dummy = 0 And UBound(DBK1) > 0) Then
+            result = Me.ReadVerticalPlane(DBK1, " WHERE VID=" & DNODE(1).VerticalLinkId1 & " AND Syu=1")
+            If (result = 0 And UBound(DBK1) > 0) Then
                 xj = DBK1(1).Tno
             End If
 
-            dummy = Me.ReadVerticalPlane(DBK1, " WHERE VID=" & DNODE(1).VerticalLinkId2 & " AND Syu=2")
-            If (dummy = 0 And UBound(DBK1) > 0) Then
+            result = Me.ReadVerticalPlane(DBK1, " WHERE VID=" & DNODE(1).VerticalLinkId2 & " AND Syu=2")
+            If (result = 0 And UBound(DBK1) > 0) Then
                 yj = DBK1(1).Tno
             End If
 
-            dummy = Me.ReadHorizontalPlane(DBD, " WHERE HID=" & DNODE(1).HorizontalLinkId)
-            If (dummy = 0 And UBound(DBD) > 0) Then
+            result = Me.ReadHorizontalPlane(DBD, " WHERE HID=" & DNODE(1).HorizontalLinkId)
+            If (result = 0 And UBound(DBD) > 0) Then
                 zj = DBD(1).Zno
             End If
 
         End If
-        Me.AutoAccess = bak
+        Me.AutoAccess = savedAutoAccess
         ' When the node is found, the result is the status of the horizontal-plane read. Otherwise
         ' it is the node read's status.
-        GetToriNoFromNodeID = dummy
+        GetToriNoFromNodeID = result
 
     End Function
 
