@@ -13,7 +13,7 @@ Namespace GarroLor
         ''' any other exception. If any nested member such as Fuse or Fuse.F is Nothing, the
         ''' exception is caught and 10000 is returned with no row written.
         ''' </summary>
-        Private Function InsertMichiRecord(ByVal lID As Integer, ByVal mdt As FileFormat.ScadDwMichixStructure, ByVal pi As Boolean) As Integer
+        Private Function InsertMichiRecord(ByVal lID As Integer, ByVal mdt As FileFormat.ScadDwMichixStructure, ByVal useTblTable As Boolean) As Integer
 
             'ﾃﾞｰﾀｾｯﾄの要素を追加する(InsertMichiRecord)
             '
@@ -23,7 +23,7 @@ Namespace GarroLor
             '
             '引数の説明  : lID   :TblID
             '             mdt   :項目データが格納されている構造体(FileFormat.ScadDwMichixStructure)
-            '             pi    :入力テーブルのフラグ (True:TblScadDwMichi,False:ScadDwMichi)
+            '             useTblTable    :入力テーブルのフラグ (True:TblScadDwMichi,False:ScadDwMichi)
             '
             '備考        :
 
@@ -41,7 +41,7 @@ Namespace GarroLor
 
             ' The table name is put into the SQL text, but it can only be one of these two
             ' literals. All values go through parameters.
-            If pi = True Then
+            If useTblTable = True Then
                 sTableName = "TblScadDwMichi"
             Else
                 sTableName = "ScadDwMichi"
@@ -173,7 +173,7 @@ Namespace GarroLor
         ''' Writes one row of slit-mark font settings for TblID lID. It uses the same return codes
         ''' as InsertMichiRecord: 0 for success or a Nothing mdt, the SQLite code, or 10000.
         ''' </summary>
-        Private Function InsertMsltRecord(ByVal lID As Integer, ByVal mdt As FileFormat.ScadDwMsltxStructure, ByVal pi As Boolean) As Integer
+        Private Function InsertMsltRecord(ByVal lID As Integer, ByVal mdt As FileFormat.ScadDwMsltxStructure, ByVal useTblTable As Boolean) As Integer
 
             'ﾃﾞｰﾀｾｯﾄの要素を追加する(InsertMsltRecord)
             '
@@ -183,7 +183,7 @@ Namespace GarroLor
             '
             '引数の説明  : lID   :TblID
             '             mdt   :項目データが格納されている構造体(FileFormat.ScadDwMsltxStructure)
-            '             pi    :入力テーブルのフラグ (True:TblScadDwMslt,False:ScadDwMslt)
+            '             useTblTable    :入力テーブルのフラグ (True:TblScadDwMslt,False:ScadDwMslt)
             '
             '備考        :
 
@@ -197,7 +197,7 @@ Namespace GarroLor
                 Exit Function
             End If
 
-            If pi = True Then
+            If useTblTable = True Then
                 sTableName = "TblScadDwMslt"
             Else
                 sTableName = "ScadDwMslt"
@@ -253,7 +253,7 @@ Namespace GarroLor
         ''' Writes the rotation on/off row and then its angle-range rows under the same TblID. Both
         ''' inserts share one error code, so a nonzero result may come from either step.
         ''' </summary>
-        Private Function InsertRotRecord(ByVal lID As Integer, ByVal mdt As FileFormat.ScadDwMrotxStructure, ByVal pi As Boolean) As Integer
+        Private Function InsertRotRecord(ByVal lID As Integer, ByVal mdt As FileFormat.ScadDwMrotxStructure, ByVal useTblTable As Boolean) As Integer
 
             'ﾃﾞｰﾀｾｯﾄの要素を追加する(InsertRotRecord)
             '
@@ -263,7 +263,7 @@ Namespace GarroLor
             '
             '引数の説明  : lID   :TblID
             '             mdt   :項目データが格納されている構造体(FileFormat.ScadDwMrotxStructure)
-            '             pi    :入力テーブルのフラグ (True:TblScadDwMrot,False:ScadDwMrot)
+            '             useTblTable    :入力テーブルのフラグ (True:TblScadDwMrot,False:ScadDwMrot)
             '
             '備考        :
 
@@ -277,7 +277,7 @@ Namespace GarroLor
                 Exit Function
             End If
 
-            If pi = True Then
+            If useTblTable = True Then
                 sTableName = "TblScadDwMrot"
             Else
                 sTableName = "ScadDwMrot"
@@ -311,7 +311,7 @@ Namespace GarroLor
                 ' This overwrites the Mrot insert result, which is already 0 if execution got
                 ' here. No transaction is started here, so a failing area insert still leaves the
                 ' Mrot row in the table, and only the area error code comes back.
-                nResult = InsertRotAreaRecords(lID, mdt.RotArea, pi)
+                nResult = InsertRotAreaRecords(lID, mdt.RotArea, useTblTable)
             Catch exspt As SQLiteException
                 nResult = exspt.ErrorCode
             Catch ex As Exception
@@ -328,7 +328,7 @@ Namespace GarroLor
         ''' error code on a database error, and 10000 on any other exception. Called from
         ''' InsertRotRecord after the parent row.
         ''' </summary>
-        Private Function InsertRotAreaRecords(ByVal lID As Integer, ByVal mdt() As FileFormat.ScadDwMrotAreaxStructure, ByVal pi As Boolean) As Integer
+        Private Function InsertRotAreaRecords(ByVal lID As Integer, ByVal mdt() As FileFormat.ScadDwMrotAreaxStructure, ByVal useTblTable As Boolean) As Integer
 
             'ﾃﾞｰﾀｾｯﾄの要素を追加する(InsertRotAreaRecords)
             '
@@ -338,7 +338,7 @@ Namespace GarroLor
             '
             '引数の説明  : lID   :TblID
             '             mdt   :項目データが格納されている構造体(FileFormat.ScadDwMrotAreaxStructure)
-            '             pi    :入力テーブルのフラグ (True:TblScadDwMrotArea,False:ScadDwMrotArea)
+            '             useTblTable    :入力テーブルのフラグ (True:TblScadDwMrotArea,False:ScadDwMrotArea)
             '
             '備考        :
 
@@ -359,7 +359,7 @@ Namespace GarroLor
                 Exit Function
             End If
 
-            If pi = True Then
+            If useTblTable = True Then
                 sTableName = "TblScadDwMrotArea"
             Else
                 sTableName = "ScadDwMrotArea"
@@ -409,7 +409,7 @@ Namespace GarroLor
         ''' Writes one row of rebar processing parameters for TblID lID. It uses the same return
         ''' codes as InsertMichiRecord: 0 for success or a Nothing mdt, the SQLite code, or 10000.
         ''' </summary>
-        Private Function InsertKakoParRecord(ByVal lID As Integer, ByVal mdt As FileFormat.ScadKakoParxStructure, ByVal pi As Boolean) As Integer
+        Private Function InsertKakoParRecord(ByVal lID As Integer, ByVal mdt As FileFormat.ScadKakoParxStructure, ByVal useTblTable As Boolean) As Integer
 
             'ﾃﾞｰﾀｾｯﾄの要素を追加する(InsertKakoParRecord)
             '
@@ -419,7 +419,7 @@ Namespace GarroLor
             '
             '引数の説明  : lID   :TblID
             '             mdt   :項目データが格納されている構造体(FileFormat.ScadKakoParxStructure)
-            '             pi    :入力テーブルのフラグ (True:TblScadKakoPar,False:ScadKakoPar)
+            '             useTblTable    :入力テーブルのフラグ (True:TblScadKakoPar,False:ScadKakoPar)
             '
             '備考        :
 
@@ -433,7 +433,7 @@ Namespace GarroLor
                 Exit Function
             End If
 
-            If pi = True Then
+            If useTblTable = True Then
                 sTableName = "TblScadKakoPar"
             Else
                 sTableName = "ScadKakoPar"
