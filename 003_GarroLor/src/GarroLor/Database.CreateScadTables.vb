@@ -14,7 +14,7 @@ Partial Public Class Database
 	'	  isTblPrefix :T(TblScadSakuzuCtrlなど)/F(ScadSakuzuCtrlなど)
 	'	RET         :T(成功)/F(失敗)
 	'--------------------------------------------------------------------------------
-	Private Function CreateTables2(ByVal isTblPrefix As Boolean) As Boolean
+	Private Function CreateScadTables(ByVal isTblPrefix As Boolean) As Boolean
 		' Only a caught exception sets this to False. The value each ExecuteNonQuery returns never
 		' changes it.
 		Dim result As Boolean = True
@@ -1031,7 +1031,7 @@ Partial Public Class Database
 		End Try
 
 		' Assigning to the function name sets the return value, the same as Return result here.
-		CreateTables2 = result
+		CreateScadTables = result
 	End Function
 
 

@@ -156,7 +156,7 @@ Partial Public Class Database
         '-------------------------------------------------------------------
         If AutoAccess Then Open()
         '-------
-        CreateTables2(SystemFlag)
+        CreateScadTables(SystemFlag)
         '-------
         If ScadSakuzuCtrl Is Nothing OrElse UBound(ScadSakuzuCtrl, 1) < StartIDX Then
             '-------
