@@ -33,12 +33,12 @@ Partial Public Class Database
                 DBname = BasicTool.TableFile
             End If
         End If
-        ' The connection has to be open before CreateTables3, because that method runs its
+        ' The connection has to be open before CreateEstOutDracadTables, because that method runs its
         ' statements on the shared _command.
         If AutoAccess Then Open()
         ' Tables are created or upgraded even when there is nothing to write, so an empty array
         ' still leaves the schema in place.
-        CreateTables3(SystemFlag)
+        CreateEstOutDracadTables(SystemFlag)
 
         If EstOutDraCtrl Is Nothing Then
             If AutoAccess Then Close()
@@ -72,7 +72,7 @@ Partial Public Class Database
                 _command.Parameters.Add("@TblID", DbType.Int16).Value = i
                 _command.Parameters.Add("@TableName", DbType.String).Value = EstOutDraCtrl(i).TableName
                 _command.Parameters.Add("@UseFlag", DbType.String).Value = EstOutDraCtrl(i).UseFlag
-                ' Always stored as version 1. CreateTables3 adds the later columns only when the
+                ' Always stored as version 1. CreateEstOutDracadTables adds the later columns only when the
                 ' stored version reads below 1.
                 _command.Parameters.Add("@TableVersion", DbType.Int16).Value = 1
                 _command.CommandText = strSQL
@@ -315,7 +315,7 @@ Partial Public Class Database
     ''' parameter table and 3 the layer table, and the statements and upgrade checks below rely on
     ''' that order.
     ''' </summary>
-    Private Function CreateTables3(ByVal SystemFlag As Boolean) As Boolean
+    Private Function CreateEstOutDracadTables(ByVal SystemFlag As Boolean) As Boolean
         Dim MyTable As Integer = 3
         Dim strSQL(MyTable) As String
         Dim er As Boolean = True
