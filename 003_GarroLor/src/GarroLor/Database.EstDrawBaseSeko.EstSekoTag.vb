@@ -531,7 +531,7 @@ Partial Public Class Database
         'Accessオープン
         If Me.AutoAccess Then Open()
 
-        CreateTables4(SystemFlag)
+        CreateEstSekoTagTables(SystemFlag)
 
         If EstSekoTagCtrl Is Nothing OrElse UBound(EstSekoTagCtrl) < 1 Then
             '書き込むデータがなかった場合
@@ -595,7 +595,7 @@ Partial Public Class Database
     End Function
 
     'テーブル作成（範囲関連）
-    Private Function CreateTables4(SystemFlag As Boolean) As Boolean
+    Private Function CreateEstSekoTagTables(SystemFlag As Boolean) As Boolean
         ' The arrays run 0 to 7. Index 0 is unused, 1 is the control table and 2 to 7 are the six
         ' tag tables in the order Kiso, RCHari, SHari, Slab, Teiban, Kaiko.
         Dim NumTable As Integer = 7
