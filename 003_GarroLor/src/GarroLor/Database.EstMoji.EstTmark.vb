@@ -571,7 +571,7 @@ Partial Public Class Database
         '初期処理
         If AutoAccess Then Call Open()
         ' Tables are created before the empty check, so even an empty save leaves them in place.
-        Call CreateTables5(SystemFlag)
+        Call CreateEstTmarkTables(SystemFlag)
 
         '保存対象がなければ、処理を終了
         If EstTmarkCtrl Is Nothing OrElse UBound(EstTmarkCtrl) < 1 Then

@@ -9,7 +9,7 @@ Partial Public Class Database
     '           機能 : データベースにテーブルを作成する(TblEstTmark&TblEstTmarkLine&TblEstTmarkCircle)
     '           引数 : bStdDB  True = StdDB
     ' 戻り値 : True = Success, False = Failed
-    Private Function CreateTables5(ByVal bStdDB As Boolean) As Boolean
+    Private Function CreateEstTmarkTables(ByVal bStdDB As Boolean) As Boolean
         Dim bRetValue As Boolean = True
         Dim TABLE_NUM As Integer = 4
         Dim strSQL(TABLE_NUM) As String
@@ -135,7 +135,7 @@ Partial Public Class Database
             bRetValue = False
         End Try
 
-        CreateTables5 = bRetValue
+        CreateEstTmarkTables = bRetValue
     End Function
 
     '機能　：Select & マーキングデータ(TblExtTmark)を読み込む
