@@ -15,17 +15,17 @@ Partial Public Class Database
         ' returns 0 without calling UpdateJobInfo.
         If wdata Is Nothing OrElse UBound(wdata) < 1 Then
             ' When AutoAccess is off, the caller must already have the connection open, because
-            ' CreateTable2 and the inserts use _command directly.
+            ' CreatePpthaiTable and the inserts use _command directly.
             If AutoAccess Then Open()
-            CreateTable2()
+            CreatePpthaiTable()
             If AutoAccess Then Close()
             Exit Function
         End If
 
         If AutoAccess Then Open()
-        ' The result of CreateTable2 is ignored. If the table could not be created, the first
+        ' The result of CreatePpthaiTable is ignored. If the table could not be created, the first
         ' insert fails and reports the error.
-        CreateTable2()
+        CreatePpthaiTable()
 
         Dim sql As String
         sql = "INSERT INTO PPTHAI("
@@ -306,8 +306,8 @@ Partial Public Class Database
     ''' <summary>
     ''' Returns False if the statement throws. The exception text is not kept in _lastErrorMessage.
     ''' </summary>
-    Private Function CreateTable2() As Boolean
-        CreateTable2 = True
+    Private Function CreatePpthaiTable() As Boolean
+        CreatePpthaiTable = True
         Dim sql As String
         ' IF NOT EXISTS lets this run before every read or write without changing a table that
         ' already exists.
@@ -352,7 +352,7 @@ Partial Public Class Database
                 ClearTable("PPTHAI")
             End If
         Catch ex As Exception
-            CreateTable2 = False
+            CreatePpthaiTable = False
         End Try
 
     End Function
