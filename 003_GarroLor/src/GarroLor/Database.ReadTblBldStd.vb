@@ -59,10 +59,10 @@ Partial Public Class Database
 
     End Function
 
-    Private Function CreateTable3() As Boolean
+    Private Function CreateTblBldStdTable() As Boolean
 
         Dim cmndtext As String
-        CreateTable3 = True
+        CreateTblBldStdTable = True
 
         cmndtext = "CREATE TABLE  If Not EXISTS TblBldStd( "
         cmndtext = cmndtext & "ItemName TEXT(50) ,"
@@ -76,7 +76,7 @@ Partial Public Class Database
                 Call ClearTable("")
             End If
         Catch ex As Exception
-            CreateTable3 = False
+            CreateTblBldStdTable = False
         End Try
 
     End Function

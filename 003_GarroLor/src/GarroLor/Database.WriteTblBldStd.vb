@@ -19,8 +19,8 @@ Partial Public Class Database
         ' Open and Close are both gated on AutoAccess. When it is False this method neither opens
         ' nor closes, and the connection state is left to the caller.
         If AutoAccess Then Open()
-        ' CreateTable3 runs before the Nothing check, so a call with no data still reaches it.
-        CreateTable3()
+        ' CreateTblBldStdTable runs before the Nothing check, so a call with no data still reaches it.
+        CreateTblBldStdTable()
 
         ' With no data the function returns 0, because Nothing converts to 0 for Integer, and
         ' UpdateJobInfo is skipped. From the return value alone, a caller cannot tell this case
