@@ -8,7 +8,7 @@ Partial Public Class Database
     ''' <summary>
     ''' Returns False only when an exception escapes the create step or the clear step.
     ''' </summary>
-    Private Function EnsureTable2() As Boolean
+    Private Function EnsureGgghaiTable() As Boolean
         Dim SQL As String
         Dim Flag As Boolean = True
 

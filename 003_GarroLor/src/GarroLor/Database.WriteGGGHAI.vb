@@ -31,7 +31,7 @@ Partial Public Class Database
             ' Arrays are 1-based and slot 0 is unused, so a bound below 1 means no records. The
             ' table is still created, but no changes or removals are logged and 0 is returned.
             If AutoAccess Then Open()
-            EnsureTable2()
+            EnsureGgghaiTable()
             If AutoAccess Then Close()
             Return RtnCode
         End If
@@ -148,7 +148,7 @@ Partial Public Class Database
         If AutoAccess Then Open()
 
         ' This runs before the insert so the table exists. It also runs on the empty-input path.
-        EnsureTable2()
+        EnsureGgghaiTable()
 
         ' The column list and the VALUES list must keep the same order and length, and each @name
         ' must match a Parameters.Add below. Adding a column means editing all three places.
