@@ -41,7 +41,7 @@ Partial Public Class Database
     ''' <summary>
     ''' Same rules as CreateCircleTable, applied to REFPOINT.
     ''' </summary>
-    Private Function CreatePointTable2() As Boolean
+    Private Function CreateRefPointTable() As Boolean
         Dim Q As String
         Dim OK As Boolean
 

@@ -345,7 +345,7 @@ NextField:
         CreateRefLayerTable()
         CreateRefLineTable()
         CreateCircleTable()
-        CreatePointTable2()
+        CreateRefPointTable()
         CreateTextTable()
         If wdata Is Nothing OrElse UBound(wdata) < 1 Then
             If AutoAccess = True Then Close()
