@@ -23,7 +23,7 @@ Partial Public Class Database
         ' written.
         Call CreateFugoTable()
 
-        Call CreatePointTable3()
+        Call CreateXwwPointTable()
 
         '書込む配列数を取得
         Dim ddMax As Integer

@@ -86,7 +86,7 @@ Partial Public Class Database
     ''' 構造躯体(point情報)テーブル作成
     ''' </summary>
     ''' <returns></returns>
-    Private Function CreatePointTable3() As Boolean
+    Private Function CreateXwwPointTable() As Boolean
 
         Dim xSQL As String
         Dim xRtn As Boolean
