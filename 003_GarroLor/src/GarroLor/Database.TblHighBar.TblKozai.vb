@@ -223,7 +223,7 @@ Partial Public Class Database
         End If
         If AutoAccess = True Then Open() 'データベース接続
 
-        Call CreateKozaiTable2() 'Kozaiデータベ—ス有効性チェック
+        Call CreateTblKozaiTable() 'Kozaiデータベ—ス有効性チェック
 
         If wdata Is Nothing OrElse UBound(wdata) < 1 Then
             If AutoAccess = True Then Close() 'データベース切断
@@ -235,7 +235,7 @@ Partial Public Class Database
         SQLstr &= "MM,"
         SQLstr &= "Kozai,"
         SQLstr &= "Suffix,"
-        ' This column list must match the one CreateKozaiTable2 builds under the same flag.
+        ' This column list must match the one CreateTblKozaiTable builds under the same flag.
         ' UnChange is present either way.
         If BasicTool.DevelopmentFlag.TblKozaiFlag = True Then
             SQLstr &= "UnChange,"
@@ -481,7 +481,7 @@ Partial Public Class Database
 
     End Function
     ' 
-    Private Function CreateKozaiTable2() As Boolean
+    Private Function CreateTblKozaiTable() As Boolean
 
         'テーブル存在チェック
 
