@@ -170,9 +170,9 @@ Partial Public Class Database
             Dim j As Integer
             Dim k As Integer
             Dim kai_daysize As Integer
-            Dim kawarakides As FileFormat.XWKHAIxStructure()
+            Dim openings As FileFormat.XWKHAIxStructure()
             j = 0
-            kawarakides = New FileFormat.XWKHAIxStructure(0) {}
+            openings = New FileFormat.XWKHAIxStructure(0) {}
             For i2 = 1 To ddMax
                 ' A wall whose Open array holds only slot 0 has no openings and adds nothing to
                 ' the list.
@@ -181,15 +181,15 @@ Partial Public Class Database
 
                     For k = 1 To kai_daysize
                         j = j + 1
-                        ReDim Preserve kawarakides(j)
-                        kawarakides(j) = wdata(i2).Open(k).Clone
+                        ReDim Preserve openings(j)
+                        openings(j) = wdata(i2).Open(k).Clone
                     Next
                 End If
             Next
             ' Openings of all walls are collected into one 1-based list: slot 0 stays empty and
             ' the j-th opening goes to slot j. For example, a wall with 2 openings followed by a
-            ' wall with 3 fills kawarakides(1) to kawarakides(5).
-            rtn = SaveWalls(kawarakides)
+            ' wall with 3 fills openings(1) to openings(5).
+            rtn = SaveWalls(openings)
         End If
 
         If rtn = 0 Then
