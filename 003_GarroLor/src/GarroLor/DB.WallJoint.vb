@@ -21,7 +21,7 @@ Partial Public Class Database
 
         ' The tables are created before the empty-input check, so they exist even when nothing is
         ' written.
-        Call CreateFugoTable()
+        Call CreateXwwHaiTable()
 
         Call CreateXwwPointTable()
 

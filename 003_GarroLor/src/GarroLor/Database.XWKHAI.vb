@@ -9,7 +9,7 @@ Partial Public Class Database
     ''' 構造躯体(線情報)テーブル作成
     ''' </summary>
     ''' <returns></returns>
-    Private Function CreateFugoTable() As Boolean
+    Private Function CreateXwwHaiTable() As Boolean
 
         Dim xSQL As String
         Dim xRtn As Boolean
