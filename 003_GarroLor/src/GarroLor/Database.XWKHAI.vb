@@ -141,7 +141,7 @@ Partial Public Class Database
             Open()
         End If
         'テーブルなければ作る
-        CreateWallTable()
+        CreateXwkHaiTable()
 
         If xKHAI Is Nothing Then
             If AutoAccess Then
@@ -410,7 +410,7 @@ Partial Public Class Database
     ''' 開口情報テーブル作成
     ''' </summary>
     ''' <returns></returns>
-    Private Function CreateWallTable() As Boolean
+    Private Function CreateXwkHaiTable() As Boolean
 
         Dim xSQL As String
         Dim xRtn As Boolean
