@@ -189,7 +189,7 @@ Partial Public Class Database
             ' Openings of all walls are collected into one 1-based list: slot 0 stays empty and
             ' the j-th opening goes to slot j. For example, a wall with 2 openings followed by a
             ' wall with 3 fills openings(1) to openings(5).
-            rtn = SaveWalls(openings)
+            rtn = SaveXwkHaiRecords(openings)
         End If
 
         If rtn = 0 Then

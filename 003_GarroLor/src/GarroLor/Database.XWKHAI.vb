@@ -127,7 +127,7 @@ Partial Public Class Database
     ''' 開口情報をDBに書き込む
     ''' </summary>
     ''' <returns></returns>
-    Private Function SaveWalls(ByVal xKHAI() As FileFormat.XWKHAIxStructure) As Integer
+    Private Function SaveXwkHaiRecords(ByVal xKHAI() As FileFormat.XWKHAIxStructure) As Integer
 
         ' Returns 0 on success, 10000 when a row was not written or on a general error, or the
         ' SQLiteException ErrorCode.
@@ -417,7 +417,7 @@ Partial Public Class Database
 
         'コマンドを設定する文字列を作成
         xRtn = True
-        ' These column names must match the INSERT in SaveWalls and the Select Case names in
+        ' These column names must match the INSERT in SaveXwkHaiRecords and the Select Case names in
         ' LoadWalls.
         xSQL = "CREATE TABLE  IF NOT EXISTS XWKHAI( "
         xSQL = xSQL & "GID INTEGER(8) Primary Key,"
