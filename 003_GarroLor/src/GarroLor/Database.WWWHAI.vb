@@ -200,7 +200,7 @@ Partial Public Class Database
                     openings(osum) = wdata(i).Open(ix).Clone
                 Next
             Next
-            WriteWWWHAI = SaveWallRecords(openings)
+            WriteWWWHAI = SaveWwkHaiRecords(openings)
         End If
 
         ' Job info is updated only when the walls, points and openings all returned 0.

@@ -206,7 +206,7 @@ Partial Public Class Database
     ''' Writes records from slot 1 upward into WWKHAI. The result is 0 on success, 10000 when the
     ''' last row changed nothing or on a non-SQLite error, or otherwise the SQLite error code.
     ''' </summary>
-    Private Function SaveWallRecords(ByVal aryData() As FileFormat.WWKHAIxStructure) As Integer
+    Private Function SaveWwkHaiRecords(ByVal aryData() As FileFormat.WWKHAIxStructure) As Integer
         Dim numResult As Integer = 0
 
         ' With AutoAccess set, this method opens the connection itself and closes it on both
@@ -454,7 +454,7 @@ Partial Public Class Database
     End Function
 
     ''' <summary>
-    ''' Column names here must match the INSERT in SaveWallRecords and the Case names in
+    ''' Column names here must match the INSERT in SaveWwkHaiRecords and the Case names in
     ''' LoadWallRecords.
     ''' </summary>
     Private Function CreateWwkHaiTable() As Boolean
