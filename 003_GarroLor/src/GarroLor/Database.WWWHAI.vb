@@ -438,7 +438,7 @@ Partial Public Class Database
                     End If
                     'WWKHAI読み込み
                     cx = "SELECT * FROM WWKHAI WHERE WallID=" & CStr(rdatas(i).GroupId11)
-                    LoadWallRecords(rdatas(i).Open, cx)
+                    LoadWwkHaiRecords(rdatas(i).Open, cx)
                 Next
 
             End If

@@ -346,7 +346,7 @@ Partial Public Class Database
     ''' <summary>
     ''' strSelect is run exactly as passed and reads the whole table by default.
     ''' </summary>
-    Private Function LoadWallRecords(ByRef aryData() As FileFormat.WWKHAIxStructure, Optional ByVal strSelect As String = "Select * FROM WWKHAI") As Integer
+    Private Function LoadWwkHaiRecords(ByRef aryData() As FileFormat.WWKHAIxStructure, Optional ByVal strSelect As String = "Select * FROM WWKHAI") As Integer
         Dim rdData As SQLiteDataReader
         Dim numResult As Integer = 0
         '   配列の初期化
@@ -455,7 +455,7 @@ Partial Public Class Database
 
     ''' <summary>
     ''' Column names here must match the INSERT in SaveWwkHaiRecords and the Case names in
-    ''' LoadWallRecords.
+    ''' LoadWwkHaiRecords.
     ''' </summary>
     Private Function CreateWwkHaiTable() As Boolean
         Dim treeview_str As String
