@@ -419,7 +419,7 @@ Partial Public Class Database
                     '開口データ取得 2005/04/22
                     sqlStr = "SELECT * FROM XWKHAI WHERE WallID=" & rdatas(Kai_no).GroupId13
                     ' Openings are linked to the wall by WallID, which equals the wall's GID.
-                    Call LoadWalls(rdatas(Kai_no).Open, sqlStr)
+                    Call LoadXwkHaiRecords(rdatas(Kai_no).Open, sqlStr)
                 Next
 
             End If

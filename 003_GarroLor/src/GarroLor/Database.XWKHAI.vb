@@ -281,7 +281,7 @@ Partial Public Class Database
     ''' <param name="xKHAI"></param>
     ''' <param name="xSQL"></param>
     ''' <returns></returns>
-    Private Function LoadWalls(ByRef xKHAI() As FileFormat.XWKHAIxStructure, Optional ByVal xSQL As String = "Select * FROM XWKHAI") As Integer
+    Private Function LoadXwkHaiRecords(ByRef xKHAI() As FileFormat.XWKHAIxStructure, Optional ByVal xSQL As String = "Select * FROM XWKHAI") As Integer
 
         Dim rd As SQLiteDataReader = Nothing
         Dim xErrCode As Integer
@@ -402,7 +402,7 @@ Partial Public Class Database
         End Try
 
         '戻り値の設定
-        LoadWalls = xErrCode
+        LoadXwkHaiRecords = xErrCode
 
     End Function
 
@@ -418,7 +418,7 @@ Partial Public Class Database
         'コマンドを設定する文字列を作成
         xRtn = True
         ' These column names must match the INSERT in SaveXwkHaiRecords and the Select Case names in
-        ' LoadWalls.
+        ' LoadXwkHaiRecords.
         xSQL = "CREATE TABLE  IF NOT EXISTS XWKHAI( "
         xSQL = xSQL & "GID INTEGER(8) Primary Key,"
         xSQL = xSQL & "WallID INTEGER(8) ,"
