@@ -17,7 +17,7 @@ Partial Public Class Database
         Dim i As Integer
         Dim ret As Integer
         Dim sqlstr As String
-        Dim myOleDbDataReader As SQLiteDataReader
+        Dim reader As SQLiteDataReader
         Dim TableName As String
         Dim TableCount As Integer
         Dim DefEstDrawBaseSeko() As FileFormat.EstDrawBaseSekoCtrlxStructure
@@ -68,32 +68,32 @@ Partial Public Class Database
 
         Try
             _command.CommandText = sqlstr
-            myOleDbDataReader = _command.ExecuteReader
+            reader = _command.ExecuteReader
 
             TableCount = 0
             Do While True
-                If Not myOleDbDataReader.Read() Then
+                If Not reader.Read() Then
                     Exit Do
                 End If
                 TableCount = TableCount + 1
-                For i = 0 To myOleDbDataReader.FieldCount - 1
+                For i = 0 To reader.FieldCount - 1
                     ' Null columns are skipped, so those fields keep the values of the freshly
                     ' created structure. Columns not named below are ignored.
-                    If myOleDbDataReader.IsDBNull(i) = False Then
-                        Select Case myOleDbDataReader.GetName(i)
+                    If reader.IsDBNull(i) = False Then
+                        Select Case reader.GetName(i)
                             Case "TblID"
-                                EstDrawBaseSeko(TableCount).TblID = CType(myOleDbDataReader("TblID"), Integer)
+                                EstDrawBaseSeko(TableCount).TblID = CType(reader("TblID"), Integer)
                             Case "TableName"
-                                EstDrawBaseSeko(TableCount).TableName = CType(myOleDbDataReader("TableName"), String)
+                                EstDrawBaseSeko(TableCount).TableName = CType(reader("TableName"), String)
                             Case "UseFlag"
-                                EstDrawBaseSeko(TableCount).UseFlag = CType(myOleDbDataReader("UseFlag"), String)
+                                EstDrawBaseSeko(TableCount).UseFlag = CType(reader("UseFlag"), String)
                             Case "TableVersion"
-                                EstDrawBaseSeko(TableCount).TableVersion = CType(myOleDbDataReader("TableVersion"), Integer)
+                                EstDrawBaseSeko(TableCount).TableVersion = CType(reader("TableVersion"), Integer)
                         End Select
                     End If
                 Next
             Loop
-            myOleDbDataReader.Close()
+            reader.Close()
 
             ' Reading no rows is a failure even when the earlier count was positive.
             If TableCount = 0 Then
@@ -117,8 +117,8 @@ Partial Public Class Database
             _lastErrorMessage = excp.Message
             ret = 10000
         Finally
-            If myOleDbDataReader IsNot Nothing AndAlso Not myOleDbDataReader.IsClosed Then
-                myOleDbDataReader.Close()
+            If reader IsNot Nothing AndAlso Not reader.IsClosed Then
+                reader.Close()
             End If
         End Try
 
@@ -143,7 +143,7 @@ Partial Public Class Database
                                   Optional SystemFlag As Boolean = False) As Integer
         Dim ret As Integer
         Dim sqlstr As String
-        Dim myOleDbDataReader As SQLiteDataReader
+        Dim reader As SQLiteDataReader
         Dim TableName As String
         Dim TableID As Integer = 0
         Dim TableFind As Boolean = False
@@ -171,22 +171,22 @@ Partial Public Class Database
 
         Try
             _command.CommandText = sqlstr
-            myOleDbDataReader = _command.ExecuteReader
+            reader = _command.ExecuteReader
 
-            myOleDbDataReader.Read()
-            If myOleDbDataReader.HasRows Then
-                For i = 0 To myOleDbDataReader.FieldCount - 1
-                    If myOleDbDataReader.IsDBNull(i) = False Then
-                        Select Case myOleDbDataReader.GetName(i)
+            reader.Read()
+            If reader.HasRows Then
+                For i = 0 To reader.FieldCount - 1
+                    If reader.IsDBNull(i) = False Then
+                        Select Case reader.GetName(i)
                             Case "TblID"
-                                TableID = CType(myOleDbDataReader("TblID"), Integer)
+                                TableID = CType(reader("TblID"), Integer)
                         End Select
                     End If
                 Next
                 EstDrawBaseSeko.TblID = TableID
                 TableFind = True
             End If
-            myOleDbDataReader.Close()
+            reader.Close()
 
             ' A missing row and a TblID of 0 or null are both treated as failure. The write
             ' methods number entries from 1, so 0 never names a written entry.
@@ -321,7 +321,7 @@ Partial Public Class Database
         Dim i As Integer
         Dim ret As Integer
         Dim sqlstr As String
-        Dim myOleDbDataReader As SQLiteDataReader
+        Dim reader As SQLiteDataReader
         Dim TableName As String
         Dim TableCount As Integer
         Dim DefEstSekoTagCtrl() As FileFormat.EstSekoTagCtrlxStructure
@@ -367,28 +367,28 @@ Partial Public Class Database
 
         Try
             _command.CommandText = sqlstr
-            myOleDbDataReader = _command.ExecuteReader
+            reader = _command.ExecuteReader
 
             TableCount = 0
             Do While True
-                If Not myOleDbDataReader.Read() Then
+                If Not reader.Read() Then
                     Exit Do
                 End If
                 TableCount = TableCount + 1
-                For i = 0 To myOleDbDataReader.FieldCount - 1
-                    If myOleDbDataReader.IsDBNull(i) = False Then
-                        Select Case myOleDbDataReader.GetName(i)
+                For i = 0 To reader.FieldCount - 1
+                    If reader.IsDBNull(i) = False Then
+                        Select Case reader.GetName(i)
                             Case "TblID"
-                                EstSekoTagCtrl(TableCount).TblID = CType(myOleDbDataReader("TblID"), Integer)
+                                EstSekoTagCtrl(TableCount).TblID = CType(reader("TblID"), Integer)
                             Case "TableName"
-                                EstSekoTagCtrl(TableCount).TableName = CType(myOleDbDataReader("TableName"), String)
+                                EstSekoTagCtrl(TableCount).TableName = CType(reader("TableName"), String)
                             Case "UseFlag"
-                                EstSekoTagCtrl(TableCount).UseFlag = CType(myOleDbDataReader("UseFlag"), String)
+                                EstSekoTagCtrl(TableCount).UseFlag = CType(reader("UseFlag"), String)
                         End Select
                     End If
                 Next
             Loop
-            myOleDbDataReader.Close()
+            reader.Close()
 
             If TableCount = 0 Then
                 ret = 10000
@@ -411,8 +411,8 @@ Partial Public Class Database
             _lastErrorMessage = excp.Message
             ret = 10000
         Finally
-            If myOleDbDataReader IsNot Nothing AndAlso Not myOleDbDataReader.IsClosed Then
-                myOleDbDataReader.Close()
+            If reader IsNot Nothing AndAlso Not reader.IsClosed Then
+                reader.Close()
             End If
         End Try
 
@@ -434,7 +434,7 @@ Partial Public Class Database
                                Optional SystemFlag As Boolean = False) As Integer
         Dim ret As Integer
         Dim sqlstr As String
-        Dim myOleDbDataReader As SQLiteDataReader
+        Dim reader As SQLiteDataReader
         Dim TableName As String
         Dim TableID As Integer = 0
         Dim TableFind As Boolean = False
@@ -462,22 +462,22 @@ Partial Public Class Database
 
         Try
             _command.CommandText = sqlstr
-            myOleDbDataReader = _command.ExecuteReader
+            reader = _command.ExecuteReader
 
-            myOleDbDataReader.Read()
-            If myOleDbDataReader.HasRows Then
-                For i = 0 To myOleDbDataReader.FieldCount - 1
-                    If myOleDbDataReader.IsDBNull(i) = False Then
-                        Select Case myOleDbDataReader.GetName(i)
+            reader.Read()
+            If reader.HasRows Then
+                For i = 0 To reader.FieldCount - 1
+                    If reader.IsDBNull(i) = False Then
+                        Select Case reader.GetName(i)
                             Case "TblID"
-                                TableID = CType(myOleDbDataReader("TblID"), Integer)
+                                TableID = CType(reader("TblID"), Integer)
                         End Select
                     End If
                 Next
                 EstSekoTag.TblID = TableID
                 TableFind = True
             End If
-            myOleDbDataReader.Close()
+            reader.Close()
 
             If TableFind = False Or TableID = 0 Then
                 ret = 10000
