@@ -109,10 +109,10 @@ Partial Public Class Database
                 Next
             End If
 
-        Catch OleDbExcept As SQLiteException
+        Catch sqlEx As SQLiteException
             ' SQLite's own error code is returned as is. Any other exception is reported as 10000,
             ' with its message kept in _lastErrorMessage.
-            ret = OleDbExcept.ErrorCode
+            ret = sqlEx.ErrorCode
         Catch excp As Exception
             _lastErrorMessage = excp.Message
             ret = 10000
@@ -197,8 +197,8 @@ Partial Public Class Database
                 If ret = 0 Then ret = ReadDrawList(TableID, EstDrawBaseSeko.DrawBaseSekoDanmen, "SekoDanmenzu", SystemFlag)
             End If
 
-        Catch OleDbExcept As SQLiteException
-            ret = OleDbExcept.ErrorCode
+        Catch sqlEx As SQLiteException
+            ret = sqlEx.ErrorCode
         Catch excp As Exception
             _lastErrorMessage = excp.Message
             ret = 10000
@@ -289,8 +289,8 @@ Partial Public Class Database
                 If ret <> 0 Then Exit For
             Next
 
-        Catch OleDbExcept As SQLiteException
-            ret = OleDbExcept.ErrorCode
+        Catch sqlEx As SQLiteException
+            ret = sqlEx.ErrorCode
         Catch excp As Exception
             _lastErrorMessage = excp.Message
             ret = 10000
@@ -405,8 +405,8 @@ Partial Public Class Database
                 Next
             End If
 
-        Catch OleDbExcept As SQLiteException
-            ret = OleDbExcept.ErrorCode
+        Catch sqlEx As SQLiteException
+            ret = sqlEx.ErrorCode
         Catch excp As Exception
             _lastErrorMessage = excp.Message
             ret = 10000
@@ -490,8 +490,8 @@ Partial Public Class Database
                 If ret = 0 Then ret = LoadRecord(TableID, EstSekoTag.TagKaiko, 6, SystemFlag)
             End If
 
-        Catch OleDbExcept As SQLiteException
-            ret = OleDbExcept.ErrorCode
+        Catch sqlEx As SQLiteException
+            ret = sqlEx.ErrorCode
         Catch excp As Exception
             _lastErrorMessage = excp.Message
             ret = 10000
@@ -574,8 +574,8 @@ Partial Public Class Database
                 If ret <> 0 Then Exit For
             Next
 
-        Catch OleDbExcept As SQLiteException
-            ret = OleDbExcept.ErrorCode
+        Catch sqlEx As SQLiteException
+            ret = sqlEx.ErrorCode
         Catch excp As Exception
             _lastErrorMessage = excp.Message
             ret = 10000
