@@ -450,9 +450,8 @@ Partial Public Class Database
         sql += "Primary Key(ID,ZumenNo) )"
 
         Dim i As Integer = 0
-        Dim sqlvtc As String = "Select * FROM ZumenList"
         ' This CommandText is set outside the Try, before the table is known to exist.
-        _command.CommandText = sqlvtc
+        _command.CommandText = "Select * FROM ZumenList"
         Dim GetRec As Boolean = False
         ' The Select throws when ZumenList does not exist yet. The empty catch lets creation below
         ' go ahead.
