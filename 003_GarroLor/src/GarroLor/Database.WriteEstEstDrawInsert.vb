@@ -392,8 +392,7 @@ Partial Public Class Database
                 If BaseKind = 0 Then
                     ClearTable(table)
                 Else
-                    Dim whrst As String = "ZumenBaseKind = " & BaseKind
-                    DeleteRows(table, whrst)
+                    DeleteRows(table, "ZumenBaseKind = " & BaseKind)
                 End If
 
 
