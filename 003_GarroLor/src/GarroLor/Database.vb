@@ -548,10 +548,8 @@ Partial Public Class Database
     ''' </summary>
     Private Function ExecuteReader(ByVal tmpQuerySQL As String) As SQLiteDataReader
         Try
-            Dim rr2 As SQLiteDataReader
             _command.CommandText = tmpQuerySQL
-            rr2 = _command.ExecuteReader()
-            ExecuteReader = rr2
+            ExecuteReader = _command.ExecuteReader()
         Catch ex As Exception
             ExecuteReader = Nothing
         End Try
