@@ -21,8 +21,6 @@ Partial Public Class Database
         Dim i, lastIndex As Integer, recNo As Integer
         Dim defaults(1345) As ColumnBasexStructure
         Dim reader As System.Data.SQLite.SQLiteDataReader = Nothing
-        Dim sqlError As SQLiteException
-        Dim generalError As System.Exception
 
 
         Dim tableName As String = "TblCBP"
@@ -138,13 +136,11 @@ Partial Public Class Database
             reader.Close()
 
         Catch exSql As SQLiteException
-            sqlError = exSql
             ' The SQLite error code becomes the return value. That triggers the fallback below and
             ' is never returned to the caller.
-            ret = sqlError.ErrorCode
+            ret = exSql.ErrorCode
         Catch exGeneral As System.Exception
-            generalError = exGeneral
-            _lastErrorMessage = generalError.Message
+            _lastErrorMessage = exGeneral.Message
             ret = 10000
         Finally
             If reader IsNot Nothing AndAlso Not reader.IsClosed Then reader.Close()
