@@ -241,15 +241,11 @@ Namespace GarroLor
         End Function
 
         Public Function WriteHISTORYINFO(wdata() As FileFormat.HISTORYINFOxStructure) As Integer
-            Dim ErrorStatus As Integer
-            ErrorStatus = 0
-            Return ErrorStatus
+            Return 0
         End Function
 
         Public Function ReadHISTORYINFO(ByRef rdata() As FileFormat.HISTORYINFOxStructure, Optional ByVal whereinfo As String = "") As Integer
-            Dim ErrorStatus As Integer
-            ErrorStatus = 0
-            Return ErrorStatus
+            Return 0
         End Function
 
         ''' <summary>
