@@ -12,7 +12,6 @@ Partial Public Class Database
     ''' the SQLite error code on a database error, and 10000 otherwise.
     ''' </summary>
     Private Function LoadLayerRecords(ByVal tblid As Integer, ByRef outjwclayer() As FileFormat.EstOutJwcLayerxStructure, ByVal IsTblTable As Boolean) As Integer
-        Dim result As Integer
         Dim retstatus As Integer
         Dim Str1, Str2 As String
         Dim sql As String
@@ -386,8 +385,7 @@ Partial Public Class Database
         Finally
             If rd IsNot Nothing AndAlso Not rd.IsClosed Then rd.Close()
         End Try
-        result = retstatus
-        Return result
+        Return retstatus
     End Function
 
 End Class
