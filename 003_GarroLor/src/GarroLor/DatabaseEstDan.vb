@@ -12,7 +12,6 @@ Partial Public Class Database
         ' KIND "FCC", "CCC" and "PPP", and only elements of that KIND are inserted. Flag 0 or
         ' below disables the KIND filter and inserts every element. Returns 0 on success, a SQLite
         ' error code, or 10000.
-        Dim rtn As Integer
         Dim tblname As String = String.Empty
         Dim str As String
         Dim SysTblName As String = "EstDanLayWidC"
@@ -38,8 +37,7 @@ Partial Public Class Database
         ' without calling UpdateJobInfo.
         If wdata Is Nothing OrElse UBound(wdata) < 1 Then
             If AutoAccess Then Close()
-            rtn = myErr
-            Return rtn
+            Return myErr
         End If
         str = "INSERT INTO " & SysTblName & "("
         str = str & "ID,"
