@@ -17,7 +17,6 @@ Partial Public Class Database
 
         Dim lsSQL As String
         Dim liInd As Integer
-        Dim lsSQLCommand As String
         Dim liRet As Integer = 0
 
         lsSQL = "INSERT INTO TblRebarL1L2("
@@ -115,9 +114,7 @@ Partial Public Class Database
                 _command.Parameters.Add("@NL2V", DbType.Int16).Value = alL1L2(liInd).L123(1).L2V
                 _command.Parameters.Add("@NL3Vd", DbType.Int16).Value = alL1L2(liInd).L123(1).L3Vd
                 _command.Parameters.Add("@NL3Vm", DbType.Double).Value = alL1L2(liInd).L123(1).L3Vm
-                lsSQLCommand = lsSQL
-
-                _command.CommandText = lsSQLCommand
+                _command.CommandText = lsSQL
                 liRet = _command.ExecuteNonQuery()
 
                 ' A successful insert reports 1 affected row; it is folded to 0 so that 0 always
@@ -259,7 +256,6 @@ Partial Public Class Database
 
         Dim lsSQL As String
         Dim liInd As Integer
-        Dim lsSQLCommand As String
         Dim liRet As Integer = 0
 
         lsSQL = "INSERT INTO RebarL1L2("
@@ -350,9 +346,7 @@ Partial Public Class Database
                 _command.Parameters.Add("@NL2V", DbType.Int16).Value = alL1L2(liInd).L123(1).L2V
                 _command.Parameters.Add("@NL3Vd", DbType.Int16).Value = alL1L2(liInd).L123(1).L3Vd
                 _command.Parameters.Add("@NL3Vm", DbType.Double).Value = alL1L2(liInd).L123(1).L3Vm
-                lsSQLCommand = lsSQL
-
-                _command.CommandText = lsSQLCommand
+                _command.CommandText = lsSQL
                 liRet = _command.ExecuteNonQuery()
 
                 If liRet > 0 Then
