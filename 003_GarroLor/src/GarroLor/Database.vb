@@ -248,10 +248,8 @@ Partial Public Class Database
 #Region "VACUUM"
     ''' <summary>データベースを最適化する</summary>
     Public Function VACUUM() As Integer
-        Dim tmpQuerySQL As String
         Dim result As Integer = 0
-        tmpQuerySQL = "VACUUM"
-        _command.CommandText = tmpQuerySQL
+        _command.CommandText = "VACUUM"
         Try
             _command.Transaction.Commit()
             _command.Transaction = Nothing
