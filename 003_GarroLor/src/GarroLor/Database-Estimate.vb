@@ -187,9 +187,7 @@ Partial Public Class Database
         Dim flgTable As Boolean = False
         Dim reader As SQLiteDataReader = Nothing
         Try
-            Dim strComm As String
-            strComm = "Select * FROM " & TableName
-            _command.CommandText = strComm
+            _command.CommandText = "Select * FROM " & TableName
             reader = _command.ExecuteReader()
             ' Reset only after the SELECT succeeded. An existing but empty table leaves flgTable
             ' False and so counts as version 1.
