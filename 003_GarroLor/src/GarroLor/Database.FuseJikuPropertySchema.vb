@@ -238,7 +238,6 @@ Partial Public Class Database
         ' This is the newest table version. When a new upgrade step is added, raise this number
         ' and the one set after the probe.
         Dim TblVer As Integer = 3
-        Dim cmdtxt As String
         Dim rdr As SQLiteDataReader
         Dim EndFlag As Boolean = False
         Dim c As Integer
@@ -247,8 +246,7 @@ Partial Public Class Database
         Try
             ' The first row is read only to find its stored TableVersion. If the table does not
             ' exist yet, the reader throws and the Catch below sets version 0.
-            cmdtxt = "Select * FROM FuseJikuProperty"
-            _command.CommandText = cmdtxt
+            _command.CommandText = "Select * FROM FuseJikuProperty"
             EndFlag = False
             Try
                 rdr = _command.ExecuteReader
