@@ -27,7 +27,6 @@ Partial Public Class Database
         If AutoAccess = True Then Open()
 
         Dim tSql As String = "SELECT * FROM " + Tbl_Name
-        Dim rows_total As Integer
         ' Only an exact match of the full-table query takes the mode path. Any other text, even
         ' with extra spaces, is run as given and treated as a single-record query.
         If sSql = tSql Then
@@ -97,9 +96,7 @@ Partial Public Class Database
             ' rows than were counted, the write past the end throws and is reported as 10000.
             ReDim GGG(rowsNo)
 
-            rows_total = rowsNo
-
-            For i = 1 To rows_total
+            For i = 1 To rowsNo
                 GGG(i) = New FileFormat.GGGSTAxStructure
             Next
 
