@@ -14,7 +14,7 @@ Partial Public Class Database
     Public Function WriteWWWHAI(ByVal wdata() As FileFormat.WWWHAIxStructure, Optional ByVal HistoryFlag As Boolean = False) As Integer
 
         Dim i, ix As Integer
-        Dim cx As String
+        Dim sql As String
 
         WriteWWWHAI = 0
         If AutoAccess Then Open()
@@ -29,83 +29,83 @@ Partial Public Class Database
         End If
 
         'Insert文(DB書き込み文)生成
-        cx = "INSERT INTO WWWHAI("
-        cx = cx & "GID,"
-        cx = cx & "BHID,"
-        cx = cx & "THID,"
-        cx = cx & "WFugo,"
-        cx = cx & "Corner,"
-        cx = cx & "Slit_Sflag,"
-        cx = cx & "Slit_Eflag,"
-        cx = cx & "Slit_Bflag,"
-        cx = cx & "Slit_SodeSflag,"
-        cx = cx & "Slit_SodeEflag,"
-        cx = cx & "Slit_OpenSflag,"
-        cx = cx & "Slit_OpenEflag,"
-        cx = cx & "Fks_LW,"
-        cx = cx & "Fks_RW,"
-        cx = cx & "FugoPos_FuseU_Flag,"
-        cx = cx & "FugoPos_FuseU_Xpos,"
-        cx = cx & "FugoPos_FuseU_Ypos,"
-        cx = cx & "FugoPos_FuseD_Flag,"
-        cx = cx & "FugoPos_FuseD_Xpos,"
-        cx = cx & "FugoPos_FuseD_Ypos,"
-        cx = cx & "FugoPos_JikuX_Flag,"
-        cx = cx & "FugoPos_JikuX_Xpos,"
-        cx = cx & "FugoPos_JikuX_Ypos,"
-        cx = cx & "FugoPos_JikuY_Flag,"
-        cx = cx & "FugoPos_JikuY_Xpos,"
-        cx = cx & "FugoPos_JikuY_Ypos,"
-        cx = cx & "GUID,"
-        cx = cx & "ATT_Flag,"
-        cx = cx & "ATT_HVID,"
+        sql = "INSERT INTO WWWHAI("
+        sql = sql & "GID,"
+        sql = sql & "BHID,"
+        sql = sql & "THID,"
+        sql = sql & "WFugo,"
+        sql = sql & "Corner,"
+        sql = sql & "Slit_Sflag,"
+        sql = sql & "Slit_Eflag,"
+        sql = sql & "Slit_Bflag,"
+        sql = sql & "Slit_SodeSflag,"
+        sql = sql & "Slit_SodeEflag,"
+        sql = sql & "Slit_OpenSflag,"
+        sql = sql & "Slit_OpenEflag,"
+        sql = sql & "Fks_LW,"
+        sql = sql & "Fks_RW,"
+        sql = sql & "FugoPos_FuseU_Flag,"
+        sql = sql & "FugoPos_FuseU_Xpos,"
+        sql = sql & "FugoPos_FuseU_Ypos,"
+        sql = sql & "FugoPos_FuseD_Flag,"
+        sql = sql & "FugoPos_FuseD_Xpos,"
+        sql = sql & "FugoPos_FuseD_Ypos,"
+        sql = sql & "FugoPos_JikuX_Flag,"
+        sql = sql & "FugoPos_JikuX_Xpos,"
+        sql = sql & "FugoPos_JikuX_Ypos,"
+        sql = sql & "FugoPos_JikuY_Flag,"
+        sql = sql & "FugoPos_JikuY_Xpos,"
+        sql = sql & "FugoPos_JikuY_Ypos,"
+        sql = sql & "GUID,"
+        sql = sql & "ATT_Flag,"
+        sql = sql & "ATT_HVID,"
         ' The column list and the VALUES list switch on the same flag, so the names stay paired.
         ' With the flag off, the SideType columns are left out of the insert.
         If BasicTool.DevelopmentFlag.WallSideOutIn Then
-            cx = cx & "Bui,"
-            cx = cx & "SideType_Left,"
-            cx = cx & "SideType_Right)"
+            sql = sql & "Bui,"
+            sql = sql & "SideType_Left,"
+            sql = sql & "SideType_Right)"
         Else
-            cx = cx & "Bui)"
+            sql = sql & "Bui)"
         End If
 
-        cx = cx & " VALUES (  "
+        sql = sql & " VALUES (  "
 
-        cx = cx & "@GID,"
-        cx = cx & "@BHID,"
-        cx = cx & "@THID,"
-        cx = cx & "@WFugo,"
-        cx = cx & "@Corner,"
-        cx = cx & "@Slit_Sflag,"
-        cx = cx & "@Slit_Eflag,"
-        cx = cx & "@Slit_Bflag,"
-        cx = cx & "@Slit_SodeSflag,"
-        cx = cx & "@Slit_SodeEflag,"
-        cx = cx & "@Slit_OpenSflag,"
-        cx = cx & "@Slit_OpenEflag,"
-        cx = cx & "@Fks_LW,"
-        cx = cx & "@Fks_RW,"
-        cx = cx & "@FugoPos_FuseU_Flag,"
-        cx = cx & "@FugoPos_FuseU_Xpos,"
-        cx = cx & "@FugoPos_FuseU_Ypos,"
-        cx = cx & "@FugoPos_FuseD_Flag,"
-        cx = cx & "@FugoPos_FuseD_Xpos,"
-        cx = cx & "@FugoPos_FuseD_Ypos,"
-        cx = cx & "@FugoPos_JikuX_Flag,"
-        cx = cx & "@FugoPos_JikuX_Xpos,"
-        cx = cx & "@FugoPos_JikuX_Ypos,"
-        cx = cx & "@FugoPos_JikuY_Flag,"
-        cx = cx & "@FugoPos_JikuY_Xpos,"
-        cx = cx & "@FugoPos_JikuY_Ypos,"
-        cx = cx & "@GUID,"
-        cx = cx & "@ATT_Flag,"
-        cx = cx & "@ATT_HVID,"
+        sql = sql & "@GID,"
+        sql = sql & "@BHID,"
+        sql = sql & "@THID,"
+        sql = sql & "@WFugo,"
+        sql = sql & "@Corner,"
+        sql = sql & "@Slit_Sflag,"
+        sql = sql & "@Slit_Eflag,"
+        sql = sql & "@Slit_Bflag,"
+        sql = sql & "@Slit_SodeSflag,"
+        sql = sql & "@Slit_SodeEflag,"
+        sql = sql & "@Slit_OpenSflag,"
+        sql = sql & "@Slit_OpenEflag,"
+        sql = sql & "@Fks_LW,"
+        sql = sql & "@Fks_RW,"
+        sql = sql & "@FugoPos_FuseU_Flag,"
+        sql = sql & "@FugoPos_FuseU_Xpos,"
+        sql = sql & "@FugoPos_FuseU_Ypos,"
+        sql = sql & "@FugoPos_FuseD_Flag,"
+        sql = sql & "@FugoPos_FuseD_Xpos,"
+        sql = sql & "@FugoPos_FuseD_Ypos,"
+        sql = sql & "@FugoPos_JikuX_Flag,"
+        sql = sql & "@FugoPos_JikuX_Xpos,"
+        sql = sql & "@FugoPos_JikuX_Ypos,"
+        sql = sql & "@FugoPos_JikuY_Flag,"
+        sql = sql & "@FugoPos_JikuY_Xpos,"
+        sql = sql & "@FugoPos_JikuY_Ypos,"
+        sql = sql & "@GUID,"
+        sql = sql & "@ATT_Flag,"
+        sql = sql & "@ATT_HVID,"
         If BasicTool.DevelopmentFlag.WallSideOutIn Then
-            cx = cx & "@Bui,"
-            cx = cx & "@SideType_Left,"
-            cx = cx & "@SideType_Right)"
+            sql = sql & "@Bui,"
+            sql = sql & "@SideType_Left,"
+            sql = sql & "@SideType_Right)"
         Else
-            cx = cx & "@Bui)"
+            sql = sql & "@Bui)"
         End If
         Try
             For i = 1 To UBound(wdata)
@@ -152,7 +152,7 @@ Partial Public Class Database
                     _command.Parameters.Add("@SideType_Right", DbType.Int32).Value = wdata(i).SideType.Right
                 End If
 
-                _command.CommandText = cx
+                _command.CommandText = sql
                 ' One inserted row maps to 0, and zero rows maps to 10000.
                 WriteWWWHAI = _command.ExecuteNonQuery()
                 If WriteWWWHAI > 0 Then
@@ -217,30 +217,30 @@ Partial Public Class Database
     ''' </summary>
     Private Function WritePoints(ByVal pGID As Integer, ByVal pData() As FileFormat.WWWHAIxStructure.WWWPOINTxStructure) As Integer
         Dim i As Integer
-        Dim cx As String
+        Dim sql As String
         WritePoints = 0
 
         If pData Is Nothing OrElse UBound(pData) < 1 Then Exit Function
 
         'Insert文(DB書き込み文)生成
-        cx = "INSERT INTO WWWPOINT("
-        cx = cx & "GID,"
-        cx = cx & "Sno,"
-        cx = cx & "NodeID,"
-        cx = cx & "Offset_X,"
-        cx = cx & "Offset_Y,"
-        cx = cx & "Offset_Z,"
-        cx = cx & "AutoFlag)"
+        sql = "INSERT INTO WWWPOINT("
+        sql = sql & "GID,"
+        sql = sql & "Sno,"
+        sql = sql & "NodeID,"
+        sql = sql & "Offset_X,"
+        sql = sql & "Offset_Y,"
+        sql = sql & "Offset_Z,"
+        sql = sql & "AutoFlag)"
 
-        cx = cx & " VALUES (  "
+        sql = sql & " VALUES (  "
 
-        cx = cx & "@GID,"
-        cx = cx & "@Sno,"
-        cx = cx & "@NodeID,"
-        cx = cx & "@Offset_X,"
-        cx = cx & "@Offset_Y,"
-        cx = cx & "@Offset_Z,"
-        cx = cx & "@AutoFlag)"
+        sql = sql & "@GID,"
+        sql = sql & "@Sno,"
+        sql = sql & "@NodeID,"
+        sql = sql & "@Offset_X,"
+        sql = sql & "@Offset_Y,"
+        sql = sql & "@Offset_Z,"
+        sql = sql & "@AutoFlag)"
         Try
             For i = 1 To UBound(pData)
 
@@ -255,7 +255,7 @@ Partial Public Class Database
                 _command.Parameters.Add("@Offset_Z", DbType.Double).Value = pData(i).Offset.Z
                 _command.Parameters.Add("@AutoFlag", DbType.Int16).Value = pData(i).AutoFlag
 
-                _command.CommandText = cx
+                _command.CommandText = sql
                 WritePoints = _command.ExecuteNonQuery()
                 If WritePoints > 0 Then WritePoints = 0
             Next
@@ -274,7 +274,7 @@ Partial Public Class Database
     ''' 10000.
     ''' </summary>
     Public Function ReadWWWHAI(ByRef rdatas() As FileFormat.WWWHAIxStructure, Optional ByVal whereinfo As String = "SELECT * FROM WWWHAI") As Integer
-        Dim cx As String
+        Dim sql As String
         Dim reader As SQLiteDataReader
         Dim ret As Integer
         Dim celename As String
@@ -299,10 +299,10 @@ Partial Public Class Database
         Next
 
 
-        cx = whereinfo
+        sql = whereinfo
 
         Try
-            _command.CommandText = cx
+            _command.CommandText = sql
             reader = _command.ExecuteReader()
 
             'データを読み込み、読み込んだデータをデータセットに格納
@@ -437,8 +437,8 @@ Partial Public Class Database
                         End If
                     End If
                     'WWKHAI読み込み
-                    cx = "SELECT * FROM WWKHAI WHERE WallID=" & CStr(rdatas(i).GroupId11)
-                    LoadWwkHaiRecords(rdatas(i).Open, cx)
+                    sql = "SELECT * FROM WWKHAI WHERE WallID=" & CStr(rdatas(i).GroupId11)
+                    LoadWwkHaiRecords(rdatas(i).Open, sql)
                 Next
 
             End If
