@@ -118,8 +118,8 @@ Partial Public Class Database
     Private Function CreateDwthideTable() As Boolean
 
         Dim sql As String
-        Dim err As Boolean
-        err = True
+        Dim success As Boolean
+        success = True
 
 
         sql = "CREATE TABLE  IF NOT EXISTS DWTHIDE( "
@@ -138,10 +138,10 @@ Partial Public Class Database
                 ClearTable("DWTHIDE")
             End If
         Catch exp As Exception
-            err = False
+            success = False
         End Try
 
-        Return err
+        Return success
     End Function
 
     ''' <summary>通り芯下用指定データ書込(KEI401)</summary><param name="wdata">書込データ</param><returns>エラーコード(0=正常)</returns>
@@ -182,7 +182,7 @@ Partial Public Class Database
 
     Private Function CreateStructureTable(ByVal tname As String) As Boolean
         Dim cmdTEXT As String
-        Dim err As Boolean = True
+        Dim success As Boolean = True
 
         cmdTEXT = "CREATE TABLE  IF NOT EXISTS " & tname & "( "
         ' ID is the key; KEI401 and KEI402 share this shape.
@@ -205,10 +205,10 @@ Partial Public Class Database
                 Call ClearTable(tname)
             End If
         Catch exp As Exception
-            err = False
+            success = False
         End Try
 
-        Return err
+        Return success
     End Function
 
     Private Function InsertKei401Records(ByVal tname As String, ByVal wdata() As FileFormat.KEI401xStructure) As Integer
@@ -544,7 +544,7 @@ Partial Public Class Database
     Private Function CreateKei301Table() As Boolean
 
         Dim sql As String
-        Dim err As Boolean = True
+        Dim success As Boolean = True
 
         sql = "CREATE TABLE  IF NOT EXISTS KEI301( "
         ' Z is the key, so each storey holds one connection record.
@@ -557,10 +557,10 @@ Partial Public Class Database
                 Call ClearTable("KEI301")
             End If
         Catch exp As Exception
-            err = False
+            success = False
         End Try
 
-        Return err
+        Return success
     End Function
 
     ''' <summary>通り芯下用節点データ書込データ(KEITORI)</summary><param name="wdata">書込データ</param><returns>エラーコード(0=正常)</returns>
@@ -595,7 +595,7 @@ Partial Public Class Database
     Private Function CreateKeitoriTable() As Boolean
 
         Dim sql As String
-        Dim err As Boolean = True
+        Dim success As Boolean = True
 
 
         sql = "CREATE TABLE  IF NOT EXISTS KEITORI( "
@@ -614,16 +614,16 @@ Partial Public Class Database
                 Call ClearTable("KEITORI")
             End If
         Catch exp As Exception
-            err = False
+            success = False
         End Try
 
-        Return err
+        Return success
     End Function
 
     Private Function CreateKeinodeTable() As Boolean
 
         Dim sql As String
-        Dim err As Boolean = True
+        Dim success As Boolean = True
 
 
         sql = "CREATE TABLE  IF NOT EXISTS KEINODE( "
@@ -642,10 +642,10 @@ Partial Public Class Database
                 Call ClearTable("KEINODE")
             End If
         Catch exp As Exception
-            err = False
+            success = False
         End Try
 
-        Return err
+        Return success
     End Function
 
     Private Function InsertKeinodeRecords(ByVal tname As String, ByVal wdata() As FileFormat.KEINODExStructure) As Integer
