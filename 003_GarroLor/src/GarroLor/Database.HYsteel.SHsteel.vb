@@ -212,7 +212,7 @@ Partial Public Class Database
     '--------------------------------------------------------------------------------
     Private Function CreateTblHYsteelTable() As Boolean
         Dim sSQl As String
-        Dim ErrFlg As Boolean = True
+        Dim success As Boolean = True
 
         ' TblHYsteel has the same columns as HYsteel, so the same structure maps to both tables.
         sSQl = "CREATE TABLE  IF NOT EXISTS TblHYsteel( "
@@ -231,10 +231,10 @@ Partial Public Class Database
             End If
 
         Catch ex As Exception
-            ErrFlg = False
+            success = False
         End Try
 
-        Return ErrFlg
+        Return success
     End Function
 
     'ブランクのHYsteel形鋼テーブルを作成する
@@ -248,7 +248,7 @@ Partial Public Class Database
         ' only when a statement throws, and the exception itself is discarded; callers in this
         ' file ignore the result.
         Dim sSQl As String
-        Dim ErrFlg As Boolean = True
+        Dim success As Boolean = True
 
         sSQl = "CREATE TABLE  IF NOT EXISTS HYsteel( "
         sSQl = sSQl & "ID INTEGER(4) Primary Key,"   '行識別ID
@@ -266,10 +266,10 @@ Partial Public Class Database
             End If
 
         Catch ex As Exception
-            ErrFlg = False
+            success = False
         End Try
 
-        Return ErrFlg
+        Return success
     End Function
 
     'SH断面鋼材形鋼DB
@@ -638,7 +638,7 @@ Partial Public Class Database
     '--------------------------------------------------------------------------------
     Private Function CreateTblSHsteelTable() As Boolean
         Dim sSQl As String
-        Dim ErrFlg As Boolean = True
+        Dim success As Boolean = True
 
         sSQl = "CREATE TABLE  IF NOT EXISTS TblSHsteel( "
         sSQl = sSQl & "ID INTEGER(4) Primary Key,"   '行識別ID
@@ -656,10 +656,10 @@ Partial Public Class Database
             End If
 
         Catch ex As Exception
-            ErrFlg = False
+            success = False
         End Try
 
-        Return ErrFlg
+        Return success
     End Function
 
     'ブランクのSHsteel形鋼テーブルを作成する
@@ -670,7 +670,7 @@ Partial Public Class Database
     '--------------------------------------------------------------------------------
     Private Function CreateSHsteelTable() As Boolean
         Dim sSQl As String
-        Dim ErrFlg As Boolean = True
+        Dim success As Boolean = True
 
         sSQl = "CREATE TABLE  IF NOT EXISTS SHsteel( "
         sSQl = sSQl & "ID INTEGER(4) Primary Key,"   '行識別ID
@@ -688,10 +688,10 @@ Partial Public Class Database
             End If
 
         Catch ex As Exception
-            ErrFlg = False
+            success = False
         End Try
 
-        Return ErrFlg
+        Return success
     End Function
 
     '積算内訳編集マスタ
