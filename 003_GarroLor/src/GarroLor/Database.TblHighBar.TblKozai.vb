@@ -184,7 +184,7 @@ Partial Public Class Database
         'テーブル存在チェック
 
         Dim SQLstr As String
-        Dim dbErr As Boolean = True
+        Dim success As Boolean = True
 
         'テーブル存在チェック
         'テーブル作成
@@ -205,11 +205,11 @@ Partial Public Class Database
                 ClearTable("TblHighBar")
             End If
         Catch ex As Exception
-            dbErr = False
+            success = False
         End Try
 
         ' True unless creation threw; the callers here ignore the result.
-        Return dbErr
+        Return success
 
     End Function
     '
@@ -487,7 +487,7 @@ Partial Public Class Database
 
         Dim SQLstr As String
         Dim TBLname As String = "TblKozai"
-        Dim dbErr As Boolean = True
+        Dim success As Boolean = True
 
         'テーブル存在チェック
         'テーブル作成
@@ -536,10 +536,10 @@ Partial Public Class Database
                 ClearTable("TblKozai")
             End If
         Catch ex As Exception
-            dbErr = False
+            success = False
         End Try
 
-        Return dbErr
+        Return success
 
     End Function
 
