@@ -318,7 +318,7 @@ Partial Public Class Database
     Private Function CreateEstOutDracadTables(ByVal SystemFlag As Boolean) As Boolean
         Dim MyTable As Integer = 3
         Dim strSQL(MyTable) As String
-        Dim er As Boolean = True
+        Dim success As Boolean = True
         Dim TableName(MyTable) As String
         Dim num As Integer = 0
         If SystemFlag Then
@@ -443,10 +443,10 @@ Partial Public Class Database
                 End If
             Next j
         Catch ex As Exception
-            er = False
+            success = False
         End Try
 
-        Return er
+        Return success
     End Function
 
     ''' <summary>
