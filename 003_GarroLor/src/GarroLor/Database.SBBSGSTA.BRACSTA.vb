@@ -223,9 +223,9 @@ Partial Public Class Database
     End Function
     Private Function CreateSbbsgstaTable(ByVal TblName As String, ByVal Kind As String) As Boolean
         Dim sql As String
-        Dim ErrCode As Boolean
+        Dim success As Boolean
         Dim WkStr As String
-        ErrCode = True
+        success = True
         sql = "CREATE TABLE  IF NOT EXISTS SBBSGSTA( "
         '列ID
         sql = sql & "ID INTEGER(4),"
@@ -279,10 +279,10 @@ Partial Public Class Database
                 End If
             End If
         Catch ex As Exception
-            ErrCode = False
+            success = False
         End Try
 
-        Return ErrCode
+        Return success
 
     End Function
 
@@ -444,7 +444,7 @@ Partial Public Class Database
     End Function
     Private Function CreateBracstaTable() As Boolean
         Dim sql As String
-        Dim ErrCode As Boolean = True
+        Dim success As Boolean = True
         sql = "CREATE TABLE  IF NOT EXISTS BRACSTA( "
         '列ID
         sql = sql & "ID INTEGER(4) Primary Key,"
@@ -472,10 +472,10 @@ Partial Public Class Database
                 Call ClearTable("BRACSTA")
             End If
         Catch ex As Exception
-            ErrCode = False
+            success = False
         End Try
 
-        Return ErrCode
+        Return success
 
     End Function
 
