@@ -4,12 +4,12 @@ Partial Public Class Database
 
     ''' <summary>梁間隠蔽方向データ取得(DWTHIDE)</summary><param name="Xnum">梁間軸数</param><param name="Ynum">桁行軸数</param><param name="Znum">層数</param><param name="rdata">取得データ</param><returns>エラーコード(0=正常)</returns>
     Public Function ReadDWTHIDE(ByVal Xnum As Integer, ByVal Ynum As Integer, ByVal Znum As Integer, ByRef rdata As FileFormat.DWTHIDExStructure) As Integer
-        Dim andex As Integer
+        Dim fieldIndex As Integer
         Dim reccnt As Integer
         Dim xyzflg As Integer
         Dim No As Integer
         Dim Hide As Integer
-        Dim xyzdata As String
+        Dim sql As String
         Dim err As Integer = 0
         Dim i As Integer
         Dim errdata As New FileFormat.DWTHIDExStructure(Xnum, Ynum, Znum)
@@ -39,21 +39,21 @@ Partial Public Class Database
             Return 0
         End If
 
-        xyzdata = "SELECT * FROM DWTHIDE"
+        sql = "SELECT * FROM DWTHIDE"
 
 
         Try
 
-            _command.CommandText = xyzdata
+            _command.CommandText = sql
             MyReader = _command.ExecuteReader
             reccnt = 1
             Do While True
                 MyReader.Read()
                 If MyReader.HasRows = False Then Exit Do
 
-                For andex = 0 To MyReader.FieldCount - 1
-                    If MyReader.IsDBNull(andex) = False Then
-                        Dim fieldname As String = MyReader.GetName(andex)
+                For fieldIndex = 0 To MyReader.FieldCount - 1
+                    If MyReader.IsDBNull(fieldIndex) = False Then
+                        Dim fieldname As String = MyReader.GetName(fieldIndex)
 
                         ' Columns arrive in table order XYZ, No, JikuHide, so the direction flag
                         ' and the number are already set when JikuHide is applied. A NULL XYZ or
@@ -117,20 +117,20 @@ Partial Public Class Database
 
     Private Function CreateDwthideTable() As Boolean
 
-        Dim xyzData As String
-        Dim err As Boolean
-        err = True
+        Dim sql As String
+        Dim success As Boolean
+        success = True
 
 
-        xyzData = "CREATE TABLE  IF NOT EXISTS DWTHIDE( "
-        xyzData = xyzData & "XYZ TEXT(1),"
-        xyzData = xyzData & "No INTEGER(3),"
-        xyzData = xyzData & "JikuHide INTEGER(1),"
+        sql = "CREATE TABLE  IF NOT EXISTS DWTHIDE( "
+        sql = sql & "XYZ TEXT(1),"
+        sql = sql & "No INTEGER(3),"
+        sql = sql & "JikuHide INTEGER(1),"
         ' The key pairs direction and number, so each axis or storey holds one hide value.
-        xyzData = xyzData & "Primary Key(XYZ,No))"
+        sql = sql & "Primary Key(XYZ,No))"
 
         Try
-            _command.CommandText = xyzData
+            _command.CommandText = sql
 
             ' A negative result from ExecuteNonQuery clears the table's rows. The function returns
             ' False only when the statement throws.
@@ -138,10 +138,10 @@ Partial Public Class Database
                 ClearTable("DWTHIDE")
             End If
         Catch exp As Exception
-            err = False
+            success = False
         End Try
 
-        Return err
+        Return success
     End Function
 
     ''' <summary>通り芯下用指定データ書込(KEI401)</summary><param name="wdata">書込データ</param><returns>エラーコード(0=正常)</returns>
@@ -182,7 +182,7 @@ Partial Public Class Database
 
     Private Function CreateStructureTable(ByVal tname As String) As Boolean
         Dim cmdTEXT As String
-        Dim err As Boolean = True
+        Dim success As Boolean = True
 
         cmdTEXT = "CREATE TABLE  IF NOT EXISTS " & tname & "( "
         ' ID is the key; KEI401 and KEI402 share this shape.
@@ -205,10 +205,10 @@ Partial Public Class Database
                 Call ClearTable(tname)
             End If
         Catch exp As Exception
-            err = False
+            success = False
         End Try
 
-        Return err
+        Return success
     End Function
 
     Private Function InsertKei401Records(ByVal tname As String, ByVal wdata() As FileFormat.KEI401xStructure) As Integer
@@ -306,7 +306,7 @@ Partial Public Class Database
 
         Dim cmdTEXT As String
         Dim i As Integer
-        Dim andex As Integer
+        Dim fieldIndex As Integer
         Dim reccnt As Integer
         Dim err As Integer = 0
 
@@ -349,9 +349,9 @@ Partial Public Class Database
                 MyReader.Read()
                 If MyReader.HasRows = False Then Exit Do
 
-                For andex = 0 To MyReader.FieldCount - 1
-                    If MyReader.IsDBNull(andex) = False Then
-                        Dim fieldname As String = MyReader.GetName(andex)
+                For fieldIndex = 0 To MyReader.FieldCount - 1
+                    If MyReader.IsDBNull(fieldIndex) = False Then
+                        Dim fieldname As String = MyReader.GetName(fieldIndex)
 
                         ' The ID column is not read back; records fill slots 1, 2, 3 and so on in
                         ' the order SQLite returns them.
@@ -469,7 +469,7 @@ Partial Public Class Database
     Public Function ReadKEI301(ByRef rdata() As FileFormat.KEI301xStructure) As Integer
         Dim cmdTEXT As String
         Dim i As Integer
-        Dim andex As Integer
+        Dim fieldIndex As Integer
         Dim reccnt As Integer
         Dim Z As Integer
         Dim ConnectZ As String = String.Empty
@@ -503,9 +503,9 @@ Partial Public Class Database
                 MyReader.Read()
                 If MyReader.HasRows = False Then Exit Do
 
-                For andex = 0 To MyReader.FieldCount - 1
-                    If MyReader.IsDBNull(andex) = False Then
-                        Dim fieldname As String = MyReader.GetName(andex)
+                For fieldIndex = 0 To MyReader.FieldCount - 1
+                    If MyReader.IsDBNull(fieldIndex) = False Then
+                        Dim fieldname As String = MyReader.GetName(fieldIndex)
 
                         Select Case fieldname
                             Case "Z"
@@ -543,24 +543,24 @@ Partial Public Class Database
 
     Private Function CreateKei301Table() As Boolean
 
-        Dim xyzData As String
-        Dim err As Boolean = True
+        Dim sql As String
+        Dim success As Boolean = True
 
-        xyzData = "CREATE TABLE  IF NOT EXISTS KEI301( "
+        sql = "CREATE TABLE  IF NOT EXISTS KEI301( "
         ' Z is the key, so each storey holds one connection record.
-        xyzData = xyzData & "Z INTEGER(4) Primary Key,"
-        xyzData = xyzData & "ConnectZ TEXT(1) )"
+        sql = sql & "Z INTEGER(4) Primary Key,"
+        sql = sql & "ConnectZ TEXT(1) )"
         Try
-            _command.CommandText = xyzData
+            _command.CommandText = sql
 
             If _command.ExecuteNonQuery < 0 Then
                 Call ClearTable("KEI301")
             End If
         Catch exp As Exception
-            err = False
+            success = False
         End Try
 
-        Return err
+        Return success
     End Function
 
     ''' <summary>通り芯下用節点データ書込データ(KEITORI)</summary><param name="wdata">書込データ</param><returns>エラーコード(0=正常)</returns>
@@ -594,58 +594,58 @@ Partial Public Class Database
 
     Private Function CreateKeitoriTable() As Boolean
 
-        Dim xyzData As String
-        Dim err As Boolean = True
+        Dim sql As String
+        Dim success As Boolean = True
 
 
-        xyzData = "CREATE TABLE  IF NOT EXISTS KEITORI( "
-        xyzData = xyzData & "ID INTEGER(8) Primary Key,"
-        xyzData = xyzData & "VID1 INTEGER(8) ,"
-        xyzData = xyzData & "VID2 INTEGER(8) ,"
-        xyzData = xyzData & "HID INTEGER(8) ,"
-        xyzData = xyzData & "X REAL ,"
-        xyzData = xyzData & "Y REAL ,"
-        xyzData = xyzData & "Z REAL )"
+        sql = "CREATE TABLE  IF NOT EXISTS KEITORI( "
+        sql = sql & "ID INTEGER(8) Primary Key,"
+        sql = sql & "VID1 INTEGER(8) ,"
+        sql = sql & "VID2 INTEGER(8) ,"
+        sql = sql & "HID INTEGER(8) ,"
+        sql = sql & "X REAL ,"
+        sql = sql & "Y REAL ,"
+        sql = sql & "Z REAL )"
 
         Try
-            _command.CommandText = xyzData
+            _command.CommandText = sql
 
             If _command.ExecuteNonQuery < 0 Then
                 Call ClearTable("KEITORI")
             End If
         Catch exp As Exception
-            err = False
+            success = False
         End Try
 
-        Return err
+        Return success
     End Function
 
     Private Function CreateKeinodeTable() As Boolean
 
-        Dim xyzData As String
-        Dim err As Boolean = True
+        Dim sql As String
+        Dim success As Boolean = True
 
 
-        xyzData = "CREATE TABLE  IF NOT EXISTS KEINODE( "
-        xyzData = xyzData & "ID INTEGER(8) Primary Key,"
-        xyzData = xyzData & "VID1 INTEGER(8) ,"
-        xyzData = xyzData & "VID2 INTEGER(8) ,"
-        xyzData = xyzData & "HID INTEGER(8) ,"
-        xyzData = xyzData & "X REAL ,"
-        xyzData = xyzData & "Y REAL ,"
-        xyzData = xyzData & "Z REAL ,"
-        xyzData = xyzData & "GroupID INTEGER(8) )"
+        sql = "CREATE TABLE  IF NOT EXISTS KEINODE( "
+        sql = sql & "ID INTEGER(8) Primary Key,"
+        sql = sql & "VID1 INTEGER(8) ,"
+        sql = sql & "VID2 INTEGER(8) ,"
+        sql = sql & "HID INTEGER(8) ,"
+        sql = sql & "X REAL ,"
+        sql = sql & "Y REAL ,"
+        sql = sql & "Z REAL ,"
+        sql = sql & "GroupID INTEGER(8) )"
         Try
-            _command.CommandText = xyzData
+            _command.CommandText = sql
 
             If _command.ExecuteNonQuery < 0 Then
                 Call ClearTable("KEINODE")
             End If
         Catch exp As Exception
-            err = False
+            success = False
         End Try
 
-        Return err
+        Return success
     End Function
 
     Private Function InsertKeinodeRecords(ByVal tname As String, ByVal wdata() As FileFormat.KEINODExStructure) As Integer

@@ -184,7 +184,7 @@ Partial Public Class Database
         'テーブル存在チェック
 
         Dim SQLstr As String
-        Dim dbErr As Boolean = True
+        Dim success As Boolean = True
 
         'テーブル存在チェック
         'テーブル作成
@@ -205,11 +205,11 @@ Partial Public Class Database
                 ClearTable("TblHighBar")
             End If
         Catch ex As Exception
-            dbErr = False
+            success = False
         End Try
 
         ' True unless creation threw; the callers here ignore the result.
-        Return dbErr
+        Return success
 
     End Function
     '
@@ -223,7 +223,7 @@ Partial Public Class Database
         End If
         If AutoAccess = True Then Open() 'データベース接続
 
-        Call CreateKozaiTable2() 'Kozaiデータベ—ス有効性チェック
+        Call CreateTblKozaiTable() 'Kozaiデータベ—ス有効性チェック
 
         If wdata Is Nothing OrElse UBound(wdata) < 1 Then
             If AutoAccess = True Then Close() 'データベース切断
@@ -235,7 +235,7 @@ Partial Public Class Database
         SQLstr &= "MM,"
         SQLstr &= "Kozai,"
         SQLstr &= "Suffix,"
-        ' This column list must match the one CreateKozaiTable2 builds under the same flag.
+        ' This column list must match the one CreateTblKozaiTable builds under the same flag.
         ' UnChange is present either way.
         If BasicTool.DevelopmentFlag.TblKozaiFlag = True Then
             SQLstr &= "UnChange,"
@@ -481,13 +481,13 @@ Partial Public Class Database
 
     End Function
     ' 
-    Private Function CreateKozaiTable2() As Boolean
+    Private Function CreateTblKozaiTable() As Boolean
 
         'テーブル存在チェック
 
         Dim SQLstr As String
         Dim TBLname As String = "TblKozai"
-        Dim dbErr As Boolean = True
+        Dim success As Boolean = True
 
         'テーブル存在チェック
         'テーブル作成
@@ -536,10 +536,10 @@ Partial Public Class Database
                 ClearTable("TblKozai")
             End If
         Catch ex As Exception
-            dbErr = False
+            success = False
         End Try
 
-        Return dbErr
+        Return success
 
     End Function
 

@@ -9,7 +9,7 @@ Partial Public Class Database
     ''' 構造躯体(線情報)テーブル作成
     ''' </summary>
     ''' <returns></returns>
-    Private Function CreateFugoTable() As Boolean
+    Private Function CreateXwwHaiTable() As Boolean
 
         Dim xSQL As String
         Dim xRtn As Boolean
@@ -50,7 +50,7 @@ Partial Public Class Database
             ' The upgrade branch runs only when ExecuteNonQuery returns a negative value. Each
             ' AddColumn failure is swallowed, so a column that already exists does not stop the
             ' rest.
-            If CType(_command.ExecuteNonQuery(), Integer) < 0 Then
+            If _command.ExecuteNonQuery() < 0 Then
                 'テーブル作成失敗？
                 Dim xTName As String
                 xTName = "XWWHAI"
@@ -86,7 +86,7 @@ Partial Public Class Database
     ''' 構造躯体(point情報)テーブル作成
     ''' </summary>
     ''' <returns></returns>
-    Private Function CreatePointTable3() As Boolean
+    Private Function CreateXwwPointTable() As Boolean
 
         Dim xSQL As String
         Dim xRtn As Boolean
@@ -108,7 +108,7 @@ Partial Public Class Database
         '「XWWPOINT」テーブルが存在しない場合は作成する
         Try
             _command.CommandText = xSQL
-            If CType(_command.ExecuteNonQuery(), Integer) < 0 Then
+            If _command.ExecuteNonQuery() < 0 Then
                 'テーブル作成失敗？
                 ClearTable("XWWPOINT")
             End If
@@ -127,7 +127,7 @@ Partial Public Class Database
     ''' 開口情報をDBに書き込む
     ''' </summary>
     ''' <returns></returns>
-    Private Function SaveWalls(ByVal xKHAI() As FileFormat.XWKHAIxStructure) As Integer
+    Private Function SaveXwkHaiRecords(ByVal xKHAI() As FileFormat.XWKHAIxStructure) As Integer
 
         ' Returns 0 on success, 10000 when a row was not written or on a general error, or the
         ' SQLiteException ErrorCode.
@@ -141,7 +141,7 @@ Partial Public Class Database
             Open()
         End If
         'テーブルなければ作る
-        CreateWallTable()
+        CreateXwkHaiTable()
 
         If xKHAI Is Nothing Then
             If AutoAccess Then
@@ -281,7 +281,7 @@ Partial Public Class Database
     ''' <param name="xKHAI"></param>
     ''' <param name="xSQL"></param>
     ''' <returns></returns>
-    Private Function LoadWalls(ByRef xKHAI() As FileFormat.XWKHAIxStructure, Optional ByVal xSQL As String = "Select * FROM XWKHAI") As Integer
+    Private Function LoadXwkHaiRecords(ByRef xKHAI() As FileFormat.XWKHAIxStructure, Optional ByVal xSQL As String = "Select * FROM XWKHAI") As Integer
 
         Dim rd As SQLiteDataReader = Nothing
         Dim xErrCode As Integer
@@ -402,7 +402,7 @@ Partial Public Class Database
         End Try
 
         '戻り値の設定
-        LoadWalls = xErrCode
+        LoadXwkHaiRecords = xErrCode
 
     End Function
 
@@ -410,15 +410,15 @@ Partial Public Class Database
     ''' 開口情報テーブル作成
     ''' </summary>
     ''' <returns></returns>
-    Private Function CreateWallTable() As Boolean
+    Private Function CreateXwkHaiTable() As Boolean
 
         Dim xSQL As String
         Dim xRtn As Boolean
 
         'コマンドを設定する文字列を作成
         xRtn = True
-        ' These column names must match the INSERT in SaveWalls and the Select Case names in
-        ' LoadWalls.
+        ' These column names must match the INSERT in SaveXwkHaiRecords and the Select Case names in
+        ' LoadXwkHaiRecords.
         xSQL = "CREATE TABLE  IF NOT EXISTS XWKHAI( "
         xSQL = xSQL & "GID INTEGER(8) Primary Key,"
         xSQL = xSQL & "WallID INTEGER(8) ,"
@@ -445,7 +445,7 @@ Partial Public Class Database
         '「XWKHAI」テーブルが存在しない場合は作成する
         Try
             _command.CommandText = xSQL
-            If CType(_command.ExecuteNonQuery(), Integer) < 0 Then
+            If _command.ExecuteNonQuery() < 0 Then
                 'テーブル作成失敗？
                 ClearTable("XWKHAI")
             End If
