@@ -131,7 +131,7 @@ Partial Public Class Database
             WriteDataCheck = ex.ErrorCode
 
         Catch ex As Exception
-            _lastErrorMessage = CStr(ex.Message())
+            _lastErrorMessage = ex.Message()
             WriteDataCheck = 10000
 
         End Try
@@ -215,7 +215,7 @@ Partial Public Class Database
             ReadDataCheck = ex.ErrorCode
 
         Catch ex As Exception
-            _lastErrorMessage = CStr(ex.Message())
+            _lastErrorMessage = ex.Message()
             ReadDataCheck = 10000
 
         Finally
@@ -359,7 +359,7 @@ Partial Public Class Database
             WriteEDIT3D = ex.ErrorCode
 
         Catch ex As Exception
-            _lastErrorMessage = CStr(ex.Message())
+            _lastErrorMessage = ex.Message()
             WriteEDIT3D = 10000
 
         End Try
@@ -467,7 +467,7 @@ Partial Public Class Database
             ReadEDIT3D = ex.ErrorCode
 
         Catch ex As Exception
-            _lastErrorMessage = CStr(ex.Message())
+            _lastErrorMessage = ex.Message()
             ReadEDIT3D = 10000
 
         Finally

@@ -283,7 +283,7 @@ Namespace GarroLor
                 wtab = "EstDrawListBase" & wtab
             End If
 
-            s1 = " WHERE TblID=" & CStr(tblid)
+            s1 = " WHERE TblID=" & tblid
             sqlstr = "Select * FROM " & wtab & s1
 
             Try

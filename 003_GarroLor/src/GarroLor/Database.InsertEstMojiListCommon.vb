@@ -97,7 +97,7 @@ Partial Public Class Database
             If ret > 0 Then ret = 0
 
         Catch ex As System.Data.SQLite.SQLiteException
-            Dim scSQLE As System.Data.SQLite.SQLiteException = CType(ex, System.Data.SQLite.SQLiteException)
+            Dim scSQLE As System.Data.SQLite.SQLiteException = ex
             ' SQLite failures return the library's result code, such as a constraint or
             ' missing-table code, as the function result. _lastErrorMessage is not touched on this
             ' path, so it may still hold the message of an earlier, unrelated failure.
@@ -200,7 +200,7 @@ Partial Public Class Database
             If ret > 0 Then ret = 0
 
         Catch ex As System.Data.SQLite.SQLiteException
-            Dim scSQLE As System.Data.SQLite.SQLiteException = CType(ex, System.Data.SQLite.SQLiteException)
+            Dim scSQLE As System.Data.SQLite.SQLiteException = ex
             ret = scSQLE.ErrorCode
         Catch ex As Exception
             _lastErrorMessage = ex.Message
@@ -283,7 +283,7 @@ Partial Public Class Database
             If ret > 0 Then ret = 0
 
         Catch ex As System.Data.SQLite.SQLiteException
-            Dim scSQLE As System.Data.SQLite.SQLiteException = CType(ex, System.Data.SQLite.SQLiteException)
+            Dim scSQLE As System.Data.SQLite.SQLiteException = ex
             ret = scSQLE.ErrorCode
         Catch ex As Exception
             _lastErrorMessage = ex.Message
@@ -371,7 +371,7 @@ Partial Public Class Database
             If ret > 0 Then ret = 0
 
         Catch ex As System.Data.SQLite.SQLiteException
-            Dim scSQLE As System.Data.SQLite.SQLiteException = CType(ex, System.Data.SQLite.SQLiteException)
+            Dim scSQLE As System.Data.SQLite.SQLiteException = ex
             ret = scSQLE.ErrorCode
         Catch ex As Exception
             _lastErrorMessage = ex.Message
@@ -478,7 +478,7 @@ Partial Public Class Database
             If ret > 0 Then ret = 0
 
         Catch ex As System.Data.SQLite.SQLiteException
-            Dim scSQLE As System.Data.SQLite.SQLiteException = CType(ex, System.Data.SQLite.SQLiteException)
+            Dim scSQLE As System.Data.SQLite.SQLiteException = ex
             ret = scSQLE.ErrorCode
         Catch ex As Exception
             _lastErrorMessage = ex.Message
@@ -537,7 +537,7 @@ Partial Public Class Database
             If ret > 0 Then ret = 0
 
         Catch ex As System.Data.SQLite.SQLiteException
-            Dim scSQLE As System.Data.SQLite.SQLiteException = CType(ex, System.Data.SQLite.SQLiteException)
+            Dim scSQLE As System.Data.SQLite.SQLiteException = ex
             ret = scSQLE.ErrorCode
         Catch ex As Exception
             _lastErrorMessage = ex.Message
@@ -633,7 +633,7 @@ Partial Public Class Database
             If ret > 0 Then ret = 0
 
         Catch ex As System.Data.SQLite.SQLiteException
-            Dim scSQLE As System.Data.SQLite.SQLiteException = CType(ex, System.Data.SQLite.SQLiteException)
+            Dim scSQLE As System.Data.SQLite.SQLiteException = ex
             ret = scSQLE.ErrorCode
         Catch ex As Exception
             _lastErrorMessage = ex.Message
@@ -717,7 +717,7 @@ Partial Public Class Database
             If ret > 0 Then ret = 0
 
         Catch ex As System.Data.SQLite.SQLiteException
-            Dim scSQLE As System.Data.SQLite.SQLiteException = CType(ex, System.Data.SQLite.SQLiteException)
+            Dim scSQLE As System.Data.SQLite.SQLiteException = ex
             ret = scSQLE.ErrorCode
         Catch ex As Exception
             _lastErrorMessage = ex.Message

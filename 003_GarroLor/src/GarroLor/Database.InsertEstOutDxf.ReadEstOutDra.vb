@@ -435,7 +435,7 @@ Partial Public Class Database
 
         ' TableID is an Integer, so it can be joined into the SQL text directly. Only the first
         ' matching row is read.
-        sWhere = " WHERE TblID=" & CStr(TableID)
+        sWhere = " WHERE TblID=" & TableID
         'SQL文の作成
 
         sSQL = "Select * FROM " & sTable & sWhere

@@ -252,14 +252,14 @@ Partial Public Class Database
             _command.Parameters.Clear()
             'パラメータ設定
             _command.Parameters.Add("@TblID", DbType.Int16).Value = TblID
-            _command.Parameters.Add("@TitleFGG", DbType.String).Value = CStr(EstZumen.TitleFGG)
-            _command.Parameters.Add("@TitleCFG", DbType.String).Value = CStr(EstZumen.TitleCFG)
-            _command.Parameters.Add("@TitleGGG", DbType.String).Value = CStr(EstZumen.TitleGGG)
-            _command.Parameters.Add("@TitleCGG", DbType.String).Value = CStr(EstZumen.TitleCGG)
-            _command.Parameters.Add("@TitleFBB", DbType.String).Value = CStr(EstZumen.TitleFBB)
-            _command.Parameters.Add("@TitleCFB", DbType.String).Value = CStr(EstZumen.TitleCFB)
-            _command.Parameters.Add("@TitleBBB", DbType.String).Value = CStr(EstZumen.TitleBBB)
-            _command.Parameters.Add("@TitleCBB", DbType.String).Value = CStr(EstZumen.TitleCBB)
+            _command.Parameters.Add("@TitleFGG", DbType.String).Value = EstZumen.TitleFGG
+            _command.Parameters.Add("@TitleCFG", DbType.String).Value = EstZumen.TitleCFG
+            _command.Parameters.Add("@TitleGGG", DbType.String).Value = EstZumen.TitleGGG
+            _command.Parameters.Add("@TitleCGG", DbType.String).Value = EstZumen.TitleCGG
+            _command.Parameters.Add("@TitleFBB", DbType.String).Value = EstZumen.TitleFBB
+            _command.Parameters.Add("@TitleCFB", DbType.String).Value = EstZumen.TitleCFB
+            _command.Parameters.Add("@TitleBBB", DbType.String).Value = EstZumen.TitleBBB
+            _command.Parameters.Add("@TitleCBB", DbType.String).Value = EstZumen.TitleCBB
             ' Numeric values are bound as Double and on/off and order values as Int16. Text values
             ' go through CStr before binding.
             _command.Parameters.Add("@Scale", DbType.Double).Value = EstZumen.Scale
@@ -276,16 +276,16 @@ Partial Public Class Database
             _command.Parameters.Add("@WakuHeight3", DbType.Double).Value = EstZumen.WakuHeight3
             _command.Parameters.Add("@WakuHeight4", DbType.Double).Value = EstZumen.WakuHeight4
             _command.Parameters.Add("@NoDataDraw", DbType.Int16).Value = EstZumen.NoDataDraw
-            _command.Parameters.Add("@ItemText1", DbType.String).Value = CStr(EstZumen.ItemText1)
-            _command.Parameters.Add("@ItemText2", DbType.String).Value = CStr(EstZumen.ItemText2)
-            _command.Parameters.Add("@ItemText3", DbType.String).Value = CStr(EstZumen.ItemText3)
-            _command.Parameters.Add("@ItemText4", DbType.String).Value = CStr(EstZumen.ItemText4)
-            _command.Parameters.Add("@ItemText5", DbType.String).Value = CStr(EstZumen.ItemText5)
-            _command.Parameters.Add("@ItemText6", DbType.String).Value = CStr(EstZumen.ItemText6)
-            _command.Parameters.Add("@ItemText7", DbType.String).Value = CStr(EstZumen.ItemText7)
-            _command.Parameters.Add("@ItemText8", DbType.String).Value = CStr(EstZumen.ItemText8)
-            _command.Parameters.Add("@ItemText9", DbType.String).Value = CStr(EstZumen.ItemText9)
-            _command.Parameters.Add("@ItemText10", DbType.String).Value = CStr(EstZumen.ItemText10)
+            _command.Parameters.Add("@ItemText1", DbType.String).Value = EstZumen.ItemText1
+            _command.Parameters.Add("@ItemText2", DbType.String).Value = EstZumen.ItemText2
+            _command.Parameters.Add("@ItemText3", DbType.String).Value = EstZumen.ItemText3
+            _command.Parameters.Add("@ItemText4", DbType.String).Value = EstZumen.ItemText4
+            _command.Parameters.Add("@ItemText5", DbType.String).Value = EstZumen.ItemText5
+            _command.Parameters.Add("@ItemText6", DbType.String).Value = EstZumen.ItemText6
+            _command.Parameters.Add("@ItemText7", DbType.String).Value = EstZumen.ItemText7
+            _command.Parameters.Add("@ItemText8", DbType.String).Value = EstZumen.ItemText8
+            _command.Parameters.Add("@ItemText9", DbType.String).Value = EstZumen.ItemText9
+            _command.Parameters.Add("@ItemText10", DbType.String).Value = EstZumen.ItemText10
             _command.Parameters.Add("@Item1OnOff1", DbType.Int16).Value = EstZumen.Item1OnOff1
             _command.Parameters.Add("@Item1OnOff2", DbType.Int16).Value = EstZumen.Item1OnOff2
             _command.Parameters.Add("@Item1OnOff3", DbType.Int16).Value = EstZumen.Item1OnOff3
@@ -310,11 +310,11 @@ Partial Public Class Database
             _command.Parameters.Add("@Item1Order10", DbType.Int16).Value = EstZumen.Item1Order10
             _command.Parameters.Add("@Item1Order11", DbType.Int16).Value = EstZumen.Item1Order11
             _command.Parameters.Add("@Item1Order12", DbType.Int16).Value = EstZumen.Item1Order12
-            _command.Parameters.Add("@ItemText11", DbType.String).Value = CStr(EstZumen.ItemText11)
-            _command.Parameters.Add("@ItemText12", DbType.String).Value = CStr(EstZumen.ItemText12)
-            _command.Parameters.Add("@ItemText13", DbType.String).Value = CStr(EstZumen.ItemText13)
-            _command.Parameters.Add("@ItemText14", DbType.String).Value = CStr(EstZumen.ItemText14)
-            _command.Parameters.Add("@ItemText15", DbType.String).Value = CStr(EstZumen.ItemText15)
+            _command.Parameters.Add("@ItemText11", DbType.String).Value = EstZumen.ItemText11
+            _command.Parameters.Add("@ItemText12", DbType.String).Value = EstZumen.ItemText12
+            _command.Parameters.Add("@ItemText13", DbType.String).Value = EstZumen.ItemText13
+            _command.Parameters.Add("@ItemText14", DbType.String).Value = EstZumen.ItemText14
+            _command.Parameters.Add("@ItemText15", DbType.String).Value = EstZumen.ItemText15
             _command.Parameters.Add("@DanOnOff5", DbType.Int16).Value = EstZumen.DanOnOff5
             _command.Parameters.Add("@DanOnOff6", DbType.Int16).Value = EstZumen.DanOnOff6
             _command.Parameters.Add("@DanOnOff8", DbType.Int16).Value = EstZumen.DanOnOff8
@@ -472,16 +472,16 @@ Partial Public Class Database
             _command.Parameters.Clear()
             'パラメータ設定
             _command.Parameters.Add("@TblID", DbType.Int16).Value = TblID
-            _command.Parameters.Add("@Title", DbType.String).Value = CStr(EstZumen.Title)
+            _command.Parameters.Add("@Title", DbType.String).Value = EstZumen.Title
             _command.Parameters.Add("@Scale", DbType.Double).Value = EstZumen.Scale
             _command.Parameters.Add("@WakuWidth1", DbType.Double).Value = EstZumen.WakuWidth1
             _command.Parameters.Add("@WakuWidth2", DbType.Double).Value = EstZumen.WakuWidth2
             _command.Parameters.Add("@WakuHeight1", DbType.Double).Value = EstZumen.WakuHeight1
             _command.Parameters.Add("@WakuHeight2", DbType.Double).Value = EstZumen.WakuHeight2
             _command.Parameters.Add("@WakuHeight3", DbType.Double).Value = EstZumen.WakuHeight3
-            _command.Parameters.Add("@ItemText1", DbType.String).Value = CStr(EstZumen.ItemText1)
-            _command.Parameters.Add("@ItemText2", DbType.String).Value = CStr(EstZumen.ItemText2)
-            _command.Parameters.Add("@ItemText3", DbType.String).Value = CStr(EstZumen.ItemText3)
+            _command.Parameters.Add("@ItemText1", DbType.String).Value = EstZumen.ItemText1
+            _command.Parameters.Add("@ItemText2", DbType.String).Value = EstZumen.ItemText2
+            _command.Parameters.Add("@ItemText3", DbType.String).Value = EstZumen.ItemText3
             _command.Parameters.Add("@Item1OnOff1", DbType.Int16).Value = EstZumen.Item1OnOff1
             _command.Parameters.Add("@Item1OnOff2", DbType.Int16).Value = EstZumen.Item1OnOff2
             _command.Parameters.Add("@Item1OnOff3", DbType.Int16).Value = EstZumen.Item1OnOff3
@@ -496,11 +496,11 @@ Partial Public Class Database
             _command.Parameters.Add("@Item1Order5", DbType.Int16).Value = EstZumen.Item1Order5
             _command.Parameters.Add("@Item1Order6", DbType.Int16).Value = EstZumen.Item1Order6
             _command.Parameters.Add("@Item1Order7", DbType.Int16).Value = EstZumen.Item1Order7
-            _command.Parameters.Add("@ItemText4", DbType.String).Value = CStr(EstZumen.ItemText4)
-            _command.Parameters.Add("@ItemText5", DbType.String).Value = CStr(EstZumen.ItemText5)
-            _command.Parameters.Add("@ItemText6", DbType.String).Value = CStr(EstZumen.ItemText6)
-            _command.Parameters.Add("@ItemText7", DbType.String).Value = CStr(EstZumen.ItemText7)
-            _command.Parameters.Add("@ItemText8", DbType.String).Value = CStr(EstZumen.ItemText8)
+            _command.Parameters.Add("@ItemText4", DbType.String).Value = EstZumen.ItemText4
+            _command.Parameters.Add("@ItemText5", DbType.String).Value = EstZumen.ItemText5
+            _command.Parameters.Add("@ItemText6", DbType.String).Value = EstZumen.ItemText6
+            _command.Parameters.Add("@ItemText7", DbType.String).Value = EstZumen.ItemText7
+            _command.Parameters.Add("@ItemText8", DbType.String).Value = EstZumen.ItemText8
             _command.Parameters.Add("@AutoCalcSize", DbType.Int16).Value = EstZumen.AutoCalcSize
             'SQL実行
             _command.CommandText = SQL

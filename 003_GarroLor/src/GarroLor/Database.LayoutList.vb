@@ -26,7 +26,7 @@ Partial Public Class Database
         Dim i As Integer
         ' The row count sizes the array before reading. With two matching rows, KaiData gets slots
         ' 0..2 and 1..2 are filled in.
-        Dim Count As Integer = GetRecordNumber("KaiData", " WHERE ID=" & CStr(LayoutListID) & " AND ZumenNo=" & CStr(ZumenNo))
+        Dim Count As Integer = GetRecordNumber("KaiData", " WHERE ID=" & LayoutListID & " AND ZumenNo=" & ZumenNo)
         If (Count <= 0) Then
             ReDim KaiData(0)
             ' Zero rows is a normal empty result. It returns 0 with KaiData holding only slot 0.
@@ -155,7 +155,7 @@ Partial Public Class Database
                 ' The command object is shared, so its parameters are cleared and rebound on every
                 ' pass before the text is set.
                 _command.CommandText = sql
-                RecNo = CType(_command.ExecuteNonQuery(), Integer)
+                RecNo = _command.ExecuteNonQuery()
                 ' ExecuteNonQuery returns the number of rows affected. Any positive count is
                 ' folded into the success code 0.
                 If (RecNo > 0) Then RecNo = 0
@@ -258,7 +258,7 @@ Partial Public Class Database
                 _command.Parameters.Add("@TableVersion", DbType.Int32).Value = 1
 
                 _command.CommandText = sql
-                RecNo = CType(_command.ExecuteNonQuery(), Integer)
+                RecNo = _command.ExecuteNonQuery()
                 If (RecNo > 0) Then RecNo = 0
             Next
 
@@ -322,7 +322,7 @@ Partial Public Class Database
                 _command.Parameters.Add("@TableVersion", DbType.Int32).Value = FugoData(i).TableVersion
 
                 _command.CommandText = sql
-                RecNo = CType(_command.ExecuteNonQuery(), Integer)
+                RecNo = _command.ExecuteNonQuery()
                 If (RecNo > 0) Then RecNo = 0
             Next
 
@@ -377,7 +377,7 @@ Partial Public Class Database
                 _command.Parameters.Add("@TableVersion", DbType.Int32).Value = KaiData(i).TableVersion
 
                 _command.CommandText = sql
-                RecNo = CType(_command.ExecuteNonQuery(), Integer)
+                RecNo = _command.ExecuteNonQuery()
                 If (RecNo > 0) Then RecNo = 0
             Next
 

@@ -32,7 +32,7 @@ Partial Public Class Database
         End If
 
         'WHERE句
-        wWHERE = " WHERE TblID=" & CStr(TblID)
+        wWHERE = " WHERE TblID=" & TblID
 
         'SQL文の設定
         wSQL = "Select * FROM " & TblName & wWHERE
@@ -180,7 +180,7 @@ Partial Public Class Database
         End If
 
         'WHERE句
-        wWHERE = " WHERE TblID=" & CStr(TblID)
+        wWHERE = " WHERE TblID=" & TblID
 
         'SQL文の設定
         wSQL = "Select * FROM " & TblName & wWHERE

@@ -38,7 +38,7 @@ Partial Public Class Database
 
         ' intTblID is an Integer, so CStr gives only digits and an optional minus sign. For
         ' example, 42 gives " WHERE TblID=42" and -5 gives " WHERE TblID=-5".
-        strWhere = " WHERE TblID=" & CStr(intTblID)
+        strWhere = " WHERE TblID=" & intTblID
 
         '取り込むSQL文の作成
         strCmd = "Select * FROM " & strtable & strWhere
@@ -285,7 +285,7 @@ Partial Public Class Database
         Catch ex As System.Data.SQLite.SQLiteException
             ' SQLite failures return the provider's error code instead of 10000, and they leave
             ' _lastErrorMessage unchanged.
-            intRC = CInt(ex.ErrorCode)
+            intRC = ex.ErrorCode
         Catch ex As Exception
             _lastErrorMessage = ex.Message
             ' The same 10000 used for "no record" is reused here. The two cases can only be told

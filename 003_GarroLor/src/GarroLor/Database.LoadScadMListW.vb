@@ -27,7 +27,7 @@ Partial Public Class Database
         End If
         ' CStr of an Integer yields only digits and an optional minus sign, so the clause stays a
         ' numeric comparison on TblID.
-        wherecommand = " WHERE TblID=" & CStr(selecttable)
+        wherecommand = " WHERE TblID=" & selecttable
 
 
         selectcommand = "Select * FROM " & selectbase & wherecommand

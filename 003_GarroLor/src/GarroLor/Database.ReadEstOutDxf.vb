@@ -47,7 +47,7 @@ Partial Public Class Database
         End If
         '
         Sel_Where = " WHERE " _
-                    & "TblID" & "=" & CStr(iTblID)
+                    & "TblID" & "=" & iTblID
         '
         SqlSel = "Select" & " " & "*" & " " _
                 & "FROM" & " " _

@@ -56,7 +56,7 @@ Partial Public Class Database
                     For i = 0 To dr.FieldCount - 1
                         ' NULL columns are skipped, leaving the defaults that the constructor gave
                         ' that field.
-                        If CBool(dr.IsDBNull(i)) = False Then
+                        If dr.IsDBNull(i) = False Then
                             Dim k As String = dr.GetName(i)
                             Select Case k
                                 Case "ID" : .ID = CInt(dr("ID"))

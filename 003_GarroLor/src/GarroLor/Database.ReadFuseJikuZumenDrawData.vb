@@ -36,7 +36,7 @@ Partial Public Class Database
             DrawtableName = "FuseJikuZumenLine"
             ' Rows are picked by the ID column matching LayID, not by the LayerID column that is
             ' read into each item below.
-            sql = "Select * FROM " & DrawtableName & " WHERE ID=" & CStr(LayID) & " AND ZumenNo=" & CStr(ZumenNo)
+            sql = "Select * FROM " & DrawtableName & " WHERE ID=" & LayID & " AND ZumenNo=" & ZumenNo
             _command.CommandText = sql
             ' The shared _command is reused by every block here, and each block replaces its
             ' CommandText before running it.
@@ -107,7 +107,7 @@ Partial Public Class Database
             DrawtableName = "FuseJikuZumenCircle"
             ' Each table is read in its own Try, so a failure in an earlier table does not stop
             ' this one, but the error still counts in the final result.
-            sql = "Select * FROM " & DrawtableName & " WHERE ID=" & CStr(LayID) & " AND ZumenNo=" & CStr(ZumenNo)
+            sql = "Select * FROM " & DrawtableName & " WHERE ID=" & LayID & " AND ZumenNo=" & ZumenNo
             _command.CommandText = sql
             rs = _command.ExecuteReader
 
@@ -164,7 +164,7 @@ Partial Public Class Database
         Try
             '図面コマンドテーブル名を設定
             DrawtableName = "FuseJikuZumenText"
-            sql = "Select * FROM " & DrawtableName & " WHERE ID=" & CStr(LayID) & " AND ZumenNo=" & CStr(ZumenNo)
+            sql = "Select * FROM " & DrawtableName & " WHERE ID=" & LayID & " AND ZumenNo=" & ZumenNo
             _command.CommandText = sql
             rs = _command.ExecuteReader
 
@@ -217,7 +217,7 @@ Partial Public Class Database
         Try
             '図面コマンドテーブル名を設定
             DrawtableName = "FuseJikuZumenSunpo"
-            sql = "Select * FROM " & DrawtableName & " WHERE ID=" & CStr(LayID) & " AND ZumenNo=" & CStr(ZumenNo)
+            sql = "Select * FROM " & DrawtableName & " WHERE ID=" & LayID & " AND ZumenNo=" & ZumenNo
             _command.CommandText = sql
             rs = _command.ExecuteReader
 
@@ -292,7 +292,7 @@ Partial Public Class Database
         Try
             '図面コマンドテーブル名を設定
             DrawtableName = "FuseJikuZumenSekoTag"
-            sql = "Select * FROM " & DrawtableName & " WHERE ID=" & CStr(LayID) & " AND ZumenNo=" & CStr(ZumenNo)
+            sql = "Select * FROM " & DrawtableName & " WHERE ID=" & LayID & " AND ZumenNo=" & ZumenNo
             _command.CommandText = sql
             rs = _command.ExecuteReader
 

@@ -286,8 +286,8 @@ Partial Public Class Database
                 _command.Parameters.Add("@ID", DbType.Int32).Value = rdata(i).ID
                 _command.Parameters.Add("@Fugo", DbType.String).Value = rdata(i).Fugo
                 ' L and H are converted to Double before binding.
-                _command.Parameters.Add("@L", DbType.Double).Value = CDbl(rdata(i).L)
-                _command.Parameters.Add("@H", DbType.Double).Value = CDbl(rdata(i).H)
+                _command.Parameters.Add("@L", DbType.Double).Value = rdata(i).L
+                _command.Parameters.Add("@H", DbType.Double).Value = rdata(i).H
                 _command.Parameters.Add("@DelAreaFlag", DbType.Int16).Value = rdata(i).DelAreaFlag
                 _command.Parameters.Add("@DelVolFlag", DbType.Int16).Value = rdata(i).DelVolFlag
 

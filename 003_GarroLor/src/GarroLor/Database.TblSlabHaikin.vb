@@ -20,7 +20,7 @@ Partial Public Class Database
         Dim i As Integer
 
         ReDim TblWallHaikinx(0)
-        Wc = " WHERE TblID=" & CStr(tn)
+        Wc = " WHERE TblID=" & tn
         Reccount = GetRecordNumber("TblWallHaikin", Wc)
         If Reccount < 1 Then
             Return 0

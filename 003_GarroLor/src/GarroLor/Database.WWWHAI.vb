@@ -437,7 +437,7 @@ Partial Public Class Database
                         End If
                     End If
                     'WWKHAI読み込み
-                    cx = "SELECT * FROM WWKHAI WHERE WallID=" & CStr(rdatas(i).GroupId11)
+                    cx = "SELECT * FROM WWKHAI WHERE WallID=" & rdatas(i).GroupId11
                     LoadWallRecords(rdatas(i).Open, cx)
                 Next
 

@@ -291,22 +291,22 @@ Partial Public Class Database
                     _command.Parameters.Add("@Fugo", DbType.String).Value = aryData(i).Fugo
                     _command.Parameters.Add("@SYU", DbType.String).Value = aryData(i).Type4
                     _command.Parameters.Add("@KTYP", DbType.Int16).Value = aryData(i).Category
-                    _command.Parameters.Add("@XLL", DbType.Double).Value = CDbl(aryData(i).StartX)
-                    _command.Parameters.Add("@YLL", DbType.Double).Value = CDbl(aryData(i).StartY)
+                    _command.Parameters.Add("@XLL", DbType.Double).Value = aryData(i).StartX
+                    _command.Parameters.Add("@YLL", DbType.Double).Value = aryData(i).StartY
                     _command.Parameters.Add("@XIT", DbType.String).Value = aryData(i).StartXMode
                     _command.Parameters.Add("@YIT", DbType.String).Value = aryData(i).StartYMode
-                    _command.Parameters.Add("@WWW", DbType.Double).Value = CDbl(aryData(i).Width9)
-                    _command.Parameters.Add("@HHH", DbType.Double).Value = CDbl(aryData(i).Height11)
+                    _command.Parameters.Add("@WWW", DbType.Double).Value = aryData(i).Width9
+                    _command.Parameters.Add("@HHH", DbType.Double).Value = aryData(i).Height11
                     _command.Parameters.Add("@GUID", DbType.String).Value = aryData(i).GUID
                     _command.Parameters.Add("@OpenTTEK_NUM", DbType.Int16).Value = aryData(i).OpenTTEK.NUM
                     _command.Parameters.Add("@OpenTTEK_KEI", DbType.String).Value = aryData(i).OpenTTEK.KEI
-                    _command.Parameters.Add("@OpenTTEK_Length", DbType.Double).Value = CDbl(aryData(i).OpenTTEK.Length)
+                    _command.Parameters.Add("@OpenTTEK_Length", DbType.Double).Value = aryData(i).OpenTTEK.Length
                     _command.Parameters.Add("@OpenYTEK_NUM", DbType.Int16).Value = aryData(i).OpenYTEK.NUM
                     _command.Parameters.Add("@OpenYTEK_KEI", DbType.String).Value = aryData(i).OpenYTEK.KEI
-                    _command.Parameters.Add("@OpenYTEK_Length", DbType.Double).Value = CDbl(aryData(i).OpenYTEK.Length)
+                    _command.Parameters.Add("@OpenYTEK_Length", DbType.Double).Value = aryData(i).OpenYTEK.Length
                     _command.Parameters.Add("@OpenNTEK_NUM", DbType.Int16).Value = aryData(i).OpenNTEK.NUM
                     _command.Parameters.Add("@OpenNTEK_KEI", DbType.String).Value = aryData(i).OpenNTEK.KEI
-                    _command.Parameters.Add("@OpenNTEK_Length", DbType.Double).Value = CDbl(aryData(i).OpenNTEK.Length)
+                    _command.Parameters.Add("@OpenNTEK_Length", DbType.Double).Value = aryData(i).OpenNTEK.Length
 
                     _command.CommandText = treeview_str
                     ' numResult is overwritten for each row, so after the loop it holds the

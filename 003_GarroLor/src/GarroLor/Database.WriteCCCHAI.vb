@@ -160,8 +160,8 @@ Partial Public Class Database
                     ' Only data_old(1) is compared below, so when several rows match, the others
                     ' are ignored.
                     SQLStr = "SELECT * FROM CCCHAI" _
-                            & " WHERE GID=" & CStr(wdata(i).GroupId3) _
-                            & " OR (BNodeID=" & CStr(wdata(i).BNodeID) & " AND TNodeID=" & CStr(wdata(i).TNodeID) & ")"
+                            & " WHERE GID=" & wdata(i).GroupId3 _
+                            & " OR (BNodeID=" & wdata(i).BNodeID & " AND TNodeID=" & wdata(i).TNodeID & ")"
                     rc = ReadCCCHAI(data_old, SQLStr)
                 End If
                 ' A nonzero read result counts as no previous record, and the entry is logged as

@@ -71,15 +71,15 @@ Partial Public Class Database
                     GGhaiO(1) = Nothing
                 Else
                     ' WHERE
-                    Sql = "SELECT * FROM GGGHAI WHERE GID=" & CStr(wdata(x).GroupId6)
+                    Sql = "SELECT * FROM GGGHAI WHERE GID=" & wdata(x).GroupId6
                     '   GID=@GID または
-                    Sql &= " OR (SNodeID=" & CStr(wdata(x).SNodeID)
+                    Sql &= " OR (SNodeID=" & wdata(x).SNodeID
                     '   (@SNodeID=SNodeID AND @ENodeID=ENodeID) または
-                    Sql &= " AND ENodeID=" & CStr(wdata(x).ENodeID) & ")"
+                    Sql &= " AND ENodeID=" & wdata(x).ENodeID & ")"
                     '   (@SNodeID=ENodeID AND @ENodeID=SNodeID)する。
-                    Sql &= " OR (SNodeID=" & CStr(wdata(x).ENodeID)
+                    Sql &= " OR (SNodeID=" & wdata(x).ENodeID
                     '   WHEREに該当するGGGHAIレコードがない場合はGGHAI()はNullにする
-                    Sql &= " And ENodeID=" & CStr(wdata(x).SNodeID) & ")"
+                    Sql &= " And ENodeID=" & wdata(x).SNodeID & ")"
                     RtnCode = ReadGGGHAI(GGhaiO, Sql)
                 End If
 

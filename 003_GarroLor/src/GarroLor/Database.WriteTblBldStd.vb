@@ -57,7 +57,7 @@ Partial Public Class Database
         WriteTblBldStd = InsertItem("Rebar.SiguHoop.Pitch", _
                        CStr(wdata.Rebar.SiguHoop.Pitch), "Double", "")
         WriteTblBldStd = InsertItem("Rebar.SiguHoop.Mate", _
-                       CStr(wdata.Rebar.SiguHoop.Mate), "String", "")
+                       wdata.Rebar.SiguHoop.Mate, "String", "")
         WriteTblBldStd = InsertItem("Rebar.GBtmAnchor", _
                        CStr(wdata.Rebar.GBtmAnchor), "Integer", "")
         WriteTblBldStd = InsertItem("Rebar.CTopHook", _
@@ -68,37 +68,37 @@ Partial Public Class Database
         ' Index 0 and any higher elements are not stored, so widening these arrays needs new rows
         ' here.
         WriteTblBldStd = InsertItem("Rebar.ColumnTeichaku.U(1)", _
-                       CStr(wdata.Rebar.ColumnTeichaku.U(1)), "String", "")
+                       wdata.Rebar.ColumnTeichaku.U(1), "String", "")
         WriteTblBldStd = InsertItem("Rebar.ColumnTeichaku.U(2)", _
-                       CStr(wdata.Rebar.ColumnTeichaku.U(2)), "String", "")
+                       wdata.Rebar.ColumnTeichaku.U(2), "String", "")
         WriteTblBldStd = InsertItem("Rebar.ColumnTeichaku.D(1)", _
-                       CStr(wdata.Rebar.ColumnTeichaku.D(1)), "String", "")
+                       wdata.Rebar.ColumnTeichaku.D(1), "String", "")
         WriteTblBldStd = InsertItem("Rebar.ColumnTeichaku.D(2)", _
-                       CStr(wdata.Rebar.ColumnTeichaku.D(2)), "String", "")
+                       wdata.Rebar.ColumnTeichaku.D(2), "String", "")
         WriteTblBldStd = InsertItem("Rebar.ColumnTeichaku.L(1)", _
-                       CStr(wdata.Rebar.ColumnTeichaku.L(1)), "String", "")
+                       wdata.Rebar.ColumnTeichaku.L(1), "String", "")
         WriteTblBldStd = InsertItem("Rebar.ColumnTeichaku.L(2)", _
-                       CStr(wdata.Rebar.ColumnTeichaku.L(2)), "String", "")
+                       wdata.Rebar.ColumnTeichaku.L(2), "String", "")
         WriteTblBldStd = InsertItem("Rebar.ColumnTeichaku.R(1)", _
-                       CStr(wdata.Rebar.ColumnTeichaku.R(1)), "String", "")
+                       wdata.Rebar.ColumnTeichaku.R(1), "String", "")
         WriteTblBldStd = InsertItem("Rebar.ColumnTeichaku.R(2)", _
-                       CStr(wdata.Rebar.ColumnTeichaku.R(2)), "String", "")
+                       wdata.Rebar.ColumnTeichaku.R(2), "String", "")
         WriteTblBldStd = InsertItem("Rebar.ColumnTeichaku.Cir", _
-                       CStr(wdata.Rebar.ColumnTeichaku.Cir), "String", "")
+                       wdata.Rebar.ColumnTeichaku.Cir, "String", "")
         WriteTblBldStd = InsertItem("Rebar.GirderTeichaku.MinKei", _
                        CStr(wdata.Rebar.GirderTeichaku.MinKei), "Integer", "")
         WriteTblBldStd = InsertItem("Rebar.GirderTeichaku.U(1)", _
-                       CStr(wdata.Rebar.GirderTeichaku.U(1)), "String", "")
+                       wdata.Rebar.GirderTeichaku.U(1), "String", "")
         WriteTblBldStd = InsertItem("Rebar.GirderTeichaku.U(2)", _
-                       CStr(wdata.Rebar.GirderTeichaku.U(2)), "String", "")
+                       wdata.Rebar.GirderTeichaku.U(2), "String", "")
         WriteTblBldStd = InsertItem("Rebar.GirderTeichaku.U(3)", _
-                       CStr(wdata.Rebar.GirderTeichaku.U(3)), "String", "")
+                       wdata.Rebar.GirderTeichaku.U(3), "String", "")
         WriteTblBldStd = InsertItem("Rebar.GirderTeichaku.D(1)", _
-                       CStr(wdata.Rebar.GirderTeichaku.D(1)), "String", "")
+                       wdata.Rebar.GirderTeichaku.D(1), "String", "")
         WriteTblBldStd = InsertItem("Rebar.GirderTeichaku.D(2)", _
-                       CStr(wdata.Rebar.GirderTeichaku.D(2)), "String", "")
+                       wdata.Rebar.GirderTeichaku.D(2), "String", "")
         WriteTblBldStd = InsertItem("Rebar.GirderTeichaku.D(3)", _
-                       CStr(wdata.Rebar.GirderTeichaku.D(3)), "String", "")
+                       wdata.Rebar.GirderTeichaku.D(3), "String", "")
         WriteTblBldStd = InsertItem("Rebar.GirderTeichaku.Top", _
                        CStr(wdata.Rebar.GirderTeichaku.Top), "Integer", "")
         WriteTblBldStd = InsertItem("Rebar.GirderTeichaku.Btm", _

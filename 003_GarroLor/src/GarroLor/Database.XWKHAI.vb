@@ -50,7 +50,7 @@ Partial Public Class Database
             ' The upgrade branch runs only when ExecuteNonQuery returns a negative value. Each
             ' AddColumn failure is swallowed, so a column that already exists does not stop the
             ' rest.
-            If CType(_command.ExecuteNonQuery(), Integer) < 0 Then
+            If _command.ExecuteNonQuery() < 0 Then
                 'テーブル作成失敗？
                 Dim xTName As String
                 xTName = "XWWHAI"
@@ -108,7 +108,7 @@ Partial Public Class Database
         '「XWWPOINT」テーブルが存在しない場合は作成する
         Try
             _command.CommandText = xSQL
-            If CType(_command.ExecuteNonQuery(), Integer) < 0 Then
+            If _command.ExecuteNonQuery() < 0 Then
                 'テーブル作成失敗？
                 ClearTable("XWWPOINT")
             End If
@@ -219,22 +219,22 @@ Partial Public Class Database
                     .Parameters.Add("@Fugo", System.Data.DbType.String).Value = xKHAI(i).Fugo
                     .Parameters.Add("@SYU", System.Data.DbType.String).Value = xKHAI(i).Type5
                     .Parameters.Add("@KTYP", System.Data.DbType.Int16).Value = xKHAI(i).Category
-                    .Parameters.Add("@XLL", System.Data.DbType.Double).Value = CDbl(xKHAI(i).StartX)
-                    .Parameters.Add("@YLL", System.Data.DbType.Double).Value = CDbl(xKHAI(i).StartY)
+                    .Parameters.Add("@XLL", System.Data.DbType.Double).Value = xKHAI(i).StartX
+                    .Parameters.Add("@YLL", System.Data.DbType.Double).Value = xKHAI(i).StartY
                     .Parameters.Add("@XIT", System.Data.DbType.String).Value = xKHAI(i).StartXMode
                     .Parameters.Add("@YIT", System.Data.DbType.String).Value = xKHAI(i).StartYMode
-                    .Parameters.Add("@WWW", System.Data.DbType.Double).Value = CDbl(xKHAI(i).Width10)
-                    .Parameters.Add("@HHH", System.Data.DbType.Double).Value = CDbl(xKHAI(i).Height12)
+                    .Parameters.Add("@WWW", System.Data.DbType.Double).Value = xKHAI(i).Width10
+                    .Parameters.Add("@HHH", System.Data.DbType.Double).Value = xKHAI(i).Height12
                     .Parameters.Add("@GUID", System.Data.DbType.String).Value = xKHAI(i).GUID
                     .Parameters.Add("@OpenTTEK_NUM", System.Data.DbType.Int16).Value = xKHAI(i).OpenTTEK.NUM
                     .Parameters.Add("@OpenTTEK_KEI", System.Data.DbType.String).Value = xKHAI(i).OpenTTEK.KEI
-                    .Parameters.Add("@OpenTTEK_Length", System.Data.DbType.Double).Value = CDbl(xKHAI(i).OpenTTEK.Length)
+                    .Parameters.Add("@OpenTTEK_Length", System.Data.DbType.Double).Value = xKHAI(i).OpenTTEK.Length
                     .Parameters.Add("@OpenYTEK_NUM", System.Data.DbType.Int16).Value = xKHAI(i).OpenYTEK.NUM
                     .Parameters.Add("@OpenYTEK_KEI", System.Data.DbType.String).Value = xKHAI(i).OpenYTEK.KEI
-                    .Parameters.Add("@OpenYTEK_Length", System.Data.DbType.Double).Value = CDbl(xKHAI(i).OpenYTEK.Length)
+                    .Parameters.Add("@OpenYTEK_Length", System.Data.DbType.Double).Value = xKHAI(i).OpenYTEK.Length
                     .Parameters.Add("@OpenNTEK_NUM", System.Data.DbType.Int16).Value = xKHAI(i).OpenNTEK.NUM
                     .Parameters.Add("@OpenNTEK_KEI", System.Data.DbType.String).Value = xKHAI(i).OpenNTEK.KEI
-                    .Parameters.Add("@OpenNTEK_Length", System.Data.DbType.Double).Value = CDbl(xKHAI(i).OpenNTEK.Length)
+                    .Parameters.Add("@OpenNTEK_Length", System.Data.DbType.Double).Value = xKHAI(i).OpenNTEK.Length
 
                     .CommandText = xSQL
                     'SQL実行
@@ -445,7 +445,7 @@ Partial Public Class Database
         '「XWKHAI」テーブルが存在しない場合は作成する
         Try
             _command.CommandText = xSQL
-            If CType(_command.ExecuteNonQuery(), Integer) < 0 Then
+            If _command.ExecuteNonQuery() < 0 Then
                 'テーブル作成失敗？
                 ClearTable("XWKHAI")
             End If
