@@ -4327,7 +4327,7 @@ Dist As Double, ByRef pv As Point2D)
 
         Ri = 0
         decNum = Number
-        Ri = CType(Fix(decNum), Single)
+        Ri = Fix(decNum)
 
         CalcRaiseDecimales = Ri
 

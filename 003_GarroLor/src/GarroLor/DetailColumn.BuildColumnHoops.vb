@@ -813,7 +813,7 @@ Partial Public Class DetailColumn
                         End If
                         vecZ = OtherCTeityaku(mate).VecZ
                         hookType = 1
-                        Detail3D.SetRebarMaterialData(gradeNo, gradeName, 0, 0, hookType, matText, matVal1, anchorFactor, matVal3, matVal4, matVal5, "D" & CStr(CTeityaku(k).Tkei))
+                        Detail3D.SetRebarMaterialData(gradeNo, gradeName, 0, 0, hookType, matText, matVal1, anchorFactor, matVal3, matVal4, matVal5, "D" & CTeityaku(k).Tkei)
                         ' anchorLen is Tkei times the anchorage factor read for hookType 1. It is
                         ' recomputed per bar and reduced later by the straight and bent parts of a
                         ' hook.
@@ -835,7 +835,7 @@ Partial Public Class DetailColumn
                     End If
                 Else
                     hookType = 1
-                    Detail3D.SetRebarMaterialData(gradeNo, gradeName, 0, 0, hookType, matText, matVal1, anchorFactor, matVal3, matVal4, matVal5, "D" & CStr(CTeityaku(k).Tkei))
+                    Detail3D.SetRebarMaterialData(gradeNo, gradeName, 0, 0, hookType, matText, matVal1, anchorFactor, matVal3, matVal4, matVal5, "D" & CTeityaku(k).Tkei)
                     anchorLen = CTeityaku(k).Tkei * anchorFactor
                     baseX = CTeityaku(k).PosX
                     baseY = CTeityaku(k).PosY
@@ -1039,7 +1039,7 @@ Partial Public Class DetailColumn
                             elements(elemIndex) = New ColumnElement With {.CCDanmeFlag = 1, .Kind = 14, .Thickness = CInt(barSize), .TekMark = TCode, .PointNum = 8, _
                                 .Det3DRec = CTeityaku(k).Det3DRec, .PosFlag = _detailStructure.Shukins(CTeityaku(k).Rec).MainPointNot, _
                                 .ShukinRec = CTeityaku(k).Rec, .ShukinNo = CTeityaku(k).ShukinNo, .PlateType = (plateNo + 1) * 10 + 1, _
-                                .PlateFlag = CStr(barSize) & ":" & CStr(plateSize) & "*" & CStr(plateW) & "*" & CStr(plateH) & "*" & CStr(plateZ1) & "*" & CStr(plateZ2) & "*" & CStr(plateT)}
+                                .PlateFlag = barSize & ":" & plateSize & "*" & plateW & "*" & plateH & "*" & plateZ1 & "*" & plateZ2 & "*" & plateT}
                             ReDim elements(elemIndex).Points(8)
                             CoordTool.CalcCrossLinePlane(baseX, baseY, baseZ, tipX, tipY, tipZ, 0, 0, 1, -(plateZ - plateZ2), centerX, centerY, centerZ)
                             For pn = 1 To 4
@@ -1068,7 +1068,7 @@ Partial Public Class DetailColumn
                             elements(elemIndex) = New ColumnElement With {.CCDanmeFlag = 1, .Kind = 14, .Thickness = CInt(barSize), .TekMark = TCode, .PointNum = 8, _
                                 .Det3DRec = CTeityaku(k).Det3DRec, .PosFlag = _detailStructure.Shukins(CTeityaku(k).Rec).MainPointNot, _
                                 .ShukinRec = CTeityaku(k).Rec, .ShukinNo = CTeityaku(k).ShukinNo, .PlateType = (plateNo + 1) * 10 + 2, _
-                                .PlateFlag = CStr(barSize) & ":" & CStr(plateSize) & "*" & CStr(plateW) & "*" & CStr(plateH) & "*" & CStr(plateZ1) & "*" & CStr(plateZ2) & "*" & CStr(plateT)}
+                                .PlateFlag = barSize & ":" & plateSize & "*" & plateW & "*" & plateH & "*" & plateZ1 & "*" & plateZ2 & "*" & plateT}
                             ReDim elements(elemIndex).Points(8)
                             CoordTool.CalcCrossLinePlane(baseX, baseY, baseZ, tipX, tipY, tipZ, 0, 0, 1, -(plateZ - plateZ1), centerX, centerY, centerZ)
                             For pn = 1 To 4
@@ -1241,7 +1241,7 @@ Partial Public Class DetailColumn
                         End If
                         vecZ = OtherCTeityaku(k).VecZ
                         hookType = 1
-                        Detail3D.SetRebarMaterialData(gradeNo, gradeName, 0, 0, hookType, matText, matVal1, anchorFactor, matVal3, matVal4, matVal5, "D" & CStr(OtherCTeityaku(k).Tkei))
+                        Detail3D.SetRebarMaterialData(gradeNo, gradeName, 0, 0, hookType, matText, matVal1, anchorFactor, matVal3, matVal4, matVal5, "D" & OtherCTeityaku(k).Tkei)
                         anchorLen = OtherCTeityaku(k).Tkei * anchorFactor
                         baseX = OtherCTeityaku(k).PosX
                         baseY = OtherCTeityaku(k).PosY
@@ -1259,7 +1259,7 @@ Partial Public Class DetailColumn
                     End If
                 Else
                     hookType = 1
-                    Detail3D.SetRebarMaterialData(gradeNo, gradeName, 0, 0, hookType, matText, matVal1, anchorFactor, matVal3, matVal4, matVal5, "D" & CStr(OtherCTeityaku(k).Tkei))
+                    Detail3D.SetRebarMaterialData(gradeNo, gradeName, 0, 0, hookType, matText, matVal1, anchorFactor, matVal3, matVal4, matVal5, "D" & OtherCTeityaku(k).Tkei)
                     anchorLen = OtherCTeityaku(k).Tkei * anchorFactor
                     baseX = OtherCTeityaku(k).PosX
                     baseY = OtherCTeityaku(k).PosY

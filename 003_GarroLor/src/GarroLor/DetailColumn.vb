@@ -83,7 +83,7 @@ Partial Public Class DetailColumn
             ' slot 1.
             Dim details(DetNum) As FileFormat.Detail3DArrayxStructure
             ' A clone is returned because _detailResult is shared and the next call rebuilds it.
-            details(DetNum) = CType(_detailResult.Clone, FileFormat.Detail3DArrayxStructure)
+            details(DetNum) = _detailResult.Clone
             BuildDetails = details
         End If
     End Function
@@ -173,18 +173,18 @@ Partial Public Class DetailColumn
         If Not (_detailResult Is Nothing) Then
             DetNum += 1
             ReDim details(DetNum)
-            details(DetNum) = CType(_detailResult.Clone, FileFormat.Detail3DArrayxStructure)
+            details(DetNum) = _detailResult.Clone
             BuildDetailsFromPolygon = details
 
             ' The count is raised before storing, so DetailArray must already be large enough for
             ' the new index. It is not grown here.
             Detail3D.DetailCount += 1
-            JobData.DetailArray(Detail3D.DetailCount) = CType(_detailResult.Clone, FileFormat.Detail3DArrayxStructure)
+            JobData.DetailArray(Detail3D.DetailCount) = _detailResult.Clone
 
         End If
         If Not (_detailResult Is Nothing) Then
             ' The returned element is cloned again here, before BuildColumnRebar runs.
-            _detailStructure = CType(details(DetNum).Clone, FileFormat.Detail3DArrayxStructure)
+            _detailStructure = details(DetNum).Clone
 
             'ハッチング処理
             BuildColumnRebar(PolygonLine)

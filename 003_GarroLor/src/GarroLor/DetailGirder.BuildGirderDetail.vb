@@ -741,17 +741,17 @@ Partial Public Class DetailGirder
 							' With several solids (j not 1), a match on the end node builds only
 							' solid 3 and a match on the start node builds only solid 2. A single
 							' solid is built on either match. In VB, And binds tighter than Or.
-							If Detail3D.ProgressCountA = YB_ENX And Detail3D.ProgressCountB = YB_ENY And Detail3D.ProgressCountC = TMP_Z AndAlso (CBool(j = 1) = False And JCnt = 3 Or CBool(j = 1) = True) Then
+							If Detail3D.ProgressCountA = YB_ENX And Detail3D.ProgressCountB = YB_ENY And Detail3D.ProgressCountC = TMP_Z AndAlso ((j = 1) = False And JCnt = 3 Or (j = 1) = True) Then
 								Err = True
 							End If
-							If Detail3D.ProgressCountA = YB_STX And Detail3D.ProgressCountB = YB_STY And Detail3D.ProgressCountC = TMP_Z AndAlso (CBool(j = 1) = False And JCnt = 2 Or CBool(j = 1) = True) Then
+							If Detail3D.ProgressCountA = YB_STX And Detail3D.ProgressCountB = YB_STY And Detail3D.ProgressCountC = TMP_Z AndAlso ((j = 1) = False And JCnt = 2 Or (j = 1) = True) Then
 								Err = True
 							End If
 						ElseIf TMP_HO = 1 Then
-							If Detail3D.ProgressCountA = YB_ENX And Detail3D.ProgressCountB = YB_ENY And Detail3D.ProgressCountC = TMP_Z AndAlso (CBool(j = 1) = False And JCnt = 3 Or CBool(j = 1) = True) Then
+							If Detail3D.ProgressCountA = YB_ENX And Detail3D.ProgressCountB = YB_ENY And Detail3D.ProgressCountC = TMP_Z AndAlso ((j = 1) = False And JCnt = 3 Or (j = 1) = True) Then
 								Err = True
 							End If
-							If Detail3D.ProgressCountA = YB_STX And Detail3D.ProgressCountB = YB_STY And Detail3D.ProgressCountC = TMP_Z AndAlso (CBool(j = 1) = False And JCnt = 2 Or CBool(j = 1) = True) Then
+							If Detail3D.ProgressCountA = YB_STX And Detail3D.ProgressCountB = YB_STY And Detail3D.ProgressCountC = TMP_Z AndAlso ((j = 1) = False And JCnt = 2 Or (j = 1) = True) Then
 								Err = True
 							End If
 						End If

@@ -1347,9 +1347,9 @@ Partial Public Class DetailGirder
                             ' Mode 1 fills the anchorage values and mode 0 the splice values for
                             ' the bar size. Only anchorData2 and spliceData2 are used, as
                             ' multiples of the diameter.
-                            Detail3D.SetRebarMaterialData(spanIndex, girderStaFile, 0, direction, materialMode, materialName, anchorData1, anchorData2, anchorData3, anchorData4, anchorData5, "D" & CStr(mainSegs(seg, bar).Kei))
+                            Detail3D.SetRebarMaterialData(spanIndex, girderStaFile, 0, direction, materialMode, materialName, anchorData1, anchorData2, anchorData3, anchorData4, anchorData5, "D" & mainSegs(seg, bar).Kei)
                             materialMode = 0
-                            Detail3D.SetRebarMaterialData(spanIndex, girderStaFile, 0, direction, materialMode, materialName, spliceData1, spliceData2, spliceData3, spliceData4, spliceData5, "D" & CStr(mainSegs(seg, bar).Kei))
+                            Detail3D.SetRebarMaterialData(spanIndex, girderStaFile, 0, direction, materialMode, materialName, spliceData1, spliceData2, spliceData3, spliceData4, spliceData5, "D" & mainSegs(seg, bar).Kei)
                             btmAnchor = JobData.BuildSettings.Rebar.GBtmAnchor
                             ' The STA file name picks a row of AnchorTable2D, and the span index,
                             ' clamped to 0..Nspz, picks the column. Row 0 holds anchorMode1 and
@@ -1794,9 +1794,9 @@ Partial Public Class DetailGirder
                             spanIndex = girderZ - 1
                             materialName = ""
                             materialMode = 1
-                            Detail3D.SetRebarMaterialData(spanIndex, girderStaFile, 0, direction, materialMode, materialName, anchorData1, anchorData2, anchorData3, anchorData4, anchorData5, "D" & CStr(mainSegs(seg, bar).Kei))
+                            Detail3D.SetRebarMaterialData(spanIndex, girderStaFile, 0, direction, materialMode, materialName, anchorData1, anchorData2, anchorData3, anchorData4, anchorData5, "D" & mainSegs(seg, bar).Kei)
                             materialMode = 0
-                            Detail3D.SetRebarMaterialData(spanIndex, girderStaFile, 0, direction, materialMode, materialName, spliceData1, spliceData2, spliceData3, spliceData4, spliceData5, "D" & CStr(mainSegs(seg, bar).Kei))
+                            Detail3D.SetRebarMaterialData(spanIndex, girderStaFile, 0, direction, materialMode, materialName, spliceData1, spliceData2, spliceData3, spliceData4, spliceData5, "D" & mainSegs(seg, bar).Kei)
                             hit = True
                             ' The default lap is anchorData2 + 5 diameters.
                             hookLen = mainSegs(seg, bar).Kei * (anchorData2 + 5)
@@ -2056,9 +2056,9 @@ Partial Public Class DetailGirder
                             spanIndex = girderZ - 1
                             materialName = ""
                             materialMode = 1
-                            Detail3D.SetRebarMaterialData(spanIndex, girderStaFile, 0, direction, materialMode, materialName, anchorData1, anchorData2, anchorData3, anchorData4, anchorData5, "D" & CStr(mainSegs(seg, bar).Kei))
+                            Detail3D.SetRebarMaterialData(spanIndex, girderStaFile, 0, direction, materialMode, materialName, anchorData1, anchorData2, anchorData3, anchorData4, anchorData5, "D" & mainSegs(seg, bar).Kei)
                             materialMode = 0
-                            Detail3D.SetRebarMaterialData(spanIndex, girderStaFile, 0, direction, materialMode, materialName, spliceData1, spliceData2, spliceData3, spliceData4, spliceData5, "D" & CStr(mainSegs(seg, bar).Kei))
+                            Detail3D.SetRebarMaterialData(spanIndex, girderStaFile, 0, direction, materialMode, materialName, spliceData1, spliceData2, spliceData3, spliceData4, spliceData5, "D" & mainSegs(seg, bar).Kei)
                             btmAnchor = JobData.BuildSettings.Rebar.GBtmAnchor
                             tableRow = 0
                             Select Case girderStaFile
@@ -2386,9 +2386,9 @@ Partial Public Class DetailGirder
                             spanIndex = girderZ - 1
                             materialName = ""
                             materialMode = 1
-                            Detail3D.SetRebarMaterialData(spanIndex, girderStaFile, 0, direction, materialMode, materialName, anchorData1, anchorData2, anchorData3, anchorData4, anchorData5, "D" & CStr(mainSegs(seg, bar).Kei))
+                            Detail3D.SetRebarMaterialData(spanIndex, girderStaFile, 0, direction, materialMode, materialName, anchorData1, anchorData2, anchorData3, anchorData4, anchorData5, "D" & mainSegs(seg, bar).Kei)
                             materialMode = 0
-                            Detail3D.SetRebarMaterialData(spanIndex, girderStaFile, 0, direction, materialMode, materialName, spliceData1, spliceData2, spliceData3, spliceData4, spliceData5, "D" & CStr(mainSegs(seg, bar).Kei))
+                            Detail3D.SetRebarMaterialData(spanIndex, girderStaFile, 0, direction, materialMode, materialName, spliceData1, spliceData2, spliceData3, spliceData4, spliceData5, "D" & mainSegs(seg, bar).Kei)
                             hit = True
                             hookLen = mainSegs(seg, bar).Kei * (anchorData2 + 5)
                             Select Case seg
