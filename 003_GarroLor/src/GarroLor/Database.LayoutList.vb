@@ -26,7 +26,7 @@ Partial Public Class Database
         Dim i As Integer
         ' The row count sizes the array before reading. With two matching rows, KaiData gets slots
         ' 0..2 and 1..2 are filled in.
-        Dim Count As Integer = GetRecordNumber("KaiData", " WHERE ID=" & CStr(LayoutListID) & " AND ZumenNo=" & CStr(ZumenNo))
+        Dim Count As Integer = GetRecordNumber("KaiData", " WHERE ID=" & LayoutListID & " AND ZumenNo=" & ZumenNo)
         If (Count <= 0) Then
             ReDim KaiData(0)
             ' Zero rows is a normal empty result. It returns 0 with KaiData holding only slot 0.

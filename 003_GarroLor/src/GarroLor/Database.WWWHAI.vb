@@ -437,7 +437,7 @@ Partial Public Class Database
                         End If
                     End If
                     'WWKHAI読み込み
-                    sql = "SELECT * FROM WWKHAI WHERE WallID=" & CStr(rdatas(i).GroupId11)
+                    sql = "SELECT * FROM WWKHAI WHERE WallID=" & rdatas(i).GroupId11
                     LoadWwkHaiRecords(rdatas(i).Open, sql)
                 Next
 
