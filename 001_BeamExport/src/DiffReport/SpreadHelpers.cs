@@ -814,13 +814,13 @@ namespace DiffReport
         /// <summary>
         /// Shades the parameter grid by which section checkboxes are ticked on the chosen row of
         /// sv3; white means applied and grey means not. Rows with a blank comparison value are
-        /// always grey. The third argument is a row index of sv3 despite its name.
+        /// always grey.
         /// </summary>
-        internal static void ColorSectionParamRows(SheetView sv1, SheetView sv3, int col)
+        internal static void ColorSectionParamRows(SheetView sv1, SheetView sv3, int row)
         {
             EnumState 確認結果;
             // If parsing fails, the state stays at its default value.
-            Enum.TryParse(sv3.Cells[col, 3].Text, out 確認結果);
+            Enum.TryParse(sv3.Cells[row, 3].Text, out 確認結果);
 
             if (確認結果 == EnumState.追加)
             {
@@ -828,9 +828,9 @@ namespace DiffReport
                 sv1.Columns[2].BackColor = LightControlColor;
                 return;
             }
-            var flg断面寸法 = IsTrue(sv3.Cells[col, 4].Value);
-            var flg配筋情報 = IsTrue(sv3.Cells[col, 5].Value);
-            var flg鉄骨強度 = IsTrue(sv3.Cells[col, 6].Value);
+            var flg断面寸法 = IsTrue(sv3.Cells[row, 4].Value);
+            var flg配筋情報 = IsTrue(sv3.Cells[row, 5].Value);
+            var flg鉄骨強度 = IsTrue(sv3.Cells[row, 6].Value);
             for (var i = 0; i < sv1.RowCount; i++)
             {
                 var paramType = sv1.Cells[i, 0].Tag;
@@ -873,13 +873,13 @@ namespace DiffReport
         /// whole column according to tick 11 or 12. Other states colour row by row from ticks 4 to
         /// 10. Rows whose column-1 Tag holds an addition or deletion state are always grey.
         /// </summary>
-        internal static void ColorChangeParamRows(SheetView sv1, SheetView sv3, int col)
+        internal static void ColorChangeParamRows(SheetView sv1, SheetView sv3, int row)
         {
             EnumState 確認結果;
-            Enum.TryParse(sv3.Cells[col, 3].Text, out 確認結果);
+            Enum.TryParse(sv3.Cells[row, 3].Text, out 確認結果);
             if (確認結果 == EnumState.追加)
             {
-                var flg追加 = IsTrue(sv3.Cells[col, 11].Value);
+                var flg追加 = IsTrue(sv3.Cells[row, 11].Value);
                 sv1.Columns[1].BackColor = flg追加 ? WindowBackColor : LightControlColor;
                 sv1.Columns[2].BackColor = LightControlColor;
                 return;
@@ -887,19 +887,19 @@ namespace DiffReport
 
             if (確認結果 == EnumState.削除)
             {
-                var flg削除 = IsTrue(sv3.Cells[col, 12].Value);
+                var flg削除 = IsTrue(sv3.Cells[row, 12].Value);
                 sv1.Columns[1].BackColor = LightControlColor;
                 sv1.Columns[2].BackColor = flg削除 ? WindowBackColor : LightControlColor;
                 return;
             }
 
-            var flg符合変更 = IsTrue(sv3.Cells[col, 4].Value);
-            var flgXY座標変更 = IsTrue(sv3.Cells[col, 5].Value);
-            var flgLevel変更 = IsTrue(sv3.Cells[col, 6].Value);
-            var flg回転変更 = IsTrue(sv3.Cells[col, 7].Value);
-            var flgCONC変更 = IsTrue(sv3.Cells[col, 8].Value);
-            var flgcover変更 = IsTrue(sv3.Cells[col, 9].Value);
-            var flg継手変更 = IsTrue(sv3.Cells[col, 10].Value);
+            var flg符合変更 = IsTrue(sv3.Cells[row, 4].Value);
+            var flgXY座標変更 = IsTrue(sv3.Cells[row, 5].Value);
+            var flgLevel変更 = IsTrue(sv3.Cells[row, 6].Value);
+            var flg回転変更 = IsTrue(sv3.Cells[row, 7].Value);
+            var flgCONC変更 = IsTrue(sv3.Cells[row, 8].Value);
+            var flgcover変更 = IsTrue(sv3.Cells[row, 9].Value);
+            var flg継手変更 = IsTrue(sv3.Cells[row, 10].Value);
 
             for (var i = 0; i < sv1.RowCount; i++)
             {
