@@ -990,12 +990,12 @@ namespace DiffReport
         /// test. Nothing happens when no such row exists. The colouring calls that follow pass the
         /// grids in swapped order, so sv3 here is the parameter grid.
         /// </summary>
-        static void ToggleColumnChecks(SheetView sv1, int iRw, SheetView sv3, bool bL_Column)
+        static void ToggleColumnChecks(SheetView sv1, int column, SheetView sv3, bool isSection)
         {
             var editrow = -1;
             for (var i = 0; i < sv1.RowCount; i++)
             {
-                if (sv1.Cells[i, iRw].Locked == false && sv1.Rows[i].Visible && !sv1.RowFilter.IsRowFilteredOut(i))
+                if (sv1.Cells[i, column].Locked == false && sv1.Rows[i].Visible && !sv1.RowFilter.IsRowFilteredOut(i))
                 {
                     editrow = i;
                     break;
@@ -1003,16 +1003,16 @@ namespace DiffReport
             }
             if (editrow == -1) { return; }
 
-            var flg = !IsTrue(sv1.Cells[editrow, iRw].Value);
+            var flg = !IsTrue(sv1.Cells[editrow, column].Value);
             for (var n = 0; n < sv1.RowCount; n++)
             {
-                if (sv1.Cells[n, iRw].Locked == true || sv1.Rows[n].Visible == false || sv1.RowFilter.IsRowFilteredOut(n))
+                if (sv1.Cells[n, column].Locked == true || sv1.Rows[n].Visible == false || sv1.RowFilter.IsRowFilteredOut(n))
                 {
                     continue;
                 }
-                sv1.Cells[n, iRw].Value = flg;
+                sv1.Cells[n, column].Value = flg;
             }
-            if (bL_Column)
+            if (isSection)
             {
                 //断面
                 ColorSectionParamRows(sv3, sv1, sv1.ActiveRowIndex);
