@@ -813,35 +813,35 @@ namespace DiffReport
 
         /// <summary>
         /// Shades the parameter grid by which section checkboxes are ticked on the chosen row of
-        /// sv3; white means applied and grey means not. Rows with a blank comparison value are
+        /// listSheet; white means applied and grey means not. Rows with a blank comparison value are
         /// always grey.
         /// </summary>
-        internal static void ColorSectionParamRows(SheetView sv1, SheetView sv3, int row)
+        internal static void ColorSectionParamRows(SheetView paramSheet, SheetView listSheet, int row)
         {
             EnumState 確認結果;
             // If parsing fails, the state stays at its default value.
-            Enum.TryParse(sv3.Cells[row, 3].Text, out 確認結果);
+            Enum.TryParse(listSheet.Cells[row, 3].Text, out 確認結果);
 
             if (確認結果 == EnumState.追加)
             {
-                sv1.Columns[1].BackColor = WindowBackColor;
-                sv1.Columns[2].BackColor = LightControlColor;
+                paramSheet.Columns[1].BackColor = WindowBackColor;
+                paramSheet.Columns[2].BackColor = LightControlColor;
                 return;
             }
-            var flg断面寸法 = IsTrue(sv3.Cells[row, 4].Value);
-            var flg配筋情報 = IsTrue(sv3.Cells[row, 5].Value);
-            var flg鉄骨強度 = IsTrue(sv3.Cells[row, 6].Value);
-            for (var i = 0; i < sv1.RowCount; i++)
+            var flg断面寸法 = IsTrue(listSheet.Cells[row, 4].Value);
+            var flg配筋情報 = IsTrue(listSheet.Cells[row, 5].Value);
+            var flg鉄骨強度 = IsTrue(listSheet.Cells[row, 6].Value);
+            for (var i = 0; i < paramSheet.RowCount; i++)
             {
-                var paramType = sv1.Cells[i, 0].Tag;
+                var paramType = paramSheet.Cells[i, 0].Tag;
                 if (paramType == null) continue;
                 if (paramType.GetType() !=
                         typeof(EnumParamType)) continue;
                 var outputSettingType = (EnumParamType)paramType;
-                if (sv1.Cells[i, 2].Text.Trim() == "")
+                if (paramSheet.Cells[i, 2].Text.Trim() == "")
                 {
-                    sv1.Cells[i, 1].BackColor = LightControlColor;
-                    sv1.Cells[i, 2].BackColor = LightControlColor;
+                    paramSheet.Cells[i, 1].BackColor = LightControlColor;
+                    paramSheet.Cells[i, 2].BackColor = LightControlColor;
                     continue;
                 }
                 bool flg;
@@ -863,8 +863,8 @@ namespace DiffReport
                 var result = flg
                     ? WindowBackColor
                     : LightControlColor;
-                sv1.Cells[i, 1].BackColor = result;
-                sv1.Cells[i, 2].BackColor = result;
+                paramSheet.Cells[i, 1].BackColor = result;
+                paramSheet.Cells[i, 2].BackColor = result;
             }
         }
 
@@ -873,53 +873,53 @@ namespace DiffReport
         /// whole column according to tick 11 or 12. Other states colour row by row from ticks 4 to
         /// 10. Rows whose column-1 Tag holds an addition or deletion state are always grey.
         /// </summary>
-        internal static void ColorChangeParamRows(SheetView sv1, SheetView sv3, int row)
+        internal static void ColorChangeParamRows(SheetView paramSheet, SheetView listSheet, int row)
         {
             EnumState 確認結果;
-            Enum.TryParse(sv3.Cells[row, 3].Text, out 確認結果);
+            Enum.TryParse(listSheet.Cells[row, 3].Text, out 確認結果);
             if (確認結果 == EnumState.追加)
             {
-                var flg追加 = IsTrue(sv3.Cells[row, 11].Value);
-                sv1.Columns[1].BackColor = flg追加 ? WindowBackColor : LightControlColor;
-                sv1.Columns[2].BackColor = LightControlColor;
+                var flg追加 = IsTrue(listSheet.Cells[row, 11].Value);
+                paramSheet.Columns[1].BackColor = flg追加 ? WindowBackColor : LightControlColor;
+                paramSheet.Columns[2].BackColor = LightControlColor;
                 return;
             }
 
             if (確認結果 == EnumState.削除)
             {
-                var flg削除 = IsTrue(sv3.Cells[row, 12].Value);
-                sv1.Columns[1].BackColor = LightControlColor;
-                sv1.Columns[2].BackColor = flg削除 ? WindowBackColor : LightControlColor;
+                var flg削除 = IsTrue(listSheet.Cells[row, 12].Value);
+                paramSheet.Columns[1].BackColor = LightControlColor;
+                paramSheet.Columns[2].BackColor = flg削除 ? WindowBackColor : LightControlColor;
                 return;
             }
 
-            var flg符合変更 = IsTrue(sv3.Cells[row, 4].Value);
-            var flgXY座標変更 = IsTrue(sv3.Cells[row, 5].Value);
-            var flgLevel変更 = IsTrue(sv3.Cells[row, 6].Value);
-            var flg回転変更 = IsTrue(sv3.Cells[row, 7].Value);
-            var flgCONC変更 = IsTrue(sv3.Cells[row, 8].Value);
-            var flgcover変更 = IsTrue(sv3.Cells[row, 9].Value);
-            var flg継手変更 = IsTrue(sv3.Cells[row, 10].Value);
+            var flg符合変更 = IsTrue(listSheet.Cells[row, 4].Value);
+            var flgXY座標変更 = IsTrue(listSheet.Cells[row, 5].Value);
+            var flgLevel変更 = IsTrue(listSheet.Cells[row, 6].Value);
+            var flg回転変更 = IsTrue(listSheet.Cells[row, 7].Value);
+            var flgCONC変更 = IsTrue(listSheet.Cells[row, 8].Value);
+            var flgcover変更 = IsTrue(listSheet.Cells[row, 9].Value);
+            var flg継手変更 = IsTrue(listSheet.Cells[row, 10].Value);
 
-            for (var i = 0; i < sv1.RowCount; i++)
+            for (var i = 0; i < paramSheet.RowCount; i++)
             {
-                var par = sv1.Cells[i, 0].Tag;
+                var par = paramSheet.Cells[i, 0].Tag;
                 if (par == null) continue;
                 if (par.GetType() !=
                         typeof(EnumParamType)) continue;
                 var outputSettingType = (EnumParamType)par;
                 var mode = EnumState.no;
-                var tagdata = sv1.Cells[i, 1].Tag;
+                var tagdata = paramSheet.Cells[i, 1].Tag;
                 if (tagdata != null && tagdata.GetType() == typeof(EnumState))
                 {
                     mode = (EnumState)tagdata;
                 }
                 if (mode == EnumState.no)
                 {
-                    if (sv1.Cells[i, 2].Text.Trim() == "")
+                    if (paramSheet.Cells[i, 2].Text.Trim() == "")
                     {
-                        sv1.Cells[i, 1].BackColor = LightControlColor;
-                        sv1.Cells[i, 2].BackColor = LightControlColor;
+                        paramSheet.Cells[i, 1].BackColor = LightControlColor;
+                        paramSheet.Cells[i, 2].BackColor = LightControlColor;
                         continue;
                     }
                     bool flg;
@@ -953,49 +953,49 @@ namespace DiffReport
                     var result = flg
                         ? WindowBackColor
                         : LightControlColor;
-                    sv1.Cells[i, 1].BackColor = result;
-                    sv1.Cells[i, 2].BackColor = result;
+                    paramSheet.Cells[i, 1].BackColor = result;
+                    paramSheet.Cells[i, 2].BackColor = result;
                 }
                 else if (mode == EnumState.追加 || mode == EnumState.削除)
                 {
-                    sv1.Cells[i, 1].BackColor = LightControlColor;
-                    sv1.Cells[i, 2].BackColor = LightControlColor;
+                    paramSheet.Cells[i, 1].BackColor = LightControlColor;
+                    paramSheet.Cells[i, 2].BackColor = LightControlColor;
                 }
             }
         }
 
-        internal static void OnSectionHeaderClick(SheetView sv1, SheetView sv3,
+        internal static void OnSectionHeaderClick(SheetView listSheet, SheetView paramSheet,
                     FarPoint.Win.Spread.CellClickEventArgs e)
         {
             if (e.ColumnHeader && e.RowHeader) return;
             if (e.ColumnHeader && (4 <= e.Column) && (e.Column <= 6))
             {
-                ToggleColumnChecks(sv1, e.Column, sv3, true);
+                ToggleColumnChecks(listSheet, e.Column, paramSheet, true);
             }
         }
 
-        internal static void OnChangeHeaderClick(SheetView sv1, SheetView sv3,
+        internal static void OnChangeHeaderClick(SheetView listSheet, SheetView paramSheet,
             FarPoint.Win.Spread.CellClickEventArgs e)
         {
             if (e.ColumnHeader && e.RowHeader) return;
             if (e.ColumnHeader && (4 <= e.Column) && (e.Column <= 12))
             {
-                ToggleColumnChecks(sv1, e.Column, sv3, false);
+                ToggleColumnChecks(listSheet, e.Column, paramSheet, false);
             }
         }
 
         /// <summary>
         /// The header click flips one checkbox column. The new value is the opposite of the first
         /// editable, visible and unfiltered row, and it is written only to rows that pass the same
-        /// test. Nothing happens when no such row exists. The colouring calls that follow pass the
-        /// grids in swapped order, so sv3 here is the parameter grid.
+        /// test. Nothing happens when no such row exists. The colouring calls that follow take the
+        /// parameter grid first.
         /// </summary>
-        static void ToggleColumnChecks(SheetView sv1, int column, SheetView sv3, bool isSection)
+        static void ToggleColumnChecks(SheetView listSheet, int column, SheetView paramSheet, bool isSection)
         {
             var editrow = -1;
-            for (var i = 0; i < sv1.RowCount; i++)
+            for (var i = 0; i < listSheet.RowCount; i++)
             {
-                if (sv1.Cells[i, column].Locked == false && sv1.Rows[i].Visible && !sv1.RowFilter.IsRowFilteredOut(i))
+                if (listSheet.Cells[i, column].Locked == false && listSheet.Rows[i].Visible && !listSheet.RowFilter.IsRowFilteredOut(i))
                 {
                     editrow = i;
                     break;
@@ -1003,24 +1003,24 @@ namespace DiffReport
             }
             if (editrow == -1) { return; }
 
-            var flg = !IsTrue(sv1.Cells[editrow, column].Value);
-            for (var n = 0; n < sv1.RowCount; n++)
+            var flg = !IsTrue(listSheet.Cells[editrow, column].Value);
+            for (var n = 0; n < listSheet.RowCount; n++)
             {
-                if (sv1.Cells[n, column].Locked == true || sv1.Rows[n].Visible == false || sv1.RowFilter.IsRowFilteredOut(n))
+                if (listSheet.Cells[n, column].Locked == true || listSheet.Rows[n].Visible == false || listSheet.RowFilter.IsRowFilteredOut(n))
                 {
                     continue;
                 }
-                sv1.Cells[n, column].Value = flg;
+                listSheet.Cells[n, column].Value = flg;
             }
             if (isSection)
             {
                 //断面
-                ColorSectionParamRows(sv3, sv1, sv1.ActiveRowIndex);
+                ColorSectionParamRows(paramSheet, listSheet, listSheet.ActiveRowIndex);
             }
             else
             {
                 //部材
-                ColorChangeParamRows(sv3, sv1, sv1.ActiveRowIndex);
+                ColorChangeParamRows(paramSheet, listSheet, listSheet.ActiveRowIndex);
             }
         }
 
@@ -1029,11 +1029,11 @@ namespace DiffReport
         /// ignored, so every floor with that code is highlighted.
         /// </summary>
         internal static void ShowSectionDetail(int 対象行,
-            SheetView sv2, SheetView sv3)
+            SheetView paramSheet, SheetView listSheet)
         {
             var secData = DiffRecords.BuzaiRecords[対象行];
-            FillParamRows(sv2, secData.Params, secData.State);
-            ColorSectionParamRows(sv2, sv3, 対象行);
+            FillParamRows(paramSheet, secData.Params, secData.State);
+            ColorSectionParamRows(paramSheet, listSheet, 対象行);
             ModelViewer.ClearHighlights();
 
             //該当部材を強調表示
@@ -1048,11 +1048,11 @@ namespace DiffReport
         }
 
         internal static void ShowChangeDetail(int 対象行,
-            SheetView sv2, SheetView sv3)
+            SheetView paramSheet, SheetView listSheet)
         {
             var secData = DiffRecords.ChangeRecords[対象行];
-            FillParamRows(sv2, secData.Params.Where(x => !x.IsSecParam).ToList(), secData.State);
-            ColorChangeParamRows(sv2, sv3, 対象行);
+            FillParamRows(paramSheet, secData.Params.Where(x => !x.IsSecParam).ToList(), secData.State);
+            ColorChangeParamRows(paramSheet, listSheet, 対象行);
             secData.MarkBuzaiChanged();
         }
 
