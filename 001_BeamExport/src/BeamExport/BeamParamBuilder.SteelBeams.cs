@@ -315,8 +315,8 @@ namespace BeamExport
             member.ParameterList.Add(new BeamParamBuilder.ParamEntry("B_ShapeLayer", StringTable.LoadText_26_2(), EnumIfcKind.stringKind, k3, kind, modify: true, _IfcSort: false, editable: false));
             member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_黒丸", isBeam ? "大梁" : StringTable.LoadText_4692_4(), EnumIfcKind.stringKind, k3, kind, modify: true, _IfcSort: false, editable: false));
             member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_KEY", member.Guid, EnumIfcKind.stringKind, k3, kind, modify: true, _IfcSort: false, editable: false));
-            // Both display flags depend only on o, the start-side pin setting. They use
-            // EnumKind.no rather than da.
+            // Both display flags depend only on pinStart, the start-side pin setting. They use
+            // EnumKind.no rather than kind.
             member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_DiagZaiDisp", pinStart == 0 ? StringTable.DispOffText() : StringTable.DispOnText(), EnumIfcKind.stringKind, k3, EnumKind.no, modify: true, _IfcSort: false, editable: false));
             member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_DiagZaiDisp2", pinStart == 0 ? StringTable.DispOffText() : StringTable.DispOnText(), EnumIfcKind.stringKind, k3, EnumKind.no, modify: true, _IfcSort: false, editable: false));
             return true;
