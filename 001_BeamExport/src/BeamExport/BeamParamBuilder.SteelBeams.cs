@@ -249,7 +249,7 @@ namespace BeamExport
                             member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_Rotate", 0.0, EnumIfcKind.doubleKind, paramType, kind, modify: false, _IfcSort: false, editable: true));
                         }
                         paramType = EnumParamType.部材のレベル;
-                        // A level index equal to Levels.Count + 2 is written out as -1. Any other
+                        // A level index equal to Floors.Count + 2 is written out as -1. Any other
                         // value is passed through as computed.
                         int num2 = member.Ends[0].AxisIndices.Item3 - 1;
                         if (num2 == DiffBuilder.CurrentGrid.Floors.Count + 2)

@@ -60,7 +60,7 @@ namespace DiffReport
                 StringBuilder sb = new StringBuilder();
                 
                 // The false argument appears to start a row without a leading separator, and later
-                // append calls add a comma before their field. The header carries the count of
+                // AppendField calls add a comma before their field. The header carries the count of
                 // unequal parameters, while the lines after it list every parameter.
                 AppendField(sb, this.BuzaiType.ToText(), false);
                 AppendField(sb, this.TypePrefix);
