@@ -1022,20 +1022,20 @@ namespace DiffReport
                 context.ClickPtIndex = clickedMembers.FindIndex(context.MatchesClickedElement);
                 if (linkSelection)
                 {
-                    int richRow_Pre = DiffRecords.BuzaiRecords.FindIndex(context.MatchesSelectedPoint);
-                    if (richRow_Pre != -1)
+                    int sectionRow = DiffRecords.BuzaiRecords.FindIndex(context.MatchesSelectedPoint);
+                    if (sectionRow != -1)
                     {
-                        SpreadHelpers.ShowSectionDetail(richRow_Pre, form.summarySheet, form.headerSheet);
-                        form.headerSpread.ActiveSheet.SetActiveCell(richRow_Pre, 0);
+                        SpreadHelpers.ShowSectionDetail(sectionRow, form.summarySheet, form.headerSheet);
+                        form.headerSpread.ActiveSheet.SetActiveCell(sectionRow, 0);
                     }
                 }
                 else
                 {
-                    int richRow_Fin = DiffRecords.ChangeRecords.FindIndex(context.MatchesSelectedRow);
-                    if (richRow_Fin > -1 && form.detailSheet.Rows[richRow_Fin].Visible)
+                    int changeRow = DiffRecords.ChangeRecords.FindIndex(context.MatchesSelectedRow);
+                    if (changeRow > -1 && form.detailSheet.Rows[changeRow].Visible)
                     {
-                        SpreadHelpers.ShowChangeDetail(richRow_Fin, form.summarySheet, form.detailSheet);
-                        form.detailSheet.SetActiveCell(richRow_Fin, 0);
+                        SpreadHelpers.ShowChangeDetail(changeRow, form.summarySheet, form.detailSheet);
+                        form.detailSheet.SetActiveCell(changeRow, 0);
                     }
                 }
                 sirbimPicture.Refresh();
