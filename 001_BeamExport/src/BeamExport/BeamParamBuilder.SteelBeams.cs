@@ -277,48 +277,48 @@ namespace BeamExport
             // The splice-joint record is the first one, after Remove0, that the matcher accepts
             // for this beam's record. When none matches, no joint parameters are added at all.
             GJTSTAxStructure gJTSTAxStructure = GarroLor.JobData.GirderJointStarts.Remove0().ToList().Find(matcher.MatchesGjtstFugo);
-            EnumParamType k3;
+            EnumParamType paramGroup;
             if (gJTSTAxStructure != null)
             {
-                k3 = EnumParamType.部材の継手;
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_TakabugawaKey", gJTSTAxStructure.Fugo, EnumIfcKind.stringKind, k3, kind, modify: false, _IfcSort: false, editable: true));
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointBoltKei", gJTSTAxStructure.BoltKEI, EnumIfcKind.stringKind, k3, kind, modify: false, _IfcSort: false, editable: true));
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointBoltMate", gJTSTAxStructure.BoltMate, EnumIfcKind.stringKind, k3, kind, modify: false, _IfcSort: false, editable: true));
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_KutiSuuryou", gJTSTAxStructure.ShapeClearance, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeIsZig", gJTSTAxStructure.Flange.isZigzag, EnumIfcKind.intKind, k3, kind, modify: false, _IfcSort: false, editable: true));
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeN_L", gJTSTAxStructure.Flange.nf, EnumIfcKind.intKind, k3, kind, modify: false, _IfcSort: false, editable: true));
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeN_C", gJTSTAxStructure.Flange.mf, EnumIfcKind.intKind, k3, kind, modify: false, _IfcSort: false, editable: true));
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeKubiLength", gJTSTAxStructure.Flange.KubiL, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeG1", gJTSTAxStructure.Flange.g1, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeG2", gJTSTAxStructure.Flange.g2, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePitch", gJTSTAxStructure.Flange.pitch, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeE", gJTSTAxStructure.Flange.e1, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_L_BTK", gJTSTAxStructure.Flange.OutsideThickness, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_L_BW", gJTSTAxStructure.Flange.OutsideWidth, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_L_BL", gJTSTAxStructure.Flange.OutsideLength, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_C_BTK", gJTSTAxStructure.Flange.InsideThickness, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_C_BW", gJTSTAxStructure.Flange.InsideWidth, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_C_BL", gJTSTAxStructure.Flange.InsideLength, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebN_L", gJTSTAxStructure.Web.mw, EnumIfcKind.intKind, k3, kind, modify: false, _IfcSort: false, editable: true));
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebN_C", gJTSTAxStructure.Web.nw, EnumIfcKind.intKind, k3, kind, modify: false, _IfcSort: false, editable: true));
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebKubiLength", gJTSTAxStructure.Web.KubiL, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebPC", gJTSTAxStructure.Web.pC, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebPL", gJTSTAxStructure.Web.pL, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebE", gJTSTAxStructure.Web.e1, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebPlateBTK", gJTSTAxStructure.Web.PlateThickness, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebPlateBW", gJTSTAxStructure.Web.PlateWidth, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebPlateBL", gJTSTAxStructure.Web.PlateLength, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
+                paramGroup = EnumParamType.部材の継手;
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_TakabugawaKey", gJTSTAxStructure.Fugo, EnumIfcKind.stringKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointBoltKei", gJTSTAxStructure.BoltKEI, EnumIfcKind.stringKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointBoltMate", gJTSTAxStructure.BoltMate, EnumIfcKind.stringKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_KutiSuuryou", gJTSTAxStructure.ShapeClearance, EnumIfcKind.doubleKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeIsZig", gJTSTAxStructure.Flange.isZigzag, EnumIfcKind.intKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeN_L", gJTSTAxStructure.Flange.nf, EnumIfcKind.intKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeN_C", gJTSTAxStructure.Flange.mf, EnumIfcKind.intKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeKubiLength", gJTSTAxStructure.Flange.KubiL, EnumIfcKind.doubleKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeG1", gJTSTAxStructure.Flange.g1, EnumIfcKind.doubleKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeG2", gJTSTAxStructure.Flange.g2, EnumIfcKind.doubleKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePitch", gJTSTAxStructure.Flange.pitch, EnumIfcKind.doubleKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeE", gJTSTAxStructure.Flange.e1, EnumIfcKind.doubleKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_L_BTK", gJTSTAxStructure.Flange.OutsideThickness, EnumIfcKind.doubleKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_L_BW", gJTSTAxStructure.Flange.OutsideWidth, EnumIfcKind.doubleKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_L_BL", gJTSTAxStructure.Flange.OutsideLength, EnumIfcKind.doubleKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_C_BTK", gJTSTAxStructure.Flange.InsideThickness, EnumIfcKind.doubleKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_C_BW", gJTSTAxStructure.Flange.InsideWidth, EnumIfcKind.doubleKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_C_BL", gJTSTAxStructure.Flange.InsideLength, EnumIfcKind.doubleKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebN_L", gJTSTAxStructure.Web.mw, EnumIfcKind.intKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebN_C", gJTSTAxStructure.Web.nw, EnumIfcKind.intKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebKubiLength", gJTSTAxStructure.Web.KubiL, EnumIfcKind.doubleKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebPC", gJTSTAxStructure.Web.pC, EnumIfcKind.doubleKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebPL", gJTSTAxStructure.Web.pL, EnumIfcKind.doubleKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebE", gJTSTAxStructure.Web.e1, EnumIfcKind.doubleKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebPlateBTK", gJTSTAxStructure.Web.PlateThickness, EnumIfcKind.doubleKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebPlateBW", gJTSTAxStructure.Web.PlateWidth, EnumIfcKind.doubleKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebPlateBL", gJTSTAxStructure.Web.PlateLength, EnumIfcKind.doubleKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
             }
             // The display and layer parameters below are added for every member that reaches this
             // point, whether or not a joint record was found.
-            k3 = EnumParamType.部材その他;
-            member.ParameterList.Add(new BeamParamBuilder.ParamEntry("B_ShapeLayer", StringTable.LoadText_26_2(), EnumIfcKind.stringKind, k3, kind, modify: true, _IfcSort: false, editable: false));
-            member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_黒丸", isBeam ? "大梁" : StringTable.LoadText_4692_4(), EnumIfcKind.stringKind, k3, kind, modify: true, _IfcSort: false, editable: false));
-            member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_KEY", member.Guid, EnumIfcKind.stringKind, k3, kind, modify: true, _IfcSort: false, editable: false));
+            paramGroup = EnumParamType.部材その他;
+            member.ParameterList.Add(new BeamParamBuilder.ParamEntry("B_ShapeLayer", StringTable.LoadText_26_2(), EnumIfcKind.stringKind, paramGroup, kind, modify: true, _IfcSort: false, editable: false));
+            member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_黒丸", isBeam ? "大梁" : StringTable.LoadText_4692_4(), EnumIfcKind.stringKind, paramGroup, kind, modify: true, _IfcSort: false, editable: false));
+            member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_KEY", member.Guid, EnumIfcKind.stringKind, paramGroup, kind, modify: true, _IfcSort: false, editable: false));
             // Both display flags depend only on pinStart, the start-side pin setting. They use
             // EnumKind.no rather than kind.
-            member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_DiagZaiDisp", pinStart == 0 ? StringTable.DispOffText() : StringTable.DispOnText(), EnumIfcKind.stringKind, k3, EnumKind.no, modify: true, _IfcSort: false, editable: false));
-            member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_DiagZaiDisp2", pinStart == 0 ? StringTable.DispOffText() : StringTable.DispOnText(), EnumIfcKind.stringKind, k3, EnumKind.no, modify: true, _IfcSort: false, editable: false));
+            member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_DiagZaiDisp", pinStart == 0 ? StringTable.DispOffText() : StringTable.DispOnText(), EnumIfcKind.stringKind, paramGroup, EnumKind.no, modify: true, _IfcSort: false, editable: false));
+            member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_DiagZaiDisp2", pinStart == 0 ? StringTable.DispOffText() : StringTable.DispOnText(), EnumIfcKind.stringKind, paramGroup, EnumKind.no, modify: true, _IfcSort: false, editable: false));
             return true;
         }
 
