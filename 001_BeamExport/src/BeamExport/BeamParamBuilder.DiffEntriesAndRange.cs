@@ -14,34 +14,34 @@ namespace BeamExport
 		private static void BuildDiffEntries()
 		{
 			EnumBuzaiType eBuzaiType = EnumBuzaiType.基礎;
-			List<DiffBuilder.DiffMember> list = DiffBuilder.MemberList.Where(new Func<DiffBuilder.DiffMember, bool>(DelegateCache.Instance.IsFoundationMember)).ToList<DiffBuilder.DiffMember>();
-			List<ElementData2[]> list2 = BeamParamBuilder.CachedSets.FoundationGroups.Select(new Func<ElementData2[], ElementData2[]>(DelegateCache.Instance.ArrayIdentity)).ToList<ElementData2[]>();
+			List<DiffBuilder.DiffMember> foundationMembers = DiffBuilder.MemberList.Where(new Func<DiffBuilder.DiffMember, bool>(DelegateCache.Instance.IsFoundationMember)).ToList<DiffBuilder.DiffMember>();
+			List<ElementData2[]> oldGroups = BeamParamBuilder.CachedSets.FoundationGroups.Select(new Func<ElementData2[], ElementData2[]>(DelegateCache.Instance.ArrayIdentity)).ToList<ElementData2[]>();
 			// When foundation comparison is off, the old groups are only added to the viewer and
 			// no change records are produced.
 			if (!(DiffContext.CurrentParams.IncludeFoundation))
 			{
-				foreach (ElementData2[] array in list2)
+				foreach (ElementData2[] array in oldGroups)
 				{
 					string text = BeamParamBuilder.JoinDistinctNames(array);
 					ModelViewer.SecondaryMembers.Add(new ModelViewer.Element(array[0].Points.Select(new Func<Vector3, Vector3>(DelegateCache.Instance.IdentityXyz)).ToList<Vector3>(), eBuzaiType, array[0].Sign, text, "", null, null));
 				}
 				return;
 			}
-			foreach (DiffBuilder.DiffMember member in list)
+			foreach (DiffBuilder.DiffMember member in foundationMembers)
 			{
 				ItemContext context = new ItemContext();
 				context.SbRecord = member;
 				string fgo = context.SbRecord.DisplayFugo;
 				int item = ModelViewer.Members.FindIndex(new Predicate<ModelViewer.Element>(context.MatchesSourceRecord));
-				List<ElementData2[]> list3 = list2.Where(new Func<ElementData2[], bool>(context.MatchesFoundationSource)).ToList<ElementData2[]>();
-				List<ParamEntry> list4 = context.SbRecord.ParameterList.ToList<ParamEntry>();
+				List<ElementData2[]> matchingGroups = oldGroups.Where(new Func<ElementData2[], bool>(context.MatchesFoundationSource)).ToList<ElementData2[]>();
+				List<ParamEntry> memberParams = context.SbRecord.ParameterList.ToList<ParamEntry>();
 				// No old group matches, so the member is new and its parameters are recorded as
 				// current-only values.
-				if (!list3.Any<ElementData2[]>())
+				if (!matchingGroups.Any<ElementData2[]>())
 				{
 					if (BeamParamBuilder.IsWithinMember(eBuzaiType, context.SbRecord.Ends, true))
 					{
-						List<DiffRecords.ParamEntry> parameterList = BeamParamBuilder.ToDiffParams(list4, true);
+						List<DiffRecords.ParamEntry> parameterList = BeamParamBuilder.ToDiffParams(memberParams, true);
 						int rowNumber = JobData.PolygonArray.ToList<Polygon3DArrayxStructure>().FindIndex(new Predicate<Polygon3DArrayxStructure>(context.MatchesPolygonGuid));
 						List<int> rowNumberList = new List<int>
 						{
@@ -60,10 +60,10 @@ namespace BeamExport
 				{
 					// When several old groups share this member's position, the one whose first
 					// element lies nearest the member's end-point centroid becomes the changed
-					// entry. The other groups in list3 go to the else branch below and are
+					// entry. The other groups in matchingGroups go to the else branch below and are
 					// reported as deleted.
-					int num = (list3.Count > 1) ? BeamParamBuilder.FindNearestPolygon(list3.Select(new Func<ElementData2[], ElementData2>(DelegateCache.Instance.FirstElement)).ToList<ElementData2>(), context.SbRecord) : 0;
-					foreach (ValueTuple<ElementData2[], int> pair in list3.Select(new Func<ElementData2[], int, ValueTuple<ElementData2[], int>>(DelegateCache.Instance.PairArrayWithIndex)))
+					int nearestIndex = (matchingGroups.Count > 1) ? BeamParamBuilder.FindNearestPolygon(matchingGroups.Select(new Func<ElementData2[], ElementData2>(DelegateCache.Instance.FirstElement)).ToList<ElementData2>(), context.SbRecord) : 0;
+					foreach (ValueTuple<ElementData2[], int> pair in matchingGroups.Select(new Func<ElementData2[], int, ValueTuple<ElementData2[], int>>(DelegateCache.Instance.PairArrayWithIndex)))
 					{
 						ElementData2[] array = pair.Item1;
 						int index = pair.Item2;
@@ -76,9 +76,9 @@ namespace BeamExport
 						List<string> axisNameList = array.Select(new Func<ElementData2, string>(DelegateCache.Instance.GetNote)).ToList<string>();
 						if (BeamParamBuilder.IsWithinMember(eBuzaiType, context.SbRecord.Ends, true))
 						{
-							if (index == num)
+							if (index == nearestIndex)
 							{
-								List<DiffRecords.ParamEntry> parameterList2 = BeamParamBuilder.MatchItemPairs(list4, uclList);
+								List<DiffRecords.ParamEntry> parameterList2 = BeamParamBuilder.MatchItemPairs(memberParams, uclList);
 								int rowNumber2 = JobData.PolygonArray.ToList<Polygon3DArrayxStructure>().FindIndex(new Predicate<Polygon3DArrayxStructure>(context.MatchesPolygonGuid));
 								List<int> rowNumberList2 = new List<int>
 								{
@@ -99,13 +99,13 @@ namespace BeamExport
 						// Each old group that is paired with a member is removed here. It cannot
 						// be paired again, and it does not reach the final loop, which reports
 						// leftovers as deleted.
-						list2.Remove(array);
+						oldGroups.Remove(array);
 					}
 				}
 			}
 			// Groups left here matched no new member. They are reported as deleted, but only when
 			// all their points lie inside the selected range.
-			foreach (ElementData2[] array2 in list2)
+			foreach (ElementData2[] array2 in oldGroups)
 			{
 				string text = BeamParamBuilder.JoinDistinctNames(array2);
 				ModelViewer.SecondaryMembers.Add(new ModelViewer.Element(array2[0].Points.Select(new Func<Vector3, Vector3>(DelegateCache.Instance.IdentityXyz)).ToList<Vector3>(), eBuzaiType, array2[0].Sign, text, "", null, null));
