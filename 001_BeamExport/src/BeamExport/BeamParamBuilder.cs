@@ -44,102 +44,102 @@ namespace BeamExport
 			{
 				while (enumerator.MoveNext())
 				{
-					DataColumn current = enumerator.Current;
-					List<Vector3> list2 = new List<Vector3>
+					DataColumn column = enumerator.Current;
+					List<Vector3> points = new List<Vector3>
 					{
-						current.Bottom,
-						current.Top
+						column.Bottom,
+						column.Top
 					};
-					string typeName = current.TypeName;
-					string guid_ifc = current.guid_ifc;
+					string typeName = column.TypeName;
+					string guid_ifc = column.guid_ifc;
 					// Any structure type other than a profile is treated as RC, so a member is
 					// classed as steel only when its type is a profile.
-					EnumKind em = (Data.STRUCTURE_TYPE.PROFILE != current.StructureType) ? EnumKind.RC : EnumKind.S;
-					List<BeamParamBuilder.ParamEntry> pro = BeamParamBuilder.BuildParameterList(current, em);
-					list.Add(new BeamParamBuilder.ElementData2(EnumBuzaiType.柱, list2, typeName, guid_ifc, pro, current.GUID, em));
+					EnumKind em = (Data.STRUCTURE_TYPE.PROFILE != column.StructureType) ? EnumKind.RC : EnumKind.S;
+					List<BeamParamBuilder.ParamEntry> pro = BeamParamBuilder.BuildParameterList(column, em);
+					list.Add(new BeamParamBuilder.ElementData2(EnumBuzaiType.柱, points, typeName, guid_ifc, pro, column.GUID, em));
 				}
 			}
-			using (List<DataBeam>.Enumerator enumerator2 = DataRegistry.beamList.GetEnumerator())
+			using (List<DataBeam>.Enumerator enumerator = DataRegistry.beamList.GetEnumerator())
 			{
-				while (enumerator2.MoveNext())
+				while (enumerator.MoveNext())
 				{
-					DataBeam current2 = enumerator2.Current;
+					DataBeam beam = enumerator.Current;
 					// Beam end points include their offsets, so the distances used for pairing are
 					// measured at the offset positions.
-					List<Vector3> list3 = new List<Vector3>
+					List<Vector3> points = new List<Vector3>
 					{
-						current2.Start + current2.OffsetStart,
-						current2.End + current2.OffsetEnd
+						beam.Start + beam.OffsetStart,
+						beam.End + beam.OffsetEnd
 					};
-					string guid_ifc2 = current2.guid_ifc;
-					string @string = IfcPropertyExtensions.Get_IFCProperty_String(current2.IFCProperties, StringTable.Ή());
+					string guid_ifc = beam.guid_ifc;
+					string @string = IfcPropertyExtensions.Get_IFCProperty_String(beam.IFCProperties, StringTable.Ή());
 					// A beam whose IFC string property matches the first value is taken as a
 					// brace. It is labelled with its ID rather than its type name, and it carries
 					// no RC or steel kind, so it never takes part in RC and steel pairing.
 					if (@string == StringTable.Ї())
 					{
-						string iD = current2.ID;
-						List<BeamParamBuilder.ParamEntry> pro = BeamParamBuilder.BuildParams(current2, EnumKind.no);
-						list.Add(new BeamParamBuilder.ElementData2(EnumBuzaiType.ブレース, list3, iD, guid_ifc2, pro, current2.GUID, EnumKind.no));
+						string iD = beam.ID;
+						List<BeamParamBuilder.ParamEntry> pro = BeamParamBuilder.BuildParams(beam, EnumKind.no);
+						list.Add(new BeamParamBuilder.ElementData2(EnumBuzaiType.ブレース, points, iD, guid_ifc, pro, beam.GUID, EnumKind.no));
 					}
 					else
 					{
-						string typeName2 = current2.TypeName;
-						EnumKind em2 = (Data.STRUCTURE_TYPE.PROFILE != current2.StructureType) ? EnumKind.RC : EnumKind.S;
-						List<BeamParamBuilder.ParamEntry> pro = BeamParamBuilder.BuildParams(current2, em2);
+						string typeName = beam.TypeName;
+						EnumKind em = (Data.STRUCTURE_TYPE.PROFILE != beam.StructureType) ? EnumKind.RC : EnumKind.S;
+						List<BeamParamBuilder.ParamEntry> pro = BeamParamBuilder.BuildParams(beam, em);
 						// Either of two property values makes the member a small beam. Any other
 						// value makes it a main beam.
 						EnumBuzaiType ty = (@string == StringTable.Ћ() || @string == StringTable.LoadText_9122_8()) ? EnumBuzaiType.小梁 : EnumBuzaiType.梁;
-						list.Add(new BeamParamBuilder.ElementData2(ty, list3, typeName2, guid_ifc2, pro, current2.GUID, em2));
+						list.Add(new BeamParamBuilder.ElementData2(ty, points, typeName, guid_ifc, pro, beam.GUID, em));
 					}
 				}
 			}
-			using (List<DataWall>.Enumerator enumerator3 = DataRegistry.wallList.GetEnumerator())
+			using (List<DataWall>.Enumerator enumerator = DataRegistry.wallList.GetEnumerator())
 			{
-				while (enumerator3.MoveNext())
+				while (enumerator.MoveNext())
 				{
-					DataWall current3 = enumerator3.Current;
-					string typeName3 = current3.TypeName;
-					List<Vector3> list4 = new List<Vector3>
+					DataWall wall = enumerator.Current;
+					string typeName = wall.TypeName;
+					List<Vector3> points = new List<Vector3>
 					{
-						current3.startLow,
-						current3.startHigh,
-						current3.endHigh,
-						current3.endLow
+						wall.startLow,
+						wall.startHigh,
+						wall.endHigh,
+						wall.endLow
 					};
-					string guid_ifc3 = current3.guid_ifc;
-					List<BeamParamBuilder.ParamEntry> pro = BeamParamBuilder.BuildWallParams(current3);
-					list.Add(new BeamParamBuilder.ElementData2(EnumBuzaiType.壁, list4, typeName3, guid_ifc3, pro, current3.GUID, EnumKind.no));
+					string guid_ifc = wall.guid_ifc;
+					List<BeamParamBuilder.ParamEntry> pro = BeamParamBuilder.BuildWallParams(wall);
+					list.Add(new BeamParamBuilder.ElementData2(EnumBuzaiType.壁, points, typeName, guid_ifc, pro, wall.GUID, EnumKind.no));
 				}
 			}
-			using (List<DataSlab>.Enumerator enumerator4 = DataRegistry.slabList.GetEnumerator())
+			using (List<DataSlab>.Enumerator enumerator = DataRegistry.slabList.GetEnumerator())
 			{
-				while (enumerator4.MoveNext())
+				while (enumerator.MoveNext())
 				{
-					DataSlab current4 = enumerator4.Current;
-					string typeName2 = current4.TypeName;
-					List<Vector3> list5 = current4.Positions.Select(new Func<SlabPoint, Vector3>(BeamParamBuilder.DelegateCache.Instance.SlabPointWorldPosition)).ToList<Vector3>();
-					string guid_ifc4 = current4.guid_ifc;
-					List<BeamParamBuilder.ParamEntry> pro = BeamParamBuilder.BuildSlabProperties(current4);
-					list.Add(new BeamParamBuilder.ElementData2(EnumBuzaiType.スラブ, list5, typeName2, guid_ifc4, pro, current4.GUID, EnumKind.no));
+					DataSlab slab = enumerator.Current;
+					string typeName = slab.TypeName;
+					List<Vector3> points = slab.Positions.Select(new Func<SlabPoint, Vector3>(BeamParamBuilder.DelegateCache.Instance.SlabPointWorldPosition)).ToList<Vector3>();
+					string guid_ifc = slab.guid_ifc;
+					List<BeamParamBuilder.ParamEntry> pro = BeamParamBuilder.BuildSlabProperties(slab);
+					list.Add(new BeamParamBuilder.ElementData2(EnumBuzaiType.スラブ, points, typeName, guid_ifc, pro, slab.GUID, EnumKind.no));
 				}
 			}
-			using (List<DataObject>.Enumerator enumerator5 = DataRegistry.objectList.GetEnumerator())
+			using (List<DataObject>.Enumerator enumerator = DataRegistry.objectList.GetEnumerator())
 			{
-				while (enumerator5.MoveNext())
+				while (enumerator.MoveNext())
 				{
-					DataObject current5 = enumerator5.Current;
+					DataObject foundation = enumerator.Current;
 					// A foundation object counts as temporary only when its library name equals
 					// the last column label. Every other object is marked as the other foundation
 					// kind.
-					bool tempMode = current5.libraryName == DataRegistry.columnLabels.Last<string>();
-					List<Vector3> list6 = new List<Vector3>
+					bool tempMode = foundation.libraryName == DataRegistry.columnLabels.Last<string>();
+					List<Vector3> points = new List<Vector3>
 					{
-						current5.Position
+						foundation.Position
 					};
-					string iD2 = current5.ID;
-					List<BeamParamBuilder.ParamEntry> pro = BeamParamBuilder.BuildParamList(current5, tempMode);
-					list.Add(new BeamParamBuilder.ElementData2(EnumBuzaiType.基礎, list6, iD2, current5.guid_ifc, pro, current5.GUID, tempMode ? EnumKind.temp : EnumKind.kisogari));
+					string iD = foundation.ID;
+					List<BeamParamBuilder.ParamEntry> pro = BeamParamBuilder.BuildParamList(foundation, tempMode);
+					list.Add(new BeamParamBuilder.ElementData2(EnumBuzaiType.基礎, points, iD, foundation.guid_ifc, pro, foundation.GUID, tempMode ? EnumKind.temp : EnumKind.kisogari));
 				}
 			}
 			return list;
