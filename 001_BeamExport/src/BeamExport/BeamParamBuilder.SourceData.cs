@@ -108,18 +108,18 @@ namespace BeamExport
                     var buzaiType = information[0].BuzaiType;
 
                     // この部材名の部材要素を格納する
-                    var information_2 = information.Find(DelegateCache.Instance.IsChanged);
-                    if (information_2 == null)
+                    var changedInformation = information.Find(DelegateCache.Instance.IsChanged);
+                    if (changedInformation == null)
                         continue;
 
                     DiffCommon.EnumState EnumState = DiffCommon.EnumState.変更;
                     // Missing before or after values become empty strings instead of null.
-                    string mae = (string)(information_2.Params.Find(DelegateCache.Instance.IsFloorNameParam)?.Value ?? "");
-                    string ato = (string)(information_2.Params.Find(DelegateCache.Instance.IsMarkParam)?.Value ?? "");
+                    string mae = (string)(changedInformation.Params.Find(DelegateCache.Instance.IsFloorNameParam)?.Value ?? "");
+                    string ato = (string)(changedInformation.Params.Find(DelegateCache.Instance.IsMarkParam)?.Value ?? "");
 
                     // Only target parameters that hold a value are kept, and the record is added
                     // only if at least one of them differs.
-                    var items = information_2.Params.Where(DelegateCache.Instance.IsSecondaryParam).ToList();
+                    var items = changedInformation.Params.Where(DelegateCache.Instance.IsSecondaryParam).ToList();
                     items = items.Where(DelegateCache.Instance.HasParamValue).ToList();
                     // 差分がなければ対象外
                     if (!items.Any(DelegateCache.Instance.IsNotEqual))
