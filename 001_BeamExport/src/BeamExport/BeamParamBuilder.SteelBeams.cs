@@ -251,12 +251,12 @@ namespace BeamExport
                         paramType = EnumParamType.部材のレベル;
                         // A level index equal to Floors.Count + 2 is written out as -1. Any other
                         // value is passed through as computed.
-                        int num2 = member.Ends[0].AxisIndices.Item3 - 1;
-                        if (num2 == DiffBuilder.CurrentGrid.Floors.Count + 2)
+                        int levelNumber = member.Ends[0].AxisIndices.Item3 - 1;
+                        if (levelNumber == DiffBuilder.CurrentGrid.Floors.Count + 2)
                         {
-                            num2 = -1;
+                            levelNumber = -1;
                         }
-                        member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_LevelNumber", num2, EnumIfcKind.intKind, paramType, kind, modify: false, _IfcSort: false, editable: true));
+                        member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_LevelNumber", levelNumber, EnumIfcKind.intKind, paramType, kind, modify: false, _IfcSort: false, editable: true));
                         // This is the start height relative to the elevation of end 0's level. It
                         // uses the start point after any snapping and pin shift.
                         member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_Top", start.Z - DiffBuilder.CurrentGrid.Floors[member.Ends[0].AxisIndices.Item3 - 1].Item2, EnumIfcKind.doubleKind, paramType, kind, modify: false, _IfcSort: false, editable: true));
@@ -409,13 +409,13 @@ namespace BeamExport
         internal static void ScanSolidFlags(Polygon3DArrayxStructure polygon, int solid, ref bool isLeft, ref bool isRight, ref int leftIndex, ref int rightIndex)
         {
             string obje = polygon.Solids[solid].PointFlag.ToString();
-            int num = obje.Length - 1;
-            if (num == obje.LastIndexOf("左"))
+            int lastIndex = obje.Length - 1;
+            if (lastIndex == obje.LastIndexOf("左"))
             {
                 isLeft = true;
                 leftIndex = solid;
             }
-            else if (num != obje.LastIndexOf("中") && num == obje.LastIndexOf("右"))
+            else if (lastIndex != obje.LastIndexOf("中") && lastIndex == obje.LastIndexOf("右"))
             {
                 isRight = true;
                 rightIndex = solid;
@@ -444,18 +444,18 @@ namespace BeamExport
         {
             // The best distances are shared by both loops, so a centroid from the second pass
             // replaces one from the first pass only when it is strictly nearer.
-            double num = double.MaxValue;
-            double num2 = double.MaxValue;
-            Vector3 xYZ = a.Clone();
-            Vector3 xYZ2 = b.Clone();
+            double bestA = double.MaxValue;
+            double bestB = double.MaxValue;
+            Vector3 nearestA = a.Clone();
+            Vector3 nearestB = b.Clone();
             for (int i = 1; i <= polygon.SolidNum; i++)
             {
-                Vector3 xYZ3 = new Vector3(0.0, 0.0, 0.0);
-                int num3 = 0;
+                Vector3 centroid = new Vector3(0.0, 0.0, 0.0);
+                int count = 0;
                 for (int j = 1; j <= polygon.Solids[i].PointNum; j++)
                 {
-                    xYZ3 += polygon.Solids[i].Points[j].ToXYZ().ToPlanar();
-                    num3++;
+                    centroid += polygon.Solids[i].Points[j].ToXYZ().ToPlanar();
+                    count++;
                     // Only the first four points form the first face, even if the solid has more
                     // points.
                     if (j == 4)
@@ -463,47 +463,47 @@ namespace BeamExport
                         break;
                     }
                 }
-                xYZ3 /= (double)num3;
-                double num4 = a.ToPlanar().DistanceTo(xYZ3);
-                if (num4 < num)
+                centroid /= (double)count;
+                double distance = a.ToPlanar().DistanceTo(centroid);
+                if (distance < bestA)
                 {
-                    xYZ = xYZ3.Clone();
-                    num = num4;
+                    nearestA = centroid.Clone();
+                    bestA = distance;
                 }
-                num4 = b.ToPlanar().DistanceTo(xYZ3);
-                if (num4 < num2)
+                distance = b.ToPlanar().DistanceTo(centroid);
+                if (distance < bestB)
                 {
-                    xYZ2 = xYZ3.Clone();
-                    num2 = num4;
+                    nearestB = centroid.Clone();
+                    bestB = distance;
                 }
             }
             // outa is fixed from the first pass only. outb takes the result of both passes.
-            outa = xYZ.Clone();
+            outa = nearestA.Clone();
             outa.Z = a.Z;
             for (int k = 1; k <= polygon.SolidNum; k++)
             {
-                Vector3 xYZ4 = new Vector3(0.0, 0.0, 0.0);
-                int num5 = 0;
+                Vector3 centroid = new Vector3(0.0, 0.0, 0.0);
+                int count = 0;
                 for (int l = 5; l <= polygon.Solids[k].PointNum; l++)
                 {
-                    xYZ4 += polygon.Solids[k].Points[l].ToXYZ().ToPlanar();
-                    num5++;
+                    centroid += polygon.Solids[k].Points[l].ToXYZ().ToPlanar();
+                    count++;
                 }
-                xYZ4 /= (double)num5;
-                double num4 = a.ToPlanar().DistanceTo(xYZ4);
-                if (num4 < num)
+                centroid /= (double)count;
+                double distance = a.ToPlanar().DistanceTo(centroid);
+                if (distance < bestA)
                 {
-                    xYZ = xYZ4.Clone();
-                    num = num4;
+                    nearestA = centroid.Clone();
+                    bestA = distance;
                 }
-                num4 = b.ToPlanar().DistanceTo(xYZ4);
-                if (num4 < num2)
+                distance = b.ToPlanar().DistanceTo(centroid);
+                if (distance < bestB)
                 {
-                    xYZ2 = xYZ4.Clone();
-                    num2 = num4;
+                    nearestB = centroid.Clone();
+                    bestB = distance;
                 }
             }
-            outb = xYZ2.Clone();
+            outb = nearestB.Clone();
             outb.Z = b.Z;
         }
     }
