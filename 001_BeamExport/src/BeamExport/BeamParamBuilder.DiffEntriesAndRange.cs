@@ -428,11 +428,11 @@ namespace BeamExport
 			return false;
 		}
 
-		internal static bool IsXInSelection(int x, bool kijunMm = false)
+		internal static bool IsLevelInSelection(int z, bool kijunMm = false)
 		{
 			int item = DiffContext.CurrentParams.XRange.Item1;
 			int item2 = DiffContext.CurrentParams.YRange.Item1;
-			return BeamParamBuilder.IsCellInSelection(item, item2, x, kijunMm);
+			return BeamParamBuilder.IsCellInSelection(item, item2, z, kijunMm);
 		}
 
 		internal static bool IsTupleInSelection(ValueTuple<int, int, int> zi, bool kijunMm = false)
