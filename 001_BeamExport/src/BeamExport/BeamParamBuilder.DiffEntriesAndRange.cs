@@ -430,9 +430,7 @@ namespace BeamExport
 
 		internal static bool IsLevelInSelection(int z, bool kijunMm = false)
 		{
-			int item = DiffContext.CurrentParams.XRange.Item1;
-			int item2 = DiffContext.CurrentParams.YRange.Item1;
-			return BeamParamBuilder.IsCellInSelection(item, item2, z, kijunMm);
+			return BeamParamBuilder.IsCellInSelection(DiffContext.CurrentParams.XRange.Item1, DiffContext.CurrentParams.YRange.Item1, z, kijunMm);
 		}
 
 		internal static bool IsTupleInSelection(ValueTuple<int, int, int> zi, bool kijunMm = false)
