@@ -144,41 +144,41 @@ namespace BeamExport
 
 		private static List<DiffRecords.ParamEntry> MatchItemPairs(List<ParamEntry> current, List<ParamEntry> coming)
 		{
-			List<ParamEntry> x = current.Where(new Func<ParamEntry, bool>(DelegateCache.Instance.IsFoundationParam)).ToList<ParamEntry>();
-			List<ParamEntry> y = coming.Where(new Func<ParamEntry, bool>(DelegateCache.Instance.IsFoundationParam)).ToList<ParamEntry>();
-			List<DiffRecords.ParamEntry> list2 = BeamParamBuilder.BuildParamDiffs(x, y);
-			List<ParamEntry> x2 = current.Where(new Func<ParamEntry, bool>(DelegateCache.Instance.IsPileParam)).ToList<ParamEntry>();
-			List<ParamEntry> y2 = coming.Where(new Func<ParamEntry, bool>(DelegateCache.Instance.IsPileParam)).ToList<ParamEntry>();
-			List<ValueTuple<List<ParamEntry>, Vector3>> list3 = BeamParamBuilder.GroupByPileNumber(x2);
-			List<ValueTuple<List<ParamEntry>, Vector3>> comingXMatrix = BeamParamBuilder.GroupByPileNumber(y2);
+			List<ParamEntry> currentFoundation = current.Where(new Func<ParamEntry, bool>(DelegateCache.Instance.IsFoundationParam)).ToList<ParamEntry>();
+			List<ParamEntry> comingFoundation = coming.Where(new Func<ParamEntry, bool>(DelegateCache.Instance.IsFoundationParam)).ToList<ParamEntry>();
+			List<DiffRecords.ParamEntry> diffs = BeamParamBuilder.BuildParamDiffs(currentFoundation, comingFoundation);
+			List<ParamEntry> currentPiles = current.Where(new Func<ParamEntry, bool>(DelegateCache.Instance.IsPileParam)).ToList<ParamEntry>();
+			List<ParamEntry> comingPiles = coming.Where(new Func<ParamEntry, bool>(DelegateCache.Instance.IsPileParam)).ToList<ParamEntry>();
+			List<ValueTuple<List<ParamEntry>, Vector3>> currentPileGroups = BeamParamBuilder.GroupByPileNumber(currentPiles);
+			List<ValueTuple<List<ParamEntry>, Vector3>> comingXMatrix = BeamParamBuilder.GroupByPileNumber(comingPiles);
 			// This is the number of coming groups before any of them are removed by pairing below.
-			int num = comingXMatrix.Count<ValueTuple<List<ParamEntry>, Vector3>>();
-			foreach (ValueTuple<List<ParamEntry>, Vector3> sirKui in list3)
+			int comingCount = comingXMatrix.Count<ValueTuple<List<ParamEntry>, Vector3>>();
+			foreach (ValueTuple<List<ParamEntry>, Vector3> sirKui in currentPileGroups)
 			{
 				SegmentContext segment = new SegmentContext();
 				segment.SirKuiPoint = sirKui;
 				DistanceMinMatcher matcher = new DistanceMinMatcher();
 				if (comingXMatrix.Any<ValueTuple<List<ParamEntry>, Vector3>>())
 				{
-					List<double> list5 = comingXMatrix.Select(new Func<ValueTuple<List<ParamEntry>, Vector3>, double>(segment.DistanceToSirKui)).ToList<double>();
-					matcher.distMin = list5.Min();
-					int index = list5.FindIndex(new Predicate<double>(matcher.EqualsDistMin));
-					ValueTuple<List<ParamEntry>, Vector3> valueTuple = comingXMatrix[index];
-					list2.AddRange(BeamParamBuilder.BuildParamDiffs(segment.SirKuiPoint.Item1, valueTuple.Item1));
+					List<double> distances = comingXMatrix.Select(new Func<ValueTuple<List<ParamEntry>, Vector3>, double>(segment.DistanceToSirKui)).ToList<double>();
+					matcher.distMin = distances.Min();
+					int index = distances.FindIndex(new Predicate<double>(matcher.EqualsDistMin));
+					ValueTuple<List<ParamEntry>, Vector3> nearest = comingXMatrix[index];
+					diffs.AddRange(BeamParamBuilder.BuildParamDiffs(segment.SirKuiPoint.Item1, nearest.Item1));
 					comingXMatrix.RemoveAt(index);
 				}
 			}
 			// Coming groups that were not paired with a current group are recorded as values-only
 			// entries.
-			foreach (ValueTuple<List<ParamEntry>, Vector3> valueTuple2 in comingXMatrix)
+			foreach (ValueTuple<List<ParamEntry>, Vector3> unpaired in comingXMatrix)
 			{
-				list2.AddRange(BeamParamBuilder.ToDiffParams(valueTuple2.Item1, false));
+				diffs.AddRange(BeamParamBuilder.ToDiffParams(unpaired.Item1, false));
 			}
-			for (int i = num; i < list3.Count; i++)
+			for (int i = comingCount; i < currentPileGroups.Count; i++)
 			{
-				list2.AddRange(BeamParamBuilder.ToDiffParams(list3[i].Item1, true));
+				diffs.AddRange(BeamParamBuilder.ToDiffParams(currentPileGroups[i].Item1, true));
 			}
-			return list2;
+			return diffs;
 		}
 
 		private static List<DiffRecords.ParamEntry> BuildParamDiffs(List<ParamEntry> current, List<ParamEntry> coming)
