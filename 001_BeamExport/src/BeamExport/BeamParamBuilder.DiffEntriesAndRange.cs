@@ -183,34 +183,34 @@ namespace BeamExport
 
 		private static List<DiffRecords.ParamEntry> BuildParamDiffs(List<ParamEntry> current, List<ParamEntry> coming)
 		{
-			List<DiffRecords.ParamEntry> list = new List<DiffRecords.ParamEntry>();
+			List<DiffRecords.ParamEntry> diffs = new List<DiffRecords.ParamEntry>();
 			// The keys are the union of parameter kinds from both sides, so a kind that exists on
 			// only one side still yields an entry.
-			List<ValueTuple<EnumParamType, string, EnumKind>> list2 = current.Concat(coming).ToList<ParamEntry>().Select(new Func<ParamEntry, ValueTuple<EnumParamType, string, EnumKind>>(DelegateCache.Instance.ParamKindTuple)).Distinct<ValueTuple<EnumParamType, string, EnumKind>>().ToList<ValueTuple<EnumParamType, string, EnumKind>>();
-			foreach (ValueTuple<EnumParamType, string, EnumKind> paramKind in list2)
+			List<ValueTuple<EnumParamType, string, EnumKind>> paramKinds = current.Concat(coming).ToList<ParamEntry>().Select(new Func<ParamEntry, ValueTuple<EnumParamType, string, EnumKind>>(DelegateCache.Instance.ParamKindTuple)).Distinct<ValueTuple<EnumParamType, string, EnumKind>>().ToList<ValueTuple<EnumParamType, string, EnumKind>>();
+			foreach (ValueTuple<EnumParamType, string, EnumKind> paramKind in paramKinds)
 			{
 				ParamKindMatcher matcher = new ParamKindMatcher();
 				matcher.paramKind = paramKind;
-				ParamEntry cl = current.Find(new Predicate<ParamEntry>(matcher.MatchesParamKind));
-				ParamEntry cl2 = coming.Find(new Predicate<ParamEntry>(matcher.MatchesParamKind));
-				if (cl != null && cl2 != null)
+				ParamEntry currentEntry = current.Find(new Predicate<ParamEntry>(matcher.MatchesParamKind));
+				ParamEntry comingEntry = coming.Find(new Predicate<ParamEntry>(matcher.MatchesParamKind));
+				if (currentEntry != null && comingEntry != null)
 				{
 					// The coming side supplies the value array and the current side supplies the
 					// single value. The disabled flag is taken from the current entry.
-					list.Add(new DiffRecords.ParamEntry(matcher.paramKind.Item2, cl2.Values, cl.Value, matcher.paramKind.Item1, !cl.IsEnabled, ExtEnumText.ToDiffEnum(matcher.paramKind.Item3), cl2.ValueType));
+					diffs.Add(new DiffRecords.ParamEntry(matcher.paramKind.Item2, comingEntry.Values, currentEntry.Value, matcher.paramKind.Item1, !currentEntry.IsEnabled, ExtEnumText.ToDiffEnum(matcher.paramKind.Item3), comingEntry.ValueType));
 				}
-				else if (cl2 != null)
+				else if (comingEntry != null)
 				{
 					object deleteValue = null;
-					list.Add(new DiffRecords.ParamEntry(matcher.paramKind.Item2, cl2.Values, deleteValue, matcher.paramKind.Item1, !cl2.IsEnabled, ExtEnumText.ToDiffEnum(matcher.paramKind.Item3), cl2.ValueType));
+					diffs.Add(new DiffRecords.ParamEntry(matcher.paramKind.Item2, comingEntry.Values, deleteValue, matcher.paramKind.Item1, !comingEntry.IsEnabled, ExtEnumText.ToDiffEnum(matcher.paramKind.Item3), comingEntry.ValueType));
 				}
-				else if (cl != null)
+				else if (currentEntry != null)
 				{
 					object[] currentValue = null;
-					list.Add(new DiffRecords.ParamEntry(matcher.paramKind.Item2, currentValue, cl.Value, matcher.paramKind.Item1, !cl.IsEnabled, ExtEnumText.ToDiffEnum(matcher.paramKind.Item3), cl.ValueType));
+					diffs.Add(new DiffRecords.ParamEntry(matcher.paramKind.Item2, currentValue, currentEntry.Value, matcher.paramKind.Item1, !currentEntry.IsEnabled, ExtEnumText.ToDiffEnum(matcher.paramKind.Item3), currentEntry.ValueType));
 				}
 			}
-			return list;
+			return diffs;
 		}
 
 		/// <summary>
