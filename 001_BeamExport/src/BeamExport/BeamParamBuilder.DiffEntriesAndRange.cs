@@ -230,9 +230,9 @@ namespace BeamExport
 			}
 			else
 			{
-				foreach (ParamEntry cl in uclList)
+				foreach (ParamEntry item in uclList)
 				{
-					list.Add(new DiffRecords.ParamEntry(cl.ParamName, cl.Values, null, cl.ParamType, !cl.IsEnabled, ExtEnumText.ToDiffEnum(cl.Kind), cl.ValueType));
+					list.Add(new DiffRecords.ParamEntry(item.ParamName, item.Values, null, item.ParamType, !item.IsEnabled, ExtEnumText.ToDiffEnum(item.Kind), item.ValueType));
 				}
 			}
 			return list;
