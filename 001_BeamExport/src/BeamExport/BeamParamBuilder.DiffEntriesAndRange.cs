@@ -282,8 +282,8 @@ namespace BeamExport
 			{
 				// The X, Y and Z ranges are 1-based grid numbers, so 1 is subtracted to index the
 				// grid lists. Item1 gives the lower corner of the box and Item2 the upper corner.
-				Vector3 xyz = new Vector3((double)DiffBuilder.CurrentGrid.XGrids[DiffContext.CurrentParams.XRange.Item1 - 1].Item2, (double)DiffBuilder.CurrentGrid.YGrids[DiffContext.CurrentParams.YRange.Item1 - 1].Item2, (double)DiffBuilder.CurrentGrid.Floors[DiffContext.CurrentParams.ZRange.Item1 - 1].Item2);
-				Vector3 xyz2 = new Vector3((double)DiffBuilder.CurrentGrid.XGrids[DiffContext.CurrentParams.XRange.Item2 - 1].Item2, (double)DiffBuilder.CurrentGrid.YGrids[DiffContext.CurrentParams.YRange.Item2 - 1].Item2, (double)DiffBuilder.CurrentGrid.Floors[DiffContext.CurrentParams.ZRange.Item2 - 1].Item2);
+				Vector3 xyz = new Vector3(DiffBuilder.CurrentGrid.XGrids[DiffContext.CurrentParams.XRange.Item1 - 1].Item2, DiffBuilder.CurrentGrid.YGrids[DiffContext.CurrentParams.YRange.Item1 - 1].Item2, DiffBuilder.CurrentGrid.Floors[DiffContext.CurrentParams.ZRange.Item1 - 1].Item2);
+				Vector3 xyz2 = new Vector3(DiffBuilder.CurrentGrid.XGrids[DiffContext.CurrentParams.XRange.Item2 - 1].Item2, DiffBuilder.CurrentGrid.YGrids[DiffContext.CurrentParams.YRange.Item2 - 1].Item2, DiffBuilder.CurrentGrid.Floors[DiffContext.CurrentParams.ZRange.Item2 - 1].Item2);
 				foreach (Vector3 xyz3 in airXyzList)
 				{
 					// A point counts as outside only when it lies 100 or more beyond the selected
