@@ -282,15 +282,15 @@ namespace BeamExport
 			{
 				// The X, Y and Z ranges are 1-based grid numbers, so 1 is subtracted to index the
 				// grid lists. Item1 gives the lower corner of the box and Item2 the upper corner.
-				Vector3 xyz = new Vector3(DiffBuilder.CurrentGrid.XGrids[DiffContext.CurrentParams.XRange.Item1 - 1].Item2, DiffBuilder.CurrentGrid.YGrids[DiffContext.CurrentParams.YRange.Item1 - 1].Item2, DiffBuilder.CurrentGrid.Floors[DiffContext.CurrentParams.ZRange.Item1 - 1].Item2);
-				Vector3 xyz2 = new Vector3(DiffBuilder.CurrentGrid.XGrids[DiffContext.CurrentParams.XRange.Item2 - 1].Item2, DiffBuilder.CurrentGrid.YGrids[DiffContext.CurrentParams.YRange.Item2 - 1].Item2, DiffBuilder.CurrentGrid.Floors[DiffContext.CurrentParams.ZRange.Item2 - 1].Item2);
-				foreach (Vector3 xyz3 in airXyzList)
+				Vector3 lower = new Vector3(DiffBuilder.CurrentGrid.XGrids[DiffContext.CurrentParams.XRange.Item1 - 1].Item2, DiffBuilder.CurrentGrid.YGrids[DiffContext.CurrentParams.YRange.Item1 - 1].Item2, DiffBuilder.CurrentGrid.Floors[DiffContext.CurrentParams.ZRange.Item1 - 1].Item2);
+				Vector3 upper = new Vector3(DiffBuilder.CurrentGrid.XGrids[DiffContext.CurrentParams.XRange.Item2 - 1].Item2, DiffBuilder.CurrentGrid.YGrids[DiffContext.CurrentParams.YRange.Item2 - 1].Item2, DiffBuilder.CurrentGrid.Floors[DiffContext.CurrentParams.ZRange.Item2 - 1].Item2);
+				foreach (Vector3 point in airXyzList)
 				{
 					// A point counts as outside only when it lies 100 or more beyond the selected
 					// grid box on any axis, and the test is strict. With X grids from 0 to 6000, X
 					// = -99.9 and X = 6099.9 pass, while X = -100 and X = 6100 fail. Any one
 					// failing point rejects the whole member.
-					if (xyz.X - 100.0 >= xyz3.X || xyz3.X >= xyz2.X + 100.0 || xyz.Y - 100.0 >= xyz3.Y || xyz3.Y >= xyz2.Y + 100.0 || xyz.Z - 100.0 >= xyz3.Z || xyz3.Z >= xyz2.Z + 100.0)
+					if (lower.X - 100.0 >= point.X || point.X >= upper.X + 100.0 || lower.Y - 100.0 >= point.Y || point.Y >= upper.Y + 100.0 || lower.Z - 100.0 >= point.Z || point.Z >= upper.Z + 100.0)
 					{
 						return false;
 					}
