@@ -327,17 +327,17 @@ namespace BeamExport
 		private static string JoinDistinctNames(ElementData2[] celJList)
 		{
 			List<string> list = celJList.Select(new Func<ElementData2, string>(DelegateCache.Instance.GetHandle)).Distinct<string>().ToList<string>();
-			string result2;
+			string result;
 			if (list.Count == 1)
 			{
-				result2 = list[0];
+				result = list[0];
 			}
 			else
 			{
 				// Several distinct handles are joined into one display name.
-				result2 = list.ConcatWith(StringTable.Fragment188());
+				result = list.ConcatWith(StringTable.Fragment188());
 			}
-			return result2;
+			return result;
 		}
 
 		/// <summary>
