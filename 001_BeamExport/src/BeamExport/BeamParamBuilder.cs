@@ -206,7 +206,7 @@ namespace BeamExport
 						}
 						else
 						{
-							num = BeamParamBuilder.ComputeHalfMaxTolerance2(data);
+							num = BeamParamBuilder.ComputeHalfMaxMiddleTolerance(data);
 						}
 						bool flag = false;
 						foreach (BeamParamBuilder.ElementData2 data2 in list3)
@@ -263,7 +263,7 @@ namespace BeamExport
 			return Math.Max(widthValue, heightValue) / 2.0;
 		}
 
-		internal static double ComputeHalfMaxTolerance2(BeamParamBuilder.ElementData2 data)
+		internal static double ComputeHalfMaxMiddleTolerance(BeamParamBuilder.ElementData2 data)
 		{
 			object middleWidth = data.Params.Find(new Predicate<BeamParamBuilder.ParamEntry>(BeamParamBuilder.DelegateCache.Instance.IsMiddleWidthParam))?.Value;
 			object middleHeight = data.Params.Find(new Predicate<BeamParamBuilder.ParamEntry>(BeamParamBuilder.DelegateCache.Instance.IsMiddleHeightParam))?.Value;
