@@ -149,43 +149,43 @@ namespace BeamExport
 		/// Groups members by identifier. Each resulting array holds one element, or an RC and steel
 		/// pair with RC first.
 		/// </summary>
-		private static List<BeamParamBuilder.ElementData2[]> GroupPairsByTolerance(List<BeamParamBuilder.ElementData2> tmp, bool isMakeCode = false)
+		private static List<BeamParamBuilder.ElementData2[]> GroupPairsByTolerance(List<BeamParamBuilder.ElementData2> elements, bool isMakeCode = false)
 		{
 			BeamParamBuilder.GroupCollection groups = new BeamParamBuilder.GroupCollection();
 			groups.GroupResults = new List<BeamParamBuilder.ElementData2[]>();
-			foreach (string guid in tmp.Select(new Func<BeamParamBuilder.ElementData2, string>(BeamParamBuilder.DelegateCache.Instance.GetGuid)).Distinct<string>().ToList<string>())
+			foreach (string guid in elements.Select(new Func<BeamParamBuilder.ElementData2, string>(BeamParamBuilder.DelegateCache.Instance.GetGuid)).Distinct<string>().ToList<string>())
 			{
 				BeamParamBuilder.ElementGuidMatcher matcher = new BeamParamBuilder.ElementGuidMatcher();
 				matcher.Guid = guid;
-				List<BeamParamBuilder.ElementData2> list = tmp.Where(new Func<BeamParamBuilder.ElementData2, bool>(matcher.MatchesGuid)).ToList<BeamParamBuilder.ElementData2>();
-				if (list.Count == 1)
+				List<BeamParamBuilder.ElementData2> sameGuid = elements.Where(new Func<BeamParamBuilder.ElementData2, bool>(matcher.MatchesGuid)).ToList<BeamParamBuilder.ElementData2>();
+				if (sameGuid.Count == 1)
 				{
-					BeamParamBuilder.AddSingleGroup(list[0], ref groups);
+					BeamParamBuilder.AddSingleGroup(sameGuid[0], ref groups);
 				}
-				else if (list.Count == 2)
+				else if (sameGuid.Count == 2)
 				{
 					// Every two-element group puts the RC member first and the steel member
 					// second, whatever order they arrived in.
-					if (list[0].Kind == EnumKind.RC && list[1].Kind == EnumKind.S)
+					if (sameGuid[0].Kind == EnumKind.RC && sameGuid[1].Kind == EnumKind.S)
 					{
 						groups.GroupResults.Add(new BeamParamBuilder.ElementData2[]
 						{
-							list[0],
-							list[1]
+							sameGuid[0],
+							sameGuid[1]
 						});
 					}
-					else if (list[0].Kind == EnumKind.S && list[1].Kind == EnumKind.RC)
+					else if (sameGuid[0].Kind == EnumKind.S && sameGuid[1].Kind == EnumKind.RC)
 					{
 						groups.GroupResults.Add(new BeamParamBuilder.ElementData2[]
 						{
-							list[1],
-							list[0]
+							sameGuid[1],
+							sameGuid[0]
 						});
 					}
 					else
 					{
-						BeamParamBuilder.AddSingleGroup(list[0], ref groups);
-						BeamParamBuilder.AddSingleGroup(list[1], ref groups);
+						BeamParamBuilder.AddSingleGroup(sameGuid[0], ref groups);
+						BeamParamBuilder.AddSingleGroup(sameGuid[1], ref groups);
 					}
 				}
 				else
@@ -193,58 +193,58 @@ namespace BeamExport
 					// With three or more members sharing one identifier, pairing falls back to
 					// geometry. Members that are neither RC nor steel are in neither list and get
 					// no group here.
-					List<BeamParamBuilder.ElementData2> list2 = list.Where(new Func<BeamParamBuilder.ElementData2, bool>(BeamParamBuilder.DelegateCache.Instance.IsReinforcedConcrete)).ToList<BeamParamBuilder.ElementData2>();
-					List<BeamParamBuilder.ElementData2> list3 = list.Where(new Func<BeamParamBuilder.ElementData2, bool>(BeamParamBuilder.DelegateCache.Instance.IsSteel)).ToList<BeamParamBuilder.ElementData2>();
-					foreach (BeamParamBuilder.ElementData2 data in list2)
+					List<BeamParamBuilder.ElementData2> rcMembers = sameGuid.Where(new Func<BeamParamBuilder.ElementData2, bool>(BeamParamBuilder.DelegateCache.Instance.IsReinforcedConcrete)).ToList<BeamParamBuilder.ElementData2>();
+					List<BeamParamBuilder.ElementData2> steelMembers = sameGuid.Where(new Func<BeamParamBuilder.ElementData2, bool>(BeamParamBuilder.DelegateCache.Instance.IsSteel)).ToList<BeamParamBuilder.ElementData2>();
+					foreach (BeamParamBuilder.ElementData2 rc in rcMembers)
 					{
-						double num;
+						double tolerance;
 						// Beams and small beams use the first tolerance parameter pair and columns
 						// use the second, depending on the flag passed by the caller.
 						if (isMakeCode)
 						{
-							num = BeamParamBuilder.ComputeHalfMaxTolerance(data);
+							tolerance = BeamParamBuilder.ComputeHalfMaxTolerance(rc);
 						}
 						else
 						{
-							num = BeamParamBuilder.ComputeHalfMaxMiddleTolerance(data);
+							tolerance = BeamParamBuilder.ComputeHalfMaxMiddleTolerance(rc);
 						}
-						bool flag = false;
-						foreach (BeamParamBuilder.ElementData2 data2 in list3)
+						bool paired = false;
+						foreach (BeamParamBuilder.ElementData2 steel in steelMembers)
 						{
 							// An RC member pairs with a steel member when both end points lie
 							// within the tolerance, in either direction, so a steel member drawn
 							// from the opposite end still matches. The comparison is strict, so a
 							// zero tolerance never pairs anything.
-							if ((data.Points[0].DistanceTo(data2.Points[0]) < num && data.Points[1].DistanceTo(data2.Points[1]) < num) || (data.Points[0].DistanceTo(data2.Points[1]) < num && data.Points[1].DistanceTo(data2.Points[0]) < num))
+							if ((rc.Points[0].DistanceTo(steel.Points[0]) < tolerance && rc.Points[1].DistanceTo(steel.Points[1]) < tolerance) || (rc.Points[0].DistanceTo(steel.Points[1]) < tolerance && rc.Points[1].DistanceTo(steel.Points[0]) < tolerance))
 							{
-								flag = true;
+								paired = true;
 								groups.GroupResults.Add(new BeamParamBuilder.ElementData2[]
 								{
-									data,
-									data2
+									rc,
+									steel
 								});
 								// Removing the matched steel member keeps it from pairing with a
 								// second RC member; the loop breaks at once, so the list is not
 								// enumerated after the removal.
-								list3.Remove(data2);
+								steelMembers.Remove(steel);
 								break;
 							}
 						}
-						if (!flag)
+						if (!paired)
 						{
 							groups.GroupResults.Add(new BeamParamBuilder.ElementData2[]
 							{
-								data
+								rc
 							});
 						}
 					}
 					// Steel members left unmatched after every RC member has been tried become
 					// single-element groups, so no member from either kind is dropped.
-					foreach (BeamParamBuilder.ElementData2 data3 in list3)
+					foreach (BeamParamBuilder.ElementData2 steel in steelMembers)
 					{
 						groups.GroupResults.Add(new BeamParamBuilder.ElementData2[]
 						{
-							data3
+							steel
 						});
 					}
 				}
