@@ -166,10 +166,10 @@ namespace BeamExport {
                 DiffBuilder.ApplyGridOffsets(new Vector3((double) f.MinValueSpin.Value,
                     (double) f.MaxValueSpin.Value, 0));
 
-                var list3 = DiffBuilder.CurrentGrid.Floors.Select(s => (s.Item1, s.Item2)).ToList();
-                var list1 = DataRegistry.profileNameAttributes.Values.Select(a => (a.name, a.doubleValue)).ToList();
+                var jobLevels = DiffBuilder.CurrentGrid.Floors.Select(s => (s.Item1, s.Item2)).ToList();
+                var cadLevels = DataRegistry.profileNameAttributes.Values.Select(a => (a.name, a.doubleValue)).ToList();
 
-                if (list3.Count != list1.Count) {
+                if (jobLevels.Count != cadLevels.Count) {
                     MessageBox.Show(StringTable.LoadText_1844_80(), AppConfig.SystemName,
                         MessageBoxButtons.OK, MessageBoxIcon.Error);
                     return false;
@@ -177,9 +177,9 @@ namespace BeamExport {
 
                 var ok = true;
 
-                for (int i = 0; i < list3.Count; i++) {
+                for (int i = 0; i < jobLevels.Count; i++) {
                     // Only names are compared; the numeric values paired with them are ignored.
-                    if (list3[i].Item1 != list1[i].Item1) {
+                    if (jobLevels[i].Item1 != cadLevels[i].Item1) {
                         ok = false;
                         break;
                     }
@@ -348,10 +348,10 @@ namespace BeamExport {
 
             DiffBuilder.ApplyGridOffsets(new Vector3((double) f.MinValueSpin.Value, (double) f.MaxValueSpin.Value,
                 0));
-            var list3 = DiffBuilder.CurrentGrid.Floors.Select(s => (s.Item1, s.Item2)).ToList();
-            var list1 = DataRegistry.profileNameAttributes.Values.Select(a => (a.name, a.doubleValue)).ToList();
+            var jobLevels = DiffBuilder.CurrentGrid.Floors.Select(s => (s.Item1, s.Item2)).ToList();
+            var cadLevels = DataRegistry.profileNameAttributes.Values.Select(a => (a.name, a.doubleValue)).ToList();
 
-            SpreadHelpers.MatchLevels(list3, list1);
+            SpreadHelpers.MatchLevels(jobLevels, cadLevels);
             return ret;
         }
 
