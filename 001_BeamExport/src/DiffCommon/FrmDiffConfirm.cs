@@ -99,7 +99,7 @@ namespace DiffCommon
 
             // A new Workspace is created on every load. View, drag and bounds state from an
             // earlier dialog is therefore dropped.
-            ModelViewer.Workspace = new ModelViewer.Workspace2();
+            ModelViewer.Workspace = new ModelViewer.WorkspaceState();
             foreach (ModelViewer.Element element in ModelViewer.Members)
             {
                 // A member pairs with a record only when both ReferenceCode/TypeSuffix and

@@ -74,7 +74,7 @@ namespace DiffReport
 
 
 
-        internal class Workspace2
+        internal class WorkspaceState
         {
             internal ModelViewer.ViewBounds Bounds;
 
@@ -82,7 +82,7 @@ namespace DiffReport
 
             internal ModelViewer.DragState Drag;
 
-            internal Workspace2()
+            internal WorkspaceState()
             {
                 this.View = new ModelViewer.ViewState();
                 this.Drag = new ModelViewer.DragState();
@@ -256,7 +256,7 @@ namespace DiffReport
         internal static readonly Color GreenColor = Color.Green;
         internal static readonly Color YellowColor = Color.Yellow;
         internal static readonly Color BrownColor = Color.Brown;
-        internal static ModelViewer.Workspace2 Workspace;
+        internal static ModelViewer.WorkspaceState Workspace;
         internal static System.Collections.Generic.List<Element> Members;
         internal static System.Collections.Generic.List<Element> SecondaryMembers;
         internal static System.Collections.Generic.List<string> FrameXNames;
