@@ -103,9 +103,9 @@ namespace DiffCommon
             foreach (ModelViewer.Element element in ModelViewer.Members)
             {
                 // A member pairs with a record only when both ReferenceCode/TypeSuffix and
-                // FloorName2/TypePrefix match. If there is no match, the member gets NotFound
+                // FloorName/TypePrefix match. If there is no match, the member gets NotFound
                 // rather than a default state.
-                DiffRecords.BuzaiRecord record = DiffRecords.BuzaiRecords.Find((DiffRecords.BuzaiRecord k) => k.TypeSuffix == element.ReferenceCode && k.TypePrefix == element.FloorName2);
+                DiffRecords.BuzaiRecord record = DiffRecords.BuzaiRecords.Find((DiffRecords.BuzaiRecord k) => k.TypeSuffix == element.ReferenceCode && k.TypePrefix == element.FloorName);
                 element.ConnectionState = record == null ? EnumState.NotFound : (EnumState)record.State;
             }
             // The first change with an active parameter becomes the active detail row. When there

@@ -102,7 +102,7 @@ namespace DiffReport
         {
             internal List<Vector3> Points;
 
-            internal string FloorName2;
+            internal string FloorName;
 
             internal List<string> FramesX;
 
@@ -125,7 +125,7 @@ namespace DiffReport
             internal Element(List<Vector3> points, EnumBuzaiType type, string referenceId, string referenceCode, string floorName = "", List<string> framesX = null, List<string> framesY = null)
             {
                 this.Points = points;
-                this.FloorName2 = floorName;
+                this.FloorName = floorName;
                 this.FramesX = ((framesX == null) ? new List<string>() : framesX);
                 this.FramesY = ((framesY == null) ? new List<string>() : framesY);
                 this.Type = type;
@@ -482,7 +482,7 @@ namespace DiffReport
                 case ModelViewer.DrawEnum.全体:
                     return true;
                 case ModelViewer.DrawEnum.Z:
-                    return element.FloorName2 == name;
+                    return element.FloorName == name;
                 case ModelViewer.DrawEnum.X:
                     return element.FramesX.Contains(name);
                 case ModelViewer.DrawEnum.Y:
@@ -1252,7 +1252,7 @@ namespace DiffReport
                 case ModelViewer.DrawEnum.全体:
                     return true;
                 case ModelViewer.DrawEnum.Z:
-                    return element.FloorName2 == name;
+                    return element.FloorName == name;
                 case ModelViewer.DrawEnum.X:
                     return element.FramesX.Contains(name);
                 case ModelViewer.DrawEnum.Y:
@@ -1515,7 +1515,7 @@ namespace DiffReport
         }
         /// <summary>
         /// Floor node labels wrap the floor name in a prefix and suffix; these are stripped so the
-        /// name matches FloorName2. Text without both is passed through unchanged, which means a
+        /// name matches FloorName. Text without both is passed through unchanged, which means a
         /// root label matches no floor.
         /// </summary>
         internal static void ApplyCheckForNodeText(string floorText, string buzaiName, bool isChecked, System.Collections.Generic.List<ModelViewer.Element> sirbimMembers, System.Collections.Generic.List<ModelViewer.Element> acMembers)
@@ -1770,7 +1770,7 @@ namespace DiffReport
 
             internal bool MatchesSelectedPoint(DiffRecords.BuzaiRecord c)
             {
-                return c.TypeSuffix == this.ClickedElement.ReferenceCode && c.TypePrefix == this.ClickedElement.FloorName2;
+                return c.TypeSuffix == this.ClickedElement.ReferenceCode && c.TypePrefix == this.ClickedElement.FloorName;
             }
 
 
@@ -1822,43 +1822,43 @@ namespace DiffReport
 
             internal bool IsColumnOnFloor(ModelViewer.Element f)
             {
-                return f.Type == EnumBuzaiType.柱 && this.MatchesFloor(f.FloorName2);
+                return f.Type == EnumBuzaiType.柱 && this.MatchesFloor(f.FloorName);
             }
 
 
             internal bool IsBeamOnFloor(ModelViewer.Element f)
             {
-                return f.Type == EnumBuzaiType.梁 && this.MatchesFloor(f.FloorName2);
+                return f.Type == EnumBuzaiType.梁 && this.MatchesFloor(f.FloorName);
             }
 
 
             internal bool IsSubBeamOnFloor(ModelViewer.Element f)
             {
-                return f.Type == EnumBuzaiType.小梁 && this.MatchesFloor(f.FloorName2);
+                return f.Type == EnumBuzaiType.小梁 && this.MatchesFloor(f.FloorName);
             }
 
 
             internal bool IsBraceOnFloor(ModelViewer.Element f)
             {
-                return f.Type == EnumBuzaiType.ブレース && this.MatchesFloor(f.FloorName2);
+                return f.Type == EnumBuzaiType.ブレース && this.MatchesFloor(f.FloorName);
             }
 
 
             internal bool IsWallOnFloor(ModelViewer.Element f)
             {
-                return f.Type == EnumBuzaiType.壁 && this.MatchesFloor(f.FloorName2);
+                return f.Type == EnumBuzaiType.壁 && this.MatchesFloor(f.FloorName);
             }
 
 
             internal bool IsSlabOnFloor(ModelViewer.Element f)
             {
-                return f.Type == EnumBuzaiType.スラブ && this.MatchesFloor(f.FloorName2);
+                return f.Type == EnumBuzaiType.スラブ && this.MatchesFloor(f.FloorName);
             }
 
 
             internal bool IsFoundationOnFloor(ModelViewer.Element f)
             {
-                return f.Type == EnumBuzaiType.基礎 && this.MatchesFloor(f.FloorName2);
+                return f.Type == EnumBuzaiType.基礎 && this.MatchesFloor(f.FloorName);
             }
         }
         private sealed class CheckFilter
@@ -1875,7 +1875,7 @@ namespace DiffReport
 
             internal bool MatchesTypeAndFloor(ModelViewer.Element c)
             {
-                return this.buzai == ExtEnumText.ToText(c.Type) && c.FloorName2 == this.FloorName;
+                return this.buzai == ExtEnumText.ToText(c.Type) && c.FloorName == this.FloorName;
             }
 
 

@@ -463,10 +463,10 @@ namespace DiffReport
                     // Primary members match on TypeSuffix and secondary members on TypeName, both
                     // within the same floor.
                     ModelViewer.Members.Where(x =>
-                        x.ReferenceCode == sec.TypeSuffix && x.FloorName2 == sec.TypePrefix).ToList()
+                        x.ReferenceCode == sec.TypeSuffix && x.FloorName == sec.TypePrefix).ToList()
                         .ForEach(x => x.Color = ExtEnumText.GetColor(sec.State));
                     ModelViewer.SecondaryMembers.Where(x =>
-                        x.ReferenceCode == sec.TypeName && x.FloorName2 == sec.TypePrefix).ToList()
+                        x.ReferenceCode == sec.TypeName && x.FloorName == sec.TypePrefix).ToList()
                         .ForEach(x => x.Color = ExtEnumText.GetColor(sec.State));
                 }
 
@@ -1040,10 +1040,10 @@ namespace DiffReport
             var IsFlatFlag = secData.BuzaiType == EnumBuzaiType.小梁 || secData.BuzaiType == EnumBuzaiType.基礎;
             ModelViewer.Members.Where(x =>
             x.ReferenceCode == secData.TypeSuffix &&
-            (IsFlatFlag || x.FloorName2 == secData.TypePrefix)).ToList()
+            (IsFlatFlag || x.FloorName == secData.TypePrefix)).ToList()
             .ForEach(x => x.IsHighlighted = true);
             ModelViewer.SecondaryMembers.Where(x =>
-                x.ReferenceCode == secData.TypeName && (IsFlatFlag || x.FloorName2 == secData.TypePrefix)).ToList()
+                x.ReferenceCode == secData.TypeName && (IsFlatFlag || x.FloorName == secData.TypePrefix)).ToList()
                     .ForEach(x => x.IsHighlighted = true);
         }
 
