@@ -455,7 +455,7 @@ namespace DiffReport
         {
             ModelViewer.ElementFilter filter = new ModelViewer.ElementFilter();
             filter.SelFrmXYZ = viewAxis;
-            filter.Name2 = selectedName;
+            filter.SelectedName = selectedName;
             List<ModelViewer.Element> shown = (from v in members
                                               where filter.MatchesFilter(v)
                                               select v).ToList<ModelViewer.Element>();
@@ -779,7 +779,7 @@ namespace DiffReport
         {
             ModelViewer.SelectionFilters filters = new ModelViewer.SelectionFilters();
             filters.SelFrmXYZ = axis;
-            filters.Name2 = name;
+            filters.SelectedName = name;
             hit = null;
             List<ModelViewer.Element> points = (from v in members
                                               where filters.IsPointInSelection(v)
@@ -1626,11 +1626,11 @@ namespace DiffReport
         {
             public ModelViewer.DrawEnum SelFrmXYZ;
 
-            public string Name2;
+            public string SelectedName;
 
             internal bool MatchesFilter(ModelViewer.Element c)
             {
-                return ModelViewer.MatchesViewFilter(c, this.SelFrmXYZ, this.Name2);
+                return ModelViewer.MatchesViewFilter(c, this.SelFrmXYZ, this.SelectedName);
             }
         }
         private sealed class Accessors
@@ -1730,24 +1730,24 @@ namespace DiffReport
             public ModelViewer.DrawEnum SelFrmXYZ;
 
 
-            public string Name2;
+            public string SelectedName;
 
 
             internal bool IsPointInSelection(ModelViewer.Element c)
             {
-                return c.IsTen && ModelViewer.IsVisibleInView(c, this.SelFrmXYZ, this.Name2);
+                return c.IsTen && ModelViewer.IsVisibleInView(c, this.SelFrmXYZ, this.SelectedName);
             }
 
 
             internal bool IsLineInSelection(ModelViewer.Element c)
             {
-                return c.IsSen && ModelViewer.IsVisibleInView(c, this.SelFrmXYZ, this.Name2);
+                return c.IsSen && ModelViewer.IsVisibleInView(c, this.SelFrmXYZ, this.SelectedName);
             }
 
 
             internal bool IsPlaneInSelection(ModelViewer.Element c)
             {
-                return c.IsMen && ModelViewer.IsVisibleInView(c, this.SelFrmXYZ, this.Name2);
+                return c.IsMen && ModelViewer.IsVisibleInView(c, this.SelFrmXYZ, this.SelectedName);
             }
         }
         private sealed class ClickContext
