@@ -45,7 +45,7 @@ namespace DiffReport
 
         internal static double MassToWeight(double mass)
         {
-            return (mass * 9.80665);
+            return (mass * StandardGravity);
         }
 
         /// <summary>
