@@ -556,7 +556,7 @@ namespace DiffTool {
             this.RangeLabel.Size = new System.Drawing.Size(59, 12);
             this.RangeLabel.TabIndex = 0;
             this.RangeLabel.Text = BeamExport.StringTable.RangeLabelText();
-            this.RangeLabel.Click += new System.EventHandler(this.label7_Click);
+            this.RangeLabel.Click += new System.EventHandler(this.RangeLabel_Click);
             // 
             // RangeSeparatorLabel
             // 

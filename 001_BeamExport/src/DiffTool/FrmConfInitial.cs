@@ -91,7 +91,7 @@ namespace DiffTool {
         }
         #endregion
 
-        private void label7_Click(object sender, EventArgs e) {
+        private void RangeLabel_Click(object sender, EventArgs e) {
 
         }
     }
