@@ -648,7 +648,7 @@ namespace DiffTool {
             this.ShowInTaskbar = false;
             this.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent;
             this.Text = BeamExport.StringTable.FormText();
-            this.Load += new System.EventHandler(this.Form1_Load);
+            this.Load += new System.EventHandler(this.FrmConfInitial_Load);
             this.ModeGroup.ResumeLayout(false);
             this.ModeGroup.PerformLayout();
             this.ModePanel.ResumeLayout(false);

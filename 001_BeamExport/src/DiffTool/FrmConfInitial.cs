@@ -25,7 +25,7 @@ namespace DiffTool {
 
         #region 画面イベント
         /// <summary>画面読み込みイベント</summary>
-        private void Form1_Load(object sender, EventArgs e) {
+        private void FrmConfInitial_Load(object sender, EventArgs e) {
             // Each load starts from fresh parameters, so nothing carries over from an earlier
             // opening of the dialog.
             BeamExport.DiffContext.CurrentParams = new BeamExport.DiffContext.DiffParameters();
