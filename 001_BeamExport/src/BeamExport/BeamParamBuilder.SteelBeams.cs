@@ -186,10 +186,10 @@ namespace BeamExport
                     {
                         double hh = matcher.GggstRecord.CShape.HH;
                         double bb = matcher.GggstRecord.CShape.BB;
-                        double ma = matcher.GggstRecord.CShape.TW;
+                        double tw = matcher.GggstRecord.CShape.TW;
                         double tf = matcher.GggstRecord.CShape.TF;
                         BeamParamBuilder.ElementSnapshot snapshot;
-                        string p2 = BuildShapeText(hh, bb, ma, tf, enumTekkotsuShape, false, out snapshot);
+                        string shapeText = BuildShapeText(hh, bb, tw, tf, enumTekkotsuShape, false, out snapshot);
                         // The pin clearance comes from the current comparison parameters. For
                         // IsBeam members, the building-standard PinAki is subtracted from it.
                         double pinAki = DiffContext.CurrentParams.PinAki;
@@ -211,7 +211,7 @@ namespace BeamExport
                         }
                         EnumParamType paramType = EnumParamType.部材の符号;
                         member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_BuzaiSign", snapshot.Describe(), EnumIfcKind.stringKind, paramType, kind, modify: false, _IfcSort: false, editable: false));
-                        member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_BuzaiTypeText", p2, EnumIfcKind.stringKind, paramType, kind, modify: false, _IfcSort: false, editable: true));
+                        member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_BuzaiTypeText", shapeText, EnumIfcKind.stringKind, paramType, kind, modify: false, _IfcSort: false, editable: true));
                         // The key uses the smallest third axis index over all ends, which is
                         // 1-based and not reduced by one.
                         member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_BuzaiKey", BuildLabel(matcher.GggstRecord.Fugo, System.Linq.Enumerable.Min(member.Ends, (DiffBuilder.MemberEnd aa) => aa.AxisIndices.Item3), isBeam | isFoundationBeam, EnumOCI.no), EnumIfcKind.stringKind, paramType, kind, modify: false, _IfcSort: false, editable: true));
@@ -234,14 +234,14 @@ namespace BeamExport
                         // descends from start to end.
                         if (Math.Abs(start.Z - end.Z) > Tolerance)
                         {
-                            Vector3 xYZ2 = end - start;
-                            double v2 = xYZ2.ToPlanar().SignedAngleTo(xYZ2, true);
-                            if (xYZ2.Z < 0.0)
+                            Vector3 direction = end - start;
+                            double rotation = direction.ToPlanar().SignedAngleTo(direction, true);
+                            if (direction.Z < 0.0)
                             {
-                                v2 = -v2;
+                                rotation = -rotation;
                             }
                             member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_IsRotate", 1, EnumIfcKind.intKind, paramType, kind, modify: false, _IfcSort: false, editable: true));
-                            member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_Rotate", v2, EnumIfcKind.doubleKind, paramType, kind, modify: false, _IfcSort: false, editable: true));
+                            member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_Rotate", rotation, EnumIfcKind.doubleKind, paramType, kind, modify: false, _IfcSort: false, editable: true));
                         }
                         else
                         {
