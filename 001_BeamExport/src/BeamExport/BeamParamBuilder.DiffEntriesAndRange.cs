@@ -105,17 +105,17 @@ namespace BeamExport
 			}
 			// Groups left here matched no new member. They are reported as deleted, but only when
 			// all their points lie inside the selected range.
-			foreach (ElementData2[] array2 in oldGroups)
+			foreach (ElementData2[] array in oldGroups)
 			{
-				string text = BeamParamBuilder.JoinDistinctNames(array2);
-				ModelViewer.SecondaryMembers.Add(new ModelViewer.Element(array2[0].Points.Select(new Func<Vector3, Vector3>(DelegateCache.Instance.IdentityXyz)).ToList<Vector3>(), eBuzaiType, array2[0].Sign, text, "", null, null));
-				int polyIndex2 = ModelViewer.SecondaryMembers.Count - 1;
-				if (BeamParamBuilder.AllPointsInBounds(array2[0].Points))
+				string text = BeamParamBuilder.JoinDistinctNames(array);
+				ModelViewer.SecondaryMembers.Add(new ModelViewer.Element(array[0].Points.Select(new Func<Vector3, Vector3>(DelegateCache.Instance.IdentityXyz)).ToList<Vector3>(), eBuzaiType, array[0].Sign, text, "", null, null));
+				int polyIndex = ModelViewer.SecondaryMembers.Count - 1;
+				if (BeamParamBuilder.AllPointsInBounds(array[0].Points))
 				{
-					List<ParamEntry> ucl = BeamParamBuilder.ConcatLists(array2.Select(new Func<ElementData2, List<ParamEntry>>(DelegateCache.Instance.GetParams)).ToArray<List<ParamEntry>>());
-					List<string> axisNameList2 = array2.Select(new Func<ElementData2, string>(DelegateCache.Instance.GetNote)).ToList<string>();
-					List<DiffRecords.ParamEntry> parameterList4 = BeamParamBuilder.ToDiffParams(ucl, false);
-					BeamParamBuilder.AddDeletedEntry(polyIndex2, eBuzaiType, text, parameterList4, axisNameList2);
+					List<ParamEntry> uclList = BeamParamBuilder.ConcatLists(array.Select(new Func<ElementData2, List<ParamEntry>>(DelegateCache.Instance.GetParams)).ToArray<List<ParamEntry>>());
+					List<string> axisNameList = array.Select(new Func<ElementData2, string>(DelegateCache.Instance.GetNote)).ToList<string>();
+					List<DiffRecords.ParamEntry> parameterList = BeamParamBuilder.ToDiffParams(uclList, false);
+					BeamParamBuilder.AddDeletedEntry(polyIndex, eBuzaiType, text, parameterList, axisNameList);
 				}
 			}
 		}
