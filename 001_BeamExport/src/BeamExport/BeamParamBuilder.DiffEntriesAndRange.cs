@@ -123,15 +123,15 @@ namespace BeamExport
 		internal static List<ValueTuple<List<ParamEntry>, Vector3>> GroupByPileNumber(List<ParamEntry> uclList)
 		{
 			List<ValueTuple<List<ParamEntry>, Vector3>> list = new List<ValueTuple<List<ParamEntry>, Vector3>>();
-			List<ValueTuple<ParamEntry, int>> list2 = uclList.Select(new Func<ParamEntry, int, ValueTuple<ParamEntry, int>>(DelegateCache.Instance.PairParamWithIndex)).Where(new Func<ValueTuple<ParamEntry, int>, bool>(DelegateCache.Instance.IsPileNumberEntry)).ToList<ValueTuple<ParamEntry, int>>();
-			for (int i = 0; i < list2.Count; i++)
+			List<ValueTuple<ParamEntry, int>> pileStarts = uclList.Select(new Func<ParamEntry, int, ValueTuple<ParamEntry, int>>(DelegateCache.Instance.PairParamWithIndex)).Where(new Func<ValueTuple<ParamEntry, int>, bool>(DelegateCache.Instance.IsPileNumberEntry)).ToList<ValueTuple<ParamEntry, int>>();
+			for (int i = 0; i < pileStarts.Count; i++)
 			{
-				int begin = list2[i].Item2;
+				int begin = pileStarts[i].Item2;
 				// Each group runs from one entry that passes the IsPileNumberEntry filter up to
 				// the next such entry, or to the end of the list for the last group. With filtered
 				// positions 0 and 4 in a list of 9 entries, the groups are entries 0..3 and 4..8.
 				// Entries before the first filtered position belong to no group.
-				int end = (i == list2.Count - 1) ? uclList.Count : list2[i + 1].Item2;
+				int end = (i == pileStarts.Count - 1) ? uclList.Count : pileStarts[i + 1].Item2;
 				List<ParamEntry> valueUclList = uclList.Skip(begin).Take(end - begin).ToList<ParamEntry>();
 				// The group's plan position is built from the values of two specific parameter
 				// kinds, with Z fixed at 0. Pile groups are therefore paired only by their plan
