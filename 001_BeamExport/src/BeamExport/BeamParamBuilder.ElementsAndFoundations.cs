@@ -313,16 +313,16 @@ namespace BeamExport
         /// <summary>
         /// GDLまたはIFCパラメータから、要素データ作成
         /// </summary>
-        internal static bool FillFoundationParams(GarroLor.FileFormat.Polygon3DArrayxStructure poly, GarroLor.FileFormat.FFFSTAxStructure st, GarroLor.FileFormat.FFFHAIxStructure ha, ref DiffBuilder.DiffMember de)
+        internal static bool FillFoundationParams(GarroLor.FileFormat.Polygon3DArrayxStructure poly, GarroLor.FileFormat.FFFSTAxStructure st, GarroLor.FileFormat.FFFHAIxStructure ha, ref DiffBuilder.DiffMember member)
         {
-            int iStB = de.Ends[0].AxisIndices.Item3;
+            int iStB = member.Ends[0].AxisIndices.Item3;
 
             double floorHightDouble = JobData.KeiNode[ha.NodeID].PosiZ;
 
             //符号から、末尾の識別文字列を削除
             string symbol = SbimExtensions.GetGDLName(st).Replace(SbimExtensions.Isitu, "");
 
-            Polygon3DArrayxStructure solids = DiffBuilder.FindPolygon(de.Guid, CadLineID.KuiID);
+            Polygon3DArrayxStructure solids = DiffBuilder.FindPolygon(member.Guid, CadLineID.KuiID);
 
             //削除するためのキー
             DiffTool.EnumKind kind = DiffTool.EnumKind.基礎;
@@ -335,18 +335,18 @@ namespace BeamExport
             //符号
             param = DiffCommon.EnumParamType.部材の符号;
             prop = new ParamEntry(Settei.Fugo, st.Fugo, DiffCommon.EnumIfcKind.stringKind, param, kind);
-            de.ParameterList.Add(prop);
+            member.ParameterList.Add(prop);
 
             prop = new ParamEntry(Settei.BuzaiNo, st.Fugo, DiffCommon.EnumIfcKind.stringKind, param, kind, editable: false);
             prop.IsFixed = true;
-            de.ParameterList.Add(prop);
+            member.ParameterList.Add(prop);
 
 
 
 
             //基礎名
             prop = new ParamEntry(Settei.BuzaiKeisyoNo, symbol, DiffCommon.EnumIfcKind.stringKind, param, kind);
-            de.ParameterList.Add(prop);
+            member.ParameterList.Add(prop);
 
             //杭の本数
             int pileCount = 0;
@@ -361,7 +361,7 @@ namespace BeamExport
             }
 
             prop = new ParamEntry(Settei.Type, pileCount, DiffCommon.EnumIfcKind.intKind, param, kind);
-            de.ParameterList.Add(prop);
+            member.ParameterList.Add(prop);
 
 
             //座標
@@ -385,21 +385,21 @@ namespace BeamExport
             // The level is stored zero-based, one less than the story index read from the first
             // end.
             prop = new ParamEntry("LEVEL", iStB - 1, DiffCommon.EnumIfcKind.intKind, param, kind);
-            de.ParameterList.Add(prop);
+            member.ParameterList.Add(prop);
 
 
             param = DiffCommon.EnumParamType.部材のXY座標;
             prop = new ParamEntry(Settei.LocX, point.X, DiffCommon.EnumIfcKind.doubleKind, param, kind);
-            de.ParameterList.Add(prop);
+            member.ParameterList.Add(prop);
             prop = new ParamEntry(Settei.LocY, point.Y, DiffCommon.EnumIfcKind.doubleKind, param, kind);
-            de.ParameterList.Add(prop);
+            member.ParameterList.Add(prop);
 
             //回転
             param = DiffCommon.EnumParamType.部材の回転;
             // The angle comes back from the outline in degrees and is stored in radians, so a 90°
             // foundation is written as about 1.5708.
             prop = new ParamEntry(Settei.Angle, GeometryUtil.ToRadians(angle), DiffCommon.EnumIfcKind.doubleKind, param, kind);
-            de.ParameterList.Add(prop);
+            member.ParameterList.Add(prop);
 
 
             //断面寸法
@@ -407,16 +407,16 @@ namespace BeamExport
 
 
             prop = new ParamEntry("WIDTH1", st.BB1, DiffCommon.EnumIfcKind.doubleKind, param, kind);
-            de.ParameterList.Add(prop);
+            member.ParameterList.Add(prop);
 
             prop = new ParamEntry("WIDTH2", st.BB2, DiffCommon.EnumIfcKind.doubleKind, param, kind);
-            de.ParameterList.Add(prop);
+            member.ParameterList.Add(prop);
 
             // A second "LEVEL" entry holds the Z height as a double, kept apart from the integer
             // story index by its value kind.
             param = DiffCommon.EnumParamType.部材のレベル;
             prop = new ParamEntry("LEVEL", point.Z, DiffCommon.EnumIfcKind.doubleKind, param, kind);
-            de.ParameterList.Add(prop);
+            member.ParameterList.Add(prop);
 
 
 
@@ -426,36 +426,36 @@ namespace BeamExport
             //配筋情報
             param = DiffCommon.EnumParamType.配筋情報;
             prop = new ParamEntry("YUNI", st.UKIN.YNUM, DiffCommon.EnumIfcKind.intKind, param, kind);
-            de.ParameterList.Add(prop);
+            member.ParameterList.Add(prop);
             prop = new ParamEntry("YUKI", st.UKIN.YKEI, DiffCommon.EnumIfcKind.stringKind, param, kind);
-            de.ParameterList.Add(prop);
+            member.ParameterList.Add(prop);
 
             prop = new ParamEntry("TUNI", st.UKIN.TNUM, DiffCommon.EnumIfcKind.intKind, param, kind);
-            de.ParameterList.Add(prop);
+            member.ParameterList.Add(prop);
             prop = new ParamEntry("TUKI", st.UKIN.TKEI, DiffCommon.EnumIfcKind.stringKind, param, kind);
-            de.ParameterList.Add(prop);
+            member.ParameterList.Add(prop);
 
 
             prop = new ParamEntry("NUNI", st.UKIN.NNUM, DiffCommon.EnumIfcKind.intKind, param, kind);
-            de.ParameterList.Add(prop);
+            member.ParameterList.Add(prop);
             prop = new ParamEntry("NUKI", st.UKIN.NKEI, DiffCommon.EnumIfcKind.stringKind, param, kind);
-            de.ParameterList.Add(prop);
+            member.ParameterList.Add(prop);
 
 
             prop = new ParamEntry("YSUNI", st.DKIN.YNUM, DiffCommon.EnumIfcKind.intKind, param, kind);
-            de.ParameterList.Add(prop);
+            member.ParameterList.Add(prop);
             prop = new ParamEntry("YSKI", st.DKIN.YKEI, DiffCommon.EnumIfcKind.stringKind, param, kind);
-            de.ParameterList.Add(prop);
+            member.ParameterList.Add(prop);
 
             prop = new ParamEntry("TSUNI", st.DKIN.TNUM, DiffCommon.EnumIfcKind.intKind, param, kind);
-            de.ParameterList.Add(prop);
+            member.ParameterList.Add(prop);
             prop = new ParamEntry("TSKI", st.DKIN.TKEI, DiffCommon.EnumIfcKind.stringKind, param, kind);
-            de.ParameterList.Add(prop);
+            member.ParameterList.Add(prop);
 
             prop = new ParamEntry("SUNI", st.DKIN.NNUM, DiffCommon.EnumIfcKind.intKind, param, kind);
-            de.ParameterList.Add(prop);
+            member.ParameterList.Add(prop);
             prop = new ParamEntry("SUKI", st.DKIN.NKEI, DiffCommon.EnumIfcKind.stringKind, param, kind);
-            de.ParameterList.Add(prop);
+            member.ParameterList.Add(prop);
 
 
 
@@ -471,7 +471,7 @@ namespace BeamExport
             {
                 //基礎スラブ
                 prop = new ParamEntry("WIDTH1", st.FH1, DiffCommon.EnumIfcKind.doubleKind, param, kind);
-                de.ParameterList.Add(prop);
+                member.ParameterList.Add(prop);
 
 
 
@@ -479,64 +479,64 @@ namespace BeamExport
             else if (st.Type == 11)
             {
                 prop = new ParamEntry("WIDTH", st.FH1, DiffCommon.EnumIfcKind.doubleKind, param, kind);
-                de.ParameterList.Add(prop);
+                member.ParameterList.Add(prop);
 
                 prop = new ParamEntry("WIDTH3", WidthX, DiffCommon.EnumIfcKind.doubleKind, param, kind);
-                de.ParameterList.Add(prop);
+                member.ParameterList.Add(prop);
 
             }
             else if (st.Type == 31)
             {
                 //基礎柱
                 prop = new ParamEntry("WIDTH", st.FH1, DiffCommon.EnumIfcKind.doubleKind, param, kind);
-                de.ParameterList.Add(prop);
+                member.ParameterList.Add(prop);
 
                 prop = new ParamEntry("WIDTH3", WidthX, DiffCommon.EnumIfcKind.doubleKind, param, kind);
-                de.ParameterList.Add(prop);
+                member.ParameterList.Add(prop);
 
                 prop = new ParamEntry("WIDTH4", WidthY, DiffCommon.EnumIfcKind.doubleKind, param, kind);
-                de.ParameterList.Add(prop);
+                member.ParameterList.Add(prop);
 
                 prop = new ParamEntry("WIDTH5", WidthZ, DiffCommon.EnumIfcKind.doubleKind, param, kind);
-                de.ParameterList.Add(prop);
+                member.ParameterList.Add(prop);
             }
             else if (st.Type == 12 || st.Type == 21 || st.Type == 32 || st.Type == 33 || st.Type == 41)
             {
                 prop = new ParamEntry("WIDTH", st.FH1, DiffCommon.EnumIfcKind.doubleKind, param, kind);
-                de.ParameterList.Add(prop);
+                member.ParameterList.Add(prop);
 
                 prop = new ParamEntry("WIDTH3", WidthX, DiffCommon.EnumIfcKind.doubleKind, param, kind);
-                de.ParameterList.Add(prop);
+                member.ParameterList.Add(prop);
 
                 prop = new ParamEntry("WIDTH4", WidthY, DiffCommon.EnumIfcKind.doubleKind, param, kind);
-                de.ParameterList.Add(prop);
+                member.ParameterList.Add(prop);
 
             }
             else if (st.Type == 71 || st.Type == 101)
             {
                 prop = new ParamEntry("WIDTH", st.FH1, DiffCommon.EnumIfcKind.doubleKind, param, kind);
-                de.ParameterList.Add(prop);
+                member.ParameterList.Add(prop);
 
                 prop = new ParamEntry("WIDTH3", WidthX, DiffCommon.EnumIfcKind.doubleKind, param, kind);
-                de.ParameterList.Add(prop);
+                member.ParameterList.Add(prop);
             }
             else
             {
                 //布基礎
                 prop = new ParamEntry("WIDTH1", st.FH1, DiffCommon.EnumIfcKind.doubleKind, param, kind);
-                de.ParameterList.Add(prop);
+                member.ParameterList.Add(prop);
 
                 prop = new ParamEntry("WIDTH2", st.FH2, DiffCommon.EnumIfcKind.doubleKind, param, kind);
-                de.ParameterList.Add(prop);
+                member.ParameterList.Add(prop);
 
                 prop = new ParamEntry("CENTERX", st.CX, DiffCommon.EnumIfcKind.doubleKind, param, kind);
-                de.ParameterList.Add(prop);
+                member.ParameterList.Add(prop);
 
                 prop = new ParamEntry("CENTERY", st.CY, DiffCommon.EnumIfcKind.doubleKind, param, kind);
-                de.ParameterList.Add(prop);
+                member.ParameterList.Add(prop);
 
-                de.ParameterList.Add(new ParamEntry(Settei.TekipX, 0.0, DiffCommon.EnumIfcKind.doubleKind, param, kind));
-                de.ParameterList.Add(new ParamEntry(Settei.TekipY, 0.0, DiffCommon.EnumIfcKind.doubleKind, param, kind));
+                member.ParameterList.Add(new ParamEntry(Settei.TekipX, 0.0, DiffCommon.EnumIfcKind.doubleKind, param, kind));
+                member.ParameterList.Add(new ParamEntry(Settei.TekipY, 0.0, DiffCommon.EnumIfcKind.doubleKind, param, kind));
 
 
             }
@@ -547,11 +547,11 @@ namespace BeamExport
             //部材かぶり
             param = DiffCommon.EnumParamType.部材のかぶり;
             prop = new ParamEntry("COV_COM", (int)ha.Cover.Com, DiffCommon.EnumIfcKind.intKind, param, kind);
-            de.ParameterList.Add(prop);
+            member.ParameterList.Add(prop);
             prop = new ParamEntry("COV_TOP", (int)ha.Cover.Top, DiffCommon.EnumIfcKind.intKind, param, kind);
-            de.ParameterList.Add(prop);
+            member.ParameterList.Add(prop);
             prop = new ParamEntry("COV_BTM", (int)ha.Cover.Btm, DiffCommon.EnumIfcKind.intKind, param, kind);
-            de.ParameterList.Add(prop);
+            member.ParameterList.Add(prop);
 
             //部材その他パラメータ
             param = DiffCommon.EnumParamType.部材その他;
@@ -560,11 +560,11 @@ namespace BeamExport
             // The GUID and shape entries are added as fixed and not editable, so the comparison
             // lists them but the user cannot change them.
             prop = new ParamEntry(Settei.IFC_GUID, Settei.GenerateGUID, DiffCommon.EnumIfcKind.stringKind, param, kind, true, editable: false);
-            de.ParameterList.Add(prop);
+            member.ParameterList.Add(prop);
 
             // Type 1 uses one shape name and every other type uses the other.
             prop = new ParamEntry(Settei.Fugo, st.Type == 1 ? Settei.MukiShapeName : Settei.KinShapeName, DiffCommon.EnumIfcKind.stringKind, param, kind, true, editable: false);
-            de.ParameterList.Add(prop);
+            member.ParameterList.Add(prop);
 
 
 
@@ -592,7 +592,7 @@ namespace BeamExport
 
                     param = DiffCommon.EnumParamType.部材の符号;
                     prop = new ParamEntry("SYMBOL", fugo, DiffCommon.EnumIfcKind.stringKind, param, kind);
-                    de.ParameterList.Add(prop);
+                    member.ParameterList.Add(prop);
 
 
 
@@ -600,7 +600,7 @@ namespace BeamExport
                     //レベル
                     param = DiffCommon.EnumParamType.部材のレベル;
                     prop = new ParamEntry("LEVEL", iStB - 1, DiffCommon.EnumIfcKind.intKind, param, kind);
-                    de.ParameterList.Add(prop);
+                    member.ParameterList.Add(prop);
 
 
                     //座標
@@ -610,9 +610,9 @@ namespace BeamExport
                     // kept as parameters, and the level comes from the placement record below.
                     point = SbimExtensions.ToXYZ(solids.Solids[i].Points[2]);
                     prop = new ParamEntry(Settei.LocX, point.X, DiffCommon.EnumIfcKind.doubleKind, param, kind);
-                    de.ParameterList.Add(prop);
+                    member.ParameterList.Add(prop);
                     prop = new ParamEntry(Settei.LocY, point.Y, DiffCommon.EnumIfcKind.doubleKind, param, kind);
-                    de.ParameterList.Add(prop);
+                    member.ParameterList.Add(prop);
 
 
                     //断面寸法
@@ -622,13 +622,13 @@ namespace BeamExport
                     // The record holds a diameter and the comparison parameter is a half of it, so
                     // a value of 1200 is written as 600.
                     prop = new ParamEntry("DFDP", st.KEI / 2d, DiffCommon.EnumIfcKind.doubleKind, param, kind);
-                    de.ParameterList.Add(prop);
+                    member.ParameterList.Add(prop);
 
                     prop = new ParamEntry("DUIL", st.KUIL, DiffCommon.EnumIfcKind.doubleKind, param, kind);
-                    de.ParameterList.Add(prop);
+                    member.ParameterList.Add(prop);
 
                     prop = new ParamEntry("DUID", st.KUIDep, DiffCommon.EnumIfcKind.doubleKind, param, kind);
-                    de.ParameterList.Add(prop);
+                    member.ParameterList.Add(prop);
 
 
 
@@ -636,7 +636,7 @@ namespace BeamExport
                     //レベル
                     param = DiffCommon.EnumParamType.部材のレベル;
                     prop = new ParamEntry("LEVEL", haiSet.Level.LevelValue + haiSet.Offset.Z, DiffCommon.EnumIfcKind.doubleKind, param, kind);
-                    de.ParameterList.Add(prop);
+                    member.ParameterList.Add(prop);
 
 
 
