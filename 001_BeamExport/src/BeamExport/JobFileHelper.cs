@@ -283,12 +283,12 @@ namespace BeamExport {
         }
 
         internal static bool GetPolyNodeCoords(GarroLor.FileFormat.KEINODExStructure node,
-            out int hid, out int fl, out int vid, out string qcst, out string ddst, out string rpst) {
+            out int gridX, out int gridY, out int gridZ, out string xName, out string yName, out string zName) {
             // The outs are zeroed or emptied first because GetNodeCoordinates takes them by ref.
             // This is also the value they hold if the lookup fails.
-            hid = 0; fl = 0; vid = 0; qcst = ""; ddst = ""; rpst = "";
+            gridX = 0; gridY = 0; gridZ = 0; xName = ""; yName = ""; zName = "";
             return GarroLor.CalcSub.GetNodeCoordinates(
-                node, ref hid, ref fl, ref vid, ref qcst, ref ddst, ref rpst);
+                node, ref gridX, ref gridY, ref gridZ, ref xName, ref yName, ref zName);
         }
 
         internal static int SetGggStaData(GarroLor.FileFormat.GGGHAIxStructure gg, int ViewIndex, string Rec, out string errmsg) {
