@@ -291,19 +291,19 @@ namespace BeamExport {
                 node, ref gridX, ref gridY, ref gridZ, ref xName, ref yName, ref zName);
         }
 
-        internal static int SetGggStaData(GarroLor.FileFormat.GGGHAIxStructure gg, int ViewIndex, string Rec, out string errmsg) {
-            errmsg = "";
-            return GarroLor.SetDataClass.SetGGGstaData(gg, ViewIndex, Rec, ref errmsg);
+        internal static int SetGggStaData(GarroLor.FileFormat.GGGHAIxStructure gg, int kai, string fugo, out string sta) {
+            sta = "";
+            return GarroLor.SetDataClass.SetGGGstaData(gg, kai, fugo, ref sta);
         }
 
-        internal static int SetWwwStaData(string Rec, out string errmsg) {
-            errmsg = "";
-            return GarroLor.SetDataClass.SetWWWstaData(Rec, ref errmsg);
+        internal static int SetWwwStaData(string fugo, out string sta) {
+            sta = "";
+            return GarroLor.SetDataClass.SetWWWstaData(fugo, ref sta);
         }
 
-        internal static int SetBbbStaData(string Rec, out string errmsg) {
-            errmsg = "";
-            return GarroLor.SetDataClass.SetBBBstaData(Rec, ref errmsg);
+        internal static int SetBbbStaData(string fugo, out string sta) {
+            sta = "";
+            return GarroLor.SetDataClass.SetBBBstaData(fugo, ref sta);
         }
 
         internal static double GetAngleByPattern(GarroLor.FileFormat.CCCSTAxStructure cc, GarroLor.FileFormat.CCCHAIxStructure cccHai, bool isBP = false) {
