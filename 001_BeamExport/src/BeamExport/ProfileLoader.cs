@@ -1355,19 +1355,19 @@ namespace BeamExport
                 }
 
                 // 接続状況の取得
-                double.TryParse(items[6 + l * 2], out double x1);
-                double.TryParse(items[7 + l * 2], out double y1);
-                double.TryParse(items[8 + l * 2], out double x2);
-                double.TryParse(items[9 + l * 2], out double x3);
+                double.TryParse(items[6 + l * 2], out double coreMaxX);
+                double.TryParse(items[7 + l * 2], out double coreMaxY);
+                double.TryParse(items[8 + l * 2], out double coreMinX);
+                double.TryParse(items[9 + l * 2], out double coreMinY);
 
-                attribute.SetCoordsIsCore(x1, y1, x2, x3);
+                attribute.SetCoordsIsCore(coreMaxX, coreMaxY, coreMinX, coreMinY);
 
-                double.TryParse(items[10 + l * 2], out double x21);
-                double.TryParse(items[11 + l * 2], out double x31);
-                double.TryParse(items[12 + l * 2], out double x211);
-                double.TryParse(items[13 + l * 2], out double x311);
+                double.TryParse(items[10 + l * 2], out double notCoreMaxX);
+                double.TryParse(items[11 + l * 2], out double notCoreMaxY);
+                double.TryParse(items[12 + l * 2], out double notCoreMinX);
+                double.TryParse(items[13 + l * 2], out double notCoreMinY);
 
-                attribute.SetCoordsIsNotCore(x21, x31, x211, x311);
+                attribute.SetCoordsIsNotCore(notCoreMaxX, notCoreMaxY, notCoreMinX, notCoreMinY);
 
                 // The latest line for an index replaces any earlier one. Because the same struct
                 // object is stored, later changes to it are shared with the registry.
