@@ -93,7 +93,7 @@ namespace DiffCommon
             summarySpread.Dock = DockStyle.Fill;
             detailSpread.Dock = DockStyle.Fill;
             SpreadHelpers.FillSectionRows(headerSheet);
-            SpreadHelpers.FillEnumRows(detailSheet);
+            SpreadHelpers.FillChangeRows(detailSheet);
 
             SpreadHelpers.ApplyConfirmView(this);
 

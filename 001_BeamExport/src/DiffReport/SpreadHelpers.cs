@@ -604,7 +604,7 @@ namespace DiffReport
         /// addition and 12 means apply the deletion. Every tick starts at false before the
         /// state-specific locking runs.
         /// </summary>
-        internal static void FillEnumRows(SheetView sv)
+        internal static void FillChangeRows(SheetView sv)
         {
             sv.RowCount = DiffRecords.ChangeRecords.Count;
             var rowNo = 1;
@@ -1107,7 +1107,7 @@ namespace DiffReport
         /// <summary>
         /// Copies the tick boxes back into the records. Sheet rows must map one to one, by index,
         /// onto BuzaiRecords and ChangeRecords. Every checkbox cell must hold a bool, or the casts
-        /// throw. That includes hidden and locked ones, which FillEnumRows sets to false.
+        /// throw. That includes hidden and locked ones, which FillChangeRows sets to false.
         /// </summary>
         internal static void ApplyConfirmResults(FrmDiffConfirm frm)
         {
