@@ -1387,7 +1387,7 @@ namespace DiffReport
         {
             // A point counts as on the plane when its distance from the plane through p1..p3 is
             // under 1 unit. The limit is fixed and does not follow any tolerance argument.
-            return TetraRatio(p1, p2, p3, point) < 1;
+            return HeightAbovePlane(p1, p2, p3, point) < 1;
         }
 
         /// <summary>
@@ -1396,7 +1396,7 @@ namespace DiffReport
         /// volume 5/6, area 1/2, result 5. Collinear p1..p3 make the area zero, so the result is
         /// infinity or NaN and IsOnPlane returns false.
         /// </summary>
-        internal static double TetraRatio(Vector3 p1, Vector3 p2, Vector3 p3, Vector3 apex)
+        internal static double HeightAbovePlane(Vector3 p1, Vector3 p2, Vector3 p3, Vector3 apex)
         {
             var matrix = new Matrix3(p1 - apex, p2 - apex, p3 - apex);
             var volume = Math.Abs(matrix.Determinant) / 6;
