@@ -88,7 +88,7 @@ namespace DiffCommon
 
             SpreadHelpers.SetupSectionListSheet(headerSheet);
             SpreadHelpers.SetupChangeListSheet(detailSheet);
-            SpreadHelpers.LockHeaderCell(summarySheet);
+            SpreadHelpers.LockParamColumns(summarySheet);
             headerSpread.Dock = DockStyle.Fill;
             summarySpread.Dock = DockStyle.Fill;
             detailSpread.Dock = DockStyle.Fill;

@@ -541,7 +541,7 @@ namespace DiffReport
             view.ColumnHeader.Cells[0, 2].Text = ModelViewer.WindowTitle;
         }
 
-        internal static void LockHeaderCell(SheetView view)
+        internal static void LockParamColumns(SheetView view)
         {
             view.Columns[0, 2].Locked = true;
         }
