@@ -2550,8 +2550,7 @@ namespace BeamExport
             }
             // Depth is passed as 0 and the height goes in a separate argument, so catalog matching
             // on Depth sees 0 for these profiles.
-            ProfileInfo result = new ProfileInfo(profileType, profileName, 0, sectionHeight, flangeWidth, thickness1, thickness2, radius, lipFlange);
-            return result;
+            return new ProfileInfo(profileType, profileName, 0, sectionHeight, flangeWidth, thickness1, thickness2, radius, lipFlange);
         }
 
         /// <summary>
