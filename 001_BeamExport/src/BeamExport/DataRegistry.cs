@@ -13,7 +13,7 @@ namespace BeamExport
 		/// Nothing here sets these collections, so each one is null until something else assigns
 		/// it.
 		/// </summary>
-		internal static ModelLoader storyIndexRegistry;
+		internal static ModelLoader modelLoader;
 		internal static System.Collections.Generic.Dictionary<int, Data.AttributeStruct> beamAttributes;
 		internal static System.Collections.Generic.Dictionary<int, Data.AttributeStruct> columnAttributes;
 		internal static System.Collections.Generic.Dictionary<int, Data.AttributeStruct> wallAttributes;

@@ -42,8 +42,8 @@ namespace DiffTool {
             #endregion
             // The registry is replaced on every load and the project is read before the user can
             // act.
-            BeamExport.DataRegistry.storyIndexRegistry = new BeamExport.ModelLoader();
-            BeamExport.DataRegistry.storyIndexRegistry.LoadProject();
+            BeamExport.DataRegistry.modelLoader = new BeamExport.ModelLoader();
+            BeamExport.DataRegistry.modelLoader.LoadProject();
         }
 
         /// <summary>「フォルダ選択」ボタンクリックイベント</summary>
