@@ -95,7 +95,7 @@ namespace BeamExport.Tests {
             Poly3D.PolyNodeClass[] nodes = null;
             Poly3D.MakePolygon(null, job, true, null, ref nodes);
             // The CAD-side export holds no storeys here: its file names are hidden, so nothing was read.
-            DataRegistry.profileNameAttributes = new Dictionary<int, DiffTool.Data.AttributeStruct>();
+            DataRegistry.levelAttributes = new Dictionary<int, DiffTool.Data.AttributeStruct>();
             Assert.True(ConfigDialogHelper.SyncAttributeLists(f));
             Assert.Equal(new List<(string, double)> { ("X1", 0), ("X2", 6000) }, DiffBuilder.CurrentGrid.XGrids);
             Assert.Equal(new List<(string, double)> { ("1FL", 0), ("2FL", 3500) }, DiffBuilder.CurrentGrid.Floors);

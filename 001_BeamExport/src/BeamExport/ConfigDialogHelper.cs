@@ -167,7 +167,7 @@ namespace BeamExport {
                     (double) f.MaxValueSpin.Value, 0));
 
                 var jobLevels = DiffBuilder.CurrentGrid.Floors.Select(s => (s.Item1, s.Item2)).ToList();
-                var cadLevels = DataRegistry.profileNameAttributes.Values.Select(a => (a.name, a.doubleValue)).ToList();
+                var cadLevels = DataRegistry.levelAttributes.Values.Select(a => (a.name, a.doubleValue)).ToList();
 
                 if (jobLevels.Count != cadLevels.Count) {
                     MessageBox.Show(StringTable.LoadText_1844_80(), AppConfig.SystemName,
@@ -349,7 +349,7 @@ namespace BeamExport {
             DiffBuilder.ApplyGridOffsets(new Vector3((double) f.MinValueSpin.Value, (double) f.MaxValueSpin.Value,
                 0));
             var jobLevels = DiffBuilder.CurrentGrid.Floors.Select(s => (s.Item1, s.Item2)).ToList();
-            var cadLevels = DataRegistry.profileNameAttributes.Values.Select(a => (a.name, a.doubleValue)).ToList();
+            var cadLevels = DataRegistry.levelAttributes.Values.Select(a => (a.name, a.doubleValue)).ToList();
 
             SpreadHelpers.MatchLevels(jobLevels, cadLevels);
             return ret;

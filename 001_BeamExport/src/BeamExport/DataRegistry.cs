@@ -21,7 +21,7 @@ namespace BeamExport
 		/// Keyed by floor index and read by GetAttributeName, which FloorName on columns uses to
 		/// build display text.
 		/// </summary>
-		internal static System.Collections.Generic.Dictionary<int, Data.AttributeStruct> profileNameAttributes;
+		internal static System.Collections.Generic.Dictionary<int, Data.AttributeStruct> levelAttributes;
 		internal static System.Collections.Generic.Dictionary<int, Data.AttributeStruct> slabAttributes;
 		internal static System.Collections.Generic.Dictionary<int, Data.AttributeStruct> doorAttributes;
 		/// <summary>
@@ -100,15 +100,15 @@ namespace BeamExport
 		internal static ProfileStrings profileStrings = null;
 		/// <summary>
 		/// Returns the empty string, not null, when the index has no entry. It throws if
-		/// profileNameAttributes has not been assigned.
+		/// levelAttributes has not been assigned.
 		/// </summary>
 		internal static string GetAttributeName(int f)
 		{
-			if (!DataRegistry.profileNameAttributes.ContainsKey(f))
+			if (!DataRegistry.levelAttributes.ContainsKey(f))
 			{
 				return "";
 			}
-			return DataRegistry.profileNameAttributes[f].name;
+			return DataRegistry.levelAttributes[f].name;
 		}
 		/// <summary>
 		/// True only for the fifteen Brace_ members listed below; every other profile type,

@@ -308,7 +308,7 @@ namespace BeamExport
                 DataRegistry.beamAttributes = new Dictionary<int, AttributeStruct>();
                 DataRegistry.columnAttributes = new Dictionary<int, AttributeStruct>();
                 DataRegistry.wallAttributes = new Dictionary<int, AttributeStruct>();
-                DataRegistry.profileNameAttributes = new Dictionary<int, AttributeStruct>();
+                DataRegistry.levelAttributes = new Dictionary<int, AttributeStruct>();
                 DataRegistry.slabAttributes = new Dictionary<int, AttributeStruct>();
                 DataRegistry.doorAttributes = new Dictionary<int, AttributeStruct>();
                 DataRegistry.profileInfos = new Dictionary<int, ProfileInfo>();
@@ -400,13 +400,13 @@ namespace BeamExport
                             baseLevel = attributeStruct.doubleValue;
                         }
                         attributeStruct.doubleValue -= baseLevel;
-                        if (DataRegistry.profileNameAttributes.ContainsKey(attributeStruct.index))
+                        if (DataRegistry.levelAttributes.ContainsKey(attributeStruct.index))
                         {
-                            DataRegistry.profileNameAttributes[attributeStruct.index] = attributeStruct;
+                            DataRegistry.levelAttributes[attributeStruct.index] = attributeStruct;
                         }
                         else
                         {
-                            DataRegistry.profileNameAttributes.Add(attributeStruct.index, attributeStruct);
+                            DataRegistry.levelAttributes.Add(attributeStruct.index, attributeStruct);
                             // The per-storey lists are created only for a new level index.
                             // Dictionary.Add would throw on a repeated key.
                             this.AddFloor(attributeStruct.index);
@@ -416,17 +416,17 @@ namespace BeamExport
                 // With only one storey defined, a second one is added: the next index, the same
                 // name with a suffix, and 3000 higher. This gives the rest of the program a storey
                 // above the single level.
-                if (DataRegistry.profileNameAttributes.Count == 1)
+                if (DataRegistry.levelAttributes.Count == 1)
                 {
                     attributeStruct.index++;
                     attributeStruct.name += StringTable.buy();
                     attributeStruct.doubleValue += 3000.0;
-                    DataRegistry.profileNameAttributes.Add(attributeStruct.index, attributeStruct);
+                    DataRegistry.levelAttributes.Add(attributeStruct.index, attributeStruct);
                     this.AddFloor(attributeStruct.index);
                 }
                 // The (name, relative elevation) pairs are listed in the dictionary's enumeration
                 // order, not sorted by elevation.
-                NamedValues = System.Linq.Enumerable.ToList(System.Linq.Enumerable.Select(DataRegistry.profileNameAttributes.Values, attribute => new NamedValue(attribute.name, attribute.doubleValue)));
+                NamedValues = System.Linq.Enumerable.ToList(System.Linq.Enumerable.Select(DataRegistry.levelAttributes.Values, attribute => new NamedValue(attribute.name, attribute.doubleValue)));
                 attributeStruct.init();
                 reader.ReadLine();
                 reader.ReadLine();
@@ -623,9 +623,9 @@ namespace BeamExport
                         double.TryParse(array[19], out rotation);
                         double.TryParse(array[20], out sectionSize);
                         // A column on an undefined storey is not built.
-                        if (DataRegistry.profileNameAttributes.ContainsKey(floorIndex))
+                        if (DataRegistry.levelAttributes.ContainsKey(floorIndex))
                         {
-                            elevation = DataRegistry.profileNameAttributes[floorIndex].doubleValue;
+                            elevation = DataRegistry.levelAttributes[floorIndex].doubleValue;
                             baseOffset = GeometryUtil.RoundTo(baseOffset, 3);
                             height = GeometryUtil.RoundTo(height, 3);
                             width = GeometryUtil.RoundTo(width, 3);
@@ -637,7 +637,7 @@ namespace BeamExport
                             // the height already includes it.
                             double baseZ = elevation + baseOffset;
                             Vector3 startPoint = new Vector3(posX, posY, baseZ).RoundTo(3);
-                            elevation = DataRegistry.profileNameAttributes[floorIndex].doubleValue + height + baseOffset;
+                            elevation = DataRegistry.levelAttributes[floorIndex].doubleValue + height + baseOffset;
                             topOffset = 0.0;
                             Vector3 endPoint = new Vector3(posX, posY, elevation);
                             // A slope other than 90 degrees leans the top along local Y by height
@@ -878,9 +878,9 @@ namespace BeamExport
                             segment = new SegmentInfo(segLength, segWidthStart, segWidthEnd, segHeightStart, segHeightEnd, profileKey);
                             segments.Add(segment);
                         }
-                        if (DataRegistry.profileNameAttributes.ContainsKey(floorIndex))
+                        if (DataRegistry.levelAttributes.ContainsKey(floorIndex))
                         {
-                            elevation = DataRegistry.profileNameAttributes[floorIndex].doubleValue;
+                            elevation = DataRegistry.levelAttributes[floorIndex].doubleValue;
                             startX = GeometryUtil.RoundTo(startX, 3);
                             startY = GeometryUtil.RoundTo(startY, 3);
                             elevation = GeometryUtil.RoundTo(elevation, 3);
@@ -1170,11 +1170,11 @@ namespace BeamExport
                                 }
                             }
                         }
-                        if (DataRegistry.profileNameAttributes.ContainsKey(floorIndex))
+                        if (DataRegistry.levelAttributes.ContainsKey(floorIndex))
                         {
                             // The wall base is storey level plus base offset. The top edge is a
                             // full wall height above the base at both ends.
-                            elevation = DataRegistry.profileNameAttributes[floorIndex].doubleValue + baseOffset;
+                            elevation = DataRegistry.levelAttributes[floorIndex].doubleValue + baseOffset;
                             startX = GeometryUtil.RoundTo(startX, 3);
                             startY = GeometryUtil.RoundTo(startY, 3);
                             elevation = GeometryUtil.RoundTo(elevation, 3);
@@ -1332,7 +1332,7 @@ namespace BeamExport
                         {
                             structureType = STRUCTURE_TYPE.BASIC;
                         }
-                        if (DataRegistry.profileNameAttributes.ContainsKey(floorIndex))
+                        if (DataRegistry.levelAttributes.ContainsKey(floorIndex))
                         {
                             line = reader.ReadLine();
                             line = reader.ReadLine();
@@ -1340,7 +1340,7 @@ namespace BeamExport
                             int.TryParse(array[0], out vertexCount);
                             if (vertexCount > 2 && array.Length > vertexCount * 3)
                             {
-                                elevation = DataRegistry.profileNameAttributes[floorIndex].doubleValue;
+                                elevation = DataRegistry.levelAttributes[floorIndex].doubleValue;
                                 vertexList = new List<Vector3>();
                                 for (int i = 0; i < vertexCount; i++)
                                 {
@@ -1475,11 +1475,11 @@ namespace BeamExport
                         // placement row of exactly five fields has no index 9, so this throws and
                         // the file load fails.
                         isMirrored = array[9] == StringTable.ұ();
-                        if (DataRegistry.profileNameAttributes.ContainsKey(floorIndex))
+                        if (DataRegistry.levelAttributes.ContainsKey(floorIndex))
                         {
                             posX = GeometryUtil.RoundTo(posX, 3);
                             posY = GeometryUtil.RoundTo(posY, 3);
-                            elevation = DataRegistry.profileNameAttributes[floorIndex].doubleValue;
+                            elevation = DataRegistry.levelAttributes[floorIndex].doubleValue;
                             position = new Vector3(posX, posY, elevation);
                             offsetZ = GeometryUtil.RoundTo(offsetZ, 3);
                             width = GeometryUtil.RoundTo(width, 3);
