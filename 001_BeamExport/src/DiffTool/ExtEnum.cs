@@ -209,7 +209,7 @@ namespace DiffTool
         /// Sorts a family into its mapping category: RC or steel column, main or secondary beam,
         /// brace, foundation or pile, wall, or slab.
         /// </summary>
-        public static EnumMappingBuzai GetMappintBuzai(this EnumFamily family, bool beamFlg = false)
+        public static EnumMappingBuzai GetMappingBuzai(this EnumFamily family, bool beamFlg = false)
         {
             switch (family)
             {
