@@ -12,7 +12,7 @@ namespace BeamExport {
         /// <summary>
         /// Shared application-wide state held in static fields, with no synchronisation.
         /// </summary>
-        internal static string[] SectionNames;
+        internal static string[] CommandLineArgs;
         internal static Icon AppIcon;
 
 
