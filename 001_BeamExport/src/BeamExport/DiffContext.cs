@@ -55,11 +55,11 @@ namespace BeamExport {
             /// Pin clearance of beams and the tolerance added to point comparisons.
             /// </summary>
             internal double PinAki;
-            internal double aoj;
+            internal double PointTolerance;
             /// <summary>
             /// Set when the detail drawings are to be rebuilt into the job file.
             /// </summary>
-            internal bool a;
+            internal bool RebuildDetails;
 
             /// <summary>
             /// Columns, studs, girders (with cantilever and foundation girders), beams (likewise)

@@ -82,7 +82,7 @@ namespace BeamExport {
         }
 
         internal static void RebuildDetail3D() {
-            if (DiffContext.CurrentParams.a) {
+            if (DiffContext.CurrentParams.RebuildDetails) {
                 GarroLor.Detail3D.MakeDetail3D("", true, 0);
                 // This copies the job file in CurrentParams.ProjectName over the shared temp file
                 // before writing, so the detail data goes into a fresh copy, not the copy loaded

@@ -324,10 +324,10 @@ namespace DiffReport
             {
                 get
                 {
-                    // The tolerance for point lists and bounding pairs is the configured aoj plus
-                    // 0.01, so with aoj 0.5 two points count as equal up to 0.51 apart. Single
+                    // The tolerance for point lists and bounding pairs is the configured PointTolerance plus
+                    // 0.01, so with PointTolerance 0.5 two points count as equal up to 0.51 apart. Single
                     // points, single doubles and two-point arrays use a fixed 0.1 instead.
-                    double dValAns = BeamExport.DiffContext.CurrentParams.aoj + 0.01; // 各数値の誤差に0.01を加算
+                    double dValAns = BeamExport.DiffContext.CurrentParams.PointTolerance + 0.01; // 各数値の誤差に0.01を加算
                     // A missing value on either side, or a target list holding only null, always
                     // counts as a mismatch, never as a match.
                     if (this.Value == null) { return false; }
