@@ -154,18 +154,18 @@ namespace DiffCommon
         }
         /// <summary>
         /// The bool argument tells OnMouseClickSelect which side was clicked (true here).
-        /// linkSelection is read again on every click.
+        /// sectionViewSelected is read again on every click.
         /// </summary>
         void OnSirbimMouseClick(object sender, MouseEventArgs e)
         {
-            bool linkSelection = SpreadHelpers.IsHeaderViewSelected(this);
-            ModelViewer.OnMouseClickSelect(sender, e, sirbimPicture, acPicture, ModelViewer.Workspace.View, ModelViewer.Workspace.Bounds, ModelViewer.Members, ModelViewer.SecondaryMembers, true, linkSelection, this);
+            bool sectionViewSelected = SpreadHelpers.IsHeaderViewSelected(this);
+            ModelViewer.OnMouseClickSelect(sender, e, sirbimPicture, acPicture, ModelViewer.Workspace.View, ModelViewer.Workspace.Bounds, ModelViewer.Members, ModelViewer.SecondaryMembers, true, sectionViewSelected, this);
         }
 
         void OnAcMouseClick(object sender, MouseEventArgs e)
         {
-            bool linkSelection = SpreadHelpers.IsHeaderViewSelected(this);
-            ModelViewer.OnMouseClickSelect(sender, e, sirbimPicture, acPicture, ModelViewer.Workspace.View, ModelViewer.Workspace.Bounds, ModelViewer.Members, ModelViewer.SecondaryMembers, false, linkSelection, this);
+            bool sectionViewSelected = SpreadHelpers.IsHeaderViewSelected(this);
+            ModelViewer.OnMouseClickSelect(sender, e, sirbimPicture, acPicture, ModelViewer.Workspace.View, ModelViewer.Workspace.Bounds, ModelViewer.Members, ModelViewer.SecondaryMembers, false, sectionViewSelected, this);
         }
 
         /// <summary>

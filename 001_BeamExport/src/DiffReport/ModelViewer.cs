@@ -1004,10 +1004,10 @@ namespace DiffReport
         /// <summary>
         /// A left click without Ctrl selects a member (Ctrl with the left button is rotation).
         /// clickedSirbim chooses between sirbimMembers and acMembers. The member index is found by geometry, so the first
-        /// geometrically equal member is used. linkSelection decides whether to jump to the summary row,
+        /// geometrically equal member is used. sectionViewSelected decides whether to jump to the summary row,
         /// matched by code and floor, or to the detail change row, which must be visible.
         /// </summary>
-        internal static void OnMouseClickSelect(object sender, MouseEventArgs e, PictureBox sirbimPicture, PictureBox acPicture, ModelViewer.ViewState view, ModelViewer.ViewBounds bounds, System.Collections.Generic.List<ModelViewer.Element> sirbimMembers, System.Collections.Generic.List<ModelViewer.Element> acMembers, bool clickedSirbim, bool linkSelection, FrmDiffConfirm form)
+        internal static void OnMouseClickSelect(object sender, MouseEventArgs e, PictureBox sirbimPicture, PictureBox acPicture, ModelViewer.ViewState view, ModelViewer.ViewBounds bounds, System.Collections.Generic.List<ModelViewer.Element> sirbimMembers, System.Collections.Generic.List<ModelViewer.Element> acMembers, bool clickedSirbim, bool sectionViewSelected, FrmDiffConfirm form)
         {
             ModelViewer.ClickContext context = new ModelViewer.ClickContext();
             context.clickSirFlg = clickedSirbim;
@@ -1020,7 +1020,7 @@ namespace DiffReport
             if (ModelViewer.HitTestElement(clickPoint, clickedMembers, out context.ClickedElement, view.ViewAxis, view.SelectedName, view.ViewMatrix, bounds))
             {
                 context.ClickPtIndex = clickedMembers.FindIndex(context.MatchesClickedElement);
-                if (linkSelection)
+                if (sectionViewSelected)
                 {
                     int sectionRow = DiffRecords.BuzaiRecords.FindIndex(context.MatchesSelectedPoint);
                     if (sectionRow != -1)
