@@ -207,13 +207,13 @@ namespace DiffReport
                 }
             }
             /// <summary>
-            /// When _index is true the value is compared with the Sb-side index, otherwise with the
+            /// When sbSide is true the value is compared with the Sb-side index, otherwise with the
             /// RvtAc-side index.
             /// </summary>
-            internal bool MatchesIndex(int _val, bool _index)
+            internal bool MatchesIndex(int index, bool sbSide)
             {
-                int tempInt = _index == true ? this.indexSb : this.indexRvtAc;
-                return _val == tempInt;
+                int sideIndex = sbSide == true ? this.indexSb : this.indexRvtAc;
+                return index == sideIndex;
             }
 
             internal string ToDiffText()
