@@ -397,9 +397,9 @@ namespace DiffReport
                             }
                             for (int i = 0; i < valueArray.Length; i++)
                             {
-                                var temp1 = new DiffCommon.Vector3[] { valueArray[i][0], valueArray[i][1] };
-                                var temp2 = new DiffCommon.Vector3[] { targetArray[i][0], targetArray[i][1] };
-                                if (!MatchesPointSet(temp1, temp2, dValAns))
+                                var valueBox = new DiffCommon.Vector3[] { valueArray[i][0], valueArray[i][1] };
+                                var targetBox = new DiffCommon.Vector3[] { targetArray[i][0], targetArray[i][1] };
+                                if (!MatchesPointSet(valueBox, targetBox, dValAns))
                                 {
                                     return false;
                                 }
