@@ -361,19 +361,19 @@ namespace BeamExport
                                 // count go straight to comparison.
                                 if (oPtList.Count == 4)
                                 {
-                                    var x0 = (oPtList[1] - oPtList[0]).Normalized();
-                                    var x3 = (oPtList[2] - oPtList[1]).Normalized();
-                                    var x2 = (oPtList[3] - oPtList[2]).Normalized();
-                                    var x1 = (oPtList[0] - oPtList[3]).Normalized();
+                                    var edge01 = (oPtList[1] - oPtList[0]).Normalized();
+                                    var edge12 = (oPtList[2] - oPtList[1]).Normalized();
+                                    var edge23 = (oPtList[3] - oPtList[2]).Normalized();
+                                    var edge30 = (oPtList[0] - oPtList[3]).Normalized();
 
                                     // Tolerance on the dot product of adjacent unit edges; 0.01
                                     // allows roughly half a degree off a right angle before the
                                     // wall is skipped.
-                                    double ten = 0.01;
-                                    if (Math.Abs(x0.Dot(x3)) > ten ||
-                                        Math.Abs(x3.Dot(x2)) > ten ||
-                                        Math.Abs(x2.Dot(x1)) > ten ||
-                                        Math.Abs(x1.Dot(x0)) > ten)
+                                    double tolerance = 0.01;
+                                    if (Math.Abs(edge01.Dot(edge12)) > tolerance ||
+                                        Math.Abs(edge12.Dot(edge23)) > tolerance ||
+                                        Math.Abs(edge23.Dot(edge30)) > tolerance ||
+                                        Math.Abs(edge30.Dot(edge01)) > tolerance)
                                     {
                                         shijisAll.Remove(shiji);
                                         // A wall whose four corners do not form right angles
