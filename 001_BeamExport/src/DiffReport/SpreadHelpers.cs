@@ -231,18 +231,18 @@ namespace DiffReport
         /// <param name="sv"></param>
         /// <param name="列INDEX"></param>
         /// <param name="小数点以下桁数"></param>
-        /// <param name="minlvr"></param>
-        /// <param name="maxlvr"></param>
+        /// <param name="minimumValue"></param>
+        /// <param name="maximumValue"></param>
         /// <param name="fixedPoint"></param>
         /// <param name="行INDEX"></param>
         internal static void SetNumberCellType(SheetView sv, int 列INDEX, int 小数点以下桁数,
-        double minlvr, double maxlvr, bool fixedPoint = true, int 行INDEX = -1)
+        double minimumValue, double maximumValue, bool fixedPoint = true, int 行INDEX = -1)
         {
             NumberCellType clt = new NumberCellType();
             clt.AcceptsArrowKeys = FarPoint.Win.SuperEdit.AcceptsArrowKeys.AllArrows;
             clt.DecimalPlaces = 小数点以下桁数;
-            clt.MaximumValue = maxlvr;
-            clt.MinimumValue = minlvr;
+            clt.MaximumValue = maximumValue;
+            clt.MinimumValue = minimumValue;
             clt.FixedPoint = fixedPoint;
             if (行INDEX == -1)
             {
