@@ -74,9 +74,9 @@ namespace DiffTool {
         /// <summary>
         /// ラベルテキスト を更新する。
         /// </summary>
-        /// <param name="label1Text">ラベルテキスト</param>
-        internal void UpdateDetail(string label1Text) {
-            DetailLabel.Text = label1Text;
+        /// <param name="detailText">ラベルテキスト</param>
+        internal void UpdateDetail(string detailText) {
+            DetailLabel.Text = detailText;
             Refresh();
             // Pumps pending messages so the label repaints while the caller keeps the UI thread
             // busy.
