@@ -44,102 +44,102 @@ namespace BeamExport
 			{
 				while (enumerator.MoveNext())
 				{
-					DataColumn current = enumerator.Current;
-					List<Vector3> list2 = new List<Vector3>
+					DataColumn column = enumerator.Current;
+					List<Vector3> points = new List<Vector3>
 					{
-						current.Bottom,
-						current.Top
+						column.Bottom,
+						column.Top
 					};
-					string typeName = current.TypeName;
-					string guid_ifc = current.guid_ifc;
+					string typeName = column.TypeName;
+					string guid_ifc = column.guid_ifc;
 					// Any structure type other than a profile is treated as RC, so a member is
 					// classed as steel only when its type is a profile.
-					EnumKind em = (Data.STRUCTURE_TYPE.PROFILE != current.StructureType) ? EnumKind.RC : EnumKind.S;
-					List<BeamParamBuilder.ParamEntry> pro = BeamParamBuilder.BuildParameterList(current, em);
-					list.Add(new BeamParamBuilder.ElementData2(EnumBuzaiType.柱, list2, typeName, guid_ifc, pro, current.GUID, em));
+					EnumKind em = (Data.STRUCTURE_TYPE.PROFILE != column.StructureType) ? EnumKind.RC : EnumKind.S;
+					List<BeamParamBuilder.ParamEntry> pro = BeamParamBuilder.BuildParameterList(column, em);
+					list.Add(new BeamParamBuilder.ElementData2(EnumBuzaiType.柱, points, typeName, guid_ifc, pro, column.GUID, em));
 				}
 			}
-			using (List<DataBeam>.Enumerator enumerator2 = DataRegistry.beamList.GetEnumerator())
+			using (List<DataBeam>.Enumerator enumerator = DataRegistry.beamList.GetEnumerator())
 			{
-				while (enumerator2.MoveNext())
+				while (enumerator.MoveNext())
 				{
-					DataBeam current2 = enumerator2.Current;
+					DataBeam beam = enumerator.Current;
 					// Beam end points include their offsets, so the distances used for pairing are
 					// measured at the offset positions.
-					List<Vector3> list3 = new List<Vector3>
+					List<Vector3> points = new List<Vector3>
 					{
-						current2.Start + current2.OffsetStart,
-						current2.End + current2.OffsetEnd
+						beam.Start + beam.OffsetStart,
+						beam.End + beam.OffsetEnd
 					};
-					string guid_ifc2 = current2.guid_ifc;
-					string @string = IfcPropertyExtensions.Get_IFCProperty_String(current2.IFCProperties, StringTable.Ή());
+					string guid_ifc = beam.guid_ifc;
+					string @string = IfcPropertyExtensions.Get_IFCProperty_String(beam.IFCProperties, StringTable.Ή());
 					// A beam whose IFC string property matches the first value is taken as a
 					// brace. It is labelled with its ID rather than its type name, and it carries
 					// no RC or steel kind, so it never takes part in RC and steel pairing.
 					if (@string == StringTable.Ї())
 					{
-						string iD = current2.ID;
-						List<BeamParamBuilder.ParamEntry> pro = BeamParamBuilder.BuildParams(current2, EnumKind.no);
-						list.Add(new BeamParamBuilder.ElementData2(EnumBuzaiType.ブレース, list3, iD, guid_ifc2, pro, current2.GUID, EnumKind.no));
+						string iD = beam.ID;
+						List<BeamParamBuilder.ParamEntry> pro = BeamParamBuilder.BuildParams(beam, EnumKind.no);
+						list.Add(new BeamParamBuilder.ElementData2(EnumBuzaiType.ブレース, points, iD, guid_ifc, pro, beam.GUID, EnumKind.no));
 					}
 					else
 					{
-						string typeName2 = current2.TypeName;
-						EnumKind em2 = (Data.STRUCTURE_TYPE.PROFILE != current2.StructureType) ? EnumKind.RC : EnumKind.S;
-						List<BeamParamBuilder.ParamEntry> pro = BeamParamBuilder.BuildParams(current2, em2);
+						string typeName = beam.TypeName;
+						EnumKind em = (Data.STRUCTURE_TYPE.PROFILE != beam.StructureType) ? EnumKind.RC : EnumKind.S;
+						List<BeamParamBuilder.ParamEntry> pro = BeamParamBuilder.BuildParams(beam, em);
 						// Either of two property values makes the member a small beam. Any other
 						// value makes it a main beam.
 						EnumBuzaiType ty = (@string == StringTable.Ћ() || @string == StringTable.LoadText_9122_8()) ? EnumBuzaiType.小梁 : EnumBuzaiType.梁;
-						list.Add(new BeamParamBuilder.ElementData2(ty, list3, typeName2, guid_ifc2, pro, current2.GUID, em2));
+						list.Add(new BeamParamBuilder.ElementData2(ty, points, typeName, guid_ifc, pro, beam.GUID, em));
 					}
 				}
 			}
-			using (List<DataWall>.Enumerator enumerator3 = DataRegistry.wallList.GetEnumerator())
+			using (List<DataWall>.Enumerator enumerator = DataRegistry.wallList.GetEnumerator())
 			{
-				while (enumerator3.MoveNext())
+				while (enumerator.MoveNext())
 				{
-					DataWall current3 = enumerator3.Current;
-					string typeName3 = current3.TypeName;
-					List<Vector3> list4 = new List<Vector3>
+					DataWall wall = enumerator.Current;
+					string typeName = wall.TypeName;
+					List<Vector3> points = new List<Vector3>
 					{
-						current3.startLow,
-						current3.startHigh,
-						current3.endHigh,
-						current3.endLow
+						wall.startLow,
+						wall.startHigh,
+						wall.endHigh,
+						wall.endLow
 					};
-					string guid_ifc3 = current3.guid_ifc;
-					List<BeamParamBuilder.ParamEntry> pro = BeamParamBuilder.BuildWallParams(current3);
-					list.Add(new BeamParamBuilder.ElementData2(EnumBuzaiType.壁, list4, typeName3, guid_ifc3, pro, current3.GUID, EnumKind.no));
+					string guid_ifc = wall.guid_ifc;
+					List<BeamParamBuilder.ParamEntry> pro = BeamParamBuilder.BuildWallParams(wall);
+					list.Add(new BeamParamBuilder.ElementData2(EnumBuzaiType.壁, points, typeName, guid_ifc, pro, wall.GUID, EnumKind.no));
 				}
 			}
-			using (List<DataSlab>.Enumerator enumerator4 = DataRegistry.slabList.GetEnumerator())
+			using (List<DataSlab>.Enumerator enumerator = DataRegistry.slabList.GetEnumerator())
 			{
-				while (enumerator4.MoveNext())
+				while (enumerator.MoveNext())
 				{
-					DataSlab current4 = enumerator4.Current;
-					string typeName2 = current4.TypeName;
-					List<Vector3> list5 = current4.Positions.Select(new Func<SlabPoint, Vector3>(BeamParamBuilder.DelegateCache.Instance.SlabPointWorldPosition)).ToList<Vector3>();
-					string guid_ifc4 = current4.guid_ifc;
-					List<BeamParamBuilder.ParamEntry> pro = BeamParamBuilder.BuildSlabProperties(current4);
-					list.Add(new BeamParamBuilder.ElementData2(EnumBuzaiType.スラブ, list5, typeName2, guid_ifc4, pro, current4.GUID, EnumKind.no));
+					DataSlab slab = enumerator.Current;
+					string typeName = slab.TypeName;
+					List<Vector3> points = slab.Positions.Select(new Func<SlabPoint, Vector3>(BeamParamBuilder.DelegateCache.Instance.SlabPointWorldPosition)).ToList<Vector3>();
+					string guid_ifc = slab.guid_ifc;
+					List<BeamParamBuilder.ParamEntry> pro = BeamParamBuilder.BuildSlabProperties(slab);
+					list.Add(new BeamParamBuilder.ElementData2(EnumBuzaiType.スラブ, points, typeName, guid_ifc, pro, slab.GUID, EnumKind.no));
 				}
 			}
-			using (List<DataObject>.Enumerator enumerator5 = DataRegistry.objectList.GetEnumerator())
+			using (List<DataObject>.Enumerator enumerator = DataRegistry.objectList.GetEnumerator())
 			{
-				while (enumerator5.MoveNext())
+				while (enumerator.MoveNext())
 				{
-					DataObject current5 = enumerator5.Current;
+					DataObject foundation = enumerator.Current;
 					// A foundation object counts as temporary only when its library name equals
 					// the last column label. Every other object is marked as the other foundation
 					// kind.
-					bool tempMode = current5.libraryName == DataRegistry.columnLabels.Last<string>();
-					List<Vector3> list6 = new List<Vector3>
+					bool tempMode = foundation.libraryName == DataRegistry.columnLabels.Last<string>();
+					List<Vector3> points = new List<Vector3>
 					{
-						current5.Position
+						foundation.Position
 					};
-					string iD2 = current5.ID;
-					List<BeamParamBuilder.ParamEntry> pro = BeamParamBuilder.BuildParamList(current5, tempMode);
-					list.Add(new BeamParamBuilder.ElementData2(EnumBuzaiType.基礎, list6, iD2, current5.guid_ifc, pro, current5.GUID, tempMode ? EnumKind.temp : EnumKind.kisogari));
+					string iD = foundation.ID;
+					List<BeamParamBuilder.ParamEntry> pro = BeamParamBuilder.BuildParamList(foundation, tempMode);
+					list.Add(new BeamParamBuilder.ElementData2(EnumBuzaiType.基礎, points, iD, foundation.guid_ifc, pro, foundation.GUID, tempMode ? EnumKind.temp : EnumKind.kisogari));
 				}
 			}
 			return list;
@@ -149,43 +149,43 @@ namespace BeamExport
 		/// Groups members by identifier. Each resulting array holds one element, or an RC and steel
 		/// pair with RC first.
 		/// </summary>
-		private static List<BeamParamBuilder.ElementData2[]> GroupPairsByTolerance(List<BeamParamBuilder.ElementData2> tmp, bool isMakeCode = false)
+		private static List<BeamParamBuilder.ElementData2[]> GroupPairsByTolerance(List<BeamParamBuilder.ElementData2> elements, bool isMakeCode = false)
 		{
 			BeamParamBuilder.GroupCollection groups = new BeamParamBuilder.GroupCollection();
 			groups.GroupResults = new List<BeamParamBuilder.ElementData2[]>();
-			foreach (string guid in tmp.Select(new Func<BeamParamBuilder.ElementData2, string>(BeamParamBuilder.DelegateCache.Instance.GetGuid)).Distinct<string>().ToList<string>())
+			foreach (string guid in elements.Select(new Func<BeamParamBuilder.ElementData2, string>(BeamParamBuilder.DelegateCache.Instance.GetGuid)).Distinct<string>().ToList<string>())
 			{
 				BeamParamBuilder.ElementGuidMatcher matcher = new BeamParamBuilder.ElementGuidMatcher();
 				matcher.Guid = guid;
-				List<BeamParamBuilder.ElementData2> list = tmp.Where(new Func<BeamParamBuilder.ElementData2, bool>(matcher.MatchesGuid)).ToList<BeamParamBuilder.ElementData2>();
-				if (list.Count == 1)
+				List<BeamParamBuilder.ElementData2> sameGuid = elements.Where(new Func<BeamParamBuilder.ElementData2, bool>(matcher.MatchesGuid)).ToList<BeamParamBuilder.ElementData2>();
+				if (sameGuid.Count == 1)
 				{
-					BeamParamBuilder.AddSingleGroup(list[0], ref groups);
+					BeamParamBuilder.AddSingleGroup(sameGuid[0], ref groups);
 				}
-				else if (list.Count == 2)
+				else if (sameGuid.Count == 2)
 				{
 					// Every two-element group puts the RC member first and the steel member
 					// second, whatever order they arrived in.
-					if (list[0].Kind == EnumKind.RC && list[1].Kind == EnumKind.S)
+					if (sameGuid[0].Kind == EnumKind.RC && sameGuid[1].Kind == EnumKind.S)
 					{
 						groups.GroupResults.Add(new BeamParamBuilder.ElementData2[]
 						{
-							list[0],
-							list[1]
+							sameGuid[0],
+							sameGuid[1]
 						});
 					}
-					else if (list[0].Kind == EnumKind.S && list[1].Kind == EnumKind.RC)
+					else if (sameGuid[0].Kind == EnumKind.S && sameGuid[1].Kind == EnumKind.RC)
 					{
 						groups.GroupResults.Add(new BeamParamBuilder.ElementData2[]
 						{
-							list[1],
-							list[0]
+							sameGuid[1],
+							sameGuid[0]
 						});
 					}
 					else
 					{
-						BeamParamBuilder.AddSingleGroup(list[0], ref groups);
-						BeamParamBuilder.AddSingleGroup(list[1], ref groups);
+						BeamParamBuilder.AddSingleGroup(sameGuid[0], ref groups);
+						BeamParamBuilder.AddSingleGroup(sameGuid[1], ref groups);
 					}
 				}
 				else
@@ -193,58 +193,58 @@ namespace BeamExport
 					// With three or more members sharing one identifier, pairing falls back to
 					// geometry. Members that are neither RC nor steel are in neither list and get
 					// no group here.
-					List<BeamParamBuilder.ElementData2> list2 = list.Where(new Func<BeamParamBuilder.ElementData2, bool>(BeamParamBuilder.DelegateCache.Instance.IsReinforcedConcrete)).ToList<BeamParamBuilder.ElementData2>();
-					List<BeamParamBuilder.ElementData2> list3 = list.Where(new Func<BeamParamBuilder.ElementData2, bool>(BeamParamBuilder.DelegateCache.Instance.IsSteel)).ToList<BeamParamBuilder.ElementData2>();
-					foreach (BeamParamBuilder.ElementData2 data in list2)
+					List<BeamParamBuilder.ElementData2> rcMembers = sameGuid.Where(new Func<BeamParamBuilder.ElementData2, bool>(BeamParamBuilder.DelegateCache.Instance.IsReinforcedConcrete)).ToList<BeamParamBuilder.ElementData2>();
+					List<BeamParamBuilder.ElementData2> steelMembers = sameGuid.Where(new Func<BeamParamBuilder.ElementData2, bool>(BeamParamBuilder.DelegateCache.Instance.IsSteel)).ToList<BeamParamBuilder.ElementData2>();
+					foreach (BeamParamBuilder.ElementData2 rc in rcMembers)
 					{
-						double num;
+						double tolerance;
 						// Beams and small beams use the first tolerance parameter pair and columns
 						// use the second, depending on the flag passed by the caller.
 						if (isMakeCode)
 						{
-							num = BeamParamBuilder.ComputeHalfMaxTolerance(data);
+							tolerance = BeamParamBuilder.ComputeHalfMaxTolerance(rc);
 						}
 						else
 						{
-							num = BeamParamBuilder.ComputeHalfMaxTolerance2(data);
+							tolerance = BeamParamBuilder.ComputeHalfMaxMiddleTolerance(rc);
 						}
-						bool flag = false;
-						foreach (BeamParamBuilder.ElementData2 data2 in list3)
+						bool paired = false;
+						foreach (BeamParamBuilder.ElementData2 steel in steelMembers)
 						{
 							// An RC member pairs with a steel member when both end points lie
 							// within the tolerance, in either direction, so a steel member drawn
 							// from the opposite end still matches. The comparison is strict, so a
 							// zero tolerance never pairs anything.
-							if ((data.Points[0].DistanceTo(data2.Points[0]) < num && data.Points[1].DistanceTo(data2.Points[1]) < num) || (data.Points[0].DistanceTo(data2.Points[1]) < num && data.Points[1].DistanceTo(data2.Points[0]) < num))
+							if ((rc.Points[0].DistanceTo(steel.Points[0]) < tolerance && rc.Points[1].DistanceTo(steel.Points[1]) < tolerance) || (rc.Points[0].DistanceTo(steel.Points[1]) < tolerance && rc.Points[1].DistanceTo(steel.Points[0]) < tolerance))
 							{
-								flag = true;
+								paired = true;
 								groups.GroupResults.Add(new BeamParamBuilder.ElementData2[]
 								{
-									data,
-									data2
+									rc,
+									steel
 								});
 								// Removing the matched steel member keeps it from pairing with a
 								// second RC member; the loop breaks at once, so the list is not
 								// enumerated after the removal.
-								list3.Remove(data2);
+								steelMembers.Remove(steel);
 								break;
 							}
 						}
-						if (!flag)
+						if (!paired)
 						{
 							groups.GroupResults.Add(new BeamParamBuilder.ElementData2[]
 							{
-								data
+								rc
 							});
 						}
 					}
 					// Steel members left unmatched after every RC member has been tried become
 					// single-element groups, so no member from either kind is dropped.
-					foreach (BeamParamBuilder.ElementData2 data3 in list3)
+					foreach (BeamParamBuilder.ElementData2 steel in steelMembers)
 					{
 						groups.GroupResults.Add(new BeamParamBuilder.ElementData2[]
 						{
-							data3
+							steel
 						});
 					}
 				}
@@ -263,7 +263,7 @@ namespace BeamExport
 			return Math.Max(widthValue, heightValue) / 2.0;
 		}
 
-		internal static double ComputeHalfMaxTolerance2(BeamParamBuilder.ElementData2 data)
+		internal static double ComputeHalfMaxMiddleTolerance(BeamParamBuilder.ElementData2 data)
 		{
 			object middleWidth = data.Params.Find(new Predicate<BeamParamBuilder.ParamEntry>(BeamParamBuilder.DelegateCache.Instance.IsMiddleWidthParam))?.Value;
 			object middleHeight = data.Params.Find(new Predicate<BeamParamBuilder.ParamEntry>(BeamParamBuilder.DelegateCache.Instance.IsMiddleHeightParam))?.Value;

@@ -82,7 +82,7 @@ namespace BeamExport {
         }
 
         internal static void RebuildDetail3D() {
-            if (DiffContext.CurrentParams.a) {
+            if (DiffContext.CurrentParams.RebuildDetails) {
                 GarroLor.Detail3D.MakeDetail3D("", true, 0);
                 // This copies the job file in CurrentParams.ProjectName over the shared temp file
                 // before writing, so the detail data goes into a fresh copy, not the copy loaded
@@ -283,27 +283,27 @@ namespace BeamExport {
         }
 
         internal static bool GetPolyNodeCoords(GarroLor.FileFormat.KEINODExStructure node,
-            out int hid, out int fl, out int vid, out string qcst, out string ddst, out string rpst) {
+            out int gridX, out int gridY, out int gridZ, out string xName, out string yName, out string zName) {
             // The outs are zeroed or emptied first because GetNodeCoordinates takes them by ref.
             // This is also the value they hold if the lookup fails.
-            hid = 0; fl = 0; vid = 0; qcst = ""; ddst = ""; rpst = "";
+            gridX = 0; gridY = 0; gridZ = 0; xName = ""; yName = ""; zName = "";
             return GarroLor.CalcSub.GetNodeCoordinates(
-                node, ref hid, ref fl, ref vid, ref qcst, ref ddst, ref rpst);
+                node, ref gridX, ref gridY, ref gridZ, ref xName, ref yName, ref zName);
         }
 
-        internal static int SetGggStaData(GarroLor.FileFormat.GGGHAIxStructure gg, int ViewIndex, string Rec, out string errmsg) {
-            errmsg = "";
-            return GarroLor.SetDataClass.SetGGGstaData(gg, ViewIndex, Rec, ref errmsg);
+        internal static int SetGggStaData(GarroLor.FileFormat.GGGHAIxStructure gg, int kai, string fugo, out string sta) {
+            sta = "";
+            return GarroLor.SetDataClass.SetGGGstaData(gg, kai, fugo, ref sta);
         }
 
-        internal static int SetWwwStaData(string Rec, out string errmsg) {
-            errmsg = "";
-            return GarroLor.SetDataClass.SetWWWstaData(Rec, ref errmsg);
+        internal static int SetWwwStaData(string fugo, out string sta) {
+            sta = "";
+            return GarroLor.SetDataClass.SetWWWstaData(fugo, ref sta);
         }
 
-        internal static int SetBbbStaData(string Rec, out string errmsg) {
-            errmsg = "";
-            return GarroLor.SetDataClass.SetBBBstaData(Rec, ref errmsg);
+        internal static int SetBbbStaData(string fugo, out string sta) {
+            sta = "";
+            return GarroLor.SetDataClass.SetBBBstaData(fugo, ref sta);
         }
 
         internal static double GetAngleByPattern(GarroLor.FileFormat.CCCSTAxStructure cc, GarroLor.FileFormat.CCCHAIxStructure cccHai, bool isBP = false) {

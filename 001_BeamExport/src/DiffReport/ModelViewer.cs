@@ -74,7 +74,7 @@ namespace DiffReport
 
 
 
-        internal class Workspace2
+        internal class WorkspaceState
         {
             internal ModelViewer.ViewBounds Bounds;
 
@@ -82,7 +82,7 @@ namespace DiffReport
 
             internal ModelViewer.DragState Drag;
 
-            internal Workspace2()
+            internal WorkspaceState()
             {
                 this.View = new ModelViewer.ViewState();
                 this.Drag = new ModelViewer.DragState();
@@ -102,7 +102,7 @@ namespace DiffReport
         {
             internal List<Vector3> Points;
 
-            internal string FloorName2;
+            internal string FloorName;
 
             internal List<string> FramesX;
 
@@ -125,7 +125,7 @@ namespace DiffReport
             internal Element(List<Vector3> points, EnumBuzaiType type, string referenceId, string referenceCode, string floorName = "", List<string> framesX = null, List<string> framesY = null)
             {
                 this.Points = points;
-                this.FloorName2 = floorName;
+                this.FloorName = floorName;
                 this.FramesX = ((framesX == null) ? new List<string>() : framesX);
                 this.FramesY = ((framesY == null) ? new List<string>() : framesY);
                 this.Type = type;
@@ -256,7 +256,7 @@ namespace DiffReport
         internal static readonly Color GreenColor = Color.Green;
         internal static readonly Color YellowColor = Color.Yellow;
         internal static readonly Color BrownColor = Color.Brown;
-        internal static ModelViewer.Workspace2 Workspace;
+        internal static ModelViewer.WorkspaceState Workspace;
         internal static System.Collections.Generic.List<Element> Members;
         internal static System.Collections.Generic.List<Element> SecondaryMembers;
         internal static System.Collections.Generic.List<string> FrameXNames;
@@ -455,7 +455,7 @@ namespace DiffReport
         {
             ModelViewer.ElementFilter filter = new ModelViewer.ElementFilter();
             filter.SelFrmXYZ = viewAxis;
-            filter.Name2 = selectedName;
+            filter.SelectedName = selectedName;
             List<ModelViewer.Element> shown = (from v in members
                                               where filter.MatchesFilter(v)
                                               select v).ToList<ModelViewer.Element>();
@@ -482,7 +482,7 @@ namespace DiffReport
                 case ModelViewer.DrawEnum.全体:
                     return true;
                 case ModelViewer.DrawEnum.Z:
-                    return element.FloorName2 == name;
+                    return element.FloorName == name;
                 case ModelViewer.DrawEnum.X:
                     return element.FramesX.Contains(name);
                 case ModelViewer.DrawEnum.Y:
@@ -779,7 +779,7 @@ namespace DiffReport
         {
             ModelViewer.SelectionFilters filters = new ModelViewer.SelectionFilters();
             filters.SelFrmXYZ = axis;
-            filters.Name2 = name;
+            filters.SelectedName = name;
             hit = null;
             List<ModelViewer.Element> points = (from v in members
                                               where filters.IsPointInSelection(v)
@@ -1004,10 +1004,10 @@ namespace DiffReport
         /// <summary>
         /// A left click without Ctrl selects a member (Ctrl with the left button is rotation).
         /// clickedSirbim chooses between sirbimMembers and acMembers. The member index is found by geometry, so the first
-        /// geometrically equal member is used. linkSelection decides whether to jump to the summary row,
+        /// geometrically equal member is used. sectionViewSelected decides whether to jump to the summary row,
         /// matched by code and floor, or to the detail change row, which must be visible.
         /// </summary>
-        internal static void OnMouseClickSelect(object sender, MouseEventArgs e, PictureBox sirbimPicture, PictureBox acPicture, ModelViewer.ViewState view, ModelViewer.ViewBounds bounds, System.Collections.Generic.List<ModelViewer.Element> sirbimMembers, System.Collections.Generic.List<ModelViewer.Element> acMembers, bool clickedSirbim, bool linkSelection, FrmDiffConfirm form)
+        internal static void OnMouseClickSelect(object sender, MouseEventArgs e, PictureBox sirbimPicture, PictureBox acPicture, ModelViewer.ViewState view, ModelViewer.ViewBounds bounds, System.Collections.Generic.List<ModelViewer.Element> sirbimMembers, System.Collections.Generic.List<ModelViewer.Element> acMembers, bool clickedSirbim, bool sectionViewSelected, FrmDiffConfirm form)
         {
             ModelViewer.ClickContext context = new ModelViewer.ClickContext();
             context.clickSirFlg = clickedSirbim;
@@ -1020,22 +1020,22 @@ namespace DiffReport
             if (ModelViewer.HitTestElement(clickPoint, clickedMembers, out context.ClickedElement, view.ViewAxis, view.SelectedName, view.ViewMatrix, bounds))
             {
                 context.ClickPtIndex = clickedMembers.FindIndex(context.MatchesClickedElement);
-                if (linkSelection)
+                if (sectionViewSelected)
                 {
-                    int richRow_Pre = DiffRecords.BuzaiRecords.FindIndex(context.MatchesSelectedPoint);
-                    if (richRow_Pre != -1)
+                    int sectionRow = DiffRecords.BuzaiRecords.FindIndex(context.MatchesSelectedPoint);
+                    if (sectionRow != -1)
                     {
-                        SpreadHelpers.ShowSectionDetail(richRow_Pre, form.summarySheet, form.headerSheet);
-                        form.headerSpread.ActiveSheet.SetActiveCell(richRow_Pre, 0);
+                        SpreadHelpers.ShowSectionDetail(sectionRow, form.summarySheet, form.headerSheet);
+                        form.headerSpread.ActiveSheet.SetActiveCell(sectionRow, 0);
                     }
                 }
                 else
                 {
-                    int richRow_Fin = DiffRecords.ChangeRecords.FindIndex(context.MatchesSelectedRow);
-                    if (richRow_Fin > -1 && form.detailSheet.Rows[richRow_Fin].Visible)
+                    int changeRow = DiffRecords.ChangeRecords.FindIndex(context.MatchesSelectedRow);
+                    if (changeRow > -1 && form.detailSheet.Rows[changeRow].Visible)
                     {
-                        SpreadHelpers.ShowChangeDetail(richRow_Fin, form.summarySheet, form.detailSheet);
-                        form.detailSheet.SetActiveCell(richRow_Fin, 0);
+                        SpreadHelpers.ShowChangeDetail(changeRow, form.summarySheet, form.detailSheet);
+                        form.detailSheet.SetActiveCell(changeRow, 0);
                     }
                 }
                 sirbimPicture.Refresh();
@@ -1252,7 +1252,7 @@ namespace DiffReport
                 case ModelViewer.DrawEnum.全体:
                     return true;
                 case ModelViewer.DrawEnum.Z:
-                    return element.FloorName2 == name;
+                    return element.FloorName == name;
                 case ModelViewer.DrawEnum.X:
                     return element.FramesX.Contains(name);
                 case ModelViewer.DrawEnum.Y:
@@ -1515,7 +1515,7 @@ namespace DiffReport
         }
         /// <summary>
         /// Floor node labels wrap the floor name in a prefix and suffix; these are stripped so the
-        /// name matches FloorName2. Text without both is passed through unchanged, which means a
+        /// name matches FloorName. Text without both is passed through unchanged, which means a
         /// root label matches no floor.
         /// </summary>
         internal static void ApplyCheckForNodeText(string floorText, string buzaiName, bool isChecked, System.Collections.Generic.List<ModelViewer.Element> sirbimMembers, System.Collections.Generic.List<ModelViewer.Element> acMembers)
@@ -1626,11 +1626,11 @@ namespace DiffReport
         {
             public ModelViewer.DrawEnum SelFrmXYZ;
 
-            public string Name2;
+            public string SelectedName;
 
             internal bool MatchesFilter(ModelViewer.Element c)
             {
-                return ModelViewer.MatchesViewFilter(c, this.SelFrmXYZ, this.Name2);
+                return ModelViewer.MatchesViewFilter(c, this.SelFrmXYZ, this.SelectedName);
             }
         }
         private sealed class Accessors
@@ -1730,24 +1730,24 @@ namespace DiffReport
             public ModelViewer.DrawEnum SelFrmXYZ;
 
 
-            public string Name2;
+            public string SelectedName;
 
 
             internal bool IsPointInSelection(ModelViewer.Element c)
             {
-                return c.IsTen && ModelViewer.IsVisibleInView(c, this.SelFrmXYZ, this.Name2);
+                return c.IsTen && ModelViewer.IsVisibleInView(c, this.SelFrmXYZ, this.SelectedName);
             }
 
 
             internal bool IsLineInSelection(ModelViewer.Element c)
             {
-                return c.IsSen && ModelViewer.IsVisibleInView(c, this.SelFrmXYZ, this.Name2);
+                return c.IsSen && ModelViewer.IsVisibleInView(c, this.SelFrmXYZ, this.SelectedName);
             }
 
 
             internal bool IsPlaneInSelection(ModelViewer.Element c)
             {
-                return c.IsMen && ModelViewer.IsVisibleInView(c, this.SelFrmXYZ, this.Name2);
+                return c.IsMen && ModelViewer.IsVisibleInView(c, this.SelFrmXYZ, this.SelectedName);
             }
         }
         private sealed class ClickContext
@@ -1770,7 +1770,7 @@ namespace DiffReport
 
             internal bool MatchesSelectedPoint(DiffRecords.BuzaiRecord c)
             {
-                return c.TypeSuffix == this.ClickedElement.ReferenceCode && c.TypePrefix == this.ClickedElement.FloorName2;
+                return c.TypeSuffix == this.ClickedElement.ReferenceCode && c.TypePrefix == this.ClickedElement.FloorName;
             }
 
 
@@ -1822,43 +1822,43 @@ namespace DiffReport
 
             internal bool IsColumnOnFloor(ModelViewer.Element f)
             {
-                return f.Type == EnumBuzaiType.柱 && this.MatchesFloor(f.FloorName2);
+                return f.Type == EnumBuzaiType.柱 && this.MatchesFloor(f.FloorName);
             }
 
 
             internal bool IsBeamOnFloor(ModelViewer.Element f)
             {
-                return f.Type == EnumBuzaiType.梁 && this.MatchesFloor(f.FloorName2);
+                return f.Type == EnumBuzaiType.梁 && this.MatchesFloor(f.FloorName);
             }
 
 
             internal bool IsSubBeamOnFloor(ModelViewer.Element f)
             {
-                return f.Type == EnumBuzaiType.小梁 && this.MatchesFloor(f.FloorName2);
+                return f.Type == EnumBuzaiType.小梁 && this.MatchesFloor(f.FloorName);
             }
 
 
             internal bool IsBraceOnFloor(ModelViewer.Element f)
             {
-                return f.Type == EnumBuzaiType.ブレース && this.MatchesFloor(f.FloorName2);
+                return f.Type == EnumBuzaiType.ブレース && this.MatchesFloor(f.FloorName);
             }
 
 
             internal bool IsWallOnFloor(ModelViewer.Element f)
             {
-                return f.Type == EnumBuzaiType.壁 && this.MatchesFloor(f.FloorName2);
+                return f.Type == EnumBuzaiType.壁 && this.MatchesFloor(f.FloorName);
             }
 
 
             internal bool IsSlabOnFloor(ModelViewer.Element f)
             {
-                return f.Type == EnumBuzaiType.スラブ && this.MatchesFloor(f.FloorName2);
+                return f.Type == EnumBuzaiType.スラブ && this.MatchesFloor(f.FloorName);
             }
 
 
             internal bool IsFoundationOnFloor(ModelViewer.Element f)
             {
-                return f.Type == EnumBuzaiType.基礎 && this.MatchesFloor(f.FloorName2);
+                return f.Type == EnumBuzaiType.基礎 && this.MatchesFloor(f.FloorName);
             }
         }
         private sealed class CheckFilter
@@ -1875,7 +1875,7 @@ namespace DiffReport
 
             internal bool MatchesTypeAndFloor(ModelViewer.Element c)
             {
-                return this.buzai == ExtEnumText.ToText(c.Type) && c.FloorName2 == this.FloorName;
+                return this.buzai == ExtEnumText.ToText(c.Type) && c.FloorName == this.FloorName;
             }
 
 

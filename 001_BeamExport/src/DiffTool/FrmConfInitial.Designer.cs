@@ -556,7 +556,7 @@ namespace DiffTool {
             this.RangeLabel.Size = new System.Drawing.Size(59, 12);
             this.RangeLabel.TabIndex = 0;
             this.RangeLabel.Text = BeamExport.StringTable.RangeLabelText();
-            this.RangeLabel.Click += new System.EventHandler(this.label7_Click);
+            this.RangeLabel.Click += new System.EventHandler(this.RangeLabel_Click);
             // 
             // RangeSeparatorLabel
             // 
@@ -648,7 +648,7 @@ namespace DiffTool {
             this.ShowInTaskbar = false;
             this.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent;
             this.Text = BeamExport.StringTable.FormText();
-            this.Load += new System.EventHandler(this.Form1_Load);
+            this.Load += new System.EventHandler(this.FrmConfInitial_Load);
             this.ModeGroup.ResumeLayout(false);
             this.ModeGroup.PerformLayout();
             this.ModePanel.ResumeLayout(false);
