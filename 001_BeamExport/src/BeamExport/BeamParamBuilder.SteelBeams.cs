@@ -463,7 +463,7 @@ namespace BeamExport
                         break;
                     }
                 }
-                centroid /= (double)count;
+                centroid /= count;
                 double distance = a.ToPlanar().DistanceTo(centroid);
                 if (distance < bestA)
                 {
@@ -489,7 +489,7 @@ namespace BeamExport
                     centroid += polygon.Solids[k].Points[l].ToXYZ().ToPlanar();
                     count++;
                 }
-                centroid /= (double)count;
+                centroid /= count;
                 double distance = a.ToPlanar().DistanceTo(centroid);
                 if (distance < bestA)
                 {

@@ -106,7 +106,7 @@ namespace DiffCommon
                 // FloorName/TypePrefix match. If there is no match, the member gets NotFound
                 // rather than a default state.
                 DiffRecords.BuzaiRecord record = DiffRecords.BuzaiRecords.Find((DiffRecords.BuzaiRecord k) => k.TypeSuffix == element.ReferenceCode && k.TypePrefix == element.FloorName);
-                element.ConnectionState = record == null ? EnumState.NotFound : (EnumState)record.State;
+                element.ConnectionState = record == null ? EnumState.NotFound : record.State;
             }
             // The first change with an active parameter becomes the active detail row. When there
             // is none, ActiveRowIndex keeps its default.

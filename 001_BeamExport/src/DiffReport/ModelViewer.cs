@@ -570,7 +570,7 @@ namespace DiffReport
                 // Up to 45 degrees the eye is raised by horizontal length times tan(elevation) and
                 // world Z is kept as the up hint; e.g. 30 degrees over a horizontal length of
                 // 115.5 gives Z of about 66.7.
-                eye.Z = Math.Sqrt(eye.X * eye.X + eye.Y * eye.Y) * Math.Tan((double)elevation * Math.Atan(1.0) / 45.0);
+                eye.Z = Math.Sqrt(eye.X * eye.X + eye.Y * eye.Y) * Math.Tan(elevation * Math.Atan(1.0) / 45.0);
                 up = new Vector3(0.0, 0.0, 1000.0);
             }
             else if (Math.Abs(elevationDegrees) > 45 & Math.Abs(elevationDegrees) <= 90)
@@ -657,12 +657,12 @@ namespace DiffReport
             {
                 spanY = spanX;
             }
-            viewWidth = spanX / (double)width;
-            viewHeight = spanY / (double)height;
+            viewWidth = spanX / width;
+            viewHeight = spanY / height;
             bounds.Scale = Math.Max(viewWidth, viewHeight);
             bounds.Scale += bounds.Scale / 10.0;
-            viewWidth = bounds.Scale * (double)width;
-            viewHeight = bounds.Scale * (double)height;
+            viewWidth = bounds.Scale * width;
+            viewHeight = bounds.Scale * height;
             bounds.MinX = centerX - viewWidth / 2.0;
             bounds.MaxX = centerX + viewWidth / 2.0;
             bounds.MinY = centerY - viewHeight / 2.0;
@@ -738,7 +738,7 @@ namespace DiffReport
                               select ModelViewer.Accessors.Instance.ToPointF(v)).ToArray<PointF>();
             graphics.FillPolygon(solidBrush, corners, FillMode.Alternate);
             double shade = 0.75;
-            Color color = Color.FromArgb((int)solidBrush.Color.A, (int)(solidBrush.Color.R * shade), (int)(solidBrush.Color.G * shade), (int)(solidBrush.Color.B * shade));
+            Color color = Color.FromArgb(solidBrush.Color.A, (int)(solidBrush.Color.R * shade), (int)(solidBrush.Color.G * shade), (int)(solidBrush.Color.B * shade));
             Pen pen = element.IsHighlighted ? new Pen(Color.Red, 10f) : new Pen(color, 1f);
             int lastIndex = corners.Count<PointF>() - 1;
             for (int i = 0; i <= lastIndex; i++)
@@ -1065,8 +1065,8 @@ namespace DiffReport
             {
                 bounds.Scale -= bounds.Scale / 10.0;
             }
-            view.ViewWidth = bounds.Scale * (double)picture.ClientSize.Width;
-            view.ViewHeight = bounds.Scale * (double)picture.ClientSize.Height;
+            view.ViewWidth = bounds.Scale * picture.ClientSize.Width;
+            view.ViewHeight = bounds.Scale * picture.ClientSize.Height;
             double midX = (bounds.MinX + bounds.MaxX) / 2.0;
             double midY = (bounds.MinY + bounds.MaxY) / 2.0;
             bounds.MinX = midX - view.ViewWidth / 2.0;
@@ -1096,13 +1096,13 @@ namespace DiffReport
         {
             if (e.Button == MouseButtons.Middle)
             {
-                drag.DragStartX = (double)e.X;
-                drag.DragStartY = (double)e.Y;
+                drag.DragStartX = e.X;
+                drag.DragStartY = e.Y;
             }
             else if (e.Button == MouseButtons.Right || (e.Button == MouseButtons.Left && Control.ModifierKeys == Keys.Control))
             {
-                drag.DragStartX = (double)e.X;
-                drag.DragStartY = (double)e.Y;
+                drag.DragStartX = e.X;
+                drag.DragStartY = e.Y;
                 view.LastRotation = view.RotationDegrees;
                 view.LastElevation = view.ElevationDegrees;
             }
@@ -1111,17 +1111,17 @@ namespace DiffReport
         }
         internal static void OnMouseMovePan(object sender, MouseEventArgs e, ModelViewer.ViewState view, ModelViewer.DragState drag, PictureBox picture, ref ModelViewer.ViewBounds bounds)
         {
-            drag.CursorX = (double)e.X;
-            drag.CursorY = (double)e.Y;
+            drag.CursorX = e.X;
+            drag.CursorY = e.Y;
             if (e.Button == MouseButtons.Middle)
             {
                 // The threshold is far below one pixel, so any integer move passes; the offset in
                 // pixels is turned into model units by Scale, and the sign of X is negated so the
                 // model follows the mouse.
-                if (Math.Abs(drag.DragStartX - (double)e.X) >= 0.003937007874015748 || Math.Abs(drag.DragStartY - (double)e.Y) >= 0.003937007874015748)
+                if (Math.Abs(drag.DragStartX - e.X) >= 0.003937007874015748 || Math.Abs(drag.DragStartY - e.Y) >= 0.003937007874015748)
                 {
-                    double deltaX = -((double)e.X - drag.DragStartX);
-                    double deltaY = (double)e.Y - drag.DragStartY;
+                    double deltaX = -(e.X - drag.DragStartX);
+                    double deltaY = e.Y - drag.DragStartY;
                     double shiftX = deltaX * bounds.Scale;
                     double shiftY = deltaY * bounds.Scale;
                     bounds.MinX += shiftX;
@@ -1133,8 +1133,8 @@ namespace DiffReport
                     view.NeedsRedraw = false;
                     picture.Invalidate();
                     // The drag start is reset after each step so the deltas stay incremental.
-                    drag.DragStartX = (double)e.X;
-                    drag.DragStartY = (double)e.Y;
+                    drag.DragStartX = e.X;
+                    drag.DragStartY = e.Y;
                 }
             }
 
@@ -1171,8 +1171,8 @@ namespace DiffReport
                         picture.Invalidate();
                         view.LastRotation = view.RotationDegrees;
                         view.LastElevation = view.ElevationDegrees;
-                        drag.DragStartX = (double)e.X;
-                        drag.DragStartY = (double)e.Y;
+                        drag.DragStartX = e.X;
+                        drag.DragStartY = e.Y;
                     }
                 }
             }

@@ -84,7 +84,7 @@ namespace DiffReport
                 }
 
                 //行の大きさを変えさせない
-                ((Row)fp.Sheets[n].Rows.Default).Resizable = false;
+                fp.Sheets[n].Rows.Default.Resizable = false;
                 //マルチラインを含むヘッダ
                 var mlctHeader = new TextCellType { WordWrap = true, Multiline = true };
                 fp.Sheets[n].ColumnHeader.DefaultStyle.CellType = mlctHeader;
