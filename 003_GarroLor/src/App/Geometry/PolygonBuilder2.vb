@@ -5,7 +5,7 @@ Partial Friend Class PolygonBuilder2
 
     ''' <summary>
     ''' Builds the foundation core body solids and their outer frames, one record at a time. It
-    ''' returns Nothing when the acz flag is off. Otherwise it returns a 1-based array whose index 0
+    ''' returns Nothing when MemberFlags.HasFoundationColumn is off. Otherwise it returns a 1-based array whose index 0
     ''' is never filled. The result is merged into the model before it is returned.
     ''' </summary>
     Friend Shared Function BuildFchPolygons() As GarroLor.FileFormat.Polygon3DArrayxStructure()
@@ -138,7 +138,7 @@ Partial Friend Class PolygonBuilder2
         Dim nCount As Integer = GarroLor.Poly3D.CalcData.CChai.Length - 1
         Dim pCCH, nCCH As GarroLor.FileFormat.KEINODExStructure
         Dim pX, pY, pZ, nX, nY, nZ As Integer
-        ' Returns Nothing when the adb flag is off.
+        ' Returns Nothing when MemberFlags.HasColumn is off.
         If GarroLor.Poly3D.MemberFlags.HasColumn = False Then Return p
         ReDim p(pMax)
         For i = 1 To GarroLor.Poly3D.CalcData.CChai.Length - 1
@@ -340,7 +340,7 @@ Partial Friend Class PolygonBuilder2
     End Function
     ''' <summary>
     ''' Builds pile bodies and pile joints. Piles get no frame entry, and only one joint entry is
-    ''' stored for each pile. Returns Nothing when the adc flag is off.
+    ''' stored for each pile. Returns Nothing when MemberFlags.HasPost is off.
     ''' </summary>
     Friend Shared Function BuildPphPolygons() As GarroLor.FileFormat.Polygon3DArrayxStructure()
         Dim p() As GarroLor.FileFormat.Polygon3DArrayxStructure = Nothing
