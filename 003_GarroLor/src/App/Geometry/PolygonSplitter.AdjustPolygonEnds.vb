@@ -45,7 +45,7 @@ Partial Friend Class PolygonSplitter
         result = Nothing
         count = 0
 
-        ' Without adj(5) nothing is changed or merged, and the function returns Nothing.
+        ' Without ConnectFlags(5) nothing is changed or merged, and the function returns Nothing.
         If Poly3D.MemberFlags.ConnectFlags(5) Then
             'オフセットした場合
 

@@ -15,7 +15,7 @@ Partial Friend Class PolygonSplitter
 		Dim p1 As FileFormat.Polygon3DArrayxStructure()
 		Dim flgUpdateChk As Boolean
 
-		' All work, including the merge at the end, runs only when adj(1) is True; otherwise p1 is
+		' All work, including the merge at the end, runs only when ConnectFlags(1) is True; otherwise p1 is
 		' never allocated and Nothing is returned.
 		If Poly3D.MemberFlags.ConnectFlags(1) = True Then 	' 三次元配管展開図・平面形状単位を利用した場合にのみ実行する
 		' Slot 0 is left unused and results fill from index 1, so the array can hold one entry per

@@ -16,7 +16,7 @@ Partial Friend Class PolygonSplitter
         ' crossing the opening's centre line, after merging them into the model. Slot 0 of the
         ' result is always empty.
         Dim adjusted() As GarroLor.FileFormat.Polygon3DArrayxStructure = Nothing
-        ' When adj(10) is not set, nothing is computed or merged, and the function returns
+        ' When ConnectFlags(10) is not set, nothing is computed or merged, and the function returns
         ' Nothing.
         If GarroLor.Poly3D.MemberFlags.ConnectFlags(10) = True Then
             ' The array has PolygonCount + 1 slots and is filled from index 1, so index 0 always

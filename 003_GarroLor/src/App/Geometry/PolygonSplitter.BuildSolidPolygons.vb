@@ -739,7 +739,7 @@ Partial Friend Class PolygonSplitter
             ' result holds only the empty slot 0.
             Poly3D.MergePolygonsIntoModel(result)
         End If
-        ' With adj(6) off, result is still Nothing here and MergePolygonsIntoModel has not been
+        ' With ConnectFlags(6) off, result is still Nothing here and MergePolygonsIntoModel has not been
         ' called.
         Return result
     End Function

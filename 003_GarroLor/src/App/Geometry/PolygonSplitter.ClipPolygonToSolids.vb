@@ -9,7 +9,7 @@ Partial Friend Class PolygonSplitter
     ''' <summary>
     ''' Clips the solids of poly and of its 2305 pair to the heights of the polygons it connects to,
     ''' first at the bottom end and then at the top end. The changed polygons are collected, merged
-    ''' into the model and returned. Returns Nothing when MemberFlags.adj(2) is off, and also when
+    ''' into the model and returned. Returns Nothing when MemberFlags.ConnectFlags(2) is off, and also when
     ''' no usable ColumnCoreHatch is found; in that second case nothing is merged. Because poly is
     ''' ByRef, the caller's copy is clipped as well.
     ''' </summary>
@@ -723,7 +723,7 @@ TopCheck:
             ' Trims result to the filled slots. When nothing was clipped, it keeps only the unused
             ' slot 0.
             ReDim Preserve result(resultCount)
-            ' The merge runs for every call that passes the adj(2) check, except the early returns
+            ' The merge runs for every call that passes the ConnectFlags(2) check, except the early returns
             ' above, even when result holds no clipped polygon.
             Poly3D.MergePolygonsIntoModel(result)
         End If

@@ -10,7 +10,7 @@ Namespace App.Geometry
         ''' <summary>
         ''' Trims the start and/or end of polygon polygonNo to the nearest face of the column
         ''' (LineID 3002) or stud (LineID 3702) joined at that end. polygon3d is changed in place.
-        ''' When adj(12) is off, the result is Nothing. Otherwise the result is a 1-based array,
+        ''' When ConnectFlags(12) is off, the result is Nothing. Otherwise the result is a 1-based array,
         ''' with slot 0 never filled, and it is merged into the model before returning.
         ''' </summary>
         Private Shared Function CutPolygonArray(ByVal polygonNo As Integer, ByRef polygon3d As FileFormat.Polygon3DArrayxStructure, ByVal targetNos() As Integer, ByVal cutNos() As Integer, ByVal jointNos() As Integer) As FileFormat.Polygon3DArrayxStructure()

@@ -7,7 +7,7 @@ Namespace App.Geometry
 Partial Class PolygonSplitter
         ''' <summary>
         ''' Trims the solids of the pile polygon at the planes of the members joined to its bottom and top. It
-        ''' runs only when MemberFlags.adj(14) is set; otherwise it returns Nothing and leaves polygon
+        ''' runs only when MemberFlags.ConnectFlags(14) is set; otherwise it returns Nothing and leaves polygon
         ''' alone. polygon is ByRef, so its solid points are moved in place as well as copied into the
         ''' result. Results start at index 1 and index 0 is unused, so a pile that was not cut
         ''' yields a one-element array.

@@ -18,7 +18,7 @@ Partial Friend Class PolygonSplitter
     ''' Trims the start and end solids of polygon index against the nearest face of its connecting
     ''' members' boxes. poly is edited in place. The result is 1-based and holds one copy of poly
     ''' only when at least one side was cut; slot 0 is never filled. Nothing is returned when
-    ''' MemberFlags.adj(12) is off.
+    ''' MemberFlags.ConnectFlags(12) is off.
     ''' </summary>
     Private Shared Function CutPolygonsAtNode(ByVal index As Integer, ByRef poly As Polygon3DArrayxStructure, ByVal targetIndexes() As Integer, ByVal startLinks() As Integer, ByVal endLinks() As Integer) As Polygon3DArrayxStructure()
         Dim startNodeX As Integer, startNodeY As Integer, startNodeZ As Integer

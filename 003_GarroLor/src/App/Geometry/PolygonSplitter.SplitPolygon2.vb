@@ -12,7 +12,7 @@ Friend Partial Class PolygonSplitter
         Dim resultCount As Integer = 0
         ' This is the slack added to each side of a face's X/Y box when accepting a crossing.
         Dim tolerance As Double = 0.1
-        ' All work, including the merge, depends on adj(11).
+        ' All work, including the merge, depends on ConnectFlags(11).
         If Poly3D.MemberFlags.ConnectFlags(11) Then
             ' The array is sized to PolygonCount, but at most two slots are filled, starting at
             ' index 1.
@@ -428,11 +428,11 @@ Friend Partial Class PolygonSplitter
             ' stored the array holds a single Nothing.
             ReDim Preserve result(resultCount)
 
-            ' The merge runs whenever adj(11) is set, even if no polygon was adjusted.
+            ' The merge runs whenever ConnectFlags(11) is set, even if no polygon was adjusted.
             Poly3D.MergePolygonsIntoModel(result)
 
         End If
-        ' The function returns Nothing when adj(11) is False, and nothing is merged in that case.
+        ' The function returns Nothing when ConnectFlags(11) is False, and nothing is merged in that case.
         Return result
 
     End Function

@@ -6,7 +6,7 @@ Partial Friend Class PolygonSplitter
     ''' <summary>
     ''' Cuts the solids of polygon act at the nearest connected wall face at its start, its end, or
     ''' both. BaseHaiPoly is ByRef and its Solids points are overwritten in place. Returns Nothing
-    ''' when MemberFlags.adj(12) is off. Otherwise it returns a 1-based array holding the cut
+    ''' when MemberFlags.ConnectFlags(12) is off. Otherwise it returns a 1-based array holding the cut
     ''' polygon in slot 1, or only slot 0 when nothing was cut. flist and glist are indexed by
     ''' polygon record number.
     ''' </summary>
@@ -656,7 +656,7 @@ Partial Friend Class PolygonSplitter
             Poly3D.MergePolygonsIntoModel(CopyPoly3DData)
         End If
 
-        ' Still Nothing when adj(12) is off.
+        ' Still Nothing when ConnectFlags(12) is off.
         Return CopyPoly3DData
 
     End Function

@@ -7,7 +7,7 @@ Partial Friend Class PolygonSplitter
     ''' polygon, to the nearest face of the members connected at each end. polygon is ByRef and is
     ''' changed in place. targetIndices is read from slot 1. startLinks and endLinks are indexed by
     ''' polygon index and give the polygon linked at that end. The result has slot 0 unused, then
-    ''' this polygon and, when found, its pair. It is Nothing when adj(11) is off.
+    ''' this polygon and, when found, its pair. It is Nothing when ConnectFlags(11) is off.
     ''' </summary>
     Private Shared Function SplitPolygon(ByVal polygonIndex As Integer, ByRef polygon As FileFormat.Polygon3DArrayxStructure, ByVal targetIndices() As Integer,
                                ByVal startLinks() As Integer, ByVal endLinks() As Integer) As FileFormat.Polygon3DArrayxStructure()
@@ -411,7 +411,7 @@ Partial Friend Class PolygonSplitter
             ' still passed to MergePolygonsIntoModel.
             ReDim Preserve result(resultCount) : Poly3D.MergePolygonsIntoModel(result)
         End If
-        ' result is sized only inside the flag check, so it is Nothing when adj(11) is off.
+        ' result is sized only inside the flag check, so it is Nothing when ConnectFlags(11) is off.
         Return result
     End Function
 

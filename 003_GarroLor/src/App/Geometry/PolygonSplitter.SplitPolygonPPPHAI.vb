@@ -25,7 +25,7 @@ Namespace App.Geometry
             Dim tmpr3D() As Polygon3DArrayxStructure = Nothing
             Dim newPolygonCount As Integer = 0
 
-            ' With adj(13) off, nothing is merged and Nothing is returned.
+            ' With ConnectFlags(13) off, nothing is merged and Nothing is returned.
             If Poly3D.MemberFlags.ConnectFlags(13) Then
                 ' At most one face is added, at index 1. Slot 0 stays unused, and the trim at the
                 ' end cuts the array to 0 To newPolygonCount.

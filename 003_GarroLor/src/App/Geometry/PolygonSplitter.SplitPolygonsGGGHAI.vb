@@ -1264,7 +1264,7 @@ JumpTo:
 
             End If
 
-            ' The result is Nothing when adj(5) is not set, and polygon is then left untouched.
+            ' The result is Nothing when ConnectFlags(5) is not set, and polygon is then left untouched.
             Return result
 
         End Function

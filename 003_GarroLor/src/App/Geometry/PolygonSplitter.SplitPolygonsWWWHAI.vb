@@ -17,7 +17,7 @@ Partial Friend Class PolygonSplitter
 
     ''' <summary>
     ''' Extends the solid edges of one wall opening to the nearest beam or member face and merges
-    ''' the changed polygons into the model. Nothing is done unless MemberFlags.adj(8) is set and polygonIndex
+    ''' the changed polygons into the model. Nothing is done unless MemberFlags.ConnectFlags(8) is set and polygonIndex
     ''' appears in targetIndices from index 1 on. polygon is ByRef, so the moved points also reach the caller's
     ''' polygon. Returns Nothing when the flag is off. Otherwise it returns the changed polygons
     ''' from index 1, with index 0 never filled.

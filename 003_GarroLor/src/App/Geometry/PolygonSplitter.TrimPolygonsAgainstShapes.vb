@@ -6,7 +6,7 @@ Namespace App.Geometry
 		Private Shared Function TrimPolygonsAgainstShapes(ByVal index As Integer, ByRef poly As GarroLor.FileFormat.Polygon3DArrayxStructure, ByVal targets As Integer(), ByRef startLinks As Integer(), ByRef endLinks As Integer()) As GarroLor.FileFormat.Polygon3DArrayxStructure()
 			Dim result As GarroLor.FileFormat.Polygon3DArrayxStructure() = Nothing
 			Dim count As Integer = 0
-			' When adj(6) is off, nothing is merged and Nothing is returned.
+			' When ConnectFlags(6) is off, nothing is merged and Nothing is returned.
 			If GarroLor.Poly3D.MemberFlags.ConnectFlags(6) Then
 				' result is sized for the whole polygon count, filled from slot 1 and shrunk at
 				' the end, and slot 0 is never written. At most one entry is added, since only
