@@ -693,8 +693,8 @@ Namespace App.Geometry
                             ' corners themselves are never tested. A sample counts as a hit unless
                             ' LinePointDistArea gives Double.MaxValue for it. Example: on an edge
                             ' 1000 long the samples lie 100, 200 … 900 from the start.
-                            For ajb As Integer = 1 To 9
-                                CoordTool.CalcMove(bpx, bpy, bpx, bpy, bpx1, bpy1, edgeLen * ajb / 10, movX, movY)
+                            For sampleNo As Integer = 1 To 9
+                                CoordTool.CalcMove(bpx, bpy, bpx, bpy, bpx1, bpy1, edgeLen * sampleNo / 10, movX, movY)
                                 If Not (Math.Abs(CoordTool.LinePointDistArea(fsLx, fsLy, fELx, fELy, movX, movY) - Double.MaxValue) < 0.00001) Then
                                     hitCount = hitCount + 1
                                 End If
@@ -718,19 +718,19 @@ Namespace App.Geometry
                 Next
 
                 '部材の中心線を枠の内側へ移動する
-                For ajd As Integer = 1 To UBound(lbuz11)
+                For entry As Integer = 1 To UBound(lbuz11)
                     ' An edge with a member takes the member centreline as its lower line. Its
                     ' upper line is that centreline moved halfWidth sideways. Example: Buzai1 300
                     ' moves it 150.
-                    Dim senNo As Integer = rsen(ajd)
+                    Dim senNo As Integer = rsen(entry)
                     If senNo <> 0 Then
                         sLine(senNo) = New CoordTool.Line2D With {
-                            .sx = Poly3D.AllData.PolygonArray(lbuz11(ajd)).SinSx,
-                            .sy = Poly3D.AllData.PolygonArray(lbuz11(ajd)).SinSy,
-                            .ex = Poly3D.AllData.PolygonArray(lbuz11(ajd)).SinEx,
-                            .ey = Poly3D.AllData.PolygonArray(lbuz11(ajd)).SinEy}
+                            .sx = Poly3D.AllData.PolygonArray(lbuz11(entry)).SinSx,
+                            .sy = Poly3D.AllData.PolygonArray(lbuz11(entry)).SinSy,
+                            .ex = Poly3D.AllData.PolygonArray(lbuz11(entry)).SinEx,
+                            .ey = Poly3D.AllData.PolygonArray(lbuz11(entry)).SinEy}
 
-                        Dim halfWidth As Double = Poly3D.AllData.PolygonArray(lbuz11(ajd)).Buzai1 / 2
+                        Dim halfWidth As Double = Poly3D.AllData.PolygonArray(lbuz11(entry)).Buzai1 / 2
                         Dim dirS As CoordTool.Point2D = New CoordTool.Point2D With {.x = sLine(senNo).sx, .y = sLine(senNo).sy}
                         Dim dirE As CoordTool.Point2D = New CoordTool.Point2D With {.x = sLine(senNo).ex, .y = sLine(senNo).ey}
 
@@ -838,8 +838,8 @@ Namespace App.Geometry
                 ' to keep the offset lines, so it can measure the gap between the two outlines.
                 If Not keepUpper Then
                     ReDim upperLine(UBound(lowerLine))
-                    For akc As Integer = 1 To UBound(lowerLine)
-                        upperLine(akc) = New CoordTool.Point3D(lowerLine(akc))
+                    For pointNo As Integer = 1 To UBound(lowerLine)
+                        upperLine(pointNo) = New CoordTool.Point3D(lowerLine(pointNo))
                     Next
                 End If
             End If
