@@ -76,7 +76,7 @@ Namespace App.Geometry
                                     ' A return of 0 means no section record for this Fugo, and the
                                     ' member is skipped. bbbFile is filled through the ByRef
                                     ' argument.
-                                    iStaRec = SetBBBstaData(CStr(sFgoName), bbbFile)
+                                    iStaRec = SetBBBstaData(sFgoName, bbbFile)
 
                                     If iStaRec <> 0 Then
 
