@@ -3392,8 +3392,7 @@ Module JobFileWriter
     ''' </summary>
     Private Sub PutInt32(ByVal fileNo As Integer, ByVal value As Integer, ByRef position As Long)
 
-        Dim intValue As Integer = value
-        FilePut(fileNo, intValue, position)
+        FilePut(fileNo, value, position)
         position += 4
 
     End Sub
