@@ -9,7 +9,7 @@ Namespace App.Geometry
         ''' Adds four solids for the section between LPoint and RPoint: bottom flange, top flange,
         ''' then the web at each side. They share the one 9-slot array P.
         ''' </summary>
-        Private Shared Sub AddSectionSolids(ByVal grain As GGGHAIxStructure, ByVal grab As GGGSTAxStructure, ByVal LPoint As Point3D, ByVal RPoint As Point3D, ByVal Vector As Vector3D, ByVal Normal As Vector3D, ByVal VERTICAL As Vector3D, ByVal kgcC As Integer, ByVal SHAPE As Integer, ByVal PlaneSide As Integer, ByRef Polygons As Polygon3DArrayxStructure.Polygon3DSolid(), ByVal GUISection As Integer)
+        Private Shared Sub AddSectionSolids(ByVal member As GGGHAIxStructure, ByVal section As GGGSTAxStructure, ByVal LPoint As Point3D, ByVal RPoint As Point3D, ByVal Vector As Vector3D, ByVal Normal As Vector3D, ByVal VERTICAL As Vector3D, ByVal axisIndex As Integer, ByVal SHAPE As Integer, ByVal PlaneSide As Integer, ByRef Polygons As Polygon3DArrayxStructure.Polygon3DSolid(), ByVal GUISection As Integer)
             Dim H1, H2 As Double
             Dim W1, W2 As Double
             Dim TW, TF As Double
@@ -21,24 +21,24 @@ Namespace App.Geometry
             ' leaves all of them and InsertPolygon at 0.
             Select Case SHAPE
                 Case 1, 2, 3
-                    H1 = grab.CShape.HH / 2
+                    H1 = section.CShape.HH / 2
                     H2 = H1
-                    W1 = grab.CShape.BB / 2
+                    W1 = section.CShape.BB / 2
                     W2 = W1
-                    TW = grab.CShape.TW
-                    TF = grab.CShape.TF
+                    TW = section.CShape.TW
+                    TF = section.CShape.TF
 
                     InsertPolygon = 2
                 Case 4
-                    H1 = grab.CShape.HH / 2
+                    H1 = section.CShape.HH / 2
                     ' Example with CShape.HH 400, LShape.HH 500, LShape.BB 200 and SUIHEIS.S 10:
                     ' H1 = 200 and H2 = 300, so the depth is 500 and the extra 100 hangs below. W1
                     ' = 90 and W2 = 110, so the width stays 200 but sits 10 to the right.
-                    H2 = H1 + (grab.LShape.HH - grab.CShape.HH)
-                    W1 = grab.LShape.BB / 2 - grain.SUIHEIS.S
-                    W2 = grab.LShape.BB / 2 + grain.SUIHEIS.S
-                    TW = grab.LShape.TW
-                    TF = grab.LShape.TF
+                    H2 = H1 + (section.LShape.HH - section.CShape.HH)
+                    W1 = section.LShape.BB / 2 - member.SUIHEIS.S
+                    W2 = section.LShape.BB / 2 + member.SUIHEIS.S
+                    TW = section.LShape.TW
+                    TF = section.LShape.TF
 
                     ' GUISection 1 or 2 turns 1 into 3. A true bResult below sets 3 whatever
                     ' GUISection is.
@@ -50,29 +50,29 @@ Namespace App.Geometry
                     ' Otherwise the reference planes would be sized from a different shape than
                     ' the solid. VB And evaluates both sides, which is harmless here.
                     Dim bResult As Boolean = False
-                    If grain.DeLengS <> 0 And grab.TypeS = "O" Then bResult = True
-                    If grain.DeLengS < 0 And grab.TypeS = "L" Then bResult = True
-                    If grain.DeLengS < 0 And grab.TypeS = "D" Then bResult = True
+                    If member.DeLengS <> 0 And section.TypeS = "O" Then bResult = True
+                    If member.DeLengS < 0 And section.TypeS = "L" Then bResult = True
+                    If member.DeLengS < 0 And section.TypeS = "D" Then bResult = True
 
                     ' When true, the right-end shape and SUIHEIS.E replace the left-end values, in
                     ' the same way as Case 5.
                     If bResult = True Then
-                        H1 = grab.CShape.HH / 2
-                        H2 = H1 + (grab.RShape.HH - grab.CShape.HH)
-                        W1 = grab.RShape.BB / 2 - grain.SUIHEIS.E
-                        W2 = grab.RShape.BB / 2 + grain.SUIHEIS.E
-                        TW = grab.RShape.TW
-                        TF = grab.RShape.TF
+                        H1 = section.CShape.HH / 2
+                        H2 = H1 + (section.RShape.HH - section.CShape.HH)
+                        W1 = section.RShape.BB / 2 - member.SUIHEIS.E
+                        W2 = section.RShape.BB / 2 + member.SUIHEIS.E
+                        TW = section.RShape.TW
+                        TF = section.RShape.TF
 
                         InsertPolygon = 3
                     End If
                 Case 5
-                    H1 = grab.CShape.HH / 2
-                    H2 = H1 + (grab.RShape.HH - grab.CShape.HH)
-                    W1 = grab.RShape.BB / 2 - grain.SUIHEIS.E
-                    W2 = grab.RShape.BB / 2 + grain.SUIHEIS.E
-                    TW = grab.RShape.TW
-                    TF = grab.RShape.TF
+                    H1 = section.CShape.HH / 2
+                    H2 = H1 + (section.RShape.HH - section.CShape.HH)
+                    W1 = section.RShape.BB / 2 - member.SUIHEIS.E
+                    W2 = section.RShape.BB / 2 + member.SUIHEIS.E
+                    TW = section.RShape.TW
+                    TF = section.RShape.TF
 
                     ' Mirror of Case 4: GUISection 1 or 3 turns 3 into 1.
                     InsertPolygon = 3
@@ -83,7 +83,7 @@ Namespace App.Geometry
             ' Slot 0 is never set by the transforms. Slots 1 to 4 hold the LPoint end face and 5
             ' to 8 the RPoint end face, with corner k of an end at k + 4 * end.
             Dim P(0 To 8) As Point3D
-            Dim mcKgcMay As Integer
+            Dim endIndex As Integer
             Dim i As Integer
             Dim PX, PY, PZ As Double
 
@@ -93,8 +93,8 @@ Namespace App.Geometry
 
             ' Pass 0 places the face around LPoint and pass 1 around RPoint. Both faces take their
             ' corners from the same offsets, so the solid is a prism.
-            For mcKgcMay = 0 To 1
-                Select Case mcKgcMay
+            For endIndex = 0 To 1
+                Select Case endIndex
                     Case 0
                         PX = LPoint.x
                         PY = LPoint.y
@@ -104,34 +104,34 @@ Namespace App.Geometry
                         PY = RPoint.y
                         PZ = RPoint.z
                 End Select
-                ' kgcC 0 builds the face frame from Normal through TransformPointOffset. Every
+                ' axisIndex 0 builds the face frame from Normal through TransformPointOffset. Every
                 ' other value uses Vector through TransformPointReversed.
-                If kgcC = 0 Then
+                If axisIndex = 0 Then
                     ' The four corners go counter-clockwise in section coordinates from (-W1,
                     ' -H2). All four solids keep that order, so the faces match one another.
                     CalcSub.TransformPointOffset(PX, PY, PZ, -W1, -H2, Normal.x, Normal.y, Normal.z, _
-                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(1 + mcKgcMay * 4).x, P(1 + mcKgcMay * 4).y, P(1 + mcKgcMay * 4).z)
+                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(1 + endIndex * 4).x, P(1 + endIndex * 4).y, P(1 + endIndex * 4).z)
                     CalcSub.TransformPointOffset(PX, PY, PZ, W2, -H2, Normal.x, Normal.y, Normal.z, _
-                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(2 + mcKgcMay * 4).x, P(2 + mcKgcMay * 4).y, P(2 + mcKgcMay * 4).z)
+                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(2 + endIndex * 4).x, P(2 + endIndex * 4).y, P(2 + endIndex * 4).z)
                     CalcSub.TransformPointOffset(PX, PY, PZ, W2, -H2 + TF, Normal.x, Normal.y, Normal.z, _
-                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(3 + mcKgcMay * 4).x, P(3 + mcKgcMay * 4).y, P(3 + mcKgcMay * 4).z)
+                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(3 + endIndex * 4).x, P(3 + endIndex * 4).y, P(3 + endIndex * 4).z)
                     CalcSub.TransformPointOffset(PX, PY, PZ, -W1, -H2 + TF, Normal.x, Normal.y, Normal.z, _
-                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(4 + mcKgcMay * 4).x, P(4 + mcKgcMay * 4).y, P(4 + mcKgcMay * 4).z)
+                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(4 + endIndex * 4).x, P(4 + endIndex * 4).y, P(4 + endIndex * 4).z)
                 Else
                     CalcSub.TransformPointReversed(PX, PY, PZ, -W1, -H2, Vector.x, Vector.y, Vector.z, _
-                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(1 + mcKgcMay * 4).x, P(1 + mcKgcMay * 4).y, P(1 + mcKgcMay * 4).z)
+                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(1 + endIndex * 4).x, P(1 + endIndex * 4).y, P(1 + endIndex * 4).z)
                     CalcSub.TransformPointReversed(PX, PY, PZ, W2, -H2, Vector.x, Vector.y, Vector.z, _
-                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(2 + mcKgcMay * 4).x, P(2 + mcKgcMay * 4).y, P(2 + mcKgcMay * 4).z)
+                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(2 + endIndex * 4).x, P(2 + endIndex * 4).y, P(2 + endIndex * 4).z)
                     CalcSub.TransformPointReversed(PX, PY, PZ, W2, -H2 + TF, Vector.x, Vector.y, Vector.z, _
-                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(3 + mcKgcMay * 4).x, P(3 + mcKgcMay * 4).y, P(3 + mcKgcMay * 4).z)
+                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(3 + endIndex * 4).x, P(3 + endIndex * 4).y, P(3 + endIndex * 4).z)
                     CalcSub.TransformPointReversed(PX, PY, PZ, -W1, -H2 + TF, Vector.x, Vector.y, Vector.z, _
-                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(4 + mcKgcMay * 4).x, P(4 + mcKgcMay * 4).y, P(4 + mcKgcMay * 4).z)
+                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(4 + endIndex * 4).x, P(4 + endIndex * 4).y, P(4 + endIndex * 4).z)
                 End If
-            Next mcKgcMay
+            Next endIndex
             ' Each end face is projected only when its PlaneSide bit is set: 1 for the LPoint end
             ' and 2 for the RPoint end. The plane x = LPoint.x or x = RPoint.x is built as (1, 0,
             ' 0, -x). The last argument is 0 with the left plane and 1 with the right.
-            If kgcC = 0 Then
+            If axisIndex = 0 Then
                 If (PlaneSide And 1) = 1 Then
                     CalcSub.ProjectPointsToPlane(P, New Plane3D(1.0, 0.0, 0.0, -LPoint.x), 0)
                 End If
@@ -139,9 +139,9 @@ Namespace App.Geometry
                     CalcSub.ProjectPointsToPlane(P, New Plane3D(1.0, 0.0, 0.0, -RPoint.x), 1)
                 End If
             End If
-            ' kgcC 1 cuts the ends on planes of constant y instead. Any kgcC other than 0 or 1
+            ' axisIndex 1 cuts the ends on planes of constant y instead. Any axisIndex other than 0 or 1
             ' adds no projection.
-            If kgcC = 1 Then
+            If axisIndex = 1 Then
                 If (PlaneSide And 1) = 1 Then
                     CalcSub.ProjectPointsToPlane(P, New Plane3D(0.0, 1.0, 0.0, -LPoint.y), 0)
                 End If
@@ -155,8 +155,8 @@ Namespace App.Geometry
 
             ' Every pass rewrites all eight corners and projects again. The previous solid's
             ' values therefore never reach the next one.
-            For mcKgcMay = 0 To 1
-                Select Case mcKgcMay
+            For endIndex = 0 To 1
+                Select Case endIndex
                     Case 0
                         PX = LPoint.x
                         PY = LPoint.y
@@ -166,27 +166,27 @@ Namespace App.Geometry
                         PY = RPoint.y
                         PZ = RPoint.z
                 End Select
-                If kgcC = 0 Then
+                If axisIndex = 0 Then
                     CalcSub.TransformPointOffset(PX, PY, PZ, -W1, H1 - TF, Normal.x, Normal.y, Normal.z, _
-                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(1 + mcKgcMay * 4).x, P(1 + mcKgcMay * 4).y, P(1 + mcKgcMay * 4).z)
+                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(1 + endIndex * 4).x, P(1 + endIndex * 4).y, P(1 + endIndex * 4).z)
                     CalcSub.TransformPointOffset(PX, PY, PZ, W2, H1 - TF, Normal.x, Normal.y, Normal.z, _
-                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(2 + mcKgcMay * 4).x, P(2 + mcKgcMay * 4).y, P(2 + mcKgcMay * 4).z)
+                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(2 + endIndex * 4).x, P(2 + endIndex * 4).y, P(2 + endIndex * 4).z)
                     CalcSub.TransformPointOffset(PX, PY, PZ, W2, H1, Normal.x, Normal.y, Normal.z, _
-                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(3 + mcKgcMay * 4).x, P(3 + mcKgcMay * 4).y, P(3 + mcKgcMay * 4).z)
+                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(3 + endIndex * 4).x, P(3 + endIndex * 4).y, P(3 + endIndex * 4).z)
                     CalcSub.TransformPointOffset(PX, PY, PZ, -W1, H1, Normal.x, Normal.y, Normal.z, _
-                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(4 + mcKgcMay * 4).x, P(4 + mcKgcMay * 4).y, P(4 + mcKgcMay * 4).z)
+                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(4 + endIndex * 4).x, P(4 + endIndex * 4).y, P(4 + endIndex * 4).z)
                 Else
                     CalcSub.TransformPointReversed(PX, PY, PZ, -W1, H1 - TF, Vector.x, Vector.y, Vector.z, _
-                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(1 + mcKgcMay * 4).x, P(1 + mcKgcMay * 4).y, P(1 + mcKgcMay * 4).z)
+                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(1 + endIndex * 4).x, P(1 + endIndex * 4).y, P(1 + endIndex * 4).z)
                     CalcSub.TransformPointReversed(PX, PY, PZ, W2, H1 - TF, Vector.x, Vector.y, Vector.z, _
-                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(2 + mcKgcMay * 4).x, P(2 + mcKgcMay * 4).y, P(2 + mcKgcMay * 4).z)
+                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(2 + endIndex * 4).x, P(2 + endIndex * 4).y, P(2 + endIndex * 4).z)
                     CalcSub.TransformPointReversed(PX, PY, PZ, W2, H1, Vector.x, Vector.y, Vector.z, _
-                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(3 + mcKgcMay * 4).x, P(3 + mcKgcMay * 4).y, P(3 + mcKgcMay * 4).z)
+                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(3 + endIndex * 4).x, P(3 + endIndex * 4).y, P(3 + endIndex * 4).z)
                     CalcSub.TransformPointReversed(PX, PY, PZ, -W1, H1, Vector.x, Vector.y, Vector.z, _
-                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(4 + mcKgcMay * 4).x, P(4 + mcKgcMay * 4).y, P(4 + mcKgcMay * 4).z)
+                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(4 + endIndex * 4).x, P(4 + endIndex * 4).y, P(4 + endIndex * 4).z)
                 End If
-            Next mcKgcMay
-            If kgcC = 0 Then
+            Next endIndex
+            If axisIndex = 0 Then
                 If (PlaneSide And 1) = 1 Then
                     CalcSub.ProjectPointsToPlane(P, New Plane3D(1.0, 0.0, 0.0, -LPoint.x), 0)
                 End If
@@ -194,7 +194,7 @@ Namespace App.Geometry
                     CalcSub.ProjectPointsToPlane(P, New Plane3D(1.0, 0.0, 0.0, -RPoint.x), 1)
                 End If
             End If
-            If kgcC = 1 Then
+            If axisIndex = 1 Then
                 If (PlaneSide And 1) = 1 Then
                     CalcSub.ProjectPointsToPlane(P, New Plane3D(0.0, 1.0, 0.0, -LPoint.y), 0)
                 End If
@@ -205,8 +205,8 @@ Namespace App.Geometry
             ' The top flange spans from H1 - TF to H1 across the full width.
             CalcSub.AppendSolid(P, Polygons, InsertPolygon)
 
-            For mcKgcMay = 0 To 1
-                Select Case mcKgcMay
+            For endIndex = 0 To 1
+                Select Case endIndex
                     Case 0
                         PX = LPoint.x
                         PY = LPoint.y
@@ -216,29 +216,29 @@ Namespace App.Geometry
                         PY = RPoint.y
                         PZ = RPoint.z
                 End Select
-                If kgcC = 0 Then
+                If axisIndex = 0 Then
                     ' The webs run only between the inner faces of the flanges, so they do not
                     ' overlap them. The left web spans from -W1 to -W1 + TW.
                     CalcSub.TransformPointOffset(PX, PY, PZ, -W1, -H2 + TF, Normal.x, Normal.y, Normal.z, _
-                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(1 + mcKgcMay * 4).x, P(1 + mcKgcMay * 4).y, P(1 + mcKgcMay * 4).z)
+                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(1 + endIndex * 4).x, P(1 + endIndex * 4).y, P(1 + endIndex * 4).z)
                     CalcSub.TransformPointOffset(PX, PY, PZ, -W1 + TW, -H2 + TF, Normal.x, Normal.y, Normal.z, _
-                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(2 + mcKgcMay * 4).x, P(2 + mcKgcMay * 4).y, P(2 + mcKgcMay * 4).z)
+                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(2 + endIndex * 4).x, P(2 + endIndex * 4).y, P(2 + endIndex * 4).z)
                     CalcSub.TransformPointOffset(PX, PY, PZ, -W1 + TW, H1 - TF, Normal.x, Normal.y, Normal.z, _
-                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(3 + mcKgcMay * 4).x, P(3 + mcKgcMay * 4).y, P(3 + mcKgcMay * 4).z)
+                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(3 + endIndex * 4).x, P(3 + endIndex * 4).y, P(3 + endIndex * 4).z)
                     CalcSub.TransformPointOffset(PX, PY, PZ, -W1, H1 - TF, Normal.x, Normal.y, Normal.z, _
-                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(4 + mcKgcMay * 4).x, P(4 + mcKgcMay * 4).y, P(4 + mcKgcMay * 4).z)
+                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(4 + endIndex * 4).x, P(4 + endIndex * 4).y, P(4 + endIndex * 4).z)
                 Else
                     CalcSub.TransformPointReversed(PX, PY, PZ, -W1, -H2 + TF, Vector.x, Vector.y, Vector.z, _
-                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(1 + mcKgcMay * 4).x, P(1 + mcKgcMay * 4).y, P(1 + mcKgcMay * 4).z)
+                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(1 + endIndex * 4).x, P(1 + endIndex * 4).y, P(1 + endIndex * 4).z)
                     CalcSub.TransformPointReversed(PX, PY, PZ, -W1 + TW, -H2 + TF, Vector.x, Vector.y, Vector.z, _
-                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(2 + mcKgcMay * 4).x, P(2 + mcKgcMay * 4).y, P(2 + mcKgcMay * 4).z)
+                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(2 + endIndex * 4).x, P(2 + endIndex * 4).y, P(2 + endIndex * 4).z)
                     CalcSub.TransformPointReversed(PX, PY, PZ, -W1 + TW, H1 - TF, Vector.x, Vector.y, Vector.z, _
-                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(3 + mcKgcMay * 4).x, P(3 + mcKgcMay * 4).y, P(3 + mcKgcMay * 4).z)
+                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(3 + endIndex * 4).x, P(3 + endIndex * 4).y, P(3 + endIndex * 4).z)
                     CalcSub.TransformPointReversed(PX, PY, PZ, -W1, H1 - TF, Vector.x, Vector.y, Vector.z, _
-                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(4 + mcKgcMay * 4).x, P(4 + mcKgcMay * 4).y, P(4 + mcKgcMay * 4).z)
+                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(4 + endIndex * 4).x, P(4 + endIndex * 4).y, P(4 + endIndex * 4).z)
                 End If
-            Next mcKgcMay
-            If kgcC = 0 Then
+            Next endIndex
+            If axisIndex = 0 Then
                 If (PlaneSide And 1) = 1 Then
                     CalcSub.ProjectPointsToPlane(P, New Plane3D(1.0, 0.0, 0.0, -LPoint.x), 0)
                 End If
@@ -246,7 +246,7 @@ Namespace App.Geometry
                     CalcSub.ProjectPointsToPlane(P, New Plane3D(1.0, 0.0, 0.0, -RPoint.x), 1)
                 End If
             End If
-            If kgcC = 1 Then
+            If axisIndex = 1 Then
                 If (PlaneSide And 1) = 1 Then
                     CalcSub.ProjectPointsToPlane(P, New Plane3D(0.0, 1.0, 0.0, -LPoint.y), 0)
                 End If
@@ -256,8 +256,8 @@ Namespace App.Geometry
             End If
             CalcSub.AppendSolid(P, Polygons, InsertPolygon)
 
-            For mcKgcMay = 0 To 1
-                Select Case mcKgcMay
+            For endIndex = 0 To 1
+                Select Case endIndex
                     Case 0
                         PX = LPoint.x
                         PY = LPoint.y
@@ -267,29 +267,29 @@ Namespace App.Geometry
                         PY = RPoint.y
                         PZ = RPoint.z
                 End Select
-                If kgcC = 0 Then
+                If axisIndex = 0 Then
                     ' The right web spans from W2 - TW to W2. It uses the same heights as the left
                     ' web.
                     CalcSub.TransformPointOffset(PX, PY, PZ, W2 - TW, -H2 + TF, Normal.x, Normal.y, Normal.z, _
-                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(1 + mcKgcMay * 4).x, P(1 + mcKgcMay * 4).y, P(1 + mcKgcMay * 4).z)
+                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(1 + endIndex * 4).x, P(1 + endIndex * 4).y, P(1 + endIndex * 4).z)
                     CalcSub.TransformPointOffset(PX, PY, PZ, W2, -H2 + TF, Normal.x, Normal.y, Normal.z, _
-                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(2 + mcKgcMay * 4).x, P(2 + mcKgcMay * 4).y, P(2 + mcKgcMay * 4).z)
+                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(2 + endIndex * 4).x, P(2 + endIndex * 4).y, P(2 + endIndex * 4).z)
                     CalcSub.TransformPointOffset(PX, PY, PZ, W2, H1 - TF, Normal.x, Normal.y, Normal.z, _
-                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(3 + mcKgcMay * 4).x, P(3 + mcKgcMay * 4).y, P(3 + mcKgcMay * 4).z)
+                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(3 + endIndex * 4).x, P(3 + endIndex * 4).y, P(3 + endIndex * 4).z)
                     CalcSub.TransformPointOffset(PX, PY, PZ, W2 - TW, H1 - TF, Normal.x, Normal.y, Normal.z, _
-                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(4 + mcKgcMay * 4).x, P(4 + mcKgcMay * 4).y, P(4 + mcKgcMay * 4).z)
+                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(4 + endIndex * 4).x, P(4 + endIndex * 4).y, P(4 + endIndex * 4).z)
                 Else
                     CalcSub.TransformPointReversed(PX, PY, PZ, W2 - TW, -H2 + TF, Vector.x, Vector.y, Vector.z, _
-                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(1 + mcKgcMay * 4).x, P(1 + mcKgcMay * 4).y, P(1 + mcKgcMay * 4).z)
+                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(1 + endIndex * 4).x, P(1 + endIndex * 4).y, P(1 + endIndex * 4).z)
                     CalcSub.TransformPointReversed(PX, PY, PZ, W2, -H2 + TF, Vector.x, Vector.y, Vector.z, _
-                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(2 + mcKgcMay * 4).x, P(2 + mcKgcMay * 4).y, P(2 + mcKgcMay * 4).z)
+                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(2 + endIndex * 4).x, P(2 + endIndex * 4).y, P(2 + endIndex * 4).z)
                     CalcSub.TransformPointReversed(PX, PY, PZ, W2, H1 - TF, Vector.x, Vector.y, Vector.z, _
-                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(3 + mcKgcMay * 4).x, P(3 + mcKgcMay * 4).y, P(3 + mcKgcMay * 4).z)
+                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(3 + endIndex * 4).x, P(3 + endIndex * 4).y, P(3 + endIndex * 4).z)
                     CalcSub.TransformPointReversed(PX, PY, PZ, W2 - TW, H1 - TF, Vector.x, Vector.y, Vector.z, _
-                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(4 + mcKgcMay * 4).x, P(4 + mcKgcMay * 4).y, P(4 + mcKgcMay * 4).z)
+                       VERTICAL.x, VERTICAL.y, VERTICAL.z, P(4 + endIndex * 4).x, P(4 + endIndex * 4).y, P(4 + endIndex * 4).z)
                 End If
-            Next mcKgcMay
-            If kgcC = 0 Then
+            Next endIndex
+            If axisIndex = 0 Then
                 If (PlaneSide And 1) = 1 Then
                     CalcSub.ProjectPointsToPlane(P, New Plane3D(1.0, 0.0, 0.0, -LPoint.x), 0)
                 End If
@@ -297,7 +297,7 @@ Namespace App.Geometry
                     CalcSub.ProjectPointsToPlane(P, New Plane3D(1.0, 0.0, 0.0, -RPoint.x), 1)
                 End If
             End If
-            If kgcC = 1 Then
+            If axisIndex = 1 Then
                 If (PlaneSide And 1) = 1 Then
                     CalcSub.ProjectPointsToPlane(P, New Plane3D(0.0, 1.0, 0.0, -LPoint.y), 0)
                 End If
@@ -312,13 +312,13 @@ Namespace App.Geometry
         ''' Appends two reference-plane records for the section, each marked PointNum = -1.
         ''' PointFlag carries the offset of the plane.
         ''' </summary>
-        Private Shared Sub AddSectionPlanePolygons(ByVal grain As GGGHAIxStructure, ByVal grab As GGGSTAxStructure, ByVal LPoint As Point3D, ByVal RPoint As Point3D, ByVal kgcC As Integer, ByVal SHAPE As Integer, ByRef Polygon As Polygon3DArrayxStructure.Polygon3DSolid())
+        Private Shared Sub AddSectionPlanePolygons(ByVal member As GGGHAIxStructure, ByVal section As GGGSTAxStructure, ByVal LPoint As Point3D, ByVal RPoint As Point3D, ByVal axisIndex As Integer, ByVal SHAPE As Integer, ByRef Polygon As Polygon3DArrayxStructure.Polygon3DSolid())
             Dim U1, U2, V1, V2 As Double
             Dim W1, W2 As Double
 
-            ' These starting values depend on kgcC and are passed to KeiVec along with the two end
+            ' These starting values depend on axisIndex and are passed to KeiVec along with the two end
             ' points.
-            If kgcC = 0 Then
+            If axisIndex = 0 Then
                 U1 = 1.0
                 U2 = 0.0
                 V1 = 0.0
@@ -348,26 +348,26 @@ Namespace App.Geometry
             ' CShape.HH. Any other SHAPE leaves H1 and TW at 0, so both planes get the flag 0.
             Select Case SHAPE
                 Case 1, 2, 3
-                    H1 = grab.CShape.HH / 2
-                    TW = grab.CShape.TW
+                    H1 = section.CShape.HH / 2
+                    TW = section.CShape.TW
                 Case 4
-                    H1 = grab.LShape.HH / 2
-                    TW = grab.LShape.TW
+                    H1 = section.LShape.HH / 2
+                    TW = section.LShape.TW
 
                     ' This must match the Case 4 condition in AddSectionSolids, so that the planes
                     ' follow the same end shape as the solid.
                     Dim bResult As Boolean = False
-                    If grain.DeLengS <> 0 And grab.TypeS = "O" Then bResult = True
-                    If grain.DeLengS < 0 And grab.TypeS = "L" Then bResult = True
-                    If grain.DeLengS < 0 And grab.TypeS = "D" Then bResult = True
+                    If member.DeLengS <> 0 And section.TypeS = "O" Then bResult = True
+                    If member.DeLengS < 0 And section.TypeS = "L" Then bResult = True
+                    If member.DeLengS < 0 And section.TypeS = "D" Then bResult = True
 
                     If bResult = True Then
-                        H1 = grab.RShape.HH / 2
-                        TW = grab.RShape.TW
+                        H1 = section.RShape.HH / 2
+                        TW = section.RShape.TW
                     End If
                 Case 5
-                    H1 = grab.RShape.HH / 2
-                    TW = grab.RShape.TW
+                    H1 = section.RShape.HH / 2
+                    TW = section.RShape.TW
             End Select
 
             ' Each record grows the array by exactly one element and fills the new last slot.
