@@ -78,12 +78,12 @@ Partial Friend Class ElementGeometryBuilder
                     If polyIdx + 1 <= UBound(AllData.PolygonArray) Then
                         Select Case AllData.PolygonArray(polyIdx).LineID
                             Case 2402
-                                If AllData.PolygonArray(polyIdx + 1).LineID = 2405 AndAlso _
+                                If AllData.PolygonArray(polyIdx + 1).LineID = GarroLor.CadLineID.RharFs AndAlso _
                                         AllData.PolygonArray(polyIdx + 1).HaiRec = AllData.PolygonArray(polyIdx).HaiRec Then
                                     polyIdx += 1
                                 End If
                             Case 2502
-                                If AllData.PolygonArray(polyIdx + 1).LineID = 2505 AndAlso _
+                                If AllData.PolygonArray(polyIdx + 1).LineID = GarroLor.CadLineID.RkobFs AndAlso _
                                         AllData.PolygonArray(polyIdx + 1).HaiRec = AllData.PolygonArray(polyIdx).HaiRec Then
                                     polyIdx += 1
                                 End If

@@ -108,12 +108,12 @@ Partial Friend Class ElementGeometryBuilder
                     If HaiPofcount + 1 <= UBound(AllData.PolygonArray) Then
                         Select Case (AllData.PolygonArray(HaiPofcount).LineID)
                             Case 2402
-                                If AllData.PolygonArray(HaiPofcount + 1).LineID = 2405 _
+                                If AllData.PolygonArray(HaiPofcount + 1).LineID = CadLineID.RharFs _
                                 AndAlso AllData.PolygonArray(HaiPofcount + 1).HaiRec = AllData.PolygonArray(HaiPofcount).HaiRec Then
                                     HaiPofcount = HaiPofcount + 1
                                 End If
                             Case 2502
-                                If AllData.PolygonArray(HaiPofcount + 1).LineID = 2505 _
+                                If AllData.PolygonArray(HaiPofcount + 1).LineID = CadLineID.RkobFs _
                                 AndAlso AllData.PolygonArray(HaiPofcount + 1).HaiRec = AllData.PolygonArray(HaiPofcount).HaiRec Then
                                     HaiPofcount = HaiPofcount + 1
                                 End If

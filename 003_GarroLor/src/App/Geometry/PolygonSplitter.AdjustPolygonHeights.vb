@@ -113,7 +113,7 @@ Partial Friend Class PolygonSplitter
 						If spAstUp = 0 And poly.FloorFrom > 1 And poly.FloorTo > 1 Then
 							For i As Integer = 1 To UBound(Poly3D.AllData.PolygonArray)
 								If Poly3D.AllData.PolygonArray(i).HaiFile = "CCCHAI" And _
-									Poly3D.AllData.PolygonArray(i).LineID = 2302 AndAlso _
+									Poly3D.AllData.PolygonArray(i).LineID = CadLineID.RhasID AndAlso _
 									Poly3D.AllData.PolygonArray(i).FloorTo = poly.FloorFrom Then
 
 									For j As Integer = 1 To UBound(Poly3D.AllData.CChai)

@@ -192,12 +192,12 @@ Partial Friend Class PolygonSplitter
                                                             If Ai_Lineh(r) + 1 <= UBound(GarroLor.Poly3D.AllData.PolygonArray) Then
                                                                 Select Case GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh(r)).LineID
                                                                     Case 2402
-                                                                        If GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh(r) + 1).LineID = 2405 AndAlso _
+                                                                        If GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh(r) + 1).LineID = GarroLor.CadLineID.RharFs AndAlso _
                                                                             GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh(r) + 1).HaiRec = GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh(r)).HaiRec Then
                                                                             Call GarroLor.SetDataClass.SetPolygonPoint(GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh(r) + 1), Xs, Ys, Zs)
                                                                         End If
                                                                     Case 2502
-                                                                        If GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh(r) + 1).LineID = 2505 AndAlso _
+                                                                        If GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh(r) + 1).LineID = GarroLor.CadLineID.RkobFs AndAlso _
                                                                             GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh(r) + 1).HaiRec = GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh(r)).HaiRec Then
                                                                             Call GarroLor.SetDataClass.SetPolygonPoint(GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh(r) + 1), Xs, Ys, Zs)
                                                                         End If
@@ -449,12 +449,12 @@ Partial Friend Class PolygonSplitter
                                                             If Ai_Lineh2(r) + 1 <= UBound(GarroLor.Poly3D.AllData.PolygonArray) Then
                                                                 Select Case GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh2(r)).LineID
                                                                     Case 2402
-                                                                        If GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh2(r) + 1).LineID = 2405 AndAlso _
+                                                                        If GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh2(r) + 1).LineID = GarroLor.CadLineID.RharFs AndAlso _
                                                                             GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh2(r) + 1).HaiRec = GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh2(r)).HaiRec Then
                                                                             Call GarroLor.SetDataClass.SetPolygonPoint(GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh2(r) + 1), Xs, Ys, Zs)
                                                                         End If
                                                                     Case 2502
-                                                                        If GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh2(r) + 1).LineID = 2505 AndAlso _
+                                                                        If GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh2(r) + 1).LineID = GarroLor.CadLineID.RkobFs AndAlso _
                                                                             GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh2(r) + 1).HaiRec = GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh2(r)).HaiRec Then
                                                                             Call GarroLor.SetDataClass.SetPolygonPoint(GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh2(r) + 1), Xs, Ys, Zs)
                                                                         End If

@@ -273,7 +273,7 @@ Namespace App.Geometry
                                     ' still cut and returned.
                                     For polyNo As Integer = 1 To Poly3D.PolygonCount
                                         If Poly3D.AllData.PolygonArray(polyNo).HaiFile = "CCCHAI" AndAlso
-                                           Poly3D.AllData.PolygonArray(polyNo).LineID = 2302 Then
+                                           Poly3D.AllData.PolygonArray(polyNo).LineID = CadLineID.RhasID Then
                                             For linkNo As Integer = 1 To UBound(Poly3D.AllData.PolygonArray(polyNo).Connect)
                                                 If Poly3D.AllData.PolygonArray(polyNo).Connect(linkNo).BUI = 2 AndAlso
                                                    Poly3D.AllData.PolygonArray(polyNo).Connect(linkNo).ConnectHaiRec = index2002 Then

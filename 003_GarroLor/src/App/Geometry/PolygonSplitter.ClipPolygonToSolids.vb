@@ -167,7 +167,7 @@ Partial Friend Class PolygonSplitter
                                         ' If the next entry is a 2405 with the same HaiRec, its
                                         ' points are also loaded into the same gx/gy/gz arrays
                                         ' before the search.
-                                        If bottomNos(bn) + 1 <= UBound(Poly3D.AllData.PolygonArray, 1) AndAlso Poly3D.AllData.PolygonArray(bottomNos(bn) + 1).LineID = 2405 AndAlso Poly3D.AllData.PolygonArray(bottomNos(bn)).HaiRec = Poly3D.AllData.PolygonArray(bottomNos(bn) + 1).HaiRec Then
+                                        If bottomNos(bn) + 1 <= UBound(Poly3D.AllData.PolygonArray, 1) AndAlso Poly3D.AllData.PolygonArray(bottomNos(bn) + 1).LineID = CadLineID.RharFs AndAlso Poly3D.AllData.PolygonArray(bottomNos(bn)).HaiRec = Poly3D.AllData.PolygonArray(bottomNos(bn) + 1).HaiRec Then
                                             SetDataClass.SetPolygonPoint(Poly3D.AllData.PolygonArray(bottomNos(bn) + 1), gx, gy, gz)
                                         End If
                                         Dim minDist As Double = Double.MaxValue
@@ -425,7 +425,7 @@ BottomFound:
                                         Dim gy(,) As Double = New Double(0, 0) {}
                                         Dim gz(,) As Double = New Double(0, 0) {}
                                         SetDataClass.SetPolygonPoint(Poly3D.AllData.PolygonArray(bottomNos(bn)), gx, gy, gz)
-                                        If bottomNos(bn) + 1 <= UBound(Poly3D.AllData.PolygonArray, 1) AndAlso Poly3D.AllData.PolygonArray(bottomNos(bn) + 1).LineID = 2405 AndAlso Poly3D.AllData.PolygonArray(bottomNos(bn)).HaiRec = Poly3D.AllData.PolygonArray(bottomNos(bn) + 1).HaiRec Then
+                                        If bottomNos(bn) + 1 <= UBound(Poly3D.AllData.PolygonArray, 1) AndAlso Poly3D.AllData.PolygonArray(bottomNos(bn) + 1).LineID = CadLineID.RharFs AndAlso Poly3D.AllData.PolygonArray(bottomNos(bn)).HaiRec = Poly3D.AllData.PolygonArray(bottomNos(bn) + 1).HaiRec Then
                                             SetDataClass.SetPolygonPoint(Poly3D.AllData.PolygonArray(bottomNos(bn) + 1), gx, gy, gz)
                                         End If
                                         Dim minDist As Double = Double.MaxValue
@@ -563,7 +563,7 @@ TopCheck:
                                         Dim gy(,) As Double = New Double(0, 0) {}
                                         Dim gz(,) As Double = New Double(0, 0) {}
                                         SetDataClass.SetPolygonPoint(Poly3D.AllData.PolygonArray(topNos(tb)), gx, gy, gz)
-                                        If topNos(tb) + 1 <= UBound(Poly3D.AllData.PolygonArray, 1) AndAlso Poly3D.AllData.PolygonArray(topNos(tb) + 1).LineID = 2405 AndAlso Poly3D.AllData.PolygonArray(topNos(tb)).HaiRec = Poly3D.AllData.PolygonArray(topNos(tb) + 1).HaiRec Then
+                                        If topNos(tb) + 1 <= UBound(Poly3D.AllData.PolygonArray, 1) AndAlso Poly3D.AllData.PolygonArray(topNos(tb) + 1).LineID = CadLineID.RharFs AndAlso Poly3D.AllData.PolygonArray(topNos(tb)).HaiRec = Poly3D.AllData.PolygonArray(topNos(tb) + 1).HaiRec Then
                                             SetDataClass.SetPolygonPoint(Poly3D.AllData.PolygonArray(topNos(tb) + 1), gx, gy, gz)
                                         End If
                                         Dim minDist, nearZ As Double

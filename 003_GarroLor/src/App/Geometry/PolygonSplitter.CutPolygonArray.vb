@@ -116,7 +116,7 @@ Namespace App.Geometry
                         ' ignored.
                         Dim lineCode As Integer = Poly3D.AllData.PolygonArray(connHaiRec).LineID
 
-                        If lineCode <> 3002 AndAlso lineCode <> 3702 Then
+                        If lineCode <> CadLineID.ShasID AndAlso lineCode <> CadLineID.SpstID Then
                             Continue For
                         End If
 

@@ -174,7 +174,7 @@ Partial Friend Class PolygonSplitter
                                         For ci = 1 To UBound(polygon.Connect)
                                             Dim connIndex = polygon.Connect(ci).ConnectHaiRec
                                             If connIndex <= UBound(Poly3D.AllData.PolygonArray) Then
-                                                If Poly3D.AllData.PolygonArray(connIndex).LineID = 3102 Then
+                                                If Poly3D.AllData.PolygonArray(connIndex).LineID = CadLineID.SharID Then
                                                     For cj = 1 To UBound(Poly3D.AllData.PolygonArray(baseColumn).Connect)
                                                         If Poly3D.AllData.PolygonArray(baseColumn).Connect(cj).ConnectHaiRec = connIndex Then
                                                             If Poly3D.AllData.PolygonArray(baseColumn).Connect(cj).BUI = 1 Then
@@ -278,7 +278,7 @@ Partial Friend Class PolygonSplitter
                                     Dim connIndex = polygon.Connect(ci).ConnectHaiRec
                                     If connIndex <= UBound(Poly3D.AllData.PolygonArray) Then
 
-                                        If Poly3D.AllData.PolygonArray(connIndex).LineID = 3102 Then
+                                        If Poly3D.AllData.PolygonArray(connIndex).LineID = CadLineID.SharID Then
 
                                             ' A single 3102 beam whose start and end Z differ by
                                             ' more than 0.001 is enough to run the whole level

@@ -149,7 +149,7 @@ Partial Friend Class PolygonSplitter
                                             TaiHaiRec = BaseHaiPoly.Connect(i).ConnectHaiRec
                                             TaiHaiBUI = BaseHaiPoly.Connect(i).BUI
                                             TaiHaiLineID = Poly3D.AllData.PolygonArray(TaiHaiRec).LineID
-                                            If TaiHaiLineID = 3102 Then
+                                            If TaiHaiLineID = CadLineID.SharID Then
                                                 If TaiHaiBUI = 1 Then
                                                     ReDim Preserve TaiHaiListS(UBound(TaiHaiListS) + 1)
                                                     TaiHaiListS(UBound(TaiHaiListS)) = TaiHaiRec

@@ -181,13 +181,13 @@ Partial Friend Class PolygonSplitter
                                                                 If r1(ib) + 1 <= UBound(AllData.PolygonArray) Then
                                                                     Select Case AllData.PolygonArray(r1(ib)).LineID
                                                                         Case 2402
-                                                                            If AllData.PolygonArray(r1(ib) + 1).LineID = 2405 Then
+                                                                            If AllData.PolygonArray(r1(ib) + 1).LineID = GarroLor.CadLineID.RharFs Then
                                                                                 If AllData.PolygonArray(r1(ib) + 1).HaiRec = AllData.PolygonArray(r1(ib)).HaiRec Then
                                                                                     SetPolygonPoint(AllData.PolygonArray(r1(ib) + 1), bbx3, bby3, bbz3)
                                                                                 End If
                                                                             End If
                                                                         Case 2502
-                                                                            If AllData.PolygonArray(r1(ib) + 1).LineID = 2505 Then
+                                                                            If AllData.PolygonArray(r1(ib) + 1).LineID = GarroLor.CadLineID.RkobFs Then
                                                                                 If AllData.PolygonArray(r1(ib) + 1).HaiRec = AllData.PolygonArray(r1(ib)).HaiRec Then
                                                                                     SetPolygonPoint(AllData.PolygonArray(r1(ib) + 1), bbx3, bby3, bbz3)
                                                                                 End If
@@ -419,13 +419,13 @@ Partial Friend Class PolygonSplitter
                                                                 If r3(ib) + 1 <= UBound(AllData.PolygonArray) Then
                                                                     Select Case AllData.PolygonArray(r3(ib)).LineID
                                                                         Case 2402
-                                                                            If AllData.PolygonArray(r3(ib) + 1).LineID = 2405 Then
+                                                                            If AllData.PolygonArray(r3(ib) + 1).LineID = GarroLor.CadLineID.RharFs Then
                                                                                 If AllData.PolygonArray(r3(ib) + 1).HaiRec = AllData.PolygonArray(r3(ib)).HaiRec Then
                                                                                     SetPolygonPoint(AllData.PolygonArray(r3(ib) + 1), bbx3, bby3, bbz3)
                                                                                 End If
                                                                             End If
                                                                         Case 2502
-                                                                            If AllData.PolygonArray(r3(ib) + 1).LineID = 2505 Then
+                                                                            If AllData.PolygonArray(r3(ib) + 1).LineID = GarroLor.CadLineID.RkobFs Then
                                                                                 If AllData.PolygonArray(r3(ib) + 1).HaiRec = AllData.PolygonArray(r3(ib)).HaiRec Then
                                                                                     SetPolygonPoint(AllData.PolygonArray(r3(ib) + 1), bbx3, bby3, bbz3)
                                                                                 End If

@@ -57,12 +57,12 @@ Namespace App.Geometry
                         Case "NNNHAI"
                             kind = 2
                         Case "CCCHAI"
-                            If Poly3D.AllData.PolygonArray(targets(index)).LineID = 2302 Then kind = 3
-                            If Poly3D.AllData.PolygonArray(targets(index)).LineID = 3002 Then kind = 4
-                            If Poly3D.AllData.PolygonArray(targets(index)).LineID = 3601 Then kind = 17
+                            If Poly3D.AllData.PolygonArray(targets(index)).LineID = CadLineID.RhasID Then kind = 3
+                            If Poly3D.AllData.PolygonArray(targets(index)).LineID = CadLineID.ShasID Then kind = 4
+                            If Poly3D.AllData.PolygonArray(targets(index)).LineID = CadLineID.SiguID Then kind = 17
                         Case "GGGHAI"
-                            If Poly3D.AllData.PolygonArray(targets(index)).LineID = 2402 Then kind = 5
-                            If Poly3D.AllData.PolygonArray(targets(index)).LineID = 3102 Then kind = 6
+                            If Poly3D.AllData.PolygonArray(targets(index)).LineID = CadLineID.RharID Then kind = 5
+                            If Poly3D.AllData.PolygonArray(targets(index)).LineID = CadLineID.SharID Then kind = 6
                         Case "WWWHAI"
                             kind = 7
                             subKind = 8
@@ -70,11 +70,11 @@ Namespace App.Geometry
                             kind = 9
                             subKind = 10
                         Case "KOBAHAI"
-                            If Poly3D.AllData.PolygonArray(targets(index)).LineID = 2502 Then kind = 11
-                            If Poly3D.AllData.PolygonArray(targets(index)).LineID = 3202 Then kind = 12
+                            If Poly3D.AllData.PolygonArray(targets(index)).LineID = CadLineID.RkobID Then kind = 11
+                            If Poly3D.AllData.PolygonArray(targets(index)).LineID = CadLineID.SkobID Then kind = 12
                         Case "PPPHAI"
-                            If Poly3D.AllData.PolygonArray(targets(index)).LineID = 2802 Then kind = 13
-                            If Poly3D.AllData.PolygonArray(targets(index)).LineID = 3702 Then kind = 14
+                            If Poly3D.AllData.PolygonArray(targets(index)).LineID = CadLineID.RpstID Then kind = 13
+                            If Poly3D.AllData.PolygonArray(targets(index)).LineID = CadLineID.SpstID Then kind = 14
                         Case "BRACHAI"
                             kind = 15
                         Case "SLABHAI"
@@ -98,8 +98,8 @@ Namespace App.Geometry
                         Case "NNNHAI"
                             kind = 2
                         Case "CCCHAI"
-                            If Poly3D.AllData.PolygonArray(targets(index)).LineID = 2302 Then kind = 3
-                            If Poly3D.AllData.PolygonArray(targets(index)).LineID = 3002 Then kind = 4
+                            If Poly3D.AllData.PolygonArray(targets(index)).LineID = CadLineID.RhasID Then kind = 3
+                            If Poly3D.AllData.PolygonArray(targets(index)).LineID = CadLineID.ShasID Then kind = 4
                         Case Else
                             Continue For
                     End Select
@@ -117,10 +117,10 @@ Namespace App.Geometry
                         Case "NNNHAI"
                             result = ClipPolygonSolids(targets(index), Poly3D.AllData.PolygonArray(targets(index)), targets)
                         Case "CCCHAI"
-                            If Poly3D.AllData.PolygonArray(targets(index)).LineID = 2302 Then
+                            If Poly3D.AllData.PolygonArray(targets(index)).LineID = CadLineID.RhasID Then
                                 result = ClipPolygonToSolids(targets(index), Poly3D.AllData.PolygonArray(targets(index)), targets)
                             End If
-                            If Poly3D.AllData.PolygonArray(targets(index)).LineID = 3002 Then
+                            If Poly3D.AllData.PolygonArray(targets(index)).LineID = CadLineID.ShasID Then
                                 result = CutPolygonSolids(targets(index), Poly3D.AllData.PolygonArray(targets(index)), targets)
                             End If
                     End Select
@@ -162,8 +162,8 @@ Namespace App.Geometry
                     kind = 0
                     subKind = 0
                     If Poly3D.AllData.PolygonArray(targets(index)).HaiFile = "GGGHAI" Then
-                        If Poly3D.AllData.PolygonArray(targets(index)).LineID = 2402 Then kind = 5
-                        If Poly3D.AllData.PolygonArray(targets(index)).LineID = 3102 Then kind = 6
+                        If Poly3D.AllData.PolygonArray(targets(index)).LineID = CadLineID.RharID Then kind = 5
+                        If Poly3D.AllData.PolygonArray(targets(index)).LineID = CadLineID.SharID Then kind = 6
                         If kind > 0 Then
                             doneCounts(kind) += 1
                             If Poly3D.GaugeEnabled Then
@@ -173,10 +173,10 @@ Namespace App.Geometry
                             End If
                         End If
                         If Poly3D.AllData.PolygonArray(targets(index)).HaiFile = "GGGHAI" Then
-                            If Poly3D.AllData.PolygonArray(targets(index)).LineID = 2402 Then
+                            If Poly3D.AllData.PolygonArray(targets(index)).LineID = CadLineID.RharID Then
                                 result = AdjustPolygonEnds(targets(index), Poly3D.AllData.PolygonArray(targets(index)), targets, pairA1, pairA2)
                             End If
-                            If Poly3D.AllData.PolygonArray(targets(index)).LineID = 3102 Then
+                            If Poly3D.AllData.PolygonArray(targets(index)).LineID = CadLineID.SharID Then
                                 result = TrimPolygonsAgainstShapes(targets(index), Poly3D.AllData.PolygonArray(targets(index)), targets, pairB1, pairB2)
                             End If
                         End If
@@ -188,8 +188,8 @@ Namespace App.Geometry
                     kind = 0
                     subKind = 0
                     If Poly3D.AllData.PolygonArray(targets(index)).HaiFile = "GGGHAI" Then
-                        If Poly3D.AllData.PolygonArray(targets(index)).LineID = 2402 Then kind = 5
-                        If Poly3D.AllData.PolygonArray(targets(index)).LineID = 3102 Then kind = 6
+                        If Poly3D.AllData.PolygonArray(targets(index)).LineID = CadLineID.RharID Then kind = 5
+                        If Poly3D.AllData.PolygonArray(targets(index)).LineID = CadLineID.SharID Then kind = 6
                         If kind > 0 Then
                             doneCounts(kind) += 1
                             If Poly3D.GaugeEnabled Then
@@ -197,10 +197,10 @@ Namespace App.Geometry
                             End If
                         End If
                         If Poly3D.AllData.PolygonArray(targets(index)).HaiFile = "GGGHAI" Then
-                            If Poly3D.AllData.PolygonArray(targets(index)).LineID = 2402 Then
+                            If Poly3D.AllData.PolygonArray(targets(index)).LineID = CadLineID.RharID Then
                                 result = SplitPolygons(targets(index), Poly3D.AllData.PolygonArray(targets(index)), targets, pairA1, pairA2)
                             End If
-                            If Poly3D.AllData.PolygonArray(targets(index)).LineID = 3102 Then
+                            If Poly3D.AllData.PolygonArray(targets(index)).LineID = CadLineID.SharID Then
                                 result = BuildSolidPolygons(targets(index), Poly3D.AllData.PolygonArray(targets(index)), targets, pairB1, pairB2)
                             End If
                         End If
@@ -214,7 +214,7 @@ Namespace App.Geometry
                     kind = 0
                     subKind = 0
                     If Poly3D.AllData.PolygonArray(targets(index)).HaiFile = "WWWHAI" Then
-                        If Poly3D.AllData.PolygonArray(targets(index)).LineID = 2602 Then kind = 7
+                        If Poly3D.AllData.PolygonArray(targets(index)).LineID = CadLineID.RkabID Then kind = 7
                         If kind > 0 Then
                             doneCounts(kind) += 1
                             If Poly3D.GaugeEnabled Then
@@ -223,7 +223,7 @@ Namespace App.Geometry
                         End If
                         ' Totals counted every WWWHAI polygon, but only LineID 2602 is processed
                         ' and counted as done here.
-                        If Poly3D.AllData.PolygonArray(targets(index)).HaiFile = "WWWHAI" AndAlso Poly3D.AllData.PolygonArray(targets(index)).LineID = 2602 Then
+                        If Poly3D.AllData.PolygonArray(targets(index)).HaiFile = "WWWHAI" AndAlso Poly3D.AllData.PolygonArray(targets(index)).LineID = CadLineID.RkabID Then
                             result = SplitPolygons(targets(index), Poly3D.AllData.PolygonArray(targets(index)), targets)
                         End If
                         Poly3D.MergePolygonList(polygons, result)
@@ -236,14 +236,14 @@ Namespace App.Geometry
                     kind = 0
                     subKind = 0
                     If Poly3D.AllData.PolygonArray(targets(index)).HaiFile = "XWWHAI" Then
-                        If Poly3D.AllData.PolygonArray(targets(index)).LineID = 2602 Then kind = 9
+                        If Poly3D.AllData.PolygonArray(targets(index)).LineID = CadLineID.RkabID Then kind = 9
                         If kind > 0 Then
                             doneCounts(kind) += 1
                             If Poly3D.GaugeEnabled Then
                                 GaugeProgress.GaugePercent(CInt(doneCounts(kind) / totalCounts(kind) * 50), Poly3D.MemberFlags.ItemNames(Poly3D.MemberFlags.ConnectIndexes(kind)))
                             End If
                         End If
-                        If Poly3D.AllData.PolygonArray(targets(index)).HaiFile = "XWWHAI" AndAlso Poly3D.AllData.PolygonArray(targets(index)).LineID = 2602 Then
+                        If Poly3D.AllData.PolygonArray(targets(index)).HaiFile = "XWWHAI" AndAlso Poly3D.AllData.PolygonArray(targets(index)).LineID = CadLineID.RkabID Then
                             result = BuildAdjustedPolygons(targets(index), Poly3D.AllData.PolygonArray(targets(index)), targets)
                         End If
                         Poly3D.MergePolygonList(polygons, result)
@@ -254,8 +254,8 @@ Namespace App.Geometry
                     kind = 0
                     subKind = 0
                     If Poly3D.AllData.PolygonArray(targets(index)).HaiFile = "KOBAHAI" Then
-                        If Poly3D.AllData.PolygonArray(targets(index)).LineID = 2502 Then kind = 11
-                        If Poly3D.AllData.PolygonArray(targets(index)).LineID = 3202 Then kind = 12
+                        If Poly3D.AllData.PolygonArray(targets(index)).LineID = CadLineID.RkobID Then kind = 11
+                        If Poly3D.AllData.PolygonArray(targets(index)).LineID = CadLineID.SkobID Then kind = 12
                         If kind > 0 Then
                             doneCounts(kind) += 1
                             If Poly3D.GaugeEnabled Then
@@ -266,14 +266,14 @@ Namespace App.Geometry
                             End If
                         End If
                         If Poly3D.AllData.PolygonArray(targets(index)).HaiFile = "KOBAHAI" Then
-                            If Poly3D.AllData.PolygonArray(targets(index)).LineID = 2502 Then
+                            If Poly3D.AllData.PolygonArray(targets(index)).LineID = CadLineID.RkobID Then
                                 ' Only the value returned by the last call in this group reaches
                                 ' MergePolygonList; the return values of the earlier calls are
                                 ' overwritten.
                                 result = SplitPolygon(targets(index), Poly3D.AllData.PolygonArray(targets(index)), targets, pairA1, pairA2)
                                 result = SplitPolygon2(targets(index), Poly3D.AllData.PolygonArray(targets(index)), targets, pairA1, pairA2)
                             End If
-                            If Poly3D.AllData.PolygonArray(targets(index)).LineID = 3202 Then
+                            If Poly3D.AllData.PolygonArray(targets(index)).LineID = CadLineID.SkobID Then
                                 ' Here too, only the return value of CutPolygonArray is merged;
                                 ' the two earlier return values are overwritten.
                                 result = SplitPolygon3(targets(index), Poly3D.AllData.PolygonArray(targets(index)), targets, pairB1, pairB2)
@@ -289,8 +289,8 @@ Namespace App.Geometry
                     kind = 0
                     subKind = 0
                     If Poly3D.AllData.PolygonArray(targets(index)).HaiFile = "PPPHAI" Then
-                        If Poly3D.AllData.PolygonArray(targets(index)).LineID = 2802 Then kind = 13
-                        If Poly3D.AllData.PolygonArray(targets(index)).LineID = 3702 Then kind = 14
+                        If Poly3D.AllData.PolygonArray(targets(index)).LineID = CadLineID.RpstID Then kind = 13
+                        If Poly3D.AllData.PolygonArray(targets(index)).LineID = CadLineID.SpstID Then kind = 14
                         If kind > 0 Then
                             doneCounts(kind) += 1
                             If Poly3D.GaugeEnabled Then
@@ -298,10 +298,10 @@ Namespace App.Geometry
                             End If
                         End If
                         If Poly3D.AllData.PolygonArray(targets(index)).HaiFile = "PPPHAI" Then
-                            If Poly3D.AllData.PolygonArray(targets(index)).LineID = 2802 Then
+                            If Poly3D.AllData.PolygonArray(targets(index)).LineID = CadLineID.RpstID Then
                                 result = SplitPolygon(targets(index), Poly3D.AllData.PolygonArray(targets(index)), targets)
                             End If
-                            If Poly3D.AllData.PolygonArray(targets(index)).LineID = 3702 Then
+                            If Poly3D.AllData.PolygonArray(targets(index)).LineID = CadLineID.SpstID Then
                                 result = CutPolygonSolids2(targets(index), Poly3D.AllData.PolygonArray(targets(index)), targets)
                             End If
                         End If
@@ -319,15 +319,15 @@ Namespace App.Geometry
                         subKind = 0
                         ' Of the CCCHAI polygons, only those with LineID 3601 get kind 17 and are
                         ' rebuilt.
-                        If Poly3D.AllData.PolygonArray(targets(index)).HaiFile = "CCCHAI" AndAlso Poly3D.AllData.PolygonArray(targets(index)).LineID <> 2302 AndAlso Poly3D.AllData.PolygonArray(targets(index)).LineID <> 3002 Then
-                            If Poly3D.AllData.PolygonArray(targets(index)).LineID = 3601 Then kind = 17
+                        If Poly3D.AllData.PolygonArray(targets(index)).HaiFile = "CCCHAI" AndAlso Poly3D.AllData.PolygonArray(targets(index)).LineID <> CadLineID.RhasID AndAlso Poly3D.AllData.PolygonArray(targets(index)).LineID <> CadLineID.ShasID Then
+                            If Poly3D.AllData.PolygonArray(targets(index)).LineID = CadLineID.SiguID Then kind = 17
                             If kind > 0 Then
                                 doneCounts(kind) += 1
                                 If Poly3D.GaugeEnabled Then
                                     GaugeProgress.GaugePercent(CInt(doneCounts(kind) / totalCounts(kind) * 100), Poly3D.MemberFlags.ItemNames(Poly3D.MemberFlags.ConnectIndexes(kind)))
                                 End If
                             End If
-                            If Poly3D.AllData.PolygonArray(targets(index)).HaiFile = "CCCHAI" AndAlso Poly3D.AllData.PolygonArray(targets(index)).LineID = 3601 Then
+                            If Poly3D.AllData.PolygonArray(targets(index)).HaiFile = "CCCHAI" AndAlso Poly3D.AllData.PolygonArray(targets(index)).LineID = CadLineID.SiguID Then
                                 result = RebuildPolygons(targets(index), Poly3D.AllData.PolygonArray(targets(index)), targets)
                             End If
                             If result IsNot Nothing Then

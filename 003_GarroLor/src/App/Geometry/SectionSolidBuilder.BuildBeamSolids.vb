@@ -231,7 +231,7 @@ Partial Friend Class SectionSolidBuilder
                     ' A KOBAHAI member with LineID 3202 is not used for cutting when
                     ' IsNearEndpoint holds for this end against its line.
                     If GarroLor.Poly3D.AllData.PolygonArray(dd).HaiFile = "KOBAHAI" And _
-                       GarroLor.Poly3D.AllData.PolygonArray(dd).LineID = 3202 Then
+                       GarroLor.Poly3D.AllData.PolygonArray(dd).LineID = GarroLor.CadLineID.SkobID Then
                         If IsNearEndpoint(basePoint, Left_edge.x, Left_edge.y, Left_edge.z, Right_edge.x, Right_edge.y, Right_edge.z) = True Then
                             Continue For
                         End If

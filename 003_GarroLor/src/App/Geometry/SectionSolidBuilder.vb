@@ -424,7 +424,7 @@ Namespace App.Geometry
                                 Dim RecEndPoint As New Point3D(AllData.PolygonArray(ConnectHaiRecNum).SinEx, AllData.PolygonArray(ConnectHaiRecNum).SinEy, AllData.PolygonArray(ConnectHaiRecNum).SinEz)
 
                                 '斜めの場合は同じ梁
-                                If (AllData.PolygonArray(ConnectHaiRecNum).HaiFile = "KOBAHAI" And AllData.PolygonArray(ConnectHaiRecNum).LineID = 2502) AndAlso
+                                If (AllData.PolygonArray(ConnectHaiRecNum).HaiFile = "KOBAHAI" And AllData.PolygonArray(ConnectHaiRecNum).LineID = GarroLor.CadLineID.RkobID) AndAlso
                                    IsNearEndpoint(sp, RecStartPoint.x, RecStartPoint.y, RecStartPoint.z, RecEndPoint.x, RecEndPoint.y, RecEndPoint.z) Then
                                     Continue For
                                 End If
