@@ -77,12 +77,12 @@ Partial Friend Class ElementGeometryBuilder
                     ' The look-ahead is skipped when polyIdx is the last entry.
                     If polyIdx + 1 <= UBound(AllData.PolygonArray) Then
                         Select Case AllData.PolygonArray(polyIdx).LineID
-                            Case 2402
+                            Case GarroLor.CadLineID.RharID
                                 If AllData.PolygonArray(polyIdx + 1).LineID = GarroLor.CadLineID.RharFs AndAlso _
                                         AllData.PolygonArray(polyIdx + 1).HaiRec = AllData.PolygonArray(polyIdx).HaiRec Then
                                     polyIdx += 1
                                 End If
-                            Case 2502
+                            Case GarroLor.CadLineID.RkobID
                                 If AllData.PolygonArray(polyIdx + 1).LineID = GarroLor.CadLineID.RkobFs AndAlso _
                                         AllData.PolygonArray(polyIdx + 1).HaiRec = AllData.PolygonArray(polyIdx).HaiRec Then
                                     polyIdx += 1
@@ -93,7 +93,7 @@ Partial Friend Class ElementGeometryBuilder
                         ' Solids flagged PointNot are skipped; Solids is read from index 1.
                         If AllData.PolygonArray(polyIdx).Solids(solidIdx).PointNot = False Then
                             Select Case AllData.PolygonArray(polyIdx).LineID
-                                Case 2302
+                                Case GarroLor.CadLineID.RhasID
                                     Dim corners(8) As Point3D
 
                                     Dim radius As Double
@@ -209,7 +209,7 @@ Partial Friend Class ElementGeometryBuilder
                                     Next
                                 ' Panels give only two faces, front (1,2,6,5) and back (4,3,7,8);
                                 ' their ends are never tested.
-                                Case 2402, 2405, 2502, 2505
+                                Case GarroLor.CadLineID.RharID, GarroLor.CadLineID.RharFs, GarroLor.CadLineID.RkobID, GarroLor.CadLineID.RkobFs
                                     ' The offset is the length of the midpoint between the
                                     ' OffsetRC start and end offsets. It is added to the panel
                                     ' thickness so the reach covers the offset. A start of (0,0,0)
@@ -325,7 +325,7 @@ Partial Friend Class ElementGeometryBuilder
                                 ' point i + half. With PointNum 8, face 1 is points 1-4 against
                                 ' 5-8. An odd count leaves the last point unused, and each half
                                 ' needs at least three points for the plane.
-                                Case 2602, 2702
+                                Case GarroLor.CadLineID.RkabID, GarroLor.CadLineID.SlabID
                                     '複数業態の場合寸法を求めている
                                     Dim solidPoints(AllData.PolygonArray(polyIdx).Solids(solidIdx).PointNum) As Point3D
                                     For pointIdx = 1 To AllData.PolygonArray(polyIdx).Solids(solidIdx).PointNum

@@ -107,12 +107,12 @@ Partial Friend Class ElementGeometryBuilder
                     ' follower.
                     If HaiPofcount + 1 <= UBound(AllData.PolygonArray) Then
                         Select Case (AllData.PolygonArray(HaiPofcount).LineID)
-                            Case 2402
+                            Case CadLineID.RharID
                                 If AllData.PolygonArray(HaiPofcount + 1).LineID = CadLineID.RharFs _
                                 AndAlso AllData.PolygonArray(HaiPofcount + 1).HaiRec = AllData.PolygonArray(HaiPofcount).HaiRec Then
                                     HaiPofcount = HaiPofcount + 1
                                 End If
-                            Case 2502
+                            Case CadLineID.RkobID
                                 If AllData.PolygonArray(HaiPofcount + 1).LineID = CadLineID.RkobFs _
                                 AndAlso AllData.PolygonArray(HaiPofcount + 1).HaiRec = AllData.PolygonArray(HaiPofcount).HaiRec Then
                                     HaiPofcount = HaiPofcount + 1
@@ -124,7 +124,7 @@ Partial Friend Class ElementGeometryBuilder
                     For Sd As Integer = 1 To AllData.PolygonArray(HaiPofcount).SolidNum
                         If AllData.PolygonArray(HaiPofcount).Solids(Sd).PointNot = False Then
                             Select Case (AllData.PolygonArray(HaiPofcount).LineID)
-                                Case 2302
+                                Case CadLineID.RhasID
                                     'ソリッド１出力
                                     Dim SolidPoint(8) As Point3D
 
@@ -272,7 +272,7 @@ Partial Friend Class ElementGeometryBuilder
                                     Next
 
 
-                                Case 2402, 2405, 2502, 2505
+                                Case CadLineID.RharID, CadLineID.RharFs, CadLineID.RkobID, CadLineID.RkobFs
                                     'ソリッド２出力
                                     Dim savemini As Double = 0
                                     Dim savemaxi As Double = 0
@@ -387,7 +387,7 @@ Partial Friend Class ElementGeometryBuilder
 
                                     Next
 
-                                Case 2602, 2702
+                                Case CadLineID.RkabID, CadLineID.SlabID
                                     '円柱
                                     Dim SolidPoint(AllData.PolygonArray(HaiPofcount).Solids(Sd).PointNum) As Point3D
 

@@ -54,7 +54,7 @@ Partial Class ElementGeometryBuilder
             If polyIndex > 0 Then
                 Dim lineKind As Integer = GarroLor.Poly3D.AllData.PolygonArray(polyIndex).LineID 'ポリライン区分
                 Select Case lineKind
-                    Case 2302 '円筒形
+                    Case GarroLor.CadLineID.RhasID '円筒形
                         '円筒形の箱入れ
                         Dim px(,) As Double = New Double(0, 0) {}
                         Dim py(,) As Double = New Double(0, 0) {}

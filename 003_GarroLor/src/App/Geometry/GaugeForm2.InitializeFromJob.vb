@@ -435,41 +435,41 @@ Partial Friend Class GaugeForm2
         ' stays False and no earlier choices are restored.
         For nx = 1 To UBound(JobData.PolygonArray)
             Select Case JobData.PolygonArray(nx).LineID
-                Case 2002
+                Case CadLineID.KisoID
                     CheckBox1.Tag = ""
                     found = True
-                Case 2052
+                Case CadLineID.KuiID
                     CheckBox2.Tag = ""
                     found = True
-                Case 2202
+                Case CadLineID.NemaID
                     CheckBox4.Tag = ""
                     found = True
-                Case 2102
+                Case CadLineID.FhasID
                     CheckBox5.Tag = ""
                     found = True
                 ' Two LineIDs feed the same check box. Either one is enough to enable it.
-                Case 2302, 3002
+                Case CadLineID.RhasID, CadLineID.ShasID
                     CheckBox6.Tag = ""
                     found = True
-                Case 2802, 3702
+                Case CadLineID.RpstID, CadLineID.SpstID
                     CheckBox7.Tag = ""
                     found = True
-                Case 2402, 3102
+                Case CadLineID.RharID, CadLineID.SharID
                     CheckBox8.Tag = ""
                     found = True
-                Case 2502, 3202
+                Case CadLineID.RkobID, CadLineID.SkobID
                     CheckBox9.Tag = ""
                     found = True
-                Case 2602
+                Case CadLineID.RkabID
                     CheckBox10.Tag = ""
                     found = True
-                Case 2652
+                Case CadLineID.RkaiID
                     CheckBox11.Tag = ""
                     found = True
-                Case 3302
+                Case CadLineID.BracID
                     CheckBox12.Tag = ""
                     found = True
-                Case 2702
+                Case CadLineID.SlabID
                     CheckBox13.Tag = ""
                     found = True
 

@@ -66,11 +66,11 @@ Partial Friend Class PolygonSplitter
 					spAstUp = 0 : spALft = 0 : spARgt = 0
 					For i As Integer = 1 To UBound(poly.Connect)
 						Select Case Poly3D.AllData.PolygonArray(poly.Connect(i).ConnectHaiRec).LineID
-							Case 2002			' 鋼管(上面)			2002
+							Case CadLineID.KisoID			' 鋼管(上面)			2002
 								spAstUp = poly.Connect(i).ConnectHaiRec
-							Case 2402			' 鋼管(左側)			2402
+							Case CadLineID.RharID			' 鋼管(左側)			2402
 								spALft = poly.Connect(i).ConnectHaiRec
-							Case 2702			' 鋼管(右側)			2702
+							Case CadLineID.SlabID			' 鋼管(右側)			2702
 								spARgt = poly.Connect(i).ConnectHaiRec
 						End Select
 					Next i

@@ -115,7 +115,7 @@ Partial Friend Class PolygonSplitter
                                                     Dim BUIh As Integer = poly.Connect(i).BUI
                                                     Dim AXz As Integer = GarroLor.Poly3D.AllData.PolygonArray(AIh).LineID
                                                     Select Case AXz
-                                                        Case 2402, 2502
+                                                        Case GarroLor.CadLineID.RharID, GarroLor.CadLineID.RkobID
                                                             If BUIh = 3 Then
                                                                 ReDim Preserve Ai_Lineh2(UBound(Ai_Lineh2) + 1)
                                                                 Ai_Lineh2(UBound(Ai_Lineh2)) = AIh
@@ -124,7 +124,7 @@ Partial Friend Class PolygonSplitter
                                                                 ReDim Preserve Ai_Lineh(UBound(Ai_Lineh) + 1)
                                                                 Ai_Lineh(UBound(Ai_Lineh)) = AIh
                                                             End If
-                                                        Case 2702
+                                                        Case GarroLor.CadLineID.SlabID
                                                             If BUIh = 3 Then
                                                                 ReDim Preserve Aj_Lineh2(UBound(Aj_Lineh2) + 1)
                                                                 Aj_Lineh2(UBound(Aj_Lineh2)) = AIh
@@ -191,12 +191,12 @@ Partial Friend Class PolygonSplitter
                                                             ' record.
                                                             If Ai_Lineh(r) + 1 <= UBound(GarroLor.Poly3D.AllData.PolygonArray) Then
                                                                 Select Case GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh(r)).LineID
-                                                                    Case 2402
+                                                                    Case GarroLor.CadLineID.RharID
                                                                         If GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh(r) + 1).LineID = GarroLor.CadLineID.RharFs AndAlso _
                                                                             GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh(r) + 1).HaiRec = GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh(r)).HaiRec Then
                                                                             Call GarroLor.SetDataClass.SetPolygonPoint(GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh(r) + 1), Xs, Ys, Zs)
                                                                         End If
-                                                                    Case 2502
+                                                                    Case GarroLor.CadLineID.RkobID
                                                                         If GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh(r) + 1).LineID = GarroLor.CadLineID.RkobFs AndAlso _
                                                                             GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh(r) + 1).HaiRec = GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh(r)).HaiRec Then
                                                                             Call GarroLor.SetDataClass.SetPolygonPoint(GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh(r) + 1), Xs, Ys, Zs)
@@ -448,12 +448,12 @@ Partial Friend Class PolygonSplitter
                                                             Call GarroLor.SetDataClass.SetPolygonPoint(GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh2(r)), Xs, Ys, Zs)
                                                             If Ai_Lineh2(r) + 1 <= UBound(GarroLor.Poly3D.AllData.PolygonArray) Then
                                                                 Select Case GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh2(r)).LineID
-                                                                    Case 2402
+                                                                    Case GarroLor.CadLineID.RharID
                                                                         If GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh2(r) + 1).LineID = GarroLor.CadLineID.RharFs AndAlso _
                                                                             GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh2(r) + 1).HaiRec = GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh2(r)).HaiRec Then
                                                                             Call GarroLor.SetDataClass.SetPolygonPoint(GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh2(r) + 1), Xs, Ys, Zs)
                                                                         End If
-                                                                    Case 2502
+                                                                    Case GarroLor.CadLineID.RkobID
                                                                         If GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh2(r) + 1).LineID = GarroLor.CadLineID.RkobFs AndAlso _
                                                                             GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh2(r) + 1).HaiRec = GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh2(r)).HaiRec Then
                                                                             Call GarroLor.SetDataClass.SetPolygonPoint(GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh2(r) + 1), Xs, Ys, Zs)

@@ -72,9 +72,9 @@ Namespace App.Geometry
                                 For connNo As Integer = 1 To UBound(polygon.Connect)
                                     Dim connectRec As Integer = polygon.Connect(connNo).ConnectHaiRec
                                     Select Case Poly3D.AllData.PolygonArray(connectRec).LineID
-                                        Case 2002 : index2002 = connectRec
-                                        Case 2102 : index2102 = connectRec
-                                        Case 2402 : index2402 = connectRec
+                                        Case CadLineID.KisoID : index2002 = connectRec
+                                        Case CadLineID.FhasID : index2102 = connectRec
+                                        Case CadLineID.RharID : index2402 = connectRec
                                     End Select
                                 Next connNo
 

@@ -129,15 +129,15 @@ Partial Friend Class PolygonSplitter
                                     ' connRec is used directly as an index into PolygonArray, so
                                     ' each ConnectHaiRec must be a valid index.
                                     Select Case Poly3D.AllData.PolygonArray(connRec).LineID
-                                        Case 2002
+                                        Case CadLineID.KisoID
                                             idx2002 = connRec
-                                        Case 2102
+                                        Case CadLineID.FhasID
                                             idx2102 = connRec
-                                        Case 2302
+                                        Case CadLineID.RhasID
                                             If connBui = 2 Then
                                                 idx2302 = connRec
                                             End If
-                                        Case 2402
+                                        Case CadLineID.RharID
                                             If connBui = 1 Then
                                                 ReDim Preserve topNos(UBound(topNos, 1) + 1)
                                                 topNos(UBound(topNos, 1)) = connRec

@@ -171,7 +171,7 @@ Namespace App.Geometry
                             ' Both branches load the column's or stud's base and top nodes and
                             ' settings into shared fields. A missing node skips only this end.
                             Select Case Poly3D.AllData.PolygonArray(tuchiHoriID).LineID
-                                Case 3002
+                                Case CadLineID.ShasID
                                     For k As Integer = 1 To UBound(Poly3D.AllData.CChai)
                                         If Poly3D.AllData.CChai(k).GroupId3 = Poly3D.AllData.PolygonArray(tuchiHoriID).HaiRec Then
 
@@ -192,7 +192,7 @@ Namespace App.Geometry
                                     ' Columns and studs both write ColumnCoreSettings, so the last
                                     ' one loaded wins.
                                     FileFormat.ColumnCoreSettings = JobData.CCCSTA(Poly3D.AllData.PolygonArray(tuchiHoriID).StaRec).Clone
-                                Case 3702
+                                Case CadLineID.SpstID
                                     For k As Integer = 1 To UBound(Poly3D.AllData.PPhai)
                                         If Poly3D.AllData.PPhai(k).GID = Poly3D.AllData.PolygonArray(tuchiHoriID).HaiRec Then
                                             FileFormat.PilePlanHatch = SetDataClass.SetPPPhai(Poly3D.AllData.PPhai(k))

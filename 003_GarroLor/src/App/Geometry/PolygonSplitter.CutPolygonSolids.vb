@@ -139,11 +139,11 @@ Partial Class PolygonSplitter
             Dim TmpHaiRec As Integer = H3DPoly.Connect(i).ConnectHaiRec
             Dim TmpBUI As Integer = H3DPoly.Connect(i).BUI
             Select Case Poly3D.AllData.PolygonArray(TmpHaiRec).LineID
-                Case 3401
+                Case CadLineID.BplPID
                     TenjoGID = TmpHaiRec        '段差図形レコードを取得
-                Case 3002
+                Case CadLineID.ShasID
                     If TmpBUI = 2 Then nokGid = TmpHaiRec   '軒図形レコードを取得
-                Case 3102
+                Case CadLineID.SharID
                     If TmpBUI = 1 Then
                         ReDim Preserve MuneIDArray(UBound(MuneIDArray) + 1)
                         MuneIDArray(UBound(MuneIDArray)) = TmpHaiRec '棟図形レコードを取得
@@ -152,9 +152,9 @@ Partial Class PolygonSplitter
                         ReDim Preserve TenjoIDArray(UBound(TenjoIDArray) + 1)
                         TenjoIDArray(UBound(TenjoIDArray)) = TmpHaiRec '棟図形レコードを取得
                     End If
-                Case 2002
+                Case CadLineID.KisoID
                     TmpGid = TmpHaiRec
-                Case 2102
+                Case CadLineID.FhasID
                     daiGid = TmpHaiRec
             End Select
         Next

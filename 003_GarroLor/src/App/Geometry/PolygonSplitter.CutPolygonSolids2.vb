@@ -97,9 +97,9 @@ Partial Class PolygonSplitter
                             ' Codes 2002 and 2102 match but add nothing, so only the member joints
                             ' 3102 and 3202 affect the cut.
                             Select Case AllData.PolygonArray(polygon.Connect(c1).ConnectHaiRec).LineID
-                                Case 2002 '杭-杭:継手
-                                Case 2102 '杭-杭:仕口
-                                Case 3102 '杭-梁:仕口
+                                Case CadLineID.KisoID '杭-杭:継手
+                                Case CadLineID.FhasID '杭-杭:仕口
+                                Case CadLineID.SharID '杭-梁:仕口
                                     ' For both member codes, BUI 1 joints go to UnderT and feed
                                     ' the top cut, and BUI 2 joints go to UnderB and feed the
                                     ' bottom cut.
@@ -112,7 +112,7 @@ Partial Class PolygonSplitter
                                         ReDim Preserve UnderB(UBound(UnderB, 1) + 1)
                                         UnderB(UBound(UnderB, 1)) = polygon.Connect(c1).ConnectHaiRec
                                     End If
-                                Case 3202 '梁-杭:仕口
+                                Case CadLineID.SkobID '梁-杭:仕口
                                     If polygon.Connect(c1).BUI = 1 Then '下仕口
                                         '位置に関わらずとして仮設定
                                         ReDim Preserve UnderT(UBound(UnderT, 1) + 1)

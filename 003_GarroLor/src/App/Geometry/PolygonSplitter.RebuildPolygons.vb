@@ -136,8 +136,8 @@ Partial Friend Class PolygonSplitter
                                             ' below, while 3102 and every other ID go on to the
                                             ' next connection.
                                             Select Case Poly3D.AllData.PolygonArray(connIndex).LineID
-                                                Case 3002
-                                                Case 3102
+                                                Case CadLineID.ShasID
+                                                Case CadLineID.SharID
                                                     Continue For
                                                 Case Else
 

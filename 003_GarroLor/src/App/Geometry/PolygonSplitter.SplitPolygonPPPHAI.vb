@@ -120,7 +120,7 @@ Namespace App.Geometry
                                         ' ConnectHaiRec is used directly as an index into
                                         ' PolygonArray.
                                         Select Case Poly3D.AllData.PolygonArray(SINTATE_Pol.Connect(C1).ConnectHaiRec).LineID
-                                            Case 2402           ' 遮蔽壁面
+                                            Case CadLineID.RharID           ' 遮蔽壁面
                                                 Select Case SINTATE_Pol.Connect(C1).BUI
                                                     Case 1
                                                         ReDim Preserve tenpon(UBound(tenpon) + 1)
@@ -130,7 +130,7 @@ Namespace App.Geometry
                                                         SINsoko(UBound(SINsoko)) = SINTATE_Pol.Connect(C1).ConnectHaiRec
                                                 End Select
 
-                                            Case 2502 ' 透視段階１面
+                                            Case CadLineID.RkobID ' 透視段階１面
                                                 Select Case SINTATE_Pol.Connect(C1).BUI
                                                     Case 1
                                                         ReDim Preserve tenpon(UBound(tenpon) + 1)

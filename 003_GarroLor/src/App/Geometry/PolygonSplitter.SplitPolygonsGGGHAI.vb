@@ -147,13 +147,13 @@ Namespace App.Geometry
                             Dim connectHaiRec As Integer = polygon.Connect(aa).ConnectHaiRec
                             Dim bui As Integer = polygon.Connect(aa).BUI
                             Select Case Poly3D.AllData.PolygonArray(connectHaiRec).LineID
-                                Case 2102
+                                Case CadLineID.FhasID
                                     edS(bui) = connectHaiRec
-                                Case 2202
+                                Case CadLineID.NemaID
                                     edE(bui) = connectHaiRec
-                                Case 2302
+                                Case CadLineID.RhasID
                                     SinS(bui) = connectHaiRec
-                                Case 2402
+                                Case CadLineID.RharID
                                     If bui = 1 Then
                                         ' Slot 0 of SinE and hSinE is never filled, so UBound
                                         ' greater than 0 means at least one candidate was found on

@@ -112,13 +112,13 @@ Partial Friend Class PolygonSplitter
                                                     Dim oyasu As Integer = polygon.Connect(j).ConnectHaiRec
                                                     Dim boatui As Integer = polygon.Connect(j).BUI
                                                     Select Case AllData.PolygonArray(oyasu).LineID
-                                                        Case 2402, 2502
+                                                        Case GarroLor.CadLineID.RharID, GarroLor.CadLineID.RkobID
                                                             ' ConnectHaiRec is used directly as an index into
                                                             ' AllData.PolygonArray, so it must be a valid index
                                                             ' there.
                                                             If boatui = 3 Then ReDim Preserve r3(UBound(r3) + 1) : r3(UBound(r3)) = oyasu
                                                             If boatui = 1 Then ReDim Preserve r1(UBound(r1) + 1) : r1(UBound(r1)) = oyasu
-                                                        Case 2702
+                                                        Case GarroLor.CadLineID.SlabID
                                                             If boatui = 3 Then ReDim Preserve r4(UBound(r4) + 1) : r4(UBound(r4)) = oyasu
                                                             If boatui = 1 Then ReDim Preserve r2(UBound(r2) + 1) : r2(UBound(r2)) = oyasu
                                                     End Select
@@ -180,13 +180,13 @@ Partial Friend Class PolygonSplitter
                                                                 ' of the array.
                                                                 If r1(ib) + 1 <= UBound(AllData.PolygonArray) Then
                                                                     Select Case AllData.PolygonArray(r1(ib)).LineID
-                                                                        Case 2402
+                                                                        Case GarroLor.CadLineID.RharID
                                                                             If AllData.PolygonArray(r1(ib) + 1).LineID = GarroLor.CadLineID.RharFs Then
                                                                                 If AllData.PolygonArray(r1(ib) + 1).HaiRec = AllData.PolygonArray(r1(ib)).HaiRec Then
                                                                                     SetPolygonPoint(AllData.PolygonArray(r1(ib) + 1), bbx3, bby3, bbz3)
                                                                                 End If
                                                                             End If
-                                                                        Case 2502
+                                                                        Case GarroLor.CadLineID.RkobID
                                                                             If AllData.PolygonArray(r1(ib) + 1).LineID = GarroLor.CadLineID.RkobFs Then
                                                                                 If AllData.PolygonArray(r1(ib) + 1).HaiRec = AllData.PolygonArray(r1(ib)).HaiRec Then
                                                                                     SetPolygonPoint(AllData.PolygonArray(r1(ib) + 1), bbx3, bby3, bbz3)
@@ -418,13 +418,13 @@ Partial Friend Class PolygonSplitter
                                                                 SetPolygonPoint(AllData.PolygonArray(r3(ib)), bbx3, bby3, bbz3)
                                                                 If r3(ib) + 1 <= UBound(AllData.PolygonArray) Then
                                                                     Select Case AllData.PolygonArray(r3(ib)).LineID
-                                                                        Case 2402
+                                                                        Case GarroLor.CadLineID.RharID
                                                                             If AllData.PolygonArray(r3(ib) + 1).LineID = GarroLor.CadLineID.RharFs Then
                                                                                 If AllData.PolygonArray(r3(ib) + 1).HaiRec = AllData.PolygonArray(r3(ib)).HaiRec Then
                                                                                     SetPolygonPoint(AllData.PolygonArray(r3(ib) + 1), bbx3, bby3, bbz3)
                                                                                 End If
                                                                             End If
-                                                                        Case 2502
+                                                                        Case GarroLor.CadLineID.RkobID
                                                                             If AllData.PolygonArray(r3(ib) + 1).LineID = GarroLor.CadLineID.RkobFs Then
                                                                                 If AllData.PolygonArray(r3(ib) + 1).HaiRec = AllData.PolygonArray(r3(ib)).HaiRec Then
                                                                                     SetPolygonPoint(AllData.PolygonArray(r3(ib) + 1), bbx3, bby3, bbz3)

@@ -115,9 +115,9 @@ Namespace App.Geometry
 												' means at least one girder. BUI must be 0 to 2, or
 												' the columnIds write fails.
 												Select Case GarroLor.Poly3D.AllData.PolygonArray(connectRec).LineID
-													Case 3002
+													Case GarroLor.CadLineID.ShasID
 														columnIds(connectSide) = connectRec
-													Case 3102
+													Case GarroLor.CadLineID.SharID
 														If connectSide = 1 Then
 															ReDim Preserve startGirders(UBound(startGirders, 1) + 1)
 															startGirders(UBound(startGirders, 1)) = connectRec

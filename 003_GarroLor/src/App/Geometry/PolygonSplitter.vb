@@ -361,23 +361,23 @@ Namespace App.Geometry
                     Dim connects(0) As Polygon3DArrayxStructure.Polygon3DConnect
                     Dim lineId As Integer = Poly3D.AllData.PolygonArray(targets(index)).LineID
                     Select Case lineId
-                        Case 2102
+                        Case CadLineID.FhasID
                             connects = CalcSub.FindFirstSideConnect(targets(index), Poly3D.AllData.PolygonArray(targets(index)))
-                        Case 2202
+                        Case CadLineID.NemaID
                             connects = CalcSub.FindSecondSideConnect(targets(index), Poly3D.AllData.PolygonArray(targets(index)))
-                        Case 2302
+                        Case CadLineID.RhasID
                             connects = CalcSub.BuildConnections(targets(index), Poly3D.AllData.PolygonArray(targets(index)))
-                        Case 3002
+                        Case CadLineID.ShasID
                             connects = CalcSub.GetConnections(targets(index), Poly3D.AllData.PolygonArray(targets(index)), Poly3D.AllData.CChai)
-                        Case 2802
+                        Case CadLineID.RpstID
                             connects = CalcSub.BuildConnects(targets(index), Poly3D.AllData.PolygonArray(targets(index)))
-                        Case 3702
+                        Case CadLineID.SpstID
                             connects = CalcSub.BuildPolygonConnections(targets(index), Poly3D.AllData.PolygonArray(targets(index)), Poly3D.AllData.PPhai, Poly3D.AllData.GGhai, Poly3D.AllData.KOBAhai)
-                        Case 2402
+                        Case CadLineID.RharID
                             connects = CalcSub.GetPolygonConnects(targets(index), Poly3D.AllData.PolygonArray(targets(index)))
-                        Case 3102
+                        Case CadLineID.SharID
                             connects = CalcSub.FindAdjacentPolygonConnects(targets(index), Poly3D.AllData.PolygonArray(targets(index)), Poly3D.AllData.GGhai, Poly3D.AllData.CChai)
-                        Case 2602
+                        Case CadLineID.RkabID
                             ' LineID 2602 is shared by the WWWHAI and XWWHAI files, so the file
                             ' name picks the finder.
                             Select Case Poly3D.AllData.PolygonArray(targets(index)).HaiFile
@@ -386,15 +386,15 @@ Namespace App.Geometry
                                 Case "XWWHAI"
                                     connects = CalcSub.FindConnectedPolygons2(targets(index), Poly3D.AllData.PolygonArray(targets(index)), 0)
                             End Select
-                        Case 3302
+                        Case CadLineID.BracID
                             connects = CalcSub.BuildPolygonConnections(targets(index), Poly3D.AllData.PolygonArray(targets(index)), Poly3D.AllData.BRAThai, Poly3D.AllData.CChai, Poly3D.AllData.PPhai, Poly3D.AllData.GGhai, Poly3D.AllData.KOBAhai)
-                        Case 2502
+                        Case CadLineID.RkobID
                             connects = CalcSub.FindConnectedPolygons(targets(index), Poly3D.AllData.PolygonArray(targets(index)))
-                        Case 3202
+                        Case CadLineID.SkobID
                             connects = CalcSub.FindConnectedPolygons(targets(index), Poly3D.AllData.PolygonArray(targets(index)), Poly3D.AllData.KOBAhai, Poly3D.AllData.GGhai, Poly3D.AllData.CChai, Poly3D.AllData.PPhai)
-                        Case 2702
+                        Case CadLineID.SlabID
                             connects = CalcSub.FindConnectedPolygons2(targets(index), Poly3D.AllData.PolygonArray(targets(index)))
-                        Case 3601
+                        Case CadLineID.SiguID
                             connects = Poly3D.AllData.PolygonArray(targets(index)).Connect
                     End Select
                     ' Connect is replaced by a new array with as many entries as connects. Only

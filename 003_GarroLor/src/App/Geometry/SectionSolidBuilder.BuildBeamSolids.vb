@@ -327,7 +327,7 @@ Partial Friend Class SectionSolidBuilder
                             If pll1 = 1 Or pll1 = 3 Then
 
                                 Select Case GarroLor.Poly3D.AllData.PolygonArray(dd).LineID
-                                    Case 3102, 3202
+                                    Case GarroLor.CadLineID.SharID, GarroLor.CadLineID.SkobID
                                         Continue For
                                 End Select
 

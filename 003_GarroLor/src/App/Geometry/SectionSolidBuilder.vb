@@ -513,10 +513,10 @@ Namespace App.Geometry
                                         ' and 3 are skipped and only faces 2 and 4 are tested.
                                         If BBB = 1 OrElse BBB = 3 Then
                                             Select Case AllData.PolygonArray(ConnectHaiRecNum).LineID
-                                                Case Is = 2402
+                                                Case Is = GarroLor.CadLineID.RharID
                                                     Continue For
 
-                                                Case Is = 2502
+                                                Case Is = GarroLor.CadLineID.RkobID
                                                     Continue For
                                             End Select
 

@@ -310,23 +310,23 @@ Namespace App.Geometry
                 If i <> RsnRE Then
                     Dim flag1 As Boolean = False
                     Select Case Poly3D.AllData.PolygonArray(i).LineID
-                        Case 2402, 2502, 3102, 3202
+                        Case CadLineID.RharID, CadLineID.RkobID, CadLineID.SharID, CadLineID.SkobID
                             Select Case Poly3D.AllData.PolygonArray(i).LineID
-                                Case 2402
+                                Case CadLineID.RharID
                                     Select Case Poly3D.AllData.PolygonArray(i).StaFile
                                         Case "GGGSTA"
                                             FileFormat.GirderGroupSettings = SetDataClass.SetGGGsta(JobData.GGGSTA(Poly3D.AllData.PolygonArray(i).StaRec))
                                         Case "CGGSTA"
                                             FileFormat.GirderGroupSettings = SetDataClass.SetGGGsta(JobData.CGGSTA(Poly3D.AllData.PolygonArray(i).StaRec))
                                     End Select
-                                Case 2502
+                                Case CadLineID.RkobID
                                     Select Case Poly3D.AllData.PolygonArray(i).StaFile
                                         Case "BBBSTA"
                                             FileFormat.GirderGroupSettings = SetDataClass.SetBBBsta(JobData.BBBSTA(Poly3D.AllData.PolygonArray(i).StaRec))
                                         Case "CBBSTA"
                                             FileFormat.GirderGroupSettings = SetDataClass.SetBBBsta(JobData.CBBSTA(Poly3D.AllData.PolygonArray(i).StaRec))
                                     End Select
-                                Case 3102
+                                Case CadLineID.SharID
                                     Select Case Poly3D.AllData.PolygonArray(i).StaFile
                                         Case "GGGSTA"
                                             FileFormat.GirderGroupSettings = SetDataClass.SetGGGsta(JobData.GGGSTA(Poly3D.AllData.PolygonArray(i).StaRec))
@@ -338,7 +338,7 @@ Namespace App.Geometry
                                     ' and 2502 members are never excluded on ST.
                                     If FileFormat.GirderGroupSettings.StageNumber = 3 Then Continue For
 
-                                Case 3202
+                                Case CadLineID.SkobID
                                     Select Case Poly3D.AllData.PolygonArray(i).StaFile
                                         Case "BBBSTA"
                                             FileFormat.GirderGroupSettings = SetDataClass.SetBBBsta(JobData.BBBSTA(Poly3D.AllData.PolygonArray(i).StaRec))
