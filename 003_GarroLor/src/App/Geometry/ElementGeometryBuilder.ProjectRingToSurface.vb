@@ -336,10 +336,10 @@ Partial Friend Class ElementGeometryBuilder
                                     ' Only two opposite faces are built here, 1-2-6-5 and 4-3-7-8,
                                     ' and each is paired with the other to find the depth. The
                                     ' solid therefore needs at least 8 points.
-                                    For aaajj As Integer = 1 To 2
+                                    For side As Integer = 1 To 2
                                         Dim BOOOK(4) As Integer
                                         Dim BOOOKK(4) As Integer
-                                        If aaajj = 1 Then
+                                        If side = 1 Then
                                             BOOOK(1) = 1
                                             BOOOK(2) = 2
                                             BOOOK(3) = 6
@@ -397,7 +397,7 @@ Partial Friend Class ElementGeometryBuilder
                         AllData.PolygonArray(HaiPofcount).Solids(Sd).Points(soind).y, _
                         AllData.PolygonArray(HaiPofcount).Solids(Sd).Points(soind).z)
                                     Next
-                                    For asd As Integer = 1 To 2
+                                    For side As Integer = 1 To 2
                                         ' This is integer division. PointNum = 24 gives two halves
                                         ' of 12, each half serving as the face with the other as
                                         ' its pairing. An odd last point is left out, and each
@@ -406,7 +406,7 @@ Partial Friend Class ElementGeometryBuilder
                                         Dim BOOOK(HalfNum) As Integer
                                         Dim BOOOKK(HalfNum) As Integer
 
-                                        If asd = 1 Then
+                                        If side = 1 Then
                                             For as2 As Integer = 1 To HalfNum
                                                 BOOOK(as2) = as2
                                                 BOOOKK(as2) = as2 + HalfNum
