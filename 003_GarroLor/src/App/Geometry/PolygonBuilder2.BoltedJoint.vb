@@ -640,13 +640,13 @@ Namespace App.Geometry
         ''' </summary>
         Private Shared Function GetKeijyoFlag() As Integer
 
-            Dim avv As Integer = 0
+            Dim result As Integer = 0
             If FileFormat.ColumnCoreSettings.KEIJYO = "0" Then
-                avv = 1
+                result = 1
             Else
-                avv = 0
+                result = 0
             End If
-            Return avv
+            Return result
         End Function
 
         ''' <summary>
