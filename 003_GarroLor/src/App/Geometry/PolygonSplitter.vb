@@ -341,7 +341,7 @@ Namespace App.Geometry
 
         ''' <summary>
         ''' Rebuilds the Connect array of every target polygon from the finder that matches its
-        ''' LineID. It runs only when MemberFlags.Enabled(0) is set; otherwise the existing Connect
+        ''' LineID. It runs only when MemberFlags.ConnectFlags(0) is set; otherwise the existing Connect
         ''' data is left as it is. targets is passed ByRef, so any entries appended to it here are
         ''' seen by the caller.
         ''' </summary>
