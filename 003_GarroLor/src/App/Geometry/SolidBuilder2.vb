@@ -219,7 +219,7 @@ Partial Friend Class SolidBuilder2
     End Function
 
     ''' <summary>
-    ''' Same output as CreatePolygons, but the records are split into contiguous ranges that run in
+    ''' Same output as BuildPolygonArray, but the records are split into contiguous ranges that run in
     ''' parallel. Each range works on its own copy of the record and model data.
     ''' </summary>
     Friend Shared Function CreatePolygonsParallel() As FileFormat.Polygon3DArrayxStructure()
