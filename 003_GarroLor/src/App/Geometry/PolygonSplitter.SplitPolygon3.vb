@@ -47,7 +47,7 @@ Partial Friend Class PolygonSplitter
                     Dim Py As Double(,) = New Double(0, 0) {}
                     Dim Pz As Double(,) = New Double(0, 0) {}
 
-                    ' Loads the record whose GroupId7 matches this polygon's HaiRec into the
+                    ' Loads the record whose GID matches this polygon's HaiRec into the
                     ' shared FileFormat.KobanHatch. The node IDs, Fugo, AutoFlags and Sigu used
                     ' below all come from it.
                     For i As Integer = 1 To UBound(Poly3D.AllData.KOBAhai)
