@@ -53,7 +53,7 @@ Partial Friend Class PolygonSplitter
                     Dim polyY(0, 0) As Double
                     Dim polyZ(0, 0) As Double
 
-                    ' This finds the KobHais record whose GID matches poly.HaiRec. If none
+                    ' This finds the KOBAhai record whose GID matches poly.HaiRec. If none
                     ' matches, FileFormat.KobanHatch keeps the value it held before this call.
                     For k As Integer = 1 To UBound(Poly3D.AllData.KOBAhai)
                         If Poly3D.AllData.KOBAhai(k).GID = poly.HaiRec Then
