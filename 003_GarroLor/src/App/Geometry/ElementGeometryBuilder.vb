@@ -99,18 +99,18 @@ Namespace App.Geometry
                 If staRec = 0 Then Continue For
 
                 Dim body As New FileFormat.Polygon3DArrayxStructure With {
-                        .LineID = 2602, .HaiFile = wallFile, .HaiRec = gid, .StaFile = staFile, .StaRec = staRec,
+                        .LineID = CadLineID.RkabID, .HaiFile = wallFile, .HaiRec = gid, .StaFile = staFile, .StaRec = staRec,
                         .JointId = 2601, .FgoName = memberCode, .Buzai1 = FileFormat.WebWallSettings.UpperLength,
                         .GUID = guid, .FloorFrom = floorFrom, .FloorTo = floorTo}
                 Dim frame As New FileFormat.Polygon3DArrayxStructure With {
-                        .LineID = 2605, .HaiFile = wallFile, .HaiRec = gid, .StaFile = staFile, .StaRec = staRec,
+                        .LineID = CadLineID.RkabFs, .HaiFile = wallFile, .HaiRec = gid, .StaFile = staFile, .StaRec = staRec,
                         .JointId = 2601, .FgoName = memberCode, .Buzai1 = FileFormat.WebWallSettings.UpperLength + leftWidth + rightWidth,
                         .GUID = guid, .FloorFrom = floorFrom, .FloorTo = floorTo}
                 ' One slot per opening; TryBuildSolids sets the mark, record and GUID of each.
                 Dim openings(openCount) As FileFormat.Polygon3DArrayxStructure
                 For i As Integer = 0 To openCount
                     openings(i) = New FileFormat.Polygon3DArrayxStructure With {
-                        .LineID = 2652, .HaiFile = openFile, .StaFile = staFile, .StaRec = staRec,
+                        .LineID = CadLineID.RkaiID, .HaiFile = openFile, .StaFile = staFile, .StaRec = staRec,
                         .JointId = 2651, .FloorFrom = floorFrom, .FloorTo = floorTo}
                 Next
 

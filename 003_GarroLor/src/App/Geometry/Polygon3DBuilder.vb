@@ -76,7 +76,7 @@ Namespace App.Geometry
 
 #Region "水平方向の図面を作成"
                     Dim Hai As New FileFormat.Polygon3DArrayxStructure With {
-                            .LineID = 2002, .HaiFile = "FFFHAI", .HaiRec = FrameFormHatch.GID,
+                            .LineID = CadLineID.KisoID, .HaiFile = "FFFHAI", .HaiRec = FrameFormHatch.GID,
                             .StaFile = "FFFSTA", .StaRec = StaRec, .JointId = 2001, .FgoName = prm,
                             .Buzai1 = FrameFormSettings.BB1, .Buzai2 = FrameFormSettings.BB2,
                             .GUID = FrameFormHatch.GUID, .ShapeType = get_Shape(), .FloorFrom = Z1
@@ -85,7 +85,7 @@ Namespace App.Geometry
                     ' Worked numbers: BB1 = 1000 with LW = RW = 100 gives Buzai1 1200 here. With
                     ' InnerMargin 50, Yaku gets 1300, and with OuterMargin 50, W also gets 1300.
                     Dim HaiAndYaku As New FileFormat.Polygon3DArrayxStructure With {
-                            .LineID = 2005, .HaiFile = "FFFHAI", .HaiRec = FrameFormHatch.GID,
+                            .LineID = CadLineID.KisoFs, .HaiFile = "FFFHAI", .HaiRec = FrameFormHatch.GID,
                             .StaFile = "FFFSTA", .StaRec = StaRec, .JointId = 2001, .FgoName = prm,
                             .Buzai1 = FrameFormSettings.BB1 + FrameFormHatch.Fks.LW + FrameFormHatch.Fks.RW,
                             .Buzai2 = FrameFormSettings.BB2 + FrameFormHatch.Fks.DW + FrameFormHatch.Fks.UW,
@@ -93,7 +93,7 @@ Namespace App.Geometry
                         }
 
                     Dim Yaku As New FileFormat.Polygon3DArrayxStructure With {
-                            .LineID = 901, .HaiFile = "FFFHAI", .HaiRec = FrameFormHatch.GID,
+                            .LineID = CadLineID.SuteID, .HaiFile = "FFFHAI", .HaiRec = FrameFormHatch.GID,
                             .StaFile = "FFFSTA", .StaRec = StaRec, .JointId = 0, .FgoName = "",
                             .Buzai1 = FrameFormSettings.BB1 + FrameFormHatch.Fks.LW + FrameFormHatch.Fks.RW + InnerMargin * 2,
                             .Buzai2 = FrameFormSettings.BB2 + FrameFormHatch.Fks.DW + FrameFormHatch.Fks.UW + InnerMargin * 2,
@@ -101,7 +101,7 @@ Namespace App.Geometry
                         }
 
                     Dim W As New FileFormat.Polygon3DArrayxStructure With {
-                            .LineID = 951, .HaiFile = "FFFHAI", .HaiRec = FrameFormHatch.GID,
+                            .LineID = CadLineID.GuriID, .HaiFile = "FFFHAI", .HaiRec = FrameFormHatch.GID,
                             .StaFile = "FFFSTA", .StaRec = StaRec, .JointId = 0, .FgoName = "",
                             .Buzai1 = FrameFormSettings.BB1 + FrameFormHatch.Fks.LW + FrameFormHatch.Fks.RW + OuterMargin * 2,
                             .Buzai2 = FrameFormSettings.BB2 + FrameFormHatch.Fks.DW + FrameFormHatch.Fks.UW + OuterMargin * 2,
@@ -111,7 +111,7 @@ Namespace App.Geometry
                     ' CreateShapeData replaces Buzai1 with the base level. ShapeType is always 1
                     ' here, whatever the footing type.
                     Dim KAll As New FileFormat.Polygon3DArrayxStructure With {
-                            .LineID = 2052, .HaiFile = "FFFHAI", .HaiRec = FrameFormHatch.GID,
+                            .LineID = CadLineID.KuiID, .HaiFile = "FFFHAI", .HaiRec = FrameFormHatch.GID,
                             .StaFile = "FFFSTA", .StaRec = StaRec, .JointId = 0, .FgoName = "",
                             .Buzai1 = 0, .Buzai2 = 0,
                             .GUID = FrameFormHatch.GUID, .ShapeType = 1, .FloorFrom = Z1

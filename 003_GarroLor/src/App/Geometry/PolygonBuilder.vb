@@ -254,7 +254,7 @@ Namespace App.Geometry
                                         End If
                                     Next idx
                                     polygon = New FileFormat.Polygon3DArrayxStructure With {
-                                        .LineID = 3601,
+                                        .LineID = CadLineID.SiguID,
                                         .HaiFile = "CCCHAI",
                                         .HaiRec = FileFormat.ColumnCoreHatch.GroupId3,
                                         .StaFile = "SCSGD",

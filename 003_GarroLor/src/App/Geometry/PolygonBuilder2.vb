@@ -62,7 +62,7 @@ Partial Friend Class PolygonBuilder2
             ' This method has no joint branch, so an ST of 2 produces nothing for the record.
             If GarroLor.FileFormat.ColumnCoreSettings.ST <> 2 Then
                 Dim chaiSolid As New GarroLor.FileFormat.Polygon3DArrayxStructure With {
-                        .LineID = 2102,
+                        .LineID = GarroLor.CadLineID.FhasID,
                         .HaiFile = "FCCHAI",
                         .HaiRec = GarroLor.FileFormat.FoundationCoreHatch.GID,
                         .StaFile = "FCCSTA",
@@ -79,7 +79,7 @@ Partial Friend Class PolygonBuilder2
                 ' LW = 100 and RW = 100 give Buzai1 = 800, and Buzai2 is built the same way from
                 ' DY, DW and UW.
                 Dim chaiWaku As New GarroLor.FileFormat.Polygon3DArrayxStructure With {
-                        .LineID = 2105,
+                        .LineID = GarroLor.CadLineID.FhasFs,
                         .HaiFile = "FCCHAI",
                         .HaiRec = GarroLor.FileFormat.FoundationCoreHatch.GID,
                         .StaFile = "FCCSTA",
@@ -173,7 +173,7 @@ Partial Friend Class PolygonBuilder2
             If pStaID = 0 Then Continue For
             If GarroLor.FileFormat.ColumnCoreSettings.ST <> 2 Then
                 Dim chaiSolid As New GarroLor.FileFormat.Polygon3DArrayxStructure With {
-                        .LineID = 2302,
+                        .LineID = GarroLor.CadLineID.RhasID,
                         .HaiFile = "CCCHAI",
                         .HaiRec = GarroLor.FileFormat.ColumnCoreHatch.GroupId3,
                         .StaFile = "CCCSTA",
@@ -187,7 +187,7 @@ Partial Friend Class PolygonBuilder2
                         .FloorFrom = pZ,
                         .FloorTo = nZ}
                 Dim chaiWaku As New GarroLor.FileFormat.Polygon3DArrayxStructure With {
-                        .LineID = 2305,
+                        .LineID = GarroLor.CadLineID.RhasFs,
                         .HaiFile = "CCCHAI",
                         .HaiRec = GarroLor.FileFormat.ColumnCoreHatch.GroupId3,
                         .StaFile = "CCCSTA",
@@ -230,7 +230,7 @@ Partial Friend Class PolygonBuilder2
                 ' holds a file name only if this lookup sets one.
                 bplStaID = GarroLor.SetDataClass.SetBPLstaData(pNID, pFugo, bplFile)
                 Dim chaiCBP2E As New GarroLor.FileFormat.Polygon3DArrayxStructure With {
-                        .LineID = 3002,
+                        .LineID = GarroLor.CadLineID.ShasID,
                         .HaiFile = "CCCHAI",
                         .HaiRec = GarroLor.FileFormat.ColumnCoreHatch.GroupId3,
                         .StaFile = "CCCSTA",
@@ -242,7 +242,7 @@ Partial Friend Class PolygonBuilder2
                         .FloorFrom = pZ,
                         .FloorTo = nZ}
                 Dim chaiCJJ2E As New GarroLor.FileFormat.Polygon3DArrayxStructure With {
-                        .LineID = 3501,
+                        .LineID = GarroLor.CadLineID.TugPID,
                         .HaiFile = "CCCHAI",
                         .HaiRec = GarroLor.FileFormat.ColumnCoreHatch.GroupId3,
                         .StaFile = "CJJSTA",
@@ -253,7 +253,7 @@ Partial Friend Class PolygonBuilder2
                         .FloorFrom = pZ,
                         .FloorTo = nZ}
                 Dim chaiCJJ1E As New GarroLor.FileFormat.Polygon3DArrayxStructure With {
-                        .LineID = 3551,
+                        .LineID = GarroLor.CadLineID.TugBID,
                         .HaiFile = "CCCHAI",
                         .HaiRec = GarroLor.FileFormat.ColumnCoreHatch.GroupId3,
                         .StaFile = "CJJSTA",
@@ -264,7 +264,7 @@ Partial Friend Class PolygonBuilder2
                         .FloorFrom = pZ,
                         .FloorTo = nZ}
                 Dim chaiBPL2E As New GarroLor.FileFormat.Polygon3DArrayxStructure With {
-                        .LineID = 3401,
+                        .LineID = GarroLor.CadLineID.BplPID,
                         .HaiFile = "BPLHAI",
                         .HaiRec = GarroLor.FileFormat.ColumnCoreHatch.GroupId3,
                         .StaFile = bplFile,
@@ -275,7 +275,7 @@ Partial Friend Class PolygonBuilder2
                         .FloorFrom = pZ,
                         .FloorTo = nZ}
                 Dim chaiBPL1E As New GarroLor.FileFormat.Polygon3DArrayxStructure With {
-                        .LineID = 3403,
+                        .LineID = GarroLor.CadLineID.BplBID,
                         .HaiFile = "BPLHAI",
                         .HaiRec = GarroLor.FileFormat.ColumnCoreHatch.GroupId3,
                         .StaFile = bplFile,
@@ -391,7 +391,7 @@ Partial Friend Class PolygonBuilder2
             GarroLor.FileFormat.ColumnCoreHatch = GarroLor.SetDataClass.SetCCChai(GarroLor.FileFormat.PilePlanHatch)
             If GarroLor.FileFormat.ColumnCoreSettings.ST <> 2 Then
                 Dim pipeSolid As New GarroLor.FileFormat.Polygon3DArrayxStructure With {
-                        .LineID = 2802,
+                        .LineID = GarroLor.CadLineID.RpstID,
                         .HaiFile = "PPPHAI",
                         .HaiRec = GarroLor.FileFormat.PilePlanHatch.GID,
                         .StaFile = "PPPSTA",
@@ -426,7 +426,7 @@ Partial Friend Class PolygonBuilder2
                 GarroLor.FileFormat.BasePlateSettings = New GarroLor.FileFormat.BPLSTAxStructure
                 GarroLor.FileFormat.ColumnBasePlateSettings = New GarroLor.FileFormat.CBPSTAxStructure
                 Dim chaiCBP2E As New GarroLor.FileFormat.Polygon3DArrayxStructure With {
-                        .LineID = 3702,
+                        .LineID = GarroLor.CadLineID.SpstID,
                         .HaiFile = "PPPHAI",
                         .HaiRec = GarroLor.FileFormat.PilePlanHatch.GID,
                         .StaFile = "PPPSTA",

@@ -87,7 +87,7 @@ Namespace App.Geometry
                                             Dim P3DArraySrc2 As New Polygon3DArrayxStructure
 
                                             With P3DArraySrc
-                                                .LineID = 2502
+                                                .LineID = GarroLor.CadLineID.RkobID
                                                 .HaiFile = "KOBAHAI"
                                                 .HaiRec = KobanHatch.GID
                                                 .StaFile = bbbFile
@@ -102,7 +102,7 @@ Namespace App.Geometry
                                                 .FloorTo = strKaiso2
                                             End With
                                             With P3DArraySrc2
-                                                .LineID = 2505
+                                                .LineID = GarroLor.CadLineID.RkobFs
                                                 .HaiFile = "KOBAHAI"
                                                 .HaiRec = KobanHatch.GID
                                                 .StaFile = bbbFile
@@ -145,7 +145,7 @@ Namespace App.Geometry
                                             Dim P3DArray As New Polygon3DArrayxStructure
 
                                             With P3DArray
-                                                .LineID = 3202
+                                                .LineID = GarroLor.CadLineID.SkobID
                                                 .HaiFile = "KOBAHAI"
                                                 .HaiRec = KobanHatch.GID
                                                 .StaFile = bbbFile

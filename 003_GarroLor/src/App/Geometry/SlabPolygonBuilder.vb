@@ -130,7 +130,7 @@ Namespace App.Geometry
 
                         ' Body solid. Buzai1 holds the slab thickness ATU; Buzai2 becomes HN1ATU
                         ' later only if a haunch is built.
-                        solidwk1.LineID = 2702
+                        solidwk1.LineID = CadLineID.SlabID
                         solidwk1.HaiFile = "SLABHAI"
                         solidwk1.HaiRec = FileFormat.SLABH.GID
                         solidwk1.StaFile = StaFile
@@ -147,7 +147,7 @@ Namespace App.Geometry
                         Dim solidwk2 As FileFormat.Polygon3DArrayxStructure
                         solidwk2 = New FileFormat.Polygon3DArrayxStructure
 
-                        solidwk2.LineID = 2705
+                        solidwk2.LineID = CadLineID.SlabFs
                         solidwk2.HaiFile = "SLABHAI"
                         solidwk2.HaiRec = FileFormat.SLABH.GID
                         solidwk2.StaFile = StaFile

@@ -63,7 +63,7 @@ Partial Friend Class SolidBuilder
             End If
 
             Dim polygon As New FileFormat.Polygon3DArrayxStructure
-            polygon.LineID = 3302
+            polygon.LineID = CadLineID.BracID
             polygon.HaiFile = "BRACHAI"
             polygon.HaiRec = FileFormat.BRATH.GID
             polygon.StaFile = "BRACSTA"

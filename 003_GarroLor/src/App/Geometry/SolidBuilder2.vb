@@ -62,7 +62,7 @@ Partial Friend Class SolidBuilder2
                             If FileFormat.GirderGroupSettings.StageNumber <> 2 Then
                                 Dim girderPoly As New FileFormat.Polygon3DArrayxStructure
 
-                                girderPoly.LineID = 2402
+                                girderPoly.LineID = CadLineID.RharID
                                 girderPoly.HaiFile = "GGGHAI"
                                 girderPoly.HaiRec = FileFormat.GirderGroupHatch.GroupId6
                                 girderPoly.StaFile = staFile
@@ -79,7 +79,7 @@ Partial Friend Class SolidBuilder2
 
                                 Dim sleevePoly As New FileFormat.Polygon3DArrayxStructure
 
-                                sleevePoly.LineID = 2405
+                                sleevePoly.LineID = CadLineID.RharFs
                                 sleevePoly.HaiFile = "GGGHAI"
                                 sleevePoly.HaiRec = FileFormat.GirderGroupHatch.GroupId6
                                 sleevePoly.StaFile = staFile
@@ -127,7 +127,7 @@ Partial Friend Class SolidBuilder2
                             If FileFormat.GirderGroupSettings.StageNumber <> 1 Then
                                 Dim finishPoly As New FileFormat.Polygon3DArrayxStructure
 
-                                finishPoly.LineID = 3102
+                                finishPoly.LineID = CadLineID.SharID
                                 finishPoly.HaiFile = "GGGHAI"
                                 finishPoly.HaiRec = FileFormat.GirderGroupHatch.GroupId6
                                 finishPoly.StaFile = staFile
@@ -142,7 +142,7 @@ Partial Friend Class SolidBuilder2
 
                                 Dim frameFirstPoly As New FileFormat.Polygon3DArrayxStructure
 
-                                frameFirstPoly.LineID = 3501
+                                frameFirstPoly.LineID = CadLineID.TugPID
                                 frameFirstPoly.HaiFile = "GGGHAI"
                                 frameFirstPoly.HaiRec = FileFormat.GirderGroupHatch.GroupId6
                                 ' Frame polygons point at the fixed GJJSTA file with no record
@@ -158,7 +158,7 @@ Partial Friend Class SolidBuilder2
 
                                 Dim frameSecondPoly As New FileFormat.Polygon3DArrayxStructure
 
-                                frameSecondPoly.LineID = 3551
+                                frameSecondPoly.LineID = CadLineID.TugBID
                                 frameSecondPoly.HaiFile = "GGGHAI"
                                 frameSecondPoly.HaiRec = FileFormat.GirderGroupHatch.GroupId6
                                 frameSecondPoly.StaFile = "GJJSTA"

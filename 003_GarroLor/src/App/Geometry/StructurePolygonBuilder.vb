@@ -62,7 +62,7 @@ Namespace App.Geometry
 
                     'Polygon3DArrayStructureに節点情報を出力
                     Dim pa1 As New Polygon3DArrayxStructure With {
-                                       .LineID = 2202,
+                                       .LineID = CadLineID.NemaID,
                                        .HaiFile = "NNNHAI", ' 配置ファイル名
                                        .HaiRec = NodeNameHatch.GID, ' 配置キー
                                        .StaFile = "NNNSTA", '断面ファイル名
@@ -78,7 +78,7 @@ Namespace App.Geometry
                     ' The outer shell adds the attachment widths on each side. For example, DX
                     ' 600, LW 50 and RW 50 give a width of 700.
                     Dim pa2 As New Polygon3DArrayxStructure With {
-                                       .LineID = 2205,
+                                       .LineID = CadLineID.NemaFs,
                                        .HaiFile = "NNNHAI", ' 配置ファイル名
                                        .HaiRec = NodeNameHatch.GID, ' 配置キー
                                        .StaFile = "NNNSTA", '断面ファイル名
