@@ -211,7 +211,7 @@ Partial Friend Class PolygonSplitter
                                             connectEnd = polygon.Connect(i).BUI
                                             lineId = Poly3D.AllData.PolygonArray(connectRec).LineID
 
-                                            If lineId = 2402 Then
+                                            If lineId = CadLineID.RharID Then
                                                 If connectEnd = 1 Then 'i端に接続するとき
                                                     ReDim Preserve startConnects(UBound(startConnects, 1) + 1)
                                                     startConnects(UBound(startConnects, 1)) = connectRec

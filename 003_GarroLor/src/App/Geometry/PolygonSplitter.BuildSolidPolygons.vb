@@ -173,7 +173,7 @@ Partial Friend Class PolygonSplitter
                                         connectIndex = polygon.Connect(connectNo).ConnectHaiRec
                                         connectPart = polygon.Connect(connectNo).BUI
                                         lineId = Poly3D.AllData.PolygonArray(connectIndex).LineID
-                                        If lineId = 3102 Then
+                                        If lineId = CadLineID.SharID Then
                                             If connectPart = 1 Then
                                                 '始点にある
                                                 ReDim Preserve startColumns(UBound(startColumns) + 1)

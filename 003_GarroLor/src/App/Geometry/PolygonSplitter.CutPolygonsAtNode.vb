@@ -112,7 +112,7 @@ Partial Friend Class PolygonSplitter
                                             Dim connectRec As Integer = poly.Connect(ci).ConnectHaiRec
                                             Dim connectSide As Integer = poly.Connect(ci).BUI
                                             Dim lineNo As Integer = Poly3D.AllData.PolygonArray(connectRec).LineID
-                                            If lineNo = 3202 Then
+                                            If lineNo = CadLineID.SkobID Then
                                                 If connectSide = 1 Then
                                                     ReDim Preserve startConnects(UBound(startConnects) + 1)
                                                     startConnects(UBound(startConnects)) = connectRec

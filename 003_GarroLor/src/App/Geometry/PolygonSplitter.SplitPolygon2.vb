@@ -105,7 +105,7 @@ Friend Partial Class PolygonSplitter
                                             ' ConnectHaiRec is used directly as an index into
                                             ' PolygonArray.
                                             lineId = Poly3D.AllData.PolygonArray(connRec).LineID
-                                            If lineId = 2502 Then
+                                            If lineId = CadLineID.RkobID Then
                                                 If connSide = 1 Then
                                                     ReDim Preserve startList(UBound(startList) + 1) : startList(UBound(startList)) = connRec
                                                 End If

@@ -153,7 +153,7 @@ Partial Friend Class PolygonSplitter
                                             connectRec = polygon.Connect(connectIndex).ConnectHaiRec
                                             connectSide = polygon.Connect(connectIndex).BUI
                                             lineId = Poly3D.AllData.PolygonArray(connectRec).LineID
-                                            If lineId = 2402 Then
+                                            If lineId = CadLineID.RharID Then
                                                 If connectSide = 1 Then
                                                     ReDim Preserve startMembers(UBound(startMembers) + 1) : startMembers(UBound(startMembers)) = connectRec
                                                 End If
