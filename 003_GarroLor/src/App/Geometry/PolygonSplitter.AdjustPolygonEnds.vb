@@ -45,7 +45,7 @@ Partial Friend Class PolygonSplitter
         result = Nothing
         count = 0
 
-        ' Without adj(5) nothing is changed or merged, and the function returns Nothing.
+        ' Without ConnectFlags(5) nothing is changed or merged, and the function returns Nothing.
         If Poly3D.MemberFlags.ConnectFlags(5) Then
             'オフセットした場合
 
@@ -211,7 +211,7 @@ Partial Friend Class PolygonSplitter
                                             connectEnd = polygon.Connect(i).BUI
                                             lineId = Poly3D.AllData.PolygonArray(connectRec).LineID
 
-                                            If lineId = 2402 Then
+                                            If lineId = CadLineID.RharID Then
                                                 If connectEnd = 1 Then 'i端に接続するとき
                                                     ReDim Preserve startConnects(UBound(startConnects, 1) + 1)
                                                     startConnects(UBound(startConnects, 1)) = connectRec

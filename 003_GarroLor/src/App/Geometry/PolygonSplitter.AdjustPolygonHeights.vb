@@ -15,7 +15,7 @@ Partial Friend Class PolygonSplitter
 		Dim p1 As FileFormat.Polygon3DArrayxStructure()
 		Dim flgUpdateChk As Boolean
 
-		' All work, including the merge at the end, runs only when adj(1) is True; otherwise p1 is
+		' All work, including the merge at the end, runs only when ConnectFlags(1) is True; otherwise p1 is
 		' never allocated and Nothing is returned.
 		If Poly3D.MemberFlags.ConnectFlags(1) = True Then 	' 三次元配管展開図・平面形状単位を利用した場合にのみ実行する
 		' Slot 0 is left unused and results fill from index 1, so the array can hold one entry per
@@ -66,11 +66,11 @@ Partial Friend Class PolygonSplitter
 					spAstUp = 0 : spALft = 0 : spARgt = 0
 					For i As Integer = 1 To UBound(poly.Connect)
 						Select Case Poly3D.AllData.PolygonArray(poly.Connect(i).ConnectHaiRec).LineID
-							Case 2002			' 鋼管(上面)			2002
+							Case CadLineID.KisoID			' 鋼管(上面)			2002
 								spAstUp = poly.Connect(i).ConnectHaiRec
-							Case 2402			' 鋼管(左側)			2402
+							Case CadLineID.RharID			' 鋼管(左側)			2402
 								spALft = poly.Connect(i).ConnectHaiRec
-							Case 2702			' 鋼管(右側)			2702
+							Case CadLineID.SlabID			' 鋼管(右側)			2702
 								spARgt = poly.Connect(i).ConnectHaiRec
 						End Select
 					Next i
@@ -113,7 +113,7 @@ Partial Friend Class PolygonSplitter
 						If spAstUp = 0 And poly.FloorFrom > 1 And poly.FloorTo > 1 Then
 							For i As Integer = 1 To UBound(Poly3D.AllData.PolygonArray)
 								If Poly3D.AllData.PolygonArray(i).HaiFile = "CCCHAI" And _
-									Poly3D.AllData.PolygonArray(i).LineID = 2302 AndAlso _
+									Poly3D.AllData.PolygonArray(i).LineID = CadLineID.RhasID AndAlso _
 									Poly3D.AllData.PolygonArray(i).FloorTo = poly.FloorFrom Then
 
 									For j As Integer = 1 To UBound(Poly3D.AllData.CChai)

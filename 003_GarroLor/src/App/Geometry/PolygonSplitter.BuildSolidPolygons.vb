@@ -173,7 +173,7 @@ Partial Friend Class PolygonSplitter
                                         connectIndex = polygon.Connect(connectNo).ConnectHaiRec
                                         connectPart = polygon.Connect(connectNo).BUI
                                         lineId = Poly3D.AllData.PolygonArray(connectIndex).LineID
-                                        If lineId = 3102 Then
+                                        If lineId = CadLineID.SharID Then
                                             If connectPart = 1 Then
                                                 '始点にある
                                                 ReDim Preserve startColumns(UBound(startColumns) + 1)
@@ -739,7 +739,7 @@ Partial Friend Class PolygonSplitter
             ' result holds only the empty slot 0.
             Poly3D.MergePolygonsIntoModel(result)
         End If
-        ' With adj(6) off, result is still Nothing here and MergePolygonsIntoModel has not been
+        ' With ConnectFlags(6) off, result is still Nothing here and MergePolygonsIntoModel has not been
         ' called.
         Return result
     End Function

@@ -72,9 +72,9 @@ Namespace App.Geometry
                                 For connNo As Integer = 1 To UBound(polygon.Connect)
                                     Dim connectRec As Integer = polygon.Connect(connNo).ConnectHaiRec
                                     Select Case Poly3D.AllData.PolygonArray(connectRec).LineID
-                                        Case 2002 : index2002 = connectRec
-                                        Case 2102 : index2102 = connectRec
-                                        Case 2402 : index2402 = connectRec
+                                        Case CadLineID.KisoID : index2002 = connectRec
+                                        Case CadLineID.FhasID : index2102 = connectRec
+                                        Case CadLineID.RharID : index2402 = connectRec
                                     End Select
                                 Next connNo
 
@@ -273,7 +273,7 @@ Namespace App.Geometry
                                     ' still cut and returned.
                                     For polyNo As Integer = 1 To Poly3D.PolygonCount
                                         If Poly3D.AllData.PolygonArray(polyNo).HaiFile = "CCCHAI" AndAlso
-                                           Poly3D.AllData.PolygonArray(polyNo).LineID = 2302 Then
+                                           Poly3D.AllData.PolygonArray(polyNo).LineID = CadLineID.RhasID Then
                                             For linkNo As Integer = 1 To UBound(Poly3D.AllData.PolygonArray(polyNo).Connect)
                                                 If Poly3D.AllData.PolygonArray(polyNo).Connect(linkNo).BUI = 2 AndAlso
                                                    Poly3D.AllData.PolygonArray(polyNo).Connect(linkNo).ConnectHaiRec = index2002 Then

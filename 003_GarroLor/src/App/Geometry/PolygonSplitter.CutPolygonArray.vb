@@ -10,7 +10,7 @@ Namespace App.Geometry
         ''' <summary>
         ''' Trims the start and/or end of polygon polygonNo to the nearest face of the column
         ''' (LineID 3002) or stud (LineID 3702) joined at that end. polygon3d is changed in place.
-        ''' When adj(12) is off, the result is Nothing. Otherwise the result is a 1-based array,
+        ''' When ConnectFlags(12) is off, the result is Nothing. Otherwise the result is a 1-based array,
         ''' with slot 0 never filled, and it is merged into the model before returning.
         ''' </summary>
         Private Shared Function CutPolygonArray(ByVal polygonNo As Integer, ByRef polygon3d As FileFormat.Polygon3DArrayxStructure, ByVal targetNos() As Integer, ByVal cutNos() As Integer, ByVal jointNos() As Integer) As FileFormat.Polygon3DArrayxStructure()
@@ -116,7 +116,7 @@ Namespace App.Geometry
                         ' ignored.
                         Dim lineCode As Integer = Poly3D.AllData.PolygonArray(connHaiRec).LineID
 
-                        If lineCode <> 3002 AndAlso lineCode <> 3702 Then
+                        If lineCode <> CadLineID.ShasID AndAlso lineCode <> CadLineID.SpstID Then
                             Continue For
                         End If
 
@@ -171,7 +171,7 @@ Namespace App.Geometry
                             ' Both branches load the column's or stud's base and top nodes and
                             ' settings into shared fields. A missing node skips only this end.
                             Select Case Poly3D.AllData.PolygonArray(tuchiHoriID).LineID
-                                Case 3002
+                                Case CadLineID.ShasID
                                     For k As Integer = 1 To UBound(Poly3D.AllData.CChai)
                                         If Poly3D.AllData.CChai(k).GroupId3 = Poly3D.AllData.PolygonArray(tuchiHoriID).HaiRec Then
 
@@ -192,7 +192,7 @@ Namespace App.Geometry
                                     ' Columns and studs both write ColumnCoreSettings, so the last
                                     ' one loaded wins.
                                     FileFormat.ColumnCoreSettings = JobData.CCCSTA(Poly3D.AllData.PolygonArray(tuchiHoriID).StaRec).Clone
-                                Case 3702
+                                Case CadLineID.SpstID
                                     For k As Integer = 1 To UBound(Poly3D.AllData.PPhai)
                                         If Poly3D.AllData.PPhai(k).GID = Poly3D.AllData.PolygonArray(tuchiHoriID).HaiRec Then
                                             FileFormat.PilePlanHatch = SetDataClass.SetPPPhai(Poly3D.AllData.PPhai(k))

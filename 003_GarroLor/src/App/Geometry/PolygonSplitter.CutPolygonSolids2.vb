@@ -7,7 +7,7 @@ Namespace App.Geometry
 Partial Class PolygonSplitter
         ''' <summary>
         ''' Trims the solids of the pile polygon at the planes of the members joined to its bottom and top. It
-        ''' runs only when MemberFlags.adj(14) is set; otherwise it returns Nothing and leaves polygon
+        ''' runs only when MemberFlags.ConnectFlags(14) is set; otherwise it returns Nothing and leaves polygon
         ''' alone. polygon is ByRef, so its solid points are moved in place as well as copied into the
         ''' result. Results start at index 1 and index 0 is unused, so a pile that was not cut
         ''' yields a one-element array.
@@ -97,9 +97,9 @@ Partial Class PolygonSplitter
                             ' Codes 2002 and 2102 match but add nothing, so only the member joints
                             ' 3102 and 3202 affect the cut.
                             Select Case AllData.PolygonArray(polygon.Connect(c1).ConnectHaiRec).LineID
-                                Case 2002 '杭-杭:継手
-                                Case 2102 '杭-杭:仕口
-                                Case 3102 '杭-梁:仕口
+                                Case CadLineID.KisoID '杭-杭:継手
+                                Case CadLineID.FhasID '杭-杭:仕口
+                                Case CadLineID.SharID '杭-梁:仕口
                                     ' For both member codes, BUI 1 joints go to UnderT and feed
                                     ' the top cut, and BUI 2 joints go to UnderB and feed the
                                     ' bottom cut.
@@ -112,7 +112,7 @@ Partial Class PolygonSplitter
                                         ReDim Preserve UnderB(UBound(UnderB, 1) + 1)
                                         UnderB(UBound(UnderB, 1)) = polygon.Connect(c1).ConnectHaiRec
                                     End If
-                                Case 3202 '梁-杭:仕口
+                                Case CadLineID.SkobID '梁-杭:仕口
                                     If polygon.Connect(c1).BUI = 1 Then '下仕口
                                         '位置に関わらずとして仮設定
                                         ReDim Preserve UnderT(UBound(UnderT, 1) + 1)

@@ -18,7 +18,7 @@ Partial Friend Class PolygonSplitter
     ''' Trims the start and end solids of polygon index against the nearest face of its connecting
     ''' members' boxes. poly is edited in place. The result is 1-based and holds one copy of poly
     ''' only when at least one side was cut; slot 0 is never filled. Nothing is returned when
-    ''' MemberFlags.adj(12) is off.
+    ''' MemberFlags.ConnectFlags(12) is off.
     ''' </summary>
     Private Shared Function CutPolygonsAtNode(ByVal index As Integer, ByRef poly As Polygon3DArrayxStructure, ByVal targetIndexes() As Integer, ByVal startLinks() As Integer, ByVal endLinks() As Integer) As Polygon3DArrayxStructure()
         Dim startNodeX As Integer, startNodeY As Integer, startNodeZ As Integer
@@ -53,7 +53,7 @@ Partial Friend Class PolygonSplitter
                     Dim polyY(0, 0) As Double
                     Dim polyZ(0, 0) As Double
 
-                    ' This finds the KobHais record whose GroupId7 matches poly.HaiRec. If none
+                    ' This finds the KOBAhai record whose GID matches poly.HaiRec. If none
                     ' matches, FileFormat.KobanHatch keeps the value it held before this call.
                     For k As Integer = 1 To UBound(Poly3D.AllData.KOBAhai)
                         If Poly3D.AllData.KOBAhai(k).GID = poly.HaiRec Then
@@ -112,7 +112,7 @@ Partial Friend Class PolygonSplitter
                                             Dim connectRec As Integer = poly.Connect(ci).ConnectHaiRec
                                             Dim connectSide As Integer = poly.Connect(ci).BUI
                                             Dim lineNo As Integer = Poly3D.AllData.PolygonArray(connectRec).LineID
-                                            If lineNo = 3202 Then
+                                            If lineNo = CadLineID.SkobID Then
                                                 If connectSide = 1 Then
                                                     ReDim Preserve startConnects(UBound(startConnects) + 1)
                                                     startConnects(UBound(startConnects)) = connectRec

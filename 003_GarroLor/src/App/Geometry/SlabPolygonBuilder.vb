@@ -130,7 +130,7 @@ Namespace App.Geometry
 
                         ' Body solid. Buzai1 holds the slab thickness ATU; Buzai2 becomes HN1ATU
                         ' later only if a haunch is built.
-                        solidwk1.LineID = 2702
+                        solidwk1.LineID = CadLineID.SlabID
                         solidwk1.HaiFile = "SLABHAI"
                         solidwk1.HaiRec = FileFormat.SLABH.GID
                         solidwk1.StaFile = StaFile
@@ -147,7 +147,7 @@ Namespace App.Geometry
                         Dim solidwk2 As FileFormat.Polygon3DArrayxStructure
                         solidwk2 = New FileFormat.Polygon3DArrayxStructure
 
-                        solidwk2.LineID = 2705
+                        solidwk2.LineID = CadLineID.SlabFs
                         solidwk2.HaiFile = "SLABHAI"
                         solidwk2.HaiRec = FileFormat.SLABH.GID
                         solidwk2.StaFile = StaFile
@@ -310,23 +310,23 @@ Namespace App.Geometry
                 If i <> RsnRE Then
                     Dim flag1 As Boolean = False
                     Select Case Poly3D.AllData.PolygonArray(i).LineID
-                        Case 2402, 2502, 3102, 3202
+                        Case CadLineID.RharID, CadLineID.RkobID, CadLineID.SharID, CadLineID.SkobID
                             Select Case Poly3D.AllData.PolygonArray(i).LineID
-                                Case 2402
+                                Case CadLineID.RharID
                                     Select Case Poly3D.AllData.PolygonArray(i).StaFile
                                         Case "GGGSTA"
                                             FileFormat.GirderGroupSettings = SetDataClass.SetGGGsta(JobData.GGGSTA(Poly3D.AllData.PolygonArray(i).StaRec))
                                         Case "CGGSTA"
                                             FileFormat.GirderGroupSettings = SetDataClass.SetGGGsta(JobData.CGGSTA(Poly3D.AllData.PolygonArray(i).StaRec))
                                     End Select
-                                Case 2502
+                                Case CadLineID.RkobID
                                     Select Case Poly3D.AllData.PolygonArray(i).StaFile
                                         Case "BBBSTA"
                                             FileFormat.GirderGroupSettings = SetDataClass.SetBBBsta(JobData.BBBSTA(Poly3D.AllData.PolygonArray(i).StaRec))
                                         Case "CBBSTA"
                                             FileFormat.GirderGroupSettings = SetDataClass.SetBBBsta(JobData.CBBSTA(Poly3D.AllData.PolygonArray(i).StaRec))
                                     End Select
-                                Case 3102
+                                Case CadLineID.SharID
                                     Select Case Poly3D.AllData.PolygonArray(i).StaFile
                                         Case "GGGSTA"
                                             FileFormat.GirderGroupSettings = SetDataClass.SetGGGsta(JobData.GGGSTA(Poly3D.AllData.PolygonArray(i).StaRec))
@@ -338,7 +338,7 @@ Namespace App.Geometry
                                     ' and 2502 members are never excluded on ST.
                                     If FileFormat.GirderGroupSettings.StageNumber = 3 Then Continue For
 
-                                Case 3202
+                                Case CadLineID.SkobID
                                     Select Case Poly3D.AllData.PolygonArray(i).StaFile
                                         Case "BBBSTA"
                                             FileFormat.GirderGroupSettings = SetDataClass.SetBBBsta(JobData.BBBSTA(Poly3D.AllData.PolygonArray(i).StaRec))
@@ -693,8 +693,8 @@ Namespace App.Geometry
                             ' corners themselves are never tested. A sample counts as a hit unless
                             ' LinePointDistArea gives Double.MaxValue for it. Example: on an edge
                             ' 1000 long the samples lie 100, 200 … 900 from the start.
-                            For ajb As Integer = 1 To 9
-                                CoordTool.CalcMove(bpx, bpy, bpx, bpy, bpx1, bpy1, edgeLen * ajb / 10, movX, movY)
+                            For sampleNo As Integer = 1 To 9
+                                CoordTool.CalcMove(bpx, bpy, bpx, bpy, bpx1, bpy1, edgeLen * sampleNo / 10, movX, movY)
                                 If Not (Math.Abs(CoordTool.LinePointDistArea(fsLx, fsLy, fELx, fELy, movX, movY) - Double.MaxValue) < 0.00001) Then
                                     hitCount = hitCount + 1
                                 End If
@@ -718,19 +718,19 @@ Namespace App.Geometry
                 Next
 
                 '部材の中心線を枠の内側へ移動する
-                For ajd As Integer = 1 To UBound(lbuz11)
+                For entry As Integer = 1 To UBound(lbuz11)
                     ' An edge with a member takes the member centreline as its lower line. Its
                     ' upper line is that centreline moved halfWidth sideways. Example: Buzai1 300
                     ' moves it 150.
-                    Dim senNo As Integer = rsen(ajd)
+                    Dim senNo As Integer = rsen(entry)
                     If senNo <> 0 Then
                         sLine(senNo) = New CoordTool.Line2D With {
-                            .sx = Poly3D.AllData.PolygonArray(lbuz11(ajd)).SinSx,
-                            .sy = Poly3D.AllData.PolygonArray(lbuz11(ajd)).SinSy,
-                            .ex = Poly3D.AllData.PolygonArray(lbuz11(ajd)).SinEx,
-                            .ey = Poly3D.AllData.PolygonArray(lbuz11(ajd)).SinEy}
+                            .sx = Poly3D.AllData.PolygonArray(lbuz11(entry)).SinSx,
+                            .sy = Poly3D.AllData.PolygonArray(lbuz11(entry)).SinSy,
+                            .ex = Poly3D.AllData.PolygonArray(lbuz11(entry)).SinEx,
+                            .ey = Poly3D.AllData.PolygonArray(lbuz11(entry)).SinEy}
 
-                        Dim halfWidth As Double = Poly3D.AllData.PolygonArray(lbuz11(ajd)).Buzai1 / 2
+                        Dim halfWidth As Double = Poly3D.AllData.PolygonArray(lbuz11(entry)).Buzai1 / 2
                         Dim dirS As CoordTool.Point2D = New CoordTool.Point2D With {.x = sLine(senNo).sx, .y = sLine(senNo).sy}
                         Dim dirE As CoordTool.Point2D = New CoordTool.Point2D With {.x = sLine(senNo).ex, .y = sLine(senNo).ey}
 
@@ -838,8 +838,8 @@ Namespace App.Geometry
                 ' to keep the offset lines, so it can measure the gap between the two outlines.
                 If Not keepUpper Then
                     ReDim upperLine(UBound(lowerLine))
-                    For akc As Integer = 1 To UBound(lowerLine)
-                        upperLine(akc) = New CoordTool.Point3D(lowerLine(akc))
+                    For pointNo As Integer = 1 To UBound(lowerLine)
+                        upperLine(pointNo) = New CoordTool.Point3D(lowerLine(pointNo))
                     Next
                 End If
             End If
