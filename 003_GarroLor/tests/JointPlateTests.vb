@@ -41,7 +41,7 @@ Public Class JointPlateTests
         ColumnCoreSettings.TYShape.TW = 9
         Dim match As New CJJSTAxStructure
         match.YShape.TW = 9
-        JobData.CjjStarts = {Nothing, New CJJSTAxStructure, match}
+        JobData.CJJSTA = {Nothing, New CJJSTAxStructure, match}
         Assert.Equal(2, SetDataClass.SetCJJstaData(0))
     End Sub
 End Class

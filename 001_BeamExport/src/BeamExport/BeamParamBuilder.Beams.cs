@@ -307,7 +307,7 @@ namespace BeamExport
                         int staRec = GarroLor.JobData.PolygonArray[connectHaiRec].StaRec;
                         // Picks the section table from StaFile. Any StaFile that matches none of
                         // the listed values falls through to CFBSTA.
-                        GGGSTAxStructure otherSection = (staFile == StringTable.е()) ? GarroLor.JobData.GGGSTA[staRec] : ((staFile == StringTable.з()) ? GarroLor.JobData.CGGSTA[staRec] : ((staFile == StringTable.д()) ? GarroLor.JobData.FGGSTA[staRec] : ((staFile == StringTable.ж()) ? GarroLor.JobData.CFGSTA[staRec] : ((staFile == StringTable.л()) ? GarroLor.JobData.BBBSTA[staRec] : ((staFile == StringTable.н()) ? GarroLor.JobData.CBBSTA[staRec] : ((staFile == StringTable.к()) ? GarroLor.JobData.FBBSTA[staRec] : GarroLor.JobData.BeamStartsCF[staRec]))))));
+                        GGGSTAxStructure otherSection = (staFile == StringTable.е()) ? GarroLor.JobData.GGGSTA[staRec] : ((staFile == StringTable.з()) ? GarroLor.JobData.CGGSTA[staRec] : ((staFile == StringTable.д()) ? GarroLor.JobData.FGGSTA[staRec] : ((staFile == StringTable.ж()) ? GarroLor.JobData.CFGSTA[staRec] : ((staFile == StringTable.л()) ? GarroLor.JobData.BBBSTA[staRec] : ((staFile == StringTable.н()) ? GarroLor.JobData.CBBSTA[staRec] : ((staFile == StringTable.к()) ? GarroLor.JobData.FBBSTA[staRec] : GarroLor.JobData.CFBSTA[staRec]))))));
                         double otherLeftDepth = otherSection.LeftDeckDepth;
                         double otherRightDepth = otherSection.RightDeckDepth;
                         double startDistance = ownStart.ToPlanar().DistanceTo(DiffTool.SbimExtensions.GetStartPoint(GarroLor.JobData.PolygonArray[connectHaiRec]).ToPlanar());

@@ -276,7 +276,7 @@ namespace BeamExport
             }
             // The splice-joint record is the first one, after Remove0, that the matcher accepts
             // for this beam's record. When none matches, no joint parameters are added at all.
-            GJTSTAxStructure gJTSTAxStructure = GarroLor.JobData.GirderJointStarts.Remove0().ToList().Find(matcher.MatchesGjtstFugo);
+            GJTSTAxStructure gJTSTAxStructure = GarroLor.JobData.GJTSTA.Remove0().ToList().Find(matcher.MatchesGjtstFugo);
             EnumParamType paramGroup;
             if (gJTSTAxStructure != null)
             {

@@ -229,8 +229,8 @@ namespace BeamExport {
             f.OptionCenterLeftCheck.Enabled = JobData.GGGSTA.Length >= 2 || JobData.CGGSTA.Length >= 2 || JobData.FGGSTA.Length >= 2 ||
                            JobData.CFGSTA.Length >= 2;
             f.OptionMiddleLeftCheck.Enabled = JobData.BBBSTA.Length >= 2 || JobData.CBBSTA.Length >= 2 || JobData.FBBSTA.Length >= 2
-                           || JobData.BeamStartsCF.Length >= 2;
-            f.OptionMiddleCenterCheck.Enabled = JobData.WebWallStarts.Length >= 2
+                           || JobData.CFBSTA.Length >= 2;
+            f.OptionMiddleCenterCheck.Enabled = JobData.WWWSTA.Length >= 2
                            || JobData.OWWSTA.Length >= 2;
             f.OptionBottomLeftCheck.Enabled = JobData.BRACSTA.Length >= 2;
             f.OptionMiddleRightCheck.Enabled = JobData.SSSSTA.Length >= 2;

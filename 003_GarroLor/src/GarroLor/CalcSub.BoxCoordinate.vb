@@ -344,7 +344,7 @@ Partial Public Class CalcSub
             Case "FBBSTA"
                 FileFormat.GirderGroupSettings = SetDataClass.SetBBBsta(JobData.FBBSTA(Poly.StaRec))
             Case "CFBSTA"
-                FileFormat.GirderGroupSettings = SetDataClass.SetBBBsta(JobData.BeamStartsCF(Poly.StaRec))
+                FileFormat.GirderGroupSettings = SetDataClass.SetBBBsta(JobData.CFBSTA(Poly.StaRec))
             Case "BBBSTA"
                 FileFormat.GirderGroupSettings = SetDataClass.SetBBBsta(JobData.BBBSTA(Poly.StaRec))
             Case "CBBSTA"

@@ -491,10 +491,10 @@ Partial Public Module DefaultDataSet
             rtnMsg.Add("基礎小梁定義：" & db.GetErrorMsg(rtn))
         End If
 
-        ReDim JobData.WebWallStarts(1)
+        ReDim JobData.WWWSTA(1)
         ' The wall uses D10 at 200 pitch for all four bar sets. The slab below uses D10 at 200 for
         ' all eight.
-        JobData.WebWallStarts(1) = New FileFormat.WWWSTAxStructure With {
+        JobData.WWWSTA(1) = New FileFormat.WWWSTAxStructure With {
             .Fugo = "W0", .KIND = "WWW", .Position = "O", .UpperLength = 150.0#,
             .HeadType = "D",
             .TOTEK = New FileFormat.WWWSTAxStructure.WWWSTAxTEKIN With {.KEI1 = "D10", .PIT = 200.0#},
@@ -503,7 +503,7 @@ Partial Public Module DefaultDataSet
             .BottomInnerPlate = New FileFormat.WWWSTAxStructure.WWWSTAxTEKIN With {.KEI1 = "D10", .PIT = 200.0#},
             .ActiveFlag = 0
         }
-        rtn = db.WriteWWWSTA(1, JobData.WebWallStarts)
+        rtn = db.WriteWWWSTA(1, JobData.WWWSTA)
         If rtn <> 0 Then
             rtnMsg.Add("一般壁定義：" & db.GetErrorMsg(rtn))
         End If

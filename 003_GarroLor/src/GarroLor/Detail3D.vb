@@ -212,11 +212,11 @@ Public Class Detail3D
                         ' below must already have an entry in PolyNodes.
                         ReDim Poly3D.NodeGrid(JobData.Nspx + 2, JobData.Nspy + 2, JobData.Nspz + 1)
 
-                        For wi As Integer = 1 To UBound(JobData.WallHais, 1)
-                            Dim wx As Integer = Poly3D.PolyNodes(JobData.WallHais(wi).NodeID).X
-                            Dim wy As Integer = Poly3D.PolyNodes(JobData.WallHais(wi).NodeID).Y
-                            Dim wz As Integer = Poly3D.PolyNodes(JobData.WallHais(wi).NodeID).Z
-                            Poly3D.NodeGrid(wx, wy, wz) = New Poly3D.NodeHaiRef With {.NodeID = JobData.WallHais(wi).NodeID, .HaiIndex = wi, .HaiFile = "NNNHAI", .HaiRec = JobData.WallHais(wi).GID, .Fugo = JobData.WallHais(wi).Fugo, .Xpos = Poly3D.PolyNodes(JobData.WallHais(wi).NodeID).Node.PosiX, .Ypos = Poly3D.PolyNodes(JobData.WallHais(wi).NodeID).Node.PosiY, .Zpos = Poly3D.PolyNodes(JobData.WallHais(wi).NodeID).Node.PosiZ, .NeighborX = 0, .NeighborY = 0, .NeighborZ = 0}
+                        For wi As Integer = 1 To UBound(JobData.NNhai, 1)
+                            Dim wx As Integer = Poly3D.PolyNodes(JobData.NNhai(wi).NodeID).X
+                            Dim wy As Integer = Poly3D.PolyNodes(JobData.NNhai(wi).NodeID).Y
+                            Dim wz As Integer = Poly3D.PolyNodes(JobData.NNhai(wi).NodeID).Z
+                            Poly3D.NodeGrid(wx, wy, wz) = New Poly3D.NodeHaiRef With {.NodeID = JobData.NNhai(wi).NodeID, .HaiIndex = wi, .HaiFile = "NNNHAI", .HaiRec = JobData.NNhai(wi).GID, .Fugo = JobData.NNhai(wi).Fugo, .Xpos = Poly3D.PolyNodes(JobData.NNhai(wi).NodeID).Node.PosiX, .Ypos = Poly3D.PolyNodes(JobData.NNhai(wi).NodeID).Node.PosiY, .Zpos = Poly3D.PolyNodes(JobData.NNhai(wi).NodeID).Node.PosiZ, .NeighborX = 0, .NeighborY = 0, .NeighborZ = 0}
                         Next wi
 
                         For fi As Integer = 1 To UBound(JobData.FChai, 1)

@@ -101,7 +101,7 @@ Partial Public Class DetailBeam
                         ' left there.
                         If 0 < staRec And staRec <= UBound(JobData.FBBSTA) Then FileFormat.GirderGroupSettings = SetDataClass.SetBBBsta(JobData.FBBSTA(staRec))
                     Case "CFBSTA"
-                        If 0 < staRec And staRec <= UBound(JobData.BeamStartsCF) Then FileFormat.GirderGroupSettings = SetDataClass.SetBBBsta(JobData.BeamStartsCF(staRec))
+                        If 0 < staRec And staRec <= UBound(JobData.CFBSTA) Then FileFormat.GirderGroupSettings = SetDataClass.SetBBBsta(JobData.CFBSTA(staRec))
                     Case "BBBSTA"
                         If 0 < staRec And staRec <= UBound(JobData.BBBSTA) Then FileFormat.GirderGroupSettings = SetDataClass.SetBBBsta(JobData.BBBSTA(staRec))
                     Case "CBBSTA"

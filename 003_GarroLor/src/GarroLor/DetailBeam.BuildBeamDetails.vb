@@ -159,8 +159,8 @@ Partial Public Class DetailBeam
                         FileFormat.GirderGroupSettings = SetDataClass.SetBBBsta(JobData.FBBSTA(star))
                     End If
                 Case "CFBSTA"
-                    If 0 < star And star <= UBound(JobData.BeamStartsCF, 1) Then
-                        FileFormat.GirderGroupSettings = SetDataClass.SetBBBsta(JobData.BeamStartsCF(star))
+                    If 0 < star And star <= UBound(JobData.CFBSTA, 1) Then
+                        FileFormat.GirderGroupSettings = SetDataClass.SetBBBsta(JobData.CFBSTA(star))
                     End If
                 Case "BBBSTA"
                     If 0 < star And star <= UBound(JobData.BBBSTA, 1) Then

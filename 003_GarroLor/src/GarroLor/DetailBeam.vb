@@ -70,28 +70,28 @@ Partial Public Class DetailBeam
         GirderYRight = JobData.BuildSettings.Kaburi.GStpY.R
         ' ResultOffset is reset so nothing carries over from the previous beam.
         ResultOffset = 0
-        ' Starting at 1 leaves KobHais(0) untouched. Every other placement has its own relief, top
+        ' Starting at 1 leaves KOBAhai(0) untouched. Every other placement has its own relief, top
         ' extension, anchor and web bar values overwritten with the project defaults on each call.
-        For i As Integer = 1 To UBound(JobData.KobHais)
-            JobData.KobHais(i).Rebar.NigeS.U1 = JobData.BuildSettings.GirderRebar.Nige.U1
-            JobData.KobHais(i).Rebar.NigeS.U2 = JobData.BuildSettings.GirderRebar.Nige.U2
-            JobData.KobHais(i).Rebar.NigeS.U3 = JobData.BuildSettings.GirderRebar.Nige.U3
-            JobData.KobHais(i).Rebar.NigeS.D1 = JobData.BuildSettings.GirderRebar.Nige.D1
-            JobData.KobHais(i).Rebar.NigeS.D2 = JobData.BuildSettings.GirderRebar.Nige.D2
-            JobData.KobHais(i).Rebar.NigeS.D3 = JobData.BuildSettings.GirderRebar.Nige.D3
+        For i As Integer = 1 To UBound(JobData.KOBAhai)
+            JobData.KOBAhai(i).Rebar.NigeS.U1 = JobData.BuildSettings.GirderRebar.Nige.U1
+            JobData.KOBAhai(i).Rebar.NigeS.U2 = JobData.BuildSettings.GirderRebar.Nige.U2
+            JobData.KOBAhai(i).Rebar.NigeS.U3 = JobData.BuildSettings.GirderRebar.Nige.U3
+            JobData.KOBAhai(i).Rebar.NigeS.D1 = JobData.BuildSettings.GirderRebar.Nige.D1
+            JobData.KOBAhai(i).Rebar.NigeS.D2 = JobData.BuildSettings.GirderRebar.Nige.D2
+            JobData.KOBAhai(i).Rebar.NigeS.D3 = JobData.BuildSettings.GirderRebar.Nige.D3
             ' The end side gets the same relief values as the start side.
-            JobData.KobHais(i).Rebar.NigeE.U1 = JobData.BuildSettings.GirderRebar.Nige.U1
-            JobData.KobHais(i).Rebar.NigeE.U2 = JobData.BuildSettings.GirderRebar.Nige.U2
-            JobData.KobHais(i).Rebar.NigeE.U3 = JobData.BuildSettings.GirderRebar.Nige.U3
-            JobData.KobHais(i).Rebar.NigeE.D1 = JobData.BuildSettings.GirderRebar.Nige.D1
-            JobData.KobHais(i).Rebar.NigeE.D2 = JobData.BuildSettings.GirderRebar.Nige.D2
-            JobData.KobHais(i).Rebar.NigeE.D3 = JobData.BuildSettings.GirderRebar.Nige.D3
-            JobData.KobHais(i).Rebar.TopYocho.Tanbu = JobData.BuildSettings.GirderRebar.TopYocho.Tanbu
-            JobData.KobHais(i).Rebar.TopYocho.Chuou = JobData.BuildSettings.GirderRebar.TopYocho.Chuou
-            JobData.KobHais(i).Rebar.AnchorMinLength = JobData.BuildSettings.GirderRebar.AnchorMinLength
-            JobData.KobHais(i).Rebar.Hara.Yocho = JobData.BuildSettings.GirderRebar.Hara.Yocho
-            JobData.KobHais(i).Rebar.Hara.MinKEI = JobData.BuildSettings.GirderRebar.Hara.MinKEI
-            JobData.KobHais(i).Rebar.Hara.Teichaku = JobData.BuildSettings.GirderRebar.Hara.Teichaku
+            JobData.KOBAhai(i).Rebar.NigeE.U1 = JobData.BuildSettings.GirderRebar.Nige.U1
+            JobData.KOBAhai(i).Rebar.NigeE.U2 = JobData.BuildSettings.GirderRebar.Nige.U2
+            JobData.KOBAhai(i).Rebar.NigeE.U3 = JobData.BuildSettings.GirderRebar.Nige.U3
+            JobData.KOBAhai(i).Rebar.NigeE.D1 = JobData.BuildSettings.GirderRebar.Nige.D1
+            JobData.KOBAhai(i).Rebar.NigeE.D2 = JobData.BuildSettings.GirderRebar.Nige.D2
+            JobData.KOBAhai(i).Rebar.NigeE.D3 = JobData.BuildSettings.GirderRebar.Nige.D3
+            JobData.KOBAhai(i).Rebar.TopYocho.Tanbu = JobData.BuildSettings.GirderRebar.TopYocho.Tanbu
+            JobData.KOBAhai(i).Rebar.TopYocho.Chuou = JobData.BuildSettings.GirderRebar.TopYocho.Chuou
+            JobData.KOBAhai(i).Rebar.AnchorMinLength = JobData.BuildSettings.GirderRebar.AnchorMinLength
+            JobData.KOBAhai(i).Rebar.Hara.Yocho = JobData.BuildSettings.GirderRebar.Hara.Yocho
+            JobData.KOBAhai(i).Rebar.Hara.MinKEI = JobData.BuildSettings.GirderRebar.Hara.MinKEI
+            JobData.KOBAhai(i).Rebar.Hara.Teichaku = JobData.BuildSettings.GirderRebar.Hara.Teichaku
         Next
         ApplyPolygons(BuzaiNum, KoukeiPolygon3D)
         If Not SourceDetail Is Nothing Then

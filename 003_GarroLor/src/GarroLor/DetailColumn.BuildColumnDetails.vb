@@ -572,7 +572,7 @@ Namespace GarroLor
                                 ' values become its bottom, and round footing solids are skipped.
                                 Dim footingHaiIndex As Integer = SetDataClass.SearchFFFhaiIndex(JobData.PolygonArray(footingPolygon).GUID)
                                 If footingHaiIndex > 0 Then
-                                    FileFormat.FrameFormHatch = SetDataClass.SetFFFhai(JobData.FootingHais(footingHaiIndex))
+                                    FileFormat.FrameFormHatch = SetDataClass.SetFFFhai(JobData.FFhai(footingHaiIndex))
                                     footingHaiIndex = SetDataClass.SetFFFstaData(JobData.PolygonArray(footingPolygon).FgoName)
                                     footingLinkPolygon = FindConnectedPolygon(2052, column, 2, "")
 

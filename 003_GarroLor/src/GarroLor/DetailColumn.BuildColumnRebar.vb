@@ -370,7 +370,7 @@ Partial Public Class DetailColumn
                         ' bzpos stays 0 unless the footing record is found.
                         Dim Det As Integer = SetDataClass.SearchFFFhaiIndex(JobData.PolygonArray(bCrn).GUID)
                         If Det > 0 Then
-                            FileFormat.FrameFormHatch = SetDataClass.SetFFFhai(JobData.FootingHais(Det))
+                            FileFormat.FrameFormHatch = SetDataClass.SetFFFhai(JobData.FFhai(Det))
                             Det = SetDataClass.SetFFFstaData(JobData.PolygonArray(bCrn).FgoName)
                             bzpos = FindConnectedPolygon(2052, column, 2, "")
                         End If

@@ -540,7 +540,7 @@ Partial Public Class DetailColumn
                             ' counts point 1 of them.
                             Dim ffIdx As Integer = SetDataClass.SearchFFFhaiIndex(JobData.PolygonArray(footingIdx).GUID)
                             If ffIdx > 0 Then
-                                FileFormat.FrameFormHatch = SetDataClass.SetFFFhai(JobData.FootingHais(ffIdx))
+                                FileFormat.FrameFormHatch = SetDataClass.SetFFFhai(JobData.FFhai(ffIdx))
                                 ffIdx = SetDataClass.SetFFFstaData(JobData.PolygonArray(footingIdx).FgoName)
                                 baseIdx = FindConnectedPolygon(2052, poly, 2, "")
                                 Dim footSolidNum As Integer = JobData.PolygonArray(footingIdx).SolidNum

@@ -149,17 +149,17 @@ Partial Public Class JobData
         End If
 
         ' Same rule as for girders, applied to small beams.
-        If KobHais Is Nothing = False AndAlso UBound(KobHais) <> 0 Then
-            For i As Integer = 1 To UBound(KobHais)
-                If Math.Abs(KobHais(i).Fks.LW) > nijo Or Math.Abs(KobHais(i).Fks.RW) > nijo _
-                    Or Math.Abs(KobHais(i).Kbr.L) > nijo Or Math.Abs(KobHais(i).Kbr.R) > nijo Then
+        If KOBAhai Is Nothing = False AndAlso UBound(KOBAhai) <> 0 Then
+            For i As Integer = 1 To UBound(KOBAhai)
+                If Math.Abs(KOBAhai(i).Fks.LW) > nijo Or Math.Abs(KOBAhai(i).Fks.RW) > nijo _
+                    Or Math.Abs(KOBAhai(i).Kbr.L) > nijo Or Math.Abs(KOBAhai(i).Kbr.R) > nijo Then
                     kobah_sposi = New CoordTool.Point2D With {
-                        .x = KeiNode(KobHais(i).SNodeID).PosiX + KobHais(i).OffsetRC.SX,
-                        .y = KeiNode(KobHais(i).SNodeID).PosiY + KobHais(i).OffsetRC.SY
+                        .x = KeiNode(KOBAhai(i).SNodeID).PosiX + KOBAhai(i).OffsetRC.SX,
+                        .y = KeiNode(KOBAhai(i).SNodeID).PosiY + KOBAhai(i).OffsetRC.SY
                     }
                     kobah_eposi = New CoordTool.Point2D With {
-                        .x = KeiNode(KobHais(i).ENodeID).PosiX + KobHais(i).OffsetRC.EX,
-                        .y = KeiNode(KobHais(i).ENodeID).PosiY + KobHais(i).OffsetRC.EY
+                        .x = KeiNode(KOBAhai(i).ENodeID).PosiX + KOBAhai(i).OffsetRC.EX,
+                        .y = KeiNode(KOBAhai(i).ENodeID).PosiY + KOBAhai(i).OffsetRC.EY
                     }
                     If CoordTool.PointPointDist(kobah_sposi, kobah_eposi) < 0.000001 Then Continue For
                     isgx = 0
@@ -184,13 +184,13 @@ Partial Public Class JobData
                     End If
                     If sw Then
                         '左右を入れ替える
-                        ngx = KobHais(i).Fks.LW
-                        ngy = KobHais(i).Fks.RW
-                        tmp = KobHais(i).Kbr.L
-                        KobHais(i).Fks.LW = ngy
-                        KobHais(i).Fks.RW = ngx
-                        KobHais(i).Kbr.L = KobHais(i).Kbr.R
-                        KobHais(i).Kbr.R = tmp
+                        ngx = KOBAhai(i).Fks.LW
+                        ngy = KOBAhai(i).Fks.RW
+                        tmp = KOBAhai(i).Kbr.L
+                        KOBAhai(i).Fks.LW = ngy
+                        KOBAhai(i).Fks.RW = ngx
+                        KOBAhai(i).Kbr.L = KOBAhai(i).Kbr.R
+                        KOBAhai(i).Kbr.R = tmp
                         kobflg = True	'更新
                     End If
                 End If
@@ -208,7 +208,7 @@ Partial Public Class JobData
                 db.WriteGGGHAI(GGhai, False)
             End If
             If kobflg = True Then
-                db.WriteKOBTHAI(KobHais)
+                db.WriteKOBTHAI(KOBAhai)
             End If
             db.Close()
             ' AutoAccess is restored after Close because it was turned off when the Database was
@@ -309,15 +309,15 @@ Partial Public Class JobData
     End Sub
 
     ''' <summary>
-    ''' Rebuilds CjjStarts from scratch, one entry per qualifying column state. The first
-    ''' JointStarts entry with a matching Fugo is used.
+    ''' Rebuilds CJJSTA from scratch, one entry per qualifying column state. The first
+    ''' CJTSTA entry with a matching Fugo is used.
     ''' </summary>
     Public Shared Sub ConvertCJTSTA2CJJSTA()
         ' Any earlier contents are discarded. If nothing qualifies, only slot 0 remains.
-        ReDim CjjStarts(0)
+        ReDim CJJSTA(0)
 
         Dim jj As Integer = 0
-        If UBound(JointStarts) > 0 Then
+        If UBound(CJTSTA) > 0 Then
             For f As Integer = 1 To UBound(CCCSTA)
                 ' States with ST = 1, with no joint symbol, or with pattern B or P produce no
                 ' entry.
@@ -327,8 +327,8 @@ Partial Public Class JobData
                 ' chgx means the X and Y joint settings are used crosswise. This holds for pattern
                 ' T with a BT or CT X shape, and for pattern H when a Y shape exists.
                 Dim chgx As Boolean = False
-                For i As Integer = 1 To UBound(JointStarts)
-                    If JointStarts(i).Fugo = CCCSTA(f).JCFugo Then
+                For i As Integer = 1 To UBound(CJTSTA)
+                    If CJTSTA(i).Fugo = CCCSTA(f).JCFugo Then
 
                         If CCCSTA(f).TPat = "T" Then
                             If CCCSTA(f).TXShape.KEI = "BT" Or CCCSTA(f).TXShape.KEI = "CT" Then
@@ -353,21 +353,21 @@ Partial Public Class JobData
                             }
                         }
 
-                        ' Copies are taken so the edits below never reach JointStarts.
-                        Dim fx As CJTSTAxStructure.FlangexStructure = JointStarts(i).XFlange.Clone
-                        Dim fy As CJTSTAxStructure.FlangexStructure = JointStarts(i).YFlange.Clone
-                        Dim wx As CJTSTAxStructure.WebH3xStructure = JointStarts(i).XWebH3.Clone
-                        Dim wx4 As CJTSTAxStructure.WebH4xStructure = JointStarts(i).XWebH4.Clone
-                        Dim wy As CJTSTAxStructure.WebH3xStructure = JointStarts(i).YWebH3.Clone
-                        Dim wy4 As CJTSTAxStructure.WebH4xStructure = JointStarts(i).YWebH4.Clone
+                        ' Copies are taken so the edits below never reach CJTSTA.
+                        Dim fx As CJTSTAxStructure.FlangexStructure = CJTSTA(i).XFlange.Clone
+                        Dim fy As CJTSTAxStructure.FlangexStructure = CJTSTA(i).YFlange.Clone
+                        Dim wx As CJTSTAxStructure.WebH3xStructure = CJTSTA(i).XWebH3.Clone
+                        Dim wx4 As CJTSTAxStructure.WebH4xStructure = CJTSTA(i).XWebH4.Clone
+                        Dim wy As CJTSTAxStructure.WebH3xStructure = CJTSTA(i).YWebH3.Clone
+                        Dim wy4 As CJTSTAxStructure.WebH4xStructure = CJTSTA(i).YWebH4.Clone
 
                         If chgx = True Then
-                            fx = JointStarts(i).YFlange.Clone
-                            fy = JointStarts(i).XFlange.Clone
-                            wx = JointStarts(i).YWebH3.Clone
-                            wx4 = JointStarts(i).YWebH4.Clone
-                            wy = JointStarts(i).XWebH3.Clone
-                            wy4 = JointStarts(i).XWebH4.Clone
+                            fx = CJTSTA(i).YFlange.Clone
+                            fy = CJTSTA(i).XFlange.Clone
+                            wx = CJTSTA(i).YWebH3.Clone
+                            wx4 = CJTSTA(i).YWebH4.Clone
+                            wy = CJTSTA(i).XWebH3.Clone
+                            wy4 = CJTSTA(i).XWebH4.Clone
                         End If
 
                         If CCCSTA(f).TXShape.KEI <> "" Then
@@ -399,7 +399,7 @@ Partial Public Class JobData
                             ' 200 - 40 - 120 = 40. FlaGES is half the first gauge, so 140 gives
                             ' 70.
                             cjj.XJOIN = New CJJSTAxStructure.JOINxStructure With {
-                                .FBN = RoundToGrid(fx.mf * fx.nf, 0), .FBKEI = JointStarts(i).BoltKEI, .FT1 = fx.OutsideThickness, .FT2 = fx.InsideThickness,
+                                .FBN = RoundToGrid(fx.mf * fx.nf, 0), .FBKEI = CJTSTA(i).BoltKEI, .FT1 = fx.OutsideThickness, .FT2 = fx.InsideThickness,
                                 .FlaPN = RoundToGrid(fx.nf - 1, 0), .FlaPP = fx.pitch, .FlaPE = fx.e1, .FlaPES = RoundToGrid(fx.OutsideLength / 2.0 - fx.e1 - (fx.nf - 1) * fx.pitch, 0),
                                 .FlaGP = fx.g2, .FlaGE = 0.0, .FlaGES = RoundToGrid(fx.g1 / 2.0, 0), .FNN = 0, .FlaGN = 0, .FlaBH = fx.KubiL
                             }
@@ -424,7 +424,7 @@ Partial Public Class JobData
                             ' gives a grip of 37.
                             If fx.KubiL <= 30.0 Then
                                 Dim grip As Double = CCCSTA(f).TXShape.TF + fx.OutsideThickness + fx.InsideThickness
-                                Dim bh As Double = GetBoltEdgeDistance(JointStarts(i).BoltMate, JointStarts(i).BoltKEI, grip)
+                                Dim bh As Double = GetBoltEdgeDistance(CJTSTA(i).BoltMate, CJTSTA(i).BoltKEI, grip)
                                 cjj.XJOIN.FlaBH = bh
                             End If
 
@@ -434,7 +434,7 @@ Partial Public Class JobData
                                 cjj.XJOIN.W1N = wx.BoltColumnCount
                                 cjj.XJOIN.W1H3 = dh3
                                 cjj.XJOIN.W1BN = RoundToGrid(wx.mw * wx.BoltColumnCount, 0)
-                                cjj.XJOIN.W1BKei = JointStarts(i).BoltKEI
+                                cjj.XJOIN.W1BKei = CJTSTA(i).BoltKEI
                                 cjj.XJOIN.W1P3 = wx.pC
                                 cjj.XJOIN.W1T3 = wx.PlateThickness
                                 ' Gap counts are always one less than the count of bolts, e.g. 3
@@ -479,7 +479,7 @@ Partial Public Class JobData
                                 ' e.g. 10 + 2 × 9 = 28.
                                 If wx.KubiL <= 30.0 Then
                                     Dim grip As Double = CCCSTA(f).TXShape.TW + cjj.XJOIN.W1T3 * 2.0
-                                    Dim bh As Double = GetBoltEdgeDistance(JointStarts(i).BoltMate, JointStarts(i).BoltKEI, grip)
+                                    Dim bh As Double = GetBoltEdgeDistance(CJTSTA(i).BoltMate, CJTSTA(i).BoltKEI, grip)
                                     cjj.XJOIN.Web1BH = bh
                                 End If
                             End If
@@ -487,7 +487,7 @@ Partial Public Class JobData
                                 cjj.XJOIN.W2N = wx4.BoltColumnCount
                                 cjj.XJOIN.W2H4 = dh4
                                 cjj.XJOIN.W2BN = RoundToGrid(wx4.mw * wx4.BoltColumnCount, 0)
-                                cjj.XJOIN.W2BKei = JointStarts(i).BoltKEI
+                                cjj.XJOIN.W2BKei = CJTSTA(i).BoltKEI
                                 cjj.XJOIN.W2P4 = wx4.pC
                                 cjj.XJOIN.W2T4 = wx4.PlateThickness
                                 cjj.XJOIN.Web2GN = wx4.mw - 1
@@ -518,7 +518,7 @@ Partial Public Class JobData
                                 cjj.XJOIN.Web2PES = RoundToGrid(wx4.PlateLength / 2.0 - wx4.EdgeDistance - Val(cjj.XJOIN.Web2PN) * cjj.XJOIN.Web2PP, 0)
                                 If wx4.KubiL <= 30.0 Then
                                     Dim grip As Double = CCCSTA(f).TXShape.TW + cjj.XJOIN.W2T4 * 2.0
-                                    Dim bh As Double = GetBoltEdgeDistance(JointStarts(i).BoltMate, JointStarts(i).BoltKEI, grip)
+                                    Dim bh As Double = GetBoltEdgeDistance(CJTSTA(i).BoltMate, CJTSTA(i).BoltKEI, grip)
                                     cjj.XJOIN.Web2BH = bh
                                 End If
                             Else
@@ -548,7 +548,7 @@ Partial Public Class JobData
                             Dim tw As Double = CCCSTA(f).TXShape.TW
 
                             cjj.YJOIN = New CJJSTAxStructure.JOINxStructure With {
-                                .FBN = RoundToGrid(fy.mf * fy.nf, 0), .FBKEI = JointStarts(i).BoltKEI, .FT1 = fy.OutsideThickness, .FT2 = fy.InsideThickness,
+                                .FBN = RoundToGrid(fy.mf * fy.nf, 0), .FBKEI = CJTSTA(i).BoltKEI, .FT1 = fy.OutsideThickness, .FT2 = fy.InsideThickness,
                                 .FlaPN = RoundToGrid(fy.nf - 1, 0), .FlaPP = fy.pitch, .FlaPE = fy.e1, .FlaPES = RoundToGrid(fy.OutsideLength / 2.0 - fy.e1 - (fy.nf - 1) * fy.pitch, 0),
                                 .FlaGP = fy.g2, .FlaGE = 0.0, .FlaGES = RoundToGrid(fy.g1 / 2.0, 0), .FNN = 0, .FlaGN = 0, .FlaBH = fy.KubiL
                             }
@@ -564,7 +564,7 @@ Partial Public Class JobData
 
                             If fy.KubiL <= 30.0 Then
                                 Dim grip As Double = CCCSTA(f).TYShape.TF + fy.OutsideThickness + fy.InsideThickness
-                                Dim bh As Double = GetBoltEdgeDistance(JointStarts(i).BoltMate, JointStarts(i).BoltKEI, grip)
+                                Dim bh As Double = GetBoltEdgeDistance(CJTSTA(i).BoltMate, CJTSTA(i).BoltKEI, grip)
                                 cjj.YJOIN.FlaBH = bh
                             End If
 
@@ -572,7 +572,7 @@ Partial Public Class JobData
                                 cjj.YJOIN.W1N = wy.BoltColumnCount
                                 cjj.YJOIN.W1H3 = dh3
                                 cjj.YJOIN.W1BN = RoundToGrid(wy.mw * wy.BoltColumnCount, 0)
-                                cjj.YJOIN.W1BKei = JointStarts(i).BoltKEI
+                                cjj.YJOIN.W1BKei = CJTSTA(i).BoltKEI
                                 cjj.YJOIN.W1P3 = wy.pC
                                 cjj.YJOIN.W1T3 = wy.PlateThickness
                                 cjj.YJOIN.Web1GN = wy.mw - 1
@@ -604,7 +604,7 @@ Partial Public Class JobData
                                 cjj.YJOIN.Web1PES = RoundToGrid(wy.PlateLength / 2.0 - wy.EdgeDistance - Val(cjj.YJOIN.Web1PN) * cjj.YJOIN.Web1PP, 0)
                                 If wy.KubiL <= 30.0 Then
                                     Dim grip As Double = CCCSTA(f).TXShape.TW + cjj.YJOIN.W1T3 * 2.0
-                                    Dim bh As Double = GetBoltEdgeDistance(JointStarts(i).BoltMate, JointStarts(i).BoltKEI, grip)
+                                    Dim bh As Double = GetBoltEdgeDistance(CJTSTA(i).BoltMate, CJTSTA(i).BoltKEI, grip)
                                     cjj.YJOIN.Web1BH = bh
                                 End If
                             End If
@@ -612,7 +612,7 @@ Partial Public Class JobData
                                 cjj.YJOIN.W2N = wy4.BoltColumnCount
                                 cjj.YJOIN.W2H4 = dh4
                                 cjj.YJOIN.W2BN = RoundToGrid(wy4.mw * wy4.BoltColumnCount, 0)
-                                cjj.YJOIN.W2BKei = JointStarts(i).BoltKEI
+                                cjj.YJOIN.W2BKei = CJTSTA(i).BoltKEI
                                 cjj.YJOIN.W2P4 = wy4.pC
                                 cjj.YJOIN.W2T4 = wy4.PlateThickness
                                 cjj.YJOIN.Web2GN = wy4.mw - 1
@@ -644,7 +644,7 @@ Partial Public Class JobData
                                 cjj.YJOIN.Web2PES = RoundToGrid(wy4.PlateLength / 2.0 - wy4.EdgeDistance - Val(cjj.YJOIN.Web2PN) * cjj.YJOIN.Web2PP, 0)
                                 If wy4.KubiL <= 30.0 Then
                                     Dim grip As Double = CCCSTA(f).TXShape.TW + cjj.YJOIN.W2T4 * 2.0
-                                    Dim bh As Double = GetBoltEdgeDistance(JointStarts(i).BoltMate, JointStarts(i).BoltKEI, grip)
+                                    Dim bh As Double = GetBoltEdgeDistance(CJTSTA(i).BoltMate, CJTSTA(i).BoltKEI, grip)
                                     cjj.YJOIN.Web2BH = bh
                                 End If
                             Else
@@ -654,8 +654,8 @@ Partial Public Class JobData
                         ' Entries are appended one slot at a time, starting at index 1. A clone is
                         ' stored so that cjj is not shared with the array.
                         jj = jj + 1
-                        ReDim Preserve CjjStarts(jj)
-                        CjjStarts(jj) = cjj.Clone
+                        ReDim Preserve CJJSTA(jj)
+                        CJJSTA(jj) = cjj.Clone
                         ' Only the first matching joint symbol is used for each column state.
                         Exit For
                     End If

@@ -9,20 +9,20 @@ Partial Public Class JobData
     Public Shared Sub ConvertGJTSTA2GJJSTA()
 
         ' Each call rebuilds the result from scratch, and entries start at index 1.
-        ReDim GjjStarts(0)
+        ReDim GJJSTA(0)
         Dim iSta As Integer = 0
 
-        ' UBound fails on Nothing, so GirderJointStarts and GGGSTA must be allocated. Slot 0 is
+        ' UBound fails on Nothing, so GJTSTA and GGGSTA must be allocated. Slot 0 is
         ' unused in these arrays.
-        If UBound(GirderJointStarts) > 0 Then
+        If UBound(GJTSTA) > 0 Then
             For i = 1 To UBound(GGGSTA)
                 ' Stage 1 girders, girders with no joint mark, and B, P, C or DM sections produce
                 ' no entry.
                 If GGGSTA(i).StageNumber <> 1 AndAlso GGGSTA(i).JointGroupMark <> "" AndAlso
                     GGGSTA(i).CShape.KEI <> "B" AndAlso GGGSTA(i).CShape.KEI <> "P" AndAlso GGGSTA(i).CShape.KEI <> "C" AndAlso GGGSTA(i).CShape.KEI <> "DM" Then
 
-                    For j = 1 To UBound(GirderJointStarts)
-                        If GirderJointStarts(j).Fugo = GGGSTA(i).JointGroupMark Then
+                    For j = 1 To UBound(GJTSTA)
+                        If GJTSTA(j).Fugo = GGGSTA(i).JointGroupMark Then
 
                             Dim gjjsta1 As New GJJSTAxStructure With {
                                 .Fugo = GGGSTA(i).Fugo,
@@ -40,87 +40,87 @@ Partial Public Class JobData
                             gjjsta1.JOIN = New GJJSTAxStructure.JOINxStructure
 
                             ' (gjjsta1.JOIN.フランジ)
-                            Dim temp As Double = Math.Max(GirderJointStarts(j).Flange.InsideLength, GirderJointStarts(j).Flange.OutsideLength)
+                            Dim temp As Double = Math.Max(GJTSTA(j).Flange.InsideLength, GJTSTA(j).Flange.OutsideLength)
 
                             ' Half of mf times nf. CInt rounds an exact .5 to even, so with nf 1
                             ' both mf 3 and mf 5 give 2.
-                            gjjsta1.JOIN.FlangeBoltCount = CInt(GirderJointStarts(j).Flange.mf / 2 * GirderJointStarts(j).Flange.nf)
-                            gjjsta1.JOIN.FlangeBoltSection = GirderJointStarts(j).BoltKEI
-                            gjjsta1.JOIN.FlangeThickness1 = GirderJointStarts(j).Flange.OutsideThickness
-                            gjjsta1.JOIN.FlangeThickness2 = GirderJointStarts(j).Flange.InsideThickness
+                            gjjsta1.JOIN.FlangeBoltCount = CInt(GJTSTA(j).Flange.mf / 2 * GJTSTA(j).Flange.nf)
+                            gjjsta1.JOIN.FlangeBoltSection = GJTSTA(j).BoltKEI
+                            gjjsta1.JOIN.FlangeThickness1 = GJTSTA(j).Flange.OutsideThickness
+                            gjjsta1.JOIN.FlangeThickness2 = GJTSTA(j).Flange.InsideThickness
 
-                            gjjsta1.JOIN.FlangePlateCount = GirderJointStarts(j).Flange.nf - 1
-                            gjjsta1.JOIN.FlangePlatePitch = GirderJointStarts(j).Flange.pitch
-                            gjjsta1.JOIN.FlangePlateEdge = GirderJointStarts(j).Flange.e1
+                            gjjsta1.JOIN.FlangePlateCount = GJTSTA(j).Flange.nf - 1
+                            gjjsta1.JOIN.FlangePlatePitch = GJTSTA(j).Flange.pitch
+                            gjjsta1.JOIN.FlangePlateEdge = GJTSTA(j).Flange.e1
                             ' Half the longer splice plate minus the end distance and the pitches.
                             ' Length 410, e1 40, nf 3 and pitch 60 give 205 - 40 - 120 = 45.
-                            gjjsta1.JOIN.FlangePlateEdgeSpacing = RoundToGrid(temp / 2 - GirderJointStarts(j).Flange.e1 - (GirderJointStarts(j).Flange.nf - 1) * GirderJointStarts(j).Flange.pitch)
+                            gjjsta1.JOIN.FlangePlateEdgeSpacing = RoundToGrid(temp / 2 - GJTSTA(j).Flange.e1 - (GJTSTA(j).Flange.nf - 1) * GJTSTA(j).Flange.pitch)
 
-                            gjjsta1.JOIN.FlangeGussetPitch = GirderJointStarts(j).Flange.g2
-                            gjjsta1.JOIN.FlangeGussetEdgeSpacing = RoundToGrid(GirderJointStarts(j).Flange.g1 / 2)
+                            gjjsta1.JOIN.FlangeGussetPitch = GJTSTA(j).Flange.g2
+                            gjjsta1.JOIN.FlangeGussetEdgeSpacing = RoundToGrid(GJTSTA(j).Flange.g1 / 2)
 
-                            gjjsta1.JOIN.FlangeBoltHeight = GirderJointStarts(j).Flange.KubiL
+                            gjjsta1.JOIN.FlangeBoltHeight = GJTSTA(j).Flange.KubiL
 
                             ' Zigzag layouts use fixed values of 9 rows and one gusset gap.
                             ' Otherwise rows are half of mf and gaps are one fewer.
-                            If GirderJointStarts(j).Flange.isZigzag = 1 Then
+                            If GJTSTA(j).Flange.isZigzag = 1 Then
                                 gjjsta1.JOIN.FlangeBoltRows = 9
                                 gjjsta1.JOIN.FlangeGussetCount = 1
                             Else
-                                gjjsta1.JOIN.FlangeBoltRows = CInt(GirderJointStarts(j).Flange.mf / 2)
+                                gjjsta1.JOIN.FlangeBoltRows = CInt(GJTSTA(j).Flange.mf / 2)
                                 gjjsta1.JOIN.FlangeGussetCount = gjjsta1.JOIN.FlangeBoltRows - 1
                             End If
                             ' Must follow the zigzag branch because it reads FlangeGussetCount.
                             ' Width 200, g1 40 and one gauge of 60 give (200 - 40 - 60) / 2 = 50.
-                            gjjsta1.JOIN.FlangeGussetEdge = RoundToGrid((GirderJointStarts(j).Flange.OutsideWidth - GirderJointStarts(j).Flange.g1 - gjjsta1.JOIN.FlangeGussetCount * GirderJointStarts(j).Flange.g2) / 2)
+                            gjjsta1.JOIN.FlangeGussetEdge = RoundToGrid((GJTSTA(j).Flange.OutsideWidth - GJTSTA(j).Flange.g1 - gjjsta1.JOIN.FlangeGussetCount * GJTSTA(j).Flange.g2) / 2)
 
                             ' A height of 30 or less is replaced by a length computed from the
                             ' grip. Larger values keep the KubiL set above.
-                            If GirderJointStarts(j).Flange.KubiL <= 30 Then
+                            If GJTSTA(j).Flange.KubiL <= 30 Then
                                 ' Grip is the girder flange plus the outer and inner splice
                                 ' plates.
-                                Dim grip As Double = GGGSTA(i).CShape.TF + GirderJointStarts(j).Flange.OutsideThickness + GirderJointStarts(j).Flange.InsideThickness
-                                Dim bh = GetBoltEdgeDistance(GirderJointStarts(j).BoltMate, GirderJointStarts(j).BoltKEI, grip)
+                                Dim grip As Double = GGGSTA(i).CShape.TF + GJTSTA(j).Flange.OutsideThickness + GJTSTA(j).Flange.InsideThickness
+                                Dim bh = GetBoltEdgeDistance(GJTSTA(j).BoltMate, GJTSTA(j).BoltKEI, grip)
                                 gjjsta1.JOIN.FlangeBoltHeight = bh
                             End If
 
                             '(gjjsta1.JOIN.ウェブ)
-                            gjjsta1.JOIN.WebBoltRows = GirderJointStarts(j).Web.mw
-                            gjjsta1.JOIN.WebBoltCount = GirderJointStarts(j).Web.mw * GirderJointStarts(j).Web.nw
+                            gjjsta1.JOIN.WebBoltRows = GJTSTA(j).Web.mw
+                            gjjsta1.JOIN.WebBoltCount = GJTSTA(j).Web.mw * GJTSTA(j).Web.nw
 
-                            gjjsta1.JOIN.WebBoltSection = GirderJointStarts(j).BoltKEI
-                            gjjsta1.JOIN.WebPitch = GirderJointStarts(j).Web.pC
-                            gjjsta1.JOIN.WebThickness = GirderJointStarts(j).Web.PlateThickness
+                            gjjsta1.JOIN.WebBoltSection = GJTSTA(j).BoltKEI
+                            gjjsta1.JOIN.WebPitch = GJTSTA(j).Web.pC
+                            gjjsta1.JOIN.WebThickness = GJTSTA(j).Web.PlateThickness
 
-                            gjjsta1.JOIN.WebPN = GirderJointStarts(j).Web.mw - 1
-                            gjjsta1.JOIN.WebPP = GirderJointStarts(j).Web.pC
+                            gjjsta1.JOIN.WebPN = GJTSTA(j).Web.mw - 1
+                            gjjsta1.JOIN.WebPP = GJTSTA(j).Web.pC
                             ' Centres the bolt rows across the plate. Width 300, pC 60 and mw 4
                             ' give (300 - 180) / 2 = 60.
-                            gjjsta1.JOIN.WebPE = RoundToGrid((GirderJointStarts(j).Web.PlateWidth - GirderJointStarts(j).Web.pC * (GirderJointStarts(j).Web.mw - 1)) / 2)
+                            gjjsta1.JOIN.WebPE = RoundToGrid((GJTSTA(j).Web.PlateWidth - GJTSTA(j).Web.pC * (GJTSTA(j).Web.mw - 1)) / 2)
                             ' Offset from plate edge to girder edge, plus e1. HH 500, plate 300
                             ' and e1 40 give 100 + 40 = 140.
-                            gjjsta1.JOIN.WebPES = RoundToGrid((GGGSTA(i).CShape.HH - GirderJointStarts(j).Web.PlateWidth) / 2 + GirderJointStarts(j).Web.e1)
+                            gjjsta1.JOIN.WebPES = RoundToGrid((GGGSTA(i).CShape.HH - GJTSTA(j).Web.PlateWidth) / 2 + GJTSTA(j).Web.e1)
 
-                            gjjsta1.JOIN.WebGN = GirderJointStarts(j).Web.nw - 1
-                            gjjsta1.JOIN.WebGP = GirderJointStarts(j).Web.pL
-                            gjjsta1.JOIN.WebGE = GirderJointStarts(j).Web.e1
+                            gjjsta1.JOIN.WebGN = GJTSTA(j).Web.nw - 1
+                            gjjsta1.JOIN.WebGP = GJTSTA(j).Web.pL
+                            gjjsta1.JOIN.WebGE = GJTSTA(j).Web.e1
                             ' Uses WebGN and WebGP set just above. Length 400, e1 40 and two gaps
                             ' of 60 give 200 - 40 - 120 = 40.
-                            gjjsta1.JOIN.WebGES = RoundToGrid(GirderJointStarts(j).Web.PlateLength / 2 - GirderJointStarts(j).Web.e1 - gjjsta1.JOIN.WebGN * gjjsta1.JOIN.WebGP)
+                            gjjsta1.JOIN.WebGES = RoundToGrid(GJTSTA(j).Web.PlateLength / 2 - GJTSTA(j).Web.e1 - gjjsta1.JOIN.WebGN * gjjsta1.JOIN.WebGP)
 
-                            gjjsta1.JOIN.WebBH = GirderJointStarts(j).Web.KubiL
+                            gjjsta1.JOIN.WebBH = GJTSTA(j).Web.KubiL
 
-                            If GirderJointStarts(j).Web.KubiL <= 30 Then
+                            If GJTSTA(j).Web.KubiL <= 30 Then
                                 ' Grip is the web plus two splice plates of WebThickness, one per
                                 ' side.
                                 Dim grip As Double = GGGSTA(i).CShape.TW + gjjsta1.JOIN.WebThickness * 2
-                                Dim bh = GetBoltEdgeDistance(GirderJointStarts(j).BoltMate, GirderJointStarts(j).BoltKEI, grip)
+                                Dim bh = GetBoltEdgeDistance(GJTSTA(j).BoltMate, GJTSTA(j).BoltKEI, grip)
                                 gjjsta1.JOIN.WebBH = bh
                             End If
 
                             iSta += 1
-                            ReDim Preserve GjjStarts(iSta)
-                            GjjStarts(iSta) = gjjsta1.Clone
+                            ReDim Preserve GJJSTA(iSta)
+                            GJJSTA(iSta) = gjjsta1.Clone
 
                             ' Only the first joint record whose Fugo matches is used, and later
                             ' duplicates are ignored.

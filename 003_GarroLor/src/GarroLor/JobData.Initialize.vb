@@ -68,17 +68,17 @@ Partial Public Class JobData
         ReDim BBBSTA(0) : BBBSTA(0) = New FileFormat.GGGSTAxStructure
         ReDim CBBSTA(0) : CBBSTA(0) = New FileFormat.GGGSTAxStructure
         ReDim FBBSTA(0) : FBBSTA(0) = New FileFormat.GGGSTAxStructure
-        ReDim BeamStartsCF(0) : BeamStartsCF(0) = New FileFormat.GGGSTAxStructure
-        ReDim SteelBeamStarts(0) : SteelBeamStarts(0) = New FileFormat.SBBSGSTAxStructure
-        ReDim SteelColumnBeamStarts(0) : SteelColumnBeamStarts(0) = New FileFormat.SBBSGSTAxStructure
+        ReDim CFBSTA(0) : CFBSTA(0) = New FileFormat.GGGSTAxStructure
+        ReDim SBBSGSTA(0) : SBBSGSTA(0) = New FileFormat.SBBSGSTAxStructure
+        ReDim SCBSGSTA(0) : SCBSGSTA(0) = New FileFormat.SBBSGSTAxStructure
         ReDim BRACSTA(0) : BRACSTA(0) = New FileFormat.BRACSTAxStructure
-        ReDim WebWallStarts(0) : WebWallStarts(0) = New FileFormat.WWWSTAxStructure
+        ReDim WWWSTA(0) : WWWSTA(0) = New FileFormat.WWWSTAxStructure
         ReDim OWWSTA(0) : OWWSTA(0) = New FileFormat.WWWSTAxStructure
         ReDim SSSSTA(0) : SSSSTA(0) = New FileFormat.SSSSTAxStructure
         ReDim VOIDSTA(0) : VOIDSTA(0) = New FileFormat.VOIDSTAxStructure
         ReDim KABEGSTA(0) : KABEGSTA(0) = New FileFormat.KABEGSTAxStructure
-        ReDim JointStarts(0) : JointStarts(0) = New FileFormat.CJTSTAxStructure
-        ReDim GirderJointStarts(0) : GirderJointStarts(0) = New FileFormat.GJTSTAxStructure
+        ReDim CJTSTA(0) : CJTSTA(0) = New FileFormat.CJTSTAxStructure
+        ReDim GJTSTA(0) : GJTSTA(0) = New FileFormat.GJTSTAxStructure
         ReDim BSIGSTA(0) : BSIGSTA(0) = New FileFormat.BSIGSTAxStructure
 
         ' The reset also reaches shared members on FileFormat, not only fields of this class.
@@ -89,8 +89,8 @@ Partial Public Class JobData
         ' way as the line above.
         FileFormat.GirderGroupSettings = New FileFormat.GGGSTAxStructure : FileFormat.SteelBoxBeamSettings = New FileFormat.SBBSGSTAxStructure : FileFormat.BRACS = New FileFormat.BRACSTAxStructure : FileFormat.WebWallSettings = New FileFormat.WWWSTAxStructure : FileFormat.SlabLayoutSettings = New FileFormat.SSSSTAxStructure : FileFormat.VOIDS = New FileFormat.VOIDSTAxStructure : FileFormat.KABEGS = New FileFormat.KABEGSTAxStructure : FileFormat.ColumnJointT = New FileFormat.CJTSTAxStructure : FileFormat.GirderJointT = New FileFormat.GJTSTAxStructure : FileFormat.BSIG = New FileFormat.BSIGSTAxStructure
 
-        ReDim FootingHais(0) : FootingHais(0) = New FileFormat.FFFHAIxStructure
-        ReDim WallHais(0) : WallHais(0) = New FileFormat.NNNHAIxStructure
+        ReDim FFhai(0) : FFhai(0) = New FileFormat.FFFHAIxStructure
+        ReDim NNhai(0) : NNhai(0) = New FileFormat.NNNHAIxStructure
         ReDim FChai(0) : FChai(0) = New FileFormat.FCCHAIxStructure
         ReDim CChai(0) : CChai(0) = New FileFormat.CCCHAIxStructure
         ReDim PPhai(0) : PPhai(0) = New FileFormat.PPTHAIxStructure
@@ -98,13 +98,13 @@ Partial Public Class JobData
         ReDim WWhai(0) : WWhai(0) = New FileFormat.WWWHAIxStructure
         ReDim XWhai(0) : XWhai(0) = New FileFormat.XWTHAIxStructure
         ReDim BRAThai(0) : BRAThai(0) = New FileFormat.BRATHAIxStructure
-        ReDim KobHais(0) : KobHais(0) = New FileFormat.KOBTHAIxStructure
+        ReDim KOBAhai(0) : KOBAhai(0) = New FileFormat.KOBTHAIxStructure
         ReDim SLABhai(0) : SLABhai(0) = New FileFormat.SLBTHAIxStructure
-        ReDim SunHais(0) : SunHais(0) = New FileFormat.SUNHAIxStructure
+        ReDim SUNhai(0) : SUNhai(0) = New FileFormat.SUNHAIxStructure
         ReDim SPThai(0) : SPThai(0) = New FileFormat.SPTHAIxStructure
-        ReDim SignPoints(0) : SignPoints(0) = New FileFormat.SCCSIGPxStructure
+        ReDim SCSIGP(0) : SCSIGP(0) = New FileFormat.SCCSIGPxStructure
         ReDim SCSIGD(0) : SCSIGD(0) = New FileFormat.SCCSIGDxStructure
-        ReDim ColumnHps(0) : ColumnHps(0) = New FileFormat.CCCHPxStructure
+        ReDim CCCHP(0) : CCCHP(0) = New FileFormat.CCCHPxStructure
 
         ' These are the FileFormat counterparts of the arrays just above, and they are cleared
         ' here for the same reason.
@@ -118,9 +118,9 @@ Partial Public Class JobData
         JointBoltVbra = New FileFormat.JTBOLTxStructure
 
         ReDim CJJPlan(0) : CJJPlan(0) = New FileFormat.CJJPLANxStructure
-        ReDim CjjStarts(0) : CjjStarts(0) = New FileFormat.CJJSTAxStructure
+        ReDim CJJSTA(0) : CJJSTA(0) = New FileFormat.CJJSTAxStructure
         ReDim GJJPlan(0) : GJJPlan(0) = New FileFormat.GJJPLANxStructure
-        ReDim GjjStarts(0) : GjjStarts(0) = New FileFormat.GJJSTAxStructure
+        ReDim GJJSTA(0) : GJJSTA(0) = New FileFormat.GJJSTAxStructure
         ReDim KoBolt(0) : KoBolt(0) = New FileFormat.KOBOLTSTxStructure
 
         ' JointBoltC and JointBoltG are built with the arguments "C" and "G", while JointBoltB

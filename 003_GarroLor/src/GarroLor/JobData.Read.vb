@@ -134,11 +134,11 @@ Partial Public Class JobData
         ret = db.ReadBBBSTA(1, BBBSTA, "SELECT * FROM BBBSTA")
         ret = db.ReadBBBSTA(2, CBBSTA, "SELECT * FROM BBBSTA")
         ret = db.ReadBBBSTA(3, FBBSTA, "SELECT * FROM BBBSTA")
-        ret = db.ReadBBBSTA(4, BeamStartsCF, "SELECT * FROM BBBSTA")
-        ret = db.ReadSBBSGSTA(1, SteelBeamStarts)
-        ret = db.ReadSBBSGSTA(2, SteelColumnBeamStarts)
+        ret = db.ReadBBBSTA(4, CFBSTA, "SELECT * FROM BBBSTA")
+        ret = db.ReadSBBSGSTA(1, SBBSGSTA)
+        ret = db.ReadSBBSGSTA(2, SCBSGSTA)
         ret = db.ReadBRACSTA(BRACSTA)
-        ret = db.ReadWWWSTA(1, WebWallStarts)
+        ret = db.ReadWWWSTA(1, WWWSTA)
         ret = db.ReadWWWSTA(2, OWWSTA)
         ret = db.ReadSSSSTA(SSSSTA)
         ret = db.ReadVOIDSTA(VOIDSTA)
@@ -148,15 +148,15 @@ Partial Public Class JobData
             ret = db.ReadKABEGSTA(KABEGSTA, "Select * FROM KABEGSTA")
         End If
 
-        ret = db.ReadCJTSTA(JointStarts)
-        ret = db.ReadGJTSTA(GirderJointStarts)
+        ret = db.ReadCJTSTA(CJTSTA)
+        ret = db.ReadGJTSTA(GJTSTA)
 
         ret = db.ReadBSIGSTA(BSIGSTA)
 
         ret = db.ReadHAIGID(GIDMAX)
 
-        ret = db.ReadFFFHAI(FootingHais, "SELECT * FROM FFFHAI")
-        ret = db.ReadNNNHAI(WallHais, "SELECT * FROM NNNHAI")
+        ret = db.ReadFFFHAI(FFhai, "SELECT * FROM FFFHAI")
+        ret = db.ReadNNNHAI(NNhai, "SELECT * FROM NNNHAI")
         ret = db.ReadFCCHAI(FChai, "SELECT * FROM FCCHAI")
         ret = db.ReadCCCHAI(CChai, "SELECT * FROM CCCHAI")
         ret = db.ReadPPTHAI(PPhai, "SELECT * FROM PPTHAI")
@@ -164,14 +164,14 @@ Partial Public Class JobData
         ret = db.ReadWWWHAI(WWhai, "SELECT * FROM WWWHAI")
         ret = db.ReadXWWHAI(XWhai, "Select * FROM XWWHAI")
         ret = db.ReadBRATHAI(BRAThai, "Select * FROM BRATHAI")
-        ret = db.ReadKOBTHAI(KobHais, "Select * FROM KOBTHAI")
+        ret = db.ReadKOBTHAI(KOBAhai, "Select * FROM KOBTHAI")
         ret = db.ReadSLBTHAI(SLABhai, "Select * FROM SLBTHAI")
-        ret = db.ReadSUNHAI(SunHais)
+        ret = db.ReadSUNHAI(SUNhai)
         ret = db.ReadSPTHAI(SPThai)
 
-        ret = db.ReadSCCSIGP(SignPoints)
+        ret = db.ReadSCCSIGP(SCSIGP)
         ret = db.ReadSCCSIGD(SCSIGD)
-        ret = db.ReadCCCHP(ColumnHps)
+        ret = db.ReadCCCHP(CCCHP)
 
         ' JTBOLTx is reused for all three kinds. Only the first row is kept, and when no row is
         ' found the previous value stays.
@@ -191,10 +191,10 @@ Partial Public Class JobData
         End If
 
         ret = db.ReadCJJPLAN(CJJPlan)
-        ret = db.ReadCJJSTA(CjjStarts)
+        ret = db.ReadCJJSTA(CJJSTA)
 
         ret = db.ReadGJJPLAN(GJJPlan)
-        ret = db.ReadGJJSTA(GjjStarts)
+        ret = db.ReadGJJSTA(GJJSTA)
 
         ret = db.ReadKOBOLTST(KoBolt)
 
@@ -240,30 +240,30 @@ Partial Public Class JobData
             Next
         End If
         ' Same override for beams, taken from BeamRebar instead of GirderRebar.
-        If KobHais IsNot Nothing AndAlso UBound(KobHais) <> 0 Then
-            For i As Integer = 1 To UBound(KobHais)
-                KobHais(i).Rebar.NigeS.U1 = BuildSettings.BeamRebar.Nige.U1
-                KobHais(i).Rebar.NigeS.U2 = BuildSettings.BeamRebar.Nige.U2
-                KobHais(i).Rebar.NigeS.U3 = BuildSettings.BeamRebar.Nige.U3
-                KobHais(i).Rebar.NigeS.D1 = BuildSettings.BeamRebar.Nige.D1
-                KobHais(i).Rebar.NigeS.D2 = BuildSettings.BeamRebar.Nige.D2
-                KobHais(i).Rebar.NigeS.D3 = BuildSettings.BeamRebar.Nige.D3
+        If KOBAhai IsNot Nothing AndAlso UBound(KOBAhai) <> 0 Then
+            For i As Integer = 1 To UBound(KOBAhai)
+                KOBAhai(i).Rebar.NigeS.U1 = BuildSettings.BeamRebar.Nige.U1
+                KOBAhai(i).Rebar.NigeS.U2 = BuildSettings.BeamRebar.Nige.U2
+                KOBAhai(i).Rebar.NigeS.U3 = BuildSettings.BeamRebar.Nige.U3
+                KOBAhai(i).Rebar.NigeS.D1 = BuildSettings.BeamRebar.Nige.D1
+                KOBAhai(i).Rebar.NigeS.D2 = BuildSettings.BeamRebar.Nige.D2
+                KOBAhai(i).Rebar.NigeS.D3 = BuildSettings.BeamRebar.Nige.D3
 
-                KobHais(i).Rebar.NigeE.U1 = BuildSettings.BeamRebar.Nige.U1
-                KobHais(i).Rebar.NigeE.U2 = BuildSettings.BeamRebar.Nige.U2
-                KobHais(i).Rebar.NigeE.U3 = BuildSettings.BeamRebar.Nige.U3
-                KobHais(i).Rebar.NigeE.D1 = BuildSettings.BeamRebar.Nige.D1
-                KobHais(i).Rebar.NigeE.D2 = BuildSettings.BeamRebar.Nige.D2
-                KobHais(i).Rebar.NigeE.D3 = BuildSettings.BeamRebar.Nige.D3
+                KOBAhai(i).Rebar.NigeE.U1 = BuildSettings.BeamRebar.Nige.U1
+                KOBAhai(i).Rebar.NigeE.U2 = BuildSettings.BeamRebar.Nige.U2
+                KOBAhai(i).Rebar.NigeE.U3 = BuildSettings.BeamRebar.Nige.U3
+                KOBAhai(i).Rebar.NigeE.D1 = BuildSettings.BeamRebar.Nige.D1
+                KOBAhai(i).Rebar.NigeE.D2 = BuildSettings.BeamRebar.Nige.D2
+                KOBAhai(i).Rebar.NigeE.D3 = BuildSettings.BeamRebar.Nige.D3
 
-                KobHais(i).Rebar.TopYocho.Tanbu = BuildSettings.BeamRebar.TopYocho.Tanbu
-                KobHais(i).Rebar.TopYocho.Chuou = BuildSettings.BeamRebar.TopYocho.Chuou
+                KOBAhai(i).Rebar.TopYocho.Tanbu = BuildSettings.BeamRebar.TopYocho.Tanbu
+                KOBAhai(i).Rebar.TopYocho.Chuou = BuildSettings.BeamRebar.TopYocho.Chuou
 
-                KobHais(i).Rebar.AnchorMinLength = BuildSettings.BeamRebar.AnchorMinLength
+                KOBAhai(i).Rebar.AnchorMinLength = BuildSettings.BeamRebar.AnchorMinLength
 
-                KobHais(i).Rebar.Hara.Yocho = BuildSettings.BeamRebar.Hara.Yocho
-                KobHais(i).Rebar.Hara.MinKEI = BuildSettings.BeamRebar.Hara.MinKEI
-                KobHais(i).Rebar.Hara.Teichaku = BuildSettings.BeamRebar.Hara.Teichaku
+                KOBAhai(i).Rebar.Hara.Yocho = BuildSettings.BeamRebar.Hara.Yocho
+                KOBAhai(i).Rebar.Hara.MinKEI = BuildSettings.BeamRebar.Hara.MinKEI
+                KOBAhai(i).Rebar.Hara.Teichaku = BuildSettings.BeamRebar.Hara.Teichaku
             Next
         End If
 
@@ -570,11 +570,11 @@ Partial Public Class JobData
         ret = db.ReadBBBSTA(1, BBBSTA, "SELECT * FROM BBBSTA")
         ret = db.ReadBBBSTA(2, CBBSTA, "SELECT * FROM BBBSTA")
         ret = db.ReadBBBSTA(3, FBBSTA, "SELECT * FROM BBBSTA")
-        ret = db.ReadBBBSTA(4, BeamStartsCF, "SELECT * FROM BBBSTA")
-        ret = db.ReadSBBSGSTA(1, SteelBeamStarts)
-        ret = db.ReadSBBSGSTA(2, SteelColumnBeamStarts)
+        ret = db.ReadBBBSTA(4, CFBSTA, "SELECT * FROM BBBSTA")
+        ret = db.ReadSBBSGSTA(1, SBBSGSTA)
+        ret = db.ReadSBBSGSTA(2, SCBSGSTA)
         ret = db.ReadBRACSTA(BRACSTA)
-        ret = db.ReadWWWSTA(1, WebWallStarts)
+        ret = db.ReadWWWSTA(1, WWWSTA)
         ret = db.ReadWWWSTA(2, OWWSTA)
         ret = db.ReadSSSSTA(SSSSTA)
         ret = db.ReadVOIDSTA(VOIDSTA)
@@ -634,8 +634,8 @@ Partial Public Class JobData
         DetailArray(0) = New FileFormat.Detail3DArrayxStructure
 
         ret = db.ReadHAIGID(GIDMAX)
-        ret = db.ReadFFFHAI(FootingHais, "SELECT * FROM FFFHAI")
-        ret = db.ReadNNNHAI(WallHais, "SELECT * FROM NNNHAI")
+        ret = db.ReadFFFHAI(FFhai, "SELECT * FROM FFFHAI")
+        ret = db.ReadNNNHAI(NNhai, "SELECT * FROM NNNHAI")
         ret = db.ReadFCCHAI(FChai, "SELECT * FROM FCCHAI")
         ret = db.ReadCCCHAI(CChai, "SELECT * FROM CCCHAI")
         ret = db.ReadPPTHAI(PPhai, "SELECT * FROM PPTHAI")
@@ -645,10 +645,10 @@ Partial Public Class JobData
         ret = db.ReadWWWHAI(WWhai, "SELECT * FROM WWWHAI")
         ret = db.ReadXWWHAI(XWhai, "Select * FROM XWWHAI")
         ret = db.ReadBRATHAI(BRAThai, "Select * FROM BRATHAI")
-        ret = db.ReadKOBTHAI(KobHais, "Select * FROM KOBTHAI")
+        ret = db.ReadKOBTHAI(KOBAhai, "Select * FROM KOBTHAI")
         ret = db.ReadSLBTHAI(SLABhai, "Select * FROM SLBTHAI")
 
-        ret = db.ReadSUNHAI(SunHais)
+        ret = db.ReadSUNHAI(SUNhai)
         ret = db.ReadSPTHAI(SPThai)
 
         ret = db.ReadJTBOLT(JTBOLTx, "C")
@@ -668,10 +668,10 @@ Partial Public Class JobData
         End If
 
         ret = db.ReadCJJPLAN(CJJPlan)
-        ret = db.ReadCJJSTA(CjjStarts)
+        ret = db.ReadCJJSTA(CJJSTA)
 
         ret = db.ReadGJJPLAN(GJJPlan)
-        ret = db.ReadGJJSTA(GjjStarts)
+        ret = db.ReadGJJSTA(GJJSTA)
 
         ret = db.ReadKOBOLTST(KoBolt)
         ret = db.ReadPolygon3DArray(PolygonArray)

@@ -301,25 +301,23 @@ Partial Public Class JobData
                     If JobData.FBBSTA(Ii) IsNot Nothing Then FBBSTA(Ii) = JobData.FBBSTA(Ii).Clone()
                 Next Ii
             End If
-            ' The source BeamStartsCF fills CFBSTA; the source and target names differ here.
-            If JobData.BeamStartsCF IsNot Nothing Then
-                ReDim CFBSTA(UBound(JobData.BeamStartsCF))
-                For Ii As Integer = 0 To UBound(JobData.BeamStartsCF)
-                    If JobData.BeamStartsCF(Ii) IsNot Nothing Then CFBSTA(Ii) = JobData.BeamStartsCF(Ii).Clone()
+            If JobData.CFBSTA IsNot Nothing Then
+                ReDim CFBSTA(UBound(JobData.CFBSTA))
+                For Ii As Integer = 0 To UBound(JobData.CFBSTA)
+                    If JobData.CFBSTA(Ii) IsNot Nothing Then CFBSTA(Ii) = JobData.CFBSTA(Ii).Clone()
                 Next Ii
             End If
 
-            ' SteelBeamStarts fills SBBSGSTA and SteelColumnBeamStarts fills SCBSGSTA.
-            If JobData.SteelBeamStarts IsNot Nothing Then
-                ReDim SBBSGSTA(UBound(JobData.SteelBeamStarts))
-                For Ii As Integer = 0 To UBound(JobData.SteelBeamStarts)
-                    If JobData.SteelBeamStarts(Ii) IsNot Nothing Then SBBSGSTA(Ii) = JobData.SteelBeamStarts(Ii).Clone()
+            If JobData.SBBSGSTA IsNot Nothing Then
+                ReDim SBBSGSTA(UBound(JobData.SBBSGSTA))
+                For Ii As Integer = 0 To UBound(JobData.SBBSGSTA)
+                    If JobData.SBBSGSTA(Ii) IsNot Nothing Then SBBSGSTA(Ii) = JobData.SBBSGSTA(Ii).Clone()
                 Next Ii
             End If
-            If JobData.SteelColumnBeamStarts IsNot Nothing Then
-                ReDim SCBSGSTA(UBound(JobData.SteelColumnBeamStarts))
-                For Ii As Integer = 0 To UBound(JobData.SteelColumnBeamStarts)
-                    If JobData.SteelColumnBeamStarts(Ii) IsNot Nothing Then SCBSGSTA(Ii) = JobData.SteelColumnBeamStarts(Ii).Clone()
+            If JobData.SCBSGSTA IsNot Nothing Then
+                ReDim SCBSGSTA(UBound(JobData.SCBSGSTA))
+                For Ii As Integer = 0 To UBound(JobData.SCBSGSTA)
+                    If JobData.SCBSGSTA(Ii) IsNot Nothing Then SCBSGSTA(Ii) = JobData.SCBSGSTA(Ii).Clone()
                 Next Ii
             End If
             If JobData.BRACSTA IsNot Nothing Then
@@ -328,11 +326,10 @@ Partial Public Class JobData
                     If JobData.BRACSTA(Ii) IsNot Nothing Then BRACSTA(Ii) = JobData.BRACSTA(Ii).Clone()
                 Next Ii
             End If
-            ' WebWallStarts fills WWWSTA.
-            If JobData.WebWallStarts IsNot Nothing Then
-                ReDim WWWSTA(UBound(JobData.WebWallStarts))
-                For Ii As Integer = 0 To UBound(JobData.WebWallStarts)
-                    If JobData.WebWallStarts(Ii) IsNot Nothing Then WWWSTA(Ii) = JobData.WebWallStarts(Ii).Clone()
+            If JobData.WWWSTA IsNot Nothing Then
+                ReDim WWWSTA(UBound(JobData.WWWSTA))
+                For Ii As Integer = 0 To UBound(JobData.WWWSTA)
+                    If JobData.WWWSTA(Ii) IsNot Nothing Then WWWSTA(Ii) = JobData.WWWSTA(Ii).Clone()
                 Next Ii
             End If
             If JobData.OWWSTA IsNot Nothing Then
@@ -354,17 +351,16 @@ Partial Public Class JobData
                 Next Ii
             End If
 
-            ' JointStarts fills CJTSTA and GirderJointStarts fills GJTSTA.
-            If JobData.JointStarts IsNot Nothing Then
-                ReDim CJTSTA(UBound(JobData.JointStarts))
-                For Ii As Integer = 0 To UBound(JobData.JointStarts)
-                    If JobData.JointStarts(Ii) IsNot Nothing Then CJTSTA(Ii) = JobData.JointStarts(Ii).Clone()
+            If JobData.CJTSTA IsNot Nothing Then
+                ReDim CJTSTA(UBound(JobData.CJTSTA))
+                For Ii As Integer = 0 To UBound(JobData.CJTSTA)
+                    If JobData.CJTSTA(Ii) IsNot Nothing Then CJTSTA(Ii) = JobData.CJTSTA(Ii).Clone()
                 Next Ii
             End If
-            If JobData.GirderJointStarts IsNot Nothing Then
-                ReDim GJTSTA(UBound(JobData.GirderJointStarts))
-                For Ii As Integer = 0 To UBound(JobData.GirderJointStarts)
-                    If JobData.GirderJointStarts(Ii) IsNot Nothing Then GJTSTA(Ii) = JobData.GirderJointStarts(Ii).Clone()
+            If JobData.GJTSTA IsNot Nothing Then
+                ReDim GJTSTA(UBound(JobData.GJTSTA))
+                For Ii As Integer = 0 To UBound(JobData.GJTSTA)
+                    If JobData.GJTSTA(Ii) IsNot Nothing Then GJTSTA(Ii) = JobData.GJTSTA(Ii).Clone()
                 Next Ii
             End If
             If JobData.BSIGSTA IsNot Nothing Then
@@ -374,18 +370,16 @@ Partial Public Class JobData
                 Next Ii
             End If
 
-            ' FootingHais fills FFhai and WallHais fills NNhai; the other hai arrays below keep
-            ' their names, except KobHais into KOBAhai and SunHais into SUNhai.
-            If JobData.FootingHais IsNot Nothing Then
-                ReDim FFhai(UBound(JobData.FootingHais))
-                For Ii As Integer = 0 To UBound(JobData.FootingHais)
-                    If JobData.FootingHais(Ii) IsNot Nothing Then FFhai(Ii) = JobData.FootingHais(Ii).Clone()
+            If JobData.FFhai IsNot Nothing Then
+                ReDim FFhai(UBound(JobData.FFhai))
+                For Ii As Integer = 0 To UBound(JobData.FFhai)
+                    If JobData.FFhai(Ii) IsNot Nothing Then FFhai(Ii) = JobData.FFhai(Ii).Clone()
                 Next Ii
             End If
-            If JobData.WallHais IsNot Nothing Then
-                ReDim NNhai(UBound(JobData.WallHais))
-                For Ii As Integer = 0 To UBound(JobData.WallHais)
-                    If JobData.WallHais(Ii) IsNot Nothing Then NNhai(Ii) = JobData.WallHais(Ii).Clone()
+            If JobData.NNhai IsNot Nothing Then
+                ReDim NNhai(UBound(JobData.NNhai))
+                For Ii As Integer = 0 To UBound(JobData.NNhai)
+                    If JobData.NNhai(Ii) IsNot Nothing Then NNhai(Ii) = JobData.NNhai(Ii).Clone()
                 Next Ii
             End If
             If JobData.FChai IsNot Nothing Then
@@ -430,10 +424,10 @@ Partial Public Class JobData
                     If JobData.BRAThai(Ii) IsNot Nothing Then BRAThai(Ii) = JobData.BRAThai(Ii).Clone()
                 Next Ii
             End If
-            If JobData.KobHais IsNot Nothing Then
-                ReDim KOBAhai(UBound(JobData.KobHais))
-                For Ii As Integer = 0 To UBound(JobData.KobHais)
-                    If JobData.KobHais(Ii) IsNot Nothing Then KOBAhai(Ii) = JobData.KobHais(Ii).Clone()
+            If JobData.KOBAhai IsNot Nothing Then
+                ReDim KOBAhai(UBound(JobData.KOBAhai))
+                For Ii As Integer = 0 To UBound(JobData.KOBAhai)
+                    If JobData.KOBAhai(Ii) IsNot Nothing Then KOBAhai(Ii) = JobData.KOBAhai(Ii).Clone()
                 Next Ii
             End If
             If JobData.SLABhai IsNot Nothing Then
@@ -442,10 +436,10 @@ Partial Public Class JobData
                     If JobData.SLABhai(Ii) IsNot Nothing Then SLABhai(Ii) = JobData.SLABhai(Ii).Clone()
                 Next Ii
             End If
-            If JobData.SunHais IsNot Nothing Then
-                ReDim SUNhai(UBound(JobData.SunHais))
-                For Ii As Integer = 0 To UBound(JobData.SunHais)
-                    If JobData.SunHais(Ii) IsNot Nothing Then SUNhai(Ii) = JobData.SunHais(Ii).Clone()
+            If JobData.SUNhai IsNot Nothing Then
+                ReDim SUNhai(UBound(JobData.SUNhai))
+                For Ii As Integer = 0 To UBound(JobData.SUNhai)
+                    If JobData.SUNhai(Ii) IsNot Nothing Then SUNhai(Ii) = JobData.SUNhai(Ii).Clone()
                 Next Ii
             End If
             If JobData.SPThai IsNot Nothing Then
@@ -455,11 +449,10 @@ Partial Public Class JobData
                 Next Ii
             End If
 
-            ' SignPoints fills SCSIGP, while SCSIGD keeps its name.
-            If JobData.SignPoints IsNot Nothing Then
-                ReDim SCSIGP(UBound(JobData.SignPoints))
-                For Ii As Integer = 0 To UBound(JobData.SignPoints)
-                    If JobData.SignPoints(Ii) IsNot Nothing Then SCSIGP(Ii) = JobData.SignPoints(Ii).Clone()
+            If JobData.SCSIGP IsNot Nothing Then
+                ReDim SCSIGP(UBound(JobData.SCSIGP))
+                For Ii As Integer = 0 To UBound(JobData.SCSIGP)
+                    If JobData.SCSIGP(Ii) IsNot Nothing Then SCSIGP(Ii) = JobData.SCSIGP(Ii).Clone()
                 Next Ii
             End If
             If JobData.SCSIGD IsNot Nothing Then
@@ -469,11 +462,10 @@ Partial Public Class JobData
                 Next Ii
             End If
 
-            ' ColumnHps fills CCCHP.
-            If JobData.ColumnHps IsNot Nothing Then
-                ReDim CCCHP(UBound(JobData.ColumnHps))
-                For Ii As Integer = 0 To UBound(JobData.ColumnHps)
-                    If JobData.ColumnHps(Ii) IsNot Nothing Then CCCHP(Ii) = JobData.ColumnHps(Ii).Clone()
+            If JobData.CCCHP IsNot Nothing Then
+                ReDim CCCHP(UBound(JobData.CCCHP))
+                For Ii As Integer = 0 To UBound(JobData.CCCHP)
+                    If JobData.CCCHP(Ii) IsNot Nothing Then CCCHP(Ii) = JobData.CCCHP(Ii).Clone()
                 Next Ii
             End If
 
@@ -489,11 +481,10 @@ Partial Public Class JobData
                     If JobData.CJJPlan(Ii) IsNot Nothing Then CJJPlan(Ii) = JobData.CJJPlan(Ii).Clone()
                 Next Ii
             End If
-            ' CjjStarts fills CJJSTA; the plan array above keeps its name.
-            If JobData.CjjStarts IsNot Nothing Then
-                ReDim CJJSTA(UBound(JobData.CjjStarts))
-                For Ii As Integer = 0 To UBound(JobData.CjjStarts)
-                    If JobData.CjjStarts(Ii) IsNot Nothing Then CJJSTA(Ii) = JobData.CjjStarts(Ii).Clone()
+            If JobData.CJJSTA IsNot Nothing Then
+                ReDim CJJSTA(UBound(JobData.CJJSTA))
+                For Ii As Integer = 0 To UBound(JobData.CJJSTA)
+                    If JobData.CJJSTA(Ii) IsNot Nothing Then CJJSTA(Ii) = JobData.CJJSTA(Ii).Clone()
                 Next Ii
             End If
 
@@ -503,11 +494,10 @@ Partial Public Class JobData
                     If JobData.GJJPlan(Ii) IsNot Nothing Then GJJPlan(Ii) = JobData.GJJPlan(Ii).Clone()
                 Next Ii
             End If
-            ' GjjStarts fills GJJSTA, matching the CJJ pair above.
-            If JobData.GjjStarts IsNot Nothing Then
-                ReDim GJJSTA(UBound(JobData.GjjStarts))
-                For Ii As Integer = 0 To UBound(JobData.GjjStarts)
-                    If JobData.GjjStarts(Ii) IsNot Nothing Then GJJSTA(Ii) = JobData.GjjStarts(Ii).Clone()
+            If JobData.GJJSTA IsNot Nothing Then
+                ReDim GJJSTA(UBound(JobData.GJJSTA))
+                For Ii As Integer = 0 To UBound(JobData.GJJSTA)
+                    If JobData.GJJSTA(Ii) IsNot Nothing Then GJJSTA(Ii) = JobData.GJJSTA(Ii).Clone()
                 Next Ii
             End If
 

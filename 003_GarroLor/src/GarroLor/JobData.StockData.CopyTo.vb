@@ -397,32 +397,27 @@ Partial Public Class JobData
                 Next
             End If
             If CFBSTA IsNot Nothing Then
-                ' From here on, several targets carry names other than their snapshot source.
-                ' CFBSTA goes to BeamStartsCF, SBBSGSTA to SteelBeamStarts, SCBSGSTA to
-                ' SteelColumnBeamStarts, WWWSTA to WebWallStarts, CJTSTA to JointStarts and GJTSTA
-                ' to GirderJointStarts. Renaming either side means updating both the ReDim and the
-                ' assignment in the same block.
-                ReDim JobData.BeamStartsCF(UBound(CFBSTA))
+                ReDim JobData.CFBSTA(UBound(CFBSTA))
                 For i As Integer = 0 To UBound(CFBSTA)
                     If CFBSTA(i) IsNot Nothing Then
-                        JobData.BeamStartsCF(i) = CFBSTA(i).Clone
+                        JobData.CFBSTA(i) = CFBSTA(i).Clone
                     End If
                 Next
             End If
 
             If SBBSGSTA IsNot Nothing Then
-                ReDim JobData.SteelBeamStarts(UBound(SBBSGSTA))
+                ReDim JobData.SBBSGSTA(UBound(SBBSGSTA))
                 For i As Integer = 0 To UBound(SBBSGSTA)
                     If SBBSGSTA(i) IsNot Nothing Then
-                        JobData.SteelBeamStarts(i) = SBBSGSTA(i).Clone
+                        JobData.SBBSGSTA(i) = SBBSGSTA(i).Clone
                     End If
                 Next
             End If
             If SCBSGSTA IsNot Nothing Then
-                ReDim JobData.SteelColumnBeamStarts(UBound(SCBSGSTA))
+                ReDim JobData.SCBSGSTA(UBound(SCBSGSTA))
                 For i As Integer = 0 To UBound(SCBSGSTA)
                     If SCBSGSTA(i) IsNot Nothing Then
-                        JobData.SteelColumnBeamStarts(i) = SCBSGSTA(i).Clone
+                        JobData.SCBSGSTA(i) = SCBSGSTA(i).Clone
                     End If
                 Next
             End If
@@ -435,10 +430,10 @@ Partial Public Class JobData
                 Next
             End If
             If WWWSTA IsNot Nothing Then
-                ReDim JobData.WebWallStarts(UBound(WWWSTA))
+                ReDim JobData.WWWSTA(UBound(WWWSTA))
                 For i As Integer = 0 To UBound(WWWSTA)
                     If WWWSTA(i) IsNot Nothing Then
-                        JobData.WebWallStarts(i) = WWWSTA(i).Clone
+                        JobData.WWWSTA(i) = WWWSTA(i).Clone
                     End If
                 Next
             End If
@@ -467,18 +462,18 @@ Partial Public Class JobData
                 Next
             End If
             If CJTSTA IsNot Nothing Then
-                ReDim JobData.JointStarts(UBound(CJTSTA))
+                ReDim JobData.CJTSTA(UBound(CJTSTA))
                 For i As Integer = 0 To UBound(CJTSTA)
                     If CJTSTA(i) IsNot Nothing Then
-                        JobData.JointStarts(i) = CJTSTA(i).Clone
+                        JobData.CJTSTA(i) = CJTSTA(i).Clone
                     End If
                 Next
             End If
             If GJTSTA IsNot Nothing Then
-                ReDim JobData.GirderJointStarts(UBound(GJTSTA))
+                ReDim JobData.GJTSTA(UBound(GJTSTA))
                 For i As Integer = 0 To UBound(GJTSTA)
                     If GJTSTA(i) IsNot Nothing Then
-                        JobData.GirderJointStarts(i) = GJTSTA(i).Clone
+                        JobData.GJTSTA(i) = GJTSTA(i).Clone
                     End If
                 Next
             End If
@@ -493,21 +488,18 @@ Partial Public Class JobData
 
             '＊配筋概要
             If FFhai IsNot Nothing Then
-                ' In the rebar summaries, FFhai goes to FootingHais, NNhai to WallHais, KOBAhai to
-                ' KobHais and SUNhai to SunHais. The other summaries keep the same name on both
-                ' sides.
-                ReDim JobData.FootingHais(UBound(FFhai))
+                ReDim JobData.FFhai(UBound(FFhai))
                 For i As Integer = 0 To UBound(FFhai)
                     If FFhai(i) IsNot Nothing Then
-                        JobData.FootingHais(i) = FFhai(i).Clone
+                        JobData.FFhai(i) = FFhai(i).Clone
                     End If
                 Next
             End If
             If NNhai IsNot Nothing Then
-                ReDim JobData.WallHais(UBound(NNhai))
+                ReDim JobData.NNhai(UBound(NNhai))
                 For i As Integer = 0 To UBound(NNhai)
                     If NNhai(i) IsNot Nothing Then
-                        JobData.WallHais(i) = NNhai(i).Clone
+                        JobData.NNhai(i) = NNhai(i).Clone
                     End If
                 Next
             End If
@@ -569,10 +561,10 @@ Partial Public Class JobData
             End If
 
             If KOBAhai IsNot Nothing Then
-                ReDim JobData.KobHais(UBound(KOBAhai))
+                ReDim JobData.KOBAhai(UBound(KOBAhai))
                 For i As Integer = 0 To UBound(KOBAhai)
                     If KOBAhai(i) IsNot Nothing Then
-                        JobData.KobHais(i) = KOBAhai(i).Clone
+                        JobData.KOBAhai(i) = KOBAhai(i).Clone
                     End If
                 Next
             End If
@@ -586,10 +578,10 @@ Partial Public Class JobData
                 Next
             End If
             If SUNhai IsNot Nothing Then
-                ReDim JobData.SunHais(UBound(SUNhai))
+                ReDim JobData.SUNhai(UBound(SUNhai))
                 For i As Integer = 0 To UBound(SUNhai)
                     If SUNhai(i) IsNot Nothing Then
-                        JobData.SunHais(i) = SUNhai(i).Clone
+                        JobData.SUNhai(i) = SUNhai(i).Clone
                     End If
                 Next
             End If
@@ -603,12 +595,10 @@ Partial Public Class JobData
             End If
 
             If SCSIGP IsNot Nothing Then
-                ' SCSIGP goes to SignPoints and CCCHP goes to ColumnHps, while SCSIGD keeps its
-                ' own name.
-                ReDim JobData.SignPoints(UBound(SCSIGP))
+                ReDim JobData.SCSIGP(UBound(SCSIGP))
                 For i As Integer = 0 To UBound(SCSIGP)
                     If SCSIGP(i) IsNot Nothing Then
-                        JobData.SignPoints(i) = SCSIGP(i).Clone
+                        JobData.SCSIGP(i) = SCSIGP(i).Clone
                     End If
                 Next
             End If
@@ -623,10 +613,10 @@ Partial Public Class JobData
             End If
 
             If CCCHP IsNot Nothing Then
-                ReDim JobData.ColumnHps(UBound(CCCHP))
+                ReDim JobData.CCCHP(UBound(CCCHP))
                 For i As Integer = 0 To UBound(CCCHP)
                     If CCCHP(i) IsNot Nothing Then
-                        JobData.ColumnHps(i) = CCCHP(i).Clone
+                        JobData.CCCHP(i) = CCCHP(i).Clone
                     End If
                 Next
             End If
@@ -646,8 +636,8 @@ Partial Public Class JobData
 
             '部材配置
             If CJJPlan IsNot Nothing Then
-                ' Each plan array and its start array are restored separately: CJJPlan with CJJSTA
-                ' to CjjStarts, and GJJPlan with GJJSTA to GjjStarts. If only one of a pair is set
+                ' Each plan array and its standard array are restored separately: CJJPlan with CJJSTA,
+                ' and GJJPlan with GJJSTA. If only one of a pair is set
                 ' in the snapshot, the other keeps its earlier working contents.
                 ReDim JobData.CJJPlan(UBound(CJJPlan))
                 For i As Integer = 0 To UBound(CJJPlan)
@@ -657,10 +647,10 @@ Partial Public Class JobData
                 Next
             End If
             If CJJSTA IsNot Nothing Then
-                ReDim JobData.CjjStarts(UBound(CJJSTA))
+                ReDim JobData.CJJSTA(UBound(CJJSTA))
                 For i As Integer = 0 To UBound(CJJSTA)
                     If CJJSTA(i) IsNot Nothing Then
-                        JobData.CjjStarts(i) = CJJSTA(i).Clone
+                        JobData.CJJSTA(i) = CJJSTA(i).Clone
                     End If
                 Next
             End If
@@ -675,10 +665,10 @@ Partial Public Class JobData
                 Next
             End If
             If GJJSTA IsNot Nothing Then
-                ReDim JobData.GjjStarts(UBound(GJJSTA))
+                ReDim JobData.GJJSTA(UBound(GJJSTA))
                 For i As Integer = 0 To UBound(GJJSTA)
                     If GJJSTA(i) IsNot Nothing Then
-                        JobData.GjjStarts(i) = GJJSTA(i).Clone
+                        JobData.GJJSTA(i) = GJJSTA(i).Clone
                     End If
                 Next
             End If

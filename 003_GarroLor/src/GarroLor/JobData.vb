@@ -75,17 +75,17 @@ Partial Public Class JobData
     Public Shared BBBSTA() As GGGSTAxStructure
     Public Shared CBBSTA() As GGGSTAxStructure
     Public Shared FBBSTA() As GGGSTAxStructure
-    Public Shared BeamStartsCF() As GGGSTAxStructure
-    Public Shared SteelBeamStarts() As SBBSGSTAxStructure
-    Public Shared SteelColumnBeamStarts() As SBBSGSTAxStructure
+    Public Shared CFBSTA() As GGGSTAxStructure
+    Public Shared SBBSGSTA() As SBBSGSTAxStructure
+    Public Shared SCBSGSTA() As SBBSGSTAxStructure
     Public Shared BRACSTA() As BRACSTAxStructure
-    Public Shared WebWallStarts() As WWWSTAxStructure
+    Public Shared WWWSTA() As WWWSTAxStructure
     Public Shared OWWSTA() As WWWSTAxStructure
     Public Shared SSSSTA() As SSSSTAxStructure
     Public Shared VOIDSTA() As VOIDSTAxStructure
     Public Shared KABEGSTA() As KABEGSTAxStructure
-    Public Shared JointStarts() As CJTSTAxStructure
-    Public Shared GirderJointStarts() As GJTSTAxStructure
+    Public Shared CJTSTA() As CJTSTAxStructure
+    Public Shared GJTSTA() As GJTSTAxStructure
     Public Shared BSIGSTA() As BSIGSTAxStructure
     Public Shared Table400C() As CG400490520xStructure
     Public Shared Table490C() As CG400490520xStructure
@@ -93,8 +93,8 @@ Partial Public Class JobData
     Public Shared Table400G() As CG400490520xStructure
     Public Shared Table490G() As CG400490520xStructure
     Public Shared Table520G() As CG400490520xStructure
-    Public Shared FootingHais() As FFFHAIxStructure
-    Public Shared WallHais() As NNNHAIxStructure
+    Public Shared FFhai() As FFFHAIxStructure
+    Public Shared NNhai() As NNNHAIxStructure
     Public Shared FChai() As FCCHAIxStructure
     Public Shared CChai() As CCCHAIxStructure
     Public Shared PPhai() As PPTHAIxStructure
@@ -102,20 +102,20 @@ Partial Public Class JobData
     Public Shared WWhai() As WWWHAIxStructure
     Public Shared XWhai() As XWTHAIxStructure
     Public Shared BRAThai() As BRATHAIxStructure
-    Public Shared KobHais() As KOBTHAIxStructure
+    Public Shared KOBAhai() As KOBTHAIxStructure
     Public Shared SLABhai() As SLBTHAIxStructure
-    Public Shared SunHais() As SUNHAIxStructure
+    Public Shared SUNhai() As SUNHAIxStructure
     Public Shared SPThai() As SPTHAIxStructure
-    Public Shared SignPoints() As SCCSIGPxStructure
+    Public Shared SCSIGP() As SCCSIGPxStructure
     Public Shared SCSIGD() As SCCSIGDxStructure
-    Public Shared ColumnHps() As CCCHPxStructure
+    Public Shared CCCHP() As CCCHPxStructure
     Public Shared JTBoltSC As JTBOLTxStructure
     Public Shared JTBoltSG As JTBOLTxStructure
     Public Shared JointBoltVbra As JTBOLTxStructure
     Public Shared CJJPlan() As CJJPLANxStructure
-    Public Shared CjjStarts() As CJJSTAxStructure
+    Public Shared CJJSTA() As CJJSTAxStructure
     Public Shared GJJPlan() As GJJPLANxStructure
-    Public Shared GjjStarts() As GJJSTAxStructure
+    Public Shared GJJSTA() As GJJSTAxStructure
     Public Shared KoBolt() As KOBOLTSTxStructure
 
     Public Const PolygonCirclRec As Long = 4
@@ -284,16 +284,16 @@ Partial Public Class JobData
         CBBSTA(0) = New GGGSTAxStructure
         ReDim FBBSTA(0)
         FBBSTA(0) = New GGGSTAxStructure
-        ReDim BeamStartsCF(0)
-        BeamStartsCF(0) = New GGGSTAxStructure
-        ReDim SteelBeamStarts(0)
-        SteelBeamStarts(0) = New SBBSGSTAxStructure
-        ReDim SteelColumnBeamStarts(0)
-        SteelColumnBeamStarts(0) = New SBBSGSTAxStructure
+        ReDim CFBSTA(0)
+        CFBSTA(0) = New GGGSTAxStructure
+        ReDim SBBSGSTA(0)
+        SBBSGSTA(0) = New SBBSGSTAxStructure
+        ReDim SCBSGSTA(0)
+        SCBSGSTA(0) = New SBBSGSTAxStructure
         ReDim BRACSTA(0)
         BRACSTA(0) = New BRACSTAxStructure
-        ReDim WebWallStarts(0)
-        WebWallStarts(0) = New WWWSTAxStructure
+        ReDim WWWSTA(0)
+        WWWSTA(0) = New WWWSTAxStructure
         ReDim OWWSTA(0)
         OWWSTA(0) = New WWWSTAxStructure
         ReDim SSSSTA(0)
@@ -314,10 +314,10 @@ Partial Public Class JobData
         WebWallSettings = New WWWSTAxStructure
         SlabLayoutSettings = New SSSSTAxStructure
         VOIDS = New VOIDSTAxStructure
-        ReDim FootingHais(0)
-        FootingHais(0) = New FFFHAIxStructure
-        ReDim WallHais(0)
-        WallHais(0) = New NNNHAIxStructure
+        ReDim FFhai(0)
+        FFhai(0) = New FFFHAIxStructure
+        ReDim NNhai(0)
+        NNhai(0) = New NNNHAIxStructure
         ReDim FChai(0)
         FChai(0) = New FCCHAIxStructure
         ReDim CChai(0)
@@ -332,20 +332,20 @@ Partial Public Class JobData
         XWhai(0) = New XWTHAIxStructure
         ReDim BRAThai(0)
         BRAThai(0) = New BRATHAIxStructure
-        ReDim KobHais(0)
-        KobHais(0) = New KOBTHAIxStructure
+        ReDim KOBAhai(0)
+        KOBAhai(0) = New KOBTHAIxStructure
         ReDim SLABhai(0)
         SLABhai(0) = New SLBTHAIxStructure
-        ReDim SunHais(0)
-        SunHais(0) = New SUNHAIxStructure
+        ReDim SUNhai(0)
+        SUNhai(0) = New SUNHAIxStructure
         ReDim SPThai(0)
         SPThai(0) = New SPTHAIxStructure
-        ReDim SignPoints(0)
-        SignPoints(0) = New SCCSIGPxStructure
+        ReDim SCSIGP(0)
+        SCSIGP(0) = New SCCSIGPxStructure
         ReDim SCSIGD(0)
         SCSIGD(0) = New SCCSIGDxStructure
-        ReDim ColumnHps(0)
-        ColumnHps(0) = New CCCHPxStructure
+        ReDim CCCHP(0)
+        CCCHP(0) = New CCCHPxStructure
         ' The standalone hatch records are replaced the same way, matching the hatch lists reset
         ' just above.
         FrameFormHatch = New FFFHAIxStructure
@@ -375,18 +375,18 @@ Partial Public Class JobData
         GirderJointJ = New GJJSTAxStructure
         ReDim CJJPlan(0)
         CJJPlan(0) = New CJJPLANxStructure
-        ReDim CjjStarts(0)
-        CjjStarts(0) = New CJJSTAxStructure
+        ReDim CJJSTA(0)
+        CJJSTA(0) = New CJJSTAxStructure
         ReDim GJJPlan(0)
         GJJPlan(0) = New GJJPLANxStructure
-        ReDim GjjStarts(0)
-        GjjStarts(0) = New GJJSTAxStructure
+        ReDim GJJSTA(0)
+        GJJSTA(0) = New GJJSTAxStructure
         ReDim KoBolt(0)
         KoBolt(0) = New KOBOLTSTxStructure
-        ReDim JointStarts(0)
-        JointStarts(0) = New CJTSTAxStructure
-        ReDim GirderJointStarts(0)
-        GirderJointStarts(0) = New GJTSTAxStructure
+        ReDim CJTSTA(0)
+        CJTSTA(0) = New CJTSTAxStructure
+        ReDim GJTSTA(0)
+        GJTSTA(0) = New GJTSTAxStructure
         ReDim BSIGSTA(0)
         BSIGSTA(0) = New BSIGSTAxStructure
         ' PolygonArray and DetailArray are cut to one slot, but that slot is not assigned here.

@@ -1636,8 +1636,8 @@ NextI:
     ''' <summary>
     ''' This fills ColumnLinkGrid and SectionGrid, which the joint plate builder reads, over the
     ''' cells of NodeGrid. ColumnLinkGrid(x, y, z) holds the column whose base node is at (x, y, z),
-    ''' with its CCCSTA, BPLSTA and JointStarts indexes, and, through SetCCChai, every girder that
-    ''' ends at the node there. SectionGrid(x, y, z) holds the SignPoints entry for the column
+    ''' with its CCCSTA, BPLSTA and CJTSTA indexes, and, through SetCCChai, every girder that
+    ''' ends at the node there. SectionGrid(x, y, z) holds the SCSIGP entry for the column
     ''' pattern at that node: the top end (TPat) of the column below it, else the base end (BPat)
     ''' of the column above. DiaphragmPresent is set when any node has a girder linked.
     ''' </summary>
@@ -1671,13 +1671,13 @@ NextI:
                 .CCCHaiGID = AllData.CChai(i).GroupId3
                 .CCCStaIndex = sta
                 If StaFile = SetDataClass.StaFileBPL Then .BPltStaIndex = bpl
-                For j As Integer = 1 To UBound(JobData.JointStarts)
-                    If JobData.JointStarts(j).Fugo = JobData.CCCSTA(sta).JCFugo Then .CCJStaIndex = j : Exit For
+                For j As Integer = 1 To UBound(JobData.CJTSTA)
+                    If JobData.CJTSTA(j).Fugo = JobData.CCCSTA(sta).JCFugo Then .CCJStaIndex = j : Exit For
                 Next
             End With
-            For j As Integer = 1 To UBound(JobData.SignPoints)
-                If JobData.SignPoints(j).Pat = SCLib4.RemoveSpaces(JobData.CCCSTA(sta).TPat) Then SectionGrid(t.X, t.Y, t.Z) = JobData.SignPoints(j)
-                If JobData.SignPoints(j).Pat = SCLib4.RemoveSpaces(JobData.CCCSTA(sta).BPat) AndAlso SectionGrid(b.X, b.Y, b.Z).Pat = "" Then SectionGrid(b.X, b.Y, b.Z) = JobData.SignPoints(j)
+            For j As Integer = 1 To UBound(JobData.SCSIGP)
+                If JobData.SCSIGP(j).Pat = SCLib4.RemoveSpaces(JobData.CCCSTA(sta).TPat) Then SectionGrid(t.X, t.Y, t.Z) = JobData.SCSIGP(j)
+                If JobData.SCSIGP(j).Pat = SCLib4.RemoveSpaces(JobData.CCCSTA(sta).BPat) AndAlso SectionGrid(b.X, b.Y, b.Z).Pat = "" Then SectionGrid(b.X, b.Y, b.Z) = JobData.SCSIGP(j)
             Next
         Next
         For x As Integer = 0 To UBound(NodeGrid, 1)
@@ -1827,16 +1827,16 @@ NextI:
             .Nspx = JobData.Nspx,
             .Nspy = JobData.Nspy,
             .Nspz = JobData.Nspz,
-            .FFhai = CalcHaiData_CopyFFFhai(JobData.FootingHais),
+            .FFhai = CalcHaiData_CopyFFFhai(JobData.FFhai),
             .FChai = CalcHaiData_CopyFCChai(JobData.FChai),
-            .NNhai = CalcHaiData_CopyNNNhai(JobData.WallHais),
+            .NNhai = CalcHaiData_CopyNNNhai(JobData.NNhai),
             .CChai = CalcHaiData_CopyCCChai(JobData.CChai),
             .PPhai = CalcHaiData_CopyPPPhai(JobData.PPhai),
             .GGhai = CalcHaiData_CopyGGGhai(JobData.GGhai),
             .WWhai = CalcHaiData_CopyWWWhai(JobData.WWhai),
             .XWhai = CalcHaiData_CopyXWWhai(JobData.XWhai),
             .BRAThai = CalcHaiData_CopyBRAThai(JobData.BRAThai),
-            .KOBAhai = CalcHaiData_CopyKOBAhai(JobData.KobHais),
+            .KOBAhai = CalcHaiData_CopyKOBAhai(JobData.KOBAhai),
             .SLABhai = CalcHaiData_CopySLABhai(JobData.SLABhai)}
     End Function
 
@@ -1850,16 +1850,16 @@ NextI:
         If JobData.CChai Is Nothing Then Return
         For Each d As CalcHaitiData In {AllData, CalcData}
             If d Is Nothing Then Continue For
-            CalcHaiData_CopyFFFhai(JobData.FootingHais, d.FFhai)
+            CalcHaiData_CopyFFFhai(JobData.FFhai, d.FFhai)
             CalcHaiData_CopyFCChai(JobData.FChai, d.FChai)
-            CalcHaiData_CopyNNNhai(JobData.WallHais, d.NNhai)
+            CalcHaiData_CopyNNNhai(JobData.NNhai, d.NNhai)
             CalcHaiData_CopyCCChai(JobData.CChai, d.CChai)
             CalcHaiData_CopyPPPhai(JobData.PPhai, d.PPhai)
             CalcHaiData_CopyGGGhai(JobData.GGhai, d.GGhai)
             CalcHaiData_CopyWWWhai(JobData.WWhai, d.WWhai)
             CalcHaiData_CopyXWWhai(JobData.XWhai, d.XWhai)
             CalcHaiData_CopyBRAThai(JobData.BRAThai, d.BRAThai)
-            CalcHaiData_CopyKOBAhai(JobData.KobHais, d.KOBAhai)
+            CalcHaiData_CopyKOBAhai(JobData.KOBAhai, d.KOBAhai)
             CalcHaiData_CopySLABhai(JobData.SLABhai, d.SLABhai)
         Next
     End Sub

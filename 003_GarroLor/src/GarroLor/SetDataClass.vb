@@ -646,8 +646,8 @@ Public Class SetDataClass
     Public Shared Function SearchFFFhaiIndex(GUID As String) As Integer
         Dim RetVal As Integer = 0
 
-        For i As Integer = 1 To UBound(JobData.FootingHais)
-            If JobData.FootingHais(i).GUID = GUID Then
+        For i As Integer = 1 To UBound(JobData.FFhai)
+            If JobData.FFhai(i).GUID = GUID Then
                 RetVal = i
                 Exit For
             End If
@@ -664,9 +664,9 @@ Public Class SetDataClass
     Public Shared Function SearchFFFhairec(GUID As String) As Integer
         Dim RetVal As Integer = 0
 
-        For i As Integer = 1 To UBound(JobData.FootingHais)
-            If JobData.FootingHais(i).GUID = GUID Then
-                RetVal = JobData.FootingHais(i).GID
+        For i As Integer = 1 To UBound(JobData.FFhai)
+            If JobData.FFhai(i).GUID = GUID Then
+                RetVal = JobData.FFhai(i).GID
                 Exit For
             End If
         Next i
@@ -683,9 +683,9 @@ Public Class SetDataClass
     Public Shared Function SearchJobDataFFhai(HaiRec As Integer) As FileFormat.FFFHAIxStructure
         FileFormat.FrameFormHatch = New FileFormat.FFFHAIxStructure
 
-        For i As Integer = 1 To UBound(JobData.FootingHais)
-            If JobData.FootingHais(i).GID = HaiRec Then
-                FileFormat.FrameFormHatch = SetFFFhai(JobData.FootingHais(i))
+        For i As Integer = 1 To UBound(JobData.FFhai)
+            If JobData.FFhai(i).GID = HaiRec Then
+                FileFormat.FrameFormHatch = SetFFFhai(JobData.FFhai(i))
                 Exit For
             End If
         Next i
@@ -707,9 +707,9 @@ Public Class SetDataClass
     Public Shared Function SearchJobDataNNhai(HaiRec As Integer) As FileFormat.NNNHAIxStructure
         FileFormat.NodeNameHatch = New FileFormat.NNNHAIxStructure
 
-        For i As Integer = 1 To UBound(JobData.WallHais)
-            If JobData.WallHais(i).GID = HaiRec Then
-                FileFormat.NodeNameHatch = SetNNNhai(JobData.WallHais(i))
+        For i As Integer = 1 To UBound(JobData.NNhai)
+            If JobData.NNhai(i).GID = HaiRec Then
+                FileFormat.NodeNameHatch = SetNNNhai(JobData.NNhai(i))
                 Exit For
             End If
         Next i
@@ -727,8 +727,8 @@ Public Class SetDataClass
     Public Shared Function SearchNNNhaiIndex(GUID As String) As Integer
         Dim RetVal As Integer = 0
 
-        For i As Integer = 1 To UBound(JobData.WallHais)
-            If JobData.WallHais(i).GUID = GUID Then
+        For i As Integer = 1 To UBound(JobData.NNhai)
+            If JobData.NNhai(i).GUID = GUID Then
                 RetVal = i
                 Exit For
             End If
@@ -1275,9 +1275,9 @@ Public Class SetDataClass
     Public Shared Function SearchJobDataKOBAhai(HaiRec As Integer) As FileFormat.KOBTHAIxStructure
         FileFormat.KobanHatch = New FileFormat.KOBTHAIxStructure
 
-        For i As Integer = 1 To UBound(JobData.KobHais)
-            If JobData.KobHais(i).GID = HaiRec Then
-                FileFormat.KobanHatch = SetKOBAhai(JobData.KobHais(i))
+        For i As Integer = 1 To UBound(JobData.KOBAhai)
+            If JobData.KOBAhai(i).GID = HaiRec Then
+                FileFormat.KobanHatch = SetKOBAhai(JobData.KOBAhai(i))
                 Exit For
             End If
         Next i
@@ -1294,8 +1294,8 @@ Public Class SetDataClass
     Public Shared Function SearchKOBAhaiIndex(GUID As String) As Integer
         Dim RetVal As Integer = 0
 
-        For i As Integer = 1 To UBound(JobData.KobHais)
-            If JobData.KobHais(i).GUID = GUID Then
+        For i As Integer = 1 To UBound(JobData.KOBAhai)
+            If JobData.KOBAhai(i).GUID = GUID Then
                 RetVal = i
                 Exit For
             End If
@@ -2166,52 +2166,52 @@ Public Class SetDataClass
         Dim RetIdx As Integer = 0
         FileFormat.ColumnJointJ = New FileFormat.CJJSTAxStructure
 
-        If JobData.CjjStarts Is Nothing = False Then
-            For i As Integer = 1 To UBound(JobData.CjjStarts)
-                If JobData.CjjStarts(i).ActiveFlag = 0 Then
+        If JobData.CJJSTA Is Nothing = False Then
+            For i As Integer = 1 To UBound(JobData.CJJSTA)
+                If JobData.CJJSTA(i).ActiveFlag = 0 Then
 
                     If Pos = 0 Then
 
-                        If SCLib4.RemoveSpaces(JobData.CjjStarts(i).PAT) <> SCLib4.RemoveSpaces(FileFormat.ColumnCoreSettings.TPat) OrElse
-                               SCLib4.RemoveSpaces(JobData.CjjStarts(i).XShape.KEI) <> SCLib4.RemoveSpaces(FileFormat.ColumnCoreSettings.TXShape.KEI) OrElse
-                               JobData.CjjStarts(i).XShape.HH <> FileFormat.ColumnCoreSettings.TXShape.HH OrElse
-                                JobData.CjjStarts(i).XShape.BB <> FileFormat.ColumnCoreSettings.TXShape.BB OrElse
-                                JobData.CjjStarts(i).XShape.TW <> FileFormat.ColumnCoreSettings.TXShape.TW OrElse
-                                JobData.CjjStarts(i).XShape.TF <> FileFormat.ColumnCoreSettings.TXShape.TF OrElse
-                                JobData.CjjStarts(i).XShape.MM <> FileFormat.ColumnCoreSettings.TXShape.MM OrElse
-                           SCLib4.RemoveSpaces(JobData.CjjStarts(i).YShape.KEI) <> SCLib4.RemoveSpaces(FileFormat.ColumnCoreSettings.TYShape.KEI) OrElse
-                               JobData.CjjStarts(i).YShape.HH <> FileFormat.ColumnCoreSettings.TYShape.HH OrElse
-                                JobData.CjjStarts(i).YShape.BB <> FileFormat.ColumnCoreSettings.TYShape.BB OrElse
-                                JobData.CjjStarts(i).YShape.TW <> FileFormat.ColumnCoreSettings.TYShape.TW OrElse
-                                JobData.CjjStarts(i).YShape.TF <> FileFormat.ColumnCoreSettings.TYShape.TF Then
+                        If SCLib4.RemoveSpaces(JobData.CJJSTA(i).PAT) <> SCLib4.RemoveSpaces(FileFormat.ColumnCoreSettings.TPat) OrElse
+                               SCLib4.RemoveSpaces(JobData.CJJSTA(i).XShape.KEI) <> SCLib4.RemoveSpaces(FileFormat.ColumnCoreSettings.TXShape.KEI) OrElse
+                               JobData.CJJSTA(i).XShape.HH <> FileFormat.ColumnCoreSettings.TXShape.HH OrElse
+                                JobData.CJJSTA(i).XShape.BB <> FileFormat.ColumnCoreSettings.TXShape.BB OrElse
+                                JobData.CJJSTA(i).XShape.TW <> FileFormat.ColumnCoreSettings.TXShape.TW OrElse
+                                JobData.CJJSTA(i).XShape.TF <> FileFormat.ColumnCoreSettings.TXShape.TF OrElse
+                                JobData.CJJSTA(i).XShape.MM <> FileFormat.ColumnCoreSettings.TXShape.MM OrElse
+                           SCLib4.RemoveSpaces(JobData.CJJSTA(i).YShape.KEI) <> SCLib4.RemoveSpaces(FileFormat.ColumnCoreSettings.TYShape.KEI) OrElse
+                               JobData.CJJSTA(i).YShape.HH <> FileFormat.ColumnCoreSettings.TYShape.HH OrElse
+                                JobData.CJJSTA(i).YShape.BB <> FileFormat.ColumnCoreSettings.TYShape.BB OrElse
+                                JobData.CJJSTA(i).YShape.TW <> FileFormat.ColumnCoreSettings.TYShape.TW OrElse
+                                JobData.CJJSTA(i).YShape.TF <> FileFormat.ColumnCoreSettings.TYShape.TF Then
                             Continue For
                         End If
 
-                        If JobData.CjjStarts(i).YShape.MM <> FileFormat.ColumnCoreSettings.TYShape.MM Then
+                        If JobData.CJJSTA(i).YShape.MM <> FileFormat.ColumnCoreSettings.TYShape.MM Then
                             Continue For
                         End If
 
                     Else
-                        If SCLib4.RemoveSpaces(JobData.CjjStarts(i).PAT) <> SCLib4.RemoveSpaces(FileFormat.ColumnCoreSettings.BPat) OrElse
-                               SCLib4.RemoveSpaces(JobData.CjjStarts(i).XShape.KEI) <> SCLib4.RemoveSpaces(FileFormat.ColumnCoreSettings.BXShape.KEI) OrElse
-                               JobData.CjjStarts(i).XShape.HH <> FileFormat.ColumnCoreSettings.BXShape.HH OrElse
-                               JobData.CjjStarts(i).XShape.BB <> FileFormat.ColumnCoreSettings.BXShape.BB OrElse
-                               JobData.CjjStarts(i).XShape.TW <> FileFormat.ColumnCoreSettings.BXShape.TW OrElse
-                               JobData.CjjStarts(i).XShape.TF <> FileFormat.ColumnCoreSettings.BXShape.TF OrElse
-                               JobData.CjjStarts(i).XShape.MM <> FileFormat.ColumnCoreSettings.BXShape.MM OrElse
-                               SCLib4.RemoveSpaces(JobData.CjjStarts(i).YShape.KEI) <> SCLib4.RemoveSpaces(FileFormat.ColumnCoreSettings.BYShape.KEI) OrElse
-                               JobData.CjjStarts(i).YShape.HH <> FileFormat.ColumnCoreSettings.BYShape.HH OrElse
-                               JobData.CjjStarts(i).YShape.BB <> FileFormat.ColumnCoreSettings.BYShape.BB OrElse
-                               JobData.CjjStarts(i).YShape.TW <> FileFormat.ColumnCoreSettings.BYShape.TW OrElse
-                               JobData.CjjStarts(i).YShape.TF <> FileFormat.ColumnCoreSettings.BYShape.TF OrElse
-                               JobData.CjjStarts(i).YShape.MM <> FileFormat.ColumnCoreSettings.BYShape.MM Then
+                        If SCLib4.RemoveSpaces(JobData.CJJSTA(i).PAT) <> SCLib4.RemoveSpaces(FileFormat.ColumnCoreSettings.BPat) OrElse
+                               SCLib4.RemoveSpaces(JobData.CJJSTA(i).XShape.KEI) <> SCLib4.RemoveSpaces(FileFormat.ColumnCoreSettings.BXShape.KEI) OrElse
+                               JobData.CJJSTA(i).XShape.HH <> FileFormat.ColumnCoreSettings.BXShape.HH OrElse
+                               JobData.CJJSTA(i).XShape.BB <> FileFormat.ColumnCoreSettings.BXShape.BB OrElse
+                               JobData.CJJSTA(i).XShape.TW <> FileFormat.ColumnCoreSettings.BXShape.TW OrElse
+                               JobData.CJJSTA(i).XShape.TF <> FileFormat.ColumnCoreSettings.BXShape.TF OrElse
+                               JobData.CJJSTA(i).XShape.MM <> FileFormat.ColumnCoreSettings.BXShape.MM OrElse
+                               SCLib4.RemoveSpaces(JobData.CJJSTA(i).YShape.KEI) <> SCLib4.RemoveSpaces(FileFormat.ColumnCoreSettings.BYShape.KEI) OrElse
+                               JobData.CJJSTA(i).YShape.HH <> FileFormat.ColumnCoreSettings.BYShape.HH OrElse
+                               JobData.CJJSTA(i).YShape.BB <> FileFormat.ColumnCoreSettings.BYShape.BB OrElse
+                               JobData.CJJSTA(i).YShape.TW <> FileFormat.ColumnCoreSettings.BYShape.TW OrElse
+                               JobData.CJJSTA(i).YShape.TF <> FileFormat.ColumnCoreSettings.BYShape.TF OrElse
+                               JobData.CJJSTA(i).YShape.MM <> FileFormat.ColumnCoreSettings.BYShape.MM Then
                             Continue For
                         End If
 
                     End If
 
                     RetIdx = i
-                    FileFormat.ColumnJointJ = SetCJJsta(JobData.CjjStarts(RetIdx))
+                    FileFormat.ColumnJointJ = SetCJJsta(JobData.CJJSTA(RetIdx))
 
                     Exit For
                 End If
@@ -2237,8 +2237,8 @@ Public Class SetDataClass
         Dim RetIdx As Integer = 0
         FileFormat.ColumnJointJ = New FileFormat.CJJSTAxStructure
 
-        If JobData.CjjStarts Is Nothing = False Then
-            For i As Integer = 1 To UBound(JobData.CjjStarts)
+        If JobData.CJJSTA Is Nothing = False Then
+            For i As Integer = 1 To UBound(JobData.CJJSTA)
 
                 Dim CHKFlag As Boolean = False
                 Dim ShapeFlag As Boolean = True
@@ -2246,36 +2246,36 @@ Public Class SetDataClass
                 Dim YFlag As Boolean = False
 
                 If JointDanmen = 0 Then
-                    If SCLib4.RemoveSpaces(JobData.CjjStarts(i).PAT) <> SCLib4.RemoveSpaces(FileFormat.ColumnCoreSettings.TPat) OrElse
-                       SCLib4.RemoveSpaces(JobData.CjjStarts(i).XShape.KEI) <> SCLib4.RemoveSpaces(FileFormat.ColumnCoreSettings.TXShape.KEI) OrElse
-                       JobData.CjjStarts(i).XShape.HH <> FileFormat.ColumnCoreSettings.TXShape.HH OrElse
-                        JobData.CjjStarts(i).XShape.BB <> FileFormat.ColumnCoreSettings.TXShape.BB OrElse
-                        JobData.CjjStarts(i).XShape.TW <> FileFormat.ColumnCoreSettings.TXShape.TW OrElse
-                        JobData.CjjStarts(i).XShape.TF <> FileFormat.ColumnCoreSettings.TXShape.TF OrElse
-                        JobData.CjjStarts(i).XShape.MM <> FileFormat.ColumnCoreSettings.TXShape.MM OrElse
-                   SCLib4.RemoveSpaces(JobData.CjjStarts(i).YShape.KEI) <> SCLib4.RemoveSpaces(FileFormat.ColumnCoreSettings.TYShape.KEI) OrElse
-                        JobData.CjjStarts(i).YShape.HH <> FileFormat.ColumnCoreSettings.TYShape.HH OrElse
-                        JobData.CjjStarts(i).YShape.BB <> FileFormat.ColumnCoreSettings.TYShape.BB OrElse
-                        JobData.CjjStarts(i).YShape.TW <> FileFormat.ColumnCoreSettings.TYShape.TW OrElse
-                        JobData.CjjStarts(i).YShape.TF <> FileFormat.ColumnCoreSettings.TYShape.TF Then
+                    If SCLib4.RemoveSpaces(JobData.CJJSTA(i).PAT) <> SCLib4.RemoveSpaces(FileFormat.ColumnCoreSettings.TPat) OrElse
+                       SCLib4.RemoveSpaces(JobData.CJJSTA(i).XShape.KEI) <> SCLib4.RemoveSpaces(FileFormat.ColumnCoreSettings.TXShape.KEI) OrElse
+                       JobData.CJJSTA(i).XShape.HH <> FileFormat.ColumnCoreSettings.TXShape.HH OrElse
+                        JobData.CJJSTA(i).XShape.BB <> FileFormat.ColumnCoreSettings.TXShape.BB OrElse
+                        JobData.CJJSTA(i).XShape.TW <> FileFormat.ColumnCoreSettings.TXShape.TW OrElse
+                        JobData.CJJSTA(i).XShape.TF <> FileFormat.ColumnCoreSettings.TXShape.TF OrElse
+                        JobData.CJJSTA(i).XShape.MM <> FileFormat.ColumnCoreSettings.TXShape.MM OrElse
+                   SCLib4.RemoveSpaces(JobData.CJJSTA(i).YShape.KEI) <> SCLib4.RemoveSpaces(FileFormat.ColumnCoreSettings.TYShape.KEI) OrElse
+                        JobData.CJJSTA(i).YShape.HH <> FileFormat.ColumnCoreSettings.TYShape.HH OrElse
+                        JobData.CJJSTA(i).YShape.BB <> FileFormat.ColumnCoreSettings.TYShape.BB OrElse
+                        JobData.CJJSTA(i).YShape.TW <> FileFormat.ColumnCoreSettings.TYShape.TW OrElse
+                        JobData.CJJSTA(i).YShape.TF <> FileFormat.ColumnCoreSettings.TYShape.TF Then
                         ShapeFlag = False
-                    ElseIf JobData.CjjStarts(i).YShape.MM <> FileFormat.ColumnCoreSettings.TYShape.MM Then
+                    ElseIf JobData.CJJSTA(i).YShape.MM <> FileFormat.ColumnCoreSettings.TYShape.MM Then
                         ShapeFlag = False
                     End If
                 Else
-                    If SCLib4.RemoveSpaces(JobData.CjjStarts(i).PAT) <> SCLib4.RemoveSpaces(FileFormat.ColumnCoreSettings.BPat) OrElse
-                       SCLib4.RemoveSpaces(JobData.CjjStarts(i).XShape.KEI) <> SCLib4.RemoveSpaces(FileFormat.ColumnCoreSettings.BXShape.KEI) OrElse
-                       JobData.CjjStarts(i).XShape.HH <> FileFormat.ColumnCoreSettings.BXShape.HH OrElse
-                       JobData.CjjStarts(i).XShape.BB <> FileFormat.ColumnCoreSettings.BXShape.BB OrElse
-                       JobData.CjjStarts(i).XShape.TW <> FileFormat.ColumnCoreSettings.BXShape.TW OrElse
-                       JobData.CjjStarts(i).XShape.TF <> FileFormat.ColumnCoreSettings.BXShape.TF OrElse
-                       JobData.CjjStarts(i).XShape.MM <> FileFormat.ColumnCoreSettings.BXShape.MM OrElse
-                       SCLib4.RemoveSpaces(JobData.CjjStarts(i).YShape.KEI) <> SCLib4.RemoveSpaces(FileFormat.ColumnCoreSettings.BYShape.KEI) OrElse
-                       JobData.CjjStarts(i).YShape.HH <> FileFormat.ColumnCoreSettings.BYShape.HH OrElse
-                       JobData.CjjStarts(i).YShape.BB <> FileFormat.ColumnCoreSettings.BYShape.BB OrElse
-                       JobData.CjjStarts(i).YShape.TW <> FileFormat.ColumnCoreSettings.BYShape.TW OrElse
-                       JobData.CjjStarts(i).YShape.TF <> FileFormat.ColumnCoreSettings.BYShape.TF OrElse
-                       JobData.CjjStarts(i).YShape.MM <> FileFormat.ColumnCoreSettings.BYShape.MM Then
+                    If SCLib4.RemoveSpaces(JobData.CJJSTA(i).PAT) <> SCLib4.RemoveSpaces(FileFormat.ColumnCoreSettings.BPat) OrElse
+                       SCLib4.RemoveSpaces(JobData.CJJSTA(i).XShape.KEI) <> SCLib4.RemoveSpaces(FileFormat.ColumnCoreSettings.BXShape.KEI) OrElse
+                       JobData.CJJSTA(i).XShape.HH <> FileFormat.ColumnCoreSettings.BXShape.HH OrElse
+                       JobData.CJJSTA(i).XShape.BB <> FileFormat.ColumnCoreSettings.BXShape.BB OrElse
+                       JobData.CJJSTA(i).XShape.TW <> FileFormat.ColumnCoreSettings.BXShape.TW OrElse
+                       JobData.CJJSTA(i).XShape.TF <> FileFormat.ColumnCoreSettings.BXShape.TF OrElse
+                       JobData.CJJSTA(i).XShape.MM <> FileFormat.ColumnCoreSettings.BXShape.MM OrElse
+                       SCLib4.RemoveSpaces(JobData.CJJSTA(i).YShape.KEI) <> SCLib4.RemoveSpaces(FileFormat.ColumnCoreSettings.BYShape.KEI) OrElse
+                       JobData.CJJSTA(i).YShape.HH <> FileFormat.ColumnCoreSettings.BYShape.HH OrElse
+                       JobData.CJJSTA(i).YShape.BB <> FileFormat.ColumnCoreSettings.BYShape.BB OrElse
+                       JobData.CJJSTA(i).YShape.TW <> FileFormat.ColumnCoreSettings.BYShape.TW OrElse
+                       JobData.CJJSTA(i).YShape.TF <> FileFormat.ColumnCoreSettings.BYShape.TF OrElse
+                       JobData.CJJSTA(i).YShape.MM <> FileFormat.ColumnCoreSettings.BYShape.MM Then
                         ShapeFlag = False
                     End If
 
@@ -2283,28 +2283,28 @@ Public Class SetDataClass
 
                 If ShapeFlag = True Then
                     If XH4 <> 0 Then
-                        XFlag = (JobData.CjjStarts(i).XJOIN.W1H3 = XH3 AndAlso JobData.CjjStarts(i).XJOIN.W2H4 = XH4)
+                        XFlag = (JobData.CJJSTA(i).XJOIN.W1H3 = XH3 AndAlso JobData.CJJSTA(i).XJOIN.W2H4 = XH4)
                     Else
-                        XFlag = (JobData.CjjStarts(i).XJOIN.W1H3 = XH3)
+                        XFlag = (JobData.CJJSTA(i).XJOIN.W1H3 = XH3)
                     End If
                     If YH4 <> 0 Then
-                        YFlag = (JobData.CjjStarts(i).YJOIN.W1H3 = YH3 AndAlso JobData.CjjStarts(i).YJOIN.W2H4 = YH4)
+                        YFlag = (JobData.CJJSTA(i).YJOIN.W1H3 = YH3 AndAlso JobData.CJJSTA(i).YJOIN.W2H4 = YH4)
                     Else
-                        YFlag = (JobData.CjjStarts(i).YJOIN.W1H3 = YH3)
+                        YFlag = (JobData.CJJSTA(i).YJOIN.W1H3 = YH3)
                     End If
                     CHKFlag = XFlag And YFlag
 
                     If CHKFlag = False Then
                         '上下の繰出高さを入れ替えてチェック
                         If XH4 <> 0 Then
-                            XFlag = (JobData.CjjStarts(i).XJOIN.W1H3 = XH4 AndAlso JobData.CjjStarts(i).XJOIN.W2H4 = XH3)
+                            XFlag = (JobData.CJJSTA(i).XJOIN.W1H3 = XH4 AndAlso JobData.CJJSTA(i).XJOIN.W2H4 = XH3)
                         Else
-                            XFlag = (JobData.CjjStarts(i).XJOIN.W1H3 = XH3)
+                            XFlag = (JobData.CJJSTA(i).XJOIN.W1H3 = XH3)
                         End If
                         If YH4 <> 0 Then
-                            YFlag = (JobData.CjjStarts(i).YJOIN.W1H3 = YH4 AndAlso JobData.CjjStarts(i).YJOIN.W2H4 = YH3)
+                            YFlag = (JobData.CJJSTA(i).YJOIN.W1H3 = YH4 AndAlso JobData.CJJSTA(i).YJOIN.W2H4 = YH3)
                         Else
-                            YFlag = (JobData.CjjStarts(i).YJOIN.W1H3 = YH3)
+                            YFlag = (JobData.CJJSTA(i).YJOIN.W1H3 = YH3)
                         End If
                         CHKFlag = XFlag And YFlag
                     End If
@@ -2315,63 +2315,63 @@ Public Class SetDataClass
                     '長辺・短辺の入れ替えを再度チェック
                     ShapeFlag = True
                     If JointDanmen = 0 Then
-                        If SCLib4.RemoveSpaces(JobData.CjjStarts(i).PAT) <> SCLib4.RemoveSpaces(FileFormat.ColumnCoreSettings.TPat) OrElse
-                           SCLib4.RemoveSpaces(JobData.CjjStarts(i).XShape.KEI) <> SCLib4.RemoveSpaces(FileFormat.ColumnCoreSettings.TYShape.KEI) OrElse
-                           JobData.CjjStarts(i).XShape.HH <> FileFormat.ColumnCoreSettings.TYShape.HH OrElse
-                            JobData.CjjStarts(i).XShape.BB <> FileFormat.ColumnCoreSettings.TYShape.BB OrElse
-                            JobData.CjjStarts(i).XShape.TW <> FileFormat.ColumnCoreSettings.TYShape.TW OrElse
-                            JobData.CjjStarts(i).XShape.TF <> FileFormat.ColumnCoreSettings.TYShape.TF OrElse
-                            JobData.CjjStarts(i).XShape.MM <> FileFormat.ColumnCoreSettings.TYShape.MM OrElse
-                       SCLib4.RemoveSpaces(JobData.CjjStarts(i).YShape.KEI) <> SCLib4.RemoveSpaces(FileFormat.ColumnCoreSettings.TXShape.KEI) OrElse
-                            JobData.CjjStarts(i).YShape.HH <> FileFormat.ColumnCoreSettings.TXShape.HH OrElse
-                            JobData.CjjStarts(i).YShape.BB <> FileFormat.ColumnCoreSettings.TXShape.BB OrElse
-                            JobData.CjjStarts(i).YShape.TW <> FileFormat.ColumnCoreSettings.TXShape.TW OrElse
-                            JobData.CjjStarts(i).YShape.TF <> FileFormat.ColumnCoreSettings.TXShape.TF Then
+                        If SCLib4.RemoveSpaces(JobData.CJJSTA(i).PAT) <> SCLib4.RemoveSpaces(FileFormat.ColumnCoreSettings.TPat) OrElse
+                           SCLib4.RemoveSpaces(JobData.CJJSTA(i).XShape.KEI) <> SCLib4.RemoveSpaces(FileFormat.ColumnCoreSettings.TYShape.KEI) OrElse
+                           JobData.CJJSTA(i).XShape.HH <> FileFormat.ColumnCoreSettings.TYShape.HH OrElse
+                            JobData.CJJSTA(i).XShape.BB <> FileFormat.ColumnCoreSettings.TYShape.BB OrElse
+                            JobData.CJJSTA(i).XShape.TW <> FileFormat.ColumnCoreSettings.TYShape.TW OrElse
+                            JobData.CJJSTA(i).XShape.TF <> FileFormat.ColumnCoreSettings.TYShape.TF OrElse
+                            JobData.CJJSTA(i).XShape.MM <> FileFormat.ColumnCoreSettings.TYShape.MM OrElse
+                       SCLib4.RemoveSpaces(JobData.CJJSTA(i).YShape.KEI) <> SCLib4.RemoveSpaces(FileFormat.ColumnCoreSettings.TXShape.KEI) OrElse
+                            JobData.CJJSTA(i).YShape.HH <> FileFormat.ColumnCoreSettings.TXShape.HH OrElse
+                            JobData.CJJSTA(i).YShape.BB <> FileFormat.ColumnCoreSettings.TXShape.BB OrElse
+                            JobData.CJJSTA(i).YShape.TW <> FileFormat.ColumnCoreSettings.TXShape.TW OrElse
+                            JobData.CJJSTA(i).YShape.TF <> FileFormat.ColumnCoreSettings.TXShape.TF Then
                             ShapeFlag = False
-                        ElseIf JobData.CjjStarts(i).YShape.MM <> FileFormat.ColumnCoreSettings.TXShape.MM Then
+                        ElseIf JobData.CJJSTA(i).YShape.MM <> FileFormat.ColumnCoreSettings.TXShape.MM Then
                             ShapeFlag = False
                         End If
                     Else
-                        If SCLib4.RemoveSpaces(JobData.CjjStarts(i).PAT) <> SCLib4.RemoveSpaces(FileFormat.ColumnCoreSettings.BPat) OrElse
-                           SCLib4.RemoveSpaces(JobData.CjjStarts(i).XShape.KEI) <> SCLib4.RemoveSpaces(FileFormat.ColumnCoreSettings.BYShape.KEI) OrElse
-                           JobData.CjjStarts(i).XShape.HH <> FileFormat.ColumnCoreSettings.BYShape.HH OrElse
-                           JobData.CjjStarts(i).XShape.BB <> FileFormat.ColumnCoreSettings.BYShape.BB OrElse
-                           JobData.CjjStarts(i).XShape.TW <> FileFormat.ColumnCoreSettings.BYShape.TW OrElse
-                           JobData.CjjStarts(i).XShape.TF <> FileFormat.ColumnCoreSettings.BYShape.TF OrElse
-                           JobData.CjjStarts(i).XShape.MM <> FileFormat.ColumnCoreSettings.BYShape.MM OrElse
-                           SCLib4.RemoveSpaces(JobData.CjjStarts(i).YShape.KEI) <> SCLib4.RemoveSpaces(FileFormat.ColumnCoreSettings.BXShape.KEI) OrElse
-                           JobData.CjjStarts(i).YShape.HH <> FileFormat.ColumnCoreSettings.BXShape.HH OrElse
-                           JobData.CjjStarts(i).YShape.BB <> FileFormat.ColumnCoreSettings.BXShape.BB OrElse
-                           JobData.CjjStarts(i).YShape.TW <> FileFormat.ColumnCoreSettings.BXShape.TW OrElse
-                           JobData.CjjStarts(i).YShape.TF <> FileFormat.ColumnCoreSettings.BXShape.TF OrElse
-                           JobData.CjjStarts(i).YShape.MM <> FileFormat.ColumnCoreSettings.BXShape.MM Then
+                        If SCLib4.RemoveSpaces(JobData.CJJSTA(i).PAT) <> SCLib4.RemoveSpaces(FileFormat.ColumnCoreSettings.BPat) OrElse
+                           SCLib4.RemoveSpaces(JobData.CJJSTA(i).XShape.KEI) <> SCLib4.RemoveSpaces(FileFormat.ColumnCoreSettings.BYShape.KEI) OrElse
+                           JobData.CJJSTA(i).XShape.HH <> FileFormat.ColumnCoreSettings.BYShape.HH OrElse
+                           JobData.CJJSTA(i).XShape.BB <> FileFormat.ColumnCoreSettings.BYShape.BB OrElse
+                           JobData.CJJSTA(i).XShape.TW <> FileFormat.ColumnCoreSettings.BYShape.TW OrElse
+                           JobData.CJJSTA(i).XShape.TF <> FileFormat.ColumnCoreSettings.BYShape.TF OrElse
+                           JobData.CJJSTA(i).XShape.MM <> FileFormat.ColumnCoreSettings.BYShape.MM OrElse
+                           SCLib4.RemoveSpaces(JobData.CJJSTA(i).YShape.KEI) <> SCLib4.RemoveSpaces(FileFormat.ColumnCoreSettings.BXShape.KEI) OrElse
+                           JobData.CJJSTA(i).YShape.HH <> FileFormat.ColumnCoreSettings.BXShape.HH OrElse
+                           JobData.CJJSTA(i).YShape.BB <> FileFormat.ColumnCoreSettings.BXShape.BB OrElse
+                           JobData.CJJSTA(i).YShape.TW <> FileFormat.ColumnCoreSettings.BXShape.TW OrElse
+                           JobData.CJJSTA(i).YShape.TF <> FileFormat.ColumnCoreSettings.BXShape.TF OrElse
+                           JobData.CJJSTA(i).YShape.MM <> FileFormat.ColumnCoreSettings.BXShape.MM Then
                             ShapeFlag = False
                         End If
                     End If
 
                     If ShapeFlag = True Then
                         If YH4 <> 0 Then
-                            XFlag = (JobData.CjjStarts(i).XJOIN.W1H3 = YH3 AndAlso JobData.CjjStarts(i).XJOIN.W2H4 = YH4)
+                            XFlag = (JobData.CJJSTA(i).XJOIN.W1H3 = YH3 AndAlso JobData.CJJSTA(i).XJOIN.W2H4 = YH4)
                         Else
-                            XFlag = (JobData.CjjStarts(i).XJOIN.W1H3 = YH3)
+                            XFlag = (JobData.CJJSTA(i).XJOIN.W1H3 = YH3)
                         End If
                         If XH4 <> 0 Then
-                            YFlag = (JobData.CjjStarts(i).YJOIN.W1H3 = XH3 AndAlso JobData.CjjStarts(i).YJOIN.W2H4 = XH4)
+                            YFlag = (JobData.CJJSTA(i).YJOIN.W1H3 = XH3 AndAlso JobData.CJJSTA(i).YJOIN.W2H4 = XH4)
                         Else
-                            YFlag = (JobData.CjjStarts(i).YJOIN.W1H3 = XH3)
+                            YFlag = (JobData.CJJSTA(i).YJOIN.W1H3 = XH3)
                         End If
                         CHKFlag = XFlag And YFlag
 
                         If CHKFlag = False Then
                             If YH4 <> 0 Then
-                                XFlag = (JobData.CjjStarts(i).XJOIN.W1H3 = YH4 AndAlso JobData.CjjStarts(i).XJOIN.W2H4 = YH3)
+                                XFlag = (JobData.CJJSTA(i).XJOIN.W1H3 = YH4 AndAlso JobData.CJJSTA(i).XJOIN.W2H4 = YH3)
                             Else
-                                XFlag = (JobData.CjjStarts(i).XJOIN.W1H3 = YH3)
+                                XFlag = (JobData.CJJSTA(i).XJOIN.W1H3 = YH3)
                             End If
                             If XH4 <> 0 Then
-                                YFlag = (JobData.CjjStarts(i).YJOIN.W1H3 = XH4 AndAlso JobData.CjjStarts(i).YJOIN.W2H4 = XH3)
+                                YFlag = (JobData.CJJSTA(i).YJOIN.W1H3 = XH4 AndAlso JobData.CJJSTA(i).YJOIN.W2H4 = XH3)
                             Else
-                                YFlag = (JobData.CjjStarts(i).YJOIN.W1H3 = XH3)
+                                YFlag = (JobData.CJJSTA(i).YJOIN.W1H3 = XH3)
                             End If
                             CHKFlag = XFlag And YFlag
                         End If
@@ -2381,7 +2381,7 @@ Public Class SetDataClass
 
                 If CHKFlag = True Then
                     RetIdx = i
-                    FileFormat.ColumnJointJ = SetCJJsta(JobData.CjjStarts(RetIdx))
+                    FileFormat.ColumnJointJ = SetCJJsta(JobData.CJJSTA(RetIdx))
 
                     Exit For
                 End If
@@ -3170,44 +3170,44 @@ ExitLine:
         Dim RetIdx As Integer = 0
         FileFormat.GirderJointJ = New FileFormat.GJJSTAxStructure
 
-        If JobData.GjjStarts Is Nothing = False Then
-            For i As Integer = 1 To UBound(JobData.GjjStarts)
-                If JobData.GjjStarts(i).ActiveFlag = 0 Then
+        If JobData.GJJSTA Is Nothing = False Then
+            For i As Integer = 1 To UBound(JobData.GJJSTA)
+                If JobData.GJJSTA(i).ActiveFlag = 0 Then
 
                     If Pos = 1 Then
-                        If SCLib4.RemoveSpaces(JobData.GjjStarts(i).Shape.SectionName) <> SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.CShape.KEI) OrElse
-                               JobData.GjjStarts(i).Shape.Height9 <> FileFormat.GirderGroupSettings.CShape.HH OrElse
-                               JobData.GjjStarts(i).Shape.Width6 <> FileFormat.GirderGroupSettings.CShape.BB OrElse
-                               JobData.GjjStarts(i).Shape.WebThickness <> FileFormat.GirderGroupSettings.CShape.TW OrElse
-                               JobData.GjjStarts(i).Shape.FlangeThickness <> FileFormat.GirderGroupSettings.CShape.TF Then
+                        If SCLib4.RemoveSpaces(JobData.GJJSTA(i).Shape.SectionName) <> SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.CShape.KEI) OrElse
+                               JobData.GJJSTA(i).Shape.Height9 <> FileFormat.GirderGroupSettings.CShape.HH OrElse
+                               JobData.GJJSTA(i).Shape.Width6 <> FileFormat.GirderGroupSettings.CShape.BB OrElse
+                               JobData.GJJSTA(i).Shape.WebThickness <> FileFormat.GirderGroupSettings.CShape.TW OrElse
+                               JobData.GJJSTA(i).Shape.FlangeThickness <> FileFormat.GirderGroupSettings.CShape.TF Then
                             Continue For
                         End If
 
-                        If JobData.GjjStarts(i).Shape.Count <> FileFormat.GirderGroupSettings.CShape.MM Then
+                        If JobData.GJJSTA(i).Shape.Count <> FileFormat.GirderGroupSettings.CShape.MM Then
                             Continue For
                         End If
 
                     Else
                         If LR = 1 Then
-                            If SCLib4.RemoveSpaces(JobData.GjjStarts(i).Shape.SectionName) <> SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.LShape.KEI) OrElse
-                               JobData.GjjStarts(i).Shape.Height9 <> FileFormat.GirderGroupSettings.LShape.HH OrElse
-                               JobData.GjjStarts(i).Shape.Width6 <> FileFormat.GirderGroupSettings.LShape.BB OrElse
-                               JobData.GjjStarts(i).Shape.WebThickness <> FileFormat.GirderGroupSettings.LShape.TW OrElse
-                               JobData.GjjStarts(i).Shape.FlangeThickness <> FileFormat.GirderGroupSettings.LShape.TF Then
+                            If SCLib4.RemoveSpaces(JobData.GJJSTA(i).Shape.SectionName) <> SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.LShape.KEI) OrElse
+                               JobData.GJJSTA(i).Shape.Height9 <> FileFormat.GirderGroupSettings.LShape.HH OrElse
+                               JobData.GJJSTA(i).Shape.Width6 <> FileFormat.GirderGroupSettings.LShape.BB OrElse
+                               JobData.GJJSTA(i).Shape.WebThickness <> FileFormat.GirderGroupSettings.LShape.TW OrElse
+                               JobData.GJJSTA(i).Shape.FlangeThickness <> FileFormat.GirderGroupSettings.LShape.TF Then
                                 Continue For
                             End If
-                            If JobData.GjjStarts(i).Shape.Count <> FileFormat.GirderGroupSettings.LShape.MM Then
+                            If JobData.GJJSTA(i).Shape.Count <> FileFormat.GirderGroupSettings.LShape.MM Then
                                 Continue For
                             End If
 
 
                         Else
-                            If SCLib4.RemoveSpaces(JobData.GjjStarts(i).Shape.SectionName) <> SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.RShape.KEI) OrElse
-                           JobData.GjjStarts(i).Shape.Height9 <> FileFormat.GirderGroupSettings.RShape.HH OrElse
-                           JobData.GjjStarts(i).Shape.Width6 <> FileFormat.GirderGroupSettings.RShape.BB OrElse
-                           JobData.GjjStarts(i).Shape.WebThickness <> FileFormat.GirderGroupSettings.RShape.TW OrElse
-                           JobData.GjjStarts(i).Shape.FlangeThickness <> FileFormat.GirderGroupSettings.RShape.TF OrElse
-                               JobData.GjjStarts(i).Shape.Count <> FileFormat.GirderGroupSettings.RShape.MM Then
+                            If SCLib4.RemoveSpaces(JobData.GJJSTA(i).Shape.SectionName) <> SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.RShape.KEI) OrElse
+                           JobData.GJJSTA(i).Shape.Height9 <> FileFormat.GirderGroupSettings.RShape.HH OrElse
+                           JobData.GJJSTA(i).Shape.Width6 <> FileFormat.GirderGroupSettings.RShape.BB OrElse
+                           JobData.GJJSTA(i).Shape.WebThickness <> FileFormat.GirderGroupSettings.RShape.TW OrElse
+                           JobData.GJJSTA(i).Shape.FlangeThickness <> FileFormat.GirderGroupSettings.RShape.TF OrElse
+                               JobData.GJJSTA(i).Shape.Count <> FileFormat.GirderGroupSettings.RShape.MM Then
                                 Continue For
                             End If
 
@@ -3216,7 +3216,7 @@ ExitLine:
                     End If
 
                     RetIdx = i
-                    FileFormat.GirderJointJ = SetGJJsta(JobData.GjjStarts(RetIdx))
+                    FileFormat.GirderJointJ = SetGJJsta(JobData.GJJSTA(RetIdx))
 
                     Exit For
                 End If
@@ -3388,14 +3388,14 @@ ExitLine:
         End If
 
         '軸組鋼大梁
-        If RetIdx = 0 AndAlso JobData.BeamStartsCF Is Nothing = False Then
-            For i As Integer = 1 To UBound(JobData.BeamStartsCF)
-                If JobData.BeamStartsCF(i).ActiveFlag = 0 Then
-                    If SCLib4.RemoveSpaces(JobData.BeamStartsCF(i).Fugo) = SCLib4.RemoveSpaces(Fugo) Then
+        If RetIdx = 0 AndAlso JobData.CFBSTA Is Nothing = False Then
+            For i As Integer = 1 To UBound(JobData.CFBSTA)
+                If JobData.CFBSTA(i).ActiveFlag = 0 Then
+                    If SCLib4.RemoveSpaces(JobData.CFBSTA(i).Fugo) = SCLib4.RemoveSpaces(Fugo) Then
                         STA = StaFileCFB
 
                         RetIdx = i
-                        FileFormat.GirderGroupSettings = SetBBBsta(JobData.BeamStartsCF(i))
+                        FileFormat.GirderGroupSettings = SetBBBsta(JobData.CFBSTA(i))
 
                         Exit For
                     End If
@@ -3624,14 +3624,14 @@ ExitLine:
         FileFormat.SteelBoxBeamSettings = New FileFormat.SBBSGSTAxStructure
 
         '鋼梁継手
-        If JobData.SteelBeamStarts Is Nothing = False Then
-            For i As Integer = 1 To UBound(JobData.SteelBeamStarts)
-                If JobData.SteelBeamStarts(i).ActiveFlag = 0 Then
-                    If SCLib4.RemoveSpaces(JobData.SteelBeamStarts(i).Fugo) = SCLib4.RemoveSpaces(Fugo) Then
+        If JobData.SBBSGSTA Is Nothing = False Then
+            For i As Integer = 1 To UBound(JobData.SBBSGSTA)
+                If JobData.SBBSGSTA(i).ActiveFlag = 0 Then
+                    If SCLib4.RemoveSpaces(JobData.SBBSGSTA(i).Fugo) = SCLib4.RemoveSpaces(Fugo) Then
                         STA = StaFileSBBSG
 
                         RetIdx = i
-                        FileFormat.SteelBoxBeamSettings = SetSBBSGsta(JobData.SteelBeamStarts(i))
+                        FileFormat.SteelBoxBeamSettings = SetSBBSGsta(JobData.SBBSGSTA(i))
 
                         Exit For
                     End If
@@ -3639,14 +3639,14 @@ ExitLine:
             Next i
         End If
         '軸組鋼梁継手
-        If RetIdx = 0 AndAlso JobData.SteelColumnBeamStarts Is Nothing = False Then
-            For i As Integer = 1 To UBound(JobData.SteelColumnBeamStarts)
-                If JobData.SteelColumnBeamStarts(i).ActiveFlag = 0 Then
-                    If SCLib4.RemoveSpaces(JobData.SteelColumnBeamStarts(i).Fugo) = SCLib4.RemoveSpaces(Fugo) Then
+        If RetIdx = 0 AndAlso JobData.SCBSGSTA Is Nothing = False Then
+            For i As Integer = 1 To UBound(JobData.SCBSGSTA)
+                If JobData.SCBSGSTA(i).ActiveFlag = 0 Then
+                    If SCLib4.RemoveSpaces(JobData.SCBSGSTA(i).Fugo) = SCLib4.RemoveSpaces(Fugo) Then
                         STA = StaFileSCBSG
 
                         RetIdx = i
-                        FileFormat.SteelBoxBeamSettings = SetSBBSGsta(JobData.SteelColumnBeamStarts(i))
+                        FileFormat.SteelBoxBeamSettings = SetSBBSGsta(JobData.SCBSGSTA(i))
 
                         Exit For
                     End If
@@ -3871,14 +3871,14 @@ ExitLine:
         FileFormat.WebWallSettings = New FileFormat.WWWSTAxStructure
 
         '間壁
-        If JobData.WebWallStarts Is Nothing = False Then
-            For i As Integer = 1 To UBound(JobData.WebWallStarts)
-                If JobData.WebWallStarts(i).ActiveFlag = 0 Then
-                    If SCLib4.RemoveSpaces(JobData.WebWallStarts(i).Fugo) = SCLib4.RemoveSpaces(Fugo) Then
+        If JobData.WWWSTA Is Nothing = False Then
+            For i As Integer = 1 To UBound(JobData.WWWSTA)
+                If JobData.WWWSTA(i).ActiveFlag = 0 Then
+                    If SCLib4.RemoveSpaces(JobData.WWWSTA(i).Fugo) = SCLib4.RemoveSpaces(Fugo) Then
                         STA = StaFileWWW
 
                         RetIdx = i
-                        FileFormat.WebWallSettings = SetWWWsta(JobData.WebWallStarts(i))
+                        FileFormat.WebWallSettings = SetWWWsta(JobData.WWWSTA(i))
 
                         Exit For
                     End If
@@ -4266,19 +4266,19 @@ ExitLine:
         End If
 
 
-        If JobData.ColumnHps Is Nothing = False Then
+        If JobData.CCCHP Is Nothing = False Then
 
-            For i As Integer = 1 To UBound(JobData.ColumnHps)
-                If JobData.ColumnHps(i).ZKAI = Zs Then
-                    If SCLib4.RemoveSpaces(JobData.ColumnHps(i).Fugo) = SCLib4.RemoveSpaces(Fugo) Then
-                        If Iti = 1 AndAlso JobData.ColumnHps(i).JType = "T" Then
-                            KEI = SCLib4.RemoveSpaces(JobData.ColumnHps(i).BJ.Kei)
-                            Typ = Format(JobData.ColumnHps(i).BJ.TypX, "00") & Format(JobData.ColumnHps(i).BJ.TypY, "00") & SCLib4.RemoveSpaces(JobData.ColumnHps(i).BJ.TypS)
-                            PIT = JobData.ColumnHps(i).BJ.PIT
+            For i As Integer = 1 To UBound(JobData.CCCHP)
+                If JobData.CCCHP(i).ZKAI = Zs Then
+                    If SCLib4.RemoveSpaces(JobData.CCCHP(i).Fugo) = SCLib4.RemoveSpaces(Fugo) Then
+                        If Iti = 1 AndAlso JobData.CCCHP(i).JType = "T" Then
+                            KEI = SCLib4.RemoveSpaces(JobData.CCCHP(i).BJ.Kei)
+                            Typ = Format(JobData.CCCHP(i).BJ.TypX, "00") & Format(JobData.CCCHP(i).BJ.TypY, "00") & SCLib4.RemoveSpaces(JobData.CCCHP(i).BJ.TypS)
+                            PIT = JobData.CCCHP(i).BJ.PIT
                         Else
-                            KEI = SCLib4.RemoveSpaces(JobData.ColumnHps(i).TJ.Kei)
-                            Typ = Format(JobData.ColumnHps(i).TJ.TypX, "00") & Format(JobData.ColumnHps(i).TJ.TypY, "00") & SCLib4.RemoveSpaces(JobData.ColumnHps(i).TJ.TypS)
-                            PIT = JobData.ColumnHps(i).TJ.PIT
+                            KEI = SCLib4.RemoveSpaces(JobData.CCCHP(i).TJ.Kei)
+                            Typ = Format(JobData.CCCHP(i).TJ.TypX, "00") & Format(JobData.CCCHP(i).TJ.TypY, "00") & SCLib4.RemoveSpaces(JobData.CCCHP(i).TJ.TypS)
+                            PIT = JobData.CCCHP(i).TJ.PIT
 
                         End If
                         Exist = True

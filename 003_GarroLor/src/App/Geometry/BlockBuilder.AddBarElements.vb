@@ -888,14 +888,14 @@ Namespace App.Geometry
                         End Select
                     ElseIf (blcode = 3) Then
                         BRNPID = 300
-                        For J2 = 1 To UBound(JobData.KobHais)
-                            If JobData.KobHais(J2).GID = JobCls.HaiRec(I2) Then
+                        For J2 = 1 To UBound(JobData.KOBAhai)
+                            If JobData.KOBAhai(J2).GID = JobCls.HaiRec(I2) Then
                                 BZTOPG = J2
-                                FileFormat.KobanHatch = JobData.KobHais(BZTOPG)
+                                FileFormat.KobanHatch = JobData.KOBAhai(BZTOPG)
                                 Exit For
                             End If
                         Next
-                        ' Same filter for blcode 3 with its own states; CFBSTA reads BeamStartsCF.
+                        ' Same filter for blcode 3 with its own states.
                         Select Case JobCls.States(I2)
                             Case "BBBSTA"
                                 FileFormat.GirderGroupSettings = JobData.BBBSTA(JobCls.Staind(I2))
@@ -913,7 +913,7 @@ Namespace App.Geometry
                                     Exit Sub
                                 End If
                             Case "CFBSTA"
-                                FileFormat.GirderGroupSettings = JobData.BeamStartsCF(JobCls.Staind(I2))
+                                FileFormat.GirderGroupSettings = JobData.CFBSTA(JobCls.Staind(I2))
                                 If mode = 0 Then
                                     Exit Sub
                                 End If

@@ -83,9 +83,9 @@ Partial Module BlockBuilder
 
                     Case 3 'UpSezai
                         BASEIDN = 300
-                        For BBIND As Integer = 1 To UBound(JobData.KobHais)
-                            If JobData.KobHais(BBIND).GID = window.HaiRec(win_index) Then
-                                BarBaseIndex = BBIND : FileFormat.KobanHatch = JobData.KobHais(BarBaseIndex) : Exit For
+                        For BBIND As Integer = 1 To UBound(JobData.KOBAhai)
+                            If JobData.KOBAhai(BBIND).GID = window.HaiRec(win_index) Then
+                                BarBaseIndex = BBIND : FileFormat.KobanHatch = JobData.KOBAhai(BarBaseIndex) : Exit For
                             End If
                         Next
                         Select Case window.States(win_index)
@@ -99,7 +99,7 @@ Partial Module BlockBuilder
                                 FileFormat.GirderGroupSettings = JobData.FBBSTA(window.Staind(win_index))
                                 If dmode = 0 Then Return
                             Case "CFBSTA"
-                                FileFormat.GirderGroupSettings = JobData.BeamStartsCF(window.Staind(win_index))
+                                FileFormat.GirderGroupSettings = JobData.CFBSTA(window.Staind(win_index))
                                 If dmode = 0 Then Return
                         End Select
 

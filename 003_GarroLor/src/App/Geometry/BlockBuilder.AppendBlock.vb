@@ -152,29 +152,29 @@ Partial Module BlockBuilder
         HaiH = 0
         Dim HaiFG As Boolean = False
         ' Index 0 is unused, so an upper bound of 0 means no entries.
-        If ColumnHps Is Nothing OrElse UBound(ColumnHps) = 0 Then Return HaiFG
+        If CCCHP Is Nothing OrElse UBound(CCCHP) = 0 Then Return HaiFG
         Dim i1 As Integer
-        For i1 = 1 To UBound(ColumnHps)
+        For i1 = 1 To UBound(CCCHP)
             ' The first row matching both floor and mark wins; spaces are ignored in the mark
             ' comparison.
-            If ColumnHps(i1).ZKAI = ZKAI AndAlso RemoveSpaces(ColumnHps(i1).Fugo) = RemoveSpaces(Fugo) Then
+            If CCCHP(i1).ZKAI = ZKAI AndAlso RemoveSpaces(CCCHP(i1).Fugo) = RemoveSpaces(Fugo) Then
                 ' In mode 1, a "T" row takes its values from BJ; every other match takes them from
                 ' TJ.
-                If mode = 1 And ColumnHps(i1).JType = "T" Then
-                    Kei = RemoveSpaces(ColumnHps(i1).BJ.Kei)
+                If mode = 1 And CCCHP(i1).JType = "T" Then
+                    Kei = RemoveSpaces(CCCHP(i1).BJ.Kei)
                     ' Two digits each for TypX and TypY, then TypS; TypX 3, TypY 12 and TypS "A"
                     ' give "0312A".
-                    HaiIndex = ColumnHps(i1).BJ.TypX.ToString("00") + ColumnHps(i1).BJ.TypY.ToString("00") + RemoveSpaces(ColumnHps(i1).BJ.TypS)
-                    HaiH = ColumnHps(i1).BJ.PIT
+                    HaiIndex = CCCHP(i1).BJ.TypX.ToString("00") + CCCHP(i1).BJ.TypY.ToString("00") + RemoveSpaces(CCCHP(i1).BJ.TypS)
+                    HaiH = CCCHP(i1).BJ.PIT
                     Exit For
                 End If
-                Kei = RemoveSpaces(ColumnHps(i1).TJ.Kei)
-                HaiIndex = ColumnHps(i1).TJ.TypX.ToString("00") + ColumnHps(i1).TJ.TypY.ToString("00") + RemoveSpaces(ColumnHps(i1).TJ.TypS)
-                HaiH = ColumnHps(i1).TJ.PIT
+                Kei = RemoveSpaces(CCCHP(i1).TJ.Kei)
+                HaiIndex = CCCHP(i1).TJ.TypX.ToString("00") + CCCHP(i1).TJ.TypY.ToString("00") + RemoveSpaces(CCCHP(i1).TJ.TypS)
+                HaiH = CCCHP(i1).TJ.PIT
                 Exit For
             End If
         Next i1
-        ' Returns True whenever ColumnHps has entries, even if no row matches; the outputs then
+        ' Returns True whenever CCCHP has entries, even if no row matches; the outputs then
         ' stay empty and zero.
         HaiFG = True
         Return HaiFG

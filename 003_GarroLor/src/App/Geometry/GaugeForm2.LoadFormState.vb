@@ -151,21 +151,21 @@ Partial Class GaugeForm2
         ' CheckBox1 is also enabled when some footing's Fugo matches an FFFSTA entry with Type
         ' below 10. Exit For leaves only the inner loop, and the flag is never set back to False
         ' here.
-        If JobData.FootingHais.Length >= 2 Then
-            For Each u_f In JobData.FootingHais
+        If JobData.FFhai.Length >= 2 Then
+            For Each u_f In JobData.FFhai
                 Dim fugo As String = u_f.Fugo
                 For Each u_t In JobData.FFFSTA
                     If fugo = u_t.Fugo And u_t.Type < 10 Then CheckBox1.Enabled = True : Exit For
                 Next
             Next
         End If
-        CheckBox2.Enabled = JobData.FootingHais.Length >= 2
-        CheckBox4.Enabled = JobData.WallHais.Length >= 2
+        CheckBox2.Enabled = JobData.FFhai.Length >= 2
+        CheckBox4.Enabled = JobData.NNhai.Length >= 2
         CheckBox5.Enabled = JobData.FChai.Length >= 2
         CheckBox6.Enabled = JobData.CChai.Length >= 2
         CheckBox7.Enabled = JobData.PPhai.Length >= 2
         CheckBox8.Enabled = JobData.GGhai.Length >= 2
-        CheckBox9.Enabled = JobData.KobHais.Length >= 2
+        CheckBox9.Enabled = JobData.KOBAhai.Length >= 2
         ' Or evaluates both sides. The box is enabled if either wall list has an entry.
         CheckBox10.Enabled = JobData.WWhai.Length >= 2 Or JobData.XWhai.Length >= 2
         If JobData.WWhai.Length >= 2 Then

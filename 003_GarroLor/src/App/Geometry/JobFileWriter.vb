@@ -891,7 +891,7 @@ Module JobFileWriter
         Dim fileNo As Integer = 0
         Dim done As Integer = 0
 
-        Dim total As Integer = UBound(GarroLor.JobData.BBBSTA) + UBound(GarroLor.JobData.CBBSTA) + UBound(GarroLor.JobData.FBBSTA) + UBound(GarroLor.JobData.BeamStartsCF)
+        Dim total As Integer = UBound(GarroLor.JobData.BBBSTA) + UBound(GarroLor.JobData.CBBSTA) + UBound(GarroLor.JobData.FBBSTA) + UBound(GarroLor.JobData.CFBSTA)
 
         percents(index) = 0
         GarroLor.BasicTool.GaugeProgress.GaugePercent(percents(index), captions(index))
@@ -906,7 +906,6 @@ Module JobFileWriter
                 Case 3
                     fileName = folder & "FBBSTA"
                 Case 4
-                    ' The fourth file is named CFBSTA but is filled from BeamStartsCF.
                     fileName = folder & "CFBSTA"
             End Select
 
@@ -957,15 +956,15 @@ Module JobFileWriter
                     Next
 
                 Case 4
-                    PutInt32(fileNo, GarroLor.JobData.BeamStartsCF.Length - 1, position)
+                    PutInt32(fileNo, GarroLor.JobData.CFBSTA.Length - 1, position)
 
-                    For i As Integer = 1 To GarroLor.JobData.BeamStartsCF.Length - 1
+                    For i As Integer = 1 To GarroLor.JobData.CFBSTA.Length - 1
 
                         done += 1
                         percents(index) = CInt((done / total) * 100)
                         GarroLor.BasicTool.GaugeProgress.GaugePercent(percents(index), captions(index))
 
-                        PutValue(fileNo, GarroLor.JobData.BeamStartsCF(i).Clone, position)
+                        PutValue(fileNo, GarroLor.JobData.CFBSTA(i).Clone, position)
 
                     Next
 
@@ -1102,7 +1101,7 @@ Module JobFileWriter
     End Sub
 
     ''' <summary>
-    ''' Writes WWWSTA (from WebWallStarts) and then OWWSTA. The gauge jumps to 50 after the first
+    ''' Writes WWWSTA and then OWWSTA. The gauge jumps to 50 after the first
     ''' file.
     ''' </summary>
     Friend Sub WriteWwwStaFiles(ByVal folder As String, ByVal index As Integer, ByVal captions() As String, ByVal percents() As Integer)
@@ -1112,7 +1111,7 @@ Module JobFileWriter
         Dim done As Integer = 0
 
         ' If both arrays hold only slot 0, total is 0 and no record loop runs.
-        Dim total As Integer = UBound(GarroLor.JobData.WebWallStarts) + UBound(GarroLor.JobData.OWWSTA)
+        Dim total As Integer = UBound(GarroLor.JobData.WWWSTA) + UBound(GarroLor.JobData.OWWSTA)
 
         percents(index) = 0
         GarroLor.BasicTool.GaugeProgress.GaugePercent(percents(index), captions(index))
@@ -1134,15 +1133,15 @@ Module JobFileWriter
 
             Select Case kind
                 Case 1
-                    PutInt32(fileNo, GarroLor.JobData.WebWallStarts.Length - 1, position)
+                    PutInt32(fileNo, GarroLor.JobData.WWWSTA.Length - 1, position)
 
-                    For i As Integer = 1 To GarroLor.JobData.WebWallStarts.Length - 1
+                    For i As Integer = 1 To GarroLor.JobData.WWWSTA.Length - 1
 
                         done += 1
                         percents(index) = CInt((done / total) * 100)
                         GarroLor.BasicTool.GaugeProgress.GaugePercent(percents(index), captions(index))
 
-                        PutValue(fileNo, GarroLor.JobData.WebWallStarts(i).Clone, position)
+                        PutValue(fileNo, GarroLor.JobData.WWWSTA(i).Clone, position)
 
                     Next
 
@@ -1387,21 +1386,21 @@ Module JobFileWriter
         Dim position As Long = 1
         ' The count is the array size minus one. The loop below writes a record only for entries
         ' whose section lookup returns nonzero; any other entry writes no bytes.
-        PutInt32(fileNo, GarroLor.JobData.FootingHais.Length - 1, position)
-        For i As Integer = 1 To GarroLor.JobData.FootingHais.Length - 1
+        PutInt32(fileNo, GarroLor.JobData.FFhai.Length - 1, position)
+        For i As Integer = 1 To GarroLor.JobData.FFhai.Length - 1
 
-            percents(index) = CInt((i / (GarroLor.JobData.FootingHais.Length - 1)) * 100)
+            percents(index) = CInt((i / (GarroLor.JobData.FFhai.Length - 1)) * 100)
             GarroLor.BasicTool.GaugeProgress.GaugePercent(percents(index), captions(index))
 
             ' Looks the footing's section up by name. The rebar keys are read from
             ' FrameFormSettings right after a nonzero result, so this call must stay ahead of
             ' them.
-            Dim result As Integer = GarroLor.SetDataClass.SetFFFstaData(GarroLor.JobData.FootingHais(i).Fugo)
+            Dim result As Integer = GarroLor.SetDataClass.SetFFFstaData(GarroLor.JobData.FFhai(i).Fugo)
             If result <> 0 Then
 
                 ' The floor index is the node's grid Z minus one. A node on grid level 3 uses 2.
                 ' The NodeID must have a nodeRecords entry, or this line fails.
-                Dim concrete As String = GarroLor.JobData.GetMateFC(nodeRecords(GarroLor.JobData.FootingHais(i).NodeID).Z - 1, 1)
+                Dim concrete As String = GarroLor.JobData.GetMateFC(nodeRecords(GarroLor.JobData.FFhai(i).NodeID).Z - 1, 1)
 
                 ' Slot 0 holds Nothing and is never written out. Real keys start at slot 1, which
                 ' is why the written count below is Length - 1.
@@ -1429,7 +1428,7 @@ Module JobFileWriter
                     ' carrying the grade from the first lookup.
                     If key <> "" Then
                         If keys.Contains(key) = False Then
-                            material = GarroLor.JobData.GetMateRebar(nodeRecords(GarroLor.JobData.FootingHais(i).NodeID).Z - 1, 1, 0, 0, key)
+                            material = GarroLor.JobData.GetMateRebar(nodeRecords(GarroLor.JobData.FFhai(i).NodeID).Z - 1, 1, 0, 0, key)
                             ReDim Preserve keys(keys.Length)
                             keys(keys.Length - 1) = key
                             ReDim Preserve materials(materials.Length)
@@ -1440,29 +1439,29 @@ Module JobFileWriter
 
                 ' IDs are written as Int32 because node and member IDs can exceed the Short range
                 ' that PutValue(Integer) allows.
-                PutInt32(fileNo, GarroLor.JobData.FootingHais(i).GID, position)
-                PutInt32(fileNo, GarroLor.JobData.FootingHais(i).NodeID, position)
+                PutInt32(fileNo, GarroLor.JobData.FFhai(i).GID, position)
+                PutInt32(fileNo, GarroLor.JobData.FFhai(i).NodeID, position)
 
                 ' Grid indices are written as Short, through the Integer overload.
-                PutValue(fileNo, nodeRecords(GarroLor.JobData.FootingHais(i).NodeID).X, position)
-                PutValue(fileNo, nodeRecords(GarroLor.JobData.FootingHais(i).NodeID).Y, position)
-                PutValue(fileNo, nodeRecords(GarroLor.JobData.FootingHais(i).NodeID).Z, position)
+                PutValue(fileNo, nodeRecords(GarroLor.JobData.FFhai(i).NodeID).X, position)
+                PutValue(fileNo, nodeRecords(GarroLor.JobData.FFhai(i).NodeID).Y, position)
+                PutValue(fileNo, nodeRecords(GarroLor.JobData.FFhai(i).NodeID).Z, position)
 
-                PutString(fileNo, 32, GarroLor.JobData.FootingHais(i).Fugo, position)
-                PutString(fileNo, 32, GarroLor.JobData.FootingHais(i).GUID, position)
-                PutValue(fileNo, GarroLor.JobData.FootingHais(i).Angle, position)
-                PutValue(fileNo, GarroLor.JobData.FootingHais(i).Offset.X, position)
-                PutValue(fileNo, GarroLor.JobData.FootingHais(i).Offset.Y, position)
-                PutValue(fileNo, GarroLor.JobData.FootingHais(i).Offset.Z, position)
+                PutString(fileNo, 32, GarroLor.JobData.FFhai(i).Fugo, position)
+                PutString(fileNo, 32, GarroLor.JobData.FFhai(i).GUID, position)
+                PutValue(fileNo, GarroLor.JobData.FFhai(i).Angle, position)
+                PutValue(fileNo, GarroLor.JobData.FFhai(i).Offset.X, position)
+                PutValue(fileNo, GarroLor.JobData.FFhai(i).Offset.Y, position)
+                PutValue(fileNo, GarroLor.JobData.FFhai(i).Offset.Z, position)
 
-                PutValue(fileNo, GarroLor.JobData.FootingHais(i).Fks.LW, position)
-                PutValue(fileNo, GarroLor.JobData.FootingHais(i).Fks.DW, position)
-                PutValue(fileNo, GarroLor.JobData.FootingHais(i).Fks.RW, position)
-                PutValue(fileNo, GarroLor.JobData.FootingHais(i).Fks.UW, position)
+                PutValue(fileNo, GarroLor.JobData.FFhai(i).Fks.LW, position)
+                PutValue(fileNo, GarroLor.JobData.FFhai(i).Fks.DW, position)
+                PutValue(fileNo, GarroLor.JobData.FFhai(i).Fks.RW, position)
+                PutValue(fileNo, GarroLor.JobData.FFhai(i).Fks.UW, position)
 
-                PutValue(fileNo, GarroLor.JobData.FootingHais(i).Cover.Com, position)
-                PutValue(fileNo, GarroLor.JobData.FootingHais(i).Cover.Top, position)
-                PutValue(fileNo, GarroLor.JobData.FootingHais(i).Cover.Btm, position)
+                PutValue(fileNo, GarroLor.JobData.FFhai(i).Cover.Com, position)
+                PutValue(fileNo, GarroLor.JobData.FFhai(i).Cover.Top, position)
+                PutValue(fileNo, GarroLor.JobData.FFhai(i).Cover.Btm, position)
 
                 ' The material block is the concrete grade (15 characters), a key count, and then
                 ' that many pairs of a 10-character key and a 15-character rebar grade. The same
@@ -1505,18 +1504,18 @@ Module JobFileWriter
         FileOpen(fileNo, fileName, OpenMode.Binary)
 
         Dim position As Long = 1
-        PutInt32(fileNo, GarroLor.JobData.WallHais.Length - 1, position)
-        For i As Integer = 1 To GarroLor.JobData.WallHais.Length - 1
+        PutInt32(fileNo, GarroLor.JobData.NNhai.Length - 1, position)
+        For i As Integer = 1 To GarroLor.JobData.NNhai.Length - 1
 
-            percents(index) = CInt((i / (GarroLor.JobData.WallHais.Length - 1)) * 100)
+            percents(index) = CInt((i / (GarroLor.JobData.NNhai.Length - 1)) * 100)
             GarroLor.BasicTool.GaugeProgress.GaugePercent(percents(index), captions(index))
 
             ' The section lookup receives the node's grid Z as it is. The material lookups below
             ' use Z - 1.
-            Dim result As Integer = GarroLor.SetDataClass.SetNNNstaData(nodeRecords(GarroLor.JobData.WallHais(i).NodeID).Z, GarroLor.JobData.WallHais(i).Fugo)
+            Dim result As Integer = GarroLor.SetDataClass.SetNNNstaData(nodeRecords(GarroLor.JobData.NNhai(i).NodeID).Z, GarroLor.JobData.NNhai(i).Fugo)
             If result <> 0 Then
 
-                Dim concrete As String = GarroLor.JobData.GetMateFC(nodeRecords(GarroLor.JobData.WallHais(i).NodeID).Z - 1, 3)
+                Dim concrete As String = GarroLor.JobData.GetMateFC(nodeRecords(GarroLor.JobData.NNhai(i).NodeID).Z - 1, 3)
 
                 Dim keys(0) As String
                 Dim materials(0) As String
@@ -1533,7 +1532,7 @@ Module JobFileWriter
                         If keys.Contains(key) = False Then
                             ' item - 1 passes 0 for the main-bar key and 1 for the hoop key as the
                             ' rebar kind.
-                            material = GarroLor.JobData.GetMateRebar(nodeRecords(GarroLor.JobData.WallHais(i).NodeID).Z - 1, 3, item - 1, 0, key)
+                            material = GarroLor.JobData.GetMateRebar(nodeRecords(GarroLor.JobData.NNhai(i).NodeID).Z - 1, 3, item - 1, 0, key)
                             ReDim Preserve keys(keys.Length)
                             keys(keys.Length - 1) = key
                             ReDim Preserve materials(materials.Length)
@@ -1542,26 +1541,26 @@ Module JobFileWriter
                     End If
                 Next
 
-                PutInt32(fileNo, GarroLor.JobData.WallHais(i).GID, position)
-                PutInt32(fileNo, GarroLor.JobData.WallHais(i).NodeID, position)
+                PutInt32(fileNo, GarroLor.JobData.NNhai(i).GID, position)
+                PutInt32(fileNo, GarroLor.JobData.NNhai(i).NodeID, position)
 
-                PutValue(fileNo, nodeRecords(GarroLor.JobData.WallHais(i).NodeID).X, position)
-                PutValue(fileNo, nodeRecords(GarroLor.JobData.WallHais(i).NodeID).Y, position)
-                PutValue(fileNo, nodeRecords(GarroLor.JobData.WallHais(i).NodeID).Z, position)
+                PutValue(fileNo, nodeRecords(GarroLor.JobData.NNhai(i).NodeID).X, position)
+                PutValue(fileNo, nodeRecords(GarroLor.JobData.NNhai(i).NodeID).Y, position)
+                PutValue(fileNo, nodeRecords(GarroLor.JobData.NNhai(i).NodeID).Z, position)
 
-                PutString(fileNo, 32, GarroLor.JobData.WallHais(i).Fugo, position)
-                PutString(fileNo, 32, GarroLor.JobData.WallHais(i).GUID, position)
-                PutValue(fileNo, GarroLor.JobData.WallHais(i).AutoFlagB, position)
-                PutValue(fileNo, GarroLor.JobData.WallHais(i).Angle, position)
-                PutValue(fileNo, GarroLor.JobData.WallHais(i).Offset.X, position)
-                PutValue(fileNo, GarroLor.JobData.WallHais(i).Offset.Y, position)
-                PutValue(fileNo, GarroLor.JobData.WallHais(i).Offset.Z, position)
+                PutString(fileNo, 32, GarroLor.JobData.NNhai(i).Fugo, position)
+                PutString(fileNo, 32, GarroLor.JobData.NNhai(i).GUID, position)
+                PutValue(fileNo, GarroLor.JobData.NNhai(i).AutoFlagB, position)
+                PutValue(fileNo, GarroLor.JobData.NNhai(i).Angle, position)
+                PutValue(fileNo, GarroLor.JobData.NNhai(i).Offset.X, position)
+                PutValue(fileNo, GarroLor.JobData.NNhai(i).Offset.Y, position)
+                PutValue(fileNo, GarroLor.JobData.NNhai(i).Offset.Z, position)
 
-                PutValue(fileNo, GarroLor.JobData.WallHais(i).Fks.LW, position)
-                PutValue(fileNo, GarroLor.JobData.WallHais(i).Fks.DW, position)
-                PutValue(fileNo, GarroLor.JobData.WallHais(i).Fks.RW, position)
-                PutValue(fileNo, GarroLor.JobData.WallHais(i).Fks.UW, position)
-                PutValue(fileNo, GarroLor.JobData.WallHais(i).Fks.MW, position)
+                PutValue(fileNo, GarroLor.JobData.NNhai(i).Fks.LW, position)
+                PutValue(fileNo, GarroLor.JobData.NNhai(i).Fks.DW, position)
+                PutValue(fileNo, GarroLor.JobData.NNhai(i).Fks.RW, position)
+                PutValue(fileNo, GarroLor.JobData.NNhai(i).Fks.UW, position)
+                PutValue(fileNo, GarroLor.JobData.NNhai(i).Fks.MW, position)
 
                 PutString(fileNo, 15, concrete, position)
                 PutValue(fileNo, keys.Length - 1, position)
@@ -2396,14 +2395,14 @@ Module JobFileWriter
         FileOpen(fileNo, fileName, OpenMode.Binary)
 
         Dim position As Long = 1
-        PutInt32(fileNo, GarroLor.JobData.KobHais.Length - 1, position)
-        For i As Integer = 1 To GarroLor.JobData.KobHais.Length - 1
+        PutInt32(fileNo, GarroLor.JobData.KOBAhai.Length - 1, position)
+        For i As Integer = 1 To GarroLor.JobData.KOBAhai.Length - 1
 
-            percents(index) = CInt((i / (GarroLor.JobData.KobHais.Length - 1)) * 100)
+            percents(index) = CInt((i / (GarroLor.JobData.KOBAhai.Length - 1)) * 100)
             GarroLor.BasicTool.GaugeProgress.GaugePercent(percents(index), captions(index))
 
             Dim staName As String = ""
-            Dim result As Integer = GarroLor.SetDataClass.SetBBBstaData(GarroLor.JobData.KobHais(i).Fugo, staName)
+            Dim result As Integer = GarroLor.SetDataClass.SetBBBstaData(GarroLor.JobData.KOBAhai(i).Fugo, staName)
             If result <> 0 Then
 
                 ' Maps the section file to a material kind, as in GGGHAI. An unlisted name leaves
@@ -2426,12 +2425,12 @@ Module JobFileWriter
                 Dim direction As Integer = 0
                 ' Positions come from GetNode, not from nodeRecords, because the grid record holds
                 ' indices rather than coordinates.
-                Dim startNode As GarroLor.FileFormat.KEINODExStructure = GarroLor.SetDataClass.GetNode(GarroLor.JobData.KobHais(i).SNodeID)
-                Dim endNode As GarroLor.FileFormat.KEINODExStructure = GarroLor.SetDataClass.GetNode(GarroLor.JobData.KobHais(i).ENodeID)
-                Dim startX As Double = startNode.PosiX + GarroLor.JobData.KobHais(i).OffsetRC.SX
-                Dim startY As Double = startNode.PosiY + GarroLor.JobData.KobHais(i).OffsetRC.SY
-                Dim endX As Double = endNode.PosiX + GarroLor.JobData.KobHais(i).OffsetRC.EX
-                Dim endY As Double = endNode.PosiY + GarroLor.JobData.KobHais(i).OffsetRC.EY
+                Dim startNode As GarroLor.FileFormat.KEINODExStructure = GarroLor.SetDataClass.GetNode(GarroLor.JobData.KOBAhai(i).SNodeID)
+                Dim endNode As GarroLor.FileFormat.KEINODExStructure = GarroLor.SetDataClass.GetNode(GarroLor.JobData.KOBAhai(i).ENodeID)
+                Dim startX As Double = startNode.PosiX + GarroLor.JobData.KOBAhai(i).OffsetRC.SX
+                Dim startY As Double = startNode.PosiY + GarroLor.JobData.KOBAhai(i).OffsetRC.SY
+                Dim endX As Double = endNode.PosiX + GarroLor.JobData.KOBAhai(i).OffsetRC.EX
+                Dim endY As Double = endNode.PosiY + GarroLor.JobData.KOBAhai(i).OffsetRC.EY
                 ' A tie counts as X. From (0,0) to (6000,6000) gives 0; from (0,0) to (1000,5000)
                 ' gives 1.
                 If Math.Abs(endX - startX) >= Math.Abs(endY - startY) Then
@@ -2440,7 +2439,7 @@ Module JobFileWriter
                     direction = 1
                 End If
 
-                Dim concrete As String = GarroLor.JobData.GetMateFC(nodeRecords(GarroLor.JobData.KobHais(i).SNodeID).Z, fcKind)
+                Dim concrete As String = GarroLor.JobData.GetMateFC(nodeRecords(GarroLor.JobData.KOBAhai(i).SNodeID).Z, fcKind)
 
                 Dim keys(0) As String
                 Dim materials(0) As String
@@ -2485,7 +2484,7 @@ Module JobFileWriter
                         If keys.Contains(key) = False Then
                             ' The direction is passed to the rebar grade lookup and is also
                             ' written as its own field below.
-                            material = GarroLor.JobData.GetMateRebar(nodeRecords(GarroLor.JobData.KobHais(i).SNodeID).Z, fcKind, kind, direction, key)
+                            material = GarroLor.JobData.GetMateRebar(nodeRecords(GarroLor.JobData.KOBAhai(i).SNodeID).Z, fcKind, kind, direction, key)
                             ReDim Preserve keys(keys.Length)
                             keys(keys.Length - 1) = key
                             ReDim Preserve materials(materials.Length)
@@ -2496,40 +2495,40 @@ Module JobFileWriter
                     End If
                 Next
 
-                PutInt32(fileNo, GarroLor.JobData.KobHais(i).GID, position)
-                PutInt32(fileNo, GarroLor.JobData.KobHais(i).SNodeID, position)
-                PutInt32(fileNo, GarroLor.JobData.KobHais(i).ENodeID, position)
+                PutInt32(fileNo, GarroLor.JobData.KOBAhai(i).GID, position)
+                PutInt32(fileNo, GarroLor.JobData.KOBAhai(i).SNodeID, position)
+                PutInt32(fileNo, GarroLor.JobData.KOBAhai(i).ENodeID, position)
 
-                PutValue(fileNo, nodeRecords(GarroLor.JobData.KobHais(i).SNodeID).X, position)
-                PutValue(fileNo, nodeRecords(GarroLor.JobData.KobHais(i).SNodeID).Y, position)
-                PutValue(fileNo, nodeRecords(GarroLor.JobData.KobHais(i).SNodeID).Z, position)
+                PutValue(fileNo, nodeRecords(GarroLor.JobData.KOBAhai(i).SNodeID).X, position)
+                PutValue(fileNo, nodeRecords(GarroLor.JobData.KOBAhai(i).SNodeID).Y, position)
+                PutValue(fileNo, nodeRecords(GarroLor.JobData.KOBAhai(i).SNodeID).Z, position)
 
-                PutValue(fileNo, nodeRecords(GarroLor.JobData.KobHais(i).ENodeID).X, position)
-                PutValue(fileNo, nodeRecords(GarroLor.JobData.KobHais(i).ENodeID).Y, position)
-                PutValue(fileNo, nodeRecords(GarroLor.JobData.KobHais(i).ENodeID).Z, position)
+                PutValue(fileNo, nodeRecords(GarroLor.JobData.KOBAhai(i).ENodeID).X, position)
+                PutValue(fileNo, nodeRecords(GarroLor.JobData.KOBAhai(i).ENodeID).Y, position)
+                PutValue(fileNo, nodeRecords(GarroLor.JobData.KOBAhai(i).ENodeID).Z, position)
 
                 ' Written between the end node's grid indices and the name.
                 PutValue(fileNo, direction, position)
 
-                PutString(fileNo, 32, GarroLor.JobData.KobHais(i).Fugo, position)
-                PutString(fileNo, 32, GarroLor.JobData.KobHais(i).GUID, position)
+                PutString(fileNo, 32, GarroLor.JobData.KOBAhai(i).Fugo, position)
+                PutString(fileNo, 32, GarroLor.JobData.KOBAhai(i).GUID, position)
 
-                PutValue(fileNo, GarroLor.JobData.KobHais(i).AutoFlagS, position)
-                PutValue(fileNo, GarroLor.JobData.KobHais(i).AutoFlagE, position)
+                PutValue(fileNo, GarroLor.JobData.KOBAhai(i).AutoFlagS, position)
+                PutValue(fileNo, GarroLor.JobData.KOBAhai(i).AutoFlagE, position)
 
-                PutValue(fileNo, GarroLor.JobData.KobHais(i).OffsetRC.SX, position)
-                PutValue(fileNo, GarroLor.JobData.KobHais(i).OffsetRC.SY, position)
-                PutValue(fileNo, GarroLor.JobData.KobHais(i).OffsetRC.SZ, position)
-                PutValue(fileNo, GarroLor.JobData.KobHais(i).OffsetRC.EX, position)
-                PutValue(fileNo, GarroLor.JobData.KobHais(i).OffsetRC.EY, position)
-                PutValue(fileNo, GarroLor.JobData.KobHais(i).OffsetRC.EZ, position)
+                PutValue(fileNo, GarroLor.JobData.KOBAhai(i).OffsetRC.SX, position)
+                PutValue(fileNo, GarroLor.JobData.KOBAhai(i).OffsetRC.SY, position)
+                PutValue(fileNo, GarroLor.JobData.KOBAhai(i).OffsetRC.SZ, position)
+                PutValue(fileNo, GarroLor.JobData.KOBAhai(i).OffsetRC.EX, position)
+                PutValue(fileNo, GarroLor.JobData.KOBAhai(i).OffsetRC.EY, position)
+                PutValue(fileNo, GarroLor.JobData.KOBAhai(i).OffsetRC.EZ, position)
 
-                PutValue(fileNo, GarroLor.JobData.KobHais(i).Angle, position)
+                PutValue(fileNo, GarroLor.JobData.KOBAhai(i).Angle, position)
 
-                PutValue(fileNo, GarroLor.JobData.KobHais(i).Fks.LW, position)
-                PutValue(fileNo, GarroLor.JobData.KobHais(i).Fks.DW, position)
-                PutValue(fileNo, GarroLor.JobData.KobHais(i).Fks.RW, position)
-                PutValue(fileNo, GarroLor.JobData.KobHais(i).Fks.UW, position)
+                PutValue(fileNo, GarroLor.JobData.KOBAhai(i).Fks.LW, position)
+                PutValue(fileNo, GarroLor.JobData.KOBAhai(i).Fks.DW, position)
+                PutValue(fileNo, GarroLor.JobData.KOBAhai(i).Fks.RW, position)
+                PutValue(fileNo, GarroLor.JobData.KOBAhai(i).Fks.UW, position)
 
                 PutString(fileNo, 15, concrete, position)
                 PutValue(fileNo, keys.Length - 1, position)
@@ -2539,9 +2538,9 @@ Module JobFileWriter
                     PutValue(fileNo, kinds(n), position)
                 Next
 
-                PutString(fileNo, 1, GarroLor.JobData.KobHais(i).OsaeS, position)
-                PutValue(fileNo, GarroLor.JobData.KobHais(i).Sigu.S, position)
-                PutValue(fileNo, GarroLor.JobData.KobHais(i).Sigu.E, position)
+                PutString(fileNo, 1, GarroLor.JobData.KOBAhai(i).OsaeS, position)
+                PutValue(fileNo, GarroLor.JobData.KOBAhai(i).Sigu.S, position)
+                PutValue(fileNo, GarroLor.JobData.KOBAhai(i).Sigu.E, position)
 
             End If
 

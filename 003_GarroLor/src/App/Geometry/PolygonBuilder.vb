@@ -119,7 +119,7 @@ Namespace App.Geometry
                                 FileFormat.ColumnCoreSettings = JobData.CCCSTA(Poly3D.ColumnLinkGrid(col, row, upperFloor).CCCStaIndex).Clone()
                                 FileFormat.SignPlusGroup = Poly3D.SectionGrid(col, row, upperFloor).Clone()
                                 If Poly3D.ColumnLinkGrid(col, row, upperFloor).CCJStaIndex > 0 Then
-                                    FileFormat.ColumnJointT = JobData.JointStarts(Poly3D.ColumnLinkGrid(col, row, upperFloor).CCJStaIndex).Clone()
+                                    FileFormat.ColumnJointT = JobData.CJTSTA(Poly3D.ColumnLinkGrid(col, row, upperFloor).CCJStaIndex).Clone()
                                 Else
                                     FileFormat.ColumnJointT = New FileFormat.CJTSTAxStructure
                                 End If
@@ -162,7 +162,7 @@ Namespace App.Geometry
                                 If signFloor < JobData.Nspz + 1 Then signFloor += 1
                                 FileFormat.SignPlusGroup = Poly3D.SectionGrid(col, row, signFloor).Clone()
                                 If Poly3D.ColumnLinkGrid(col, row, lowerFloor).CCJStaIndex > 0 Then
-                                    FileFormat.ColumnJointT = JobData.JointStarts(Poly3D.ColumnLinkGrid(col, row, lowerFloor).CCJStaIndex).Clone()
+                                    FileFormat.ColumnJointT = JobData.CJTSTA(Poly3D.ColumnLinkGrid(col, row, lowerFloor).CCJStaIndex).Clone()
                                 Else
                                     FileFormat.ColumnJointT = New FileFormat.CJTSTAxStructure
                                 End If
@@ -247,8 +247,8 @@ Namespace App.Geometry
                                 If UBound(solidX, 1) <> 0 Then
                                     staRec = 0
                                     ' staRec stays 0 when no sign point has this pattern.
-                                    For idx As Integer = 1 To UBound(JobData.SignPoints)
-                                        If FileFormat.SignPlusGroup.Pat = JobData.SignPoints(idx).Pat Then
+                                    For idx As Integer = 1 To UBound(JobData.SCSIGP)
+                                        If FileFormat.SignPlusGroup.Pat = JobData.SCSIGP(idx).Pat Then
                                             staRec = idx
                                             Exit For
                                         End If

@@ -43,7 +43,7 @@ Partial Friend Class SolidBuilder2
             Case "FBBSTA"
                 GirderGroupSettings = SetBBBsta(FBBSTA(polygon.StaRec))
             Case "CFBSTA"
-                GirderGroupSettings = SetBBBsta(BeamStartsCF(polygon.StaRec))
+                GirderGroupSettings = SetBBBsta(CFBSTA(polygon.StaRec))
             Case "BBBSTA"
                 GirderGroupSettings = SetBBBsta(BBBSTA(polygon.StaRec))
             Case "CBBSTA"

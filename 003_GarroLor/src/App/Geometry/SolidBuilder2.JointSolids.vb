@@ -90,14 +90,14 @@ Partial Friend Class SolidBuilder2
 		If GGGHAI.Joint.SF = 1 And GGGHAI.Joint.SL > 0 Then
 			Dim GJJSTA_Pnt As Integer = SetDataClass.SetGJJstaData(GJJPos, 1)
 			If GJJSTA_Pnt > 0 Then
-				GJJSTA = JobData.GjjStarts(GJJSTA_Pnt).Clone
+				GJJSTA = JobData.GJJSTA(GJJSTA_Pnt).Clone
 				CountJointPoints(GGGSTA, GJJSTA, FacCnt1, FacCnt2)
 			End If
 		End If
 		If GGGHAI.Joint.EF = 1 And GGGHAI.Joint.EL > 0 Then
 			Dim GJJSTA_Pnt As Integer = SetDataClass.SetGJJstaData(GJJPos, 2)
 			If GJJSTA_Pnt > 0 Then
-				GJJSTA = JobData.GjjStarts(GJJSTA_Pnt).Clone
+				GJJSTA = JobData.GJJSTA(GJJSTA_Pnt).Clone
 				CountJointPoints(GGGSTA, GJJSTA, FacCnt1, FacCnt2)
 			End If
 		End If
@@ -119,7 +119,7 @@ Partial Friend Class SolidBuilder2
 			If GGGHAI.Joint.SF = 1 And GGGHAI.Joint.SL > 0 Then
 				Dim GJJSTA_Pnt As Integer = SetDataClass.SetGJJstaData(GJJPos, 1)
 				If GJJSTA_Pnt > 0 Then
-					GJJSTA = JobData.GjjStarts(GJJSTA_Pnt).Clone
+					GJJSTA = JobData.GJJSTA(GJJSTA_Pnt).Clone
 					' For each end, ix 1 and 2 each get one bolted JointPart 0 plate and one
 					' unbolted JointPart 1 pair on the opposite side. ix 3 gets two JointPart 2
 					' plates, and only the first carries bolts.
@@ -145,7 +145,7 @@ Partial Friend Class SolidBuilder2
 			If GGGHAI.Joint.EF = 1 And GGGHAI.Joint.EL > 0 Then
 				Dim GJJSTA_Pnt As Integer = SetDataClass.SetGJJstaData(GJJPos, 2)
 				If GJJSTA_Pnt > 0 Then
-					GJJSTA = JobData.GjjStarts(GJJSTA_Pnt).Clone
+					GJJSTA = JobData.GJJSTA(GJJSTA_Pnt).Clone
 					Select Case ix
 						Case 1
 							AddBoltPolygons(GGGSTA, GJJSTA, Cnt, xTbl, yTbl, zTbl, cnt1, FacX1, FacY1, FacZ1, cnt2, FacX2, FacY2, FacZ2,
