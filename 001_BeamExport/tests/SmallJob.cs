@@ -41,8 +41,8 @@ namespace BeamExport.Tests {
             var cols = new CCCHAIxStructure[5];
             var girders = new GGGHAIxStructure[5];
             for (int n = 1; n <= 4; n++) {
-                cols[n] = new CCCHAIxStructure { GroupId3 = n, BNodeID = n, TNodeID = n + 4, Fugo = "C0", GUID = "C" + n };
-                girders[n] = new GGGHAIxStructure { GroupId6 = n + 4, SNodeID = n, ENodeID = n % 4 + 1, Fugo = "FG0", GUID = "G" + n };
+                cols[n] = new CCCHAIxStructure { GroupId = n, BNodeID = n, TNodeID = n + 4, Fugo = "C0", GUID = "C" + n };
+                girders[n] = new GGGHAIxStructure { GroupId = n + 4, SNodeID = n, ENodeID = n % 4 + 1, Fugo = "FG0", GUID = "G" + n };
             }
             db.WriteCCCHAI(cols);
             db.WriteGGGHAI(girders);

@@ -49,8 +49,8 @@ Public Module SmallJob
         Dim cols(4) As CCCHAIxStructure
         Dim girders(4) As GGGHAIxStructure
         For n As Integer = 1 To 4
-            cols(n) = New CCCHAIxStructure With {.GroupId3 = n, .BNodeID = n, .TNodeID = n + 4, .Fugo = "C0"}
-            girders(n) = New GGGHAIxStructure With {.GroupId6 = n + 4, .SNodeID = n + 4, .ENodeID = n Mod 4 + 5, .Fugo = girderFugo}
+            cols(n) = New CCCHAIxStructure With {.GroupId = n, .BNodeID = n, .TNodeID = n + 4, .Fugo = "C0"}
+            girders(n) = New GGGHAIxStructure With {.GroupId = n + 4, .SNodeID = n + 4, .ENodeID = n Mod 4 + 5, .Fugo = girderFugo}
         Next
         db.WriteCCCHAI(cols)
         db.WriteGGGHAI(girders)

@@ -245,7 +245,7 @@ namespace BeamExport {
                 var end = en.Pos() + gg.OffsetRC.PosE();
                 List<DiffCommon.Vector3> all_tub_pos, all_b_pos;
                 List<int> all_tub_id, all_b_id;
-                SearchConnectedMembers(ggg, gg.GroupId6, 0, sn, start,
+                SearchConnectedMembers(ggg, gg.GroupId, 0, sn, start,
                     out all_b_id, out all_tub_id, out all_tub_pos, out all_b_pos);
                 // Index 0 of the combined lists is skipped; only entries from index 1 on are
                 // tested against the beam line. The out arguments here bind tub positions to
@@ -261,7 +261,7 @@ namespace BeamExport {
                     if (0 <= degree && degree <= 45) { macI = 1; break; }
                     if (135 <= degree && degree <= 180) { macI = 1; break; }
                 }
-                SearchConnectedMembers(ggg, gg.GroupId6, 1, en, end,
+                SearchConnectedMembers(ggg, gg.GroupId, 1, en, end,
                     out all_b_id, out all_tub_id, out all_tub_pos, out all_b_pos);
                 // The end side is measured against the same start-to-end beam line as the start
                 // side, so both ends share one reference direction.

@@ -184,7 +184,7 @@ Partial Public Class CalcSub
         ' be cleared to force a fresh lookup.
         If FileFormat.ColumnCoreHatch Is Nothing Then
             For i = 1 To UBound(CChai)
-                If CChai(i).GroupId3 = Poly.HaiRec Then
+                If CChai(i).GroupId = Poly.HaiRec Then
                     FileFormat.ColumnCoreHatch = SetDataClass.SetCCChai(CChai(i))
                     Exit For
                 End If
@@ -301,7 +301,7 @@ Partial Public Class CalcSub
         Dim z(,) As Double
         Dim i As Integer
         For i = 1 To UBound(GGhai)
-            If GGhai(i).GroupId6 = Poly.HaiRec Then
+            If GGhai(i).GroupId = Poly.HaiRec Then
                 FileFormat.GirderGroupHatch = SetDataClass.SetGGGhai(GGhai(i))
                 Exit For
             End If

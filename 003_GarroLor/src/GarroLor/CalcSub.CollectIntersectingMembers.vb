@@ -255,7 +255,7 @@ Partial Public Class CalcSub
         If (ChkGtype And 4) = 4 Then
             If Poly3D.AllData.CChai IsNot Nothing Then
                 For i = 1 To UBound(Poly3D.AllData.CChai)
-                    If ContainsIndex(Poly3D.AllData.CChai(i).GroupId3, HGIDList) = True Then
+                    If ContainsIndex(Poly3D.AllData.CChai(i).GroupId, HGIDList) = True Then
                         Continue For
                     End If
 
@@ -266,7 +266,7 @@ Partial Public Class CalcSub
                     ' KGRA is the stored 2302 polygon for this group, and 0 means none. Its
                     ' SinS/SinE ends give a cheap first test before the column's nodes and section
                     ' are read. KGRA is reused below for the section index.
-                    Dim KGRA As Integer = SetDataClass.SearchPolyData({0, 2302}, Poly3D.AllData.CChai(i).GroupId3, Poly3D.AllData.PolygonArray)
+                    Dim KGRA As Integer = SetDataClass.SearchPolyData({0, 2302}, Poly3D.AllData.CChai(i).GroupId, Poly3D.AllData.PolygonArray)
                     If KGRA = 0 Then Continue For
                     gkoord2 = New Point3D(Poly3D.AllData.PolygonArray(KGRA).SinSx,
                                           Poly3D.AllData.PolygonArray(KGRA).SinSy,
@@ -370,7 +370,7 @@ NextCCCHAI:
                         ReDim Preserve PESTTList(UBound(PESTTList) + 1)
                         ReDim Preserve PEENDList(UBound(PEENDList) + 1)
                         HList(UBound(HList)) = "CCCHAI"
-                        HGIDList(UBound(HGIDList)) = Poly3D.AllData.CChai(i).GroupId3
+                        HGIDList(UBound(HGIDList)) = Poly3D.AllData.CChai(i).GroupId
                         HHaiList(UBound(HHaiList)) = i
                         PESTTList(UBound(PESTTList)) = gkoord1
                         PEENDList(UBound(PEENDList)) = gkoord2
@@ -383,8 +383,8 @@ NextCCCHAI:
             If Poly3D.AllData.GGhai IsNot Nothing Then
                 For i = 1 To UBound(Poly3D.AllData.GGhai)
                     ' The beam being checked against is never reported as its own neighbour.
-                    If Poly3D.AllData.GGhai(i).GroupId6 = targGID Then Continue For
-                    If ContainsIndex(Poly3D.AllData.GGhai(i).GroupId6, HGIDList) = True Then
+                    If Poly3D.AllData.GGhai(i).GroupId = targGID Then Continue For
+                    If ContainsIndex(Poly3D.AllData.GGhai(i).GroupId, HGIDList) = True Then
                         Continue For
                     End If
 
@@ -501,7 +501,7 @@ NextCCCHAI:
                         ReDim Preserve PESTTList(UBound(PESTTList) + 1)
                         ReDim Preserve PEENDList(UBound(PEENDList) + 1)
                         HList(UBound(HList)) = "GGGHAI"
-                        HGIDList(UBound(HGIDList)) = Poly3D.AllData.GGhai(i).GroupId6
+                        HGIDList(UBound(HGIDList)) = Poly3D.AllData.GGhai(i).GroupId
                         HHaiList(UBound(HHaiList)) = i
                         PESTTList(UBound(PESTTList)) = gkoord2
                         PEENDList(UBound(PEENDList)) = gkoord1

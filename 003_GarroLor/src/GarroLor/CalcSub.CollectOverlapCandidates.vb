@@ -73,7 +73,7 @@ Partial Public Class CalcSub
                     For CK = 1 To UBound(Poly3D.AllData.CChai)
                         ' This skips channels the chain search already added, so no GID is listed
                         ' twice.
-                        If Not ContainsIndex(Poly3D.AllData.CChai(CK).GroupId3, GGGID) Then
+                        If Not ContainsIndex(Poly3D.AllData.CChai(CK).GroupId, GGGID) Then
                             Dim D1 As Boolean = False
                             Dim SPoint As New CoordTool.Point3D
                             Dim EPoint As New CoordTool.Point3D
@@ -103,7 +103,7 @@ Partial Public Class CalcSub
                                                 ' If no polygon is found, SearchMaxh stays 0 and a
                                                 ' channel passes only when the center lies within
                                                 ' Tolerance of its axis.
-                                                Dim PolyArrayindex As Integer = SetDataClass.SearchPolyData(New Integer() {0, &HBBA}, FileFormat.ColumnCoreHatch.GroupId3, Poly3D.AllData.PolygonArray)
+                                                Dim PolyArrayindex As Integer = SetDataClass.SearchPolyData(New Integer() {0, &HBBA}, FileFormat.ColumnCoreHatch.GroupId, Poly3D.AllData.PolygonArray)
                                                 If PolyArrayindex > 0 Then
                                                     For J As Integer = 1 To Poly3D.AllData.PolygonArray(PolyArrayindex).SolidNum
                                                         ' A solid with PointNum -1 is taken as the segment
@@ -171,7 +171,7 @@ ToNext:
                                 ' データ追加
                                 ReDim Preserve GGGFName(UBound(GGGFName) + 1), GGGID(UBound(GGGID) + 1), GGGNo(UBound(GGGNo) + 1), GGGLPoint(UBound(GGGLPoint) + 1), GGGRPoint(UBound(GGGRPoint) + 1)
                                 GGGFName(UBound(GGGFName)) = "CCCHAI"
-                                GGGID(UBound(GGGID)) = Poly3D.AllData.CChai(CK).GroupId3
+                                GGGID(UBound(GGGID)) = Poly3D.AllData.CChai(CK).GroupId
                                 ' GGGNo holds the position in CChai, while GGGID holds the group
                                 ' id.
                                 GGGNo(UBound(GGGNo)) = CK
@@ -190,7 +190,7 @@ ToNext:
 
                 If Poly3D.AllData.GGhai IsNot Nothing Then
                     For GK As Integer = 1 To UBound(Poly3D.AllData.GGhai)
-                        GKID = Poly3D.AllData.GGhai(GK).GroupId6
+                        GKID = Poly3D.AllData.GGhai(GK).GroupId
                         ' Braces in the column's own group are never collected.
                         If GKID <> GID Then
                             If Not ContainsIndex(GKID, GGGID) Then
@@ -289,7 +289,7 @@ Item_Continue:
                                     ' データ追加
                                     ReDim Preserve GGGFName(UBound(GGGFName) + 1), GGGID(UBound(GGGID) + 1), GGGNo(UBound(GGGNo) + 1), GGGLPoint(UBound(GGGLPoint) + 1), GGGRPoint(UBound(GGGRPoint) + 1)
                                     GGGFName(UBound(GGGFName)) = "GGGHAI"
-                                    GGGID(UBound(GGGID)) = Poly3D.AllData.GGhai(GK).GroupId6
+                                    GGGID(UBound(GGGID)) = Poly3D.AllData.GGhai(GK).GroupId
                                     GGGNo(UBound(GGGNo)) = GK
                                     GGGLPoint(UBound(GGGLPoint)) = SPoint
                                     GGGRPoint(UBound(GGGRPoint)) = EPoint

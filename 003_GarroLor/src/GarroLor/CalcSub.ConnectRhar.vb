@@ -22,7 +22,7 @@ Partial Public Class CalcSub
         ' HaiRec. This must run before gMaxBuzuku reads its OffsetRC. If no GID matches, the value
         ' left by an earlier call stays in place.
         For i As Integer = 1 To UBound(Poly3D.AllData.GGhai)
-            If Poly3D.AllData.GGhai(i).GroupId6 = xPoly3D.HaiRec Then
+            If Poly3D.AllData.GGhai(i).GroupId = xPoly3D.HaiRec Then
                 FileFormat.GirderGroupHatch = SetGGGhai(Poly3D.AllData.GGhai(i))
                 Exit For
             End If

@@ -109,7 +109,7 @@ Partial Public Class CalcSub
                         ' If no GGhai entry matches HaiRec, both offsets stay 0 and the plain
                         ' Tolerance applies.
                         For gIdx As Integer = 1 To UBound(Poly3D.AllData.GGhai)
-                            If Poly3D.AllData.GGhai(gIdx).GroupId6 = Poly3D.AllData.PolygonArray(idx).HaiRec Then
+                            If Poly3D.AllData.GGhai(gIdx).GroupId = Poly3D.AllData.PolygonArray(idx).HaiRec Then
                                 startOffset = Poly3D.AllData.GGhai(gIdx).OffsetRC.SZ
                                 endOffset = Poly3D.AllData.GGhai(gIdx).OffsetRC.EZ
                                 Exit For

@@ -79,7 +79,7 @@ Partial Public Class CalcSub
         ' The first WWhai record whose GID equals lb2's HaiRec becomes the shared
         ' FileFormat.WebWallHatch. With no match the previous value stays.
         For i0 As Integer = 1 To UBound(Poly3D.CalcData.WWhai)
-            If Poly3D.CalcData.WWhai(i0).GroupId11 = lb2.HaiRec Then
+            If Poly3D.CalcData.WWhai(i0).GroupId = lb2.HaiRec Then
                 FileFormat.WebWallHatch = SetDataClass.SetWWWhai(Poly3D.CalcData.WWhai(i0))
                 Exit For
             End If

@@ -67,7 +67,7 @@ Partial Public Class CalcSub
 
         'PolygonAの梁軸材料
         For i As Integer = 1 To UBound(Poly3D.CalcData.XWhai)
-            If Poly3D.CalcData.XWhai(i).GroupId13 = Polygon3DArray.HaiRec Then
+            If Poly3D.CalcData.XWhai(i).GroupId = Polygon3DArray.HaiRec Then
                 FileFormat.CrossWallHatch = SetDataClass.SetXWWhai(Poly3D.CalcData.XWhai(i))
                 Exit For
             End If

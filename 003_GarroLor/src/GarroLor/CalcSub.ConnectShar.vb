@@ -7,7 +7,7 @@ Partial Public Class CalcSub
 
     ''' <summary>
     ''' Returns columns (LineID 3002) and pipes (LineID 3102) touching each end of member SHSA. n is
-    ''' the member's own index, which is skipped. CCH is searched from index 1 by GroupId3 matching
+    ''' the member's own index, which is skipped. CCH is searched from index 1 by GroupId matching
     ''' HaiRec.
     ''' </summary>
     Friend Shared Function FindAdjacentPolygonConnects(ByVal n As Integer, ByVal SHSA As FileFormat.Polygon3DArrayxStructure, ByVal GGU() As FileFormat.GGGHAIxStructure _
@@ -105,7 +105,7 @@ Partial Public Class CalcSub
         SCHSA = New Integer(0) {}
         ECHSA = New Integer(0) {}
         ' SCCH maps a polygon index to its CCH index for reuse in the second pass. An entry stays
-        ' 0 when no CCH GroupId3 matched.
+        ' 0 when no CCH GroupId matched.
         Dim SCCH(Poly3D.PolygonCount) As Integer
         Dim SJOINT As Boolean = False
         Dim EJOINT As Boolean = False
@@ -129,7 +129,7 @@ Partial Public Class CalcSub
                             Continue For
                         End If
                         For i As Integer = 1 To UBound(CCH)
-                            If CCH(i).GroupId3 = Poly3D.AllData.PolygonArray(hno).HaiRec Then
+                            If CCH(i).GroupId = Poly3D.AllData.PolygonArray(hno).HaiRec Then
                                 ' This overwrites the shared FileFormat.ColumnCoreHatch. After the
                                 ' call it holds the last column examined.
                                 FileFormat.ColumnCoreHatch = SetDataClass.SetCCChai(CCH(i))

@@ -139,7 +139,7 @@ Partial Public Class CalcSub
                         ' If no gusset has this HaiRec, GNo stays 0 and slot 0 of GGhai is read
                         ' below.
                         For jt As Integer = 1 To UBound(Poly3D.AllData.GGhai, 1)
-                            If Poly3D.AllData.GGhai(jt).GroupId6 = Poly3D.AllData.PolygonArray(i).HaiRec Then
+                            If Poly3D.AllData.GGhai(jt).GroupId = Poly3D.AllData.PolygonArray(i).HaiRec Then
                                 GNo = jt
                                 Exit For
                             End If

@@ -497,7 +497,7 @@ Partial Public Class CalcSub
         ' created empty structure is returned. The global ColumnCoreHatch is overwritten on every
         ' call either way.
         For I As Integer = 1 To UBound(Poly3D.CalcData.CChai)
-            If Poly3D.CalcData.CChai(I).GroupId3 = GID Then
+            If Poly3D.CalcData.CChai(I).GroupId = GID Then
                 FileFormat.ColumnCoreHatch = SetDataClass.SetCCChai(Poly3D.CalcData.CChai(I))
                 Exit For
             End If
@@ -526,7 +526,7 @@ Partial Public Class CalcSub
         ' Same rule: first match from index 1, empty structure if none, and the global
         ' GirderGroupHatch is always overwritten.
         For I As Integer = 1 To UBound(Poly3D.CalcData.GGhai)
-            If Poly3D.CalcData.GGhai(I).GroupId6 = GID Then
+            If Poly3D.CalcData.GGhai(I).GroupId = GID Then
                 FileFormat.GirderGroupHatch = SetDataClass.SetGGGhai(Poly3D.CalcData.GGhai(I))
 
                 Exit For
@@ -582,7 +582,7 @@ Partial Public Class CalcSub
                 Next I
             Case 2402
                 For I As Integer = 1 To UBound(Poly3D.CalcData.GGhai)
-                    If Poly3D.CalcData.GGhai(I).GroupId6 = GID Then
+                    If Poly3D.CalcData.GGhai(I).GroupId = GID Then
                         Found = True
                         Exit For
                     End If

@@ -38,10 +38,10 @@ Partial Public Class CalcSub
                         Exit For
                     End If
                 Next
-            ' Both kinds search CChai and compare GroupId3, not GID.
+            ' Both kinds search CChai and compare GroupId, not GID.
             Case "CCCHAI", "BPLHAI"  '17.11改訂対応
                 For i = 1 To UBound(Poly3D.AllData.CChai)
-                    If Poly3D.AllData.CChai(i).GroupId3 = GID Then
+                    If Poly3D.AllData.CChai(i).GroupId = GID Then
                         ii = i
                         Exit For
                     End If
@@ -55,21 +55,21 @@ Partial Public Class CalcSub
                 Next
             Case "GGGHAI"
                 For i = 1 To UBound(Poly3D.AllData.GGhai)
-                    If Poly3D.AllData.GGhai(i).GroupId6 = GID Then
+                    If Poly3D.AllData.GGhai(i).GroupId = GID Then
                         ii = i
                         Exit For
                     End If
                 Next
             Case "WWWHAI"
                 For i = 1 To UBound(Poly3D.AllData.WWhai)
-                    If Poly3D.AllData.WWhai(i).GroupId11 = GID Then
+                    If Poly3D.AllData.WWhai(i).GroupId = GID Then
                         ii = i
                         Exit For
                     End If
                 Next
             Case "XWWHAI"
                 For i = 1 To UBound(Poly3D.AllData.XWhai)
-                    If Poly3D.AllData.XWhai(i).GroupId13 = GID Then
+                    If Poly3D.AllData.XWhai(i).GroupId = GID Then
                         ii = i
                         Exit For
                     End If
@@ -325,12 +325,12 @@ Partial Public Class CalcSub
         Dim Lz(,) As Double
 
 
-        ' IdxHai 0 means CChai is searched for the first GroupId3 equal to Poly.HaiRec; any other
+        ' IdxHai 0 means CChai is searched for the first GroupId equal to Poly.HaiRec; any other
         ' value is used directly as an index.
         If IdxHai = 0 Then
             FileFormat.ColumnCoreHatch = Nothing
             For i = 1 To UBound(CChai)
-                If CChai(i).GroupId3 = Poly.HaiRec Then
+                If CChai(i).GroupId = Poly.HaiRec Then
                     FileFormat.ColumnCoreHatch = SetCCChai(CChai(i))
                     Exit For
                 End If

@@ -106,7 +106,7 @@ Partial Public Class Database
                 ' previous row or statement must be cleared first.
                 _command.Parameters.Clear()
 
-                _command.Parameters.Add("@GID", DbType.Int32).Value = wdata(i).GroupId13
+                _command.Parameters.Add("@GID", DbType.Int32).Value = wdata(i).GroupId
                 _command.Parameters.Add("@BHID", DbType.Int32).Value = wdata(i).BHID
                 _command.Parameters.Add("@THID", DbType.Int32).Value = wdata(i).THID
                 _command.Parameters.Add("@WFugo", DbType.String).Value = wdata(i).WFugo
@@ -142,9 +142,9 @@ Partial Public Class Database
                 Else
                     rtn = 10000
                 End If
-                ' The points are keyed by the same GroupId13 that was written as GID. ReadXWWHAI
+                ' The points are keyed by the same GroupId that was written as GID. ReadXWWHAI
                 ' later loads them back by that value.
-                rtn = SavePoints(wdata(i).GroupId13, wdata(i).Point)
+                rtn = SavePoints(wdata(i).GroupId, wdata(i).Point)
             Next
 
         Catch ex As SQLiteException
@@ -344,7 +344,7 @@ Partial Public Class Database
                         Select Case resRed.GetName(j)
 
                             Case "GID"
-                                rdatas(recMax).GroupId13 = resRed("GID")
+                                rdatas(recMax).GroupId = resRed("GID")
                             Case "BHID"
                                 rdatas(recMax).BHID = resRed("BHID")
                             Case "THID"
@@ -409,7 +409,7 @@ Partial Public Class Database
                     ' has no stored points, LoadPoints returns 10000 and the whole read stops.
                     If rdatas(Kai_no).Corner > 1 Then
                         ''' 面構成情報読込書込み 2005/04/22
-                        rtnint = LoadPoints(rdatas(Kai_no).GroupId13, rdatas(Kai_no).Point)
+                        rtnint = LoadPoints(rdatas(Kai_no).GroupId, rdatas(Kai_no).Point)
                         If rtnint <> 0 Then
                             rtnint = 10000
                             Exit For
@@ -417,7 +417,7 @@ Partial Public Class Database
                     End If
 
                     '開口データ取得 2005/04/22
-                    sqlStr = "SELECT * FROM XWKHAI WHERE WallID=" & rdatas(Kai_no).GroupId13
+                    sqlStr = "SELECT * FROM XWKHAI WHERE WallID=" & rdatas(Kai_no).GroupId
                     ' Openings are linked to the wall by WallID, which equals the wall's GID.
                     Call LoadXwkHaiRecords(rdatas(Kai_no).Open, sqlStr)
                 Next

@@ -34,7 +34,7 @@ Partial Public Class Database
             ' MachineName and UserName are read as each entry is built and name the machine and
             ' account of the process running this code.
             histories(historyCount) = New FileFormat.HISTORYINFOxStructure With {
-                .GID = newColumn.GroupId3,
+                .GID = newColumn.GroupId,
                 .STX = bottomX,
                 .STY = bottomY,
                 .STZ = bottomZ,
@@ -55,13 +55,13 @@ Partial Public Class Database
             historyCount += 1
             result = 0
         ElseIf oldColumn IsNot Nothing And newColumn Is Nothing Then
-            ' A removed column has no new record, so GroupId3 and both ends come from the old one.
+            ' A removed column has no new record, so GroupId and both ends come from the old one.
             ' It is logged as one symbol entry with empty new contents.
             Call GetXYZByNode(oldColumn.BNodeID, bottomX, bottomY, bottomZ)
             Call GetXYZByNode(oldColumn.TNodeID, topX, topY, topZ)
             ReDim Preserve histories(historyCount)
             histories(historyCount) = New FileFormat.HISTORYINFOxStructure With {
-                .GID = oldColumn.GroupId3,
+                .GID = oldColumn.GroupId,
                 .STX = bottomX,
                 .STY = bottomY,
                 .STZ = bottomZ,
@@ -93,7 +93,7 @@ Partial Public Class Database
             If oldColumn.Fugo <> newColumn.Fugo Then
                 ReDim Preserve histories(historyCount)
                 histories(historyCount) = New FileFormat.HISTORYINFOxStructure With {
-                    .GID = newColumn.GroupId3,
+                    .GID = newColumn.GroupId,
                     .STX = bottomX,
                     .STY = bottomY,
                     .STZ = bottomZ,
@@ -145,11 +145,11 @@ Partial Public Class Database
                 ' They are returned only if no later attribute of the column differs, because
                 ' every later entry resets result to 0.
                 If result = 0 Or result = 10000 Then
-                    ' The section entries reuse the column's GroupId3 and node coordinates, so
+                    ' The section entries reuse the column's GroupId and node coordinates, so
                     ' they are located at the column rather than at the section row. They are
                     ' appended through the same histories and historyCount, after the symbol entry
                     ' and before any attribute entries.
-                    result = AppendColumnChanges("CCCHAI", updateDate, oldSections(1), newSections(1), histories, historyCount, newColumn.GroupId3, bottomX, bottomY, bottomZ, topX, topY, topZ)
+                    result = AppendColumnChanges("CCCHAI", updateDate, oldSections(1), newSections(1), histories, historyCount, newColumn.GroupId, bottomX, bottomY, bottomZ, topX, topY, topZ)
                 End If
 
             End If
@@ -162,7 +162,7 @@ Partial Public Class Database
             If oldColumn.AngleRC <> newColumn.AngleRC Then
                 ReDim Preserve histories(historyCount)
                 histories(historyCount) = New FileFormat.HISTORYINFOxStructure With {
-                    .GID = newColumn.GroupId3,
+                    .GID = newColumn.GroupId,
                     .STX = bottomX,
                     .STY = bottomY,
                     .STZ = bottomZ,
@@ -187,7 +187,7 @@ Partial Public Class Database
             If oldColumn.OffsetRC.TX <> newColumn.OffsetRC.TX Then
                 ReDim Preserve histories(historyCount)
                 histories(historyCount) = New FileFormat.HISTORYINFOxStructure With {
-                    .GID = newColumn.GroupId3,
+                    .GID = newColumn.GroupId,
                     .STX = bottomX,
                     .STY = bottomY,
                     .STZ = bottomZ,
@@ -210,7 +210,7 @@ Partial Public Class Database
             If oldColumn.OffsetRC.TY <> newColumn.OffsetRC.TY Then
                 ReDim Preserve histories(historyCount)
                 histories(historyCount) = New FileFormat.HISTORYINFOxStructure With {
-                    .GID = newColumn.GroupId3,
+                    .GID = newColumn.GroupId,
                     .STX = bottomX,
                     .STY = bottomY,
                     .STZ = bottomZ,
@@ -233,7 +233,7 @@ Partial Public Class Database
             If oldColumn.OffsetRC.TZ <> newColumn.OffsetRC.TZ Then
                 ReDim Preserve histories(historyCount)
                 histories(historyCount) = New FileFormat.HISTORYINFOxStructure With {
-                    .GID = newColumn.GroupId3,
+                    .GID = newColumn.GroupId,
                     .STX = bottomX,
                     .STY = bottomY,
                     .STZ = bottomZ,
@@ -256,7 +256,7 @@ Partial Public Class Database
             If oldColumn.OffsetRC.BX <> newColumn.OffsetRC.BX Then
                 ReDim Preserve histories(historyCount)
                 histories(historyCount) = New FileFormat.HISTORYINFOxStructure With {
-                    .GID = newColumn.GroupId3,
+                    .GID = newColumn.GroupId,
                     .STX = bottomX,
                     .STY = bottomY,
                     .STZ = bottomZ,
@@ -279,7 +279,7 @@ Partial Public Class Database
             If oldColumn.OffsetRC.BY <> newColumn.OffsetRC.BY Then
                 ReDim Preserve histories(historyCount)
                 histories(historyCount) = New FileFormat.HISTORYINFOxStructure With {
-                    .GID = newColumn.GroupId3,
+                    .GID = newColumn.GroupId,
                     .STX = bottomX,
                     .STY = bottomY,
                     .STZ = bottomZ,
@@ -302,7 +302,7 @@ Partial Public Class Database
             If oldColumn.OffsetRC.BZ <> newColumn.OffsetRC.BZ Then
                 ReDim Preserve histories(historyCount)
                 histories(historyCount) = New FileFormat.HISTORYINFOxStructure With {
-                    .GID = newColumn.GroupId3,
+                    .GID = newColumn.GroupId,
                     .STX = bottomX,
                     .STY = bottomY,
                     .STZ = bottomZ,
@@ -325,7 +325,7 @@ Partial Public Class Database
             If oldColumn.Thickness.LW <> newColumn.Thickness.LW Then
                 ReDim Preserve histories(historyCount)
                 histories(historyCount) = New FileFormat.HISTORYINFOxStructure With {
-                    .GID = newColumn.GroupId3,
+                    .GID = newColumn.GroupId,
                     .STX = bottomX,
                     .STY = bottomY,
                     .STZ = bottomZ,
@@ -348,7 +348,7 @@ Partial Public Class Database
             If oldColumn.Thickness.DW <> newColumn.Thickness.DW Then
                 ReDim Preserve histories(historyCount)
                 histories(historyCount) = New FileFormat.HISTORYINFOxStructure With {
-                    .GID = newColumn.GroupId3,
+                    .GID = newColumn.GroupId,
                     .STX = bottomX,
                     .STY = bottomY,
                     .STZ = bottomZ,
@@ -371,7 +371,7 @@ Partial Public Class Database
             If oldColumn.Thickness.RW <> newColumn.Thickness.RW Then
                 ReDim Preserve histories(historyCount)
                 histories(historyCount) = New FileFormat.HISTORYINFOxStructure With {
-                    .GID = newColumn.GroupId3,
+                    .GID = newColumn.GroupId,
                     .STX = bottomX,
                     .STY = bottomY,
                     .STZ = bottomZ,
@@ -394,7 +394,7 @@ Partial Public Class Database
             If oldColumn.Thickness.UW <> newColumn.Thickness.UW Then
                 ReDim Preserve histories(historyCount)
                 histories(historyCount) = New FileFormat.HISTORYINFOxStructure With {
-                    .GID = newColumn.GroupId3,
+                    .GID = newColumn.GroupId,
                     .STX = bottomX,
                     .STY = bottomY,
                     .STZ = bottomZ,
@@ -417,7 +417,7 @@ Partial Public Class Database
             If oldColumn.Thickness.MW <> newColumn.Thickness.MW Then
                 ReDim Preserve histories(historyCount)
                 histories(historyCount) = New FileFormat.HISTORYINFOxStructure With {
-                    .GID = newColumn.GroupId3,
+                    .GID = newColumn.GroupId,
                     .STX = bottomX,
                     .STY = bottomY,
                     .STZ = bottomZ,
@@ -442,7 +442,7 @@ Partial Public Class Database
             If oldColumn.Thickness.TekM1.KEI <> newColumn.Thickness.TekM1.KEI Then
                 ReDim Preserve histories(historyCount)
                 histories(historyCount) = New FileFormat.HISTORYINFOxStructure With {
-                    .GID = newColumn.GroupId3,
+                    .GID = newColumn.GroupId,
                     .STX = bottomX,
                     .STY = bottomY,
                     .STZ = bottomZ,
@@ -465,7 +465,7 @@ Partial Public Class Database
             If oldColumn.Thickness.TekM1.NUM <> newColumn.Thickness.TekM1.NUM Then
                 ReDim Preserve histories(historyCount)
                 histories(historyCount) = New FileFormat.HISTORYINFOxStructure With {
-                    .GID = newColumn.GroupId3,
+                    .GID = newColumn.GroupId,
                     .STX = bottomX,
                     .STY = bottomY,
                     .STZ = bottomZ,
@@ -488,7 +488,7 @@ Partial Public Class Database
             If oldColumn.Thickness.TekM1.LENG <> newColumn.Thickness.TekM1.LENG Then
                 ReDim Preserve histories(historyCount)
                 histories(historyCount) = New FileFormat.HISTORYINFOxStructure With {
-                    .GID = newColumn.GroupId3,
+                    .GID = newColumn.GroupId,
                     .STX = bottomX,
                     .STY = bottomY,
                     .STZ = bottomZ,
@@ -511,7 +511,7 @@ Partial Public Class Database
             If oldColumn.Thickness.TekM2.KEI <> newColumn.Thickness.TekM2.KEI Then
                 ReDim Preserve histories(historyCount)
                 histories(historyCount) = New FileFormat.HISTORYINFOxStructure With {
-                    .GID = newColumn.GroupId3,
+                    .GID = newColumn.GroupId,
                     .STX = bottomX,
                     .STY = bottomY,
                     .STZ = bottomZ,
@@ -534,7 +534,7 @@ Partial Public Class Database
             If oldColumn.Thickness.TekM2.NUM <> newColumn.Thickness.TekM2.NUM Then
                 ReDim Preserve histories(historyCount)
                 histories(historyCount) = New FileFormat.HISTORYINFOxStructure With {
-                    .GID = newColumn.GroupId3,
+                    .GID = newColumn.GroupId,
                     .STX = bottomX,
                     .STY = bottomY,
                     .STZ = bottomZ,
@@ -557,7 +557,7 @@ Partial Public Class Database
             If oldColumn.Thickness.TekM2.LENG <> newColumn.Thickness.TekM2.LENG Then
                 ReDim Preserve histories(historyCount)
                 histories(historyCount) = New FileFormat.HISTORYINFOxStructure With {
-                    .GID = newColumn.GroupId3,
+                    .GID = newColumn.GroupId,
                     .STX = bottomX,
                     .STY = bottomY,
                     .STZ = bottomZ,
@@ -580,7 +580,7 @@ Partial Public Class Database
             If oldColumn.Thickness.TekM3.KEI <> newColumn.Thickness.TekM3.KEI Then
                 ReDim Preserve histories(historyCount)
                 histories(historyCount) = New FileFormat.HISTORYINFOxStructure With {
-                    .GID = newColumn.GroupId3,
+                    .GID = newColumn.GroupId,
                     .STX = bottomX,
                     .STY = bottomY,
                     .STZ = bottomZ,
@@ -603,7 +603,7 @@ Partial Public Class Database
             If oldColumn.Thickness.TekM3.NUM <> newColumn.Thickness.TekM3.NUM Then
                 ReDim Preserve histories(historyCount)
                 histories(historyCount) = New FileFormat.HISTORYINFOxStructure With {
-                    .GID = newColumn.GroupId3,
+                    .GID = newColumn.GroupId,
                     .STX = bottomX,
                     .STY = bottomY,
                     .STZ = bottomZ,
@@ -626,7 +626,7 @@ Partial Public Class Database
             If oldColumn.Thickness.TekM3.LENG <> newColumn.Thickness.TekM3.LENG Then
                 ReDim Preserve histories(historyCount)
                 histories(historyCount) = New FileFormat.HISTORYINFOxStructure With {
-                    .GID = newColumn.GroupId3,
+                    .GID = newColumn.GroupId,
                     .STX = bottomX,
                     .STY = bottomY,
                     .STZ = bottomZ,
@@ -649,7 +649,7 @@ Partial Public Class Database
             If oldColumn.Thickness.TekS1.KEI <> newColumn.Thickness.TekS1.KEI Then
                 ReDim Preserve histories(historyCount)
                 histories(historyCount) = New FileFormat.HISTORYINFOxStructure With {
-                    .GID = newColumn.GroupId3,
+                    .GID = newColumn.GroupId,
                     .STX = bottomX,
                     .STY = bottomY,
                     .STZ = bottomZ,
@@ -672,7 +672,7 @@ Partial Public Class Database
             If oldColumn.Thickness.TekS1.NUM <> newColumn.Thickness.TekS1.NUM Then
                 ReDim Preserve histories(historyCount)
                 histories(historyCount) = New FileFormat.HISTORYINFOxStructure With {
-                    .GID = newColumn.GroupId3,
+                    .GID = newColumn.GroupId,
                     .STX = bottomX,
                     .STY = bottomY,
                     .STZ = bottomZ,
@@ -695,7 +695,7 @@ Partial Public Class Database
             If oldColumn.Thickness.TekS1.LENG <> newColumn.Thickness.TekS1.LENG Then
                 ReDim Preserve histories(historyCount)
                 histories(historyCount) = New FileFormat.HISTORYINFOxStructure With {
-                    .GID = newColumn.GroupId3,
+                    .GID = newColumn.GroupId,
                     .STX = bottomX,
                     .STY = bottomY,
                     .STZ = bottomZ,
@@ -718,7 +718,7 @@ Partial Public Class Database
             If oldColumn.Thickness.TekS2.KEI <> newColumn.Thickness.TekS2.KEI Then
                 ReDim Preserve histories(historyCount)
                 histories(historyCount) = New FileFormat.HISTORYINFOxStructure With {
-                    .GID = newColumn.GroupId3,
+                    .GID = newColumn.GroupId,
                     .STX = bottomX,
                     .STY = bottomY,
                     .STZ = bottomZ,
@@ -741,7 +741,7 @@ Partial Public Class Database
             If oldColumn.Thickness.TekS2.NUM <> newColumn.Thickness.TekS2.NUM Then
                 ReDim Preserve histories(historyCount)
                 histories(historyCount) = New FileFormat.HISTORYINFOxStructure With {
-                    .GID = newColumn.GroupId3,
+                    .GID = newColumn.GroupId,
                     .STX = bottomX,
                     .STY = bottomY,
                     .STZ = bottomZ,
@@ -764,7 +764,7 @@ Partial Public Class Database
             If oldColumn.Thickness.TekS2.LENG <> newColumn.Thickness.TekS2.LENG Then
                 ReDim Preserve histories(historyCount)
                 histories(historyCount) = New FileFormat.HISTORYINFOxStructure With {
-                    .GID = newColumn.GroupId3,
+                    .GID = newColumn.GroupId,
                     .STX = bottomX,
                     .STY = bottomY,
                     .STZ = bottomZ,
@@ -790,7 +790,7 @@ Partial Public Class Database
             If oldColumn.Kbr.L <> newColumn.Kbr.L Then
                 ReDim Preserve histories(historyCount)
                 histories(historyCount) = New FileFormat.HISTORYINFOxStructure With {
-                    .GID = newColumn.GroupId3,
+                    .GID = newColumn.GroupId,
                     .STX = bottomX,
                     .STY = bottomY,
                     .STZ = bottomZ,
@@ -813,7 +813,7 @@ Partial Public Class Database
             If oldColumn.Kbr.D <> newColumn.Kbr.D Then
                 ReDim Preserve histories(historyCount)
                 histories(historyCount) = New FileFormat.HISTORYINFOxStructure With {
-                    .GID = newColumn.GroupId3,
+                    .GID = newColumn.GroupId,
                     .STX = bottomX,
                     .STY = bottomY,
                     .STZ = bottomZ,
@@ -836,7 +836,7 @@ Partial Public Class Database
             If oldColumn.Kbr.R <> newColumn.Kbr.R Then
                 ReDim Preserve histories(historyCount)
                 histories(historyCount) = New FileFormat.HISTORYINFOxStructure With {
-                    .GID = newColumn.GroupId3,
+                    .GID = newColumn.GroupId,
                     .STX = bottomX,
                     .STY = bottomY,
                     .STZ = bottomZ,
@@ -859,7 +859,7 @@ Partial Public Class Database
             If oldColumn.Kbr.U <> newColumn.Kbr.U Then
                 ReDim Preserve histories(historyCount)
                 histories(historyCount) = New FileFormat.HISTORYINFOxStructure With {
-                    .GID = newColumn.GroupId3,
+                    .GID = newColumn.GroupId,
                     .STX = bottomX,
                     .STY = bottomY,
                     .STZ = bottomZ,
@@ -882,7 +882,7 @@ Partial Public Class Database
             If oldColumn.Kbr.M <> newColumn.Kbr.M Then
                 ReDim Preserve histories(historyCount)
                 histories(historyCount) = New FileFormat.HISTORYINFOxStructure With {
-                    .GID = newColumn.GroupId3,
+                    .GID = newColumn.GroupId,
                     .STX = bottomX,
                     .STY = bottomY,
                     .STZ = bottomZ,
@@ -905,7 +905,7 @@ Partial Public Class Database
             If oldColumn.AngleS.X <> newColumn.AngleS.X Then
                 ReDim Preserve histories(historyCount)
                 histories(historyCount) = New FileFormat.HISTORYINFOxStructure With {
-                    .GID = newColumn.GroupId3,
+                    .GID = newColumn.GroupId,
                     .STX = bottomX,
                     .STY = bottomY,
                     .STZ = bottomZ,
@@ -927,7 +927,7 @@ Partial Public Class Database
             If oldColumn.AngleS.Y <> newColumn.AngleS.Y Then
                 ReDim Preserve histories(historyCount)
                 histories(historyCount) = New FileFormat.HISTORYINFOxStructure With {
-                    .GID = newColumn.GroupId3,
+                    .GID = newColumn.GroupId,
                     .STX = bottomX,
                     .STY = bottomY,
                     .STZ = bottomZ,
@@ -952,7 +952,7 @@ Partial Public Class Database
             If oldColumn.Joint.Flag <> newColumn.Joint.Flag Then
                 ReDim Preserve histories(historyCount)
                 histories(historyCount) = New FileFormat.HISTORYINFOxStructure With {
-                    .GID = newColumn.GroupId3,
+                    .GID = newColumn.GroupId,
                     .STX = bottomX,
                     .STY = bottomY,
                     .STZ = bottomZ,
@@ -976,7 +976,7 @@ Partial Public Class Database
             If oldColumn.Joint.Pos <> newColumn.Joint.Pos Then
                 ReDim Preserve histories(historyCount)
                 histories(historyCount) = New FileFormat.HISTORYINFOxStructure With {
-                    .GID = newColumn.GroupId3,
+                    .GID = newColumn.GroupId,
                     .STX = bottomX,
                     .STY = bottomY,
                     .STZ = bottomZ,
@@ -999,7 +999,7 @@ Partial Public Class Database
             If oldColumn.Sigu.T <> newColumn.Sigu.T Then
                 ReDim Preserve histories(historyCount)
                 histories(historyCount) = New FileFormat.HISTORYINFOxStructure With {
-                    .GID = newColumn.GroupId3,
+                    .GID = newColumn.GroupId,
                     .STX = bottomX,
                     .STY = bottomY,
                     .STZ = bottomZ,
@@ -1021,7 +1021,7 @@ Partial Public Class Database
             If oldColumn.Sigu.B <> newColumn.Sigu.B Then
                 ReDim Preserve histories(historyCount)
                 histories(historyCount) = New FileFormat.HISTORYINFOxStructure With {
-                    .GID = newColumn.GroupId3,
+                    .GID = newColumn.GroupId,
                     .STX = bottomX,
                     .STY = bottomY,
                     .STZ = bottomZ,

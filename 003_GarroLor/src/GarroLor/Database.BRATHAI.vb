@@ -102,7 +102,7 @@ Partial Public Class Database
                 ' The same command is reused for every row, so the previous row's parameters are
                 ' removed first; otherwise the same names would be added again.
                 Me._command.Parameters.Clear()
-                ' GID takes GroupId2, GroupID takes GroupID and Keijyo takes Shape2. ReadBRATHAI
+                ' GID takes GroupId2, GroupID takes GroupID and Keijyo takes Shape. ReadBRATHAI
                 ' maps the same columns back, so both sides must change together.
                 Me._command.Parameters.Add("@GID", DbType.Int32).Value = wdata(i).GID
                 Me._command.Parameters.Add("@SNodeID", DbType.Int32).Value = wdata(i).SNodeID
@@ -137,7 +137,7 @@ Partial Public Class Database
                 Me._command.Parameters.Add("@AutoFlagS", DbType.Int16).Value = wdata(i).AutoFlagS
                 Me._command.Parameters.Add("@AutoFlagE", DbType.Int16).Value = wdata(i).AutoFlagE
                 Me._command.Parameters.Add("@Kind", DbType.Int16).Value = wdata(i).Kind
-                Me._command.Parameters.Add("@Keijyo", DbType.Int16).Value = wdata(i).Shape2
+                Me._command.Parameters.Add("@Keijyo", DbType.Int16).Value = wdata(i).Shape
                 Me._command.Parameters.Add("@GroupID", DbType.Int32).Value = wdata(i).GroupID
                 Me._command.CommandText = sql
                 ' One INSERT affects one row; a count of zero is reported as 10000.
@@ -253,7 +253,7 @@ Partial Public Class Database
                             Case "AutoFlagS" : rdatas(reccou).AutoFlagS = sdr("AutoFlagS")
                             Case "AutoFlagE" : rdatas(reccou).AutoFlagE = sdr("AutoFlagE")
                             Case "Kind" : rdatas(reccou).Kind = sdr("Kind")
-                            Case "Keijyo" : rdatas(reccou).Shape2 = sdr("Keijyo")
+                            Case "Keijyo" : rdatas(reccou).Shape = sdr("Keijyo")
                             Case "GroupID" : rdatas(reccou).GroupID = sdr("GroupID")
                         End Select
                     End If

@@ -120,8 +120,8 @@ Partial Public Class Database
                 _command.Parameters.Add("@ID", DbType.Int16).Value = ix
                 _command.Parameters.Add("@Fugo", DbType.String).Value = GJJSTAdata(ix).Fugo
                 _command.Parameters.Add("@Shape_KEI", DbType.String).Value = GJJSTAdata(ix).Shape.SectionName
-                _command.Parameters.Add("@Shape_HH", DbType.Double).Value = GJJSTAdata(ix).Shape.Height9
-                _command.Parameters.Add("@Shape_BB", DbType.Double).Value = GJJSTAdata(ix).Shape.Width6
+                _command.Parameters.Add("@Shape_HH", DbType.Double).Value = GJJSTAdata(ix).Shape.Height
+                _command.Parameters.Add("@Shape_BB", DbType.Double).Value = GJJSTAdata(ix).Shape.Width
                 _command.Parameters.Add("@Shape_TW", DbType.Double).Value = GJJSTAdata(ix).Shape.WebThickness
                 _command.Parameters.Add("@Shape_TF", DbType.Double).Value = GJJSTAdata(ix).Shape.FlangeThickness
                 _command.Parameters.Add("@Shape_RR", DbType.Double).Value = GJJSTAdata(ix).Shape.RR
@@ -256,9 +256,9 @@ Partial Public Class Database
                             Case "Shape_KEI"
                                 GJJSTAdata(rno).Shape.SectionName = CStr(dbr.Item("Shape_KEI"))
                             Case "Shape_HH"
-                                GJJSTAdata(rno).Shape.Height9 = CDbl(dbr.Item("Shape_HH"))
+                                GJJSTAdata(rno).Shape.Height = CDbl(dbr.Item("Shape_HH"))
                             Case "Shape_BB"
-                                GJJSTAdata(rno).Shape.Width6 = CDbl(dbr.Item("Shape_BB"))
+                                GJJSTAdata(rno).Shape.Width = CDbl(dbr.Item("Shape_BB"))
                             Case "Shape_TW"
                                 GJJSTAdata(rno).Shape.WebThickness = CDbl(dbr.Item("Shape_TW"))
                             Case "Shape_TF"

@@ -370,8 +370,8 @@ Partial Public Class Database
                 _command.Parameters.Add("@Kei", DbType.String).Value = hoopStps(i).Kei
                 _command.Parameters.Add("@Mate", DbType.String).Value = hoopStps(i).Mate
                 _command.Parameters.Add("@SpFlag", DbType.Int16).Value = hoopStps(i).SpFlag
-                _command.Parameters.Add("@Typ", DbType.Int16).Value = hoopStps(i).Type2
-                _command.Parameters.Add("@PIT", DbType.Int16).Value = hoopStps(i).Pitch4
+                _command.Parameters.Add("@Typ", DbType.Int16).Value = hoopStps(i).Type
+                _command.Parameters.Add("@PIT", DbType.Int16).Value = hoopStps(i).Pitch
                 _command.Parameters.Add("@Num", DbType.Int16).Value = hoopStps(i).Num
                 _command.Parameters.Add("@BzType", DbType.Int32).Value = bzType
 

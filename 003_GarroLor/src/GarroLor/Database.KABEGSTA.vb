@@ -369,7 +369,7 @@ Partial Public Class Database
                     .Parameters.Add("@Angle", DbType.Double).Value = wdata(wi).Angle
                     .Parameters.Add("@Stretch_S", DbType.Double).Value = wdata(wi).Stretch.S
                     .Parameters.Add("@Stretch_E", DbType.Double).Value = wdata(wi).Stretch.E
-                    .Parameters.Add("@Keijyo", DbType.Int16).Value = wdata(wi).Shape3
+                    .Parameters.Add("@Keijyo", DbType.Int16).Value = wdata(wi).Shape
                     .Parameters.Add("@GroupId", DbType.Int32).Value = wdata(wi).GroupId
 
                     .CommandText = wSql
@@ -616,7 +616,7 @@ Partial Public Class Database
                             Case "Stretch_E"
                                 rAI(i).Stretch.E = dr("Stretch_E")
                             Case "Keijyo"
-                                rAI(i).Shape3 = dr("Keijyo")
+                                rAI(i).Shape = dr("Keijyo")
                             Case "GroupId"
                                 rAI(i).GroupId = dr("GroupId")
                         End Select

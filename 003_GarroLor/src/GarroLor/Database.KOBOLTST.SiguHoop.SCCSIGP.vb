@@ -460,7 +460,7 @@ Partial Public Class Database
             _command.Parameters.Clear()
             _command.Parameters.Add("@Rate", DbType.Double).Value = SiguHoopdata.Rate
             _command.Parameters.Add("@Bai", DbType.Double).Value = SiguHoopdata.Multiplier
-            _command.Parameters.Add("@Pit", DbType.Double).Value = SiguHoopdata.Pitch8
+            _command.Parameters.Add("@Pit", DbType.Double).Value = SiguHoopdata.Pitch
 
             _command.Parameters.Add("@KeiFlag", DbType.Int16).Value = SiguHoopdata.KeiFlag
             _command.Parameters.Add("@Kei", DbType.String).Value = SiguHoopdata.Label
@@ -575,7 +575,7 @@ Partial Public Class Database
                                 SiguHoopdata.Multiplier = Reader("Bai")
 
                             Case "Pit"
-                                SiguHoopdata.Pitch8 = Reader("Pit")
+                                SiguHoopdata.Pitch = Reader("Pit")
 
                             Case "KeiFlag"
                                 SiguHoopdata.KeiFlag = Reader("KeiFlag")

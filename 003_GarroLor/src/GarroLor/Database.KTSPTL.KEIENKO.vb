@@ -196,7 +196,7 @@ Partial Public Class Database
                 _command.Parameters.Add("@Kai2", DbType.Int32).Value = wdata(i).Kai2
                 _command.Parameters.Add("@CX", DbType.Double).Value = wdata(i).CenterX
                 _command.Parameters.Add("@CY", DbType.Double).Value = wdata(i).CenterY
-                _command.Parameters.Add("@R", DbType.Double).Value = wdata(i).Radius4
+                _command.Parameters.Add("@R", DbType.Double).Value = wdata(i).Radius
                 _command.Parameters.Add("@SAngle", DbType.Double).Value = wdata(i).SAngle
                 _command.Parameters.Add("@EAngle", DbType.Double).Value = wdata(i).EAngle
                 _command.Parameters.Add("@ActiveFlag", DbType.Int16).Value = wdata(i).ActiveFlag
@@ -289,7 +289,7 @@ Partial Public Class Database
                             Case "CY"
                                 rdata(i).CenterY = Val(rd("CY"))
                             Case "R"
-                                rdata(i).Radius4 = Val(rd("R"))
+                                rdata(i).Radius = Val(rd("R"))
                             Case "SAngle"
                                 rdata(i).SAngle = Val(rd("SAngle"))
                             Case "EAngle"

@@ -72,8 +72,8 @@ Partial Public Class Database
                         colname = dr.GetName(ci)
                         Select Case colname
                             Case "GID"
-                                ' The GID column goes into GroupId3.
-                                rdata(ri).GroupId3 = CInt(dr("GID"))
+                                ' The GID column goes into GroupId.
+                                rdata(ri).GroupId = CInt(dr("GID"))
                             Case "TNodeID"
                                 ' A value outside Integer range or not convertible throws here.
                                 ' The general handler then ends the whole read with &H2710.
@@ -167,7 +167,7 @@ Partial Public Class Database
                                 rdata(ri).Kbr.M = CDbl(dr("Kbr_M"))
 
                             Case "Teichaku_Top_KEI"
-                                rdata(ri).Teichaku.Top.Kind3 = CInt(dr("Teichaku_Top_KEI"))
+                                rdata(ri).Teichaku.Top.Kind = CInt(dr("Teichaku_Top_KEI"))
                             Case "Teichaku_Top_EN"
                                 rdata(ri).Teichaku.Top.Number = CInt(dr("Teichaku_Top_EN"))
                             Case "Teichaku_Top_U1"
@@ -188,7 +188,7 @@ Partial Public Class Database
                                 rdata(ri).Teichaku.Top.RightSecond = CInt(dr("Teichaku_Top_R2"))
 
                             Case "Teichaku_Btm_KEI"
-                                rdata(ri).Teichaku.Bottom.Kind3 = CInt(dr("Teichaku_Btm_KEI"))
+                                rdata(ri).Teichaku.Bottom.Kind = CInt(dr("Teichaku_Btm_KEI"))
                             Case "Teichaku_Btm_EN"
                                 rdata(ri).Teichaku.Bottom.Number = CInt(dr("Teichaku_Btm_EN"))
                             Case "Teichaku_Btm_U1"

@@ -94,7 +94,7 @@ Namespace GarroLor
                                 Case "STZ"
                                     Detail3DArrayData(Rn).STZ = DBDR3("STZ")
                                 Case "Ho"
-                                    Detail3DArrayData(Rn).Height5 = DBDR3("Ho")
+                                    Detail3DArrayData(Rn).Height = DBDR3("Ho")
                                 Case "ENX"
                                     Detail3DArrayData(Rn).EndX = DBDR3("ENX")
                                 Case "ENY"
@@ -136,15 +136,15 @@ Namespace GarroLor
                                 Case "KEIJYO"
                                     Detail3DArrayData(Rn).SectionShape = DBDR3("KEIJYO")
                                 Case "Danm1_BB"
-                                    Detail3DArrayData(Rn).Danm(1).Width3 = DBDR3("Danm1_BB")
+                                    Detail3DArrayData(Rn).Danm(1).Width = DBDR3("Danm1_BB")
                                 Case "Danm1_DD"
                                     Detail3DArrayData(Rn).Danm(1).Depth = DBDR3("Danm1_DD")
                                 Case "Danm2_BB"
-                                    Detail3DArrayData(Rn).Danm(2).Width3 = DBDR3("Danm2_BB")
+                                    Detail3DArrayData(Rn).Danm(2).Width = DBDR3("Danm2_BB")
                                 Case "Danm2_DD"
                                     Detail3DArrayData(Rn).Danm(2).Depth = DBDR3("Danm2_DD")
                                 Case "Danm3_BB"
-                                    Detail3DArrayData(Rn).Danm(3).Width3 = DBDR3("Danm3_BB")
+                                    Detail3DArrayData(Rn).Danm(3).Width = DBDR3("Danm3_BB")
                                 Case "Danm3_DD"
                                     Detail3DArrayData(Rn).Danm(3).Depth = DBDR3("Danm3_DD")
                                 Case "Kbr_Top"

@@ -73,9 +73,9 @@ Partial Public Class Database
                         Select Case sqlColName
                             Case "GID"
                                 ' Several column names differ from their field names: GID maps to
-                                ' GroupId6, Ho to Correction, Fks_ to Thickness, Kbr_ to Cover,
+                                ' GroupId, Ho to Correction, Fks_ to Thickness, Kbr_ to Cover,
                                 ' and OsaeS to SideHold.
-                                rdatas(cnt_r).GroupId6 = sqlValue.Item("GID")
+                                rdatas(cnt_r).GroupId = sqlValue.Item("GID")
                             Case "SNodeID"
                                 rdatas(cnt_r).SNodeID = sqlValue.Item("SNodeID")
                             Case "ENodeID"

@@ -82,11 +82,11 @@ Partial Public Class Database
                 _command.Parameters.Add("@Fugo", DbType.String).Value = wdata(cnt).Fugo
                 _command.Parameters.Add("@KIND", DbType.String).Value = wdata(cnt).KIND
                 _command.Parameters.Add("@Shape_KEI", DbType.String).Value = wdata(cnt).Shape.Label
-                _command.Parameters.Add("@Shape_HH", DbType.Double).Value = wdata(cnt).Shape.Height10
-                _command.Parameters.Add("@Shape_BB", DbType.Double).Value = wdata(cnt).Shape.Width7
+                _command.Parameters.Add("@Shape_HH", DbType.Double).Value = wdata(cnt).Shape.Height
+                _command.Parameters.Add("@Shape_BB", DbType.Double).Value = wdata(cnt).Shape.Width
                 _command.Parameters.Add("@Shape_TW", DbType.Double).Value = wdata(cnt).Shape.WebThickness
                 _command.Parameters.Add("@Shape_TF", DbType.Double).Value = wdata(cnt).Shape.FlangeThickness
-                _command.Parameters.Add("@Shape_RR", DbType.Double).Value = wdata(cnt).Shape.Radius5
+                _command.Parameters.Add("@Shape_RR", DbType.Double).Value = wdata(cnt).Shape.Radius
                 _command.Parameters.Add("@Shape_MM", DbType.Int16).Value = wdata(cnt).Shape.Multiplier
                 _command.Parameters.Add("@TYP", DbType.String).Value = wdata(cnt).TypeName
                 _command.Parameters.Add("@BN", DbType.Int16).Value = wdata(cnt).BlockNumber
@@ -94,7 +94,7 @@ Partial Public Class Database
                 _command.Parameters.Add("@BND", DbType.Double).Value = wdata(cnt).BlockDistance
                 _command.Parameters.Add("@T1", DbType.Double).Value = wdata(cnt).Thickness1
                 _command.Parameters.Add("@T2", DbType.Double).Value = wdata(cnt).Thickness2
-                _command.Parameters.Add("@PIT", DbType.Double).Value = wdata(cnt).Pitch6
+                _command.Parameters.Add("@PIT", DbType.Double).Value = wdata(cnt).Pitch
                 _command.Parameters.Add("@ActiveFlag", DbType.Int16).Value = wdata(cnt).ActiveFlag
 
 
@@ -186,11 +186,11 @@ Partial Public Class Database
                             Case "Fugo" : rdata(DataNum).Fugo = CStr(MyDR.Item("Fugo"))
                             Case "KIND" : rdata(DataNum).KIND = CStr(MyDR.Item("KIND"))
                             Case "Shape_KEI" : rdata(DataNum).Shape.Label = CStr(MyDR.Item("Shape_KEI"))
-                            Case "Shape_HH" : rdata(DataNum).Shape.Height10 = CDbl(MyDR.Item("Shape_HH"))
-                            Case "Shape_BB" : rdata(DataNum).Shape.Width7 = CDbl(MyDR.Item("Shape_BB"))
+                            Case "Shape_HH" : rdata(DataNum).Shape.Height = CDbl(MyDR.Item("Shape_HH"))
+                            Case "Shape_BB" : rdata(DataNum).Shape.Width = CDbl(MyDR.Item("Shape_BB"))
                             Case "Shape_TW" : rdata(DataNum).Shape.WebThickness = CDbl(MyDR.Item("Shape_TW"))
                             Case "Shape_TF" : rdata(DataNum).Shape.FlangeThickness = CDbl(MyDR.Item("Shape_TF"))
-                            Case "Shape_RR" : rdata(DataNum).Shape.Radius5 = CDbl(MyDR.Item("Shape_RR"))
+                            Case "Shape_RR" : rdata(DataNum).Shape.Radius = CDbl(MyDR.Item("Shape_RR"))
                             Case "Shape_MM" : rdata(DataNum).Shape.Multiplier = CInt(MyDR.Item("Shape_MM"))
                             Case "TYP" : rdata(DataNum).TypeName = CStr(MyDR.Item("TYP"))
                             Case "BN" : rdata(DataNum).BlockNumber = CInt(MyDR.Item("BN"))
@@ -198,7 +198,7 @@ Partial Public Class Database
                             Case "BND" : rdata(DataNum).BlockDistance = CDbl(MyDR.Item("BND"))
                             Case "T1" : rdata(DataNum).Thickness1 = CDbl(MyDR.Item("T1"))
                             Case "T2" : rdata(DataNum).Thickness2 = CDbl(MyDR.Item("T2"))
-                            Case "PIT" : rdata(DataNum).Pitch6 = CDbl(MyDR.Item("PIT"))
+                            Case "PIT" : rdata(DataNum).Pitch = CDbl(MyDR.Item("PIT"))
                             Case "ActiveFlag" : rdata(DataNum).ActiveFlag = CInt(MyDR.Item("ActiveFlag"))
                         End Select
                     End If

@@ -218,10 +218,10 @@ Partial Public Class Database
                         Case "Kei" : hpstp(n).Kei = dr("Kei")
                         Case "Mate" : hpstp(n).Mate = dr("Mate")
                         Case "SpFlag" : hpstp(n).SpFlag = dr("SpFlag")
-                        ' These column names differ from the field names: Typ fills Type2 and PIT
-                        ' fills Pitch4.
-                        Case "Typ" : hpstp(n).Type2 = dr("Typ")
-                        Case "PIT" : hpstp(n).Pitch4 = dr("PIT")
+                        ' These column names differ from the field names: Typ fills Type and PIT
+                        ' fills Pitch.
+                        Case "Typ" : hpstp(n).Type = dr("Typ")
+                        Case "PIT" : hpstp(n).Pitch = dr("PIT")
                         Case "Num" : hpstp(n).Num = dr("Num")
                         Case "BzType" : hpstp(n).BzType = dr("BzType")
                     End Select

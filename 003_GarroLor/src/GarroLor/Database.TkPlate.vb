@@ -513,7 +513,7 @@ Partial Public Class Database
                 _command.Parameters.Add("@ID", Data.DbType.Int16).Value = idx
                 _command.Parameters.Add("@Kei", Data.DbType.Double).Value = wdata(idx).Designation
                 _command.Parameters.Add("@R1", Data.DbType.Double).Value = wdata(idx).R1
-                _command.Parameters.Add("@B", Data.DbType.Double).Value = wdata(idx).Width8
+                _command.Parameters.Add("@B", Data.DbType.Double).Value = wdata(idx).Width
                 _command.Parameters.Add("@C", Data.DbType.Double).Value = wdata(idx).C
                 _command.Parameters.Add("@t", Data.DbType.Double).Value = wdata(idx).Thickness
                 _command.Parameters.Add("@SL", Data.DbType.Double).Value = wdata(idx).SL

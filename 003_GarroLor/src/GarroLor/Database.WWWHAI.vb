@@ -114,7 +114,7 @@ Partial Public Class Database
                 ' The same command object is reused for every row, so the parameters are cleared
                 ' first and each row binds only its own values.
                 _command.Parameters.Clear()
-                _command.Parameters.Add("@GID", DbType.Int32).Value = wdata(i).GroupId11
+                _command.Parameters.Add("@GID", DbType.Int32).Value = wdata(i).GroupId
                 _command.Parameters.Add("@BHID", DbType.Int32).Value = wdata(i).BHID
                 _command.Parameters.Add("@THID", DbType.Int32).Value = wdata(i).THID
                 _command.Parameters.Add("@WFugo", DbType.String).Value = wdata(i).WFugo
@@ -163,9 +163,9 @@ Partial Public Class Database
                 End If
 
 
-                ' Points are stored under this wall's GroupId11, which ReadWWWHAI later uses to
+                ' Points are stored under this wall's GroupId, which ReadWWWHAI later uses to
                 ' load them back.
-                WriteWWWHAI = WritePoints(wdata(i).GroupId11, wdata(i).Point)
+                WriteWWWHAI = WritePoints(wdata(i).GroupId, wdata(i).Point)
                 If Not WriteWWWHAI = 0 Then Exit For
 
             Next
@@ -318,7 +318,7 @@ Partial Public Class Database
                         celename = reader.GetName(i)
                         Select Case celename
                             Case "GID"
-                                rdatas(count).GroupId11 = CInt(reader("GID"))
+                                rdatas(count).GroupId = CInt(reader("GID"))
 
                             Case "BHID"
                                 rdatas(count).BHID = CInt(reader("BHID"))
@@ -430,14 +430,14 @@ Partial Public Class Database
                     ' Points are loaded only for walls with Corner greater than 1. Other walls
                     ' keep Point as New left it.
                     If rdatas(i).Corner > 1 Then
-                        ret = LoadPointsByGid(rdatas(i).GroupId11, rdatas(i).Point)
+                        ret = LoadPointsByGid(rdatas(i).GroupId, rdatas(i).Point)
                         If Not ret = 0 Then
                             ReadWWWHAI = 10000
                             Exit For
                         End If
                     End If
                     'WWKHAI読み込み
-                    sql = "SELECT * FROM WWKHAI WHERE WallID=" & rdatas(i).GroupId11
+                    sql = "SELECT * FROM WWKHAI WHERE WallID=" & rdatas(i).GroupId
                     LoadWwkHaiRecords(rdatas(i).Open, sql)
                 Next
 

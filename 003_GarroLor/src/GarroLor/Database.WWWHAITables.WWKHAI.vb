@@ -280,23 +280,23 @@ Partial Public Class Database
 
         Try
             For i As Integer = 1 To UBound(aryData)
-                ' Slot 0 is never written, and rows whose GroupId10 is 0 are skipped. If every row
+                ' Slot 0 is never written, and rows whose GroupId is 0 are skipped. If every row
                 ' is skipped, numResult stays 0 and UpdateJobInfo still runs.
-                If aryData(i).GroupId10 <> 0 Then
+                If aryData(i).GroupId <> 0 Then
                     ' The command object is shared with the other methods of this class, so
                     ' parameters from the previous row or call are cleared first.
                     _command.Parameters.Clear()
-                    _command.Parameters.Add("@GID", DbType.Int32).Value = aryData(i).GroupId10
+                    _command.Parameters.Add("@GID", DbType.Int32).Value = aryData(i).GroupId
                     _command.Parameters.Add("@WallID", DbType.Int32).Value = aryData(i).WallID
                     _command.Parameters.Add("@Fugo", DbType.String).Value = aryData(i).Fugo
-                    _command.Parameters.Add("@SYU", DbType.String).Value = aryData(i).Type4
+                    _command.Parameters.Add("@SYU", DbType.String).Value = aryData(i).Type
                     _command.Parameters.Add("@KTYP", DbType.Int16).Value = aryData(i).Category
                     _command.Parameters.Add("@XLL", DbType.Double).Value = aryData(i).StartX
                     _command.Parameters.Add("@YLL", DbType.Double).Value = aryData(i).StartY
                     _command.Parameters.Add("@XIT", DbType.String).Value = aryData(i).StartXMode
                     _command.Parameters.Add("@YIT", DbType.String).Value = aryData(i).StartYMode
-                    _command.Parameters.Add("@WWW", DbType.Double).Value = aryData(i).Width9
-                    _command.Parameters.Add("@HHH", DbType.Double).Value = aryData(i).Height11
+                    _command.Parameters.Add("@WWW", DbType.Double).Value = aryData(i).Width
+                    _command.Parameters.Add("@HHH", DbType.Double).Value = aryData(i).Height
                     _command.Parameters.Add("@GUID", DbType.String).Value = aryData(i).GUID
                     _command.Parameters.Add("@OpenTTEK_NUM", DbType.Int16).Value = aryData(i).OpenTTEK.NUM
                     _command.Parameters.Add("@OpenTTEK_KEI", DbType.String).Value = aryData(i).OpenTTEK.KEI
@@ -383,13 +383,13 @@ Partial Public Class Database
                         '   各レコードからデータを取得
                         Select Case rdData.GetName(i)
                             Case "GID"
-                                aryData(intDataNum).GroupId10 = CInt(rdData.Item("GID"))
+                                aryData(intDataNum).GroupId = CInt(rdData.Item("GID"))
                             Case "WallID"
                                 aryData(intDataNum).WallID = CInt(rdData.Item("WallID"))
                             Case "Fugo"
                                 aryData(intDataNum).Fugo = CStr(rdData.Item("Fugo"))
                             Case "SYU"
-                                aryData(intDataNum).Type4 = CStr(rdData.Item("SYU"))
+                                aryData(intDataNum).Type = CStr(rdData.Item("SYU"))
                             Case "KTYP"
                                 aryData(intDataNum).Category = CInt(rdData.Item("KTYP"))
                             Case "XLL"
@@ -401,9 +401,9 @@ Partial Public Class Database
                             Case "YIT"
                                 aryData(intDataNum).StartYMode = CStr(rdData.Item("YIT"))
                             Case "WWW"
-                                aryData(intDataNum).Width9 = CDbl(rdData.Item("WWW"))
+                                aryData(intDataNum).Width = CDbl(rdData.Item("WWW"))
                             Case "HHH"
-                                aryData(intDataNum).Height11 = CDbl(rdData.Item("HHH"))
+                                aryData(intDataNum).Height = CDbl(rdData.Item("HHH"))
                             Case "GUID"
                                 aryData(intDataNum).GUID = CStr(rdData.Item("GUID"))
                             Case "OpenTTEK_NUM"

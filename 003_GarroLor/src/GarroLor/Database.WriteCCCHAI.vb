@@ -160,7 +160,7 @@ Partial Public Class Database
                     ' Only data_old(1) is compared below, so when several rows match, the others
                     ' are ignored.
                     SQLStr = "SELECT * FROM CCCHAI" _
-                            & " WHERE GID=" & wdata(i).GroupId3 _
+                            & " WHERE GID=" & wdata(i).GroupId _
                             & " OR (BNodeID=" & wdata(i).BNodeID & " AND TNodeID=" & wdata(i).TNodeID & ")"
                     rc = ReadCCCHAI(data_old, SQLStr)
                 End If
@@ -186,7 +186,7 @@ Partial Public Class Database
                         For j = 1 To i_max
                             ' And binds tighter than Or, so this reads GID equal, or both node IDs
                             ' equal, which is the same match rule as the SELECT above.
-                            If JobData.CChai(i).GroupId3 = wdata(j).GroupId3 Or
+                            If JobData.CChai(i).GroupId = wdata(j).GroupId Or
                                 JobData.CChai(i).BNodeID = wdata(j).BNodeID And JobData.CChai(i).TNodeID = wdata(j).TNodeID Then
                                 flg2 = 1
                                 Exit For
@@ -391,7 +391,7 @@ Partial Public Class Database
                 ' parameters must be removed before the same names are added again.
                 _command.Parameters.Clear()
 
-                _command.Parameters.Add("@GID", System.Data.DbType.Int32).Value = wdata(i).GroupId3
+                _command.Parameters.Add("@GID", System.Data.DbType.Int32).Value = wdata(i).GroupId
                 _command.Parameters.Add("@TNodeID", System.Data.DbType.Int32).Value = wdata(i).TNodeID
                 _command.Parameters.Add("@BNodeID", System.Data.DbType.Int32).Value = wdata(i).BNodeID
                 _command.Parameters.Add("@Fugo", System.Data.DbType.String).Value = wdata(i).Fugo
@@ -431,7 +431,7 @@ Partial Public Class Database
                 _command.Parameters.Add("@Kbr_U", System.Data.DbType.Double).Value = wdata(i).Kbr.U
                 _command.Parameters.Add("@Kbr_M", System.Data.DbType.Double).Value = wdata(i).Kbr.M
 
-                _command.Parameters.Add("@Teichaku_Top_KEI", System.Data.DbType.Int16).Value = wdata(i).Teichaku.Top.Kind3
+                _command.Parameters.Add("@Teichaku_Top_KEI", System.Data.DbType.Int16).Value = wdata(i).Teichaku.Top.Kind
                 _command.Parameters.Add("@Teichaku_Top_EN", System.Data.DbType.Int16).Value = wdata(i).Teichaku.Top.Number
                 _command.Parameters.Add("@Teichaku_Top_U1", System.Data.DbType.Int16).Value = wdata(i).Teichaku.Top.UpFirst
                 _command.Parameters.Add("@Teichaku_Top_U2", System.Data.DbType.Int16).Value = wdata(i).Teichaku.Top.UpSecond
@@ -442,7 +442,7 @@ Partial Public Class Database
                 _command.Parameters.Add("@Teichaku_Top_R1", System.Data.DbType.Int16).Value = wdata(i).Teichaku.Top.RightFirst
                 _command.Parameters.Add("@Teichaku_Top_R2", System.Data.DbType.Int16).Value = wdata(i).Teichaku.Top.RightSecond
 
-                _command.Parameters.Add("@Teichaku_Btm_KEI", System.Data.DbType.Int16).Value = wdata(i).Teichaku.Bottom.Kind3
+                _command.Parameters.Add("@Teichaku_Btm_KEI", System.Data.DbType.Int16).Value = wdata(i).Teichaku.Bottom.Kind
                 _command.Parameters.Add("@Teichaku_Btm_EN", System.Data.DbType.Int16).Value = wdata(i).Teichaku.Bottom.Number
                 _command.Parameters.Add("@Teichaku_Btm_U1", System.Data.DbType.Int16).Value = wdata(i).Teichaku.Bottom.UpFirst
                 _command.Parameters.Add("@Teichaku_Btm_U2", System.Data.DbType.Int16).Value = wdata(i).Teichaku.Bottom.UpSecond

@@ -370,7 +370,7 @@ Partial Public Class Database
                 _command.Parameters.Add("@STX", DbType.Int16).Value = Detail3Ddata(num).StartX
                 _command.Parameters.Add("@STY", DbType.Int16).Value = Detail3Ddata(num).StartY
                 _command.Parameters.Add("@STZ", DbType.Int16).Value = Detail3Ddata(num).STZ
-                _command.Parameters.Add("@Ho", DbType.Int16).Value = Detail3Ddata(num).Height5
+                _command.Parameters.Add("@Ho", DbType.Int16).Value = Detail3Ddata(num).Height
                 _command.Parameters.Add("@ENX", DbType.Int16).Value = Detail3Ddata(num).EndX
                 _command.Parameters.Add("@ENY", DbType.Int16).Value = Detail3Ddata(num).EndY
                 _command.Parameters.Add("@ENZ", DbType.Int16).Value = Detail3Ddata(num).EndZ
@@ -391,11 +391,11 @@ Partial Public Class Database
                 _command.Parameters.Add("@STA3", DbType.String).Value = Detail3Ddata(num).StationName3
                 _command.Parameters.Add("@HaiRec", DbType.Int16).Value = Detail3Ddata(num).HaiRec
                 _command.Parameters.Add("@KEIJYO", DbType.Int16).Value = Detail3Ddata(num).SectionShape
-                _command.Parameters.Add("@Danm1_BB", DbType.Double).Value = Detail3Ddata(num).Danm(1).Width3
+                _command.Parameters.Add("@Danm1_BB", DbType.Double).Value = Detail3Ddata(num).Danm(1).Width
                 _command.Parameters.Add("@Danm1_DD", DbType.Double).Value = Detail3Ddata(num).Danm(1).Depth
-                _command.Parameters.Add("@Danm2_BB", DbType.Double).Value = Detail3Ddata(num).Danm(2).Width3
+                _command.Parameters.Add("@Danm2_BB", DbType.Double).Value = Detail3Ddata(num).Danm(2).Width
                 _command.Parameters.Add("@Danm2_DD", DbType.Double).Value = Detail3Ddata(num).Danm(2).Depth
-                _command.Parameters.Add("@Danm3_BB", DbType.Double).Value = Detail3Ddata(num).Danm(3).Width3
+                _command.Parameters.Add("@Danm3_BB", DbType.Double).Value = Detail3Ddata(num).Danm(3).Width
                 _command.Parameters.Add("@Danm3_DD", DbType.Double).Value = Detail3Ddata(num).Danm(3).Depth
                 _command.Parameters.Add("@Kbr_Top", DbType.Int16).Value = Detail3Ddata(num).Margin.Top
                 _command.Parameters.Add("@Kbr_Btm", DbType.Int16).Value = Detail3Ddata(num).Margin.Btm

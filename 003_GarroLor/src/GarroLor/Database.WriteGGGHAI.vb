@@ -71,7 +71,7 @@ Partial Public Class Database
                     GGhaiO(1) = Nothing
                 Else
                     ' WHERE
-                    Sql = "SELECT * FROM GGGHAI WHERE GID=" & wdata(x).GroupId6
+                    Sql = "SELECT * FROM GGGHAI WHERE GID=" & wdata(x).GroupId
                     '   GID=@GID または
                     Sql &= " OR (SNodeID=" & wdata(x).SNodeID
                     '   (@SNodeID=SNodeID AND @ENodeID=ENodeID) または
@@ -116,7 +116,7 @@ Partial Public Class Database
                             ' A stored beam counts as kept when its GID matches, or when its node
                             ' pair matches in either direction. As in the lookup query, a
                             ' reversed pair is treated as a match here.
-                            If JobData.GGhai(x).GroupId6 = wdata(j2).GroupId6 Or _
+                            If JobData.GGhai(x).GroupId = wdata(j2).GroupId Or _
                                ((JobData.GGhai(x).SNodeID = wdata(j2).SNodeID) And _
                                (JobData.GGhai(x).ENodeID = wdata(j2).ENodeID)) Or _
                                ((JobData.GGhai(x).SNodeID = wdata(j2).ENodeID) And _
@@ -379,10 +379,10 @@ Partial Public Class Database
 
                 ' One command is reused for every record, so its parameters are cleared first.
                 ' Without that, each record would add a second parameter with the same name.
-                _command.Parameters.Add("@GID", DbType.Int32).Value = wdata(i).GroupId6
+                _command.Parameters.Add("@GID", DbType.Int32).Value = wdata(i).GroupId
                 _command.Parameters.Add("@SNodeID", DbType.Int32).Value = wdata(i).SNodeID
                 _command.Parameters.Add("@ENodeID", DbType.Int32).Value = wdata(i).ENodeID
-                ' Column and field names differ here. Ho takes Correction, GID takes GroupId6, and
+                ' Column and field names differ here. Ho takes Correction, GID takes GroupId, and
                 ' OsaeS takes SideHold.
                 _command.Parameters.Add("@Ho", DbType.Int16).Value = wdata(i).Correction
                 _command.Parameters.Add("@Fugo", DbType.String).Value = wdata(i).Fugo

@@ -214,17 +214,17 @@ Partial Public Class Database
                 ' the same names.
                 _command.Parameters.Clear()
                 With _command
-                    .Parameters.Add("@GID", System.Data.DbType.Int32).Value = xKHAI(i).GroupId12
+                    .Parameters.Add("@GID", System.Data.DbType.Int32).Value = xKHAI(i).GroupId
                     .Parameters.Add("@WallID", System.Data.DbType.Int32).Value = xKHAI(i).WallID
                     .Parameters.Add("@Fugo", System.Data.DbType.String).Value = xKHAI(i).Fugo
-                    .Parameters.Add("@SYU", System.Data.DbType.String).Value = xKHAI(i).Type5
+                    .Parameters.Add("@SYU", System.Data.DbType.String).Value = xKHAI(i).Type
                     .Parameters.Add("@KTYP", System.Data.DbType.Int16).Value = xKHAI(i).Category
                     .Parameters.Add("@XLL", System.Data.DbType.Double).Value = xKHAI(i).StartX
                     .Parameters.Add("@YLL", System.Data.DbType.Double).Value = xKHAI(i).StartY
                     .Parameters.Add("@XIT", System.Data.DbType.String).Value = xKHAI(i).StartXMode
                     .Parameters.Add("@YIT", System.Data.DbType.String).Value = xKHAI(i).StartYMode
-                    .Parameters.Add("@WWW", System.Data.DbType.Double).Value = xKHAI(i).Width10
-                    .Parameters.Add("@HHH", System.Data.DbType.Double).Value = xKHAI(i).Height12
+                    .Parameters.Add("@WWW", System.Data.DbType.Double).Value = xKHAI(i).Width
+                    .Parameters.Add("@HHH", System.Data.DbType.Double).Value = xKHAI(i).Height
                     .Parameters.Add("@GUID", System.Data.DbType.String).Value = xKHAI(i).GUID
                     .Parameters.Add("@OpenTTEK_NUM", System.Data.DbType.Int16).Value = xKHAI(i).OpenTTEK.NUM
                     .Parameters.Add("@OpenTTEK_KEI", System.Data.DbType.String).Value = xKHAI(i).OpenTTEK.KEI
@@ -330,13 +330,13 @@ Partial Public Class Database
                         Dim xCol As String = rd.GetName(i)
                         Select Case xCol
                             Case "GID"
-                                xKHAI(xCnt).GroupId12 = CType(rd.Item("GID"), Integer)
+                                xKHAI(xCnt).GroupId = CType(rd.Item("GID"), Integer)
                             Case "WallID"
                                 xKHAI(xCnt).WallID = CType(rd.Item("WallID"), Integer)
                             Case "Fugo"
                                 xKHAI(xCnt).Fugo = CType(rd.Item("Fugo"), String)
                             Case "SYU"
-                                xKHAI(xCnt).Type5 = CType(rd.Item("SYU"), String)
+                                xKHAI(xCnt).Type = CType(rd.Item("SYU"), String)
                             Case "KTYP"
                                 xKHAI(xCnt).Category = CType(rd.Item("KTYP"), Integer)
                             Case "XLL"
@@ -348,9 +348,9 @@ Partial Public Class Database
                             Case "YIT"
                                 xKHAI(xCnt).StartYMode = CType(rd.Item("YIT"), String)
                             Case "WWW"
-                                xKHAI(xCnt).Width10 = CType(rd.Item("WWW"), Double)
+                                xKHAI(xCnt).Width = CType(rd.Item("WWW"), Double)
                             Case "HHH"
-                                xKHAI(xCnt).Height12 = CType(rd.Item("HHH"), Double)
+                                xKHAI(xCnt).Height = CType(rd.Item("HHH"), Double)
                             Case "GUID"
                                 xKHAI(xCnt).GUID = CType(rd.Item("GUID"), String)
                             Case "OpenTTEK_NUM"

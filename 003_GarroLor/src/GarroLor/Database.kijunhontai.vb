@@ -61,7 +61,7 @@ Partial Public Class Database
                         Select Case reader.GetName(i)
                             Case "Kei" : TKPLATEdata(record).Designation = CDbl(reader("Kei"))
                             Case "R1" : TKPLATEdata(record).R1 = CDbl(reader("R1"))
-                            Case "B" : TKPLATEdata(record).Width8 = CDbl(reader("B"))
+                            Case "B" : TKPLATEdata(record).Width = CDbl(reader("B"))
                             Case "C" : TKPLATEdata(record).C = CDbl(reader("C"))
                             Case "t" : TKPLATEdata(record).Thickness = CDbl(reader("t"))
                             Case "SL" : TKPLATEdata(record).SL = CDbl(reader("SL"))
@@ -143,7 +143,7 @@ Partial Public Class Database
                 Me._command.Parameters.Add("@ID", DbType.Int16).Value = i
                 Me._command.Parameters.Add("@Kei", DbType.Double).Value = TKPLATEdata(i).Designation
                 Me._command.Parameters.Add("@R1", DbType.Double).Value = TKPLATEdata(i).R1
-                Me._command.Parameters.Add("@B", DbType.Double).Value = TKPLATEdata(i).Width8
+                Me._command.Parameters.Add("@B", DbType.Double).Value = TKPLATEdata(i).Width
                 Me._command.Parameters.Add("@C", DbType.Double).Value = TKPLATEdata(i).C
                 Me._command.Parameters.Add("@t", DbType.Double).Value = TKPLATEdata(i).Thickness
                 Me._command.Parameters.Add("@SL", DbType.Double).Value = TKPLATEdata(i).SL
@@ -224,7 +224,7 @@ Partial Public Class Database
                         Select Case reader.GetName(i)
                             Case "Kei" : TKPLATEdata(record).Designation = CDbl(reader("Kei"))
                             Case "R1" : TKPLATEdata(record).R1 = CDbl(reader("R1"))
-                            Case "B" : TKPLATEdata(record).Width8 = CDbl(reader("B"))
+                            Case "B" : TKPLATEdata(record).Width = CDbl(reader("B"))
                             Case "C" : TKPLATEdata(record).C = CDbl(reader("C"))
                             Case "t" : TKPLATEdata(record).Thickness = CDbl(reader("t"))
                             Case "SL" : TKPLATEdata(record).SL = CDbl(reader("SL"))

@@ -36,7 +36,7 @@ Partial Public Class Database
             ReDim Preserve HISTORYINFOxData(HISTORYINFOxCnt)
             ' GID is taken from the record that still exists: Gdata here, preData in the
             ' removed-beam branch.
-            HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId6
+            HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId
             HISTORYINFOxData(HISTORYINFOxCnt).STX = tSTX
             HISTORYINFOxData(HISTORYINFOxCnt).STY = tSTY
             HISTORYINFOxData(HISTORYINFOxCnt).STZ = tSTZ
@@ -66,7 +66,7 @@ Partial Public Class Database
             Call GetXYZByNode(preData.SNodeID, tSTX, tSTY, tSTZ)
             Call GetXYZByNode(preData.ENodeID, tENX, tENY, tENZ)
             ReDim Preserve HISTORYINFOxData(HISTORYINFOxCnt)
-            HISTORYINFOxData(HISTORYINFOxCnt).GID = preData.GroupId6
+            HISTORYINFOxData(HISTORYINFOxCnt).GID = preData.GroupId
             HISTORYINFOxData(HISTORYINFOxCnt).STX = tSTX
             HISTORYINFOxData(HISTORYINFOxCnt).STY = tSTY
             HISTORYINFOxData(HISTORYINFOxCnt).STZ = tSTZ
@@ -97,7 +97,7 @@ Partial Public Class Database
             ' queries below call Replace on both.
             If preData.Fugo <> Gdata.Fugo Then
                 ReDim Preserve HISTORYINFOxData(HISTORYINFOxCnt)
-                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId6
+                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId
                 HISTORYINFOxData(HISTORYINFOxCnt).STX = tSTX
                 HISTORYINFOxData(HISTORYINFOxCnt).STY = tSTY
                 HISTORYINFOxData(HISTORYINFOxCnt).STZ = tSTZ
@@ -145,7 +145,7 @@ Partial Public Class Database
                     ' Either side may be Nothing when its lookup returned 10000. The entries
                     ' appended here come after the symbol entry and use the same GID, coordinates
                     ' and date. The result becomes whatever AppendBeamHistory returns.
-                    RecordBeamChanges = AppendBeamHistory("GGGHAI", pUpdateDate, PreGGGSTAData(1), ChildGGGSTAData(1), HISTORYINFOxData, HISTORYINFOxCnt, Gdata.GroupId6, tSTX, tSTY, tSTZ, tENX, tENY, tENZ)
+                    RecordBeamChanges = AppendBeamHistory("GGGHAI", pUpdateDate, PreGGGSTAData(1), ChildGGGSTAData(1), HISTORYINFOxData, HISTORYINFOxCnt, Gdata.GroupId, tSTX, tSTY, tSTZ, tENX, tENY, tENZ)
                 End If
 
             End If
@@ -156,7 +156,7 @@ Partial Public Class Database
             ' checked in a fixed order, so entries always appear in this order within one call.
             If preData.RcSlope.S <> Gdata.RcSlope.S Then
                 ReDim Preserve HISTORYINFOxData(HISTORYINFOxCnt)
-                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId6
+                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId
                 HISTORYINFOxData(HISTORYINFOxCnt).STX = tSTX
                 HISTORYINFOxData(HISTORYINFOxCnt).STY = tSTY
                 HISTORYINFOxData(HISTORYINFOxCnt).STZ = tSTZ
@@ -179,7 +179,7 @@ Partial Public Class Database
 
             If preData.RcSlope.E <> Gdata.RcSlope.E Then
                 ReDim Preserve HISTORYINFOxData(HISTORYINFOxCnt)
-                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId6
+                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId
                 HISTORYINFOxData(HISTORYINFOxCnt).STX = tSTX
                 HISTORYINFOxData(HISTORYINFOxCnt).STY = tSTY
                 HISTORYINFOxData(HISTORYINFOxCnt).STZ = tSTZ
@@ -202,7 +202,7 @@ Partial Public Class Database
             ' further down. Each is compared and logged under its own ColumnName.
             If preData.DeLengRC <> Gdata.DeLengRC Then
                 ReDim Preserve HISTORYINFOxData(HISTORYINFOxCnt)
-                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId6
+                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId
                 HISTORYINFOxData(HISTORYINFOxCnt).STX = tSTX
                 HISTORYINFOxData(HISTORYINFOxCnt).STY = tSTY
                 HISTORYINFOxData(HISTORYINFOxCnt).STZ = tSTZ
@@ -226,7 +226,7 @@ Partial Public Class Database
             ' entry.
             If preData.OffsetRC.SX <> Gdata.OffsetRC.SX Then
                 ReDim Preserve HISTORYINFOxData(HISTORYINFOxCnt)
-                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId6
+                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId
                 HISTORYINFOxData(HISTORYINFOxCnt).STX = tSTX
                 HISTORYINFOxData(HISTORYINFOxCnt).STY = tSTY
                 HISTORYINFOxData(HISTORYINFOxCnt).STZ = tSTZ
@@ -247,7 +247,7 @@ Partial Public Class Database
 
             If preData.OffsetRC.SY <> Gdata.OffsetRC.SY Then
                 ReDim Preserve HISTORYINFOxData(HISTORYINFOxCnt)
-                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId6
+                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId
                 HISTORYINFOxData(HISTORYINFOxCnt).STX = tSTX
                 HISTORYINFOxData(HISTORYINFOxCnt).STY = tSTY
                 HISTORYINFOxData(HISTORYINFOxCnt).STZ = tSTZ
@@ -268,7 +268,7 @@ Partial Public Class Database
 
             If preData.OffsetRC.SZ <> Gdata.OffsetRC.SZ Then
                 ReDim Preserve HISTORYINFOxData(HISTORYINFOxCnt)
-                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId6
+                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId
                 HISTORYINFOxData(HISTORYINFOxCnt).STX = tSTX
                 HISTORYINFOxData(HISTORYINFOxCnt).STY = tSTY
                 HISTORYINFOxData(HISTORYINFOxCnt).STZ = tSTZ
@@ -289,7 +289,7 @@ Partial Public Class Database
 
             If preData.OffsetRC.EX <> Gdata.OffsetRC.EX Then
                 ReDim Preserve HISTORYINFOxData(HISTORYINFOxCnt)
-                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId6
+                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId
                 HISTORYINFOxData(HISTORYINFOxCnt).STX = tSTX
                 HISTORYINFOxData(HISTORYINFOxCnt).STY = tSTY
                 HISTORYINFOxData(HISTORYINFOxCnt).STZ = tSTZ
@@ -310,7 +310,7 @@ Partial Public Class Database
 
             If preData.OffsetRC.EY <> Gdata.OffsetRC.EY Then
                 ReDim Preserve HISTORYINFOxData(HISTORYINFOxCnt)
-                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId6
+                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId
                 HISTORYINFOxData(HISTORYINFOxCnt).STX = tSTX
                 HISTORYINFOxData(HISTORYINFOxCnt).STY = tSTY
                 HISTORYINFOxData(HISTORYINFOxCnt).STZ = tSTZ
@@ -331,7 +331,7 @@ Partial Public Class Database
 
             If preData.OffsetRC.EZ <> Gdata.OffsetRC.EZ Then
                 ReDim Preserve HISTORYINFOxData(HISTORYINFOxCnt)
-                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId6
+                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId
                 HISTORYINFOxData(HISTORYINFOxCnt).STX = tSTX
                 HISTORYINFOxData(HISTORYINFOxCnt).STY = tSTY
                 HISTORYINFOxData(HISTORYINFOxCnt).STZ = tSTZ
@@ -354,7 +354,7 @@ Partial Public Class Database
             ' only that end.
             If preData.Cutoff.S <> Gdata.Cutoff.S Then
                 ReDim Preserve HISTORYINFOxData(HISTORYINFOxCnt)
-                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId6
+                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId
                 HISTORYINFOxData(HISTORYINFOxCnt).STX = tSTX
                 HISTORYINFOxData(HISTORYINFOxCnt).STY = tSTY
                 HISTORYINFOxData(HISTORYINFOxCnt).STZ = tSTZ
@@ -375,7 +375,7 @@ Partial Public Class Database
 
             If preData.Cutoff.E <> Gdata.Cutoff.E Then
                 ReDim Preserve HISTORYINFOxData(HISTORYINFOxCnt)
-                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId6
+                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId
                 HISTORYINFOxData(HISTORYINFOxCnt).STX = tSTX
                 HISTORYINFOxData(HISTORYINFOxCnt).STY = tSTY
                 HISTORYINFOxData(HISTORYINFOxCnt).STZ = tSTZ
@@ -398,7 +398,7 @@ Partial Public Class Database
             ' as the other paired fields.
             If preData.OutIn.S <> Gdata.OutIn.S Then
                 ReDim Preserve HISTORYINFOxData(HISTORYINFOxCnt)
-                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId6
+                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId
                 HISTORYINFOxData(HISTORYINFOxCnt).STX = tSTX
                 HISTORYINFOxData(HISTORYINFOxCnt).STY = tSTY
                 HISTORYINFOxData(HISTORYINFOxCnt).STZ = tSTZ
@@ -419,7 +419,7 @@ Partial Public Class Database
 
             If preData.OutIn.E <> Gdata.OutIn.E Then
                 ReDim Preserve HISTORYINFOxData(HISTORYINFOxCnt)
-                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId6
+                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId
                 HISTORYINFOxData(HISTORYINFOxCnt).STX = tSTX
                 HISTORYINFOxData(HISTORYINFOxCnt).STY = tSTY
                 HISTORYINFOxData(HISTORYINFOxCnt).STZ = tSTZ
@@ -443,7 +443,7 @@ Partial Public Class Database
             ' than the structure name Thickness.
             If preData.Thickness.LW <> Gdata.Thickness.LW Then
                 ReDim Preserve HISTORYINFOxData(HISTORYINFOxCnt)
-                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId6
+                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId
                 HISTORYINFOxData(HISTORYINFOxCnt).STX = tSTX
                 HISTORYINFOxData(HISTORYINFOxCnt).STY = tSTY
                 HISTORYINFOxData(HISTORYINFOxCnt).STZ = tSTZ
@@ -464,7 +464,7 @@ Partial Public Class Database
 
             If preData.Thickness.DW <> Gdata.Thickness.DW Then
                 ReDim Preserve HISTORYINFOxData(HISTORYINFOxCnt)
-                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId6
+                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId
                 HISTORYINFOxData(HISTORYINFOxCnt).STX = tSTX
                 HISTORYINFOxData(HISTORYINFOxCnt).STY = tSTY
                 HISTORYINFOxData(HISTORYINFOxCnt).STZ = tSTZ
@@ -485,7 +485,7 @@ Partial Public Class Database
 
             If preData.Thickness.RW <> Gdata.Thickness.RW Then
                 ReDim Preserve HISTORYINFOxData(HISTORYINFOxCnt)
-                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId6
+                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId
                 HISTORYINFOxData(HISTORYINFOxCnt).STX = tSTX
                 HISTORYINFOxData(HISTORYINFOxCnt).STY = tSTY
                 HISTORYINFOxData(HISTORYINFOxCnt).STZ = tSTZ
@@ -506,7 +506,7 @@ Partial Public Class Database
 
             If preData.Thickness.UW <> Gdata.Thickness.UW Then
                 ReDim Preserve HISTORYINFOxData(HISTORYINFOxCnt)
-                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId6
+                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId
                 HISTORYINFOxData(HISTORYINFOxCnt).STX = tSTX
                 HISTORYINFOxData(HISTORYINFOxCnt).STY = tSTY
                 HISTORYINFOxData(HISTORYINFOxCnt).STZ = tSTZ
@@ -530,7 +530,7 @@ Partial Public Class Database
             ' SUIHEIRC_S and SUIHEIRC_E above.
             If preData.SUIHEIS.S <> Gdata.SUIHEIS.S Then
                 ReDim Preserve HISTORYINFOxData(HISTORYINFOxCnt)
-                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId6
+                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId
                 HISTORYINFOxData(HISTORYINFOxCnt).STX = tSTX
                 HISTORYINFOxData(HISTORYINFOxCnt).STY = tSTY
                 HISTORYINFOxData(HISTORYINFOxCnt).STZ = tSTZ
@@ -551,7 +551,7 @@ Partial Public Class Database
 
             If preData.SUIHEIS.E <> Gdata.SUIHEIS.E Then
                 ReDim Preserve HISTORYINFOxData(HISTORYINFOxCnt)
-                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId6
+                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId
                 HISTORYINFOxData(HISTORYINFOxCnt).STX = tSTX
                 HISTORYINFOxData(HISTORYINFOxCnt).STY = tSTY
                 HISTORYINFOxData(HISTORYINFOxCnt).STZ = tSTZ
@@ -572,7 +572,7 @@ Partial Public Class Database
 
             If preData.DeLengS <> Gdata.DeLengS Then
                 ReDim Preserve HISTORYINFOxData(HISTORYINFOxCnt)
-                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId6
+                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId
                 HISTORYINFOxData(HISTORYINFOxCnt).STX = tSTX
                 HISTORYINFOxData(HISTORYINFOxCnt).STY = tSTY
                 HISTORYINFOxData(HISTORYINFOxCnt).STZ = tSTZ
@@ -596,7 +596,7 @@ Partial Public Class Database
             ' that value.
             If preData.Joint.SF <> Gdata.Joint.SF Then
                 ReDim Preserve HISTORYINFOxData(HISTORYINFOxCnt)
-                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId6
+                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId
                 HISTORYINFOxData(HISTORYINFOxCnt).STX = tSTX
                 HISTORYINFOxData(HISTORYINFOxCnt).STY = tSTY
                 HISTORYINFOxData(HISTORYINFOxCnt).STZ = tSTZ
@@ -617,7 +617,7 @@ Partial Public Class Database
 
             If preData.Joint.SL <> Gdata.Joint.SL Then
                 ReDim Preserve HISTORYINFOxData(HISTORYINFOxCnt)
-                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId6
+                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId
                 HISTORYINFOxData(HISTORYINFOxCnt).STX = tSTX
                 HISTORYINFOxData(HISTORYINFOxCnt).STY = tSTY
                 HISTORYINFOxData(HISTORYINFOxCnt).STZ = tSTZ
@@ -638,7 +638,7 @@ Partial Public Class Database
 
             If preData.Joint.EF <> Gdata.Joint.EF Then
                 ReDim Preserve HISTORYINFOxData(HISTORYINFOxCnt)
-                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId6
+                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId
                 HISTORYINFOxData(HISTORYINFOxCnt).STX = tSTX
                 HISTORYINFOxData(HISTORYINFOxCnt).STY = tSTY
                 HISTORYINFOxData(HISTORYINFOxCnt).STZ = tSTZ
@@ -659,7 +659,7 @@ Partial Public Class Database
 
             If preData.Joint.EL <> Gdata.Joint.EL Then
                 ReDim Preserve HISTORYINFOxData(HISTORYINFOxCnt)
-                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId6
+                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId
                 HISTORYINFOxData(HISTORYINFOxCnt).STX = tSTX
                 HISTORYINFOxData(HISTORYINFOxCnt).STY = tSTY
                 HISTORYINFOxData(HISTORYINFOxCnt).STZ = tSTZ
@@ -682,7 +682,7 @@ Partial Public Class Database
             ' and still -1 only when nothing at all differed.
             If preData.Sigu.S <> Gdata.Sigu.S Then
                 ReDim Preserve HISTORYINFOxData(HISTORYINFOxCnt)
-                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId6
+                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId
                 HISTORYINFOxData(HISTORYINFOxCnt).STX = tSTX
                 HISTORYINFOxData(HISTORYINFOxCnt).STY = tSTY
                 HISTORYINFOxData(HISTORYINFOxCnt).STZ = tSTZ
@@ -703,7 +703,7 @@ Partial Public Class Database
 
             If preData.Sigu.E <> Gdata.Sigu.E Then
                 ReDim Preserve HISTORYINFOxData(HISTORYINFOxCnt)
-                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId6
+                HISTORYINFOxData(HISTORYINFOxCnt).GID = Gdata.GroupId
                 HISTORYINFOxData(HISTORYINFOxCnt).STX = tSTX
                 HISTORYINFOxData(HISTORYINFOxCnt).STY = tSTY
                 HISTORYINFOxData(HISTORYINFOxCnt).STZ = tSTZ

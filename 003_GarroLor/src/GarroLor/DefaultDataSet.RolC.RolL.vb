@@ -15,23 +15,23 @@ Partial Public Module DefaultDataSet
         i = 1
         ' In every row SNL, TL and TNL are equal and SL is larger. For example, designation 16 has
         ' SL 47 against 37 for the other three.
-        tbla(i) = New FileFormat.TkPlatexStructure With {.Designation = 16, .R1 = 43, .Width8 = 26, .C = 30, .Thickness = 7, .SL = 47, .SNL = 37, .TL = 37, .TNL = 37}
+        tbla(i) = New FileFormat.TkPlatexStructure With {.Designation = 16, .R1 = 43, .Width = 26, .C = 30, .Thickness = 7, .SL = 47, .SNL = 37, .TL = 37, .TNL = 37}
         i = 2
-        tbla(i) = New FileFormat.TkPlatexStructure With {.Designation = 19, .R1 = 50, .Width8 = 32, .C = 36, .Thickness = 7, .SL = 47, .SNL = 37, .TL = 37, .TNL = 37}
+        tbla(i) = New FileFormat.TkPlatexStructure With {.Designation = 19, .R1 = 50, .Width = 32, .C = 36, .Thickness = 7, .SL = 47, .SNL = 37, .TL = 37, .TNL = 37}
         i = 3
-        tbla(i) = New FileFormat.TkPlatexStructure With {.Designation = 22, .R1 = 55, .Width8 = 35, .C = 39, .Thickness = 8, .SL = 53, .SNL = 42, .TL = 42, .TNL = 42}
+        tbla(i) = New FileFormat.TkPlatexStructure With {.Designation = 22, .R1 = 55, .Width = 35, .C = 39, .Thickness = 8, .SL = 53, .SNL = 42, .TL = 42, .TNL = 42}
         i = 4
-        tbla(i) = New FileFormat.TkPlatexStructure With {.Designation = 25, .R1 = 65, .Width8 = 41, .C = 46, .Thickness = 9, .SL = 59, .SNL = 47, .TL = 47, .TNL = 47}
+        tbla(i) = New FileFormat.TkPlatexStructure With {.Designation = 25, .R1 = 65, .Width = 41, .C = 46, .Thickness = 9, .SL = 59, .SNL = 47, .TL = 47, .TNL = 47}
         i = 5
-        tbla(i) = New FileFormat.TkPlatexStructure With {.Designation = 29, .R1 = 75, .Width8 = 46, .C = 51, .Thickness = 10, .SL = 70, .SNL = 57, .TL = 57, .TNL = 57}
+        tbla(i) = New FileFormat.TkPlatexStructure With {.Designation = 29, .R1 = 75, .Width = 46, .C = 51, .Thickness = 10, .SL = 70, .SNL = 57, .TL = 57, .TNL = 57}
         i = 6
-        tbla(i) = New FileFormat.TkPlatexStructure With {.Designation = 32, .R1 = 80, .Width8 = 50, .C = 54, .Thickness = 11, .SL = 76, .SNL = 62, .TL = 62, .TNL = 62}
+        tbla(i) = New FileFormat.TkPlatexStructure With {.Designation = 32, .R1 = 80, .Width = 50, .C = 54, .Thickness = 11, .SL = 76, .SNL = 62, .TL = 62, .TNL = 62}
         i = 7
-        tbla(i) = New FileFormat.TkPlatexStructure With {.Designation = 35, .R1 = 90, .Width8 = 54, .C = 59, .Thickness = 13, .SL = 83, .SNL = 67, .TL = 67, .TNL = 67}
+        tbla(i) = New FileFormat.TkPlatexStructure With {.Designation = 35, .R1 = 90, .Width = 54, .C = 59, .Thickness = 13, .SL = 83, .SNL = 67, .TL = 67, .TNL = 67}
         i = 8
-        tbla(i) = New FileFormat.TkPlatexStructure With {.Designation = 38, .R1 = 95, .Width8 = 58, .C = 63, .Thickness = 15, .SL = 90, .SNL = 72, .TL = 72, .TNL = 72}
+        tbla(i) = New FileFormat.TkPlatexStructure With {.Designation = 38, .R1 = 95, .Width = 58, .C = 63, .Thickness = 15, .SL = 90, .SNL = 72, .TL = 72, .TNL = 72}
         i = 9
-        tbla(i) = New FileFormat.TkPlatexStructure With {.Designation = 41, .R1 = 100, .Width8 = 63, .C = 69, .Thickness = 16, .SL = 96, .SNL = 77, .TL = 77, .TNL = 77}
+        tbla(i) = New FileFormat.TkPlatexStructure With {.Designation = 41, .R1 = 100, .Width = 63, .C = 69, .Thickness = 16, .SL = 96, .SNL = 77, .TL = 77, .TNL = 77}
 
         Return tbla
     End Function

@@ -236,14 +236,14 @@ Public Class Detail3D
                             ' A column that moves in plan registers both ends, each pointing to
                             ' the other through the Neighbor fields.
                             If baseX <> topX Or baseY <> topY Then
-                                Poly3D.NodeGrid(baseX, baseY, baseZ) = New Poly3D.NodeHaiRef With {.NodeID = JobData.CChai(ci).BNodeID, .HaiIndex = ci, .HaiFile = "CCCHAI", .HaiRec = JobData.CChai(ci).GroupId3, .Fugo = JobData.CChai(ci).Fugo, .Xpos = Poly3D.PolyNodes(JobData.CChai(ci).BNodeID).Node.PosiX, .Ypos = Poly3D.PolyNodes(JobData.CChai(ci).BNodeID).Node.PosiY, .Zpos = Poly3D.PolyNodes(JobData.CChai(ci).BNodeID).Node.PosiZ, .NeighborX = topX, .NeighborY = topY, .NeighborZ = topZ}
+                                Poly3D.NodeGrid(baseX, baseY, baseZ) = New Poly3D.NodeHaiRef With {.NodeID = JobData.CChai(ci).BNodeID, .HaiIndex = ci, .HaiFile = "CCCHAI", .HaiRec = JobData.CChai(ci).GroupId, .Fugo = JobData.CChai(ci).Fugo, .Xpos = Poly3D.PolyNodes(JobData.CChai(ci).BNodeID).Node.PosiX, .Ypos = Poly3D.PolyNodes(JobData.CChai(ci).BNodeID).Node.PosiY, .Zpos = Poly3D.PolyNodes(JobData.CChai(ci).BNodeID).Node.PosiZ, .NeighborX = topX, .NeighborY = topY, .NeighborZ = topZ}
                                 ' When both ends lie on one floor, the top is placed one floor up,
                                 ' capped at Nspz+1. With baseZ = topZ = 3 and Nspz = 6, the top
                                 ' goes to cell Z 4.
                                 If baseZ = topZ AndAlso topZ < JobData.Nspz + 1 Then
                                     topZ += 1
                                 End If
-                                Poly3D.NodeGrid(topX, topY, topZ) = New Poly3D.NodeHaiRef With {.NodeID = JobData.CChai(ci).TNodeID, .HaiIndex = ci, .HaiFile = "CCCHAI", .HaiRec = JobData.CChai(ci).GroupId3, .Fugo = JobData.CChai(ci).Fugo, .Xpos = Poly3D.PolyNodes(JobData.CChai(ci).TNodeID).Node.PosiX, .Ypos = Poly3D.PolyNodes(JobData.CChai(ci).TNodeID).Node.PosiY, .Zpos = Poly3D.PolyNodes(JobData.CChai(ci).TNodeID).Node.PosiZ, .NeighborX = baseX, .NeighborY = baseY, .NeighborZ = baseZ}
+                                Poly3D.NodeGrid(topX, topY, topZ) = New Poly3D.NodeHaiRef With {.NodeID = JobData.CChai(ci).TNodeID, .HaiIndex = ci, .HaiFile = "CCCHAI", .HaiRec = JobData.CChai(ci).GroupId, .Fugo = JobData.CChai(ci).Fugo, .Xpos = Poly3D.PolyNodes(JobData.CChai(ci).TNodeID).Node.PosiX, .Ypos = Poly3D.PolyNodes(JobData.CChai(ci).TNodeID).Node.PosiY, .Zpos = Poly3D.PolyNodes(JobData.CChai(ci).TNodeID).Node.PosiZ, .NeighborX = baseX, .NeighborY = baseY, .NeighborZ = baseZ}
                             Else
                                 If baseZ = topZ AndAlso topZ < JobData.Nspz + 1 Then
                                     topZ += 1
@@ -255,7 +255,7 @@ Public Class Detail3D
                                 ' wall or FChai record already there is kept.
                                 For colZ As Integer = baseZ To topZ
                                     If colZ <> baseZ OrElse Poly3D.NodeGrid(colX, colY, colZ) Is Nothing Then
-                                        Poly3D.NodeGrid(colX, colY, colZ) = New Poly3D.NodeHaiRef With {.NodeID = JobData.CChai(ci).BNodeID, .HaiIndex = ci, .HaiFile = "CCCHAI", .HaiRec = JobData.CChai(ci).GroupId3, .Fugo = JobData.CChai(ci).Fugo, .Xpos = Poly3D.PolyNodes(JobData.CChai(ci).BNodeID).Node.PosiX, .Ypos = Poly3D.PolyNodes(JobData.CChai(ci).BNodeID).Node.PosiY, .Zpos = Poly3D.PolyNodes(JobData.CChai(ci).BNodeID).Node.PosiZ, .NeighborX = 0, .NeighborY = 0, .NeighborZ = 0}
+                                        Poly3D.NodeGrid(colX, colY, colZ) = New Poly3D.NodeHaiRef With {.NodeID = JobData.CChai(ci).BNodeID, .HaiIndex = ci, .HaiFile = "CCCHAI", .HaiRec = JobData.CChai(ci).GroupId, .Fugo = JobData.CChai(ci).Fugo, .Xpos = Poly3D.PolyNodes(JobData.CChai(ci).BNodeID).Node.PosiX, .Ypos = Poly3D.PolyNodes(JobData.CChai(ci).BNodeID).Node.PosiY, .Zpos = Poly3D.PolyNodes(JobData.CChai(ci).BNodeID).Node.PosiZ, .NeighborX = 0, .NeighborY = 0, .NeighborZ = 0}
                                     End If
                                 Next colZ
                             End If
@@ -300,7 +300,7 @@ Public Class Detail3D
                                             Poly3D.GirderGrid(gridX, gridY, gridZ, direction).NodeID = gridNode.Node.ID
                                             Poly3D.GirderGrid(gridX, gridY, gridZ, direction).HaiIndex = gi
                                             Poly3D.GirderGrid(gridX, gridY, gridZ, direction).HaiFile = "GGGHAI"
-                                            Poly3D.GirderGrid(gridX, gridY, gridZ, direction).HaiRec = JobData.GGhai(gi).GroupId6
+                                            Poly3D.GirderGrid(gridX, gridY, gridZ, direction).HaiRec = JobData.GGhai(gi).GroupId
                                             Poly3D.GirderGrid(gridX, gridY, gridZ, direction).Fugo = JobData.GGhai(gi).Fugo
                                             Poly3D.GirderGrid(gridX, gridY, gridZ, direction).Xpos = gridNode.Node.PosiX
                                             Poly3D.GirderGrid(gridX, gridY, gridZ, direction).Ypos = gridNode.Node.PosiY
@@ -327,7 +327,7 @@ Public Class Detail3D
                                             Poly3D.GirderGrid(gridX, gridY, gridZ, direction).NodeID = gridNode.Node.ID
                                             Poly3D.GirderGrid(gridX, gridY, gridZ, direction).HaiIndex = gi
                                             Poly3D.GirderGrid(gridX, gridY, gridZ, direction).HaiFile = "GGGHAI"
-                                            Poly3D.GirderGrid(gridX, gridY, gridZ, direction).HaiRec = JobData.GGhai(gi).GroupId6
+                                            Poly3D.GirderGrid(gridX, gridY, gridZ, direction).HaiRec = JobData.GGhai(gi).GroupId
                                             Poly3D.GirderGrid(gridX, gridY, gridZ, direction).Fugo = JobData.GGhai(gi).Fugo
                                             Poly3D.GirderGrid(gridX, gridY, gridZ, direction).Xpos = gridNode.Node.PosiX
                                             Poly3D.GirderGrid(gridX, gridY, gridZ, direction).Ypos = gridNode.Node.PosiY
@@ -2255,7 +2255,7 @@ StoreDetail:
         For o As Integer = 1 To UBound(PlateTexts, 1)
             If PlateTexts(o).Designation = kei Then
                 r1 = PlateTexts(o).R1
-                width = PlateTexts(o).Width8
+                width = PlateTexts(o).Width
                 c = PlateTexts(o).C
                 thickness = PlateTexts(o).Thickness
                 If teichakuType = 0 Then

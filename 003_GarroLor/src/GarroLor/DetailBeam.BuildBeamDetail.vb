@@ -627,9 +627,9 @@ Partial Public Class DetailBeam
             SourceDetail.SectionShape = 0
             ' Entries 1-3 are left, center and right; entry 0 is unused.
             SourceDetail.Danm = New FileFormat.Detail3DArrayxStructure.Detail3DArrayxDanm(3) {}
-            SourceDetail.Danm(1) = New FileFormat.Detail3DArrayxStructure.Detail3DArrayxDanm() With {.Width3 = FileFormat.GirderGroupSettings.LeftBottomWidth, .Depth = FileFormat.GirderGroupSettings.LeftDeckDepth}
-            SourceDetail.Danm(2) = New FileFormat.Detail3DArrayxStructure.Detail3DArrayxDanm() With {.Width3 = FileFormat.GirderGroupSettings.CenterBottomWidth, .Depth = FileFormat.GirderGroupSettings.CenterDeckDepth}
-            SourceDetail.Danm(3) = New FileFormat.Detail3DArrayxStructure.Detail3DArrayxDanm() With {.Width3 = FileFormat.GirderGroupSettings.RightBottomWidth, .Depth = FileFormat.GirderGroupSettings.RightDeckDepth}
+            SourceDetail.Danm(1) = New FileFormat.Detail3DArrayxStructure.Detail3DArrayxDanm() With {.Width = FileFormat.GirderGroupSettings.LeftBottomWidth, .Depth = FileFormat.GirderGroupSettings.LeftDeckDepth}
+            SourceDetail.Danm(2) = New FileFormat.Detail3DArrayxStructure.Detail3DArrayxDanm() With {.Width = FileFormat.GirderGroupSettings.CenterBottomWidth, .Depth = FileFormat.GirderGroupSettings.CenterDeckDepth}
+            SourceDetail.Danm(3) = New FileFormat.Detail3DArrayxStructure.Detail3DArrayxDanm() With {.Width = FileFormat.GirderGroupSettings.RightBottomWidth, .Depth = FileFormat.GirderGroupSettings.RightDeckDepth}
             SourceDetail.Margin.Top = CInt(FileFormat.KobanHatch.Kbr.U)
             SourceDetail.Margin.Btm = CInt(FileFormat.KobanHatch.Kbr.D)
             SourceDetail.Margin.Lft = CInt(FileFormat.KobanHatch.Kbr.L)
@@ -1055,9 +1055,9 @@ Partial Public Class DetailBeam
                                 SourceDetail.HoopStps(hoopIndex).HoopStpKind = 0
                                 SourceDetail.HoopStps(hoopIndex).TekMark = tekMark
                                 SourceDetail.HoopStps(hoopIndex).Kei = barDia
-                                SourceDetail.HoopStps(hoopIndex).Type2 = stirrupNum
+                                SourceDetail.HoopStps(hoopIndex).Type = stirrupNum
                                 SourceDetail.HoopStps(hoopIndex).SpFlag = CInt(IIf(stirrupType = "S", 1, 0))
-                                SourceDetail.HoopStps(hoopIndex).Pitch4 = CInt(stirrupPitch)
+                                SourceDetail.HoopStps(hoopIndex).Pitch = CInt(stirrupPitch)
                                 ' The part flag replaces the 3 set by the initializer.
                                 SourceDetail.HoopStps(hoopIndex).BzType = pointFlag
                                 SourceDetail.HoopStps(hoopIndex).Num = partIndex

@@ -604,13 +604,13 @@ Namespace GarroLor
                 ' and DY; Danm(0) stays Nothing.
                 _detailResult.Danm = New FileFormat.Detail3DArrayxStructure.Detail3DArrayxDanm(3) {}
                 _detailResult.Danm(1) = New FileFormat.Detail3DArrayxStructure.Detail3DArrayxDanm
-                _detailResult.Danm(1).Width3 = FileFormat.ColumnCoreSettings.DX
+                _detailResult.Danm(1).Width = FileFormat.ColumnCoreSettings.DX
                 _detailResult.Danm(1).Depth = FileFormat.ColumnCoreSettings.DY
                 _detailResult.Danm(2) = New FileFormat.Detail3DArrayxStructure.Detail3DArrayxDanm
-                _detailResult.Danm(2).Width3 = FileFormat.ColumnCoreSettings.DX
+                _detailResult.Danm(2).Width = FileFormat.ColumnCoreSettings.DX
                 _detailResult.Danm(2).Depth = FileFormat.ColumnCoreSettings.DY
                 _detailResult.Danm(3) = New FileFormat.Detail3DArrayxStructure.Detail3DArrayxDanm
-                _detailResult.Danm(3).Width3 = FileFormat.ColumnCoreSettings.DX
+                _detailResult.Danm(3).Width = FileFormat.ColumnCoreSettings.DX
                 _detailResult.Danm(3).Depth = FileFormat.ColumnCoreSettings.DY
 
                 ' CInt rounds to the nearest integer with halves going to the even value, so 12.5
@@ -1446,13 +1446,13 @@ Jump5:
                                 _detailResult.HoopStps(kk).HoopStpKind = 0
                                 _detailResult.HoopStps(kk).TekMark = mk
                                 _detailResult.HoopStps(kk).Kei = store
-                                ' Type2 packs the two counts as "XXYY": XNUM 2 and YNUM 3 give
+                                ' Type packs the two counts as "XXYY": XNUM 2 and YNUM 3 give
                                 ' "0203", and so 203.
-                                _detailResult.HoopStps(kk).Type2 = CInt(Format(FileFormat.ColumnCoreSettings.BHOOP.XNUM, "00") & Format(FileFormat.ColumnCoreSettings.BHOOP.YNUM, "00"))
+                                _detailResult.HoopStps(kk).Type = CInt(Format(FileFormat.ColumnCoreSettings.BHOOP.XNUM, "00") & Format(FileFormat.ColumnCoreSettings.BHOOP.YNUM, "00"))
                                 ' TYPS is compared as stored, without removing spaces, so " S"
                                 ' gives 0. The station text above uses the space-free form.
                                 _detailResult.HoopStps(kk).SpFlag = CInt(IIf(FileFormat.ColumnCoreSettings.BHOOP.TYPS = "S", 1, 0))
-                                _detailResult.HoopStps(kk).Pitch4 = CInt(FileFormat.ColumnCoreSettings.BHOOP.PIT)
+                                _detailResult.HoopStps(kk).Pitch = CInt(FileFormat.ColumnCoreSettings.BHOOP.PIT)
 
 
                                 ' The material level is 4 for 2102 and 5 otherwise. "D" bars are
@@ -1604,9 +1604,9 @@ Jump5:
                                     _detailResult.HoopStps(ipn3).HoopStpKind = 0
                                     _detailResult.HoopStps(ipn3).TekMark = mk
                                     _detailResult.HoopStps(ipn3).Kei = store
-                                    _detailResult.HoopStps(ipn3).Type2 = CInt(Format(FileFormat.ColumnCoreSettings.BHOOP.XNUM, "00") & Format(FileFormat.ColumnCoreSettings.BHOOP.YNUM, "00"))
+                                    _detailResult.HoopStps(ipn3).Type = CInt(Format(FileFormat.ColumnCoreSettings.BHOOP.XNUM, "00") & Format(FileFormat.ColumnCoreSettings.BHOOP.YNUM, "00"))
                                     _detailResult.HoopStps(ipn3).SpFlag = CInt(IIf(FileFormat.ColumnCoreSettings.BHOOP.TYPS = "S", 1, 0))
-                                    _detailResult.HoopStps(ipn3).Pitch4 = CInt(FileFormat.ColumnCoreSettings.BHOOP.PIT)
+                                    _detailResult.HoopStps(ipn3).Pitch = CInt(FileFormat.ColumnCoreSettings.BHOOP.PIT)
                                     Dim wMateLevel As Integer = 5
                                     If lineID = 2102 Then
                                         wMateLevel = 4

@@ -88,7 +88,7 @@ Namespace GarroLor
             ' CInt.
             Dim defaultAnchorage As New FileFormat.CCCHAIxStructure.TEKTEICHAKUxStructure With {
                 .Bottom = New FileFormat.CCCHAIxStructure.TEKTEICHAKUxStructure.TEKTEICHAKUxStructureTB With {
-                    .Kind3 = JobData.BuildSettings.Rebar.ColumnTeichaku.MinKei,
+                    .Kind = JobData.BuildSettings.Rebar.ColumnTeichaku.MinKei,
                     .UpFirst = CInt(Val(JobData.BuildSettings.Rebar.ColumnTeichaku.U(1))),
                     .UpSecond = CInt(Val(JobData.BuildSettings.Rebar.ColumnTeichaku.U(2))),
                     .DownFirst = CInt(Val(JobData.BuildSettings.Rebar.ColumnTeichaku.D(1))),
@@ -100,7 +100,7 @@ Namespace GarroLor
                     .Number = CInt(Val(JobData.BuildSettings.Rebar.ColumnTeichaku.Cir))
                 },
                 .Top = New FileFormat.CCCHAIxStructure.TEKTEICHAKUxStructure.TEKTEICHAKUxStructureTB With {
-                    .Kind3 = JobData.BuildSettings.Rebar.ColumnTeichaku.MinKei,
+                    .Kind = JobData.BuildSettings.Rebar.ColumnTeichaku.MinKei,
                     .UpFirst = CInt(Val(JobData.BuildSettings.Rebar.ColumnTeichaku.U(1))),
                     .UpSecond = CInt(Val(JobData.BuildSettings.Rebar.ColumnTeichaku.U(2))),
                     .DownFirst = CInt(Val(JobData.BuildSettings.Rebar.ColumnTeichaku.D(1))),
@@ -152,10 +152,10 @@ Namespace GarroLor
                     upperFloor = nodeZ + 1
                     lowerFloor = nodeZ
                 End If
-                ' FCCHAI anchorage is forced to Kind3 41 with all counts 0. This passes the 0/1
+                ' FCCHAI anchorage is forced to Kind 41 with all counts 0. This passes the 0/1
                 ' check below, so the defaults never replace it, and every anchor lookup for this
                 ' kind returns 0.
-                FileFormat.ColumnCoreHatch.Teichaku.Bottom.Kind3 = 41
+                FileFormat.ColumnCoreHatch.Teichaku.Bottom.Kind = 41
                 FileFormat.ColumnCoreHatch.Teichaku.Bottom.Number = 0
                 FileFormat.ColumnCoreHatch.Teichaku.Bottom.DownFirst = 0
                 FileFormat.ColumnCoreHatch.Teichaku.Bottom.DownSecond = 0
@@ -166,7 +166,7 @@ Namespace GarroLor
                 FileFormat.ColumnCoreHatch.Teichaku.Bottom.RightFirst = 0
                 FileFormat.ColumnCoreHatch.Teichaku.Bottom.RightSecond = 0
 
-                FileFormat.ColumnCoreHatch.Teichaku.Top.Kind3 = 41
+                FileFormat.ColumnCoreHatch.Teichaku.Top.Kind = 41
                 FileFormat.ColumnCoreHatch.Teichaku.Top.Number = 0
                 FileFormat.ColumnCoreHatch.Teichaku.Top.DownFirst = 0
                 FileFormat.ColumnCoreHatch.Teichaku.Top.DownSecond = 0
@@ -258,11 +258,11 @@ Namespace GarroLor
             If hoopBarSize = 0 Then hoopBarSize = 13
             hoopBarSize = Detail3D.ToLargerBarSize(hoopBarSize)
 
-            ' Both Top and Bottom Kind3 must be one of the listed values, and every count field
+            ' Both Top and Bottom Kind must be one of the listed values, and every count field
             ' must be 0 or 1. If either side fails, both sides are replaced by the defaults
             ' together.
             teichakuSet = False
-            Select Case FileFormat.ColumnCoreHatch.Teichaku.Top.Kind3
+            Select Case FileFormat.ColumnCoreHatch.Teichaku.Top.Kind
                 Case 10, 13, 16, 19, 22, 25, 29, 32, 35, 38, 41
                     If (FileFormat.ColumnCoreHatch.Teichaku.Top.Number = 0 Or FileFormat.ColumnCoreHatch.Teichaku.Top.Number = 1) AndAlso
                         (FileFormat.ColumnCoreHatch.Teichaku.Top.UpFirst = 0 Or FileFormat.ColumnCoreHatch.Teichaku.Top.UpFirst = 1) AndAlso
@@ -273,7 +273,7 @@ Namespace GarroLor
                         (FileFormat.ColumnCoreHatch.Teichaku.Top.LeftSecond = 0 Or FileFormat.ColumnCoreHatch.Teichaku.Top.LeftSecond = 1) AndAlso
                         (FileFormat.ColumnCoreHatch.Teichaku.Top.RightFirst = 0 Or FileFormat.ColumnCoreHatch.Teichaku.Top.RightFirst = 1) AndAlso
                         (FileFormat.ColumnCoreHatch.Teichaku.Top.RightSecond = 0 Or FileFormat.ColumnCoreHatch.Teichaku.Top.RightSecond = 1) Then
-                        Select Case FileFormat.ColumnCoreHatch.Teichaku.Bottom.Kind3
+                        Select Case FileFormat.ColumnCoreHatch.Teichaku.Bottom.Kind
                             Case 10, 13, 16, 19, 22, 25, 29, 32, 35, 38, 41
                                 If (FileFormat.ColumnCoreHatch.Teichaku.Bottom.Number = 0 Or FileFormat.ColumnCoreHatch.Teichaku.Bottom.Number = 1) AndAlso
                                     (FileFormat.ColumnCoreHatch.Teichaku.Bottom.UpFirst = 0 Or FileFormat.ColumnCoreHatch.Teichaku.Bottom.UpFirst = 1) AndAlso
@@ -291,7 +291,7 @@ Namespace GarroLor
             End Select
 
             If teichakuSet = False Then
-                FileFormat.ColumnCoreHatch.Teichaku.Top.Kind3 = defaultAnchorage.Top.Kind3
+                FileFormat.ColumnCoreHatch.Teichaku.Top.Kind = defaultAnchorage.Top.Kind
                 FileFormat.ColumnCoreHatch.Teichaku.Top.Number = defaultAnchorage.Top.Number
                 FileFormat.ColumnCoreHatch.Teichaku.Top.UpFirst = defaultAnchorage.Top.UpFirst
                 FileFormat.ColumnCoreHatch.Teichaku.Top.UpSecond = defaultAnchorage.Top.UpSecond
@@ -301,7 +301,7 @@ Namespace GarroLor
                 FileFormat.ColumnCoreHatch.Teichaku.Top.LeftSecond = defaultAnchorage.Top.LeftSecond
                 FileFormat.ColumnCoreHatch.Teichaku.Top.RightFirst = defaultAnchorage.Top.RightFirst
                 FileFormat.ColumnCoreHatch.Teichaku.Top.RightSecond = defaultAnchorage.Top.RightSecond
-                FileFormat.ColumnCoreHatch.Teichaku.Bottom.Kind3 = defaultAnchorage.Bottom.Kind3
+                FileFormat.ColumnCoreHatch.Teichaku.Bottom.Kind = defaultAnchorage.Bottom.Kind
                 FileFormat.ColumnCoreHatch.Teichaku.Bottom.Number = defaultAnchorage.Bottom.Number
                 FileFormat.ColumnCoreHatch.Teichaku.Bottom.UpFirst = defaultAnchorage.Bottom.UpFirst
                 FileFormat.ColumnCoreHatch.Teichaku.Bottom.UpSecond = defaultAnchorage.Bottom.UpSecond
@@ -1052,11 +1052,11 @@ Namespace GarroLor
                                 flagTens = ((danFlag - flagHundreds) \ 10) * 10
                                 flagOnes = danFlag - flagHundreds - flagTens
                                 anchorValue = 0
-                                ' A bar whose numeric Kei is below Kind3 gets no anchorage, and
+                                ' A bar whose numeric Kei is below Kind gets no anchorage, and
                                 ' neither does a bar with ones digit 8 or 9. Val reads only
                                 ' leading digits, so a Kei that does not start with a digit reads
-                                ' as 0 and is always below Kind3.
-                                If CInt(Val(barKei)) < FileFormat.ColumnCoreHatch.Teichaku.Bottom.Kind3 Then
+                                ' as 0 and is always below Kind.
+                                If CInt(Val(barKei)) < FileFormat.ColumnCoreHatch.Teichaku.Bottom.Kind Then
                                     anchorValue = 0
                                 ElseIf flagOnes = 8 Or flagOnes = 9 Then
                                     anchorValue = 0
@@ -1819,7 +1819,7 @@ Namespace GarroLor
                         flagTens = ((danFlag - flagHundreds) \ 10) * 10
                         flagOnes = danFlag - flagHundreds - flagTens
                         anchorValue = 0
-                        If CInt(Val(barKei)) < FileFormat.ColumnCoreHatch.Teichaku.Top.Kind3 Then
+                        If CInt(Val(barKei)) < FileFormat.ColumnCoreHatch.Teichaku.Top.Kind Then
                             anchorValue = 0
                         ElseIf flagOnes = 8 Or flagOnes = 9 Then
                             anchorValue = 0
@@ -1929,7 +1929,7 @@ Namespace GarroLor
                         flagTens = ((danFlag - flagHundreds) \ 10) * 10
                         flagOnes = danFlag - flagHundreds - flagTens
                         topAnchorValue = 0
-                        If CInt(Val(barKei)) < FileFormat.ColumnCoreHatch.Teichaku.Top.Kind3 Then
+                        If CInt(Val(barKei)) < FileFormat.ColumnCoreHatch.Teichaku.Top.Kind Then
                             topAnchorValue = 0
                         ElseIf flagOnes = 8 Or flagOnes = 9 Then
                             topAnchorValue = 0

@@ -932,7 +932,7 @@ Partial Public Class DetailColumn
                         ' Bars smaller than Teichaku.Top.KEI, and flags ending in 8 or 9, always
                         ' get a bent hook instead of a plate. The settings read here are whatever
                         ' core hatch was last loaded into FileFormat.ColumnCoreHatch.
-                        If CTeityaku(k).Tkei < FileFormat.ColumnCoreHatch.Teichaku.Top.Kind3 Then
+                        If CTeityaku(k).Tkei < FileFormat.ColumnCoreHatch.Teichaku.Top.Kind Then
                             teichakuKind = 0
                         ElseIf ones = 8 OrElse ones = 9 Then
                             teichakuKind = 0

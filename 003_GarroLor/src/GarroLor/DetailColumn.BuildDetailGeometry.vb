@@ -532,9 +532,9 @@ Partial Public Class DetailColumn
 
             ' Index 0 is left at its default. Entries 1-3 all get the same DX by DY.
             _detailResult.Danm = New FileFormat.Detail3DArrayxStructure.Detail3DArrayxDanm(3) {}
-            _detailResult.Danm(1) = New FileFormat.Detail3DArrayxStructure.Detail3DArrayxDanm With {.Width3 = FileFormat.ColumnCoreSettings.DX, .Depth = FileFormat.ColumnCoreSettings.DY}
-            _detailResult.Danm(2) = New FileFormat.Detail3DArrayxStructure.Detail3DArrayxDanm With {.Width3 = FileFormat.ColumnCoreSettings.DX, .Depth = FileFormat.ColumnCoreSettings.DY}
-            _detailResult.Danm(3) = New FileFormat.Detail3DArrayxStructure.Detail3DArrayxDanm With {.Width3 = FileFormat.ColumnCoreSettings.DX, .Depth = FileFormat.ColumnCoreSettings.DY}
+            _detailResult.Danm(1) = New FileFormat.Detail3DArrayxStructure.Detail3DArrayxDanm With {.Width = FileFormat.ColumnCoreSettings.DX, .Depth = FileFormat.ColumnCoreSettings.DY}
+            _detailResult.Danm(2) = New FileFormat.Detail3DArrayxStructure.Detail3DArrayxDanm With {.Width = FileFormat.ColumnCoreSettings.DX, .Depth = FileFormat.ColumnCoreSettings.DY}
+            _detailResult.Danm(3) = New FileFormat.Detail3DArrayxStructure.Detail3DArrayxDanm With {.Width = FileFormat.ColumnCoreSettings.DX, .Depth = FileFormat.ColumnCoreSettings.DY}
 
             ' CInt rounds half to even, so a cover of 32.5 becomes 32.
             _detailResult.Margin.Top = CInt(_hoop)
@@ -1017,12 +1017,12 @@ Partial Public Class DetailColumn
                         _detailResult.HoopStps(hoopNo).Kei = barSize
                         ' Gives the counts as one number. Example: XNUM 2 and YNUM 3 give "0203",
                         ' which becomes 203.
-                        _detailResult.HoopStps(hoopNo).Type2 = CInt(Format$(FileFormat.ColumnCoreSettings.BHOOP.XNUM, "00") & Format$(FileFormat.ColumnCoreSettings.BHOOP.YNUM, "00"))
+                        _detailResult.HoopStps(hoopNo).Type = CInt(Format$(FileFormat.ColumnCoreSettings.BHOOP.XNUM, "00") & Format$(FileFormat.ColumnCoreSettings.BHOOP.YNUM, "00"))
                         ' Compares TYPS without removing spaces, so "S " gives 0. The type text
                         ' above does remove spaces.
                         _detailResult.HoopStps(hoopNo).SpFlag = CInt(IIf(FileFormat.ColumnCoreSettings.BHOOP.TYPS = "S", 1, 0))
                         ' CInt rounds half to even, so a pitch of 102.5 becomes 102.
-                        _detailResult.HoopStps(hoopNo).Pitch4 = CInt(FileFormat.ColumnCoreSettings.BHOOP.PIT)
+                        _detailResult.HoopStps(hoopNo).Pitch = CInt(FileFormat.ColumnCoreSettings.BHOOP.PIT)
                         dist = Math.Sqrt((endX - startX) ^ 2 + (endY - startY) ^ 2 + (endZ - startZ) ^ 2) / 2
                         ' The length uses the box levels as its Z ends. Above DefaultColumnHeight,
                         ' both ends are moved inward along the axis by _originOffset: the low
@@ -1111,9 +1111,9 @@ Partial Public Class DetailColumn
                             _detailResult.HoopStps(hoopNo2).HoopStpKind = 0
                             _detailResult.HoopStps(hoopNo2).TekMark = barMark
                             _detailResult.HoopStps(hoopNo2).Kei = barSize
-                            _detailResult.HoopStps(hoopNo2).Type2 = CInt(Format$(FileFormat.ColumnCoreSettings.BHOOP.XNUM, "00") & Format$(FileFormat.ColumnCoreSettings.BHOOP.YNUM, "00"))
+                            _detailResult.HoopStps(hoopNo2).Type = CInt(Format$(FileFormat.ColumnCoreSettings.BHOOP.XNUM, "00") & Format$(FileFormat.ColumnCoreSettings.BHOOP.YNUM, "00"))
                             _detailResult.HoopStps(hoopNo2).SpFlag = CInt(IIf(FileFormat.ColumnCoreSettings.BHOOP.TYPS = "S", 1, 0))
-                            _detailResult.HoopStps(hoopNo2).Pitch4 = CInt(FileFormat.ColumnCoreSettings.BHOOP.PIT)
+                            _detailResult.HoopStps(hoopNo2).Pitch = CInt(FileFormat.ColumnCoreSettings.BHOOP.PIT)
                             ' The moved ends feed work and planeD here, and lowerX/Y/Z and
                             ' upperX/Y/Z are then turned into the local coordinates of the moved
                             ' low and high points.

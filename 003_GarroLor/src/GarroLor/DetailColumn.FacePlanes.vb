@@ -239,7 +239,7 @@ Partial Public Class DetailColumn
 
         ' Entries start at 1 and the first GID match wins. A return of 0 means not found.
         For GCounter As Integer = 1 To UBound(GGhai)
-            If EdaNo = GGhai(GCounter).GroupId6 Then
+            If EdaNo = GGhai(GCounter).GroupId Then
                 EdaYesNo = GCounter
                 Return EdaYesNo
             End If

@@ -815,7 +815,7 @@ Partial Public Class DetailColumn
                     End With
                 Case 13
                     ' Typ is read as two 2-digit numbers followed by an optional S in fifth place:
-                    ' "0312S" gives Type2 312 and SpFlag 1. A non-empty Typ shorter than 4
+                    ' "0312S" gives Type 312 and SpFlag 1. A non-empty Typ shorter than 4
                     ' characters, or non-digits, throws. An empty Typ leaves typeHigh, typeLow and
                     ' spMark at the previous kind-13 element's values, or 0 for the first.
                     If elements(gi_waribasyo_sn).Typ <> "" Then
@@ -841,12 +841,12 @@ Partial Public Class DetailColumn
                             .Panels(.PanelN) = New FileFormat.Detail3DHoopStpxStructure With {
                                 .BzType = bzKind,
                                 .HoopStpKind = 1,
-                                .Pitch4 = elements(gi_waribasyo_sn).PIT,
+                                .Pitch = elements(gi_waribasyo_sn).PIT,
                                 .Num = elements(gi_waribasyo_sn).HNum,
                                 .Kei = elements(gi_waribasyo_sn).Thickness.ToString,
                                 .TekMark = elements(gi_waribasyo_sn).TekMark,
                                 .SpFlag = spMark,
-                                .Type2 = typeHigh * 100 + typeLow
+                                .Type = typeHigh * 100 + typeLow
                             }
                             ' Mate is only set when given; otherwise the panel keeps the structure
                             ' default.
@@ -874,12 +874,12 @@ Partial Public Class DetailColumn
                             .Panels(.PanelN) = New FileFormat.Detail3DHoopStpxStructure With {
                                 .BzType = bzKind,
                                 .HoopStpKind = 1,
-                                .Pitch4 = elements(gi_waribasyo_sn).PIT,
+                                .Pitch = elements(gi_waribasyo_sn).PIT,
                                 .Num = elements(gi_waribasyo_sn).HNum,
                                 .Kei = elements(gi_waribasyo_sn).Thickness.ToString,
                                 .TekMark = elements(gi_waribasyo_sn).TekMark,
                                 .SpFlag = spMark,
-                                .Type2 = typeHigh * 100 + typeLow
+                                .Type = typeHigh * 100 + typeLow
                             }
                             If elements(gi_waribasyo_sn).Mate <> "" Then .Panels(.PanelN).Mate = elements(gi_waribasyo_sn).Mate
 

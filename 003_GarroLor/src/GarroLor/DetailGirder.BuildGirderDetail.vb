@@ -670,15 +670,15 @@ Partial Public Class DetailGirder
 			ReDim DetailTemplate.Danm(3)
 
 			DetailTemplate.Danm(1) = New Detail3DArrayxStructure.Detail3DArrayxDanm
-			DetailTemplate.Danm(1).Width3 = GirderGroupSettings.LeftBottomWidth
+			DetailTemplate.Danm(1).Width = GirderGroupSettings.LeftBottomWidth
 			DetailTemplate.Danm(1).Depth = GirderGroupSettings.LeftDeckDepth
 
 			DetailTemplate.Danm(2) = New Detail3DArrayxStructure.Detail3DArrayxDanm
-			DetailTemplate.Danm(2).Width3 = GirderGroupSettings.CenterBottomWidth
+			DetailTemplate.Danm(2).Width = GirderGroupSettings.CenterBottomWidth
 			DetailTemplate.Danm(2).Depth = GirderGroupSettings.CenterDeckDepth
 
 			DetailTemplate.Danm(3) = New Detail3DArrayxStructure.Detail3DArrayxDanm
-			DetailTemplate.Danm(3).Width3 = GirderGroupSettings.RightBottomWidth
+			DetailTemplate.Danm(3).Width = GirderGroupSettings.RightBottomWidth
 			DetailTemplate.Danm(3).Depth = GirderGroupSettings.RightDeckDepth
 
 
@@ -1251,11 +1251,11 @@ Partial Public Class DetailGirder
 								DetailTemplate.HoopStps(NoOfHoopStp).TekMark = SubB
 								DetailTemplate.HoopStps(NoOfHoopStp).Kei = TekMrk
 
-								DetailTemplate.HoopStps(NoOfHoopStp).Type2 = CurHoTypNum
+								DetailTemplate.HoopStps(NoOfHoopStp).Type = CurHoTypNum
 
 								' SpFlag is 1 only when TYPS, with spaces removed, is exactly "S".
 								DetailTemplate.HoopStps(NoOfHoopStp).SpFlag = IIf(CurHoTyp = "S", 1, 0)
-								DetailTemplate.HoopStps(NoOfHoopStp).Pitch4 = CurHoCPit
+								DetailTemplate.HoopStps(NoOfHoopStp).Pitch = CurHoCPit
 								DetailTemplate.HoopStps(NoOfHoopStp).BzType = SBZ
 								DetailTemplate.HoopStps(NoOfHoopStp).Num = SBZNUM
 

@@ -217,7 +217,7 @@ Partial Public Class FileFormat
     ''' The Top and Bottom pairs in YoriRC and OffsetRC follow the same split.
     ''' </summary>
     <Serializable()> Public Class CCCHAIxStructure
-        Public GroupId3 As Integer = 0
+        Public GroupId As Integer = 0
         Public TNodeID As Integer = 0
         Public BNodeID As Integer = 0
         Public X As Integer = 0
@@ -304,7 +304,7 @@ Partial Public Class FileFormat
             Public Top As New TEKTEICHAKUxStructureTB
             Public Bottom As New TEKTEICHAKUxStructureTB
             <Serializable()> Public Class TEKTEICHAKUxStructureTB
-                Public Kind3 As Integer = 0
+                Public Kind As Integer = 0
                 Public Number As Integer = 0
                 Public UpFirst As Integer = 0
                 Public UpSecond As Integer = 0
@@ -418,7 +418,7 @@ Partial Public Class FileFormat
 
     '基礎梁 ver.3.0対応
     <Serializable()> Partial Public Class GGGHAIxStructure
-        Public GroupId6 As Integer = 0
+        Public GroupId As Integer = 0
         ''' <summary>
         ''' Spans a start node and an end node. The Start and End pairs in OutIn, RcSlope, OffsetRC,
         ''' Cutoff and SUIHEIS follow the same split.

@@ -250,27 +250,27 @@ Partial Public Class FileFormat
         Public BlockDistance As Double
         Public Thickness1 As Double
         Public Thickness2 As Double
-        Public Pitch6 As Double
+        Public Pitch As Double
 
         Public ActiveFlag As Integer  '有効・無効フラグ
 
         <Serializable()> _
         Public Class SBBSGSTAxSHAPE
             Public Label As String         '部材記号
-            Public Height10 As Double
-            Public Width7 As Double
+            Public Height As Double
+            Public Width As Double
             Public WebThickness As Double
             Public FlangeThickness As Double
-            Public Radius5 As Double
+            Public Radius As Double
             Public Multiplier As Integer
 
             Public Sub New()
                 Label = ""
-                Height10 = 0.0
-                Width7 = 0.0
+                Height = 0.0
+                Width = 0.0
                 WebThickness = 0.0
                 FlangeThickness = 0.0
-                Radius5 = 0.0
+                Radius = 0.0
                 Multiplier = 0
             End Sub
         End Class
@@ -299,7 +299,7 @@ Partial Public Class FileFormat
             BlockDistance = 0.0
             Thickness1 = 0.0
             Thickness2 = 0.0
-            Pitch6 = 0.0
+            Pitch = 0.0
 
             ActiveFlag = 0        '有効・無効フラグ
         End Sub
@@ -708,7 +708,7 @@ Partial Public Class FileFormat
             Public Sigu As SiguxStructure
             Public Angle As Double
             Public Stretch As StretchxStructure
-            Public Shape3 As Integer              ' 形状フラグ    0:引数なし、1:ハッチング(直線)
+            Public Shape As Integer              ' 形状フラグ    0:引数なし、1:ハッチング(直線)
             Public GroupId As Integer             ' 2017.09 新規追加
 
             Public Sub New()
@@ -729,7 +729,7 @@ Partial Public Class FileFormat
                 Angle = 0.0
                 Stretch = New StretchxStructure
                 GroupId = 0
-                Shape3 = 0
+                Shape = 0
             End Sub
         End Class
 
@@ -817,7 +817,7 @@ Partial Public Class FileFormat
         ''' </summary>
         Public Rate As Double             ' アタマ、足　割合
         Public Multiplier As Double              ' ダブルの場合の倍率
-        Public Pitch8 As Double              ' ダブルの場合のピッチ
+        Public Pitch As Double              ' ダブルの場合のピッチ
         Public KeiFlag As Integer         ' ダブルの場合の径 0:自動  1:手入力
         Public Label As String              ' ダブルの場合の径
         Public NumX As Integer            ' フープの数 1 or 2 or 3
@@ -840,7 +840,7 @@ Partial Public Class FileFormat
         Public Sub New()
             Rate = 0.3
             Multiplier = 1.5
-            Pitch8 = 150
+            Pitch = 150
             KeiFlag = 0
             Label = "D10"
             NumX = 2

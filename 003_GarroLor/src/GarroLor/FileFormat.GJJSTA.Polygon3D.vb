@@ -562,12 +562,12 @@ Partial Public Class FileFormat
             ''' H 
             ''' </summary>
             ''' <remarks></remarks>
-            Public Height9 As Double = 0.0
+            Public Height As Double = 0.0
             ''' <summary>
             ''' B  
             ''' </summary>
             ''' <remarks></remarks>
-            Public Width6 As Double = 0.0
+            Public Width As Double = 0.0
             ''' <summary>
             ''' tw  
             ''' </summary>
@@ -1511,7 +1511,7 @@ Partial Public Class FileFormat
         ''' 寸法を描く方向(BzType>5:未使用)
         ''' </summary>
         ''' <remarks></remarks>
-        Public Height5 As Integer = 0
+        Public Height As Integer = 0
         ''' <summary>
         ''' 単品の寸法タイプ(BzType>5:未使用)
         ''' </summary>
@@ -1644,7 +1644,7 @@ Partial Public Class FileFormat
             ''' <summary>
             ''' 寸法作成距離
             ''' </summary>
-            Public Width3 As Double = 0 '! 寸法作成距離
+            Public Width As Double = 0 '! 寸法作成距離
             ''' <summary>
             ''' 寸法テキスト
             ''' </summary>
@@ -1693,11 +1693,11 @@ Partial Public Class FileFormat
         ''' <summary>
         ''' タイプ 0:三角ベース/1:三角立材
         ''' </summary>
-        Public Type2 As Integer = 0
+        Public Type As Integer = 0
         ''' <summary>
         ''' 連結部ピッチ
         ''' </summary>
-        Public Pitch4 As Integer = 0
+        Public Pitch As Integer = 0
         ''' <summary>
         ''' 幅本数
         ''' </summary>

@@ -672,7 +672,7 @@ Partial Public Class FileFormat
 
         Public Designation As Double '*設定値=0,
         Public R1 As Double '*設定値=0,
-        Public Width8 As Double '*設定値=0,
+        Public Width As Double '*設定値=0,
         Public C As Double '*設定値=0,
         Public Thickness As Double '*設定値=0,
         Public SL As Double '*設定値=0,
@@ -683,7 +683,7 @@ Partial Public Class FileFormat
         Public Sub New()
             Designation = 0
             R1 = 0
-            Width8 = 0
+            Width = 0
             C = 0
             Thickness = 0
             SL = 0

@@ -130,7 +130,7 @@ Partial Public Class FileFormat
         ''' Renaming or moving a field or nested class changes the serialized form that the Clone
         ''' methods in this file go through.
         ''' </summary>
-        Public GroupId11 As Integer '配置ID
+        Public GroupId As Integer '配置ID
         Public BuildingId As Integer '部位
         Public BHID As Integer
         Public THID As Integer
@@ -150,7 +150,7 @@ Partial Public Class FileFormat
         ''' element 0 before reading its members.
         ''' </summary>
         Public Sub New()
-            GroupId11 = 0 : BHID = 0 : THID = 0 : WFugo = ""
+            GroupId = 0 : BHID = 0 : THID = 0 : WFugo = ""
             Open = New WWKHAIxStructure(0) {}
             Corner = 0
             Point = New WWWPOINTxStructure(0) {}
@@ -167,7 +167,7 @@ Partial Public Class FileFormat
         ''' gives 5 points. With ncorner = -1 the array is empty and the loop does not run.
         ''' </summary>
         Public Sub New(ByVal ncorner As Integer)
-            GroupId11 = 0 : BHID = 0 : THID = 0
+            GroupId = 0 : BHID = 0 : THID = 0
             ' Open still gets a single slot holding Nothing here. Only the Point entries are
             ' created.
             Open = New WWKHAIxStructure(0) {}
@@ -307,27 +307,27 @@ Partial Public Class FileFormat
     ''' single opening and its three rebar sets.
     ''' </summary>
     <Serializable()> Public Class WWKHAIxStructure
-        Public GroupId10 As Integer  '通り芯ID
+        Public GroupId As Integer  '通り芯ID
         Public WallID As Integer '壁心線ID
         Public Fugo As String
-        Public Type4 As String
+        Public Type As String
         Public Category As Integer
         Public StartX As Double
         Public StartY As Double
         Public StartXMode As String
         Public StartYMode As String
-        Public Width9 As Double
-        Public Height11 As Double
+        Public Width As Double
+        Public Height As Double
         Public OpenTTEK As WWWHAIxOPENTEK
         Public OpenYTEK As WWWHAIxOPENTEK
         Public OpenNTEK As WWWHAIxOPENTEK
         Public GUID As String
 
         Public Sub New()
-            GroupId10 = 0 : WallID = 0 : Fugo = "" : Type4 = "" : Category = 0
+            GroupId = 0 : WallID = 0 : Fugo = "" : Type = "" : Category = 0
             StartX = 0 : StartY = 0
             ' Both start modes default to "J", while the other text fields start as empty strings.
-            StartXMode = "J" : StartYMode = "J" : Width9 = 0 : Height11 = 0
+            StartXMode = "J" : StartYMode = "J" : Width = 0 : Height = 0
             ' Each of the three opening rebar sets gets its own instance, so editing one leaves
             ' the others unchanged.
             OpenTTEK = New WWWHAIxOPENTEK : OpenYTEK = New WWWHAIxOPENTEK
@@ -361,7 +361,7 @@ Partial Public Class FileFormat
 ' *******************************************
 
     <Serializable()> Public Class XWTHAIxStructure
-        Public GroupId13 As Integer
+        Public GroupId As Integer
         Public BuildingId As Integer '部位
         Public BHID As Integer
         Public THID As Integer
@@ -375,7 +375,7 @@ Partial Public Class FileFormat
         Public GUID As String
 
         Public Sub New()
-            GroupId13 = 0 : BHID = 0 : THID = 0 : WFugo = ""
+            GroupId = 0 : BHID = 0 : THID = 0 : WFugo = ""
             Open = New XWKHAIxStructure(0) {}
             Corner = 0
             Point = New XWWPOINTxStructure(0) {}
@@ -390,7 +390,7 @@ Partial Public Class FileFormat
         ''' assign Open before indexing it or reading its length.
         ''' </summary>
         Public Sub New(ByVal ncorner As Integer)
-            GroupId13 = 0 : BHID = 0 : THID = 0 : Corner = ncorner
+            GroupId = 0 : BHID = 0 : THID = 0 : Corner = ncorner
             ' As in the other wall record, Point gets ncorner + 1 entries. For example, ncorner =
             ' 3 gives indices 0 to 3, each holding a new point.
             ReDim Point(Corner)
@@ -479,26 +479,26 @@ Partial Public Class FileFormat
     ''' WWKHAIxStructure, but the two types are not interchangeable.
     ''' </summary>
     <Serializable()> Public Class XWKHAIxStructure
-        Public GroupId12 As Integer  '通り芯ID
+        Public GroupId As Integer  '通り芯ID
         Public WallID As Integer '壁心線ID
         Public Fugo As String
-        Public Type5 As String
+        Public Type As String
         Public Category As Integer
         Public StartX As Double
         Public StartY As Double
         Public StartXMode As String
         Public StartYMode As String
-        Public Width10 As Double
-        Public Height12 As Double
+        Public Width As Double
+        Public Height As Double
         Public OpenTTEK As XWWHAIxOPENTEK
         Public OpenYTEK As XWWHAIxOPENTEK
         Public OpenNTEK As XWWHAIxOPENTEK
         Public GUID As String
 
         Public Sub New()
-            GroupId12 = 0 : WallID = 0 : Fugo = "" : Type5 = "" : Category = 0
+            GroupId = 0 : WallID = 0 : Fugo = "" : Type = "" : Category = 0
             StartX = 0 : StartY = 0
-            StartXMode = "J" : StartYMode = "J" : Width10 = 0 : Height12 = 0
+            StartXMode = "J" : StartYMode = "J" : Width = 0 : Height = 0
             OpenTTEK = New XWWHAIxOPENTEK : OpenYTEK = New XWWHAIxOPENTEK
             OpenNTEK = New XWWHAIxOPENTEK : GUID = ""
         End Sub
@@ -535,7 +535,7 @@ Partial Public Class FileFormat
         Public EndFloor As Integer
         Public Fugo As String
         Public Kind As Integer
-        Public Shape2 As Integer
+        Public Shape As Integer
         Public GroupID As Integer
         Public Offset As OFFSETxStructure
         Public Attribute As ATTxStructure
@@ -558,7 +558,7 @@ Partial Public Class FileFormat
             FugoPos = New FUGOPOSxStructure : GUID = ""
             ' Both ends start at 1, which the field comments read as manual rather than automatic.
             AutoFlagS = 1 : AutoFlagE = 1
-            Kind = 0 : Shape2 = 0
+            Kind = 0 : Shape = 0
         End Sub
 
         Public Function Clone() As BRATHAIxStructure

@@ -455,7 +455,7 @@ Partial Public Class FileFormat
         Public Kai2 As Integer      '終了ＫＥＩＩＤ	
         Public CenterX As Double         '円中心座標X(m)
         Public CenterY As Double         '円中心座標Y(m)
-        Public Radius4 As Double          '半径	
+        Public Radius As Double          '半径	
         Public SAngle As Double     '開始角度(x軸から測る)	
         Public EAngle As Double      '終了角度(x軸から測る)	
         Public ActiveFlag As Integer '各階にするか否か 0=しない/1=する/10=自動判定	
@@ -470,7 +470,7 @@ Partial Public Class FileFormat
             Kai2 = 0
             CenterX = 0
             CenterY = 0
-            Radius4 = 0
+            Radius = 0
             SAngle = 0
             EAngle = 0
         End Sub

@@ -28,8 +28,8 @@ Partial Public Class JobData
                                 .Fugo = GGGSTA(i).Fugo,
                                 .Shape = New GJJSTAxStructure.ShapexStructure With {
                                     .SectionName = GGGSTA(i).CShape.KEI,
-                                    .Height9 = GGGSTA(i).CShape.HH,
-                                    .Width6 = GGGSTA(i).CShape.BB,
+                                    .Height = GGGSTA(i).CShape.HH,
+                                    .Width = GGGSTA(i).CShape.BB,
                                     .FlangeThickness = GGGSTA(i).CShape.TF,
                                     .WebThickness = GGGSTA(i).CShape.TW,
                                     .RR = GGGSTA(i).CShape.RR,

@@ -1044,7 +1044,7 @@ Partial Public Class Poly3D
                     NodeGrid(Index1, Index2, Index3).NodeID = AllData.CChai(i).BNodeID
                     NodeGrid(Index1, Index2, Index3).HaiIndex = i
                     NodeGrid(Index1, Index2, Index3).HaiFile = "CCCHAI"
-                    NodeGrid(Index1, Index2, Index3).HaiRec = AllData.CChai(i).GroupId3
+                    NodeGrid(Index1, Index2, Index3).HaiRec = AllData.CChai(i).GroupId
                     NodeGrid(Index1, Index2, Index3).Fugo = AllData.CChai(i).Fugo
                     NodeGrid(Index1, Index2, Index3).Xpos = PolyNodes(AllData.CChai(i).BNodeID).Node.PosiX
                     NodeGrid(Index1, Index2, Index3).Ypos = PolyNodes(AllData.CChai(i).BNodeID).Node.PosiY
@@ -1057,7 +1057,7 @@ Partial Public Class Poly3D
                     NodeGrid(Index1End, Index2End, Index3End).NodeID = AllData.CChai(i).TNodeID
                     NodeGrid(Index1End, Index2End, Index3End).HaiIndex = i
                     NodeGrid(Index1End, Index2End, Index3End).HaiFile = "CCCHAI"
-                    NodeGrid(Index1End, Index2End, Index3End).HaiRec = AllData.CChai(i).GroupId3
+                    NodeGrid(Index1End, Index2End, Index3End).HaiRec = AllData.CChai(i).GroupId
                     NodeGrid(Index1End, Index2End, Index3End).Fugo = AllData.CChai(i).Fugo
                     NodeGrid(Index1End, Index2End, Index3End).Xpos = PolyNodes(AllData.CChai(i).TNodeID).Node.PosiX
                     NodeGrid(Index1End, Index2End, Index3End).Ypos = PolyNodes(AllData.CChai(i).TNodeID).Node.PosiY
@@ -1089,7 +1089,7 @@ Partial Public Class Poly3D
                             NodeGrid(l, m, n).NodeID = AllData.CChai(i).BNodeID
                             NodeGrid(l, m, n).HaiIndex = i
                             NodeGrid(l, m, n).HaiFile = "CCCHAI"
-                            NodeGrid(l, m, n).HaiRec = AllData.CChai(i).GroupId3
+                            NodeGrid(l, m, n).HaiRec = AllData.CChai(i).GroupId
                             NodeGrid(l, m, n).Fugo = AllData.CChai(i).Fugo
                             NodeGrid(l, m, n).Xpos = PolyNodes(AllData.CChai(i).BNodeID).Node.PosiX
                             NodeGrid(l, m, n).Ypos = PolyNodes(AllData.CChai(i).BNodeID).Node.PosiY
@@ -1145,7 +1145,7 @@ Partial Public Class Poly3D
                                 GirderGrid(mm, s, nn, ss).NodeID = TmpNode.Node.ID
                                 GirderGrid(mm, s, nn, ss).HaiIndex = i
                                 GirderGrid(mm, s, nn, ss).HaiFile = "GGGHAI"
-                                GirderGrid(mm, s, nn, ss).HaiRec = AllData.GGhai(i).GroupId6
+                                GirderGrid(mm, s, nn, ss).HaiRec = AllData.GGhai(i).GroupId
                                 GirderGrid(mm, s, nn, ss).Fugo = AllData.GGhai(i).Fugo
                                 GirderGrid(mm, s, nn, ss).Xpos = TmpNode.Node.PosiX
                                 GirderGrid(mm, s, nn, ss).Ypos = TmpNode.Node.PosiY
@@ -1180,7 +1180,7 @@ Partial Public Class Poly3D
                                 GirderGrid(s, mm, nn, ss).NodeID = TmpNode.Node.ID
                                 GirderGrid(s, mm, nn, ss).HaiIndex = i
                                 GirderGrid(s, mm, nn, ss).HaiFile = "GGGHAI"
-                                GirderGrid(s, mm, nn, ss).HaiRec = AllData.GGhai(i).GroupId6
+                                GirderGrid(s, mm, nn, ss).HaiRec = AllData.GGhai(i).GroupId
                                 GirderGrid(s, mm, nn, ss).Fugo = AllData.GGhai(i).Fugo
                                 GirderGrid(s, mm, nn, ss).Xpos = TmpNode.Node.PosiX
                                 GirderGrid(s, mm, nn, ss).Ypos = TmpNode.Node.PosiY
@@ -1347,7 +1347,7 @@ Partial Public Class Poly3D
                         End If
                     Next
                     For k = 1 To UBound(CalcHaiData.CChai)
-                        If AllData.PolygonArray(i).HaiRec = CalcHaiData.CChai(k).GroupId3 Then
+                        If AllData.PolygonArray(i).HaiRec = CalcHaiData.CChai(k).GroupId Then
                             S3di = S3di + 1
                             ReDim Preserve rReturnValue(S3di)
                             rReturnValue(S3di) = AllData.PolygonArray(i).Clone
@@ -1363,7 +1363,7 @@ Partial Public Class Poly3D
                         End If
                     Next
                     For k = 1 To UBound(CalcHaiData.GGhai)
-                        If AllData.PolygonArray(i).HaiRec = CalcHaiData.GGhai(k).GroupId6 Then
+                        If AllData.PolygonArray(i).HaiRec = CalcHaiData.GGhai(k).GroupId Then
                             S3di = S3di + 1
                             ReDim Preserve rReturnValue(S3di)
                             rReturnValue(S3di) = AllData.PolygonArray(i).Clone
@@ -1374,14 +1374,14 @@ Partial Public Class Poly3D
                     ' openings match as "WWKHAI" against Open(m).GID. Every wall's Open array must
                     ' be allocated, because UBound is taken on it.
                     For k = 1 To UBound(CalcHaiData.WWhai)
-                        If AllData.PolygonArray(i).HaiFile = "WWWHAI" And AllData.PolygonArray(i).HaiRec = CalcHaiData.WWhai(k).GroupId11 Then
+                        If AllData.PolygonArray(i).HaiFile = "WWWHAI" And AllData.PolygonArray(i).HaiRec = CalcHaiData.WWhai(k).GroupId Then
                             S3di = S3di + 1
                             ReDim Preserve rReturnValue(S3di)
                             rReturnValue(S3di) = AllData.PolygonArray(i).Clone
                             GoTo NextI
                         Else
                             For m As Integer = 1 To UBound(CalcHaiData.WWhai(k).Open)
-                                If AllData.PolygonArray(i).HaiFile = "WWKHAI" And AllData.PolygonArray(i).HaiRec = CalcHaiData.WWhai(k).Open(m).GroupId10 Then
+                                If AllData.PolygonArray(i).HaiFile = "WWKHAI" And AllData.PolygonArray(i).HaiRec = CalcHaiData.WWhai(k).Open(m).GroupId Then
                                     S3di = S3di + 1
                                     ReDim Preserve rReturnValue(S3di)
                                     rReturnValue(S3di) = AllData.PolygonArray(i).Clone
@@ -1394,14 +1394,14 @@ Partial Public Class Poly3D
                     ' Misc walls use the same two-way match, as "XWWHAI" for the wall and "XWKHAI"
                     ' for its openings.
                     For k = 1 To UBound(CalcHaiData.XWhai)
-                        If AllData.PolygonArray(i).HaiFile = "XWWHAI" And AllData.PolygonArray(i).HaiRec = CalcHaiData.XWhai(k).GroupId13 Then
+                        If AllData.PolygonArray(i).HaiFile = "XWWHAI" And AllData.PolygonArray(i).HaiRec = CalcHaiData.XWhai(k).GroupId Then
                             S3di = S3di + 1
                             ReDim Preserve rReturnValue(S3di)
                             rReturnValue(S3di) = AllData.PolygonArray(i).Clone
                             GoTo NextI
                         Else
                             For m As Integer = 1 To UBound(CalcHaiData.XWhai(k).Open)
-                                If AllData.PolygonArray(i).HaiFile = "XWKHAI" And AllData.PolygonArray(i).HaiRec = CalcHaiData.XWhai(k).Open(m).GroupId12 Then
+                                If AllData.PolygonArray(i).HaiFile = "XWKHAI" And AllData.PolygonArray(i).HaiRec = CalcHaiData.XWhai(k).Open(m).GroupId Then
                                     S3di = S3di + 1
                                     ReDim Preserve rReturnValue(S3di)
                                     rReturnValue(S3di) = AllData.PolygonArray(i).Clone
@@ -1668,7 +1668,7 @@ NextI:
             Dim StaFile As String = ""
             Dim bpl As Integer = SetDataClass.SetBPLstaData(b.Z, AllData.CChai(i).Fugo, StaFile)
             With ColumnLinkGrid(b.X, b.Y, b.Z)
-                .CCCHaiGID = AllData.CChai(i).GroupId3
+                .CCCHaiGID = AllData.CChai(i).GroupId
                 .CCCStaIndex = sta
                 If StaFile = SetDataClass.StaFileBPL Then .BPltStaIndex = bpl
                 For j As Integer = 1 To UBound(JobData.CJTSTA)
@@ -1703,7 +1703,7 @@ NextI:
             ' a girder twice. GirderInfo(0) is a placeholder and is not checked.
             If Not ncc.GirderInfo Is Nothing Then
                 For j As Integer = 1 To UBound(ncc.GirderInfo)
-                    If ncc.GirderInfo(j).GGGHaiGID = CalcData.GGhai(i).GroupId6 Then
+                    If ncc.GirderInfo(j).GGGHaiGID = CalcData.GGhai(i).GroupId Then
                         GoTo NextI
                     End If
                 Next
@@ -1725,7 +1725,7 @@ NextI:
                                     ncc.GirderInfo(itemcnt) = New GirderLink
                                     ncc.GirderInfo(itemcnt).Kind = 0
                                     ncc.GirderInfo(itemcnt).SE = 1
-                                    ncc.GirderInfo(itemcnt).GGGHaiGID = CalcData.GGhai(i).GroupId6
+                                    ncc.GirderInfo(itemcnt).GGGHaiGID = CalcData.GGhai(i).GroupId
                                     ncc.GirderInfo(itemcnt).GGGStaIndex = j
                                     SetCCChai = 1
                                     ' After its first matching section a girder is finished, so a
@@ -1750,7 +1750,7 @@ NextI:
                                     ncc.GirderInfo(itemcnt) = New GirderLink
                                     ncc.GirderInfo(itemcnt).Kind = 1
                                     ncc.GirderInfo(itemcnt).SE = 1
-                                    ncc.GirderInfo(itemcnt).GGGHaiGID = CalcData.GGhai(i).GroupId6
+                                    ncc.GirderInfo(itemcnt).GGGHaiGID = CalcData.GGhai(i).GroupId
                                     ncc.GirderInfo(itemcnt).GGGStaIndex = j
                                     SetCCChai = 1
                                     GoTo NextI
@@ -1775,7 +1775,7 @@ NextI:
                                     ncc.GirderInfo(itemcnt) = New GirderLink
                                     ncc.GirderInfo(itemcnt).Kind = 0
                                     ncc.GirderInfo(itemcnt).SE = 2
-                                    ncc.GirderInfo(itemcnt).GGGHaiGID = CalcData.GGhai(i).GroupId6
+                                    ncc.GirderInfo(itemcnt).GGGHaiGID = CalcData.GGhai(i).GroupId
                                     ncc.GirderInfo(itemcnt).GGGStaIndex = j
                                     SetCCChai = 1
                                     GoTo NextI
@@ -1798,7 +1798,7 @@ NextI:
                                     ncc.GirderInfo(itemcnt) = New GirderLink
                                     ncc.GirderInfo(itemcnt).Kind = 1
                                     ncc.GirderInfo(itemcnt).SE = 2
-                                    ncc.GirderInfo(itemcnt).GGGHaiGID = CalcData.GGhai(i).GroupId6
+                                    ncc.GirderInfo(itemcnt).GGGHaiGID = CalcData.GGhai(i).GroupId
                                     ncc.GirderInfo(itemcnt).GGGStaIndex = j
                                     SetCCChai = 1
                                     ' Exit For leaves the last section loop, which then reaches
@@ -2232,7 +2232,7 @@ NextI:
         For i As Integer = 1 To UBound(CCChai)
             Dim IsFind As Boolean = False
             For j As Integer = 1 To UBound(rCCChai)
-                If rCCChai(j).GroupId3 = CCChai(i).GroupId3 Then
+                If rCCChai(j).GroupId = CCChai(i).GroupId Then
                     'すでにデータがある場合
                     rCCChai(j) = SetDataClass.SetCCChai(CCChai(i))
                     IsFind = True
@@ -2290,7 +2290,7 @@ NextI:
         For i As Integer = 1 To UBound(GGGhai)
             Dim IsFind As Boolean = False
             For j As Integer = 1 To UBound(rGGGhai)
-                If rGGGhai(j).GroupId6 = GGGhai(i).GroupId6 Then
+                If rGGGhai(j).GroupId = GGGhai(i).GroupId Then
                     'すでにデータがある場合
                     rGGGhai(j) = SetDataClass.SetGGGhai(GGGhai(i))
                     IsFind = True
@@ -2319,7 +2319,7 @@ NextI:
         For i As Integer = 1 To UBound(WWWhai)
             Dim IsFind As Boolean = False
             For j As Integer = 1 To UBound(rWWWhai)
-                If rWWWhai(j).GroupId11 = WWWhai(i).GroupId11 Then
+                If rWWWhai(j).GroupId = WWWhai(i).GroupId Then
                     'すでにデータがある場合
                     rWWWhai(j) = SetDataClass.SetWWWhai(WWWhai(i))
                     IsFind = True
@@ -2348,7 +2348,7 @@ NextI:
         For i As Integer = 1 To UBound(XWWhai)
             Dim IsFind As Boolean = False
             For j As Integer = 1 To UBound(rXWWhai)
-                If rXWWhai(j).GroupId13 = XWWhai(i).GroupId13 Then
+                If rXWWhai(j).GroupId = XWWhai(i).GroupId Then
                     'すでにデータがある場合
                     rXWWhai(j) = SetDataClass.SetXWWhai(XWWhai(i))
                     IsFind = True

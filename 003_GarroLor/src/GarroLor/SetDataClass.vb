@@ -850,7 +850,7 @@ Public Class SetDataClass
                     .BottomStage = NodeZ,
                     .TopStage = NodeZ,
                     .Fugo = FChai.Fugo,
-                    .GroupId3 = FChai.GID,
+                    .GroupId = FChai.GID,
                     .GUID = FChai.GUID,
                     .AutoFlagB = FChai.AutoFlagB,
                     .YoriRC = New FileFormat.CCCHAIxStructure.YoriRCxStructure With {
@@ -882,7 +882,7 @@ Public Class SetDataClass
                         .M = FChai.Kbr.M},
                     .Teichaku = New FileFormat.CCCHAIxStructure.TEKTEICHAKUxStructure With {
                         .Bottom = New FileFormat.CCCHAIxStructure.TEKTEICHAKUxStructure.TEKTEICHAKUxStructureTB With {
-                            .Kind3 = FChai.Teichaku.Btm.KEI,
+                            .Kind = FChai.Teichaku.Btm.KEI,
                             .Number = FChai.Teichaku.Btm.EN,
                             .UpFirst = FChai.Teichaku.Btm.U1,
                             .UpSecond = FChai.Teichaku.Btm.U2,
@@ -893,7 +893,7 @@ Public Class SetDataClass
                             .RightFirst = FChai.Teichaku.Btm.R1,
                             .RightSecond = FChai.Teichaku.Btm.R2},
                         .Top = New FileFormat.CCCHAIxStructure.TEKTEICHAKUxStructure.TEKTEICHAKUxStructureTB With {
-                            .Kind3 = FChai.Teichaku.Top.KEI,
+                            .Kind = FChai.Teichaku.Top.KEI,
                             .Number = FChai.Teichaku.Top.EN,
                             .UpFirst = FChai.Teichaku.Top.U1,
                             .UpSecond = FChai.Teichaku.Top.U2,
@@ -940,7 +940,7 @@ Public Class SetDataClass
                     .BottomStage = PPhai.BottomStage,
                     .TopStage = PPhai.TopStage,
                     .Fugo = PPhai.Fugo,
-                    .GroupId3 = PPhai.GID,
+                    .GroupId = PPhai.GID,
                     .GUID = PPhai.GUID,
                     .AutoFlagB = PPhai.AutoFlagB,
                     .AutoFlagT = PPhai.AutoFlagT,
@@ -1000,7 +1000,7 @@ Public Class SetDataClass
                    .BottomStage = NNhai.Z,
                    .TopStage = NNhai.Z,
                    .Fugo = NNhai.Fugo,
-                   .GroupId3 = NNhai.GID,
+                   .GroupId = NNhai.GID,
                    .GUID = NNhai.GUID,
                    .AutoFlagB = NNhai.AutoFlagB,
                    .AutoFlagT = NNhai.AutoFlagB,
@@ -1062,7 +1062,7 @@ Public Class SetDataClass
         FileFormat.ColumnCoreHatch = New FileFormat.CCCHAIxStructure
 
         For i As Integer = 1 To UBound(JobData.CChai)
-            If JobData.CChai(i).GroupId3 = HaiRec Then
+            If JobData.CChai(i).GroupId = HaiRec Then
                 FileFormat.ColumnCoreHatch = SetCCChai(JobData.CChai(i))
                 Exit For
             End If
@@ -1148,7 +1148,7 @@ Public Class SetDataClass
     ''' <returns></returns>
     Public Shared Function SetGGGhai(KOBAhai As FileFormat.KOBTHAIxStructure) As FileFormat.GGGHAIxStructure
         Dim GGhai As FileFormat.GGGHAIxStructure = New FileFormat.GGGHAIxStructure() With {
-                                .GroupId6 = KOBAhai.GID,
+                                .GroupId = KOBAhai.GID,
                                 .SNodeID = KOBAhai.SNodeID,
                                 .ENodeID = KOBAhai.ENodeID,
                                 .StartX = KOBAhai.STX,
@@ -1227,7 +1227,7 @@ Public Class SetDataClass
         FileFormat.GirderGroupHatch = New FileFormat.GGGHAIxStructure
 
         For i As Integer = 1 To UBound(JobData.GGhai)
-            If JobData.GGhai(i).GroupId6 = HaiRec Then
+            If JobData.GGhai(i).GroupId = HaiRec Then
                 FileFormat.GirderGroupHatch = SetGGGhai(JobData.GGhai(i))
                 Exit For
             End If
@@ -1421,7 +1421,7 @@ Public Class SetDataClass
         FileFormat.WebWallHatch = New FileFormat.WWWHAIxStructure
 
         For i As Integer = 1 To UBound(JobData.WWhai)
-            If JobData.WWhai(i).GroupId11 = HaiRec Then
+            If JobData.WWhai(i).GroupId = HaiRec Then
                 FileFormat.WebWallHatch = SetWWWhai(JobData.WWhai(i))
                 Exit For
             End If
@@ -1482,7 +1482,7 @@ Public Class SetDataClass
         FileFormat.CrossWallHatch = New FileFormat.XWTHAIxStructure
 
         For i As Integer = 1 To UBound(JobData.XWhai)
-            If JobData.XWhai(i).GroupId13 = HaiRec Then
+            If JobData.XWhai(i).GroupId = HaiRec Then
                 FileFormat.CrossWallHatch = SetXWWhai(JobData.XWhai(i))
                 Exit For
             End If
@@ -1515,17 +1515,17 @@ Public Class SetDataClass
 
     Public Shared Function SetXWKhai2WWKhai(XWKhai As FileFormat.XWKHAIxStructure) As FileFormat.WWKHAIxStructure
         Dim WWKhai As FileFormat.WWKHAIxStructure = New FileFormat.WWKHAIxStructure() With {
-                    .GroupId10 = XWKhai.GroupId12,
+                    .GroupId = XWKhai.GroupId,
                     .WallID = XWKhai.WallID,
                     .Fugo = XWKhai.Fugo,
-                    .Type4 = XWKhai.Type5,
+                    .Type = XWKhai.Type,
                     .Category = XWKhai.Category,
                     .StartX = XWKhai.StartX,
                     .StartY = XWKhai.StartY,
                     .StartXMode = XWKhai.StartXMode,
                     .StartYMode = XWKhai.StartYMode,
-                    .Width9 = XWKhai.Width10,
-                    .Height11 = XWKhai.Height12,
+                    .Width = XWKhai.Width,
+                    .Height = XWKhai.Height,
                     .GUID = XWKhai.GUID,
                     .OpenTTEK = New FileFormat.WWKHAIxStructure.WWWHAIxOPENTEK With {
                          .NUM = XWKhai.OpenTTEK.NUM,
@@ -3176,8 +3176,8 @@ ExitLine:
 
                     If Pos = 1 Then
                         If SCLib4.RemoveSpaces(JobData.GJJSTA(i).Shape.SectionName) <> SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.CShape.KEI) OrElse
-                               JobData.GJJSTA(i).Shape.Height9 <> FileFormat.GirderGroupSettings.CShape.HH OrElse
-                               JobData.GJJSTA(i).Shape.Width6 <> FileFormat.GirderGroupSettings.CShape.BB OrElse
+                               JobData.GJJSTA(i).Shape.Height <> FileFormat.GirderGroupSettings.CShape.HH OrElse
+                               JobData.GJJSTA(i).Shape.Width <> FileFormat.GirderGroupSettings.CShape.BB OrElse
                                JobData.GJJSTA(i).Shape.WebThickness <> FileFormat.GirderGroupSettings.CShape.TW OrElse
                                JobData.GJJSTA(i).Shape.FlangeThickness <> FileFormat.GirderGroupSettings.CShape.TF Then
                             Continue For
@@ -3190,8 +3190,8 @@ ExitLine:
                     Else
                         If LR = 1 Then
                             If SCLib4.RemoveSpaces(JobData.GJJSTA(i).Shape.SectionName) <> SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.LShape.KEI) OrElse
-                               JobData.GJJSTA(i).Shape.Height9 <> FileFormat.GirderGroupSettings.LShape.HH OrElse
-                               JobData.GJJSTA(i).Shape.Width6 <> FileFormat.GirderGroupSettings.LShape.BB OrElse
+                               JobData.GJJSTA(i).Shape.Height <> FileFormat.GirderGroupSettings.LShape.HH OrElse
+                               JobData.GJJSTA(i).Shape.Width <> FileFormat.GirderGroupSettings.LShape.BB OrElse
                                JobData.GJJSTA(i).Shape.WebThickness <> FileFormat.GirderGroupSettings.LShape.TW OrElse
                                JobData.GJJSTA(i).Shape.FlangeThickness <> FileFormat.GirderGroupSettings.LShape.TF Then
                                 Continue For
@@ -3203,8 +3203,8 @@ ExitLine:
 
                         Else
                             If SCLib4.RemoveSpaces(JobData.GJJSTA(i).Shape.SectionName) <> SCLib4.RemoveSpaces(FileFormat.GirderGroupSettings.RShape.KEI) OrElse
-                           JobData.GJJSTA(i).Shape.Height9 <> FileFormat.GirderGroupSettings.RShape.HH OrElse
-                           JobData.GJJSTA(i).Shape.Width6 <> FileFormat.GirderGroupSettings.RShape.BB OrElse
+                           JobData.GJJSTA(i).Shape.Height <> FileFormat.GirderGroupSettings.RShape.HH OrElse
+                           JobData.GJJSTA(i).Shape.Width <> FileFormat.GirderGroupSettings.RShape.BB OrElse
                            JobData.GJJSTA(i).Shape.WebThickness <> FileFormat.GirderGroupSettings.RShape.TW OrElse
                            JobData.GJJSTA(i).Shape.FlangeThickness <> FileFormat.GirderGroupSettings.RShape.TF OrElse
                                JobData.GJJSTA(i).Shape.Count <> FileFormat.GirderGroupSettings.RShape.MM Then
@@ -3233,8 +3233,8 @@ ExitLine:
                                 .Fugo = GJsta.Fugo,
                                 .Shape = New FileFormat.GJJSTAxStructure.ShapexStructure With {
                                     .SectionName = GJsta.Shape.SectionName,
-                                    .Height9 = GJsta.Shape.Height9,
-                                    .Width6 = GJsta.Shape.Width6,
+                                    .Height = GJsta.Shape.Height,
+                                    .Width = GJsta.Shape.Width,
                                     .WebThickness = GJsta.Shape.WebThickness,
                                     .FlangeThickness = GJsta.Shape.FlangeThickness,
                                     .Count = GJsta.Shape.Count},
@@ -3665,11 +3665,11 @@ ExitLine:
                     .StageNumber = SBSGsta.StageNumber,
                     .Shape = New FileFormat.SBBSGSTAxStructure.SBBSGSTAxSHAPE With {
                         .Label = SBSGsta.Shape.Label,
-                        .Height10 = SBSGsta.Shape.Height10,
-                        .Width7 = SBSGsta.Shape.Width7,
+                        .Height = SBSGsta.Shape.Height,
+                        .Width = SBSGsta.Shape.Width,
                         .WebThickness = SBSGsta.Shape.WebThickness,
                         .FlangeThickness = SBSGsta.Shape.FlangeThickness,
-                        .Radius5 = SBSGsta.Shape.Radius5,
+                        .Radius = SBSGsta.Shape.Radius,
                         .Multiplier = SBSGsta.Shape.Multiplier},
                     .TypeName = SBSGsta.TypeName,
                     .BlockNumber = SBSGsta.BlockNumber,
@@ -3677,7 +3677,7 @@ ExitLine:
                     .BlockDistance = SBSGsta.BlockDistance,
                     .Thickness1 = SBSGsta.Thickness1,
                     .Thickness2 = SBSGsta.Thickness2,
-                    .Pitch6 = SBSGsta.Pitch6,
+                    .Pitch = SBSGsta.Pitch,
                     .ActiveFlag = SBSGsta.ActiveFlag}
 
         Return RetSta

@@ -91,7 +91,7 @@ Namespace App.Geometry
                             FileFormat.ColumnCoreSettings = JobData.FCCSTA(JobCls.Staind(I2))
                         Else
                             For J2 = 1 To UBound(JobData.CChai)
-                                If JobData.CChai(J2).GroupId3 = JobCls.HaiRec(I2) Then '該当する柱
+                                If JobData.CChai(J2).GroupId = JobCls.HaiRec(I2) Then '該当する柱
                                     BZTOPG = J2
                                     FileFormat.ColumnCoreHatch = JobData.CChai(BZTOPG)
                                     Exit For
@@ -140,7 +140,7 @@ Namespace App.Geometry
                             Dim CNT As Integer = 0
                             Dim POsX1 As Double = 0
                             Dim Ft As Integer = 0
-                            Dim LnX1 As Double = JobData.DetailArray(I3).HoopStps(I4).Pitch4
+                            Dim LnX1 As Double = JobData.DetailArray(I3).HoopStps(I4).Pitch
                             Dim Lptx As Double = 0
                             Dim Lpbx As Double = 0
                             ' Pitches under 10 in magnitude skip the whole set. This also keeps a
@@ -496,7 +496,7 @@ Namespace App.Geometry
                             End If
                             Dim CNT As Integer = 0
                             Dim Ft As Integer = 0
-                            Dim LnX1 As Double = JobData.DetailArray(I3).Panels(I4).Pitch4
+                            Dim LnX1 As Double = JobData.DetailArray(I3).Panels(I4).Pitch
                             Dim Lptx As Double = 0
                             Dim Lpbx As Double = 0
                             Dim LL1 As Double = 0
@@ -723,9 +723,9 @@ Namespace App.Geometry
                                         ZumaY01 = 0
                                         ' Typ packs the tie counts as X × 100 + Y, so Typ 304
                                         ' gives 3 and 4. Typ 0 or below means no split.
-                                        If JobData.DetailArray(I3).Panels(I4).Type2 > 0 Then
-                                            ZumaX01 = JobData.DetailArray(I3).Panels(I4).Type2 \ 100
-                                            ZumaY01 = JobData.DetailArray(I3).Panels(I4).Type2 - ZumaX01 * 100
+                                        If JobData.DetailArray(I3).Panels(I4).Type > 0 Then
+                                            ZumaX01 = JobData.DetailArray(I3).Panels(I4).Type \ 100
+                                            ZumaY01 = JobData.DetailArray(I3).Panels(I4).Type - ZumaX01 * 100
                                         End If
                                         If ZumaX01 > 2 Or ZumaY01 > 2 Then
                                             ' Panels pass their own material pnM to the split,
@@ -854,7 +854,7 @@ Namespace App.Geometry
                     If (blcode = 2) Then
                         BRNPID = 100
                         For J2 = 1 To UBound(JobData.GGhai)
-                            If JobData.GGhai(J2).GroupId6 = JobCls.HaiRec(I2) Then
+                            If JobData.GGhai(J2).GroupId = JobCls.HaiRec(I2) Then
                                 BZTOPG = J2
                                 FileFormat.GirderGroupHatch = JobData.GGhai(BZTOPG)
                                 Exit For
@@ -949,7 +949,7 @@ Namespace App.Geometry
                             Dim CNT As Integer = 0
                             Dim Ft As Integer = 0
                             Dim KoutenKei As Integer = 0
-                            Dim LnX1 As Double = JobData.DetailArray(I3).HoopStps(I4).Pitch4
+                            Dim LnX1 As Double = JobData.DetailArray(I3).HoopStps(I4).Pitch
                             CNT = UBound(JobData.DetailArray(I3).HoopStps(I4).Points) / 2 '前半頂点数(1個の場合1) 1998/01/16
                             Dim aax As Double = 0
                             Dim aay As Double = 0
@@ -1142,7 +1142,7 @@ Namespace App.Geometry
                                 End If
 
                                 RVX = -(KabaT0 * AX01 + KabaT1 * BX01 + DZua * CX01)
-                                Dim ReadKBN As Integer = JobData.DetailArray(I3).HoopStps(I4).Type2
+                                Dim ReadKBN As Integer = JobData.DetailArray(I3).HoopStps(I4).Type
 
                                 Dim Kaba123 As Double = 0
                                 If (WTFLG And 1) > 0 Then
@@ -1227,8 +1227,8 @@ Namespace App.Geometry
                             ' Typ above 2 adds Typ - 2 intermediate ties at fractions i / (Typ -
                             ' 1) between edge 1-2 and edge 4-3, so Typ 4 gives ties at 1/3 and
                             ' 2/3. They use the section points as given, without a station cut.
-                            If Ft > 1 And JobData.DetailArray(I3).HoopStps(I4).Type2 > 2 Then
-                                Dim HST As Integer = JobData.DetailArray(I3).HoopStps(I4).Type2 - 2
+                            If Ft > 1 And JobData.DetailArray(I3).HoopStps(I4).Type > 2 Then
+                                Dim HST As Integer = JobData.DetailArray(I3).HoopStps(I4).Type - 2
                                 If HST > 0 Then
                                     If JobData.DetailArray(I3).HoopStps(I4).SpFlag = 1 Then
                                         For i121 = KMBG To KMEN

@@ -59,7 +59,7 @@ Partial Module BlockBuilder
                         ' GirderGroupHatch keeps its previous value, which the node lookup below
                         ' then uses.
                         For BBIND As Integer = 1 To UBound(JobData.GGhai)
-                            If JobData.GGhai(BBIND).GroupId6 = window.HaiRec(win_index) Then
+                            If JobData.GGhai(BBIND).GroupId = window.HaiRec(win_index) Then
                                 BarBaseIndex = BBIND : FileFormat.GirderGroupHatch = JobData.GGhai(BarBaseIndex) : Exit For
                             End If
                         Next
@@ -123,7 +123,7 @@ Partial Module BlockBuilder
                         labelmode = JobData.DetailArray(i).HoopStps(tj).Num
                         Dim Rn As Integer = 0
                         Dim dv As Integer = 0
-                        Dim pith As Double = JobData.DetailArray(i).HoopStps(tj).Pitch4
+                        Dim pith As Double = JobData.DetailArray(i).HoopStps(tj).Pitch
                         ' The first half of Points lies on one end face and the second half on the
                         ' other. With UBound 8, Rn is 4, so points 1 and 2 are paired with points
                         ' 5 and 6.
@@ -262,7 +262,7 @@ Partial Module BlockBuilder
                             ' This plane is used by the &H1 hoop below and must be built before
                             ' the &H2 block, which overwrites pd for each quarter turn.
                             pd = -(ii * px + jj * py + kk * pz)
-                            Dim hptype As Integer = JobData.DetailArray(i).HoopStps(tj).Type2
+                            Dim hptype As Integer = JobData.DetailArray(i).HoopStps(tj).Type
                             Dim llen As Double = 0.0!
                             If (vcn And &H1) > 0 Then
                                 If hptype = 1 Then

@@ -157,9 +157,9 @@ Partial Friend Class ElementGeometryBuilder
             xit = kiten
 
             yit = kiten
-            ' The tens digit of Category picks the X anchor: 1 is StartX, 2 is StartX + Width10,
-            ' and 3 is StartX - Width10 / 2. The units digit picks Y the same way from StartY and
-            ' Height12. Any other value leaves w3 at its default point, vx and vy unset, and dX
+            ' The tens digit of Category picks the X anchor: 1 is StartX, 2 is StartX + Width,
+            ' and 3 is StartX - Width / 2. The units digit picks Y the same way from StartY and
+            ' Height. Any other value leaves w3 at its default point, vx and vy unset, and dX
             ' and dY at zero, yet a row is still written.
             Select Case CrossWallHatch.Open(i1).Category
                 Case 11
@@ -203,7 +203,7 @@ Partial Friend Class ElementGeometryBuilder
                         KeiVec(p1(4).x, p1(4).y, p1(4).z, p1(1).x, p1(1).y, p1(1).z, vy.x, vy.y, vy.z)
                     End If
                     dX = CrossWallHatch.Open(i1).StartX
-                    dY = CrossWallHatch.Open(i1).StartY + CrossWallHatch.Open(i1).Height12
+                    dY = CrossWallHatch.Open(i1).StartY + CrossWallHatch.Open(i1).Height
                 Case 13
                     If xit = "F" And yit = "F" Then
                         w3 = New Point3D(p2(1))
@@ -223,7 +223,7 @@ Partial Friend Class ElementGeometryBuilder
                         KeiVec(p1(1).x, p1(1).y, p1(1).z, p1(4).x, p1(4).y, p1(4).z, vy.x, vy.y, vy.z)
                     End If
                     dX = CrossWallHatch.Open(i1).StartX
-                    dY = CrossWallHatch.Open(i1).StartY - CrossWallHatch.Open(i1).Height12 / 2.0
+                    dY = CrossWallHatch.Open(i1).StartY - CrossWallHatch.Open(i1).Height / 2.0
                 Case 21
                     If xit = "F" And yit = "F" Then
                         w3 = New Point3D(p2(2))
@@ -242,8 +242,8 @@ Partial Friend Class ElementGeometryBuilder
                         KeiVec(p1(2).x, p1(2).y, p1(2).z, p1(1).x, p1(1).y, p1(1).z, vx.x, vx.y, vx.z)
                         KeiVec(p1(2).x, p1(2).y, p1(2).z, p1(3).x, p1(3).y, p1(3).z, vy.x, vy.y, vy.z)
                     End If
-                    ' For StartX = 100 and Width10 = 800, dX = 900.
-                    dX = CrossWallHatch.Open(i1).StartX + CrossWallHatch.Open(i1).Width10
+                    ' For StartX = 100 and Width = 800, dX = 900.
+                    dX = CrossWallHatch.Open(i1).StartX + CrossWallHatch.Open(i1).Width
                     dY = CrossWallHatch.Open(i1).StartY
                 ' Category 22 starts from corner 3. X runs toward corner 4 and Y toward corner 2.
                 Case 22
@@ -264,8 +264,8 @@ Partial Friend Class ElementGeometryBuilder
                         KeiVec(p1(3).x, p1(3).y, p1(3).z, p1(4).x, p1(4).y, p1(4).z, vx.x, vx.y, vx.z)
                         KeiVec(p1(3).x, p1(3).y, p1(3).z, p1(2).x, p1(2).y, p1(2).z, vy.x, vy.y, vy.z)
                     End If
-                    dX = CrossWallHatch.Open(i1).StartX + CrossWallHatch.Open(i1).Width10
-                    dY = CrossWallHatch.Open(i1).StartY + CrossWallHatch.Open(i1).Height12
+                    dX = CrossWallHatch.Open(i1).StartX + CrossWallHatch.Open(i1).Width
+                    dY = CrossWallHatch.Open(i1).StartY + CrossWallHatch.Open(i1).Height
                 Case 23
                     If xit = "F" And yit = "F" Then
                         w3 = New Point3D(p2(2))
@@ -284,8 +284,8 @@ Partial Friend Class ElementGeometryBuilder
                         KeiVec(p1(2).x, p1(2).y, p1(2).z, p1(1).x, p1(1).y, p1(1).z, vx.x, vx.y, vx.z)
                         KeiVec(p1(2).x, p1(2).y, p1(2).z, p1(3).x, p1(3).y, p1(3).z, vy.x, vy.y, vy.z)
                     End If
-                    dX = CrossWallHatch.Open(i1).StartX + CrossWallHatch.Open(i1).Width10
-                    dY = CrossWallHatch.Open(i1).StartY - CrossWallHatch.Open(i1).Height12 / 2.0
+                    dX = CrossWallHatch.Open(i1).StartX + CrossWallHatch.Open(i1).Width
+                    dY = CrossWallHatch.Open(i1).StartY - CrossWallHatch.Open(i1).Height / 2.0
                 Case 31
                     If xit = "F" And yit = "F" Then
                         w3 = New Point3D(p2(1))
@@ -304,9 +304,9 @@ Partial Friend Class ElementGeometryBuilder
                         KeiVec(p1(1).x, p1(1).y, p1(1).z, p1(2).x, p1(2).y, p1(2).z, vx.x, vx.y, vx.z)
                         KeiVec(p1(1).x, p1(1).y, p1(1).z, p1(4).x, p1(4).y, p1(4).z, vy.x, vy.y, vy.z)
                     End If
-                    ' For StartX = 100 and Width10 = 800, dX = 100 - 400 = -300, which moves back
+                    ' For StartX = 100 and Width = 800, dX = 100 - 400 = -300, which moves back
                     ' against vx.
-                    dX = CrossWallHatch.Open(i1).StartX - CrossWallHatch.Open(i1).Width10 / 2.0
+                    dX = CrossWallHatch.Open(i1).StartX - CrossWallHatch.Open(i1).Width / 2.0
                     dY = CrossWallHatch.Open(i1).StartY
                 Case 32
                     If xit = "F" And yit = "F" Then
@@ -326,8 +326,8 @@ Partial Friend Class ElementGeometryBuilder
                         KeiVec(p1(4).x, p1(4).y, p1(4).z, p1(3).x, p1(3).y, p1(3).z, vx.x, vx.y, vx.z)
                         KeiVec(p1(4).x, p1(4).y, p1(4).z, p1(1).x, p1(1).y, p1(1).z, vy.x, vy.y, vy.z)
                     End If
-                    dX = CrossWallHatch.Open(i1).StartX - CrossWallHatch.Open(i1).Width10 / 2.0
-                    dY = CrossWallHatch.Open(i1).StartY + CrossWallHatch.Open(i1).Height12
+                    dX = CrossWallHatch.Open(i1).StartX - CrossWallHatch.Open(i1).Width / 2.0
+                    dY = CrossWallHatch.Open(i1).StartY + CrossWallHatch.Open(i1).Height
                 Case 33
                     If xit = "F" And yit = "F" Then
                         w3 = New Point3D(p2(1))
@@ -346,8 +346,8 @@ Partial Friend Class ElementGeometryBuilder
                         KeiVec(p1(1).x, p1(1).y, p1(1).z, p1(2).x, p1(2).y, p1(2).z, vx.x, vx.y, vx.z)
                         KeiVec(p1(1).x, p1(1).y, p1(1).z, p1(4).x, p1(4).y, p1(4).z, vy.x, vy.y, vy.z)
                     End If
-                    dX = CrossWallHatch.Open(i1).StartX - CrossWallHatch.Open(i1).Width10 / 2.0
-                    dY = CrossWallHatch.Open(i1).StartY - CrossWallHatch.Open(i1).Height12 / 2.0
+                    dX = CrossWallHatch.Open(i1).StartX - CrossWallHatch.Open(i1).Width / 2.0
+                    dY = CrossWallHatch.Open(i1).StartY - CrossWallHatch.Open(i1).Height / 2.0
             End Select
             c0 = New Point3D
 
@@ -359,8 +359,8 @@ Partial Friend Class ElementGeometryBuilder
 
             Dim corners(4) As Point3D
             ' dX and dY are reused here as the opening's size, replacing the offsets just applied.
-            dX = CrossWallHatch.Open(i1).Width10
-            dY = CrossWallHatch.Open(i1).Height12
+            dX = CrossWallHatch.Open(i1).Width
+            dY = CrossWallHatch.Open(i1).Height
 
             corners(1) = New Point3D(b0)
             ' Width runs along the axis from u1 to u2, and height along w1 to w2. Corners
@@ -372,12 +372,12 @@ Partial Friend Class ElementGeometryBuilder
 
             elementCount = elementCount + 1
             symbols(elementCount) = CrossWallHatch.Open(i1).Fugo
-            groupIds(elementCount) = CrossWallHatch.Open(i1).GroupId12
+            groupIds(elementCount) = CrossWallHatch.Open(i1).GroupId
             guids(elementCount) = CrossWallHatch.Open(i1).GUID
             ' Column 0 is a header: coordX holds the point count, 8, and coordY holds the group
             ' id. coordZ at column 0 is not written.
             coordX(elementCount, 0) = 8
-            coordY(elementCount, 0) = CrossWallHatch.Open(i1).GroupId12
+            coordY(elementCount, 0) = CrossWallHatch.Open(i1).GroupId
             For j1 As Integer = 1 To 4
                 ' Corner j is written twice: column j gets the move along the vector from the
                 ' origin to direction by frontDistance. Column j + 4 gets the reverse vector by

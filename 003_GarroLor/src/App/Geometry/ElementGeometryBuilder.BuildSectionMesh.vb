@@ -187,7 +187,7 @@ Partial Friend Class ElementGeometryBuilder
 
             ' The tens digit picks the anchor corner and the unit digit picks the vertical rule.
             ' Tens 1 and 3 use corner 1 or 4, tens 2 uses corner 2 or 3. Unit 1 uses StartY, unit
-            ' 2 uses corner 4 or 3 with StartY + Height11, and unit 3 uses StartY - Height11 / 2.
+            ' 2 uses corner 4 or 3 with StartY + Height, and unit 3 uses StartY - Height / 2.
             Select Case NKTYP
                 Case 11
                     If KXIT = "F" And KYT = "F" Then
@@ -231,8 +231,8 @@ Partial Friend Class ElementGeometryBuilder
                     End If
                     DZAX = GarroLor.FileFormat.WebWallHatch.Open(I2).StartX
                     ' The anchor here is corner 4, and QX points from corner 4 to corner 3. For
-                    ' example, StartY 500 with Height11 2000 gives DZAZ 2500.
-                    DZAZ = GarroLor.FileFormat.WebWallHatch.Open(I2).StartY + GarroLor.FileFormat.WebWallHatch.Open(I2).Height11
+                    ' example, StartY 500 with Height 2000 gives DZAZ 2500.
+                    DZAZ = GarroLor.FileFormat.WebWallHatch.Open(I2).StartY + GarroLor.FileFormat.WebWallHatch.Open(I2).Height
                 Case 13
                     If KXIT = "F" And KYT = "F" Then
                         PAQ = New GarroLor.CoordTool.Point3D(P9(1))
@@ -253,8 +253,8 @@ Partial Friend Class ElementGeometryBuilder
                     End If
                     DZAX = GarroLor.FileFormat.WebWallHatch.Open(I2).StartX
                     ' The start is the opening's vertical middle. For example, StartY 1500 with
-                    ' Height11 1000 gives DZAZ 1000.
-                    DZAZ = GarroLor.FileFormat.WebWallHatch.Open(I2).StartY - GarroLor.FileFormat.WebWallHatch.Open(I2).Height11 / 2
+                    ' Height 1000 gives DZAZ 1000.
+                    DZAZ = GarroLor.FileFormat.WebWallHatch.Open(I2).StartY - GarroLor.FileFormat.WebWallHatch.Open(I2).Height / 2
                 Case 21
                     If KXIT = "F" And KYT = "F" Then
                         PAQ = New GarroLor.CoordTool.Point3D(P9(2))
@@ -274,8 +274,8 @@ Partial Friend Class ElementGeometryBuilder
                         GarroLor.CoordTool.KeiVec(P8(2).x, P8(2).y, P8(2).z, P8(3).x, P8(3).y, P8(3).z, QZ.x, QZ.y, QZ.z)
                     End If
                     ' QX runs from corner 2 back toward corner 1, so the offset includes the
-                    ' width. For example, StartX 300 with Width9 900 gives DZAX 1200.
-                    DZAX = GarroLor.FileFormat.WebWallHatch.Open(I2).StartX + GarroLor.FileFormat.WebWallHatch.Open(I2).Width9
+                    ' width. For example, StartX 300 with Width 900 gives DZAX 1200.
+                    DZAX = GarroLor.FileFormat.WebWallHatch.Open(I2).StartX + GarroLor.FileFormat.WebWallHatch.Open(I2).Width
                     DZAZ = GarroLor.FileFormat.WebWallHatch.Open(I2).StartY
                 Case 22
                     If KXIT = "F" And KYT = "F" Then
@@ -295,8 +295,8 @@ Partial Friend Class ElementGeometryBuilder
                         GarroLor.CoordTool.KeiVec(P8(3).x, P8(3).y, P8(3).z, P8(4).x, P8(4).y, P8(4).z, QX.x, QX.y, QX.z)
                         GarroLor.CoordTool.KeiVec(P8(3).x, P8(3).y, P8(3).z, P8(2).x, P8(2).y, P8(2).z, QZ.x, QZ.y, QZ.z)
                     End If
-                    DZAX = GarroLor.FileFormat.WebWallHatch.Open(I2).StartX + GarroLor.FileFormat.WebWallHatch.Open(I2).Width9
-                    DZAZ = GarroLor.FileFormat.WebWallHatch.Open(I2).StartY + GarroLor.FileFormat.WebWallHatch.Open(I2).Height11
+                    DZAX = GarroLor.FileFormat.WebWallHatch.Open(I2).StartX + GarroLor.FileFormat.WebWallHatch.Open(I2).Width
+                    DZAZ = GarroLor.FileFormat.WebWallHatch.Open(I2).StartY + GarroLor.FileFormat.WebWallHatch.Open(I2).Height
                 Case 23
                     If KXIT = "F" And KYT = "F" Then
                         PAQ = New GarroLor.CoordTool.Point3D(P9(2))
@@ -315,8 +315,8 @@ Partial Friend Class ElementGeometryBuilder
                         GarroLor.CoordTool.KeiVec(P8(2).x, P8(2).y, P8(2).z, P8(1).x, P8(1).y, P8(1).z, QX.x, QX.y, QX.z)
                         GarroLor.CoordTool.KeiVec(P8(2).x, P8(2).y, P8(2).z, P8(3).x, P8(3).y, P8(3).z, QZ.x, QZ.y, QZ.z)
                     End If
-                    DZAX = GarroLor.FileFormat.WebWallHatch.Open(I2).StartX + GarroLor.FileFormat.WebWallHatch.Open(I2).Width9
-                    DZAZ = GarroLor.FileFormat.WebWallHatch.Open(I2).StartY - GarroLor.FileFormat.WebWallHatch.Open(I2).Height11 / 2
+                    DZAX = GarroLor.FileFormat.WebWallHatch.Open(I2).StartX + GarroLor.FileFormat.WebWallHatch.Open(I2).Width
+                    DZAZ = GarroLor.FileFormat.WebWallHatch.Open(I2).StartY - GarroLor.FileFormat.WebWallHatch.Open(I2).Height / 2
                 Case 31
                     If KXIT = "F" And KYT = "F" Then
                         PAQ = New GarroLor.CoordTool.Point3D(P9(1))
@@ -336,8 +336,8 @@ Partial Friend Class ElementGeometryBuilder
                         GarroLor.CoordTool.KeiVec(P8(1).x, P8(1).y, P8(1).z, P8(4).x, P8(4).y, P8(4).z, QZ.x, QZ.y, QZ.z)
                     End If
                     ' The start is the opening's horizontal middle. For example, StartX 1000 with
-                    ' Width9 800 gives DZAX 600.
-                    DZAX = GarroLor.FileFormat.WebWallHatch.Open(I2).StartX - GarroLor.FileFormat.WebWallHatch.Open(I2).Width9 / 2
+                    ' Width 800 gives DZAX 600.
+                    DZAX = GarroLor.FileFormat.WebWallHatch.Open(I2).StartX - GarroLor.FileFormat.WebWallHatch.Open(I2).Width / 2
                     DZAZ = GarroLor.FileFormat.WebWallHatch.Open(I2).StartY
                 Case 32
                     If KXIT = "F" And KYT = "F" Then
@@ -357,8 +357,8 @@ Partial Friend Class ElementGeometryBuilder
                         GarroLor.CoordTool.KeiVec(P8(4).x, P8(4).y, P8(4).z, P8(3).x, P8(3).y, P8(3).z, QX.x, QX.y, QX.z)
                         GarroLor.CoordTool.KeiVec(P8(4).x, P8(4).y, P8(4).z, P8(1).x, P8(1).y, P8(1).z, QZ.x, QZ.y, QZ.z)
                     End If
-                    DZAX = GarroLor.FileFormat.WebWallHatch.Open(I2).StartX - GarroLor.FileFormat.WebWallHatch.Open(I2).Width9 / 2
-                    DZAZ = GarroLor.FileFormat.WebWallHatch.Open(I2).StartY + GarroLor.FileFormat.WebWallHatch.Open(I2).Height11
+                    DZAX = GarroLor.FileFormat.WebWallHatch.Open(I2).StartX - GarroLor.FileFormat.WebWallHatch.Open(I2).Width / 2
+                    DZAZ = GarroLor.FileFormat.WebWallHatch.Open(I2).StartY + GarroLor.FileFormat.WebWallHatch.Open(I2).Height
                 Case 33
                     If KXIT = "F" And KYT = "F" Then
                         PAQ = New GarroLor.CoordTool.Point3D(P9(1))
@@ -377,8 +377,8 @@ Partial Friend Class ElementGeometryBuilder
                         GarroLor.CoordTool.KeiVec(P8(1).x, P8(1).y, P8(1).z, P8(2).x, P8(2).y, P8(2).z, QX.x, QX.y, QX.z)
                         GarroLor.CoordTool.KeiVec(P8(1).x, P8(1).y, P8(1).z, P8(4).x, P8(4).y, P8(4).z, QZ.x, QZ.y, QZ.z)
                     End If
-                    DZAX = GarroLor.FileFormat.WebWallHatch.Open(I2).StartX - GarroLor.FileFormat.WebWallHatch.Open(I2).Width9 / 2
-                    DZAZ = GarroLor.FileFormat.WebWallHatch.Open(I2).StartY - GarroLor.FileFormat.WebWallHatch.Open(I2).Height11 / 2
+                    DZAX = GarroLor.FileFormat.WebWallHatch.Open(I2).StartX - GarroLor.FileFormat.WebWallHatch.Open(I2).Width / 2
+                    DZAZ = GarroLor.FileFormat.WebWallHatch.Open(I2).StartY - GarroLor.FileFormat.WebWallHatch.Open(I2).Height / 2
                 ' Any other category leaves PAQ, QX and QZ as freshly created points, and the
                 ' opening is still written below.
                 Case Else
@@ -393,8 +393,8 @@ Partial Friend Class ElementGeometryBuilder
 
             Dim NMM(4) As GarroLor.CoordTool.Point3D
             ' From here on DZAX and DZAZ hold the opening size rather than its offsets.
-            DZAX = GarroLor.FileFormat.WebWallHatch.Open(I2).Width9
-            DZAZ = GarroLor.FileFormat.WebWallHatch.Open(I2).Height11
+            DZAX = GarroLor.FileFormat.WebWallHatch.Open(I2).Width
+            DZAZ = GarroLor.FileFormat.WebWallHatch.Open(I2).Height
 
             ' The corners go around the rectangle in order 1, 2, 3, 4. Corner 2 is the base moved
             ' by the width, corner 3 is corner 2 moved by the height, and corner 4 is corner 1
@@ -405,11 +405,11 @@ Partial Friend Class ElementGeometryBuilder
             GarroLor.CoordTool.CalcMove3D(NMM(1), P6, P7, DZAZ, NMM(4))
             NPGA = NPGA + 1
             F(NPGA) = GarroLor.FileFormat.WebWallHatch.Open(I2).Fugo
-            KUBUN(NPGA) = GarroLor.FileFormat.WebWallHatch.Open(I2).GroupId10
+            KUBUN(NPGA) = GarroLor.FileFormat.WebWallHatch.Open(I2).GroupId
             GUID(NPGA) = GarroLor.FileFormat.WebWallHatch.Open(I2).GUID
             ' Column 0 holds 8 in PX and the group id in PY. The box corners fill columns 1 to 8.
             PX(NPGA, 0) = 8
-            PY(NPGA, 0) = GarroLor.FileFormat.WebWallHatch.Open(I2).GroupId10
+            PY(NPGA, 0) = GarroLor.FileFormat.WebWallHatch.Open(I2).GroupId
 
             Dim I5 As Integer
             For I5 = 1 To 4

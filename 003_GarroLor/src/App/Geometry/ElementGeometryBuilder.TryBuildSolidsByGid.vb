@@ -145,9 +145,9 @@ Namespace App.Geometry
             Dim NMLNSX As Double
             Dim NM4 As Integer
             NM4 = 0
-            ' NM4 is the first polygon whose HaiRec equals GroupId13, or 0 when none matches.
+            ' NM4 is the first polygon whose HaiRec equals GroupId, or 0 when none matches.
             For NM2 As Integer = 1 To Poly3D.PolygonCount
-                If Poly3D.AllData.PolygonArray(NM2).HaiRec = CrossWallHatch.GroupId13 Then
+                If Poly3D.AllData.PolygonArray(NM2).HaiRec = CrossWallHatch.GroupId Then
                     NM4 = NM2
                     Exit For
                 End If
@@ -157,7 +157,7 @@ Namespace App.Geometry
 
             NMdspN.FloorFrom = fromFloor : NMdspN.FloorTo = toFloor
             NMdspN.SolidNum = 1
-            NMdspN.HaiRec = CrossWallHatch.GroupId13
+            NMdspN.HaiRec = CrossWallHatch.GroupId
             ReDim NMdspN.Solids(1)
             NMdspN.Solids(1) = New Polygon3DSolid
             NMdspN.Solids(1).PointNum = pa0.Count()

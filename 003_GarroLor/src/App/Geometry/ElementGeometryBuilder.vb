@@ -48,7 +48,7 @@ Namespace App.Geometry
                 If misc Then
                     FileFormat.CrossWallHatch = SetDataClass.SetXWWhai(Poly3D.CalcData.XWhai(index))
                     With FileFormat.CrossWallHatch
-                        gid = .GroupId13 : fugo = .WFugo : guid = .GUID : openCount = UBound(.Open)
+                        gid = .GroupId : fugo = .WFugo : guid = .GUID : openCount = UBound(.Open)
                         leftWidth = .Thickness.LW : rightWidth = .Thickness.RW
                         ReDim nodeIds(.Corner), offsets(.Corner)
                         For i As Integer = 1 To .Corner
@@ -59,7 +59,7 @@ Namespace App.Geometry
                 Else
                     FileFormat.WebWallHatch = SetDataClass.SetWWWhai(Poly3D.CalcData.WWhai(index))
                     With FileFormat.WebWallHatch
-                        gid = .GroupId11 : fugo = .WFugo : guid = .GUID : openCount = UBound(.Open)
+                        gid = .GroupId : fugo = .WFugo : guid = .GUID : openCount = UBound(.Open)
                         leftWidth = .Thickness.LW : rightWidth = .Thickness.RW
                         ReDim nodeIds(.Corner), offsets(.Corner)
                         For i As Integer = 1 To .Corner
@@ -379,16 +379,16 @@ Namespace App.Geometry
             '最初のデータを持つポリゴンをさがす
             Dim CPtr% = 0
             Dim basePoly As FileFormat.Polygon3DArrayxStructure
-            ' CPtr stays 0 when no polygon carries GroupId11.
+            ' CPtr stays 0 when no polygon carries GroupId.
             For I1 = 1 To Poly3D.PolygonCount
-                If Poly3D.AllData.PolygonArray(I1).HaiRec = FileFormat.WebWallHatch.GroupId11 Then
+                If Poly3D.AllData.PolygonArray(I1).HaiRec = FileFormat.WebWallHatch.GroupId Then
                     CPtr = I1
                     Exit For
                 End If
             Next
             ' The temporary polygon is flagged PointNot and only serves to collect connections to
             ' CPtr.
-            basePoly = New FileFormat.Polygon3DArrayxStructure With {.FloorFrom = floorFrom, .FloorTo = floorTo, .SolidNum = 1, .HaiRec = FileFormat.WebWallHatch.GroupId11}
+            basePoly = New FileFormat.Polygon3DArrayxStructure With {.FloorFrom = floorFrom, .FloorTo = floorTo, .SolidNum = 1, .HaiRec = FileFormat.WebWallHatch.GroupId}
             ReDim basePoly.Solids(1)
             basePoly.Solids(1) = New FileFormat.Polygon3DArrayxStructure.Polygon3DSolid With {.PointNum = points.Count, .PointNot = True}
             ReDim basePoly.Solids(1).Points(basePoly.Solids(1).PointNum)

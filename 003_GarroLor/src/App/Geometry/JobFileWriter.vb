@@ -1877,7 +1877,7 @@ Module JobFileWriter
                     End If
                 Next
 
-                PutInt32(fileNo, GarroLor.JobData.CChai(i).GroupId3, position)
+                PutInt32(fileNo, GarroLor.JobData.CChai(i).GroupId, position)
                 ' The top node ID is written before the bottom node ID, and the grid indices below
                 ' follow the same order.
                 PutInt32(fileNo, GarroLor.JobData.CChai(i).TNodeID, position)
@@ -1936,7 +1936,7 @@ Module JobFileWriter
                 PutValue(fileNo, GarroLor.JobData.CChai(i).Kbr.U, position)
                 PutValue(fileNo, GarroLor.JobData.CChai(i).Kbr.M, position)
 
-                PutValue(fileNo, GarroLor.JobData.CChai(i).Teichaku.Top.Kind3, position)
+                PutValue(fileNo, GarroLor.JobData.CChai(i).Teichaku.Top.Kind, position)
                 PutValue(fileNo, GarroLor.JobData.CChai(i).Teichaku.Top.Number, position)
                 PutValue(fileNo, GarroLor.JobData.CChai(i).Teichaku.Top.UpFirst, position)
                 PutValue(fileNo, GarroLor.JobData.CChai(i).Teichaku.Top.UpSecond, position)
@@ -1947,7 +1947,7 @@ Module JobFileWriter
                 PutValue(fileNo, GarroLor.JobData.CChai(i).Teichaku.Top.RightFirst, position)
                 PutValue(fileNo, GarroLor.JobData.CChai(i).Teichaku.Top.RightSecond, position)
 
-                PutValue(fileNo, GarroLor.JobData.CChai(i).Teichaku.Bottom.Kind3, position)
+                PutValue(fileNo, GarroLor.JobData.CChai(i).Teichaku.Bottom.Kind, position)
                 PutValue(fileNo, GarroLor.JobData.CChai(i).Teichaku.Bottom.Number, position)
                 PutValue(fileNo, GarroLor.JobData.CChai(i).Teichaku.Bottom.UpFirst, position)
                 PutValue(fileNo, GarroLor.JobData.CChai(i).Teichaku.Bottom.UpSecond, position)
@@ -2254,7 +2254,7 @@ Module JobFileWriter
                     attachName = GarroLor.SetDataClass.GetHorizontalPlaneZname(GarroLor.JobData.GGhai(i).ATT.HVID)
                 End If
 
-                PutInt32(fileNo, GarroLor.JobData.GGhai(i).GroupId6, position)
+                PutInt32(fileNo, GarroLor.JobData.GGhai(i).GroupId, position)
                 PutInt32(fileNo, GarroLor.JobData.GGhai(i).SNodeID, position)
                 PutInt32(fileNo, GarroLor.JobData.GGhai(i).ENodeID, position)
 
@@ -2691,7 +2691,7 @@ Module JobFileWriter
 
                 ' Each plane ID is written as Int32, followed by its grid Z index as Short: bottom
                 ' first, then top.
-                PutInt32(fileNo, GarroLor.JobData.WWhai(i).GroupId11, position)
+                PutInt32(fileNo, GarroLor.JobData.WWhai(i).GroupId, position)
 
                 PutInt32(fileNo, GarroLor.JobData.WWhai(i).BHID, position)
 
@@ -2747,17 +2747,17 @@ Module JobFileWriter
                 PutInt32(fileNo, GarroLor.JobData.WWhai(i).Open.Length - 1, position)
 
                 For openNo As Integer = 1 To GarroLor.JobData.WWhai(i).Open.Length - 1
-                    PutInt32(fileNo, GarroLor.JobData.WWhai(i).Open(openNo).GroupId10, position)
+                    PutInt32(fileNo, GarroLor.JobData.WWhai(i).Open(openNo).GroupId, position)
                     PutString(fileNo, 32, GarroLor.JobData.WWhai(i).Open(openNo).Fugo, position)
                     PutString(fileNo, 32, GarroLor.JobData.WWhai(i).Open(openNo).GUID, position)
-                    PutString(fileNo, 1, GarroLor.JobData.WWhai(i).Open(openNo).Type4, position)
+                    PutString(fileNo, 1, GarroLor.JobData.WWhai(i).Open(openNo).Type, position)
                     PutValue(fileNo, GarroLor.JobData.WWhai(i).Open(openNo).Category, position)
                     PutValue(fileNo, GarroLor.JobData.WWhai(i).Open(openNo).StartX, position)
                     PutValue(fileNo, GarroLor.JobData.WWhai(i).Open(openNo).StartY, position)
                     PutString(fileNo, 1, GarroLor.JobData.WWhai(i).Open(openNo).StartXMode, position)
                     PutString(fileNo, 1, GarroLor.JobData.WWhai(i).Open(openNo).StartYMode, position)
-                    PutValue(fileNo, GarroLor.JobData.WWhai(i).Open(openNo).Width9, position)
-                    PutValue(fileNo, GarroLor.JobData.WWhai(i).Open(openNo).Height11, position)
+                    PutValue(fileNo, GarroLor.JobData.WWhai(i).Open(openNo).Width, position)
+                    PutValue(fileNo, GarroLor.JobData.WWhai(i).Open(openNo).Height, position)
                     PutValue(fileNo, GarroLor.JobData.WWhai(i).Open(openNo).OpenTTEK.NUM, position)
                     PutString(fileNo, 3, GarroLor.JobData.WWhai(i).Open(openNo).OpenTTEK.KEI, position)
                     PutValue(fileNo, GarroLor.JobData.WWhai(i).Open(openNo).OpenTTEK.Length, position)
@@ -2902,7 +2902,7 @@ Module JobFileWriter
                     Next
                 Next
 
-                PutInt32(fileNo, GarroLor.JobData.XWhai(i).GroupId13, position)
+                PutInt32(fileNo, GarroLor.JobData.XWhai(i).GroupId, position)
 
                 PutInt32(fileNo, GarroLor.JobData.XWhai(i).BHID, position)
 
@@ -2943,17 +2943,17 @@ Module JobFileWriter
                 PutInt32(fileNo, GarroLor.JobData.XWhai(i).Open.Length - 1, position)
 
                 For openNo As Integer = 1 To GarroLor.JobData.XWhai(i).Open.Length - 1
-                    PutInt32(fileNo, GarroLor.JobData.XWhai(i).Open(openNo).GroupId12, position)
+                    PutInt32(fileNo, GarroLor.JobData.XWhai(i).Open(openNo).GroupId, position)
                     PutString(fileNo, 32, GarroLor.JobData.XWhai(i).Open(openNo).Fugo, position)
                     PutString(fileNo, 32, GarroLor.JobData.XWhai(i).Open(openNo).GUID, position)
-                    PutString(fileNo, 1, GarroLor.JobData.XWhai(i).Open(openNo).Type5, position)
+                    PutString(fileNo, 1, GarroLor.JobData.XWhai(i).Open(openNo).Type, position)
                     PutValue(fileNo, GarroLor.JobData.XWhai(i).Open(openNo).Category, position)
                     PutValue(fileNo, GarroLor.JobData.XWhai(i).Open(openNo).StartX, position)
                     PutValue(fileNo, GarroLor.JobData.XWhai(i).Open(openNo).StartY, position)
                     PutString(fileNo, 1, GarroLor.JobData.XWhai(i).Open(openNo).StartXMode, position)
                     PutString(fileNo, 1, GarroLor.JobData.XWhai(i).Open(openNo).StartYMode, position)
-                    PutValue(fileNo, GarroLor.JobData.XWhai(i).Open(openNo).Width10, position)
-                    PutValue(fileNo, GarroLor.JobData.XWhai(i).Open(openNo).Height12, position)
+                    PutValue(fileNo, GarroLor.JobData.XWhai(i).Open(openNo).Width, position)
+                    PutValue(fileNo, GarroLor.JobData.XWhai(i).Open(openNo).Height, position)
                     PutValue(fileNo, GarroLor.JobData.XWhai(i).Open(openNo).OpenTTEK.NUM, position)
                     PutString(fileNo, 3, GarroLor.JobData.XWhai(i).Open(openNo).OpenTTEK.KEI, position)
                     PutValue(fileNo, GarroLor.JobData.XWhai(i).Open(openNo).OpenTTEK.Length, position)

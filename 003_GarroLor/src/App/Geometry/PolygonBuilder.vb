@@ -109,7 +109,7 @@ Namespace App.Geometry
                             ' The reset lets an empty Fugo mark a failed search.
                             FileFormat.ColumnCoreHatch = New FileFormat.CCCHAIxStructure()
                             For idx As Integer = 1 To UBound(JobData.CChai)
-                                If JobData.CChai(idx).GroupId3 = Poly3D.ColumnLinkGrid(col, row, upperFloor).CCCHaiGID Then
+                                If JobData.CChai(idx).GroupId = Poly3D.ColumnLinkGrid(col, row, upperFloor).CCCHaiGID Then
                                     FileFormat.ColumnCoreHatch = JobData.CChai(idx)
                                     Exit For
                                 End If
@@ -130,7 +130,7 @@ Namespace App.Geometry
                                 End If
                                 ' connectMode 1 is set only when the upper column has a polygon
                                 ' record.
-                                upperRec = FindPolygonRecord("CCCHAI", FileFormat.ColumnCoreHatch.GroupId3, 3002)
+                                upperRec = FindPolygonRecord("CCCHAI", FileFormat.ColumnCoreHatch.GroupId, 3002)
                                 If upperRec <> 0 Then
                                     GetPolygonCoords(upperRec, upperX, upperY, upperZ)
                                     connectMode = 1
@@ -148,7 +148,7 @@ Namespace App.Geometry
                             FileFormat.ColumnCoreHatch = New FileFormat.CCCHAIxStructure()
                             Dim signFloor As Integer
                             For idx As Integer = 1 To UBound(JobData.CChai)
-                                If JobData.CChai(idx).GroupId3 = Poly3D.ColumnLinkGrid(col, row, lowerFloor).CCCHaiGID Then
+                                If JobData.CChai(idx).GroupId = Poly3D.ColumnLinkGrid(col, row, lowerFloor).CCCHaiGID Then
                                     FileFormat.ColumnCoreHatch = JobData.CChai(idx)
                                     Exit For
                                 End If
@@ -171,7 +171,7 @@ Namespace App.Geometry
                                 Else
                                     FileFormat.BasePlateSettings = New FileFormat.BPLSTAxStructure
                                 End If
-                                lowerRec = FindPolygonRecord("CCCHAI", FileFormat.ColumnCoreHatch.GroupId3, 3002)
+                                lowerRec = FindPolygonRecord("CCCHAI", FileFormat.ColumnCoreHatch.GroupId, 3002)
                                 If lowerRec <> 0 Then
                                     GetPolygonCoords(lowerRec, lowerX, lowerY, lowerZ)
                                     lowHai = FileFormat.ColumnCoreHatch.Clone()
@@ -256,7 +256,7 @@ Namespace App.Geometry
                                     polygon = New FileFormat.Polygon3DArrayxStructure With {
                                         .LineID = CadLineID.SiguID,
                                         .HaiFile = "CCCHAI",
-                                        .HaiRec = FileFormat.ColumnCoreHatch.GroupId3,
+                                        .HaiRec = FileFormat.ColumnCoreHatch.GroupId,
                                         .StaFile = "SCSGD",
                                         .StaRec = staRec,
                                         .JointId = 3603,
@@ -405,7 +405,7 @@ Namespace App.Geometry
                     '桁用ハイファイル情報取得
                     FileFormat.GirderGroupHatch = New FileFormat.GGGHAIxStructure()
                     For idx As Integer = 1 To UBound(JobData.GGhai)
-                        If Poly3D.ColumnLinkGrid(col, row, floor).GirderInfo(girderIdx).GGGHaiGID = JobData.GGhai(idx).GroupId6 Then
+                        If Poly3D.ColumnLinkGrid(col, row, floor).GirderInfo(girderIdx).GGGHaiGID = JobData.GGhai(idx).GroupId Then
                             FileFormat.GirderGroupHatch = JobData.GGhai(idx).Clone()
                             Exit For
                         End If
@@ -627,7 +627,7 @@ Namespace App.Geometry
                         If maxWeb < web Then maxWeb = web
 
                         ReDim partX(0, 0), partY(0, 0), partZ(0, 0)
-                        recIndex = FindPolygonRecord("GGGHAI", FileFormat.GirderGroupHatch.GroupId6, 3102)
+                        recIndex = FindPolygonRecord("GGGHAI", FileFormat.GirderGroupHatch.GroupId, 3102)
                         If recIndex <> 0 Then
                             GetPolygonCoords(recIndex, partX, partY, partZ)
                             offsetStart = 0.0

@@ -175,7 +175,7 @@ Partial Friend Class PolygonBuilder2
                 Dim chaiSolid As New GarroLor.FileFormat.Polygon3DArrayxStructure With {
                         .LineID = GarroLor.CadLineID.RhasID,
                         .HaiFile = "CCCHAI",
-                        .HaiRec = GarroLor.FileFormat.ColumnCoreHatch.GroupId3,
+                        .HaiRec = GarroLor.FileFormat.ColumnCoreHatch.GroupId,
                         .StaFile = "CCCSTA",
                         .StaRec = pStaID,
                         .JointId = 2301,
@@ -189,7 +189,7 @@ Partial Friend Class PolygonBuilder2
                 Dim chaiWaku As New GarroLor.FileFormat.Polygon3DArrayxStructure With {
                         .LineID = GarroLor.CadLineID.RhasFs,
                         .HaiFile = "CCCHAI",
-                        .HaiRec = GarroLor.FileFormat.ColumnCoreHatch.GroupId3,
+                        .HaiRec = GarroLor.FileFormat.ColumnCoreHatch.GroupId,
                         .StaFile = "CCCSTA",
                         .StaRec = pStaID,
                         .JointId = 2301,
@@ -232,7 +232,7 @@ Partial Friend Class PolygonBuilder2
                 Dim chaiCBP2E As New GarroLor.FileFormat.Polygon3DArrayxStructure With {
                         .LineID = GarroLor.CadLineID.ShasID,
                         .HaiFile = "CCCHAI",
-                        .HaiRec = GarroLor.FileFormat.ColumnCoreHatch.GroupId3,
+                        .HaiRec = GarroLor.FileFormat.ColumnCoreHatch.GroupId,
                         .StaFile = "CCCSTA",
                         .StaRec = pStaID,
                         .JointId = 3001,
@@ -244,7 +244,7 @@ Partial Friend Class PolygonBuilder2
                 Dim chaiCJJ2E As New GarroLor.FileFormat.Polygon3DArrayxStructure With {
                         .LineID = GarroLor.CadLineID.TugPID,
                         .HaiFile = "CCCHAI",
-                        .HaiRec = GarroLor.FileFormat.ColumnCoreHatch.GroupId3,
+                        .HaiRec = GarroLor.FileFormat.ColumnCoreHatch.GroupId,
                         .StaFile = "CJJSTA",
                         .StaRec = cjjPos,
                         .JointId = 3001,
@@ -255,7 +255,7 @@ Partial Friend Class PolygonBuilder2
                 Dim chaiCJJ1E As New GarroLor.FileFormat.Polygon3DArrayxStructure With {
                         .LineID = GarroLor.CadLineID.TugBID,
                         .HaiFile = "CCCHAI",
-                        .HaiRec = GarroLor.FileFormat.ColumnCoreHatch.GroupId3,
+                        .HaiRec = GarroLor.FileFormat.ColumnCoreHatch.GroupId,
                         .StaFile = "CJJSTA",
                         .StaRec = cjjPos,
                         .JointId = 3001,
@@ -266,7 +266,7 @@ Partial Friend Class PolygonBuilder2
                 Dim chaiBPL2E As New GarroLor.FileFormat.Polygon3DArrayxStructure With {
                         .LineID = GarroLor.CadLineID.BplPID,
                         .HaiFile = "BPLHAI",
-                        .HaiRec = GarroLor.FileFormat.ColumnCoreHatch.GroupId3,
+                        .HaiRec = GarroLor.FileFormat.ColumnCoreHatch.GroupId,
                         .StaFile = bplFile,
                         .StaRec = bplStaID,
                         .JointId = 3001,
@@ -277,7 +277,7 @@ Partial Friend Class PolygonBuilder2
                 Dim chaiBPL1E As New GarroLor.FileFormat.Polygon3DArrayxStructure With {
                         .LineID = GarroLor.CadLineID.BplBID,
                         .HaiFile = "BPLHAI",
-                        .HaiRec = GarroLor.FileFormat.ColumnCoreHatch.GroupId3,
+                        .HaiRec = GarroLor.FileFormat.ColumnCoreHatch.GroupId,
                         .StaFile = bplFile,
                         .StaRec = bplStaID,
                         .JointId = 3001,

@@ -113,14 +113,14 @@ Partial Friend Class PolygonSplitter
                     ' When no GID matches, that field keeps whatever it held before, and every
                     ' later step reads from it.
                     For gh As Integer = 1 To UBound(Poly3D.AllData.GGhai, 1) Step 1
-                        If Poly3D.AllData.GGhai(gh).GroupId6 = polygon.HaiRec Then
+                        If Poly3D.AllData.GGhai(gh).GroupId = polygon.HaiRec Then
                             FileFormat.GirderGroupHatch = SetDataClass.SetGGGhai(Poly3D.AllData.GGhai(gh))
                             Exit For
                         End If
                     Next gh
 
                     '相手部材のポインタをセット
-                    partnerIndex = SetDataClass.SearchPolyData(New Integer() {0, 2405}, FileFormat.GirderGroupHatch.GroupId6, Poly3D.AllData.PolygonArray)
+                    partnerIndex = SetDataClass.SearchPolyData(New Integer() {0, 2405}, FileFormat.GirderGroupHatch.GroupId, Poly3D.AllData.PolygonArray)
 
                     partner = Nothing
 

@@ -117,7 +117,7 @@ Partial Friend Class PolygonSplitter
 									Poly3D.AllData.PolygonArray(i).FloorTo = poly.FloorFrom Then
 
 									For j As Integer = 1 To UBound(Poly3D.AllData.CChai)
-										If Poly3D.AllData.PolygonArray(i).HaiRec = Poly3D.AllData.CChai(j).GroupId3 Then
+										If Poly3D.AllData.PolygonArray(i).HaiRec = Poly3D.AllData.CChai(j).GroupId Then
 											' ----------------------------------------------------------
 											' カット点群ポイの場合の継手部ポリゴンをカット点以上に昇格処理
 											' ----------------------------------------------------------

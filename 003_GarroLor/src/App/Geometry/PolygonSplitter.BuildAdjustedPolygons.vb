@@ -40,7 +40,7 @@ Partial Friend Class PolygonSplitter
             If hit = True Then
                 Dim fittingIndex As Integer
                 For k As Integer = 1 To UBound(GarroLor.Poly3D.AllData.XWhai)
-                    If GarroLor.Poly3D.AllData.XWhai(k).GroupId13 = poly.HaiRec Then
+                    If GarroLor.Poly3D.AllData.XWhai(k).GroupId = poly.HaiRec Then
                         ' CrossWallHatch is shared state. The first XWhai record whose GID equals
                         ' poly.HaiRec is copied into it, and everything below reads the hatch from
                         ' there.
@@ -50,7 +50,7 @@ Partial Friend Class PolygonSplitter
                 Next k
                 ' A result above zero means a fitting record exists for the hatch's GID. fitting
                 ' is filled only in that case.
-                fittingIndex = GarroLor.SetDataClass.SearchPolyData(New Integer() {0, 2605}, GarroLor.FileFormat.CrossWallHatch.GroupId13, GarroLor.Poly3D.AllData.PolygonArray)
+                fittingIndex = GarroLor.SetDataClass.SearchPolyData(New Integer() {0, 2605}, GarroLor.FileFormat.CrossWallHatch.GroupId, GarroLor.Poly3D.AllData.PolygonArray)
                 Dim fitting As GarroLor.FileFormat.Polygon3DArrayxStructure
                 fitting = Nothing
                 '   符号情報を取得

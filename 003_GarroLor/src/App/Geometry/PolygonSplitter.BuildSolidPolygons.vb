@@ -91,11 +91,11 @@ Partial Friend Class PolygonSplitter
                 ReDim boxX(0, 0)
                 ReDim boxY(0, 0)
                 ReDim boxZ(0, 0)
-                ' This takes the first GGhai entry whose GroupId6 equals polygon.HaiRec, skipping
+                ' This takes the first GGhai entry whose GroupId equals polygon.HaiRec, skipping
                 ' slot 0. GirderGroupHatch then carries the panel's data through the rest of the
                 ' function.
                 For hatchNo As Integer = 1 To UBound(Poly3D.AllData.GGhai)
-                    If Poly3D.AllData.GGhai(hatchNo).GroupId6 = polygon.HaiRec Then
+                    If Poly3D.AllData.GGhai(hatchNo).GroupId = polygon.HaiRec Then
                         GirderGroupHatch = SetDataClass.SetGGGhai(Poly3D.AllData.GGhai(hatchNo))
                         Exit For
                     End If

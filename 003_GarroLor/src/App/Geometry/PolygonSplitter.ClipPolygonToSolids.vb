@@ -78,7 +78,7 @@ Partial Friend Class PolygonSplitter
                 pairZ = New Double(0, 0) {}
 
                 For cn As Integer = 1 To UBound(Poly3D.AllData.CChai, 1)
-                    If Poly3D.AllData.CChai(cn).GroupId3 = poly.HaiRec Then
+                    If Poly3D.AllData.CChai(cn).GroupId = poly.HaiRec Then
                         FileFormat.ColumnCoreHatch = SetDataClass.SetCCChai(Poly3D.AllData.CChai(cn))
                         Exit For
                     End If
@@ -86,13 +86,13 @@ Partial Friend Class PolygonSplitter
                 If FileFormat.ColumnCoreHatch Is Nothing Then
                     Return Nothing
                 End If
-                If FileFormat.ColumnCoreHatch.GroupId3 = 0 Then
+                If FileFormat.ColumnCoreHatch.GroupId = 0 Then
                     Return Nothing
                 End If
 
                 ' pairNo is 0 when no 2305 polygon has this GID. Every later pairPoly step is
                 ' guarded by pairNo > 0.
-                pairNo = SetDataClass.SearchPolyData(New Integer() {0, 2305}, FileFormat.ColumnCoreHatch.GroupId3, Poly3D.AllData.PolygonArray)
+                pairNo = SetDataClass.SearchPolyData(New Integer() {0, 2305}, FileFormat.ColumnCoreHatch.GroupId, Poly3D.AllData.PolygonArray)
                 pairPoly = Nothing
                 ' Spaces are removed from the symbol before it is passed to SetCCCstaData.
                 fugo = SCLib4.RemoveSpaces(FileFormat.ColumnCoreHatch.Fugo)
@@ -571,7 +571,7 @@ TopCheck:
                                         ' polygon. Its start and end nodes are compared with the
                                         ' column's top node below.
                                         For gn As Integer = 1 To UBound(Poly3D.AllData.GGhai, 1)
-                                            If Poly3D.AllData.GGhai(gn).GroupId6 = Poly3D.AllData.PolygonArray(topNos(tb)).HaiRec Then
+                                            If Poly3D.AllData.GGhai(gn).GroupId = Poly3D.AllData.PolygonArray(topNos(tb)).HaiRec Then
                                                 FileFormat.GirderGroupHatch = SetDataClass.SetGGGhai(Poly3D.AllData.GGhai(gn))
                                                 Exit For
                                             End If

@@ -479,7 +479,7 @@ Partial Friend Class PolygonSplitter
             End If
             If connected Then
                 For polygon As Integer = 1 To UBound(Poly3D.AllData.PolygonArray)
-                    If Poly3D.AllData.PolygonArray(polygon).HaiFile = "GGGHAI" And Poly3D.AllData.PolygonArray(polygon).HaiRec = Poly3D.AllData.GGhai(girder).GroupId6 Then
+                    If Poly3D.AllData.PolygonArray(polygon).HaiFile = "GGGHAI" And Poly3D.AllData.PolygonArray(polygon).HaiRec = Poly3D.AllData.GGhai(girder).GroupId Then
                         ' The mean Z of corners 3, 4, 7 and 8 of the first solid.
                         height = (Poly3D.AllData.PolygonArray(polygon).Solids(1).Points(3).z + Poly3D.AllData.PolygonArray(polygon).Solids(1).Points(4).z + Poly3D.AllData.PolygonArray(polygon).Solids(1).Points(7).z + Poly3D.AllData.PolygonArray(polygon).Solids(1).Points(8).z) / 4
                         If height < minHeight Then minHeight = height

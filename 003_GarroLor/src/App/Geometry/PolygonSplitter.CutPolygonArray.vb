@@ -173,7 +173,7 @@ Namespace App.Geometry
                             Select Case Poly3D.AllData.PolygonArray(tuchiHoriID).LineID
                                 Case CadLineID.ShasID
                                     For k As Integer = 1 To UBound(Poly3D.AllData.CChai)
-                                        If Poly3D.AllData.CChai(k).GroupId3 = Poly3D.AllData.PolygonArray(tuchiHoriID).HaiRec Then
+                                        If Poly3D.AllData.CChai(k).GroupId = Poly3D.AllData.PolygonArray(tuchiHoriID).HaiRec Then
 
                                             FileFormat.ColumnCoreHatch = SetDataClass.SetCCChai(Poly3D.AllData.CChai(k))
 

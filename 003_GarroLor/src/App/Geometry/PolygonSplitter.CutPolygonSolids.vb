@@ -49,13 +49,13 @@ Partial Class PolygonSplitter
         For i = 1 To UBound(Poly3D.AllData.CChai)
             ' A match sets the shared ColumnCoreHatch that every later step reads. If nothing
             ' matches, it keeps its previous value.
-            If Poly3D.AllData.CChai(i).GroupId3 = H3DPoly.HaiRec Then
+            If Poly3D.AllData.CChai(i).GroupId = H3DPoly.HaiRec Then
                 FileFormat.ColumnCoreHatch = SetDataClass.SetCCChai(Poly3D.AllData.CChai(i))
                 Exit For
             End If
         Next i
         '土台の取得
-        Dim DaiIndex As Integer = SetDataClass.SearchPolyData(New Integer() {0, 2305}, FileFormat.ColumnCoreHatch.GroupId3, Poly3D.AllData.PolygonArray)
+        Dim DaiIndex As Integer = SetDataClass.SearchPolyData(New Integer() {0, 2305}, FileFormat.ColumnCoreHatch.GroupId, Poly3D.AllData.PolygonArray)
         Dim DaiPoly As Polygon3DArrayxStructure = Nothing
         '
         '見付部材取得

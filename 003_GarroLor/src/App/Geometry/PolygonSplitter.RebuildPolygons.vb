@@ -54,10 +54,10 @@ Partial Friend Class PolygonSplitter
             If found = True Then
                 i = 1
                 ' Loads the shared FileFormat.ColumnCoreHatch with the first column record whose
-                ' GroupId3 matches this polygon's HaiRec. With no match, the shared record keeps
+                ' GroupId matches this polygon's HaiRec. With no match, the shared record keeps
                 ' whatever an earlier call left in it.
                 Do While i <= UBound(Poly3D.AllData.CChai)
-                    If Poly3D.AllData.CChai(i).GroupId3 = polygon.HaiRec Then
+                    If Poly3D.AllData.CChai(i).GroupId = polygon.HaiRec Then
 
                         FileFormat.ColumnCoreHatch = SetDataClass.SetCCChai(Poly3D.AllData.CChai(i))
                         Exit Do
@@ -154,7 +154,7 @@ Partial Friend Class PolygonSplitter
                                                 jointType = 2
                                             Else
                                                 For cj = 1 To UBound(JobData.CChai)
-                                                    If JobData.CChai(cj).GroupId3 =
+                                                    If JobData.CChai(cj).GroupId =
                                                         Poly3D.AllData.PolygonArray(connIndex).HaiRec Then
                                                         mainHai = JobData.CChai(cj).Clone
                                                         mainColumn = connIndex
@@ -293,7 +293,7 @@ Partial Friend Class PolygonSplitter
                                             ' skipped.
                                             Dim hatchIndex As Integer = 0
                                             For cj = 1 To UBound(Poly3D.AllData.GGhai)
-                                                If Poly3D.AllData.GGhai(cj).GroupId6 = Poly3D.AllData.PolygonArray(connIndex).HaiRec Then
+                                                If Poly3D.AllData.GGhai(cj).GroupId = Poly3D.AllData.PolygonArray(connIndex).HaiRec Then
                                                     hatchIndex = cj
                                                     Exit For
                                                 End If
@@ -1565,7 +1565,7 @@ Partial Friend Class PolygonSplitter
                                                 ' FileFormat.GirderGroupHatch keeps the record of
                                                 ' the last beam handled in the connection loop.
                                                 For cj = 1 To UBound(JobData.GGhai)
-                                                    If JobData.GGhai(cj).GroupId6 = Poly3D.AllData.PolygonArray(girderIndex).HaiRec Then
+                                                    If JobData.GGhai(cj).GroupId = Poly3D.AllData.PolygonArray(girderIndex).HaiRec Then
                                                         FileFormat.GirderGroupHatch = JobData.GGhai(cj).Clone
                                                         Exit For
                                                     End If

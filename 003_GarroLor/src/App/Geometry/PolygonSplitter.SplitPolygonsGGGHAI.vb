@@ -59,7 +59,7 @@ Namespace App.Geometry
                             ' FileFormat.GirderGroupHatch is shared state, and every step below
                             ' reads it. It has to be set before the structural lookup and the node
                             ' reads.
-                            If Poly3D.AllData.GGhai(aa).GroupId6 = polygon.HaiRec Then
+                            If Poly3D.AllData.GGhai(aa).GroupId = polygon.HaiRec Then
                                 FileFormat.GirderGroupHatch = SetDataClass.SetGGGhai(Poly3D.AllData.GGhai(aa))
                                 Exit For
                             End If
@@ -68,7 +68,7 @@ Namespace App.Geometry
                         '構造部材のデータ取得（登録されている場合）
                         Dim SearchLineID() As Integer = {0, 2405}
                         Dim structIndex As Integer = 0
-                        structIndex = SetDataClass.SearchPolyData(SearchLineID, FileFormat.GirderGroupHatch.GroupId6, Poly3D.AllData.PolygonArray)
+                        structIndex = SetDataClass.SearchPolyData(SearchLineID, FileFormat.GirderGroupHatch.GroupId, Poly3D.AllData.PolygonArray)
 
                         '申請部材データ
                         Dim Kouzou_DATA As FileFormat.Polygon3DArrayxStructure = Nothing

@@ -50,7 +50,7 @@ Partial Friend Class PolygonSplitter
                 ' Takes the first hatch record whose GID equals polygon.HaiRec. If none matches,
                 ' WebWallHatch keeps whatever value it held before this call.
                 For ik = 1 To UBound(AllData.WWhai)
-                    If AllData.WWhai(ik).GroupId11 = polygon.HaiRec Then
+                    If AllData.WWhai(ik).GroupId = polygon.HaiRec Then
                         WebWallHatch = SetWWWhai(AllData.WWhai(ik))
                         Exit For
                     End If
@@ -58,7 +58,7 @@ Partial Friend Class PolygonSplitter
 
                 ' A result above 0 means a matching hatch polygon was found. wpoly is then read
                 ' and edited in step with polygon; at 0 only polygon is changed.
-                howai = SearchPolyData({0, 2605}, WebWallHatch.GroupId11, AllData.PolygonArray)
+                howai = SearchPolyData({0, 2605}, WebWallHatch.GroupId, AllData.PolygonArray)
                 wpoly = Nothing
                 datas = RemoveSpaces(WebWallHatch.WFugo)
                 Dim knNode As KEINODExStructure

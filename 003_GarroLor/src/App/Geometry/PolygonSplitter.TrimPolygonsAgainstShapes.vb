@@ -32,7 +32,7 @@ Namespace App.Geometry
 							' The matching group record is copied into the shared
 							' GirderGroupHatch. Later steps read this beam's nodes, pin flags,
 							' AutoFlag and DeLengS from it.
-							If GarroLor.Poly3D.AllData.GGhai(gi).GroupId6 = poly.HaiRec Then
+							If GarroLor.Poly3D.AllData.GGhai(gi).GroupId = poly.HaiRec Then
 								GarroLor.FileFormat.GirderGroupHatch = GarroLor.SetDataClass.SetGGGhai(GarroLor.Poly3D.AllData.GGhai(gi))
 								Exit For
 							End If
@@ -162,7 +162,7 @@ Namespace App.Geometry
 														' to the column polygon's HaiRec and copied into the
 														' shared ColumnCoreHatch. Its node IDs and Fugo are
 														' read from there.
-														If GarroLor.Poly3D.AllData.CChai(cc).GroupId3 = GarroLor.Poly3D.AllData.PolygonArray(columnId).HaiRec Then
+														If GarroLor.Poly3D.AllData.CChai(cc).GroupId = GarroLor.Poly3D.AllData.PolygonArray(columnId).HaiRec Then
 															GarroLor.FileFormat.ColumnCoreHatch = GarroLor.SetDataClass.SetCCChai(GarroLor.Poly3D.AllData.CChai(cc))
 															Exit For
 														End If

@@ -262,7 +262,7 @@ Partial Friend Class SolidBuilder2
                     Dim POSiS(0) As CoordTool.Point3D
                     Dim POSiE(0) As CoordTool.Point3D
 
-                    CalcSub.CollectIntersectingMembers(section, member.GroupId6, 0, startNode, memberStart, HCPBIMid, KCSBIMid, KCSBUFtemp, 8, POSiS, POSiE)
+                    CalcSub.CollectIntersectingMembers(section, member.GroupId, 0, startNode, memberStart, HCPBIMid, KCSBIMid, KCSBUFtemp, 8, POSiS, POSiE)
                     ' This is reassigned after each collection, so it holds section as it was before the
                     ' width and length changes below.
                     FileFormat.GirderGroupSettings = section.Clone
@@ -289,7 +289,7 @@ Partial Friend Class SolidBuilder2
                     ReDim KCSBUFtemp(0)
                     ReDim POSiS(0)
                     ReDim POSiE(0)
-                    CalcSub.CollectIntersectingMembers(section, member.GroupId6, 1, endNode, memberEnd, HCPBIMid, KCSBIMid, KCSBUFtemp, 8, POSiS, POSiE)
+                    CalcSub.CollectIntersectingMembers(section, member.GroupId, 1, endNode, memberEnd, HCPBIMid, KCSBIMid, KCSBUFtemp, 8, POSiS, POSiE)
                     FileFormat.GirderGroupSettings = section.Clone
                     For max = 1 To UBound(KCSBIMid)
                         Dim se3 As Double = CoordTool.LineLineDegree(memberStart.x, memberStart.y, memberEnd.x, memberEnd.y, POSiS(max).x, POSiS(max).y, POSiE(max).x, POSiE(max).y)

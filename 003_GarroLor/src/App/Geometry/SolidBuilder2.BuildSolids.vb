@@ -283,7 +283,7 @@ ContinuePtn:
                 ReDim DefFlag(0)
                 ReDim DefPt1(0)
                 ReDim DefPt2(0)
-                Call CalcSub.CollectOverlapCandidates(Sta, Hai.GroupId6, 0, SNode, PtS, DefKey, DefRec, DefFlag, 2, DefPt1, DefPt2)
+                Call CalcSub.CollectOverlapCandidates(Sta, Hai.GroupId, 0, SNode, PtS, DefKey, DefRec, DefFlag, 2, DefPt1, DefPt2)
                 ' Stores the current Sta before the section changes below.
                 FileFormat.GirderGroupSettings = Sta.Clone()
                 For i1 As Integer = 1 To UBound(DefRec)
@@ -300,7 +300,7 @@ ContinuePtn:
                 ReDim DefFlag(0)
                 ReDim DefPt1(0)
                 ReDim DefPt2(0)
-                Call CalcSub.CollectOverlapCandidates(Sta, Hai.GroupId6, 1, ENode, PtE, DefKey, DefRec, DefFlag, 2, DefPt1, DefPt2)
+                Call CalcSub.CollectOverlapCandidates(Sta, Hai.GroupId, 1, ENode, PtE, DefKey, DefRec, DefFlag, 2, DefPt1, DefPt2)
                 FileFormat.GirderGroupSettings = Sta.Clone()
                 For i1 As Integer = 1 To UBound(DefRec)
                     Kakudo = LineLineDegree(PtS.x, PtS.y, PtE.x, PtE.y, DefPt1(i1).x, DefPt1(i1).y, DefPt2(i1).x, DefPt2(i1).y)

@@ -114,12 +114,12 @@ Partial Friend Class SolidBuilder2
                                 ' Stage 1 builds only the offset pair, stage 2 builds only the
                                 ' main solid set, and any other stage builds both.
                                 If st.StageNumber <> 2 Then
-                                    Dim ggSolid As New GarroLor.FileFormat.Polygon3DArrayxStructure With {.LineID = GarroLor.CadLineID.RharID, .HaiFile = "GGGHAI", .HaiRec = bi.GroupId6, .StaFile = Sta, .StaRec = staRec, .JointId = 2401, .FgoName = Fugo1, .Buzai1 = st.CenterBottomWidth, .Buzai2 = st.CenterDeckDepth,
+                                    Dim ggSolid As New GarroLor.FileFormat.Polygon3DArrayxStructure With {.LineID = GarroLor.CadLineID.RharID, .HaiFile = "GGGHAI", .HaiRec = bi.GroupId, .StaFile = Sta, .StaRec = staRec, .JointId = 2401, .FgoName = Fugo1, .Buzai1 = st.CenterBottomWidth, .Buzai2 = st.CenterDeckDepth,
                                     .GUID = bi.GUID, .ShapeType = 0, .FloorFrom = kaiRec1, .FloorTo = kaiRec2}
                                     ' The outer body is the section enlarged by the side
                                     ' thicknesses. For example, width 300 with LW 25 and RW 25
                                     ' gives 350.
-                                    Dim ggSolid2 As New GarroLor.FileFormat.Polygon3DArrayxStructure With {.LineID = GarroLor.CadLineID.RharFs, .HaiFile = "GGGHAI", .HaiRec = bi.GroupId6, .StaFile = Sta, .StaRec = staRec, .JointId = 2401, .FgoName = Fugo1, .Buzai1 = st.CenterBottomWidth + bi.Thickness.LW + bi.Thickness.RW, .Buzai2 = st.CenterDeckDepth + bi.Thickness.DW + bi.Thickness.UW,
+                                    Dim ggSolid2 As New GarroLor.FileFormat.Polygon3DArrayxStructure With {.LineID = GarroLor.CadLineID.RharFs, .HaiFile = "GGGHAI", .HaiRec = bi.GroupId, .StaFile = Sta, .StaRec = staRec, .JointId = 2401, .FgoName = Fugo1, .Buzai1 = st.CenterBottomWidth + bi.Thickness.LW + bi.Thickness.RW, .Buzai2 = st.CenterDeckDepth + bi.Thickness.DW + bi.Thickness.UW,
                                     .GUID = bi.GUID, .ShapeType = 0, .FloorFrom = kaiRec1, .FloorTo = kaiRec2}
                                     BuildOffsetSolids(bi, st, node1, node2, ggSolid, ggSolid2)
                                     ' The outer body is stored only when the inner body produced
@@ -138,11 +138,11 @@ Partial Friend Class SolidBuilder2
                                     End If
                                 End If
                                 If st.StageNumber <> 1 Then
-                                    Dim lsSolid As New GarroLor.FileFormat.Polygon3DArrayxStructure With {.LineID = GarroLor.CadLineID.SharID, .HaiFile = "GGGHAI", .HaiRec = bi.GroupId6, .StaFile = Sta, .StaRec = staRec, .JointId = 3101, .FgoName = Fugo1,
+                                    Dim lsSolid As New GarroLor.FileFormat.Polygon3DArrayxStructure With {.LineID = GarroLor.CadLineID.SharID, .HaiFile = "GGGHAI", .HaiRec = bi.GroupId, .StaFile = Sta, .StaRec = staRec, .JointId = 3101, .FgoName = Fugo1,
                                     .GUID = bi.GUID, .ShapeType = GetShapeCode(st), .FloorFrom = kaiRec1, .FloorTo = kaiRec2}
-                                    Dim lsKojyo As New GarroLor.FileFormat.Polygon3DArrayxStructure With {.LineID = GarroLor.CadLineID.TugPID, .HaiFile = "GGGHAI", .HaiRec = bi.GroupId6, .StaFile = "GJJSTA", .JointId = 3101, .FgoName = Fugo1,
+                                    Dim lsKojyo As New GarroLor.FileFormat.Polygon3DArrayxStructure With {.LineID = GarroLor.CadLineID.TugPID, .HaiFile = "GGGHAI", .HaiRec = bi.GroupId, .StaFile = "GJJSTA", .JointId = 3101, .FgoName = Fugo1,
                                     .GUID = bi.GUID, .FloorFrom = kaiRec1, .FloorTo = kaiRec2}
-                                    Dim lsKihyo As New GarroLor.FileFormat.Polygon3DArrayxStructure With {.LineID = GarroLor.CadLineID.TugBID, .HaiFile = "GGGHAI", .HaiRec = bi.GroupId6, .StaFile = "GJJSTA", .JointId = 3101, .FgoName = Fugo1,
+                                    Dim lsKihyo As New GarroLor.FileFormat.Polygon3DArrayxStructure With {.LineID = GarroLor.CadLineID.TugBID, .HaiFile = "GGGHAI", .HaiRec = bi.GroupId, .StaFile = "GJJSTA", .JointId = 3101, .FgoName = Fugo1,
                                     .GUID = bi.GUID, .FloorFrom = kaiRec1, .FloorTo = kaiRec2}
                                     ' The joint bodies are stored only when the main solid
                                     ' produced solids.

@@ -64,7 +64,7 @@ Partial Friend Class SolidBuilder2
 
                                 girderPoly.LineID = CadLineID.RharID
                                 girderPoly.HaiFile = "GGGHAI"
-                                girderPoly.HaiRec = FileFormat.GirderGroupHatch.GroupId6
+                                girderPoly.HaiRec = FileFormat.GirderGroupHatch.GroupId
                                 girderPoly.StaFile = staFile
                                 girderPoly.StaRec = staRec
                                 girderPoly.JointId = 2401
@@ -81,7 +81,7 @@ Partial Friend Class SolidBuilder2
 
                                 sleevePoly.LineID = CadLineID.RharFs
                                 sleevePoly.HaiFile = "GGGHAI"
-                                sleevePoly.HaiRec = FileFormat.GirderGroupHatch.GroupId6
+                                sleevePoly.HaiRec = FileFormat.GirderGroupHatch.GroupId
                                 sleevePoly.StaFile = staFile
                                 sleevePoly.StaRec = staRec
                                 sleevePoly.JointId = 2401
@@ -129,7 +129,7 @@ Partial Friend Class SolidBuilder2
 
                                 finishPoly.LineID = CadLineID.SharID
                                 finishPoly.HaiFile = "GGGHAI"
-                                finishPoly.HaiRec = FileFormat.GirderGroupHatch.GroupId6
+                                finishPoly.HaiRec = FileFormat.GirderGroupHatch.GroupId
                                 finishPoly.StaFile = staFile
                                 finishPoly.StaRec = staRec
                                 finishPoly.JointId = 3101
@@ -144,7 +144,7 @@ Partial Friend Class SolidBuilder2
 
                                 frameFirstPoly.LineID = CadLineID.TugPID
                                 frameFirstPoly.HaiFile = "GGGHAI"
-                                frameFirstPoly.HaiRec = FileFormat.GirderGroupHatch.GroupId6
+                                frameFirstPoly.HaiRec = FileFormat.GirderGroupHatch.GroupId
                                 ' Frame polygons point at the fixed GJJSTA file with no record
                                 ' number, and their ShapeType keeps its default.
                                 frameFirstPoly.StaFile = "GJJSTA"
@@ -160,7 +160,7 @@ Partial Friend Class SolidBuilder2
 
                                 frameSecondPoly.LineID = CadLineID.TugBID
                                 frameSecondPoly.HaiFile = "GGGHAI"
-                                frameSecondPoly.HaiRec = FileFormat.GirderGroupHatch.GroupId6
+                                frameSecondPoly.HaiRec = FileFormat.GirderGroupHatch.GroupId
                                 frameSecondPoly.StaFile = "GJJSTA"
                                 frameSecondPoly.JointId = 3101
                                 frameSecondPoly.FgoName = memberCode
