@@ -379,42 +379,42 @@ Partial Public Class CalcSub
             ' is replaced by four square corners around each centre: points 1 to 4 at the first
             ' centre's z and 5 to 8 at the second's. With half-width 100 and first centre (500,
             ' 300), corners 1 to 4 are (400, 200), (600, 200), (600, 400) and (400, 400).
-            Dim xxx As Double = Ly(1, 0)
-            Dim yyy As Double = Lx(1, 1)
-            Dim xxx2 As Double = Ly(1, 1)
-            Dim zzz As Double = Lz(1, 1)
-            Dim yyy2 As Double = Lx(1, 2)
-            Dim xxx3 As Double = Ly(1, 2)
-            Dim zzz2 As Double = Lz(1, 2)
+            Dim halfWidth As Double = Ly(1, 0)
+            Dim center1X As Double = Lx(1, 1)
+            Dim center1Y As Double = Ly(1, 1)
+            Dim center1Z As Double = Lz(1, 1)
+            Dim center2X As Double = Lx(1, 2)
+            Dim center2Y As Double = Ly(1, 2)
+            Dim center2Z As Double = Lz(1, 2)
 
             ' Setting the count to 8 means the second block no longer sees -1 when row 1 is also
             ' the last row, so a one-row table is expanded only once.
             Lx(1, 0) = 8
-            Lx(1, 1) = yyy - xxx
-            Ly(1, 1) = xxx2 - xxx
-            Lz(1, 1) = zzz
-            Lx(1, 2) = yyy + xxx
-            Ly(1, 2) = xxx2 - xxx
-            Lz(1, 2) = zzz
-            Lx(1, 3) = yyy + xxx
-            Ly(1, 3) = xxx2 + xxx
-            Lz(1, 3) = zzz
-            Lx(1, 4) = yyy - xxx
-            Ly(1, 4) = xxx2 + xxx
-            Lz(1, 4) = zzz
+            Lx(1, 1) = center1X - halfWidth
+            Ly(1, 1) = center1Y - halfWidth
+            Lz(1, 1) = center1Z
+            Lx(1, 2) = center1X + halfWidth
+            Ly(1, 2) = center1Y - halfWidth
+            Lz(1, 2) = center1Z
+            Lx(1, 3) = center1X + halfWidth
+            Ly(1, 3) = center1Y + halfWidth
+            Lz(1, 3) = center1Z
+            Lx(1, 4) = center1X - halfWidth
+            Ly(1, 4) = center1Y + halfWidth
+            Lz(1, 4) = center1Z
 
-            Lx(1, 5) = yyy2 - xxx
-            Ly(1, 5) = xxx3 - xxx
-            Lz(1, 5) = zzz2
-            Lx(1, 6) = yyy2 + xxx
-            Ly(1, 6) = xxx3 - xxx
-            Lz(1, 6) = zzz2
-            Lx(1, 7) = yyy2 + xxx
-            Ly(1, 7) = xxx3 + xxx
-            Lz(1, 7) = zzz2
-            Lx(1, 8) = yyy2 - xxx
-            Ly(1, 8) = xxx3 + xxx
-            Lz(1, 8) = zzz2
+            Lx(1, 5) = center2X - halfWidth
+            Ly(1, 5) = center2Y - halfWidth
+            Lz(1, 5) = center2Z
+            Lx(1, 6) = center2X + halfWidth
+            Ly(1, 6) = center2Y - halfWidth
+            Lz(1, 6) = center2Z
+            Lx(1, 7) = center2X + halfWidth
+            Ly(1, 7) = center2Y + halfWidth
+            Lz(1, 7) = center2Z
+            Lx(1, 8) = center2X - halfWidth
+            Ly(1, 8) = center2Y + halfWidth
+            Lz(1, 8) = center2Z
 
         End If
         'LxのUBoundが-1でないので、Lx(UBound(Lx, 1), 0)に直した。12.21
@@ -427,40 +427,40 @@ Partial Public Class CalcSub
             End If
             ' Same expansion for the last row; it runs only if that row still holds -1 after row 1
             ' was handled.
-            Dim xxx As Double = Ly(UBound(Ly, 1), 0)
-            Dim yyy As Double = Lx(UBound(Lx, 1), 1)
-            Dim xxx2 As Double = Ly(UBound(Ly, 1), 1)
-            Dim zzz As Double = Lz(UBound(Lz, 1), 1)
-            Dim yyy2 As Double = Lx(UBound(Lx, 1), 2)
-            Dim xxx3 As Double = Ly(UBound(Ly, 1), 2)
-            Dim zzz2 As Double = Lz(UBound(Lz, 1), 2)
+            Dim halfWidth As Double = Ly(UBound(Ly, 1), 0)
+            Dim center1X As Double = Lx(UBound(Lx, 1), 1)
+            Dim center1Y As Double = Ly(UBound(Ly, 1), 1)
+            Dim center1Z As Double = Lz(UBound(Lz, 1), 1)
+            Dim center2X As Double = Lx(UBound(Lx, 1), 2)
+            Dim center2Y As Double = Ly(UBound(Ly, 1), 2)
+            Dim center2Z As Double = Lz(UBound(Lz, 1), 2)
 
             Lx(UBound(Lx, 1), 0) = 8
-            Lx(UBound(Lx, 1), 1) = yyy - xxx
-            Ly(UBound(Ly, 1), 1) = xxx2 - xxx
-            Lz(UBound(Lz, 1), 1) = zzz
-            Lx(UBound(Lx, 1), 2) = yyy + xxx
-            Ly(UBound(Ly, 1), 2) = xxx2 - xxx
-            Lz(UBound(Lz, 1), 2) = zzz
-            Lx(UBound(Lx, 1), 3) = yyy + xxx
-            Ly(UBound(Ly, 1), 3) = xxx2 + xxx
-            Lz(UBound(Lz, 1), 3) = zzz
-            Lx(UBound(Lx, 1), 4) = yyy - xxx
-            Ly(UBound(Ly, 1), 4) = xxx2 + xxx
-            Lz(UBound(Lz, 1), 4) = zzz
+            Lx(UBound(Lx, 1), 1) = center1X - halfWidth
+            Ly(UBound(Ly, 1), 1) = center1Y - halfWidth
+            Lz(UBound(Lz, 1), 1) = center1Z
+            Lx(UBound(Lx, 1), 2) = center1X + halfWidth
+            Ly(UBound(Ly, 1), 2) = center1Y - halfWidth
+            Lz(UBound(Lz, 1), 2) = center1Z
+            Lx(UBound(Lx, 1), 3) = center1X + halfWidth
+            Ly(UBound(Ly, 1), 3) = center1Y + halfWidth
+            Lz(UBound(Lz, 1), 3) = center1Z
+            Lx(UBound(Lx, 1), 4) = center1X - halfWidth
+            Ly(UBound(Ly, 1), 4) = center1Y + halfWidth
+            Lz(UBound(Lz, 1), 4) = center1Z
 
-            Lx(UBound(Lx, 1), 5) = yyy2 - xxx
-            Ly(UBound(Ly, 1), 5) = xxx3 - xxx
-            Lz(UBound(Lz, 1), 5) = zzz2
-            Lx(UBound(Lx, 1), 6) = yyy2 + xxx
-            Ly(UBound(Ly, 1), 6) = xxx3 - xxx
-            Lz(UBound(Lz, 1), 6) = zzz2
-            Lx(UBound(Lx, 1), 7) = yyy2 + xxx
-            Ly(UBound(Ly, 1), 7) = xxx3 + xxx
-            Lz(UBound(Lz, 1), 7) = zzz2
-            Lx(UBound(Lx, 1), 8) = yyy2 - xxx
-            Ly(UBound(Ly, 1), 8) = xxx3 + xxx
-            Lz(UBound(Lz, 1), 8) = zzz2
+            Lx(UBound(Lx, 1), 5) = center2X - halfWidth
+            Ly(UBound(Ly, 1), 5) = center2Y - halfWidth
+            Lz(UBound(Lz, 1), 5) = center2Z
+            Lx(UBound(Lx, 1), 6) = center2X + halfWidth
+            Ly(UBound(Ly, 1), 6) = center2Y - halfWidth
+            Lz(UBound(Lz, 1), 6) = center2Z
+            Lx(UBound(Lx, 1), 7) = center2X + halfWidth
+            Ly(UBound(Ly, 1), 7) = center2Y + halfWidth
+            Lz(UBound(Lz, 1), 7) = center2Z
+            Lx(UBound(Lx, 1), 8) = center2X - halfWidth
+            Ly(UBound(Ly, 1), 8) = center2Y + halfWidth
+            Lz(UBound(Lz, 1), 8) = center2Z
         End If
 
         ' Corners 1 to 4 come from the last row of the table and corners 5 to 8 from row 1; with a
