@@ -148,10 +148,10 @@ Partial Public Class CalcSub
                             Dim wSinS(0, 0), wSinE(0, 0), wZukeiY(0, 0) As Double
                             Dim wSSx(0), wSSy(0), wSSz(0), wSEx(0), wSEy(0), wSEz(0) As Double
                             Dim wSx1, wSy1, wSz1, wEx1, wEy1, wEz1 As Double
-                            Dim GetFileNo11 As New CoordTool.BoundingBox3D
-                            Dim GetFileNo12 As New CoordTool.BoundingBox3D
-                            Dim lGetFileNo1_1 As Boolean = False
-                            Dim lGetFileNo1_2 As Boolean = False
+                            Dim startBox As New CoordTool.BoundingBox3D
+                            Dim endBox As New CoordTool.BoundingBox3D
+                            Dim startConnected As Boolean = False
+                            Dim endConnected As Boolean = False
 
                             wSx1 = Poly3D.AllData.PolygonArray(i).SinSx
                             wSy1 = Poly3D.AllData.PolygonArray(i).SinSy
@@ -202,52 +202,52 @@ Partial Public Class CalcSub
                             ' Both boxes enclose the same points: start-side corners 1–4, end-side
                             ' corners 5–8 and the member's axis ends. They differ only in the
                             ' padding passed, bbbbb for the beam start and ccccc for the beam end.
-                            GetFileNo11 = New CoordTool.BoundingBox3D
-                            GetFileNo12 = New CoordTool.BoundingBox3D
-                            'GetFileNo11 始点側
-                            'GetFileNo12 終点側
+                            startBox = New CoordTool.BoundingBox3D
+                            endBox = New CoordTool.BoundingBox3D
+                            'startBox 始点側
+                            'endBox 終点側
                             For j As Integer = 1 To 4
-                                MinMax3D(New CoordTool.Point3D(wSSx(j), wSSy(j), wSSz(j)), bbbbb, GetFileNo11)
-                                MinMax3D(New CoordTool.Point3D(wSSx(j), wSSy(j), wSSz(j)), ccccc, GetFileNo12)
+                                MinMax3D(New CoordTool.Point3D(wSSx(j), wSSy(j), wSSz(j)), bbbbb, startBox)
+                                MinMax3D(New CoordTool.Point3D(wSSx(j), wSSy(j), wSSz(j)), ccccc, endBox)
                             Next
                             For j As Integer = 5 To 8
-                                MinMax3D(New CoordTool.Point3D(wSEx(j), wSEy(j), wSEz(j)), bbbbb, GetFileNo11)
-                                MinMax3D(New CoordTool.Point3D(wSEx(j), wSEy(j), wSEz(j)), ccccc, GetFileNo12)
+                                MinMax3D(New CoordTool.Point3D(wSEx(j), wSEy(j), wSEz(j)), bbbbb, startBox)
+                                MinMax3D(New CoordTool.Point3D(wSEx(j), wSEy(j), wSEz(j)), ccccc, endBox)
                             Next
-                            MinMax3D(New CoordTool.Point3D(wSx1, wSy1, wSz1), bbbbb, GetFileNo11)
-                            MinMax3D(New CoordTool.Point3D(wEx1, wEy1, wEz1), bbbbb, GetFileNo11)
-                            MinMax3D(New CoordTool.Point3D(wSx1, wSy1, wSz1), ccccc, GetFileNo12)
-                            MinMax3D(New CoordTool.Point3D(wEx1, wEy1, wEz1), ccccc, GetFileNo12)
+                            MinMax3D(New CoordTool.Point3D(wSx1, wSy1, wSz1), bbbbb, startBox)
+                            MinMax3D(New CoordTool.Point3D(wEx1, wEy1, wEz1), bbbbb, startBox)
+                            MinMax3D(New CoordTool.Point3D(wSx1, wSy1, wSz1), ccccc, endBox)
+                            MinMax3D(New CoordTool.Point3D(wEx1, wEy1, wEz1), ccccc, endBox)
 
 
                             ' Only X and Y are tested, so a point at any height inside the box's
                             ' plan extent counts. The beam start or any start-segment corner 1–4
                             ' is enough, and the ElseIf chain stops at the first match.
                             If Poly3D.AllData.PolygonArray(i).FloorFrom <= xPoly3D.FloorFrom And xPoly3D.FloorFrom <= Poly3D.AllData.PolygonArray(i).FloorTo Then
-                                If GetFileNo11.Xmin <= sx1 And sx1 <= GetFileNo11.Xmax AndAlso GetFileNo11.Ymin <= sy1 And sy1 <= GetFileNo11.Ymax Then
+                                If startBox.Xmin <= sx1 And sx1 <= startBox.Xmax AndAlso startBox.Ymin <= sy1 And sy1 <= startBox.Ymax Then
                                     sVerti = True
-                                ElseIf GetFileNo11.Xmin <= SSx(1) And SSx(1) <= GetFileNo11.Xmax AndAlso GetFileNo11.Ymin <= SSy(1) And SSy(1) <= GetFileNo11.Ymax Then
+                                ElseIf startBox.Xmin <= SSx(1) And SSx(1) <= startBox.Xmax AndAlso startBox.Ymin <= SSy(1) And SSy(1) <= startBox.Ymax Then
                                     sVerti = True
-                                ElseIf GetFileNo11.Xmin <= SSx(2) And SSx(2) <= GetFileNo11.Xmax AndAlso GetFileNo11.Ymin <= SSy(2) And SSy(2) <= GetFileNo11.Ymax Then
+                                ElseIf startBox.Xmin <= SSx(2) And SSx(2) <= startBox.Xmax AndAlso startBox.Ymin <= SSy(2) And SSy(2) <= startBox.Ymax Then
                                     sVerti = True
-                                ElseIf GetFileNo11.Xmin <= SSx(3) And SSx(3) <= GetFileNo11.Xmax AndAlso GetFileNo11.Ymin <= SSy(3) And SSy(3) <= GetFileNo11.Ymax Then
+                                ElseIf startBox.Xmin <= SSx(3) And SSx(3) <= startBox.Xmax AndAlso startBox.Ymin <= SSy(3) And SSy(3) <= startBox.Ymax Then
                                     sVerti = True
-                                ElseIf GetFileNo11.Xmin <= SSx(4) And SSx(4) <= GetFileNo11.Xmax AndAlso GetFileNo11.Ymin <= SSy(4) And SSy(4) <= GetFileNo11.Ymax Then
+                                ElseIf startBox.Xmin <= SSx(4) And SSx(4) <= startBox.Xmax AndAlso startBox.Ymin <= SSy(4) And SSy(4) <= startBox.Ymax Then
                                     sVerti = True
                                 End If
                             End If
                             ' This is the same test for the beam end, using the end-segment
                             ' corners 5–8.
                             If Poly3D.AllData.PolygonArray(i).FloorFrom <= xPoly3D.FloorTo And xPoly3D.FloorTo <= Poly3D.AllData.PolygonArray(i).FloorTo Then
-                                If GetFileNo12.Xmin <= ex1 And ex1 <= GetFileNo12.Xmax AndAlso GetFileNo12.Ymin <= ey1 And ey1 <= GetFileNo12.Ymax Then
+                                If endBox.Xmin <= ex1 And ex1 <= endBox.Xmax AndAlso endBox.Ymin <= ey1 And ey1 <= endBox.Ymax Then
                                     eVerti = True
-                                ElseIf GetFileNo12.Xmin <= SEx(5) And SEx(5) <= GetFileNo12.Xmax AndAlso GetFileNo12.Ymin <= SEy(5) And SEy(5) <= GetFileNo12.Ymax Then
+                                ElseIf endBox.Xmin <= SEx(5) And SEx(5) <= endBox.Xmax AndAlso endBox.Ymin <= SEy(5) And SEy(5) <= endBox.Ymax Then
                                     eVerti = True
-                                ElseIf GetFileNo12.Xmin <= SEx(6) And SEx(6) <= GetFileNo12.Xmax AndAlso GetFileNo12.Ymin <= SEy(6) And SEy(6) <= GetFileNo12.Ymax Then
+                                ElseIf endBox.Xmin <= SEx(6) And SEx(6) <= endBox.Xmax AndAlso endBox.Ymin <= SEy(6) And SEy(6) <= endBox.Ymax Then
                                     eVerti = True
-                                ElseIf GetFileNo12.Xmin <= SEx(7) And SEx(7) <= GetFileNo12.Xmax AndAlso GetFileNo12.Ymin <= SEy(7) And SEy(7) <= GetFileNo12.Ymax Then
+                                ElseIf endBox.Xmin <= SEx(7) And SEx(7) <= endBox.Xmax AndAlso endBox.Ymin <= SEy(7) And SEy(7) <= endBox.Ymax Then
                                     eVerti = True
-                                ElseIf GetFileNo12.Xmin <= SEx(8) And SEx(8) <= GetFileNo12.Xmax AndAlso GetFileNo12.Ymin <= SEy(8) And SEy(8) <= GetFileNo12.Ymax Then
+                                ElseIf endBox.Xmin <= SEx(8) And SEx(8) <= endBox.Xmax AndAlso endBox.Ymin <= SEy(8) And SEy(8) <= endBox.Ymax Then
                                     eVerti = True
                                 End If
                             End If
@@ -357,7 +357,7 @@ Partial Public Class CalcSub
 
                                         ' Once a start connection to member i is recorded, later
                                         ' edges and segments skip this test.
-                                        If sVerti = True And lGetFileNo1_1 = False Then
+                                        If sVerti = True And startConnected = False Then
                                             For l As Integer = 1 To 2
                                                 Dim xa, xb, xc, xd As Double
                                                 Select Case l
@@ -396,7 +396,7 @@ Partial Public Class CalcSub
                                                                 IntoRegion1 = True
                                                             End If
                                                             If IntoRegion1 = True Then
-                                                                lGetFileNo1_1 = True
+                                                                startConnected = True
                                                                 ' Contains keeps each member index once, even when
                                                                 ' several edges or segments hit.
                                                                 If xPoly3D_SKai1.Contains(i) Then
@@ -412,7 +412,7 @@ Partial Public Class CalcSub
                                             Next
                                         End If
 
-                                        If eVerti = True And lGetFileNo1_2 = False Then
+                                        If eVerti = True And endConnected = False Then
                                             For l As Integer = 1 To 2
                                                 Dim xa, xb, xc, xd As Double
                                                 Select Case l
@@ -443,7 +443,7 @@ Partial Public Class CalcSub
                                                                 IntoRegion2 = True
                                                             End If
                                                             If IntoRegion2 = True Then
-                                                                lGetFileNo1_2 = True
+                                                                endConnected = True
                                                                 If xPoly3D_SKai2.Contains(i) Then
                                                                 Else
                                                                     ReDim Preserve xPoly3D_SKai2(UBound(xPoly3D_SKai2) + 1)
@@ -459,11 +459,11 @@ Partial Public Class CalcSub
                                         ' Scanning of segments stops once every side that
                                         ' qualified has a recorded connection; the same test below
                                         ' ends the edge loop.
-                                        If ((sVerti = False Or (sVerti = True And lGetFileNo1_1 = True)) AndAlso
-                                            (eVerti = False Or (eVerti = True And lGetFileNo1_2 = True))) Then Exit For
+                                        If ((sVerti = False Or (sVerti = True And startConnected = True)) AndAlso
+                                            (eVerti = False Or (eVerti = True And endConnected = True))) Then Exit For
                                     Next
-                                    If ((sVerti = False Or (sVerti = True And lGetFileNo1_1 = True)) AndAlso
-                                        (eVerti = False Or (eVerti = True And lGetFileNo1_2 = True))) Then
+                                    If ((sVerti = False Or (sVerti = True And startConnected = True)) AndAlso
+                                        (eVerti = False Or (eVerti = True And endConnected = True))) Then
                                         Exit For
                                     End If
                                 Next
@@ -471,12 +471,12 @@ Partial Public Class CalcSub
 
                             ' This applies when no face was hit: the beam start counts as
                             ' connected if it lies within bbbbb of either axis end of member i.
-                            If lGetFileNo1_1 = False Then
+                            If startConnected = False Then
                                 If sVerti = True Then
                                     Dim wtemp1 As Double = PointPointDist3D(sx1, sy1, sz1, wSx1, wSy1, wSz1)
                                     Dim wtemp2 As Double = PointPointDist3D(sx1, sy1, sz1, wEx1, wEy1, wEz1)
                                     If wtemp1 <= bbbbb Or wtemp2 <= bbbbb Then
-                                        lGetFileNo1_1 = True
+                                        startConnected = True
                                         If xPoly3D_SKai1.Contains(i) Then
                                         Else
                                             ReDim Preserve xPoly3D_SKai1(UBound(xPoly3D_SKai1) + 1)
@@ -485,12 +485,12 @@ Partial Public Class CalcSub
                                     End If
                                 End If
                             End If
-                            If lGetFileNo1_2 = False Then
+                            If endConnected = False Then
                                 If eVerti = True Then
                                     Dim wtemp1 As Double = PointPointDist3D(ex1, ey1, ez1, wSx1, wSy1, wSz1)
                                     Dim wtemp2 As Double = PointPointDist3D(ex1, ey1, ez1, wEx1, wEy1, wEz1)
                                     If wtemp1 <= ccccc Or wtemp2 <= ccccc Then
-                                        lGetFileNo1_2 = True
+                                        endConnected = True
                                         If xPoly3D_SKai2.Contains(i) Then
                                         Else
                                             ReDim Preserve xPoly3D_SKai2(UBound(xPoly3D_SKai2) + 1)
