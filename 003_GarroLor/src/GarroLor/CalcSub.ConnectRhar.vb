@@ -196,28 +196,28 @@ Partial Public Class CalcSub
                             Next
 
                             ' Box padding for each side is Tolerance plus the running maximum at
-                            ' this point. Example: Tolerance 10 and sDist1_1 25 give bbbbb = 35.
-                            Dim bbbbb As Double = Tolerance + sDist1_1
-                            Dim ccccc As Double = Tolerance + sDist2_1
+                            ' this point. Example: Tolerance 10 and sDist1_1 25 give startPadding = 35.
+                            Dim startPadding As Double = Tolerance + sDist1_1
+                            Dim endPadding As Double = Tolerance + sDist2_1
                             ' Both boxes enclose the same points: start-side corners 1–4, end-side
                             ' corners 5–8 and the member's axis ends. They differ only in the
-                            ' padding passed, bbbbb for the beam start and ccccc for the beam end.
+                            ' padding passed, startPadding for the beam start and endPadding for the beam end.
                             startBox = New CoordTool.BoundingBox3D
                             endBox = New CoordTool.BoundingBox3D
                             'startBox 始点側
                             'endBox 終点側
                             For j As Integer = 1 To 4
-                                MinMax3D(New CoordTool.Point3D(wSSx(j), wSSy(j), wSSz(j)), bbbbb, startBox)
-                                MinMax3D(New CoordTool.Point3D(wSSx(j), wSSy(j), wSSz(j)), ccccc, endBox)
+                                MinMax3D(New CoordTool.Point3D(wSSx(j), wSSy(j), wSSz(j)), startPadding, startBox)
+                                MinMax3D(New CoordTool.Point3D(wSSx(j), wSSy(j), wSSz(j)), endPadding, endBox)
                             Next
                             For j As Integer = 5 To 8
-                                MinMax3D(New CoordTool.Point3D(wSEx(j), wSEy(j), wSEz(j)), bbbbb, startBox)
-                                MinMax3D(New CoordTool.Point3D(wSEx(j), wSEy(j), wSEz(j)), ccccc, endBox)
+                                MinMax3D(New CoordTool.Point3D(wSEx(j), wSEy(j), wSEz(j)), startPadding, startBox)
+                                MinMax3D(New CoordTool.Point3D(wSEx(j), wSEy(j), wSEz(j)), endPadding, endBox)
                             Next
-                            MinMax3D(New CoordTool.Point3D(wSx1, wSy1, wSz1), bbbbb, startBox)
-                            MinMax3D(New CoordTool.Point3D(wEx1, wEy1, wEz1), bbbbb, startBox)
-                            MinMax3D(New CoordTool.Point3D(wSx1, wSy1, wSz1), ccccc, endBox)
-                            MinMax3D(New CoordTool.Point3D(wEx1, wEy1, wEz1), ccccc, endBox)
+                            MinMax3D(New CoordTool.Point3D(wSx1, wSy1, wSz1), startPadding, startBox)
+                            MinMax3D(New CoordTool.Point3D(wEx1, wEy1, wEz1), startPadding, startBox)
+                            MinMax3D(New CoordTool.Point3D(wSx1, wSy1, wSz1), endPadding, endBox)
+                            MinMax3D(New CoordTool.Point3D(wEx1, wEy1, wEz1), endPadding, endBox)
 
 
                             ' Only X and Y are tested, so a point at any height inside the box's
@@ -470,12 +470,12 @@ Partial Public Class CalcSub
                             End If
 
                             ' This applies when no face was hit: the beam start counts as
-                            ' connected if it lies within bbbbb of either axis end of member i.
+                            ' connected if it lies within startPadding of either axis end of member i.
                             If startConnected = False Then
                                 If sVerti = True Then
                                     Dim wtemp1 As Double = PointPointDist3D(sx1, sy1, sz1, wSx1, wSy1, wSz1)
                                     Dim wtemp2 As Double = PointPointDist3D(sx1, sy1, sz1, wEx1, wEy1, wEz1)
-                                    If wtemp1 <= bbbbb Or wtemp2 <= bbbbb Then
+                                    If wtemp1 <= startPadding Or wtemp2 <= startPadding Then
                                         startConnected = True
                                         If xPoly3D_SKai1.Contains(i) Then
                                         Else
@@ -489,7 +489,7 @@ Partial Public Class CalcSub
                                 If eVerti = True Then
                                     Dim wtemp1 As Double = PointPointDist3D(ex1, ey1, ez1, wSx1, wSy1, wSz1)
                                     Dim wtemp2 As Double = PointPointDist3D(ex1, ey1, ez1, wEx1, wEy1, wEz1)
-                                    If wtemp1 <= ccccc Or wtemp2 <= ccccc Then
+                                    If wtemp1 <= endPadding Or wtemp2 <= endPadding Then
                                         endConnected = True
                                         If xPoly3D_SKai2.Contains(i) Then
                                         Else
@@ -603,9 +603,9 @@ Partial Public Class CalcSub
                                 Dim sAltitude20 As Double = Double.MaxValue
                                 Dim eAltitude20 As Double = Double.MinValue
                                 For l As Integer = 1 To l2 * 2
-                                    Dim dddd As Double = ZukeiY2(j, l)
-                                    If sAltitude20 > dddd Then sAltitude20 = dddd
-                                    If eAltitude20 < dddd Then eAltitude20 = dddd
+                                    Dim cornerZ As Double = ZukeiY2(j, l)
+                                    If sAltitude20 > cornerZ Then sAltitude20 = cornerZ
+                                    If eAltitude20 < cornerZ Then eAltitude20 = cornerZ
                                 Next
 
                                 ' Side face k passes through corners k, k+1 and l2+k+1, with
