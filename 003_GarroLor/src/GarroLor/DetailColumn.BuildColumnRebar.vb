@@ -446,14 +446,14 @@ Partial Public Class DetailColumn
                     TblDetCrnSide(Cnt).HNum = CountSegments(Math.Abs(TblDetCrnSide(Cnt).Points(1).z - TblDetCrnSide(Cnt).Points(3).z), CInt(BPit)) - 1
                 Else
                     Dim TblPolygon(4) As Detail3D.Polygon3DStructure_Dbl
-                    Dim Cn8 As Integer
+                    Dim shukinIndex As Integer
 
-                    For Cn8 = 1 To _detailStructure.ShukinN
+                    For shukinIndex = 1 To _detailStructure.ShukinN
                         ' Only bars whose MainOrgDataBui is other than -1 and whose MainPointNot
                         ' is a multiple of 100 (0, 100, 200, ...) shape the rectangular bottom
                         ' hoop.
-                        If _detailStructure.Shukins(Cn8).MainOrgDataBui <> -1 And _detailStructure.Shukins(Cn8).MainPointNot Mod 100 = 0 Then
-                            Kei = RemoveSpaces(_detailStructure.Shukins(Cn8).Kei)
+                        If _detailStructure.Shukins(shukinIndex).MainOrgDataBui <> -1 And _detailStructure.Shukins(shukinIndex).MainPointNot Mod 100 = 0 Then
+                            Kei = RemoveSpaces(_detailStructure.Shukins(shukinIndex).Kei)
                             ' w and Vz are the signed distances of the bar start from two planes
                             ' through the column start point, with normals XVec and YVec. Their
                             ' signs pick the quadrant: 1 for (-,-), 2 for (+,-), 3 for (+,+) and 4
@@ -464,9 +464,9 @@ Partial Public Class DetailColumn
                                                          _detailStructure.XVec.Y,
                                                          _detailStructure.XVec.Z,
                                                          Vx,
-                                                         _detailStructure.Shukins(Cn8).MainPoints(1).x,
-                                                         _detailStructure.Shukins(Cn8).MainPoints(1).y,
-                                                         _detailStructure.Shukins(Cn8).MainPoints(1).z)
+                                                         _detailStructure.Shukins(shukinIndex).MainPoints(1).x,
+                                                         _detailStructure.Shukins(shukinIndex).MainPoints(1).y,
+                                                         _detailStructure.Shukins(shukinIndex).MainPoints(1).z)
 
                             Uz = -(_detailStructure.YVec.X * SinSx + _detailStructure.YVec.Y * SinSy + _detailStructure.YVec.Z * SinSz)
 
@@ -474,9 +474,9 @@ Partial Public Class DetailColumn
                                                           _detailStructure.YVec.Y,
                                                           _detailStructure.YVec.Z,
                                                           Uz,
-                                                          _detailStructure.Shukins(Cn8).MainPoints(1).x,
-                                                          _detailStructure.Shukins(Cn8).MainPoints(1).y,
-                                                          _detailStructure.Shukins(Cn8).MainPoints(1).z)
+                                                          _detailStructure.Shukins(shukinIndex).MainPoints(1).x,
+                                                          _detailStructure.Shukins(shukinIndex).MainPoints(1).y,
+                                                          _detailStructure.Shukins(shukinIndex).MainPoints(1).z)
 
                             Cnt8 = 0
 
@@ -529,11 +529,11 @@ Partial Public Class DetailColumn
 
                             ' The start point moves by w along XVec and then by Vz along YVec. The
                             ' end point gets the same two moves below.
-                            Call CoordTool.CalcMove3D(_detailStructure.Shukins(Cn8).MainPoints(1).x, _detailStructure.Shukins(Cn8).MainPoints(1).y, _detailStructure.Shukins(Cn8).MainPoints(1).z, 0, 0, 0, _detailStructure.XVec.X, _detailStructure.XVec.Y, _detailStructure.XVec.Z, w, MovX, MovY, MovZ)
+                            Call CoordTool.CalcMove3D(_detailStructure.Shukins(shukinIndex).MainPoints(1).x, _detailStructure.Shukins(shukinIndex).MainPoints(1).y, _detailStructure.Shukins(shukinIndex).MainPoints(1).z, 0, 0, 0, _detailStructure.XVec.X, _detailStructure.XVec.Y, _detailStructure.XVec.Z, w, MovX, MovY, MovZ)
 
                             Call CoordTool.CalcMove3D(MovX, MovY, MovZ, 0, 0, 0, _detailStructure.YVec.X, _detailStructure.YVec.Y, _detailStructure.YVec.Z, Vz, StaX, StaY, StaZ)
 
-                            Call CoordTool.CalcMove3D(_detailStructure.Shukins(Cn8).MainPoints(2).x, _detailStructure.Shukins(Cn8).MainPoints(2).y, _detailStructure.Shukins(Cn8).MainPoints(2).z, 0, 0, 0, _detailStructure.XVec.X, _detailStructure.XVec.Y, _detailStructure.XVec.Z, w, MovX, MovY, MovZ)
+                            Call CoordTool.CalcMove3D(_detailStructure.Shukins(shukinIndex).MainPoints(2).x, _detailStructure.Shukins(shukinIndex).MainPoints(2).y, _detailStructure.Shukins(shukinIndex).MainPoints(2).z, 0, 0, 0, _detailStructure.XVec.X, _detailStructure.XVec.Y, _detailStructure.XVec.Z, w, MovX, MovY, MovZ)
 
                             Call CoordTool.CalcMove3D(MovX, MovY, MovZ, 0, 0, 0, _detailStructure.YVec.X, _detailStructure.YVec.Y, _detailStructure.YVec.Z, Vz, EndX, EndY, EndZ)
 
@@ -541,7 +541,7 @@ Partial Public Class DetailColumn
                             ' at the column start height.
                             Call CoordTool.CalcCrossLinePlane(StaX, StaY, StaZ, EndX, EndY, EndZ, 0, 0, 1, -SinSz, TblPolygon(Cnt8).X, TblPolygon(Cnt8).Y, TblPolygon(Cnt8).Z)
                         End If
-                    Next Cn8
+                    Next shukinIndex
 
                     ' Unless all four quadrants are found, no rectangular bottom hoop is produced.
                     If CInt(TblPolygon(0).X) = 15 Then
@@ -643,26 +643,26 @@ Partial Public Class DetailColumn
                     ' Second index 0 holds the lower end of the offset segment, and index 1 holds
                     ' its cut with the top plane. TblPolygon(0, 0).X is the quadrant mask.
                     Dim TblPolygon(4, 1) As Detail3D.Polygon3DStructure_Dbl
-                    Dim Cn8 As Integer
+                    Dim shukinIndex As Integer
 
-                    For Cn8 = 1 To _detailStructure.ShukinN
-                        Kei = RemoveSpaces(_detailStructure.Shukins(Cn8).Kei)
+                    For shukinIndex = 1 To _detailStructure.ShukinN
+                        Kei = RemoveSpaces(_detailStructure.Shukins(shukinIndex).Kei)
 
                         ' The top hoop takes bars whose MainOrgDataBui is other than 1, with the
                         ' same multiple-of-100 test on MainPointNot.
-                        If _detailStructure.Shukins(Cn8).MainOrgDataBui <> 1 And _detailStructure.Shukins(Cn8).MainPointNot Mod 100 = 0 Then
+                        If _detailStructure.Shukins(shukinIndex).MainOrgDataBui <> 1 And _detailStructure.Shukins(shukinIndex).MainPointNot Mod 100 = 0 Then
                             ' Every consecutive pair of main points is tried. A later pair in the
                             ' same quadrant overwrites the corner, so the last segment found wins.
-                            For j7 = 1 To _detailStructure.Shukins(Cn8).MainPointNum - 1
+                            For j7 = 1 To _detailStructure.Shukins(shukinIndex).MainPointNum - 1
                                 Vx = -(_detailStructure.XVec.X * SinSx + _detailStructure.XVec.Y * SinSy + _detailStructure.XVec.Z * SinSz)
 
                                 w = CoordTool.PlanePointDist(_detailStructure.XVec.X,
                                                              _detailStructure.XVec.Y,
                                                              _detailStructure.XVec.Z,
                                                              Vx,
-                                                             _detailStructure.Shukins(Cn8).MainPoints(j7).x,
-                                                             _detailStructure.Shukins(Cn8).MainPoints(j7).y,
-                                                             _detailStructure.Shukins(Cn8).MainPoints(j7).z)
+                                                             _detailStructure.Shukins(shukinIndex).MainPoints(j7).x,
+                                                             _detailStructure.Shukins(shukinIndex).MainPoints(j7).y,
+                                                             _detailStructure.Shukins(shukinIndex).MainPoints(j7).z)
 
                                 Uz = -(_detailStructure.YVec.X * SinSx + _detailStructure.YVec.Y * SinSy + _detailStructure.YVec.Z * SinSz)
 
@@ -670,9 +670,9 @@ Partial Public Class DetailColumn
                                                               _detailStructure.YVec.Y,
                                                               _detailStructure.YVec.Z,
                                                               Uz,
-                                                              _detailStructure.Shukins(Cn8).MainPoints(j7).x,
-                                                              _detailStructure.Shukins(Cn8).MainPoints(j7).y,
-                                                              _detailStructure.Shukins(Cn8).MainPoints(j7).z)
+                                                              _detailStructure.Shukins(shukinIndex).MainPoints(j7).x,
+                                                              _detailStructure.Shukins(shukinIndex).MainPoints(j7).y,
+                                                              _detailStructure.Shukins(shukinIndex).MainPoints(j7).z)
 
                                 Cnt8 = 0
 
@@ -719,15 +719,15 @@ Partial Public Class DetailColumn
 
                                 Dim uiu As Integer
 
-                                uiu = _detailStructure.Shukins(Cn8).MainOrgDataBui
+                                uiu = _detailStructure.Shukins(shukinIndex).MainOrgDataBui
 
                                 ' For MainOrgDataBui -1 the segment runs from point j7 to point
                                 ' j7+1; otherwise the two ends are taken in reverse order. Either
                                 ' way both ends get the same w and Vz offset.
                                 If uiu = -1 Then
-                                    Call CoordTool.CalcMove3D(_detailStructure.Shukins(Cn8).MainPoints(j7).x,
-                                                              _detailStructure.Shukins(Cn8).MainPoints(j7).y,
-                                                              _detailStructure.Shukins(Cn8).MainPoints(j7).z,
+                                    Call CoordTool.CalcMove3D(_detailStructure.Shukins(shukinIndex).MainPoints(j7).x,
+                                                              _detailStructure.Shukins(shukinIndex).MainPoints(j7).y,
+                                                              _detailStructure.Shukins(shukinIndex).MainPoints(j7).z,
                                                               0, 0, 0,
                                                               _detailStructure.XVec.X,
                                                               _detailStructure.XVec.Y,
@@ -743,9 +743,9 @@ Partial Public Class DetailColumn
                                                               _detailStructure.YVec.Z,
                                                               Vz, StaX, StaY, StaZ)
 
-                                    Call CoordTool.CalcMove3D(_detailStructure.Shukins(Cn8).MainPoints(j7 + 1).x,
-                                                              _detailStructure.Shukins(Cn8).MainPoints(j7 + 1).y,
-                                                              _detailStructure.Shukins(Cn8).MainPoints(j7 + 1).z,
+                                    Call CoordTool.CalcMove3D(_detailStructure.Shukins(shukinIndex).MainPoints(j7 + 1).x,
+                                                              _detailStructure.Shukins(shukinIndex).MainPoints(j7 + 1).y,
+                                                              _detailStructure.Shukins(shukinIndex).MainPoints(j7 + 1).z,
                                                               0, 0, 0,
                                                               _detailStructure.XVec.X,
                                                               _detailStructure.XVec.Y,
@@ -761,9 +761,9 @@ Partial Public Class DetailColumn
                                                               _detailStructure.YVec.Z,
                                                               Vz, NxtX, NxtY, NxtZ)
                                 Else
-                                    Call CoordTool.CalcMove3D(_detailStructure.Shukins(Cn8).MainPoints(j7 + 1).x,
-                                                              _detailStructure.Shukins(Cn8).MainPoints(j7 + 1).y,
-                                                              _detailStructure.Shukins(Cn8).MainPoints(j7 + 1).z,
+                                    Call CoordTool.CalcMove3D(_detailStructure.Shukins(shukinIndex).MainPoints(j7 + 1).x,
+                                                              _detailStructure.Shukins(shukinIndex).MainPoints(j7 + 1).y,
+                                                              _detailStructure.Shukins(shukinIndex).MainPoints(j7 + 1).z,
                                                               0, 0, 0,
                                                               _detailStructure.XVec.X,
                                                               _detailStructure.XVec.Y,
@@ -779,9 +779,9 @@ Partial Public Class DetailColumn
                                                               _detailStructure.YVec.Z,
                                                               Vz, StaX, StaY, StaZ)
 
-                                    Call CoordTool.CalcMove3D(_detailStructure.Shukins(Cn8).MainPoints(j7).x,
-                                                              _detailStructure.Shukins(Cn8).MainPoints(j7).y,
-                                                              _detailStructure.Shukins(Cn8).MainPoints(j7).z,
+                                    Call CoordTool.CalcMove3D(_detailStructure.Shukins(shukinIndex).MainPoints(j7).x,
+                                                              _detailStructure.Shukins(shukinIndex).MainPoints(j7).y,
+                                                              _detailStructure.Shukins(shukinIndex).MainPoints(j7).z,
                                                               0, 0, 0,
                                                               _detailStructure.XVec.X,
                                                               _detailStructure.XVec.Y,
@@ -816,7 +816,7 @@ Partial Public Class DetailColumn
                                 TblPolygon(Cnt8, 1).Z = EndZ
                             Next j7
                         End If
-                    Next Cn8
+                    Next shukinIndex
 
                     If CInt(TblPolygon(0, 0).X) = 15 Then
                         Cnt = Cnt + 1
