@@ -717,14 +717,14 @@ Partial Public Class DetailColumn
                                         TblPolygon(0, 0).X = CInt(TblPolygon(0, 0).X) Or 8
                                 End Select
 
-                                Dim uiu As Integer
+                                Dim orgBui As Integer
 
-                                uiu = _detailStructure.Shukins(shukinIndex).MainOrgDataBui
+                                orgBui = _detailStructure.Shukins(shukinIndex).MainOrgDataBui
 
                                 ' For MainOrgDataBui -1 the segment runs from point j7 to point
                                 ' j7+1; otherwise the two ends are taken in reverse order. Either
                                 ' way both ends get the same w and Vz offset.
-                                If uiu = -1 Then
+                                If orgBui = -1 Then
                                     Call CoordTool.CalcMove3D(_detailStructure.Shukins(shukinIndex).MainPoints(j7).x,
                                                               _detailStructure.Shukins(shukinIndex).MainPoints(j7).y,
                                                               _detailStructure.Shukins(shukinIndex).MainPoints(j7).z,
