@@ -493,19 +493,19 @@ Partial Public Class DetailBeam
                 Dim bx1 As Double
                 Dim by1 As Double
                 Dim bz1 As Double
-                Dim xijm As Double
-                Dim yijm As Double
-                Dim dijm As Double
+                Dim bx2 As Double
+                Dim by2 As Double
+                Dim bz2 As Double
 
                 ' True only when both observed points lie within a1 of the axis in the qmat frame;
                 ' PointFlag is read as that radius.
                 CoordTool.CalcUVNMatrix(nearA, nearB, nearC, lx1, ly1, lz1, nx1, ny1, nz1, qmat)
                 CoordTool.Observation(dx1a, dy1a, dz1a, qmat, bx1, by1, bz1)
-                CoordTool.Observation(dx2a, dy2a, dz2a, qmat, xijm, yijm, dijm)
+                CoordTool.Observation(dx2a, dy2a, dz2a, qmat, bx2, by2, bz2)
                 '出力 a1=距離,bx1,by1,bz1= 面上での最小距離点の位置
 
                 If Math.Sqrt(bx1 * bx1 + by1 * by1) <= a1 And
-                Math.Sqrt(xijm * xijm + yijm * yijm) <= a1 Then
+                Math.Sqrt(bx2 * bx2 + by2 * by2) <= a1 Then
                     result = True
                 End If
             Case 8
