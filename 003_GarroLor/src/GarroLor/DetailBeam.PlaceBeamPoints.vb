@@ -509,8 +509,8 @@ Partial Public Class DetailBeam
                     result = True
                 End If
             Case 8
-                Dim nrg1 As Double = Double.MaxValue
-                Dim nrg2 As Double = Double.MinValue
+                Dim nearDist As Double = Double.MaxValue
+                Dim farDist As Double = Double.MinValue
                 Dim it1 As Integer
                 Dim pnx As Double
                 Dim pny As Double
@@ -538,8 +538,8 @@ Partial Public Class DetailBeam
 
                         ' Near and far are ranked by the distance from (x2, y2, z2) to each face
                         ' crossing, not from (x1, y1, z1).
-                        If nrg1 > dist Then
-                            nrg1 = dist
+                        If nearDist > dist Then
+                            nearDist = dist
 
                             nearA = hitData.PlaneA(idx)
                             nearB = hitData.PlaneB(idx)
@@ -549,8 +549,8 @@ Partial Public Class DetailBeam
                             cnt1 = idx
                         End If
 
-                        If nrg2 < dist Then
-                            nrg2 = dist
+                        If farDist < dist Then
+                            farDist = dist
 
                             farA = hitData.PlaneA(idx)
                             farB = hitData.PlaneB(idx)
@@ -565,7 +565,7 @@ Partial Public Class DetailBeam
                 ' A far face that is not opposite the near face is replaced by the opposite one.
                 ' Faces 0 and 5 pair with each other; side faces pair 1 with 3 and 2 with 4, from
                 ' cnt1 + 2 wrapped past 4.
-                If nrg1 <> Double.MaxValue And nrg2 <> Double.MinValue Then
+                If nearDist <> Double.MaxValue And farDist <> Double.MinValue Then
                     If cnt1 = 0 Or cnt1 = 5 Then
                         If Math.Abs(cnt2 - cnt1) <> 5 Then
                             If cnt1 = 0 Then cnt2 = 5
@@ -588,7 +588,7 @@ Partial Public Class DetailBeam
                                 farC = hitData.PlaneC(cnt2)
                                 farD = hitData.PlaneD(cnt2)
 
-                                nrg2 = dist
+                                farDist = dist
                             End If
                         End If
                     Else
@@ -612,7 +612,7 @@ Partial Public Class DetailBeam
                                 farC = hitData.PlaneC(cnt2)
                                 farD = hitData.PlaneD(cnt2)
 
-                                nrg2 = dist
+                                farDist = dist
                             End If
                         End If
                     End If
@@ -620,7 +620,7 @@ Partial Public Class DetailBeam
 
                 ' Both extremes are set together on the first accepted face, so True means at
                 ' least one face passed the test.
-                If nrg1 <> Double.MaxValue And nrg2 <> Double.MinValue Then
+                If nearDist <> Double.MaxValue And farDist <> Double.MinValue Then
                     result = True
                 End If
         End Select
