@@ -879,7 +879,7 @@ Public Class Detail3D
             For floor = 0 To JobData.Nspz + 1
                 For kind = 0 To 1
                     For side As Integer = 0 To 1
-                        ConcreteFcGrid(mt, floor, kind, side) = New ConcreteFcEntry With {.ConcType = "", .ConcFc = 24}
+                        ConcreteFcGrid(mt, floor, kind, side) = New ConcreteFcEntry With {.ConcType = "", .ConcFc = DefaultFc}
                     Next side
                 Next kind
             Next floor
@@ -1463,7 +1463,7 @@ NextBarSize:
     Private Shared Sub GetConcreteFc(floor As Integer, buzai As String, kind As Integer, direction As Integer, lenIndex As Integer, ByRef concType As String, ByRef concFc As Double)
 
         concType = ""
-        concFc = 24
+        concFc = DefaultFc
         Dim typeIndex As Integer
         Dim floorIndex As Integer
         Select Case buzai
@@ -1529,7 +1529,7 @@ NextBarSize:
         Dim sizeIndex As Integer
         Dim isStud As Boolean = False
         concType = ""
-        concFc = 24
+        concFc = DefaultFc
         barMate = "SD295"
         l1 = 40
         l2 = 35
