@@ -1061,9 +1061,9 @@ Public Class Detail3D
                 For kind = 0 To 2
                     For dir As Integer = 0 To 1
                         For size As Integer = 1 To 12
-                            RebarDetailGrid(mt, floor, kind, dir, size) = New RebarDetailEntry With {.RebarGrade = "SD295"}
+                            RebarDetailGrid(mt, floor, kind, dir, size) = New RebarDetailEntry With {.RebarGrade = DefaultRebarGrade}
                             RebarDetailByFloor(mt, floor) = New RebarDetailEntry With {.RebarGrade = "L"}
-                            ReBarMateGrid(mt, floor, kind, dir, size) = New REMateMateStructure With {.ReBarMate = "SD295"}
+                            ReBarMateGrid(mt, floor, kind, dir, size) = New REMateMateStructure With {.ReBarMate = DefaultRebarGrade}
                             If mt = 17 Then
                                 RebarDetailGrid(mt, floor, kind, dir, size).BarDiameters(0) = 40
                                 RebarDetailGrid(mt, floor, kind, dir, size).BarDiameters(1) = 40
@@ -1530,7 +1530,7 @@ NextBarSize:
         Dim isStud As Boolean = False
         concType = ""
         concFc = DefaultFc
-        barMate = "SD295"
+        barMate = DefaultRebarGrade
         l1 = 40
         l2 = 35
         l3b = 25
@@ -2011,7 +2011,7 @@ StoreDetail:
 
         Dim sizeIndex As Integer
         Dim isStud As Boolean = False
-        barMate = "SD295"
+        barMate = DefaultRebarGrade
         Dim typeIndex As Integer
         Dim floorIndex As Integer
         Dim prefix As String
