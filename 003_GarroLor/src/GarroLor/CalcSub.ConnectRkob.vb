@@ -748,10 +748,10 @@ Partial Public Class CalcSub
                                 If startFound = False Then
                                     'P線が角の近距離に存在する
                                     If st = True Then           '開始点が含まれる
-                                        Dim ABC As Double, BCD As Double
-                                        ABC = CoordTool.PointPointDist3D(Sx, Sy, Sz, Usx, Usy, Usz)
-                                        BCD = CoordTool.PointPointDist3D(Sx, Sy, Sz, Uex, Uey, Uez)
-                                        If ABC <= Tolerance Or BCD <= Tolerance Then
+                                        Dim jointStartDist As Double, jointEndDist As Double
+                                        jointStartDist = CoordTool.PointPointDist3D(Sx, Sy, Sz, Usx, Usy, Usz)
+                                        jointEndDist = CoordTool.PointPointDist3D(Sx, Sy, Sz, Uex, Uey, Uez)
+                                        If jointStartDist <= Tolerance Or jointEndDist <= Tolerance Then
                                             startFound = True
                                             If en.Contains(cx) = False Then
                                                 '開始点が含まれている
@@ -764,10 +764,10 @@ Partial Public Class CalcSub
 
                                 If endFound = False Then
                                     If ed = True Then          '終点が含まれる
-                                        Dim ABC As Double, BCD As Double
-                                        ABC = CoordTool.PointPointDist3D(Ex, Ey, Ez, Usx, Usy, Usz)
-                                        BCD = CoordTool.PointPointDist3D(Ex, Ey, Ez, Uex, Uey, Uez)
-                                        If ABC <= Tolerance Or BCD <= Tolerance Then
+                                        Dim jointStartDist As Double, jointEndDist As Double
+                                        jointStartDist = CoordTool.PointPointDist3D(Ex, Ey, Ez, Usx, Usy, Usz)
+                                        jointEndDist = CoordTool.PointPointDist3D(Ex, Ey, Ez, Uex, Uey, Uez)
+                                        If jointStartDist <= Tolerance Or jointEndDist <= Tolerance Then
                                             endFound = True
                                             If em.Contains(cx) = False Then
                                                 '終点が含まれている
