@@ -643,20 +643,20 @@ Partial Public Class CalcSub
                                                     If Hc >= -1.0E-05 And Tc >= -1.0E-05 Then
                                                         '内点かどうか
                                                         If CoordTool.CalcPointIntoRegion(CrffN, CrffM, Tx, Ty, True) = True Then
-                                                            Dim jjh As Boolean = False
+                                                            Dim cornerAccepted As Boolean = False
 
                                                             ' A crossing counts only if it is within Tolerance
                                                             ' of the corner it came from, or if that corner
                                                             ' itself lies inside the joint outline in plan.
                                                             If CoordTool.PointPointDist3D(rr1(sFrom), ry1(sFrom), rz1(sFrom), Tx, Ty, Tz) <= Tolerance Then
-                                                                jjh = True
+                                                                cornerAccepted = True
                                                             Else
                                                                 If CoordTool.CalcPointIntoRegion(CrffN, CrffM, rr1(sFrom), ry1(sFrom), True) = True Then
-                                                                    jjh = True
+                                                                    cornerAccepted = True
                                                                 End If
                                                             End If
 
-                                                            If jjh = True Then
+                                                            If cornerAccepted = True Then
                                                                 startFound = True
                                                                 If en.Contains(cx) Then
                                                                     ' Exit For leaves the two-plane loop once the start
@@ -704,17 +704,17 @@ Partial Public Class CalcSub
                                                     If Hc >= -1.0E-05 And Tc >= -1.0E-05 Then
                                                         '内点かどうか
                                                         If CoordTool.CalcPointIntoRegion(CrffN, CrffM, Tx, Ty, True) = True Then
-                                                            Dim jjh As Boolean = False
+                                                            Dim cornerAccepted As Boolean = False
 
                                                             If CoordTool.PointPointDist3D(hr1(eFrom), hy1(eFrom), hz1(eFrom), Tx, Ty, Tz) <= Tolerance Then
-                                                                jjh = True
+                                                                cornerAccepted = True
                                                             Else
                                                                 If CoordTool.CalcPointIntoRegion(CrffN, CrffM, hr1(eFrom), hy1(eFrom), True) = True Then
-                                                                    jjh = True
+                                                                    cornerAccepted = True
                                                                 End If
                                                             End If
 
-                                                            If jjh = True Then
+                                                            If cornerAccepted = True Then
                                                                 endFound = True
                                                                 If em.Contains(cx) Then
                                                                     Exit For
