@@ -594,19 +594,19 @@ Partial Public Class CalcSub
                                         CoordTool.CalcMartinNewell(xx(jkl, 1), xy(jkl, 1), xz(jkl, 1), xx(jkl, 5), xy(jkl, 5), xz(jkl, 5), xx(jkl, 6), xy(jkl, 6), xz(jkl, 6), nc1, nc2, nc3, nc4)
                                         CoordTool.CalcMartinNewell(xx(jkl, 3), xy(jkl, 3), xz(jkl, 3), xx(jkl, 7), xy(jkl, 7), xz(jkl, 7), xx(jkl, 8), xy(jkl, 8), xz(jkl, 8), nd1, nd2, nd3, nd4)
 
-                                        Dim pxk As Double
-                                        Dim nxj As Double
-                                        Dim txxj As Double
+                                        Dim centroidX As Double
+                                        Dim centroidY As Double
+                                        Dim centroidZ As Double
 
                                         'ジョイント上の1点
-                                        pxk = (xx(jkl, 1) + xx(jkl, 2) + xx(jkl, 3) + xx(jkl, 4) + xx(jkl, 5) + xx(jkl, 6) + xx(jkl, 7) + xx(jkl, 8)) / 8
-                                        nxj = (xy(jkl, 1) + xy(jkl, 2) + xy(jkl, 3) + xy(jkl, 4) + xy(jkl, 5) + xy(jkl, 6) + xy(jkl, 7) + xy(jkl, 8)) / 8
-                                        txxj = (xz(jkl, 1) + xz(jkl, 2) + xz(jkl, 3) + xz(jkl, 4) + xz(jkl, 5) + xz(jkl, 6) + xz(jkl, 7) + xz(jkl, 8)) / 8
+                                        centroidX = (xx(jkl, 1) + xx(jkl, 2) + xx(jkl, 3) + xx(jkl, 4) + xx(jkl, 5) + xx(jkl, 6) + xx(jkl, 7) + xx(jkl, 8)) / 8
+                                        centroidY = (xy(jkl, 1) + xy(jkl, 2) + xy(jkl, 3) + xy(jkl, 4) + xy(jkl, 5) + xy(jkl, 6) + xy(jkl, 7) + xy(jkl, 8)) / 8
+                                        centroidZ = (xz(jkl, 1) + xz(jkl, 2) + xz(jkl, 3) + xz(jkl, 4) + xz(jkl, 5) + xz(jkl, 6) + xz(jkl, 7) + xz(jkl, 8)) / 8
                                         '上記の点が平面にあるか? (FALSE:平面上にない, TRUE:平面上にある)
-                                        If CoordTool.PlanePointDist(nc1, nc2, nc3, nc4, pxk, nxj, txxj) < 1.0E-05 Then
+                                        If CoordTool.PlanePointDist(nc1, nc2, nc3, nc4, centroidX, centroidY, centroidZ) < 1.0E-05 Then
                                             CoordTool.CalcMartinNewell(xx(jkl, 1), xy(jkl, 1), xz(jkl, 1), xx(jkl, 2), xy(jkl, 2), xz(jkl, 2), xx(jkl, 6), xy(jkl, 6), xz(jkl, 6), nc1, nc2, nc3, nc4)
                                         End If
-                                        If CoordTool.PlanePointDist(nd1, nd2, nd3, nd4, pxk, nxj, txxj) < 1.0E-05 Then
+                                        If CoordTool.PlanePointDist(nd1, nd2, nd3, nd4, centroidX, centroidY, centroidZ) < 1.0E-05 Then
                                             CoordTool.CalcMartinNewell(xx(jkl, 3), xy(jkl, 3), xz(jkl, 3), xx(jkl, 4), xy(jkl, 4), xz(jkl, 4), xx(jkl, 8), xy(jkl, 8), xz(jkl, 8), nd1, nd2, nd3, nd4)
                                         End If
 
