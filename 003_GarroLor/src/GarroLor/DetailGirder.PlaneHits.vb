@@ -536,21 +536,21 @@ Namespace GarroLor
                         nearC = vx * (py2 - py1) - vy * (px2 - px1)
                         farC = nearC
 
-                        Dim axp31 As Double
-                        Dim ayp31 As Double
-                        Dim azp31 As Double
-                        Dim axp34 As Double
-                        Dim ayp34 As Double
-                        Dim azp34 As Double
+                        Dim nearPointX As Double
+                        Dim nearPointY As Double
+                        Dim nearPointZ As Double
+                        Dim farPointX As Double
+                        Dim farPointY As Double
+                        Dim farPointZ As Double
 
                         ' Points(1) is moved by +radius and -radius along the normal, giving one
                         ' point on each side plane.
-                        CoordTool.CalcMove3D(px1, py1, pz1, 0.0#, 0.0#, 0.0#, nearA, nearB, nearC, radius, axp31, ayp31, azp31)
-                        CoordTool.CalcMove3D(px1, py1, pz1, 0.0#, 0.0#, 0.0#, farA, farB, farC, -radius, axp34, ayp34, azp34)
+                        CoordTool.CalcMove3D(px1, py1, pz1, 0.0#, 0.0#, 0.0#, nearA, nearB, nearC, radius, nearPointX, nearPointY, nearPointZ)
+                        CoordTool.CalcMove3D(px1, py1, pz1, 0.0#, 0.0#, 0.0#, farA, farB, farC, -radius, farPointX, farPointY, farPointZ)
 
                         ' D is chosen so that A*x + B*y + C*z + D = 0 holds at the moved point.
-                        nearD = -(axp31 * nearA + ayp31 * nearB + azp31 * nearC)
-                        farD = -(axp34 * nearA + ayp34 * nearB + azp34 * nearC)
+                        nearD = -(nearPointX * nearA + nearPointY * nearB + nearPointZ * nearC)
+                        farD = -(farPointX * nearA + farPointY * nearB + farPointZ * nearC)
 
                         Dim IU41(4, 4) As Double
                         CoordTool.CalcUVNMatrix(nearA, nearB, nearC, vx, vy, vz, px1, py1, pz1, IU41)
@@ -562,8 +562,8 @@ Namespace GarroLor
                         Dim ufy54 As Double
                         Dim ufz54 As Double
 
-                        CoordTool.Observation(axp31, ayp31, azp31, IU41, ufx51, ufy51, ufz51)
-                        CoordTool.Observation(axp34, ayp34, azp34, IU41, ufx54, ufy54, ufz54)
+                        CoordTool.Observation(nearPointX, nearPointY, nearPointZ, IU41, ufx51, ufy51, ufz51)
+                        CoordTool.Observation(farPointX, farPointY, farPointZ, IU41, ufx54, ufy54, ufz54)
 
                         ' Both moved points are taken into the frame built at Points(1). The
                         ' result is True only when each lies within radius of that origin in the
