@@ -555,20 +555,20 @@ Namespace GarroLor
                         Dim IU41(4, 4) As Double
                         CoordTool.CalcUVNMatrix(nearA, nearB, nearC, vx, vy, vz, px1, py1, pz1, IU41)
 
-                        Dim ufx51 As Double
-                        Dim ufy51 As Double
-                        Dim ufz51 As Double
-                        Dim ufx54 As Double
-                        Dim ufy54 As Double
-                        Dim ufz54 As Double
+                        Dim nearLocalX As Double
+                        Dim nearLocalY As Double
+                        Dim nearLocalZ As Double
+                        Dim farLocalX As Double
+                        Dim farLocalY As Double
+                        Dim farLocalZ As Double
 
-                        CoordTool.Observation(nearPointX, nearPointY, nearPointZ, IU41, ufx51, ufy51, ufz51)
-                        CoordTool.Observation(farPointX, farPointY, farPointZ, IU41, ufx54, ufy54, ufz54)
+                        CoordTool.Observation(nearPointX, nearPointY, nearPointZ, IU41, nearLocalX, nearLocalY, nearLocalZ)
+                        CoordTool.Observation(farPointX, farPointY, farPointZ, IU41, farLocalX, farLocalY, farLocalZ)
 
                         ' Both moved points are taken into the frame built at Points(1). The
                         ' result is True only when each lies within radius of that origin in the
                         ' first two coordinates.
-                        If Sqrt(ufx51 * ufx51 + ufy51 * ufy51) <= radius And Sqrt(ufx54 * ufx54 + ufy54 * ufy54) <= radius Then found = True
+                        If Sqrt(nearLocalX * nearLocalX + nearLocalY * nearLocalY) <= radius And Sqrt(farLocalX * farLocalX + farLocalY * farLocalY) <= radius Then found = True
                 End Select
             End If
 
