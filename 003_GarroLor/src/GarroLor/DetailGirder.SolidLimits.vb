@@ -135,8 +135,8 @@ Partial Public Class DetailGirder
                         buf3f = Kcn.Solids(nh).Points(2).y
                         Dim buf3g As Double
                         buf3g = Kcn.Solids(nh).Points(2).z
-                        Dim buf4x As Double
-                        Dim buf4y As Double
+                        Dim pointY As Double
+                        Dim pointZ As Double
                         Dim pointNo As Integer
                         pointNo = 0
                         ' Row 0 holds the count 8 in MNA and the half width in MNB. MNB(1,0) is
@@ -144,13 +144,13 @@ Partial Public Class DetailGirder
                         MNA(nh, pointNo) = 8
                         MNB(nh, pointNo) = buf3a
                         MNC(nh, pointNo) = 0
-                        buf4x = buf3c
-                        buf4y = buf3d
+                        pointY = buf3c
+                        pointZ = buf3d
                         pointNo = 1
                         ' Each corner is the end point shifted ±half width along the horizontal
                         ' girder axis (x,y,0), then ±half width along (dxi,dyi,0). Corners 1–4 use
                         ' the signs (-,-), (+,-), (+,+), (-,+).
-                        CoordTool.CalcMove3D(buf3b, buf4x, buf4y, _
+                        CoordTool.CalcMove3D(buf3b, pointY, pointZ, _
                                              0, 0, 0, x, y, 0, _
                                              -buf3a, mvX, mvY, mvZ)
                         CoordTool.CalcMove3D(mvX, mvY, mvZ, _
@@ -160,7 +160,7 @@ Partial Public Class DetailGirder
                         MNB(nh, pointNo) = rotY
                         MNC(nh, pointNo) = rotZ
                         pointNo = 2
-                        CoordTool.CalcMove3D(buf3b, buf4x, buf4y, _
+                        CoordTool.CalcMove3D(buf3b, pointY, pointZ, _
                                              0, 0, 0, x, y, 0, _
                                              buf3a, mvX, mvY, mvZ)
                         CoordTool.CalcMove3D(mvX, mvY, mvZ, _
@@ -170,7 +170,7 @@ Partial Public Class DetailGirder
                         MNB(nh, pointNo) = rotY
                         MNC(nh, pointNo) = rotZ
                         pointNo = 3
-                        CoordTool.CalcMove3D(buf3b, buf4x, buf4y, _
+                        CoordTool.CalcMove3D(buf3b, pointY, pointZ, _
                                              0, 0, 0, x, y, 0, _
                                              buf3a, mvX, mvY, mvZ)
                         CoordTool.CalcMove3D(mvX, mvY, mvZ, _
@@ -180,7 +180,7 @@ Partial Public Class DetailGirder
                         MNB(nh, pointNo) = rotY
                         MNC(nh, pointNo) = rotZ
                         pointNo = 4
-                        CoordTool.CalcMove3D(buf3b, buf4x, buf4y, _
+                        CoordTool.CalcMove3D(buf3b, pointY, pointZ, _
                                              0, 0, 0, x, y, 0, _
                                              -buf3a, mvX, mvY, mvZ)
                         CoordTool.CalcMove3D(mvX, mvY, mvZ, _
@@ -189,12 +189,12 @@ Partial Public Class DetailGirder
                         MNA(nh, pointNo) = rotX
                         MNB(nh, pointNo) = rotY
                         MNC(nh, pointNo) = rotZ
-                        buf4x = buf3f
-                        buf4y = buf3g
+                        pointY = buf3f
+                        pointZ = buf3g
                         pointNo = 5
                         ' Corners 5–8 repeat the same sign pattern around the second end point, so
                         ' corner k+4 lies opposite corner k.
-                        CoordTool.CalcMove3D(buf3e, buf4x, buf4y, _
+                        CoordTool.CalcMove3D(buf3e, pointY, pointZ, _
                                              0, 0, 0, x, y, _
                                              0, -buf3a, mvX, _
                                              mvY, mvZ)
@@ -207,7 +207,7 @@ Partial Public Class DetailGirder
                         MNB(nh, pointNo) = rotY
                         MNC(nh, pointNo) = rotZ
                         pointNo = 6
-                        CoordTool.CalcMove3D(buf3e, buf4x, buf4y, _
+                        CoordTool.CalcMove3D(buf3e, pointY, pointZ, _
                                              0, 0, 0, x, y, _
                                              0, buf3a, mvX, _
                                              mvY, mvZ)
@@ -220,7 +220,7 @@ Partial Public Class DetailGirder
                         MNB(nh, pointNo) = rotY
                         MNC(nh, pointNo) = rotZ
                         pointNo = 7
-                        CoordTool.CalcMove3D(buf3e, buf4x, buf4y, _
+                        CoordTool.CalcMove3D(buf3e, pointY, pointZ, _
                                              0, 0, 0, x, y, _
                                              0, buf3a, mvX, _
                                              mvY, mvZ)
@@ -233,7 +233,7 @@ Partial Public Class DetailGirder
                         MNB(nh, pointNo) = rotY
                         MNC(nh, pointNo) = rotZ
                         pointNo = 8
-                        CoordTool.CalcMove3D(buf3e, buf4x, buf4y, _
+                        CoordTool.CalcMove3D(buf3e, pointY, pointZ, _
                                              0, 0, 0, x, y, _
                                              0, -buf3a, mvX, _
                                              mvY, mvZ)
