@@ -121,20 +121,20 @@ Partial Public Class DetailGirder
                 ' positive or PointNot is set, its row stays all zero.
                 If Kcn.Solids(nh).PointNum = -1 Then
                     If Kcn.Solids(nh).PointFlag > 0 And Kcn.Solids(nh).PointNot = False Then
-                        Dim buf3a As Double
-                        buf3a = Kcn.Solids(nh).PointFlag
-                        Dim buf3b As Double
-                        buf3b = Kcn.Solids(nh).Points(1).x
-                        Dim buf3c As Double
-                        buf3c = Kcn.Solids(nh).Points(1).y
-                        Dim buf3d As Double
-                        buf3d = Kcn.Solids(nh).Points(1).z
-                        Dim buf3e As Double
-                        buf3e = Kcn.Solids(nh).Points(2).x
-                        Dim buf3f As Double
-                        buf3f = Kcn.Solids(nh).Points(2).y
-                        Dim buf3g As Double
-                        buf3g = Kcn.Solids(nh).Points(2).z
+                        Dim halfWidth As Double
+                        halfWidth = Kcn.Solids(nh).PointFlag
+                        Dim end1X As Double
+                        end1X = Kcn.Solids(nh).Points(1).x
+                        Dim end1Y As Double
+                        end1Y = Kcn.Solids(nh).Points(1).y
+                        Dim end1Z As Double
+                        end1Z = Kcn.Solids(nh).Points(1).z
+                        Dim end2X As Double
+                        end2X = Kcn.Solids(nh).Points(2).x
+                        Dim end2Y As Double
+                        end2Y = Kcn.Solids(nh).Points(2).y
+                        Dim end2Z As Double
+                        end2Z = Kcn.Solids(nh).Points(2).z
                         Dim pointY As Double
                         Dim pointZ As Double
                         Dim pointNo As Integer
@@ -142,104 +142,104 @@ Partial Public Class DetailGirder
                         ' Row 0 holds the count 8 in MNA and the half width in MNB. MNB(1,0) is
                         ' later tested to tell an expanded box from a copied solid.
                         MNA(nh, pointNo) = 8
-                        MNB(nh, pointNo) = buf3a
+                        MNB(nh, pointNo) = halfWidth
                         MNC(nh, pointNo) = 0
-                        pointY = buf3c
-                        pointZ = buf3d
+                        pointY = end1Y
+                        pointZ = end1Z
                         pointNo = 1
                         ' Each corner is the end point shifted ±half width along the horizontal
                         ' girder axis (x,y,0), then ±half width along (dxi,dyi,0). Corners 1–4 use
                         ' the signs (-,-), (+,-), (+,+), (-,+).
-                        CoordTool.CalcMove3D(buf3b, pointY, pointZ, _
+                        CoordTool.CalcMove3D(end1X, pointY, pointZ, _
                                              0, 0, 0, x, y, 0, _
-                                             -buf3a, mvX, mvY, mvZ)
+                                             -halfWidth, mvX, mvY, mvZ)
                         CoordTool.CalcMove3D(mvX, mvY, mvZ, _
                                              0, 0, 0, dxi, dyi, 0, _
-                                             -buf3a, rotX, rotY, rotZ)
+                                             -halfWidth, rotX, rotY, rotZ)
                         MNA(nh, pointNo) = rotX
                         MNB(nh, pointNo) = rotY
                         MNC(nh, pointNo) = rotZ
                         pointNo = 2
-                        CoordTool.CalcMove3D(buf3b, pointY, pointZ, _
+                        CoordTool.CalcMove3D(end1X, pointY, pointZ, _
                                              0, 0, 0, x, y, 0, _
-                                             buf3a, mvX, mvY, mvZ)
+                                             halfWidth, mvX, mvY, mvZ)
                         CoordTool.CalcMove3D(mvX, mvY, mvZ, _
                                              0, 0, 0, dxi, dyi, 0, _
-                                             -buf3a, rotX, rotY, rotZ)
+                                             -halfWidth, rotX, rotY, rotZ)
                         MNA(nh, pointNo) = rotX
                         MNB(nh, pointNo) = rotY
                         MNC(nh, pointNo) = rotZ
                         pointNo = 3
-                        CoordTool.CalcMove3D(buf3b, pointY, pointZ, _
+                        CoordTool.CalcMove3D(end1X, pointY, pointZ, _
                                              0, 0, 0, x, y, 0, _
-                                             buf3a, mvX, mvY, mvZ)
+                                             halfWidth, mvX, mvY, mvZ)
                         CoordTool.CalcMove3D(mvX, mvY, mvZ, _
                                              0, 0, 0, dxi, dyi, 0, _
-                                             buf3a, rotX, rotY, rotZ)
+                                             halfWidth, rotX, rotY, rotZ)
                         MNA(nh, pointNo) = rotX
                         MNB(nh, pointNo) = rotY
                         MNC(nh, pointNo) = rotZ
                         pointNo = 4
-                        CoordTool.CalcMove3D(buf3b, pointY, pointZ, _
+                        CoordTool.CalcMove3D(end1X, pointY, pointZ, _
                                              0, 0, 0, x, y, 0, _
-                                             -buf3a, mvX, mvY, mvZ)
+                                             -halfWidth, mvX, mvY, mvZ)
                         CoordTool.CalcMove3D(mvX, mvY, mvZ, _
                                              0, 0, 0, dxi, dyi, 0, _
-                                             buf3a, rotX, rotY, rotZ)
+                                             halfWidth, rotX, rotY, rotZ)
                         MNA(nh, pointNo) = rotX
                         MNB(nh, pointNo) = rotY
                         MNC(nh, pointNo) = rotZ
-                        pointY = buf3f
-                        pointZ = buf3g
+                        pointY = end2Y
+                        pointZ = end2Z
                         pointNo = 5
                         ' Corners 5–8 repeat the same sign pattern around the second end point, so
                         ' corner k+4 lies opposite corner k.
-                        CoordTool.CalcMove3D(buf3e, pointY, pointZ, _
+                        CoordTool.CalcMove3D(end2X, pointY, pointZ, _
                                              0, 0, 0, x, y, _
-                                             0, -buf3a, mvX, _
+                                             0, -halfWidth, mvX, _
                                              mvY, mvZ)
                         CoordTool.CalcMove3D(mvX, mvY, _
                                              mvZ, 0, 0, 0, _
-                                             dxi, dyi, 0, -buf3a, _
+                                             dxi, dyi, 0, -halfWidth, _
                                              rotX, rotY, _
                                              rotZ)
                         MNA(nh, pointNo) = rotX
                         MNB(nh, pointNo) = rotY
                         MNC(nh, pointNo) = rotZ
                         pointNo = 6
-                        CoordTool.CalcMove3D(buf3e, pointY, pointZ, _
+                        CoordTool.CalcMove3D(end2X, pointY, pointZ, _
                                              0, 0, 0, x, y, _
-                                             0, buf3a, mvX, _
+                                             0, halfWidth, mvX, _
                                              mvY, mvZ)
                         CoordTool.CalcMove3D(mvX, mvY, _
                                              mvZ, 0, 0, 0, _
-                                             dxi, dyi, 0, -buf3a, _
+                                             dxi, dyi, 0, -halfWidth, _
                                              rotX, rotY, _
                                              rotZ)
                         MNA(nh, pointNo) = rotX
                         MNB(nh, pointNo) = rotY
                         MNC(nh, pointNo) = rotZ
                         pointNo = 7
-                        CoordTool.CalcMove3D(buf3e, pointY, pointZ, _
+                        CoordTool.CalcMove3D(end2X, pointY, pointZ, _
                                              0, 0, 0, x, y, _
-                                             0, buf3a, mvX, _
+                                             0, halfWidth, mvX, _
                                              mvY, mvZ)
                         CoordTool.CalcMove3D(mvX, mvY, _
                                              mvZ, 0, 0, 0, _
-                                             dxi, dyi, 0, buf3a, _
+                                             dxi, dyi, 0, halfWidth, _
                                              rotX, rotY, _
                                              rotZ)
                         MNA(nh, pointNo) = rotX
                         MNB(nh, pointNo) = rotY
                         MNC(nh, pointNo) = rotZ
                         pointNo = 8
-                        CoordTool.CalcMove3D(buf3e, pointY, pointZ, _
+                        CoordTool.CalcMove3D(end2X, pointY, pointZ, _
                                              0, 0, 0, x, y, _
-                                             0, -buf3a, mvX, _
+                                             0, -halfWidth, mvX, _
                                              mvY, mvZ)
                         CoordTool.CalcMove3D(mvX, mvY, _
                                              mvZ, 0, 0, 0, _
-                                             dxi, dyi, 0, buf3a, _
+                                             dxi, dyi, 0, halfWidth, _
                                              rotX, rotY, _
                                              rotZ)
                         MNA(nh, pointNo) = rotX
