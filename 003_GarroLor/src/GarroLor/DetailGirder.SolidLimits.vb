@@ -51,17 +51,17 @@ Partial Public Class DetailGirder
         habd = FileFormat.GirderGroupHatch.Kbr.D
 
         '座標データをコピー
-        Dim Skel_Node(Skel.SolidNum, 8) As Double
-        ' Column 0 holds the point count. Skel_Node holds x, Skel_XNode holds y and Skel_YNode
+        Dim skelX(Skel.SolidNum, 8) As Double
+        ' Column 0 holds the point count. skelX holds x, skelY holds y and skelZ
         ' holds z. The width of 8 means every skeleton solid must have at most 8 points.
-        Dim Skel_XNode(Skel.SolidNum, 8) As Double
-        Dim Skel_YNode(Skel.SolidNum, 8) As Double
+        Dim skelY(Skel.SolidNum, 8) As Double
+        Dim skelZ(Skel.SolidNum, 8) As Double
         For i1 = 1 To Skel.SolidNum
-            Skel_Node(i1, 0) = Skel.Solids(i1).PointNum
+            skelX(i1, 0) = Skel.Solids(i1).PointNum
             For i2 = 1 To Skel.Solids(i1).PointNum
-                Skel_Node(i1, i2) = Skel.Solids(i1).Points(i2).x
-                Skel_XNode(i1, i2) = Skel.Solids(i1).Points(i2).y
-                Skel_YNode(i1, i2) = Skel.Solids(i1).Points(i2).z
+                skelX(i1, i2) = Skel.Solids(i1).Points(i2).x
+                skelY(i1, i2) = Skel.Solids(i1).Points(i2).y
+                skelZ(i1, i2) = Skel.Solids(i1).Points(i2).z
             Next
         Next
 
@@ -75,14 +75,14 @@ Partial Public Class DetailGirder
         ' Averages the first half and the second half of solid 1's points to get its two end
         ' centres, startX..startZ and endX..endZ. With 8 points, points 1–4 make the first centre and points
         ' 5–8 the second.
-        halfPoints = CInt(Skel_Node(1, 0) / 2.0)
+        halfPoints = CInt(skelX(1, 0) / 2.0)
         For numk = 1 To halfPoints
-            startX = startX + Skel_Node(1, numk)
-            endX = endX + Skel_Node(1, numk + halfPoints)
-            startY = startY + Skel_XNode(1, numk)
-            endY = endY + Skel_XNode(1, numk + halfPoints)
-            startZ = startZ + Skel_YNode(1, numk)
-            endZ = endZ + Skel_YNode(1, numk + halfPoints)
+            startX = startX + skelX(1, numk)
+            endX = endX + skelX(1, numk + halfPoints)
+            startY = startY + skelY(1, numk)
+            endY = endY + skelY(1, numk + halfPoints)
+            startZ = startZ + skelZ(1, numk)
+            endZ = endZ + skelZ(1, numk + halfPoints)
         Next
         startX = startX / halfPoints
         endX = endX / halfPoints
@@ -349,10 +349,10 @@ Partial Public Class DetailGirder
                 CoordTool.CalcMartinNewell(MNA(numk, plane2Pt1), MNB(numk, plane2Pt1), MNC(numk, plane2Pt1), MNA(numk, plane2Pt2), MNB(numk, plane2Pt2), MNC(numk, plane2Pt2), MNA(numk, plane2Pt3), MNB(numk, plane2Pt3), MNC(numk, plane2Pt3), p2a, p2b, p2c, p2d)
                 ' Looks for a skeleton point lying, within 1e-6, on that column edge.
                 For ni = 1 To Skel.SolidNum
-                    For k = 1 To CInt(Skel_Node(ni, 0))
-                        Dim ptX As Double = Skel_Node(ni, k)
-                        Dim ptY As Double = Skel_XNode(ni, k)
-                        Dim ptZ As Double = Skel_YNode(ni, k)
+                    For k = 1 To CInt(skelX(ni, 0))
+                        Dim ptX As Double = skelX(ni, k)
+                        Dim ptY As Double = skelY(ni, k)
+                        Dim ptZ As Double = skelZ(ni, k)
                         '座標が面上にあるときIf文に入る
                         If System.Math.Abs(CoordTool.PlanePointDist(p1a, p1b, p1c, p1d, _
                                                                  ptX, ptY, ptZ)) <= 0.000001 AndAlso _
@@ -395,9 +395,9 @@ Partial Public Class DetailGirder
                                 ' The partner is the other point of the same pair (1↔2, 3↔4, 5↔6,
                                 ' 7↔8). The face that partner lies on selects which of Kbr R, U, L
                                 ' or D applies.
-                                ptX = Skel_Node(ni, numk)
-                                ptY = Skel_XNode(ni, numk)
-                                ptZ = Skel_YNode(ni, numk)
+                                ptX = skelX(ni, numk)
+                                ptY = skelY(ni, numk)
+                                ptZ = skelZ(ni, numk)
                                 If System.Math.Abs(CoordTool.PlanePointDist(p1a, p1b, p1c, p1d, _
                                                                          ptX, ptY, ptZ)) <= 0.000001 Then
                                     Select Case nh
@@ -518,12 +518,12 @@ Partial Public Class DetailGirder
             ' Finds the end edge midpoint (points 1–2 or 5–6) nearest the beam centre. bufZ1,
             ' bufX1 and buf7 hold x, y and z, and only the z of the nearest midpoint is kept.
             For nh = 1 To Skel.SolidNum
-                bufZ1 = (Skel_Node(nh, 1) + Skel_Node(nh, 2)) / 2
-                bufX1 = (Skel_XNode(nh, 1) + Skel_XNode(nh, 2)) / 2
-                buf7 = (Skel_YNode(nh, 1) + Skel_YNode(nh, 2)) / 2
-                bufZ2 = (Skel_Node(nh, 5) + Skel_Node(nh, 6)) / 2
-                bufX2 = (Skel_XNode(nh, 5) + Skel_XNode(nh, 6)) / 2
-                buf8 = (Skel_YNode(nh, 5) + Skel_YNode(nh, 6)) / 2
+                bufZ1 = (skelX(nh, 1) + skelX(nh, 2)) / 2
+                bufX1 = (skelY(nh, 1) + skelY(nh, 2)) / 2
+                buf7 = (skelZ(nh, 1) + skelZ(nh, 2)) / 2
+                bufZ2 = (skelX(nh, 5) + skelX(nh, 6)) / 2
+                bufX2 = (skelY(nh, 5) + skelY(nh, 6)) / 2
+                buf8 = (skelZ(nh, 5) + skelZ(nh, 6)) / 2
 
                 dis = CoordTool.PointPointDist3D(cenX, cenY, cenZ, bufZ1, bufX1, buf7)
                 If minDis > dis Then
@@ -583,12 +583,12 @@ Partial Public Class DetailGirder
             KEn = Double.MinValue
             minDis = Double.MaxValue
             For nh = 1 To Skel.SolidNum
-                bufZ1 = (Skel_Node(nh, 3) + Skel_Node(nh, 4)) / 2
-                bufX1 = (Skel_XNode(nh, 3) + Skel_XNode(nh, 4)) / 2
-                buf7 = (Skel_YNode(nh, 3) + Skel_YNode(nh, 4)) / 2
-                bufZ2 = (Skel_Node(nh, 7) + Skel_Node(nh, 8)) / 2
-                bufX2 = (Skel_XNode(nh, 7) + Skel_XNode(nh, 8)) / 2
-                buf8 = (Skel_YNode(nh, 7) + Skel_YNode(nh, 8)) / 2
+                bufZ1 = (skelX(nh, 3) + skelX(nh, 4)) / 2
+                bufX1 = (skelY(nh, 3) + skelY(nh, 4)) / 2
+                buf7 = (skelZ(nh, 3) + skelZ(nh, 4)) / 2
+                bufZ2 = (skelX(nh, 7) + skelX(nh, 8)) / 2
+                bufX2 = (skelY(nh, 7) + skelY(nh, 8)) / 2
+                buf8 = (skelZ(nh, 7) + skelZ(nh, 8)) / 2
 
                 dis = CoordTool.PointPointDist3D(cenX, cenY, cenZ, bufZ1, bufX1, buf7)
                 If minDis > dis Then
