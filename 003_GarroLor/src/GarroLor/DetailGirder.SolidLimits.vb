@@ -498,9 +498,9 @@ Partial Public Class DetailGirder
                 End If
             End If
         End If
-        Dim bufZ1, bufZ2 As Double
-        Dim bufX1, bufX2 As Double
-        Dim buf7, buf8 As Double
+        Dim mid1X, mid2X As Double
+        Dim mid1Y, mid2Y As Double
+        Dim mid1Z, mid2Z As Double
         If Knc = True Then
 
             '縦桁の中心点を求める
@@ -515,25 +515,25 @@ Partial Public Class DetailGirder
             ' alone.
             EInNn = Double.MaxValue
             minDis = Double.MaxValue
-            ' Finds the end edge midpoint (points 1–2 or 5–6) nearest the beam centre. bufZ1,
-            ' bufX1 and buf7 hold x, y and z, and only the z of the nearest midpoint is kept.
+            ' Finds the end edge midpoint (points 1–2 or 5–6) nearest the beam centre. mid1X,
+            ' mid1Y and mid1Z hold x, y and z, and only the z of the nearest midpoint is kept.
             For nh = 1 To Skel.SolidNum
-                bufZ1 = (skelX(nh, 1) + skelX(nh, 2)) / 2
-                bufX1 = (skelY(nh, 1) + skelY(nh, 2)) / 2
-                buf7 = (skelZ(nh, 1) + skelZ(nh, 2)) / 2
-                bufZ2 = (skelX(nh, 5) + skelX(nh, 6)) / 2
-                bufX2 = (skelY(nh, 5) + skelY(nh, 6)) / 2
-                buf8 = (skelZ(nh, 5) + skelZ(nh, 6)) / 2
+                mid1X = (skelX(nh, 1) + skelX(nh, 2)) / 2
+                mid1Y = (skelY(nh, 1) + skelY(nh, 2)) / 2
+                mid1Z = (skelZ(nh, 1) + skelZ(nh, 2)) / 2
+                mid2X = (skelX(nh, 5) + skelX(nh, 6)) / 2
+                mid2Y = (skelY(nh, 5) + skelY(nh, 6)) / 2
+                mid2Z = (skelZ(nh, 5) + skelZ(nh, 6)) / 2
 
-                dis = CoordTool.PointPointDist3D(cenX, cenY, cenZ, bufZ1, bufX1, buf7)
+                dis = CoordTool.PointPointDist3D(cenX, cenY, cenZ, mid1X, mid1Y, mid1Z)
                 If minDis > dis Then
                     minDis = dis
-                    EInNn = buf7
+                    EInNn = mid1Z
                 End If
-                dis = CoordTool.PointPointDist3D(cenX, cenY, cenZ, bufZ2, bufX2, buf8)
+                dis = CoordTool.PointPointDist3D(cenX, cenY, cenZ, mid2X, mid2Y, mid2Z)
                 If minDis > dis Then
                     minDis = dis
-                    EInNn = buf8
+                    EInNn = mid2Z
                 End If
             Next
 
@@ -583,22 +583,22 @@ Partial Public Class DetailGirder
             KEn = Double.MinValue
             minDis = Double.MaxValue
             For nh = 1 To Skel.SolidNum
-                bufZ1 = (skelX(nh, 3) + skelX(nh, 4)) / 2
-                bufX1 = (skelY(nh, 3) + skelY(nh, 4)) / 2
-                buf7 = (skelZ(nh, 3) + skelZ(nh, 4)) / 2
-                bufZ2 = (skelX(nh, 7) + skelX(nh, 8)) / 2
-                bufX2 = (skelY(nh, 7) + skelY(nh, 8)) / 2
-                buf8 = (skelZ(nh, 7) + skelZ(nh, 8)) / 2
+                mid1X = (skelX(nh, 3) + skelX(nh, 4)) / 2
+                mid1Y = (skelY(nh, 3) + skelY(nh, 4)) / 2
+                mid1Z = (skelZ(nh, 3) + skelZ(nh, 4)) / 2
+                mid2X = (skelX(nh, 7) + skelX(nh, 8)) / 2
+                mid2Y = (skelY(nh, 7) + skelY(nh, 8)) / 2
+                mid2Z = (skelZ(nh, 7) + skelZ(nh, 8)) / 2
 
-                dis = CoordTool.PointPointDist3D(cenX, cenY, cenZ, bufZ1, bufX1, buf7)
+                dis = CoordTool.PointPointDist3D(cenX, cenY, cenZ, mid1X, mid1Y, mid1Z)
                 If minDis > dis Then
                     minDis = dis
-                    KEn = buf7
+                    KEn = mid1Z
                 End If
-                dis = CoordTool.PointPointDist3D(cenX, cenY, cenZ, bufZ2, bufX2, buf8)
+                dis = CoordTool.PointPointDist3D(cenX, cenY, cenZ, mid2X, mid2Y, mid2Z)
                 If minDis > dis Then
                     minDis = dis
-                    KEn = buf8
+                    KEn = mid2Z
                 End If
             Next
 
