@@ -276,36 +276,36 @@ Partial Public Class DetailColumn
             ' skips the hoops at that end.
             Call FindExtremeConnection(column, Pnt, zpmax, zpmin, TopConnect, BottomConnect)
 
-            Dim xpmax As Double = Double.MinValue
-            Dim xpmin As Double = Double.MaxValue
+            Dim solidMaxZ As Double = Double.MinValue
+            Dim solidMinZ As Double = Double.MaxValue
 
             Dim j16 As Integer
 
             For j16 = 1 To SolidNum
                 ' Axis-type solids add only the z of their two end points.
                 If column.Solids(j16).PointNum = -1 Then
-                    If xpmax < column.Solids(j16).Points(1).z Then
-                        xpmax = column.Solids(j16).Points(1).z
+                    If solidMaxZ < column.Solids(j16).Points(1).z Then
+                        solidMaxZ = column.Solids(j16).Points(1).z
                     End If
-                    If xpmin > column.Solids(j16).Points(1).z Then
-                        xpmin = column.Solids(j16).Points(1).z
+                    If solidMinZ > column.Solids(j16).Points(1).z Then
+                        solidMinZ = column.Solids(j16).Points(1).z
                     End If
-                    If xpmax < column.Solids(j16).Points(2).z Then
-                        xpmax = column.Solids(j16).Points(2).z
+                    If solidMaxZ < column.Solids(j16).Points(2).z Then
+                        solidMaxZ = column.Solids(j16).Points(2).z
                     End If
-                    If xpmin > column.Solids(j16).Points(2).z Then
-                        xpmin = column.Solids(j16).Points(2).z
+                    If solidMinZ > column.Solids(j16).Points(2).z Then
+                        solidMinZ = column.Solids(j16).Points(2).z
                     End If
                 Else
                     Dim De As Integer
                     ' Solids other than the axis type are read as eight points each, so each must
                     ' hold at least eight points.
                     For De = 1 To 8
-                        If xpmax < column.Solids(j16).Points(De).z Then
-                            xpmax = column.Solids(j16).Points(De).z
+                        If solidMaxZ < column.Solids(j16).Points(De).z Then
+                            solidMaxZ = column.Solids(j16).Points(De).z
                         End If
-                        If xpmin > column.Solids(j16).Points(De).z Then
-                            xpmin = column.Solids(j16).Points(De).z
+                        If solidMinZ > column.Solids(j16).Points(De).z Then
+                            solidMinZ = column.Solids(j16).Points(De).z
                         End If
                     Next De
                 End If
@@ -391,8 +391,8 @@ Partial Public Class DetailColumn
                                            bzpos,
                                            bCrn,
                                            0,
-                                           xpmin,
-                                           xpmax,
+                                           solidMinZ,
+                                           solidMaxZ,
                                            Hi,
                                            SinSz,
                                            _detailStructure.Shukins(j7).Kei,
