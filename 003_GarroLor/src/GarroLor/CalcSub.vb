@@ -219,8 +219,7 @@ NextLoop2:
         Return True
     End Function
     Friend Shared Function GetNodeZ(ByVal nodeIndex As Integer) As Integer
-        Dim z As Integer = Poly3D.PolyNodes(nodeIndex).Z
-        Return z
+        Return Poly3D.PolyNodes(nodeIndex).Z
     End Function
     ''' <summary>
     ''' Returns the lower grid Z of the two nodes; the indices are not resolved through GroupID.
