@@ -814,26 +814,26 @@ Partial Public Class CalcSub
     ''' PointNot, where a nonzero value means True. Columns 1.. hold the X, Y and Z of each point.
     ''' Row 0 is skipped and Solids(0) is left unset.
     ''' </summary>
-    Friend Shared Sub LoadPolygonStructure(ByRef polygon As Polygon3DArrayxStructure, ByVal soup(,) As Double, ByVal ent(,) As Double, ByVal entsub(,) As Double)
-        polygon.SolidNum = UBound(soup, 1)
-        ReDim polygon.Solids(UBound(soup, 1))
+    Friend Shared Sub LoadPolygonStructure(ByRef polygon As Polygon3DArrayxStructure, ByVal tableX(,) As Double, ByVal tableY(,) As Double, ByVal tableZ(,) As Double)
+        polygon.SolidNum = UBound(tableX, 1)
+        ReDim polygon.Solids(UBound(tableX, 1))
 
-        For i As Integer = 1 To UBound(soup, 1)
+        For i As Integer = 1 To UBound(tableX, 1)
 
             polygon.Solids(i) = New Polygon3DArrayxStructure.Polygon3DSolid()
             With polygon.Solids(i)
-                .PointNum = CInt(soup(i, 0))
-                .PointFlag = ent(i, 0)
-                .PointNot = (entsub(i, 0) <> 0)
-                Dim pitsu As Integer = CInt(soup(i, 0))
+                .PointNum = CInt(tableX(i, 0))
+                .PointFlag = tableY(i, 0)
+                .PointNot = (tableZ(i, 0) <> 0)
+                Dim pitsu As Integer = CInt(tableX(i, 0))
                 ' A count of -1 is kept as PointNum, but four points are still read.
-                If soup(i, 0) = -1 Then
+                If tableX(i, 0) = -1 Then
                     pitsu = 4
                 End If
                 ReDim .Points(pitsu)
 
                 For j As Integer = 1 To pitsu
-                    .Points(j) = New Polygon3DArrayxStructure.Polygon3DPoint(soup(i, j), ent(i, j), entsub(i, j))
+                    .Points(j) = New Polygon3DArrayxStructure.Polygon3DPoint(tableX(i, j), tableY(i, j), tableZ(i, j))
                 Next j
             End With
         Next i
