@@ -798,15 +798,15 @@ Partial Public Class DetailBeam
                                 ' position that is not parallel ends the search, and a lap is
                                 ' drawn. joint_cnt is at least 2 here, so idx is a valid group.
                                 idx = joint_cnt - 1
-                                For uuui As Integer = 1 To CInt(gtteityaku(idx, 0).StartX)
-                                    If (gtteityaku(idx, uuui).Flag And 4) = 0 And
-                                        gtteityaku(joint_cnt, rebar_no).Category = gtteityaku(idx, uuui).Category Then
-                                        If Math.Abs(gtteityaku(joint_cnt, rebar_no).StartX - gtteityaku(idx, uuui).EndX) < 0.00001 And
-                                            Math.Abs(gtteityaku(joint_cnt, rebar_no).StartY - gtteityaku(idx, uuui).EndY) < 0.00001 And
-                                            Math.Abs(gtteityaku(joint_cnt, rebar_no).StartZ - gtteityaku(idx, uuui).EndZ) < 0.00001 Then
-                                            Dim vns_1 As Double = gtteityaku(joint_cnt, rebar_no).Qmat(3, 1) * gtteityaku(idx, uuui).Qmat(3, 1) + gtteityaku(joint_cnt, rebar_no).Qmat(3, 2) * gtteityaku(idx, uuui).Qmat(3, 2) + gtteityaku(joint_cnt, rebar_no).Qmat(3, 3) * gtteityaku(idx, uuui).Qmat(3, 3)
+                                For prev_no As Integer = 1 To CInt(gtteityaku(idx, 0).StartX)
+                                    If (gtteityaku(idx, prev_no).Flag And 4) = 0 And
+                                        gtteityaku(joint_cnt, rebar_no).Category = gtteityaku(idx, prev_no).Category Then
+                                        If Math.Abs(gtteityaku(joint_cnt, rebar_no).StartX - gtteityaku(idx, prev_no).EndX) < 0.00001 And
+                                            Math.Abs(gtteityaku(joint_cnt, rebar_no).StartY - gtteityaku(idx, prev_no).EndY) < 0.00001 And
+                                            Math.Abs(gtteityaku(joint_cnt, rebar_no).StartZ - gtteityaku(idx, prev_no).EndZ) < 0.00001 Then
+                                            Dim vns_1 As Double = gtteityaku(joint_cnt, rebar_no).Qmat(3, 1) * gtteityaku(idx, prev_no).Qmat(3, 1) + gtteityaku(joint_cnt, rebar_no).Qmat(3, 2) * gtteityaku(idx, prev_no).Qmat(3, 2) + gtteityaku(joint_cnt, rebar_no).Qmat(3, 3) * gtteityaku(idx, prev_no).Qmat(3, 3)
                                             Dim vns_2 As Double = Math.Sqrt(gtteityaku(joint_cnt, rebar_no).Qmat(3, 1) * gtteityaku(joint_cnt, rebar_no).Qmat(3, 1) + gtteityaku(joint_cnt, rebar_no).Qmat(3, 2) * gtteityaku(joint_cnt, rebar_no).Qmat(3, 2) + gtteityaku(joint_cnt, rebar_no).Qmat(3, 3) * gtteityaku(joint_cnt, rebar_no).Qmat(3, 3))
-                                            Dim vns_3 As Double = Math.Sqrt(gtteityaku(idx, uuui).Qmat(3, 1) * gtteityaku(idx, uuui).Qmat(3, 1) + gtteityaku(idx, uuui).Qmat(3, 2) * gtteityaku(idx, uuui).Qmat(3, 2) + gtteityaku(idx, uuui).Qmat(3, 3) * gtteityaku(idx, uuui).Qmat(3, 3))
+                                            Dim vns_3 As Double = Math.Sqrt(gtteityaku(idx, prev_no).Qmat(3, 1) * gtteityaku(idx, prev_no).Qmat(3, 1) + gtteityaku(idx, prev_no).Qmat(3, 2) * gtteityaku(idx, prev_no).Qmat(3, 2) + gtteityaku(idx, prev_no).Qmat(3, 3) * gtteityaku(idx, prev_no).Qmat(3, 3))
                                             ' The dot product of the two Qmat row-3 vectors equals
                                             ' the product of their lengths only when they point
                                             ' the same way. For (0, 0, 2) and (0, 0, 3) both sides
@@ -814,14 +814,14 @@ Partial Public Class DetailBeam
                                             ' so the bar is treated as turning.
                                             If Math.Abs(vns_1 - (vns_2 * vns_3)) < 0.00001 Then
                                                 '同一定着なら
-                                                gtteityaku(idx, uuui).Flag = gtteityaku(idx, uuui).Flag Or 4
+                                                gtteityaku(idx, prev_no).Flag = gtteityaku(idx, prev_no).Flag Or 4
                                                 GoTo X300
                                             Else
                                                 Exit For
                                             End If
                                         End If
                                     End If
-                                Next uuui
+                                Next prev_no
 
                                 getrecno = sbz - 1
                                 rebar_name = ""
@@ -1145,25 +1145,25 @@ X300:
                                 ' neither side draws a lap. joint_cnt is below the group count
                                 ' here, so idx stays in range.
                                 idx = joint_cnt + 1
-                                For uui As Integer = 1 To CInt(gtteityaku(idx, 0).StartX)
-                                    If (gtteityaku(idx, uui).Flag And 2) = 0 And
-                                        gtteityaku(joint_cnt, rebar_no).Category = gtteityaku(idx, uui).Category Then
-                                        If Math.Abs(gtteityaku(joint_cnt, rebar_no).EndX - gtteityaku(idx, uui).StartX) < 0.00001 And
-                                            Math.Abs(gtteityaku(joint_cnt, rebar_no).EndY - gtteityaku(idx, uui).StartY) < 0.00001 And
-                                            Math.Abs(gtteityaku(joint_cnt, rebar_no).EndZ - gtteityaku(idx, uui).StartZ) < 0.00001 Then
-                                            Dim vns_1 As Double = gtteityaku(joint_cnt, rebar_no).Qmat(3, 1) * gtteityaku(idx, uui).Qmat(3, 1) + gtteityaku(joint_cnt, rebar_no).Qmat(3, 2) * gtteityaku(idx, uui).Qmat(3, 2) + gtteityaku(joint_cnt, rebar_no).Qmat(3, 3) * gtteityaku(idx, uui).Qmat(3, 3)
+                                For next_no As Integer = 1 To CInt(gtteityaku(idx, 0).StartX)
+                                    If (gtteityaku(idx, next_no).Flag And 2) = 0 And
+                                        gtteityaku(joint_cnt, rebar_no).Category = gtteityaku(idx, next_no).Category Then
+                                        If Math.Abs(gtteityaku(joint_cnt, rebar_no).EndX - gtteityaku(idx, next_no).StartX) < 0.00001 And
+                                            Math.Abs(gtteityaku(joint_cnt, rebar_no).EndY - gtteityaku(idx, next_no).StartY) < 0.00001 And
+                                            Math.Abs(gtteityaku(joint_cnt, rebar_no).EndZ - gtteityaku(idx, next_no).StartZ) < 0.00001 Then
+                                            Dim vns_1 As Double = gtteityaku(joint_cnt, rebar_no).Qmat(3, 1) * gtteityaku(idx, next_no).Qmat(3, 1) + gtteityaku(joint_cnt, rebar_no).Qmat(3, 2) * gtteityaku(idx, next_no).Qmat(3, 2) + gtteityaku(joint_cnt, rebar_no).Qmat(3, 3) * gtteityaku(idx, next_no).Qmat(3, 3)
                                             Dim vns_2 As Double = Math.Sqrt(gtteityaku(joint_cnt, rebar_no).Qmat(3, 1) * gtteityaku(joint_cnt, rebar_no).Qmat(3, 1) + gtteityaku(joint_cnt, rebar_no).Qmat(3, 2) * gtteityaku(joint_cnt, rebar_no).Qmat(3, 2) + gtteityaku(joint_cnt, rebar_no).Qmat(3, 3) * gtteityaku(joint_cnt, rebar_no).Qmat(3, 3))
-                                            Dim vns_3 As Double = Math.Sqrt(gtteityaku(idx, uui).Qmat(3, 1) * gtteityaku(idx, uui).Qmat(3, 1) + gtteityaku(idx, uui).Qmat(3, 2) * gtteityaku(idx, uui).Qmat(3, 2) + gtteityaku(idx, uui).Qmat(3, 3) * gtteityaku(idx, uui).Qmat(3, 3))
+                                            Dim vns_3 As Double = Math.Sqrt(gtteityaku(idx, next_no).Qmat(3, 1) * gtteityaku(idx, next_no).Qmat(3, 1) + gtteityaku(idx, next_no).Qmat(3, 2) * gtteityaku(idx, next_no).Qmat(3, 2) + gtteityaku(idx, next_no).Qmat(3, 3) * gtteityaku(idx, next_no).Qmat(3, 3))
                                             If Math.Abs(vns_1 - (vns_2 * vns_3)) < 0.00001 Then
                                                 '同一定着なら
-                                                gtteityaku(idx, uui).Flag = gtteityaku(idx, uui).Flag Or 2
+                                                gtteityaku(idx, next_no).Flag = gtteityaku(idx, next_no).Flag Or 2
                                                 GoTo X310
                                             Else
                                                 Exit For
                                             End If
                                         End If
                                     End If
-                                Next uui
+                                Next next_no
 
                                 getrecno = sbz - 1
                                 rebar_name = ""
