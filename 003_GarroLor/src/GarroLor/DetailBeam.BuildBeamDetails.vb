@@ -804,15 +804,15 @@ Partial Public Class DetailBeam
                                         If Math.Abs(gtteityaku(joint_cnt, rebar_no).StartX - gtteityaku(idx, prev_no).EndX) < 0.00001 And
                                             Math.Abs(gtteityaku(joint_cnt, rebar_no).StartY - gtteityaku(idx, prev_no).EndY) < 0.00001 And
                                             Math.Abs(gtteityaku(joint_cnt, rebar_no).StartZ - gtteityaku(idx, prev_no).EndZ) < 0.00001 Then
-                                            Dim vns_1 As Double = gtteityaku(joint_cnt, rebar_no).Qmat(3, 1) * gtteityaku(idx, prev_no).Qmat(3, 1) + gtteityaku(joint_cnt, rebar_no).Qmat(3, 2) * gtteityaku(idx, prev_no).Qmat(3, 2) + gtteityaku(joint_cnt, rebar_no).Qmat(3, 3) * gtteityaku(idx, prev_no).Qmat(3, 3)
-                                            Dim vns_2 As Double = Math.Sqrt(gtteityaku(joint_cnt, rebar_no).Qmat(3, 1) * gtteityaku(joint_cnt, rebar_no).Qmat(3, 1) + gtteityaku(joint_cnt, rebar_no).Qmat(3, 2) * gtteityaku(joint_cnt, rebar_no).Qmat(3, 2) + gtteityaku(joint_cnt, rebar_no).Qmat(3, 3) * gtteityaku(joint_cnt, rebar_no).Qmat(3, 3))
-                                            Dim vns_3 As Double = Math.Sqrt(gtteityaku(idx, prev_no).Qmat(3, 1) * gtteityaku(idx, prev_no).Qmat(3, 1) + gtteityaku(idx, prev_no).Qmat(3, 2) * gtteityaku(idx, prev_no).Qmat(3, 2) + gtteityaku(idx, prev_no).Qmat(3, 3) * gtteityaku(idx, prev_no).Qmat(3, 3))
+                                            Dim dir_dot As Double = gtteityaku(joint_cnt, rebar_no).Qmat(3, 1) * gtteityaku(idx, prev_no).Qmat(3, 1) + gtteityaku(joint_cnt, rebar_no).Qmat(3, 2) * gtteityaku(idx, prev_no).Qmat(3, 2) + gtteityaku(joint_cnt, rebar_no).Qmat(3, 3) * gtteityaku(idx, prev_no).Qmat(3, 3)
+                                            Dim dir_len1 As Double = Math.Sqrt(gtteityaku(joint_cnt, rebar_no).Qmat(3, 1) * gtteityaku(joint_cnt, rebar_no).Qmat(3, 1) + gtteityaku(joint_cnt, rebar_no).Qmat(3, 2) * gtteityaku(joint_cnt, rebar_no).Qmat(3, 2) + gtteityaku(joint_cnt, rebar_no).Qmat(3, 3) * gtteityaku(joint_cnt, rebar_no).Qmat(3, 3))
+                                            Dim dir_len2 As Double = Math.Sqrt(gtteityaku(idx, prev_no).Qmat(3, 1) * gtteityaku(idx, prev_no).Qmat(3, 1) + gtteityaku(idx, prev_no).Qmat(3, 2) * gtteityaku(idx, prev_no).Qmat(3, 2) + gtteityaku(idx, prev_no).Qmat(3, 3) * gtteityaku(idx, prev_no).Qmat(3, 3))
                                             ' The dot product of the two Qmat row-3 vectors equals
                                             ' the product of their lengths only when they point
                                             ' the same way. For (0, 0, 2) and (0, 0, 3) both sides
                                             ' are 6. For (0, 0, 2) and (0, 0, -3) the dot is -6,
                                             ' so the bar is treated as turning.
-                                            If Math.Abs(vns_1 - (vns_2 * vns_3)) < 0.00001 Then
+                                            If Math.Abs(dir_dot - (dir_len1 * dir_len2)) < 0.00001 Then
                                                 '同一定着なら
                                                 gtteityaku(idx, prev_no).Flag = gtteityaku(idx, prev_no).Flag Or 4
                                                 GoTo X300
@@ -1151,10 +1151,10 @@ X300:
                                         If Math.Abs(gtteityaku(joint_cnt, rebar_no).EndX - gtteityaku(idx, next_no).StartX) < 0.00001 And
                                             Math.Abs(gtteityaku(joint_cnt, rebar_no).EndY - gtteityaku(idx, next_no).StartY) < 0.00001 And
                                             Math.Abs(gtteityaku(joint_cnt, rebar_no).EndZ - gtteityaku(idx, next_no).StartZ) < 0.00001 Then
-                                            Dim vns_1 As Double = gtteityaku(joint_cnt, rebar_no).Qmat(3, 1) * gtteityaku(idx, next_no).Qmat(3, 1) + gtteityaku(joint_cnt, rebar_no).Qmat(3, 2) * gtteityaku(idx, next_no).Qmat(3, 2) + gtteityaku(joint_cnt, rebar_no).Qmat(3, 3) * gtteityaku(idx, next_no).Qmat(3, 3)
-                                            Dim vns_2 As Double = Math.Sqrt(gtteityaku(joint_cnt, rebar_no).Qmat(3, 1) * gtteityaku(joint_cnt, rebar_no).Qmat(3, 1) + gtteityaku(joint_cnt, rebar_no).Qmat(3, 2) * gtteityaku(joint_cnt, rebar_no).Qmat(3, 2) + gtteityaku(joint_cnt, rebar_no).Qmat(3, 3) * gtteityaku(joint_cnt, rebar_no).Qmat(3, 3))
-                                            Dim vns_3 As Double = Math.Sqrt(gtteityaku(idx, next_no).Qmat(3, 1) * gtteityaku(idx, next_no).Qmat(3, 1) + gtteityaku(idx, next_no).Qmat(3, 2) * gtteityaku(idx, next_no).Qmat(3, 2) + gtteityaku(idx, next_no).Qmat(3, 3) * gtteityaku(idx, next_no).Qmat(3, 3))
-                                            If Math.Abs(vns_1 - (vns_2 * vns_3)) < 0.00001 Then
+                                            Dim dir_dot As Double = gtteityaku(joint_cnt, rebar_no).Qmat(3, 1) * gtteityaku(idx, next_no).Qmat(3, 1) + gtteityaku(joint_cnt, rebar_no).Qmat(3, 2) * gtteityaku(idx, next_no).Qmat(3, 2) + gtteityaku(joint_cnt, rebar_no).Qmat(3, 3) * gtteityaku(idx, next_no).Qmat(3, 3)
+                                            Dim dir_len1 As Double = Math.Sqrt(gtteityaku(joint_cnt, rebar_no).Qmat(3, 1) * gtteityaku(joint_cnt, rebar_no).Qmat(3, 1) + gtteityaku(joint_cnt, rebar_no).Qmat(3, 2) * gtteityaku(joint_cnt, rebar_no).Qmat(3, 2) + gtteityaku(joint_cnt, rebar_no).Qmat(3, 3) * gtteityaku(joint_cnt, rebar_no).Qmat(3, 3))
+                                            Dim dir_len2 As Double = Math.Sqrt(gtteityaku(idx, next_no).Qmat(3, 1) * gtteityaku(idx, next_no).Qmat(3, 1) + gtteityaku(idx, next_no).Qmat(3, 2) * gtteityaku(idx, next_no).Qmat(3, 2) + gtteityaku(idx, next_no).Qmat(3, 3) * gtteityaku(idx, next_no).Qmat(3, 3))
+                                            If Math.Abs(dir_dot - (dir_len1 * dir_len2)) < 0.00001 Then
                                                 '同一定着なら
                                                 gtteityaku(idx, next_no).Flag = gtteityaku(idx, next_no).Flag Or 2
                                                 GoTo X310
