@@ -1000,29 +1000,29 @@ Jump2:
                                             For ipn1 As Integer = 1 To UBound(JobData.FFFSTA)
                                                 If JobData.FFFSTA(ipn1).Fugo = JobData.PolygonArray(kk).FgoName Then
 
-                                                    ' zzz is the highest z among the 2002 polygon's
+                                                    ' polyTopZ is the highest z among the 2002 polygon's
                                                     ' solids, using Points(2).z for PointNum -1 solids
                                                     ' and all points otherwise. With no solids it stays
                                                     ' Double.MinValue, and the start is not covered.
-                                                    Dim zzz As Double
-                                                    zzz = Double.MinValue
+                                                    Dim polyTopZ As Double
+                                                    polyTopZ = Double.MinValue
                                                     For kk2 As Integer = 1 To JobData.PolygonArray(kk).SolidNum
                                                         If JobData.PolygonArray(kk).Solids(kk2).PointNum = -1 Then
-                                                            If zzz < JobData.PolygonArray(kk).Solids(kk2).Points(2).z Then
-                                                                zzz = JobData.PolygonArray(kk).Solids(kk2).Points(2).z
+                                                            If polyTopZ < JobData.PolygonArray(kk).Solids(kk2).Points(2).z Then
+                                                                polyTopZ = JobData.PolygonArray(kk).Solids(kk2).Points(2).z
                                                             End If
                                                         Else
                                                             For kk3 As Integer = 1 To JobData.PolygonArray(kk).Solids(kk2).PointNum
-                                                                If zzz < JobData.PolygonArray(kk).Solids(kk2).Points(kk3).z Then
-                                                                    zzz = JobData.PolygonArray(kk).Solids(kk2).Points(kk3).z
+                                                                If polyTopZ < JobData.PolygonArray(kk).Solids(kk2).Points(kk3).z Then
+                                                                    polyTopZ = JobData.PolygonArray(kk).Solids(kk2).Points(kk3).z
                                                                 End If
                                                             Next
                                                         End If
                                                     Next
 
                                                     ' StartZ is the integer node level stz, compared
-                                                    ' directly with the solid coordinate zzz.
-                                                    If _detailResult.STZ <= zzz Then
+                                                    ' directly with the solid coordinate polyTopZ.
+                                                    If _detailResult.STZ <= polyTopZ Then
                                                         BKKYOU = True
                                                     End If
                                                     GoTo Jump3
