@@ -326,10 +326,10 @@ Partial Public Class CalcSub
                 If C2 > UBound(PolyP) Then C2 = 1
 
                 Dim CP As New CoordTool.Point3D
-                Dim whatNum As New CoordTool.Point3D
+                Dim CPOnLine2 As New CoordTool.Point3D
 
                 If CoordTool.CalcCross3D(PP1(Xn), PP2(Xn),
-                                 StartP, Pp10, CP, whatNum, Thresholdhi) Then
+                                 StartP, Pp10, CP, CPOnLine2, Thresholdhi) Then
                     '交点がある
 
                     Dim Cp2 As New CoordTool.Point3D(CP)
