@@ -299,7 +299,7 @@ Namespace GarroLor
 
                 ' obs is a 4x4 world-to-local transform with index 0 unused. Rows 1 to 3 are the
                 ' unit local X, Y and Z axes, and column 4 holds -(axis · core start), so the core
-                ' start maps to the local origin. bba below is its inverse and maps local points
+                ' start maps to the local origin. invObs below is its inverse and maps local points
                 ' back to world.
                 Dim obs(4, 4) As Double
 
@@ -354,8 +354,8 @@ Namespace GarroLor
                 obs(2, 4) = -(sinsx * obs(2, 1) + sinsy * obs(2, 2) + sinsz * obs(2, 3))
                 obs(3, 4) = -(sinsx * obs(3, 1) + sinsy * obs(3, 2) + sinsz * obs(3, 3))
 
-                Dim bba(4, 4) As Double
-                CoordTool.InverseMatrix(obs, bba)
+                Dim invObs(4, 4) As Double
+                CoordTool.InverseMatrix(obs, invObs)
 
                 Dim sttop As String
                 Dim stbtm As String
@@ -1559,7 +1559,7 @@ Jump5:
                                     tx(1).Z = sinez
                                     tx(3).Z = sinsz
 
-                                    AppendHoopPoints(1, 0.0#, obs, bba, hoopFlag, tx, pstonaigai, _detailResult, haisuu, headnum)
+                                    AppendHoopPoints(1, 0.0#, obs, invObs, hoopFlag, tx, pstonaigai, _detailResult, haisuu, headnum)
 
                                 Else
 
@@ -1575,7 +1575,7 @@ Jump5:
                                     tx(1).Z = Math.Sqrt((ptEx - ptSx) * (ptEx - ptSx) + (ptEy - ptSy) * (ptEy - ptSy) + (ptEz - ptSz) * (ptEz - ptSz))
                                     tx(3).Z = sinsz
 
-                                    BuildSubHoopShapes(1, 0.0#, obs, bba, hoopFlag, tx, pstonaigai, _detailResult, haisuu, headnum)
+                                    BuildSubHoopShapes(1, 0.0#, obs, invObs, hoopFlag, tx, pstonaigai, _detailResult, haisuu, headnum)
 
                                 End If
 
@@ -1670,14 +1670,14 @@ Jump5:
                                             ' The corner sits inside the section face by the
                                             ' clearance plus half a bar. With buzai1 600,
                                             ' _clearance 40 and barHalf 7, it is 300 - 47 = 253
-                                            ' from the core on local X. bba turns the local point
+                                            ' from the core on local X. invObs turns the local point
                                             ' back into world coordinates.
-                                            CoordTool.Observation(sxx + (buzai1 / 2 - (_clearance + barHalf)) * signX, sxy + (buzai2 / 2 - (_offsetY + barHalf)) * signY, sxz, bba, xx, yy, zz)
+                                            CoordTool.Observation(sxx + (buzai1 / 2 - (_clearance + barHalf)) * signX, sxy + (buzai2 / 2 - (_offsetY + barHalf)) * signY, sxz, invObs, xx, yy, zz)
                                             tx(iix).X = xx
                                             tx(iix).Y = yy
                                             tx(iix).Z = zz
 
-                                            CoordTool.Observation(exx + (buzai1 / 2 - (_clearance + barHalf)) * signX, exy + (buzai2 / 2 - (_offsetY + barHalf)) * signY, exz, bba, xx, yy, zz)
+                                            CoordTool.Observation(exx + (buzai1 / 2 - (_clearance + barHalf)) * signX, exy + (buzai2 / 2 - (_offsetY + barHalf)) * signY, exz, invObs, xx, yy, zz)
                                             tx(iix + 4).X = xx
                                             tx(iix + 4).Y = yy
                                             tx(iix + 4).Z = zz
@@ -1887,7 +1887,7 @@ Jump5:
                                     Else
                                         xCenter = FileFormat.FoundationCoreHatch.Angle
                                     End If
-                                    AppendHoopPoints(1, xCenter, obs, bba, hoopFlag, tx, pstonaigai, _detailResult, haisuu, headnum)
+                                    AppendHoopPoints(1, xCenter, obs, invObs, hoopFlag, tx, pstonaigai, _detailResult, haisuu, headnum)
 
                                 Else
 
@@ -1919,7 +1919,7 @@ Jump5:
                                         CenterX = FileFormat.FoundationCoreHatch.Angle
                                     End If
 
-                                    BuildSubHoopShapes(1, CenterX, obs, bba, hoopFlag, tx, pstonaigai, _detailResult, haisuu, headnum)
+                                    BuildSubHoopShapes(1, CenterX, obs, invObs, hoopFlag, tx, pstonaigai, _detailResult, haisuu, headnum)
 
                                 End If
                             End If
