@@ -1392,7 +1392,7 @@ Partial Public Class DetailGirder
 									DetailTemplate.HoopStps(NoOfHoopStp).Points(ii).z = EE(ii - 1).Z
 								Next
 
-								Dim Tmp_2_1a(8 - 1) As Detail3D.Polygon3DStructure_Dbl
+								Dim EEOrg(8 - 1) As Detail3D.Polygon3DStructure_Dbl
 								' Hook ends are built only for CurHoTypNum 1 when every upper and
 								' lower layer holds at most one bar. Otherwise the eight corner
 								' points written above stand.
@@ -1416,9 +1416,9 @@ Partial Public Class DetailGirder
 									' positions are still needed. This copy keeps the first
 									' positions for the midpoints and the directions.
 									For ii As Integer = 0 To 8 - 1
-										Tmp_2_1a(ii).X = EE(ii).X
-										Tmp_2_1a(ii).Y = EE(ii).Y
-										Tmp_2_1a(ii).Z = EE(ii).Z
+										EEOrg(ii).X = EE(ii).X
+										EEOrg(ii).Y = EE(ii).Y
+										EEOrg(ii).Z = EE(ii).Z
 									Next
 
 									Dim KOM_X1, KOM_Y1, KOM_Z1 As Double
@@ -1426,21 +1426,21 @@ Partial Public Class DetailGirder
 									Dim KOM_X3, KOM_Y3, KOM_Z3 As Double
 									Dim KOM_X4, KOM_Y4, KOM_Z4 As Double
 
-									KOM_X1 = (Tmp_2_1a(0).X + Tmp_2_1a(1).X) / 2
-									KOM_Y1 = (Tmp_2_1a(0).Y + Tmp_2_1a(1).Y) / 2
-									KOM_Z1 = (Tmp_2_1a(0).Z + Tmp_2_1a(1).Z) / 2
+									KOM_X1 = (EEOrg(0).X + EEOrg(1).X) / 2
+									KOM_Y1 = (EEOrg(0).Y + EEOrg(1).Y) / 2
+									KOM_Z1 = (EEOrg(0).Z + EEOrg(1).Z) / 2
 
-									KOM_X2 = (Tmp_2_1a(2).X + Tmp_2_1a(3).X) / 2
-									KOM_Y2 = (Tmp_2_1a(2).Y + Tmp_2_1a(3).Y) / 2
-									KOM_Z2 = (Tmp_2_1a(2).Z + Tmp_2_1a(3).Z) / 2
+									KOM_X2 = (EEOrg(2).X + EEOrg(3).X) / 2
+									KOM_Y2 = (EEOrg(2).Y + EEOrg(3).Y) / 2
+									KOM_Z2 = (EEOrg(2).Z + EEOrg(3).Z) / 2
 
-									KOM_X3 = (Tmp_2_1a(4).X + Tmp_2_1a(5).X) / 2
-									KOM_Y3 = (Tmp_2_1a(4).Y + Tmp_2_1a(5).Y) / 2
-									KOM_Z3 = (Tmp_2_1a(4).Z + Tmp_2_1a(5).Z) / 2
+									KOM_X3 = (EEOrg(4).X + EEOrg(5).X) / 2
+									KOM_Y3 = (EEOrg(4).Y + EEOrg(5).Y) / 2
+									KOM_Z3 = (EEOrg(4).Z + EEOrg(5).Z) / 2
 
-									KOM_X4 = (Tmp_2_1a(6).X + Tmp_2_1a(7).X) / 2
-									KOM_Y4 = (Tmp_2_1a(6).Y + Tmp_2_1a(7).Y) / 2
-									KOM_Z4 = (Tmp_2_1a(6).Z + Tmp_2_1a(7).Z) / 2
+									KOM_X4 = (EEOrg(6).X + EEOrg(7).X) / 2
+									KOM_Y4 = (EEOrg(6).Y + EEOrg(7).Y) / 2
+									KOM_Z4 = (EEOrg(6).Z + EEOrg(7).Z) / 2
 
 									Dim CHK_1 As Integer
 									Dim CHK_2 As Integer
@@ -1452,7 +1452,7 @@ Partial Public Class DetailGirder
 									' Each corner of the pairs (0,1), (2,3), (4,5) and (6,7) is
 									' replaced by a point HookLen2 from the pair's midpoint,
 									' toward that corner.
-									Call CoordTool.CalcMove3D(KOM_X1, KOM_Y1, KOM_Z1, Tmp_2_1a(CHK_2).X, Tmp_2_1a(CHK_2).Y, Tmp_2_1a(CHK_2).Z, Tmp_2_1a(CHK_3).X, Tmp_2_1a(CHK_3).Y, Tmp_2_1a(CHK_3).Z, HookLen2, SPX, SPY, SPZ)
+									Call CoordTool.CalcMove3D(KOM_X1, KOM_Y1, KOM_Z1, EEOrg(CHK_2).X, EEOrg(CHK_2).Y, EEOrg(CHK_2).Z, EEOrg(CHK_3).X, EEOrg(CHK_3).Y, EEOrg(CHK_3).Z, HookLen2, SPX, SPY, SPZ)
 									EE(CHK_1).X = SPX
 									EE(CHK_1).Y = SPY
 									EE(CHK_1).Z = SPZ
@@ -1460,7 +1460,7 @@ Partial Public Class DetailGirder
 									CHK_1 = 1
 									CHK_2 = 0
 									CHK_3 = 1
-									Call CoordTool.CalcMove3D(KOM_X1, KOM_Y1, KOM_Z1, Tmp_2_1a(CHK_2).X, Tmp_2_1a(CHK_2).Y, Tmp_2_1a(CHK_2).Z, Tmp_2_1a(CHK_3).X, Tmp_2_1a(CHK_3).Y, Tmp_2_1a(CHK_3).Z, HookLen2, SPX, SPY, SPZ)
+									Call CoordTool.CalcMove3D(KOM_X1, KOM_Y1, KOM_Z1, EEOrg(CHK_2).X, EEOrg(CHK_2).Y, EEOrg(CHK_2).Z, EEOrg(CHK_3).X, EEOrg(CHK_3).Y, EEOrg(CHK_3).Z, HookLen2, SPX, SPY, SPZ)
 									EE(CHK_1).X = SPX
 									EE(CHK_1).Y = SPY
 									EE(CHK_1).Z = SPZ
@@ -1468,7 +1468,7 @@ Partial Public Class DetailGirder
 									CHK_1 = 2
 									CHK_2 = 3
 									CHK_3 = 2
-									Call CoordTool.CalcMove3D(KOM_X2, KOM_Y2, KOM_Z2, Tmp_2_1a(CHK_2).X, Tmp_2_1a(CHK_2).Y, Tmp_2_1a(CHK_2).Z, Tmp_2_1a(CHK_3).X, Tmp_2_1a(CHK_3).Y, Tmp_2_1a(CHK_3).Z, HookLen2, SPX, SPY, SPZ)
+									Call CoordTool.CalcMove3D(KOM_X2, KOM_Y2, KOM_Z2, EEOrg(CHK_2).X, EEOrg(CHK_2).Y, EEOrg(CHK_2).Z, EEOrg(CHK_3).X, EEOrg(CHK_3).Y, EEOrg(CHK_3).Z, HookLen2, SPX, SPY, SPZ)
 									EE(CHK_1).X = SPX
 									EE(CHK_1).Y = SPY
 									EE(CHK_1).Z = SPZ
@@ -1476,7 +1476,7 @@ Partial Public Class DetailGirder
 									CHK_1 = 3
 									CHK_2 = 2
 									CHK_3 = 3
-									Call CoordTool.CalcMove3D(KOM_X2, KOM_Y2, KOM_Z2, Tmp_2_1a(CHK_2).X, Tmp_2_1a(CHK_2).Y, Tmp_2_1a(CHK_2).Z, Tmp_2_1a(CHK_3).X, Tmp_2_1a(CHK_3).Y, Tmp_2_1a(CHK_3).Z, HookLen2, SPX, SPY, SPZ)
+									Call CoordTool.CalcMove3D(KOM_X2, KOM_Y2, KOM_Z2, EEOrg(CHK_2).X, EEOrg(CHK_2).Y, EEOrg(CHK_2).Z, EEOrg(CHK_3).X, EEOrg(CHK_3).Y, EEOrg(CHK_3).Z, HookLen2, SPX, SPY, SPZ)
 									EE(CHK_1).X = SPX
 									EE(CHK_1).Y = SPY
 									EE(CHK_1).Z = SPZ
@@ -1485,7 +1485,7 @@ Partial Public Class DetailGirder
 									CHK_1 = 4
 									CHK_2 = 5
 									CHK_3 = 4
-									Call CoordTool.CalcMove3D(KOM_X3, KOM_Y3, KOM_Z3, Tmp_2_1a(CHK_2).X, Tmp_2_1a(CHK_2).Y, Tmp_2_1a(CHK_2).Z, Tmp_2_1a(CHK_3).X, Tmp_2_1a(CHK_3).Y, Tmp_2_1a(CHK_3).Z, HookLen2, SPX, SPY, SPZ)
+									Call CoordTool.CalcMove3D(KOM_X3, KOM_Y3, KOM_Z3, EEOrg(CHK_2).X, EEOrg(CHK_2).Y, EEOrg(CHK_2).Z, EEOrg(CHK_3).X, EEOrg(CHK_3).Y, EEOrg(CHK_3).Z, HookLen2, SPX, SPY, SPZ)
 									EE(CHK_1).X = SPX
 									EE(CHK_1).Y = SPY
 									EE(CHK_1).Z = SPZ
@@ -1493,7 +1493,7 @@ Partial Public Class DetailGirder
 									CHK_1 = 5
 									CHK_2 = 4
 									CHK_3 = 5
-									Call CoordTool.CalcMove3D(KOM_X3, KOM_Y3, KOM_Z3, Tmp_2_1a(CHK_2).X, Tmp_2_1a(CHK_2).Y, Tmp_2_1a(CHK_2).Z, Tmp_2_1a(CHK_3).X, Tmp_2_1a(CHK_3).Y, Tmp_2_1a(CHK_3).Z, HookLen2, SPX, SPY, SPZ)
+									Call CoordTool.CalcMove3D(KOM_X3, KOM_Y3, KOM_Z3, EEOrg(CHK_2).X, EEOrg(CHK_2).Y, EEOrg(CHK_2).Z, EEOrg(CHK_3).X, EEOrg(CHK_3).Y, EEOrg(CHK_3).Z, HookLen2, SPX, SPY, SPZ)
 									EE(CHK_1).X = SPX
 									EE(CHK_1).Y = SPY
 									EE(CHK_1).Z = SPZ
@@ -1501,7 +1501,7 @@ Partial Public Class DetailGirder
 									CHK_1 = 6
 									CHK_2 = 7
 									CHK_3 = 6
-									Call CoordTool.CalcMove3D(KOM_X4, KOM_Y4, KOM_Z4, Tmp_2_1a(CHK_2).X, Tmp_2_1a(CHK_2).Y, Tmp_2_1a(CHK_2).Z, Tmp_2_1a(CHK_3).X, Tmp_2_1a(CHK_3).Y, Tmp_2_1a(CHK_3).Z, HookLen2, SPX, SPY, SPZ)
+									Call CoordTool.CalcMove3D(KOM_X4, KOM_Y4, KOM_Z4, EEOrg(CHK_2).X, EEOrg(CHK_2).Y, EEOrg(CHK_2).Z, EEOrg(CHK_3).X, EEOrg(CHK_3).Y, EEOrg(CHK_3).Z, HookLen2, SPX, SPY, SPZ)
 									EE(CHK_1).X = SPX
 									EE(CHK_1).Y = SPY
 									EE(CHK_1).Z = SPZ
@@ -1509,7 +1509,7 @@ Partial Public Class DetailGirder
 									CHK_1 = 7
 									CHK_2 = 6
 									CHK_3 = 7
-									Call CoordTool.CalcMove3D(KOM_X4, KOM_Y4, KOM_Z4, Tmp_2_1a(CHK_2).X, Tmp_2_1a(CHK_2).Y, Tmp_2_1a(CHK_2).Z, Tmp_2_1a(CHK_3).X, Tmp_2_1a(CHK_3).Y, Tmp_2_1a(CHK_3).Z, HookLen2, SPX, SPY, SPZ)
+									Call CoordTool.CalcMove3D(KOM_X4, KOM_Y4, KOM_Z4, EEOrg(CHK_2).X, EEOrg(CHK_2).Y, EEOrg(CHK_2).Z, EEOrg(CHK_3).X, EEOrg(CHK_3).Y, EEOrg(CHK_3).Z, HookLen2, SPX, SPY, SPZ)
 									EE(CHK_1).X = SPX
 									EE(CHK_1).Y = SPY
 									EE(CHK_1).Z = SPZ
