@@ -744,56 +744,56 @@ Partial Public Class DetailBeam
     ''' </summary>
     Private Shared Sub AppendShukinSolids(elements() As DetailElement)
         For j1 As Integer = 1 To UBound(elements) Step 1
-            Dim shuno As Integer = elements(j1).Det3DRec
-            Dim shy As Integer = elements(j1).ShukinRec
+            Dim detRec As Integer = elements(j1).Det3DRec
+            Dim shukinIdx As Integer = elements(j1).ShukinRec
 
-            If shy > 0 Then
+            If shukinIdx > 0 Then
                 Select Case elements(j1).Kind
                     Case 11
                         If elements(j1).ShukinPos = 1 Then
                             ' The count is raised before ReDim Preserve, so index 0 stays unused
                             ' and the count equals the last index.
-                            JobData.DetailArray(shuno).Shukins(shy).TeiBlock1N += 1
-                            ReDim Preserve JobData.DetailArray(shuno).Shukins(shy).TeiSolid1(JobData.DetailArray(shuno).Shukins(shy).TeiBlock1N)
+                            JobData.DetailArray(detRec).Shukins(shukinIdx).TeiBlock1N += 1
+                            ReDim Preserve JobData.DetailArray(detRec).Shukins(shukinIdx).TeiSolid1(JobData.DetailArray(detRec).Shukins(shukinIdx).TeiBlock1N)
 
-                            JobData.DetailArray(shuno).Shukins(shy).TeiSolid1(JobData.DetailArray(shuno).Shukins(shy).TeiBlock1N) = New FileFormat.Detail3DSolidxStructure With {.PointNum = 2, .PointFlag = elements(j1).TekFlag, .PointNot = 0}
-                            ReDim JobData.DetailArray(shuno).Shukins(shy).TeiSolid1(JobData.DetailArray(shuno).Shukins(shy).TeiBlock1N).Points(2)
+                            JobData.DetailArray(detRec).Shukins(shukinIdx).TeiSolid1(JobData.DetailArray(detRec).Shukins(shukinIdx).TeiBlock1N) = New FileFormat.Detail3DSolidxStructure With {.PointNum = 2, .PointFlag = elements(j1).TekFlag, .PointNot = 0}
+                            ReDim JobData.DetailArray(detRec).Shukins(shukinIdx).TeiSolid1(JobData.DetailArray(detRec).Shukins(shukinIdx).TeiBlock1N).Points(2)
 
                             For j2 As Integer = 1 To 2
-                                JobData.DetailArray(shuno).Shukins(shy).TeiSolid1(JobData.DetailArray(shuno).Shukins(shy).TeiBlock1N).Points(j2) = New FileFormat.Detail3DPointxStructure With {.x = elements(j1).Points(j2).x, .y = elements(j1).Points(j2).y, .z = elements(j1).Points(j2).z}
+                                JobData.DetailArray(detRec).Shukins(shukinIdx).TeiSolid1(JobData.DetailArray(detRec).Shukins(shukinIdx).TeiBlock1N).Points(j2) = New FileFormat.Detail3DPointxStructure With {.x = elements(j1).Points(j2).x, .y = elements(j1).Points(j2).y, .z = elements(j1).Points(j2).z}
                             Next
                         Else
-                            JobData.DetailArray(shuno).Shukins(shy).TeiBlock2N += 1
-                            ReDim Preserve JobData.DetailArray(shuno).Shukins(shy).TeiSolid2(JobData.DetailArray(shuno).Shukins(shy).TeiBlock2N)
+                            JobData.DetailArray(detRec).Shukins(shukinIdx).TeiBlock2N += 1
+                            ReDim Preserve JobData.DetailArray(detRec).Shukins(shukinIdx).TeiSolid2(JobData.DetailArray(detRec).Shukins(shukinIdx).TeiBlock2N)
 
-                            JobData.DetailArray(shuno).Shukins(shy).TeiSolid2(JobData.DetailArray(shuno).Shukins(shy).TeiBlock2N) = New FileFormat.Detail3DSolidxStructure With {.PointNum = 2, .PointFlag = elements(j1).TekFlag, .PointNot = 0}
-                            ReDim JobData.DetailArray(shuno).Shukins(shy).TeiSolid2(JobData.DetailArray(shuno).Shukins(shy).TeiBlock2N).Points(2)
+                            JobData.DetailArray(detRec).Shukins(shukinIdx).TeiSolid2(JobData.DetailArray(detRec).Shukins(shukinIdx).TeiBlock2N) = New FileFormat.Detail3DSolidxStructure With {.PointNum = 2, .PointFlag = elements(j1).TekFlag, .PointNot = 0}
+                            ReDim JobData.DetailArray(detRec).Shukins(shukinIdx).TeiSolid2(JobData.DetailArray(detRec).Shukins(shukinIdx).TeiBlock2N).Points(2)
                             For j2 As Integer = 1 To 2
-                                JobData.DetailArray(shuno).Shukins(shy).TeiSolid2(JobData.DetailArray(shuno).Shukins(shy).TeiBlock2N).Points(j2) = New FileFormat.Detail3DPointxStructure With {.x = elements(j1).Points(j2).x, .y = elements(j1).Points(j2).y, .z = elements(j1).Points(j2).z}
+                                JobData.DetailArray(detRec).Shukins(shukinIdx).TeiSolid2(JobData.DetailArray(detRec).Shukins(shukinIdx).TeiBlock2N).Points(j2) = New FileFormat.Detail3DPointxStructure With {.x = elements(j1).Points(j2).x, .y = elements(j1).Points(j2).y, .z = elements(j1).Points(j2).z}
                             Next
                         End If
                     Case 12
                         If elements(j1).ShukinPos = 1 Then
-                            JobData.DetailArray(shuno).Shukins(shy).TeiBlock1N += 1
-                            ReDim Preserve JobData.DetailArray(shuno).Shukins(shy).TeiSolid1(JobData.DetailArray(shuno).Shukins(shy).TeiBlock1N)
+                            JobData.DetailArray(detRec).Shukins(shukinIdx).TeiBlock1N += 1
+                            ReDim Preserve JobData.DetailArray(detRec).Shukins(shukinIdx).TeiSolid1(JobData.DetailArray(detRec).Shukins(shukinIdx).TeiBlock1N)
 
                             ' Kind 12 stores three points with PointNum -1 and the Angle in
                             ' PointFlag; Kind 11 stores two points with PointNum 2 and TekFlag.
-                            JobData.DetailArray(shuno).Shukins(shy).TeiSolid1(JobData.DetailArray(shuno).Shukins(shy).TeiBlock1N) = New FileFormat.Detail3DSolidxStructure With {.PointNum = -1, .PointFlag = elements(j1).Angle, .PointNot = 0}
-                            ReDim JobData.DetailArray(shuno).Shukins(shy).TeiSolid1(JobData.DetailArray(shuno).Shukins(shy).TeiBlock1N).Points(3)
+                            JobData.DetailArray(detRec).Shukins(shukinIdx).TeiSolid1(JobData.DetailArray(detRec).Shukins(shukinIdx).TeiBlock1N) = New FileFormat.Detail3DSolidxStructure With {.PointNum = -1, .PointFlag = elements(j1).Angle, .PointNot = 0}
+                            ReDim JobData.DetailArray(detRec).Shukins(shukinIdx).TeiSolid1(JobData.DetailArray(detRec).Shukins(shukinIdx).TeiBlock1N).Points(3)
 
                             For j2 As Integer = 1 To 3
-                                JobData.DetailArray(shuno).Shukins(shy).TeiSolid1(JobData.DetailArray(shuno).Shukins(shy).TeiBlock1N).Points(j2) = New FileFormat.Detail3DPointxStructure With {.x = elements(j1).Points(j2).x, .y = elements(j1).Points(j2).y, .z = elements(j1).Points(j2).z}
+                                JobData.DetailArray(detRec).Shukins(shukinIdx).TeiSolid1(JobData.DetailArray(detRec).Shukins(shukinIdx).TeiBlock1N).Points(j2) = New FileFormat.Detail3DPointxStructure With {.x = elements(j1).Points(j2).x, .y = elements(j1).Points(j2).y, .z = elements(j1).Points(j2).z}
                             Next
                         Else
-                            JobData.DetailArray(shuno).Shukins(shy).TeiBlock2N += 1
-                            ReDim Preserve JobData.DetailArray(shuno).Shukins(shy).TeiSolid2(JobData.DetailArray(shuno).Shukins(shy).TeiBlock2N)
+                            JobData.DetailArray(detRec).Shukins(shukinIdx).TeiBlock2N += 1
+                            ReDim Preserve JobData.DetailArray(detRec).Shukins(shukinIdx).TeiSolid2(JobData.DetailArray(detRec).Shukins(shukinIdx).TeiBlock2N)
 
-                            JobData.DetailArray(shuno).Shukins(shy).TeiSolid2(JobData.DetailArray(shuno).Shukins(shy).TeiBlock2N) = New FileFormat.Detail3DSolidxStructure With {.PointNum = -1, .PointFlag = elements(j1).Angle, .PointNot = 0}
-                            ReDim JobData.DetailArray(shuno).Shukins(shy).TeiSolid2(JobData.DetailArray(shuno).Shukins(shy).TeiBlock2N).Points(3)
+                            JobData.DetailArray(detRec).Shukins(shukinIdx).TeiSolid2(JobData.DetailArray(detRec).Shukins(shukinIdx).TeiBlock2N) = New FileFormat.Detail3DSolidxStructure With {.PointNum = -1, .PointFlag = elements(j1).Angle, .PointNot = 0}
+                            ReDim JobData.DetailArray(detRec).Shukins(shukinIdx).TeiSolid2(JobData.DetailArray(detRec).Shukins(shukinIdx).TeiBlock2N).Points(3)
 
                             For j2 As Integer = 1 To 3
-                                JobData.DetailArray(shuno).Shukins(shy).TeiSolid2(JobData.DetailArray(shuno).Shukins(shy).TeiBlock2N).Points(j2) = New FileFormat.Detail3DPointxStructure With {.x = elements(j1).Points(j2).x, .y = elements(j1).Points(j2).y, .z = elements(j1).Points(j2).z}
+                                JobData.DetailArray(detRec).Shukins(shukinIdx).TeiSolid2(JobData.DetailArray(detRec).Shukins(shukinIdx).TeiBlock2N).Points(j2) = New FileFormat.Detail3DPointxStructure With {.x = elements(j1).Points(j2).x, .y = elements(j1).Points(j2).y, .z = elements(j1).Points(j2).z}
                             Next
                         End If
                 End Select
