@@ -105,7 +105,7 @@ Partial Public Class DetailColumn
     End Function
 
 
-    Private Shared Function IsPointInFace(ByVal Changer As Integer, ByVal Leyer As Integer, ByVal PolyX(,) As Double, ByVal PolyY(,) As Double, ByVal PolyZ(,) As Double, ByVal SCHX(,) As Double, ByVal SCHY(,) As Double, ByVal SCHZ(,) As Double, ByRef LineKeiainaisenH As Double) As Boolean
+    Private Shared Function IsPointInFace(ByVal Changer As Integer, ByVal solidNo As Integer, ByVal PolyX(,) As Double, ByVal PolyY(,) As Double, ByVal PolyZ(,) As Double, ByVal SCHX(,) As Double, ByVal SCHY(,) As Double, ByVal SCHZ(,) As Double, ByRef LineKeiainaisenH As Double) As Boolean
         Dim CrossX, CrossY, CrossZ As Double
         Dim Check As Boolean = False
 
@@ -117,26 +117,26 @@ Partial Public Class DetailColumn
         Dim X1, X2 As Integer
         Dim CornerDim As Integer
 
-        ' Column 0 of row Leyer is read as the total point count. With Changer 0 the plane comes
+        ' Column 0 of row solidNo is read as the total point count. With Changer 0 the plane comes
         ' from points 1-3. With Changer 1 it comes from the first three points of the second half.
-        CornerDim = CInt(PolyX(Leyer, 0) / 2 * Changer)
+        CornerDim = CInt(PolyX(solidNo, 0) / 2 * Changer)
 
         '継手線の平面の方程式係数の取得
-        CoordTool.CalcMartinNewell(PolyX(Leyer, 1 + CornerDim), PolyY(Leyer, 1 + CornerDim), PolyZ(Leyer, 1 + CornerDim), PolyX(Leyer, 2 + CornerDim), PolyY(Leyer, 2 + CornerDim), PolyZ(Leyer, 2 + CornerDim), PolyX(Leyer, 3 + CornerDim), PolyY(Leyer, 3 + CornerDim), PolyZ(Leyer, 3 + CornerDim), KeiVx, KeiVy, KeiVz, Kei)
+        CoordTool.CalcMartinNewell(PolyX(solidNo, 1 + CornerDim), PolyY(solidNo, 1 + CornerDim), PolyZ(solidNo, 1 + CornerDim), PolyX(solidNo, 2 + CornerDim), PolyY(solidNo, 2 + CornerDim), PolyZ(solidNo, 2 + CornerDim), PolyX(solidNo, 3 + CornerDim), PolyY(solidNo, 3 + CornerDim), PolyZ(solidNo, 3 + CornerDim), KeiVx, KeiVy, KeiVz, Kei)
 
         '交差する梁があるか線の数だけチェックする
         Str = 1
         Stp = UBound(SCHX, 1)
 
         '柱の断面形状の配列をつくる
-        CornerDim = CInt(PolyX(Leyer, 0) / 2)
+        CornerDim = CInt(PolyX(solidNo, 0) / 2)
         Dim DanmenX(), DanmenY() As Double
 
         ReDim DanmenX(CornerDim)
         ReDim DanmenY(CornerDim)
         For dan1 As Integer = 1 To CornerDim
-            DanmenX(dan1) = PolyX(Leyer, dan1 + CornerDim)
-            DanmenY(dan1) = PolyY(Leyer, dan1 + CornerDim)
+            DanmenX(dan1) = PolyX(solidNo, dan1 + CornerDim)
+            DanmenY(dan1) = PolyY(solidNo, dan1 + CornerDim)
         Next dan1
 
         Dim RRR As Double
