@@ -374,12 +374,12 @@ Partial Public Class CalcSub
                                                 End Select
                                                 Dim x1, y1, z1 As Double
                                                 'sa,sb,sc は交点
-                                                Dim saa1 As Integer = CalcCrossLinePlane(SSx(kkh1), SSy(kkh1), SSz(kkh1),
+                                                Dim crossCode As Integer = CalcCrossLinePlane(SSx(kkh1), SSy(kkh1), SSz(kkh1),
                                                                                          SSx(kkh2), SSy(kkh2), SSz(kkh2),
                                                                                          xa, xb, xc, xd, x1, y1, z1)
                                                 ' -1 means no intersection point came back, and the
                                                 ' remaining tests need x1, y1 and z1.
-                                                If saa1 <> -1 Then
+                                                If crossCode <> -1 Then
                                                     Dim xdist1 As Double = PlanePointDist(pa7, pb7, pc7, pd7, x1, y1, z1)
                                                     Dim xdist2 As Double = PlanePointDist(pa8, pb8, pc8, pd8, x1, y1, z1)
                                                     ' The hit must lie on the non-negative side of both
@@ -429,10 +429,10 @@ Partial Public Class CalcSub
                                                 End Select
                                                 Dim x1, y1, z1 As Double
                                                 'sa,sb,sc は交点
-                                                Dim saa1 As Integer = CalcCrossLinePlane(SEx(kkh3), SEy(kkh3), SEz(kkh3),
+                                                Dim crossCode As Integer = CalcCrossLinePlane(SEx(kkh3), SEy(kkh3), SEz(kkh3),
                                                                                          SEx(kkv1), SEy(kkv1), SEz(kkv1),
                                                                                          xa, xb, xc, xd, x1, y1, z1)
-                                                If saa1 <> -1 Then
+                                                If crossCode <> -1 Then
                                                     Dim xdist1 As Double = PlanePointDist(pa7, pb7, pc7, pd7, x1, y1, z1)
                                                     Dim xdist2 As Double = PlanePointDist(pa8, pb8, pc8, pd8, x1, y1, z1)
                                                     If xdist1 >= -0.00001 And xdist2 >= -0.00001 Then
@@ -630,11 +630,11 @@ Partial Public Class CalcSub
 
                                     Dim gXa2, gYa2, gZa2 As Double
                                     'sa,sb,sc は交点
-                                    Dim saa2 As Integer = CalcCrossLinePlane(sx1, sy1, sz1, ex1, ey1, ez1,
+                                    Dim crossCode As Integer = CalcCrossLinePlane(sx1, sy1, sz1, ex1, ey1, ez1,
                                                                             pa2, pb2, pc2, pd2, gXa2, gYa2, gZa2)
 
                                     ' -1 means the beam axis line did not cross this face's plane.
-                                    If saa2 <> -1 Then
+                                    If crossCode <> -1 Then
                                         Dim IntoRegion22 As Boolean = False
                                         ' Continue For moves on to the next face.
                                         If gZa2 < sAltitude20 - gMaxBuzuku OrElse
