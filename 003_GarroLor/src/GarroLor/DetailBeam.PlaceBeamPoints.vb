@@ -493,24 +493,24 @@ Partial Public Class DetailBeam
                 Dim bx1 As Double
                 Dim by1 As Double
                 Dim bz1 As Double
-                Dim xijm As Double
-                Dim yijm As Double
-                Dim dijm As Double
+                Dim bx2 As Double
+                Dim by2 As Double
+                Dim bz2 As Double
 
                 ' True only when both observed points lie within a1 of the axis in the qmat frame;
                 ' PointFlag is read as that radius.
                 CoordTool.CalcUVNMatrix(nearA, nearB, nearC, lx1, ly1, lz1, nx1, ny1, nz1, qmat)
                 CoordTool.Observation(dx1a, dy1a, dz1a, qmat, bx1, by1, bz1)
-                CoordTool.Observation(dx2a, dy2a, dz2a, qmat, xijm, yijm, dijm)
+                CoordTool.Observation(dx2a, dy2a, dz2a, qmat, bx2, by2, bz2)
                 '出力 a1=距離,bx1,by1,bz1= 面上での最小距離点の位置
 
                 If Math.Sqrt(bx1 * bx1 + by1 * by1) <= a1 And
-                Math.Sqrt(xijm * xijm + yijm * yijm) <= a1 Then
+                Math.Sqrt(bx2 * bx2 + by2 * by2) <= a1 Then
                     result = True
                 End If
             Case 8
-                Dim nrg1 As Double = Double.MaxValue
-                Dim nrg2 As Double = Double.MinValue
+                Dim nearDist As Double = Double.MaxValue
+                Dim farDist As Double = Double.MinValue
                 Dim it1 As Integer
                 Dim pnx As Double
                 Dim pny As Double
@@ -538,8 +538,8 @@ Partial Public Class DetailBeam
 
                         ' Near and far are ranked by the distance from (x2, y2, z2) to each face
                         ' crossing, not from (x1, y1, z1).
-                        If nrg1 > dist Then
-                            nrg1 = dist
+                        If nearDist > dist Then
+                            nearDist = dist
 
                             nearA = hitData.PlaneA(idx)
                             nearB = hitData.PlaneB(idx)
@@ -549,8 +549,8 @@ Partial Public Class DetailBeam
                             cnt1 = idx
                         End If
 
-                        If nrg2 < dist Then
-                            nrg2 = dist
+                        If farDist < dist Then
+                            farDist = dist
 
                             farA = hitData.PlaneA(idx)
                             farB = hitData.PlaneB(idx)
@@ -565,7 +565,7 @@ Partial Public Class DetailBeam
                 ' A far face that is not opposite the near face is replaced by the opposite one.
                 ' Faces 0 and 5 pair with each other; side faces pair 1 with 3 and 2 with 4, from
                 ' cnt1 + 2 wrapped past 4.
-                If nrg1 <> Double.MaxValue And nrg2 <> Double.MinValue Then
+                If nearDist <> Double.MaxValue And farDist <> Double.MinValue Then
                     If cnt1 = 0 Or cnt1 = 5 Then
                         If Math.Abs(cnt2 - cnt1) <> 5 Then
                             If cnt1 = 0 Then cnt2 = 5
@@ -588,7 +588,7 @@ Partial Public Class DetailBeam
                                 farC = hitData.PlaneC(cnt2)
                                 farD = hitData.PlaneD(cnt2)
 
-                                nrg2 = dist
+                                farDist = dist
                             End If
                         End If
                     Else
@@ -612,7 +612,7 @@ Partial Public Class DetailBeam
                                 farC = hitData.PlaneC(cnt2)
                                 farD = hitData.PlaneD(cnt2)
 
-                                nrg2 = dist
+                                farDist = dist
                             End If
                         End If
                     End If
@@ -620,7 +620,7 @@ Partial Public Class DetailBeam
 
                 ' Both extremes are set together on the first accepted face, so True means at
                 ' least one face passed the test.
-                If nrg1 <> Double.MaxValue And nrg2 <> Double.MinValue Then
+                If nearDist <> Double.MaxValue And farDist <> Double.MinValue Then
                     result = True
                 End If
         End Select
@@ -744,56 +744,56 @@ Partial Public Class DetailBeam
     ''' </summary>
     Private Shared Sub AppendShukinSolids(elements() As DetailElement)
         For j1 As Integer = 1 To UBound(elements) Step 1
-            Dim shuno As Integer = elements(j1).Det3DRec
-            Dim shy As Integer = elements(j1).ShukinRec
+            Dim detRec As Integer = elements(j1).Det3DRec
+            Dim shukinIdx As Integer = elements(j1).ShukinRec
 
-            If shy > 0 Then
+            If shukinIdx > 0 Then
                 Select Case elements(j1).Kind
                     Case 11
                         If elements(j1).ShukinPos = 1 Then
                             ' The count is raised before ReDim Preserve, so index 0 stays unused
                             ' and the count equals the last index.
-                            JobData.DetailArray(shuno).Shukins(shy).TeiBlock1N += 1
-                            ReDim Preserve JobData.DetailArray(shuno).Shukins(shy).TeiSolid1(JobData.DetailArray(shuno).Shukins(shy).TeiBlock1N)
+                            JobData.DetailArray(detRec).Shukins(shukinIdx).TeiBlock1N += 1
+                            ReDim Preserve JobData.DetailArray(detRec).Shukins(shukinIdx).TeiSolid1(JobData.DetailArray(detRec).Shukins(shukinIdx).TeiBlock1N)
 
-                            JobData.DetailArray(shuno).Shukins(shy).TeiSolid1(JobData.DetailArray(shuno).Shukins(shy).TeiBlock1N) = New FileFormat.Detail3DSolidxStructure With {.PointNum = 2, .PointFlag = elements(j1).TekFlag, .PointNot = 0}
-                            ReDim JobData.DetailArray(shuno).Shukins(shy).TeiSolid1(JobData.DetailArray(shuno).Shukins(shy).TeiBlock1N).Points(2)
+                            JobData.DetailArray(detRec).Shukins(shukinIdx).TeiSolid1(JobData.DetailArray(detRec).Shukins(shukinIdx).TeiBlock1N) = New FileFormat.Detail3DSolidxStructure With {.PointNum = 2, .PointFlag = elements(j1).TekFlag, .PointNot = 0}
+                            ReDim JobData.DetailArray(detRec).Shukins(shukinIdx).TeiSolid1(JobData.DetailArray(detRec).Shukins(shukinIdx).TeiBlock1N).Points(2)
 
                             For j2 As Integer = 1 To 2
-                                JobData.DetailArray(shuno).Shukins(shy).TeiSolid1(JobData.DetailArray(shuno).Shukins(shy).TeiBlock1N).Points(j2) = New FileFormat.Detail3DPointxStructure With {.x = elements(j1).Points(j2).x, .y = elements(j1).Points(j2).y, .z = elements(j1).Points(j2).z}
+                                JobData.DetailArray(detRec).Shukins(shukinIdx).TeiSolid1(JobData.DetailArray(detRec).Shukins(shukinIdx).TeiBlock1N).Points(j2) = New FileFormat.Detail3DPointxStructure With {.x = elements(j1).Points(j2).x, .y = elements(j1).Points(j2).y, .z = elements(j1).Points(j2).z}
                             Next
                         Else
-                            JobData.DetailArray(shuno).Shukins(shy).TeiBlock2N += 1
-                            ReDim Preserve JobData.DetailArray(shuno).Shukins(shy).TeiSolid2(JobData.DetailArray(shuno).Shukins(shy).TeiBlock2N)
+                            JobData.DetailArray(detRec).Shukins(shukinIdx).TeiBlock2N += 1
+                            ReDim Preserve JobData.DetailArray(detRec).Shukins(shukinIdx).TeiSolid2(JobData.DetailArray(detRec).Shukins(shukinIdx).TeiBlock2N)
 
-                            JobData.DetailArray(shuno).Shukins(shy).TeiSolid2(JobData.DetailArray(shuno).Shukins(shy).TeiBlock2N) = New FileFormat.Detail3DSolidxStructure With {.PointNum = 2, .PointFlag = elements(j1).TekFlag, .PointNot = 0}
-                            ReDim JobData.DetailArray(shuno).Shukins(shy).TeiSolid2(JobData.DetailArray(shuno).Shukins(shy).TeiBlock2N).Points(2)
+                            JobData.DetailArray(detRec).Shukins(shukinIdx).TeiSolid2(JobData.DetailArray(detRec).Shukins(shukinIdx).TeiBlock2N) = New FileFormat.Detail3DSolidxStructure With {.PointNum = 2, .PointFlag = elements(j1).TekFlag, .PointNot = 0}
+                            ReDim JobData.DetailArray(detRec).Shukins(shukinIdx).TeiSolid2(JobData.DetailArray(detRec).Shukins(shukinIdx).TeiBlock2N).Points(2)
                             For j2 As Integer = 1 To 2
-                                JobData.DetailArray(shuno).Shukins(shy).TeiSolid2(JobData.DetailArray(shuno).Shukins(shy).TeiBlock2N).Points(j2) = New FileFormat.Detail3DPointxStructure With {.x = elements(j1).Points(j2).x, .y = elements(j1).Points(j2).y, .z = elements(j1).Points(j2).z}
+                                JobData.DetailArray(detRec).Shukins(shukinIdx).TeiSolid2(JobData.DetailArray(detRec).Shukins(shukinIdx).TeiBlock2N).Points(j2) = New FileFormat.Detail3DPointxStructure With {.x = elements(j1).Points(j2).x, .y = elements(j1).Points(j2).y, .z = elements(j1).Points(j2).z}
                             Next
                         End If
                     Case 12
                         If elements(j1).ShukinPos = 1 Then
-                            JobData.DetailArray(shuno).Shukins(shy).TeiBlock1N += 1
-                            ReDim Preserve JobData.DetailArray(shuno).Shukins(shy).TeiSolid1(JobData.DetailArray(shuno).Shukins(shy).TeiBlock1N)
+                            JobData.DetailArray(detRec).Shukins(shukinIdx).TeiBlock1N += 1
+                            ReDim Preserve JobData.DetailArray(detRec).Shukins(shukinIdx).TeiSolid1(JobData.DetailArray(detRec).Shukins(shukinIdx).TeiBlock1N)
 
                             ' Kind 12 stores three points with PointNum -1 and the Angle in
                             ' PointFlag; Kind 11 stores two points with PointNum 2 and TekFlag.
-                            JobData.DetailArray(shuno).Shukins(shy).TeiSolid1(JobData.DetailArray(shuno).Shukins(shy).TeiBlock1N) = New FileFormat.Detail3DSolidxStructure With {.PointNum = -1, .PointFlag = elements(j1).Angle, .PointNot = 0}
-                            ReDim JobData.DetailArray(shuno).Shukins(shy).TeiSolid1(JobData.DetailArray(shuno).Shukins(shy).TeiBlock1N).Points(3)
+                            JobData.DetailArray(detRec).Shukins(shukinIdx).TeiSolid1(JobData.DetailArray(detRec).Shukins(shukinIdx).TeiBlock1N) = New FileFormat.Detail3DSolidxStructure With {.PointNum = -1, .PointFlag = elements(j1).Angle, .PointNot = 0}
+                            ReDim JobData.DetailArray(detRec).Shukins(shukinIdx).TeiSolid1(JobData.DetailArray(detRec).Shukins(shukinIdx).TeiBlock1N).Points(3)
 
                             For j2 As Integer = 1 To 3
-                                JobData.DetailArray(shuno).Shukins(shy).TeiSolid1(JobData.DetailArray(shuno).Shukins(shy).TeiBlock1N).Points(j2) = New FileFormat.Detail3DPointxStructure With {.x = elements(j1).Points(j2).x, .y = elements(j1).Points(j2).y, .z = elements(j1).Points(j2).z}
+                                JobData.DetailArray(detRec).Shukins(shukinIdx).TeiSolid1(JobData.DetailArray(detRec).Shukins(shukinIdx).TeiBlock1N).Points(j2) = New FileFormat.Detail3DPointxStructure With {.x = elements(j1).Points(j2).x, .y = elements(j1).Points(j2).y, .z = elements(j1).Points(j2).z}
                             Next
                         Else
-                            JobData.DetailArray(shuno).Shukins(shy).TeiBlock2N += 1
-                            ReDim Preserve JobData.DetailArray(shuno).Shukins(shy).TeiSolid2(JobData.DetailArray(shuno).Shukins(shy).TeiBlock2N)
+                            JobData.DetailArray(detRec).Shukins(shukinIdx).TeiBlock2N += 1
+                            ReDim Preserve JobData.DetailArray(detRec).Shukins(shukinIdx).TeiSolid2(JobData.DetailArray(detRec).Shukins(shukinIdx).TeiBlock2N)
 
-                            JobData.DetailArray(shuno).Shukins(shy).TeiSolid2(JobData.DetailArray(shuno).Shukins(shy).TeiBlock2N) = New FileFormat.Detail3DSolidxStructure With {.PointNum = -1, .PointFlag = elements(j1).Angle, .PointNot = 0}
-                            ReDim JobData.DetailArray(shuno).Shukins(shy).TeiSolid2(JobData.DetailArray(shuno).Shukins(shy).TeiBlock2N).Points(3)
+                            JobData.DetailArray(detRec).Shukins(shukinIdx).TeiSolid2(JobData.DetailArray(detRec).Shukins(shukinIdx).TeiBlock2N) = New FileFormat.Detail3DSolidxStructure With {.PointNum = -1, .PointFlag = elements(j1).Angle, .PointNot = 0}
+                            ReDim JobData.DetailArray(detRec).Shukins(shukinIdx).TeiSolid2(JobData.DetailArray(detRec).Shukins(shukinIdx).TeiBlock2N).Points(3)
 
                             For j2 As Integer = 1 To 3
-                                JobData.DetailArray(shuno).Shukins(shy).TeiSolid2(JobData.DetailArray(shuno).Shukins(shy).TeiBlock2N).Points(j2) = New FileFormat.Detail3DPointxStructure With {.x = elements(j1).Points(j2).x, .y = elements(j1).Points(j2).y, .z = elements(j1).Points(j2).z}
+                                JobData.DetailArray(detRec).Shukins(shukinIdx).TeiSolid2(JobData.DetailArray(detRec).Shukins(shukinIdx).TeiBlock2N).Points(j2) = New FileFormat.Detail3DPointxStructure With {.x = elements(j1).Points(j2).x, .y = elements(j1).Points(j2).y, .z = elements(j1).Points(j2).z}
                             Next
                         End If
                 End Select
