@@ -9,11 +9,11 @@ Namespace GarroLor
 Public Class PredicateCache
     Public Shared ReadOnly Instance As New PredicateCache
 
-    Public Function IsBeamListType(ByVal n As SircadTool.OutputLayerCAD) As Boolean
+    Public Function IsGirderListType(ByVal n As SircadTool.OutputLayerCAD) As Boolean
         Return n.Attribute = "GGG"
     End Function
 
-    Public Function IsBeamListTypeB(ByVal n As SircadTool.OutputLayerCAD) As Boolean
+    Public Function IsBeamListType(ByVal n As SircadTool.OutputLayerCAD) As Boolean
         Return n.Attribute = "BBB"
     End Function
 
@@ -21,7 +21,7 @@ Public Class PredicateCache
         Return n.Attribute = "BRA"
     End Function
 
-    Public Function IsColumnListTypeD(ByVal n As SircadTool.OutputLayerCAD) As Boolean
+    Public Function IsColumnListType(ByVal n As SircadTool.OutputLayerCAD) As Boolean
         Return n.Attribute = "CCC"
     End Function
 

@@ -10,7 +10,7 @@ Partial Public Class SircadTool
     Private Shared Sub GatherCccLayers(ByVal _xlayer As List(Of OutputLayerCAD), ByRef _layerOUT As List(Of OutputLayerCAD))
         ' The base layer is searched in all of _xlayer, the rest only within this subset. FindAll
         ' yields an empty list, not Nothing, when none match.
-        Dim lstBC = _xlayer.FindAll(AddressOf PredicateCache.Instance.IsColumnListTypeD)
+        Dim lstBC = _xlayer.FindAll(AddressOf PredicateCache.Instance.IsColumnListType)
         ' Find returns the type's default value when nothing matches, so a missing layer keeps its
         ' slot rather than shifting later ones. The list always has nine entries in this order.
         _layerOUT = New List(Of OutputLayerCAD) From {
@@ -27,7 +27,7 @@ Partial Public Class SircadTool
     End Sub
 
     Private Shared Sub GatherGggLayers(ByVal _xlayer As List(Of OutputLayerCAD), ByRef _layerOUT As List(Of OutputLayerCAD))
-        Dim lstBC = _xlayer.FindAll(AddressOf PredicateCache.Instance.IsBeamListType)
+        Dim lstBC = _xlayer.FindAll(AddressOf PredicateCache.Instance.IsGirderListType)
         ' Same fixed-slot rule as above: a missing layer stays in place as the default value,
         ' giving nine entries every time.
         _layerOUT = New List(Of OutputLayerCAD) From {
@@ -44,7 +44,7 @@ Partial Public Class SircadTool
     End Sub
 
     Private Shared Sub GatherBbbLayers(ByVal _xlayer As List(Of OutputLayerCAD), ByRef _layerOUT As List(Of OutputLayerCAD))
-        Dim lstBC = _xlayer.FindAll(AddressOf PredicateCache.Instance.IsBeamListTypeB)
+        Dim lstBC = _xlayer.FindAll(AddressOf PredicateCache.Instance.IsBeamListType)
         _layerOUT = New List(Of OutputLayerCAD) From {
             _xlayer.Find(AddressOf PredicateCache.Instance.IsId2301),
             lstBC.Find(AddressOf PredicateCache.Instance.IsId6401),
