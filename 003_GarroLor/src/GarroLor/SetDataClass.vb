@@ -639,7 +639,7 @@ Public Class SetDataClass
     End Function
 
     ''' <summary>
-    ''' GUIDをキーとして、JobData.FootingHaisのインデックスを求める
+    ''' GUIDをキーとして、JobData.FFhaiのインデックスを求める
     ''' </summary>
     ''' <param name="GUID"></param>
     ''' <returns></returns>
@@ -657,7 +657,7 @@ Public Class SetDataClass
     End Function
 
     ''' <summary>
-    ''' GUIDをキーとして、JobData.FootingHaisのレコード番号を求める
+    ''' GUIDをキーとして、JobData.FFhaiのレコード番号を求める
     ''' </summary>
     ''' <param name="GUID"></param>
     ''' <returns></returns>
@@ -675,7 +675,7 @@ Public Class SetDataClass
     End Function
 
     ''' <summary>
-    ''' JobData.FootingHaisを検索し、該当するデータが見つかった場合、
+    ''' JobData.FFhaiを検索し、該当するデータが見つかった場合、
     ''' そのデータを返す
     ''' </summary>
     ''' <param name="HaiRec"></param>
@@ -699,7 +699,7 @@ Public Class SetDataClass
     End Function
 
     ''' <summary>
-    ''' JobData.WallHaisを検索し、該当するデータが見つかった場合、
+    ''' JobData.NNhaiを検索し、該当するデータが見つかった場合、
     ''' そのデータを返す
     ''' </summary>
     ''' <param name="HaiRec"></param>
@@ -720,7 +720,7 @@ Public Class SetDataClass
     End Function
 
     ''' <summary>
-    ''' GUIDをキーとして、JobData.WallHaisのインデックスを求める
+    ''' GUIDをキーとして、JobData.NNhaiのインデックスを求める
     ''' </summary>
     ''' <param name="GUID"></param>
     ''' <returns></returns>
@@ -1267,7 +1267,7 @@ Public Class SetDataClass
     End Function
 
     ''' <summary>
-    ''' JobData.KobHaisを検索し、該当するデータが見つかった場合、
+    ''' JobData.KOBAhaiを検索し、該当するデータが見つかった場合、
     ''' そのデータを返す
     ''' </summary>
     ''' <param name="HaiRec"></param>
@@ -1287,7 +1287,7 @@ Public Class SetDataClass
 
 
     ''' <summary>
-    ''' GUIDをキーとして、JobData.KobHaisのインデックスを求める
+    ''' GUIDをキーとして、JobData.KOBAhaiのインデックスを求める
     ''' </summary>
     ''' <param name="GUID"></param>
     ''' <returns></returns>
