@@ -14,34 +14,34 @@ namespace BeamExport
 		private static void BuildDiffEntries()
 		{
 			EnumBuzaiType eBuzaiType = EnumBuzaiType.基礎;
-			List<DiffBuilder.DiffMember> list = DiffBuilder.MemberList.Where(new Func<DiffBuilder.DiffMember, bool>(DelegateCache.Instance.IsFoundationMember)).ToList<DiffBuilder.DiffMember>();
-			List<ElementData2[]> list2 = BeamParamBuilder.CachedSets.FoundationGroups.Select(new Func<ElementData2[], ElementData2[]>(DelegateCache.Instance.ArrayIdentity)).ToList<ElementData2[]>();
+			List<DiffBuilder.DiffMember> foundationMembers = DiffBuilder.MemberList.Where(new Func<DiffBuilder.DiffMember, bool>(DelegateCache.Instance.IsFoundationMember)).ToList<DiffBuilder.DiffMember>();
+			List<ElementData2[]> oldGroups = BeamParamBuilder.CachedSets.FoundationGroups.Select(new Func<ElementData2[], ElementData2[]>(DelegateCache.Instance.ArrayIdentity)).ToList<ElementData2[]>();
 			// When foundation comparison is off, the old groups are only added to the viewer and
 			// no change records are produced.
 			if (!(DiffContext.CurrentParams.IncludeFoundation))
 			{
-				foreach (ElementData2[] array in list2)
+				foreach (ElementData2[] array in oldGroups)
 				{
 					string text = BeamParamBuilder.JoinDistinctNames(array);
 					ModelViewer.SecondaryMembers.Add(new ModelViewer.Element(array[0].Points.Select(new Func<Vector3, Vector3>(DelegateCache.Instance.IdentityXyz)).ToList<Vector3>(), eBuzaiType, array[0].Sign, text, "", null, null));
 				}
 				return;
 			}
-			foreach (DiffBuilder.DiffMember member in list)
+			foreach (DiffBuilder.DiffMember member in foundationMembers)
 			{
 				ItemContext context = new ItemContext();
 				context.SbRecord = member;
 				string fgo = context.SbRecord.DisplayFugo;
 				int item = ModelViewer.Members.FindIndex(new Predicate<ModelViewer.Element>(context.MatchesSourceRecord));
-				List<ElementData2[]> list3 = list2.Where(new Func<ElementData2[], bool>(context.MatchesFoundationSource)).ToList<ElementData2[]>();
-				List<ParamEntry> list4 = context.SbRecord.ParameterList.ToList<ParamEntry>();
+				List<ElementData2[]> matchingGroups = oldGroups.Where(new Func<ElementData2[], bool>(context.MatchesFoundationSource)).ToList<ElementData2[]>();
+				List<ParamEntry> memberParams = context.SbRecord.ParameterList.ToList<ParamEntry>();
 				// No old group matches, so the member is new and its parameters are recorded as
 				// current-only values.
-				if (!list3.Any<ElementData2[]>())
+				if (!matchingGroups.Any<ElementData2[]>())
 				{
 					if (BeamParamBuilder.IsWithinMember(eBuzaiType, context.SbRecord.Ends, true))
 					{
-						List<DiffRecords.ParamEntry> parameterList = BeamParamBuilder.ToDiffParams(list4, true);
+						List<DiffRecords.ParamEntry> parameterList = BeamParamBuilder.ToDiffParams(memberParams, true);
 						int rowNumber = JobData.PolygonArray.ToList<Polygon3DArrayxStructure>().FindIndex(new Predicate<Polygon3DArrayxStructure>(context.MatchesPolygonGuid));
 						List<int> rowNumberList = new List<int>
 						{
@@ -60,10 +60,10 @@ namespace BeamExport
 				{
 					// When several old groups share this member's position, the one whose first
 					// element lies nearest the member's end-point centroid becomes the changed
-					// entry. The other groups in list3 go to the else branch below and are
+					// entry. The other groups in matchingGroups go to the else branch below and are
 					// reported as deleted.
-					int num = (list3.Count > 1) ? BeamParamBuilder.FindNearestPolygon(list3.Select(new Func<ElementData2[], ElementData2>(DelegateCache.Instance.FirstElement)).ToList<ElementData2>(), context.SbRecord) : 0;
-					foreach (ValueTuple<ElementData2[], int> pair in list3.Select(new Func<ElementData2[], int, ValueTuple<ElementData2[], int>>(DelegateCache.Instance.PairArrayWithIndex)))
+					int nearestIndex = (matchingGroups.Count > 1) ? BeamParamBuilder.FindNearestPolygon(matchingGroups.Select(new Func<ElementData2[], ElementData2>(DelegateCache.Instance.FirstElement)).ToList<ElementData2>(), context.SbRecord) : 0;
+					foreach (ValueTuple<ElementData2[], int> pair in matchingGroups.Select(new Func<ElementData2[], int, ValueTuple<ElementData2[], int>>(DelegateCache.Instance.PairArrayWithIndex)))
 					{
 						ElementData2[] array = pair.Item1;
 						int index = pair.Item2;
@@ -76,9 +76,9 @@ namespace BeamExport
 						List<string> axisNameList = array.Select(new Func<ElementData2, string>(DelegateCache.Instance.GetNote)).ToList<string>();
 						if (BeamParamBuilder.IsWithinMember(eBuzaiType, context.SbRecord.Ends, true))
 						{
-							if (index == num)
+							if (index == nearestIndex)
 							{
-								List<DiffRecords.ParamEntry> parameterList2 = BeamParamBuilder.MatchItemPairs(list4, uclList);
+								List<DiffRecords.ParamEntry> parameterList2 = BeamParamBuilder.MatchItemPairs(memberParams, uclList);
 								int rowNumber2 = JobData.PolygonArray.ToList<Polygon3DArrayxStructure>().FindIndex(new Predicate<Polygon3DArrayxStructure>(context.MatchesPolygonGuid));
 								List<int> rowNumberList2 = new List<int>
 								{
@@ -99,23 +99,23 @@ namespace BeamExport
 						// Each old group that is paired with a member is removed here. It cannot
 						// be paired again, and it does not reach the final loop, which reports
 						// leftovers as deleted.
-						list2.Remove(array);
+						oldGroups.Remove(array);
 					}
 				}
 			}
 			// Groups left here matched no new member. They are reported as deleted, but only when
 			// all their points lie inside the selected range.
-			foreach (ElementData2[] array2 in list2)
+			foreach (ElementData2[] array in oldGroups)
 			{
-				string text = BeamParamBuilder.JoinDistinctNames(array2);
-				ModelViewer.SecondaryMembers.Add(new ModelViewer.Element(array2[0].Points.Select(new Func<Vector3, Vector3>(DelegateCache.Instance.IdentityXyz)).ToList<Vector3>(), eBuzaiType, array2[0].Sign, text, "", null, null));
-				int polyIndex2 = ModelViewer.SecondaryMembers.Count - 1;
-				if (BeamParamBuilder.AllPointsInBounds(array2[0].Points))
+				string text = BeamParamBuilder.JoinDistinctNames(array);
+				ModelViewer.SecondaryMembers.Add(new ModelViewer.Element(array[0].Points.Select(new Func<Vector3, Vector3>(DelegateCache.Instance.IdentityXyz)).ToList<Vector3>(), eBuzaiType, array[0].Sign, text, "", null, null));
+				int polyIndex = ModelViewer.SecondaryMembers.Count - 1;
+				if (BeamParamBuilder.AllPointsInBounds(array[0].Points))
 				{
-					List<ParamEntry> ucl = BeamParamBuilder.ConcatLists(array2.Select(new Func<ElementData2, List<ParamEntry>>(DelegateCache.Instance.GetParams)).ToArray<List<ParamEntry>>());
-					List<string> axisNameList2 = array2.Select(new Func<ElementData2, string>(DelegateCache.Instance.GetNote)).ToList<string>();
-					List<DiffRecords.ParamEntry> parameterList4 = BeamParamBuilder.ToDiffParams(ucl, false);
-					BeamParamBuilder.AddDeletedEntry(polyIndex2, eBuzaiType, text, parameterList4, axisNameList2);
+					List<ParamEntry> uclList = BeamParamBuilder.ConcatLists(array.Select(new Func<ElementData2, List<ParamEntry>>(DelegateCache.Instance.GetParams)).ToArray<List<ParamEntry>>());
+					List<string> axisNameList = array.Select(new Func<ElementData2, string>(DelegateCache.Instance.GetNote)).ToList<string>();
+					List<DiffRecords.ParamEntry> parameterList = BeamParamBuilder.ToDiffParams(uclList, false);
+					BeamParamBuilder.AddDeletedEntry(polyIndex, eBuzaiType, text, parameterList, axisNameList);
 				}
 			}
 		}
@@ -123,15 +123,15 @@ namespace BeamExport
 		internal static List<ValueTuple<List<ParamEntry>, Vector3>> GroupByPileNumber(List<ParamEntry> uclList)
 		{
 			List<ValueTuple<List<ParamEntry>, Vector3>> list = new List<ValueTuple<List<ParamEntry>, Vector3>>();
-			List<ValueTuple<ParamEntry, int>> list2 = uclList.Select(new Func<ParamEntry, int, ValueTuple<ParamEntry, int>>(DelegateCache.Instance.PairParamWithIndex)).Where(new Func<ValueTuple<ParamEntry, int>, bool>(DelegateCache.Instance.IsPileNumberEntry)).ToList<ValueTuple<ParamEntry, int>>();
-			for (int i = 0; i < list2.Count; i++)
+			List<ValueTuple<ParamEntry, int>> pileStarts = uclList.Select(new Func<ParamEntry, int, ValueTuple<ParamEntry, int>>(DelegateCache.Instance.PairParamWithIndex)).Where(new Func<ValueTuple<ParamEntry, int>, bool>(DelegateCache.Instance.IsPileNumberEntry)).ToList<ValueTuple<ParamEntry, int>>();
+			for (int i = 0; i < pileStarts.Count; i++)
 			{
-				int begin = list2[i].Item2;
+				int begin = pileStarts[i].Item2;
 				// Each group runs from one entry that passes the IsPileNumberEntry filter up to
 				// the next such entry, or to the end of the list for the last group. With filtered
 				// positions 0 and 4 in a list of 9 entries, the groups are entries 0..3 and 4..8.
 				// Entries before the first filtered position belong to no group.
-				int end = (i == list2.Count - 1) ? uclList.Count : list2[i + 1].Item2;
+				int end = (i == pileStarts.Count - 1) ? uclList.Count : pileStarts[i + 1].Item2;
 				List<ParamEntry> valueUclList = uclList.Skip(begin).Take(end - begin).ToList<ParamEntry>();
 				// The group's plan position is built from the values of two specific parameter
 				// kinds, with Z fixed at 0. Pile groups are therefore paired only by their plan
@@ -144,73 +144,73 @@ namespace BeamExport
 
 		private static List<DiffRecords.ParamEntry> MatchItemPairs(List<ParamEntry> current, List<ParamEntry> coming)
 		{
-			List<ParamEntry> x = current.Where(new Func<ParamEntry, bool>(DelegateCache.Instance.IsFoundationParam)).ToList<ParamEntry>();
-			List<ParamEntry> y = coming.Where(new Func<ParamEntry, bool>(DelegateCache.Instance.IsFoundationParam)).ToList<ParamEntry>();
-			List<DiffRecords.ParamEntry> list2 = BeamParamBuilder.BuildParamDiffs(x, y);
-			List<ParamEntry> x2 = current.Where(new Func<ParamEntry, bool>(DelegateCache.Instance.IsPileParam)).ToList<ParamEntry>();
-			List<ParamEntry> y2 = coming.Where(new Func<ParamEntry, bool>(DelegateCache.Instance.IsPileParam)).ToList<ParamEntry>();
-			List<ValueTuple<List<ParamEntry>, Vector3>> list3 = BeamParamBuilder.GroupByPileNumber(x2);
-			List<ValueTuple<List<ParamEntry>, Vector3>> comingXMatrix = BeamParamBuilder.GroupByPileNumber(y2);
+			List<ParamEntry> currentFoundation = current.Where(new Func<ParamEntry, bool>(DelegateCache.Instance.IsFoundationParam)).ToList<ParamEntry>();
+			List<ParamEntry> comingFoundation = coming.Where(new Func<ParamEntry, bool>(DelegateCache.Instance.IsFoundationParam)).ToList<ParamEntry>();
+			List<DiffRecords.ParamEntry> diffs = BeamParamBuilder.BuildParamDiffs(currentFoundation, comingFoundation);
+			List<ParamEntry> currentPiles = current.Where(new Func<ParamEntry, bool>(DelegateCache.Instance.IsPileParam)).ToList<ParamEntry>();
+			List<ParamEntry> comingPiles = coming.Where(new Func<ParamEntry, bool>(DelegateCache.Instance.IsPileParam)).ToList<ParamEntry>();
+			List<ValueTuple<List<ParamEntry>, Vector3>> currentPileGroups = BeamParamBuilder.GroupByPileNumber(currentPiles);
+			List<ValueTuple<List<ParamEntry>, Vector3>> comingXMatrix = BeamParamBuilder.GroupByPileNumber(comingPiles);
 			// This is the number of coming groups before any of them are removed by pairing below.
-			int num = comingXMatrix.Count<ValueTuple<List<ParamEntry>, Vector3>>();
-			foreach (ValueTuple<List<ParamEntry>, Vector3> sirKui in list3)
+			int comingCount = comingXMatrix.Count<ValueTuple<List<ParamEntry>, Vector3>>();
+			foreach (ValueTuple<List<ParamEntry>, Vector3> sirKui in currentPileGroups)
 			{
 				SegmentContext segment = new SegmentContext();
 				segment.SirKuiPoint = sirKui;
 				DistanceMinMatcher matcher = new DistanceMinMatcher();
 				if (comingXMatrix.Any<ValueTuple<List<ParamEntry>, Vector3>>())
 				{
-					List<double> list5 = comingXMatrix.Select(new Func<ValueTuple<List<ParamEntry>, Vector3>, double>(segment.DistanceToSirKui)).ToList<double>();
-					matcher.distMin = list5.Min();
-					int index = list5.FindIndex(new Predicate<double>(matcher.EqualsDistMin));
-					ValueTuple<List<ParamEntry>, Vector3> valueTuple = comingXMatrix[index];
-					list2.AddRange(BeamParamBuilder.BuildParamDiffs(segment.SirKuiPoint.Item1, valueTuple.Item1));
+					List<double> distances = comingXMatrix.Select(new Func<ValueTuple<List<ParamEntry>, Vector3>, double>(segment.DistanceToSirKui)).ToList<double>();
+					matcher.distMin = distances.Min();
+					int index = distances.FindIndex(new Predicate<double>(matcher.EqualsDistMin));
+					ValueTuple<List<ParamEntry>, Vector3> nearest = comingXMatrix[index];
+					diffs.AddRange(BeamParamBuilder.BuildParamDiffs(segment.SirKuiPoint.Item1, nearest.Item1));
 					comingXMatrix.RemoveAt(index);
 				}
 			}
 			// Coming groups that were not paired with a current group are recorded as values-only
 			// entries.
-			foreach (ValueTuple<List<ParamEntry>, Vector3> valueTuple2 in comingXMatrix)
+			foreach (ValueTuple<List<ParamEntry>, Vector3> unpaired in comingXMatrix)
 			{
-				list2.AddRange(BeamParamBuilder.ToDiffParams(valueTuple2.Item1, false));
+				diffs.AddRange(BeamParamBuilder.ToDiffParams(unpaired.Item1, false));
 			}
-			for (int i = num; i < list3.Count; i++)
+			for (int i = comingCount; i < currentPileGroups.Count; i++)
 			{
-				list2.AddRange(BeamParamBuilder.ToDiffParams(list3[i].Item1, true));
+				diffs.AddRange(BeamParamBuilder.ToDiffParams(currentPileGroups[i].Item1, true));
 			}
-			return list2;
+			return diffs;
 		}
 
 		private static List<DiffRecords.ParamEntry> BuildParamDiffs(List<ParamEntry> current, List<ParamEntry> coming)
 		{
-			List<DiffRecords.ParamEntry> list = new List<DiffRecords.ParamEntry>();
+			List<DiffRecords.ParamEntry> diffs = new List<DiffRecords.ParamEntry>();
 			// The keys are the union of parameter kinds from both sides, so a kind that exists on
 			// only one side still yields an entry.
-			List<ValueTuple<EnumParamType, string, EnumKind>> list2 = current.Concat(coming).ToList<ParamEntry>().Select(new Func<ParamEntry, ValueTuple<EnumParamType, string, EnumKind>>(DelegateCache.Instance.ParamKindTuple)).Distinct<ValueTuple<EnumParamType, string, EnumKind>>().ToList<ValueTuple<EnumParamType, string, EnumKind>>();
-			foreach (ValueTuple<EnumParamType, string, EnumKind> paramKind in list2)
+			List<ValueTuple<EnumParamType, string, EnumKind>> paramKinds = current.Concat(coming).ToList<ParamEntry>().Select(new Func<ParamEntry, ValueTuple<EnumParamType, string, EnumKind>>(DelegateCache.Instance.ParamKindTuple)).Distinct<ValueTuple<EnumParamType, string, EnumKind>>().ToList<ValueTuple<EnumParamType, string, EnumKind>>();
+			foreach (ValueTuple<EnumParamType, string, EnumKind> paramKind in paramKinds)
 			{
 				ParamKindMatcher matcher = new ParamKindMatcher();
 				matcher.paramKind = paramKind;
-				ParamEntry cl = current.Find(new Predicate<ParamEntry>(matcher.MatchesParamKind));
-				ParamEntry cl2 = coming.Find(new Predicate<ParamEntry>(matcher.MatchesParamKind));
-				if (cl != null && cl2 != null)
+				ParamEntry currentEntry = current.Find(new Predicate<ParamEntry>(matcher.MatchesParamKind));
+				ParamEntry comingEntry = coming.Find(new Predicate<ParamEntry>(matcher.MatchesParamKind));
+				if (currentEntry != null && comingEntry != null)
 				{
 					// The coming side supplies the value array and the current side supplies the
 					// single value. The disabled flag is taken from the current entry.
-					list.Add(new DiffRecords.ParamEntry(matcher.paramKind.Item2, cl2.Values, cl.Value, matcher.paramKind.Item1, !cl.IsEnabled, ExtEnumText.ToDiffEnum(matcher.paramKind.Item3), cl2.ValueType));
+					diffs.Add(new DiffRecords.ParamEntry(matcher.paramKind.Item2, comingEntry.Values, currentEntry.Value, matcher.paramKind.Item1, !currentEntry.IsEnabled, ExtEnumText.ToDiffEnum(matcher.paramKind.Item3), comingEntry.ValueType));
 				}
-				else if (cl2 != null)
+				else if (comingEntry != null)
 				{
 					object deleteValue = null;
-					list.Add(new DiffRecords.ParamEntry(matcher.paramKind.Item2, cl2.Values, deleteValue, matcher.paramKind.Item1, !cl2.IsEnabled, ExtEnumText.ToDiffEnum(matcher.paramKind.Item3), cl2.ValueType));
+					diffs.Add(new DiffRecords.ParamEntry(matcher.paramKind.Item2, comingEntry.Values, deleteValue, matcher.paramKind.Item1, !comingEntry.IsEnabled, ExtEnumText.ToDiffEnum(matcher.paramKind.Item3), comingEntry.ValueType));
 				}
-				else if (cl != null)
+				else if (currentEntry != null)
 				{
 					object[] currentValue = null;
-					list.Add(new DiffRecords.ParamEntry(matcher.paramKind.Item2, currentValue, cl.Value, matcher.paramKind.Item1, !cl.IsEnabled, ExtEnumText.ToDiffEnum(matcher.paramKind.Item3), cl.ValueType));
+					diffs.Add(new DiffRecords.ParamEntry(matcher.paramKind.Item2, currentValue, currentEntry.Value, matcher.paramKind.Item1, !currentEntry.IsEnabled, ExtEnumText.ToDiffEnum(matcher.paramKind.Item3), currentEntry.ValueType));
 				}
 			}
-			return list;
+			return diffs;
 		}
 
 		/// <summary>
@@ -230,9 +230,9 @@ namespace BeamExport
 			}
 			else
 			{
-				foreach (ParamEntry cl in uclList)
+				foreach (ParamEntry item in uclList)
 				{
-					list.Add(new DiffRecords.ParamEntry(cl.ParamName, cl.Values, null, cl.ParamType, !cl.IsEnabled, ExtEnumText.ToDiffEnum(cl.Kind), cl.ValueType));
+					list.Add(new DiffRecords.ParamEntry(item.ParamName, item.Values, null, item.ParamType, !item.IsEnabled, ExtEnumText.ToDiffEnum(item.Kind), item.ValueType));
 				}
 			}
 			return list;
@@ -282,15 +282,15 @@ namespace BeamExport
 			{
 				// The X, Y and Z ranges are 1-based grid numbers, so 1 is subtracted to index the
 				// grid lists. Item1 gives the lower corner of the box and Item2 the upper corner.
-				Vector3 xyz = new Vector3((double)DiffBuilder.CurrentGrid.XGrids[DiffContext.CurrentParams.XRange.Item1 - 1].Item2, (double)DiffBuilder.CurrentGrid.YGrids[DiffContext.CurrentParams.YRange.Item1 - 1].Item2, (double)DiffBuilder.CurrentGrid.Floors[DiffContext.CurrentParams.ZRange.Item1 - 1].Item2);
-				Vector3 xyz2 = new Vector3((double)DiffBuilder.CurrentGrid.XGrids[DiffContext.CurrentParams.XRange.Item2 - 1].Item2, (double)DiffBuilder.CurrentGrid.YGrids[DiffContext.CurrentParams.YRange.Item2 - 1].Item2, (double)DiffBuilder.CurrentGrid.Floors[DiffContext.CurrentParams.ZRange.Item2 - 1].Item2);
-				foreach (Vector3 xyz3 in airXyzList)
+				Vector3 lower = new Vector3(DiffBuilder.CurrentGrid.XGrids[DiffContext.CurrentParams.XRange.Item1 - 1].Item2, DiffBuilder.CurrentGrid.YGrids[DiffContext.CurrentParams.YRange.Item1 - 1].Item2, DiffBuilder.CurrentGrid.Floors[DiffContext.CurrentParams.ZRange.Item1 - 1].Item2);
+				Vector3 upper = new Vector3(DiffBuilder.CurrentGrid.XGrids[DiffContext.CurrentParams.XRange.Item2 - 1].Item2, DiffBuilder.CurrentGrid.YGrids[DiffContext.CurrentParams.YRange.Item2 - 1].Item2, DiffBuilder.CurrentGrid.Floors[DiffContext.CurrentParams.ZRange.Item2 - 1].Item2);
+				foreach (Vector3 point in airXyzList)
 				{
 					// A point counts as outside only when it lies 100 or more beyond the selected
 					// grid box on any axis, and the test is strict. With X grids from 0 to 6000, X
 					// = -99.9 and X = 6099.9 pass, while X = -100 and X = 6100 fail. Any one
 					// failing point rejects the whole member.
-					if (xyz.X - 100.0 >= xyz3.X || xyz3.X >= xyz2.X + 100.0 || xyz.Y - 100.0 >= xyz3.Y || xyz3.Y >= xyz2.Y + 100.0 || xyz.Z - 100.0 >= xyz3.Z || xyz3.Z >= xyz2.Z + 100.0)
+					if (lower.X - 100.0 >= point.X || point.X >= upper.X + 100.0 || lower.Y - 100.0 >= point.Y || point.Y >= upper.Y + 100.0 || lower.Z - 100.0 >= point.Z || point.Z >= upper.Z + 100.0)
 					{
 						return false;
 					}
@@ -327,17 +327,17 @@ namespace BeamExport
 		private static string JoinDistinctNames(ElementData2[] celJList)
 		{
 			List<string> list = celJList.Select(new Func<ElementData2, string>(DelegateCache.Instance.GetHandle)).Distinct<string>().ToList<string>();
-			string result2;
+			string result;
 			if (list.Count == 1)
 			{
-				result2 = list[0];
+				result = list[0];
 			}
 			else
 			{
 				// Several distinct handles are joined into one display name.
-				result2 = list.ConcatWith(StringTable.Fragment188());
+				result = list.ConcatWith(StringTable.Fragment188());
 			}
-			return result2;
+			return result;
 		}
 
 		/// <summary>
@@ -428,11 +428,9 @@ namespace BeamExport
 			return false;
 		}
 
-		internal static bool IsXInSelection(int x, bool kijunMm = false)
+		internal static bool IsLevelInSelection(int z, bool kijunMm = false)
 		{
-			int item = DiffContext.CurrentParams.XRange.Item1;
-			int item2 = DiffContext.CurrentParams.YRange.Item1;
-			return BeamParamBuilder.IsCellInSelection(item, item2, x, kijunMm);
+			return BeamParamBuilder.IsCellInSelection(DiffContext.CurrentParams.XRange.Item1, DiffContext.CurrentParams.YRange.Item1, z, kijunMm);
 		}
 
 		internal static bool IsTupleInSelection(ValueTuple<int, int, int> zi, bool kijunMm = false)

@@ -186,10 +186,10 @@ namespace BeamExport
                     {
                         double hh = matcher.GggstRecord.CShape.HH;
                         double bb = matcher.GggstRecord.CShape.BB;
-                        double ma = matcher.GggstRecord.CShape.TW;
+                        double tw = matcher.GggstRecord.CShape.TW;
                         double tf = matcher.GggstRecord.CShape.TF;
                         BeamParamBuilder.ElementSnapshot snapshot;
-                        string p2 = BuildShapeText(hh, bb, ma, tf, enumTekkotsuShape, false, out snapshot);
+                        string shapeText = BuildShapeText(hh, bb, tw, tf, enumTekkotsuShape, false, out snapshot);
                         // The pin clearance comes from the current comparison parameters. For
                         // IsBeam members, the building-standard PinAki is subtracted from it.
                         double pinAki = DiffContext.CurrentParams.PinAki;
@@ -211,7 +211,7 @@ namespace BeamExport
                         }
                         EnumParamType paramType = EnumParamType.部材の符号;
                         member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_BuzaiSign", snapshot.Describe(), EnumIfcKind.stringKind, paramType, kind, modify: false, _IfcSort: false, editable: false));
-                        member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_BuzaiTypeText", p2, EnumIfcKind.stringKind, paramType, kind, modify: false, _IfcSort: false, editable: true));
+                        member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_BuzaiTypeText", shapeText, EnumIfcKind.stringKind, paramType, kind, modify: false, _IfcSort: false, editable: true));
                         // The key uses the smallest third axis index over all ends, which is
                         // 1-based and not reduced by one.
                         member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_BuzaiKey", BuildLabel(matcher.GggstRecord.Fugo, System.Linq.Enumerable.Min(member.Ends, (DiffBuilder.MemberEnd aa) => aa.AxisIndices.Item3), isBeam | isFoundationBeam, EnumOCI.no), EnumIfcKind.stringKind, paramType, kind, modify: false, _IfcSort: false, editable: true));
@@ -234,14 +234,14 @@ namespace BeamExport
                         // descends from start to end.
                         if (Math.Abs(start.Z - end.Z) > Tolerance)
                         {
-                            Vector3 xYZ2 = end - start;
-                            double v2 = xYZ2.ToPlanar().SignedAngleTo(xYZ2, true);
-                            if (xYZ2.Z < 0.0)
+                            Vector3 direction = end - start;
+                            double rotation = direction.ToPlanar().SignedAngleTo(direction, true);
+                            if (direction.Z < 0.0)
                             {
-                                v2 = -v2;
+                                rotation = -rotation;
                             }
                             member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_IsRotate", 1, EnumIfcKind.intKind, paramType, kind, modify: false, _IfcSort: false, editable: true));
-                            member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_Rotate", v2, EnumIfcKind.doubleKind, paramType, kind, modify: false, _IfcSort: false, editable: true));
+                            member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_Rotate", rotation, EnumIfcKind.doubleKind, paramType, kind, modify: false, _IfcSort: false, editable: true));
                         }
                         else
                         {
@@ -249,14 +249,14 @@ namespace BeamExport
                             member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_Rotate", 0.0, EnumIfcKind.doubleKind, paramType, kind, modify: false, _IfcSort: false, editable: true));
                         }
                         paramType = EnumParamType.部材のレベル;
-                        // A level index equal to Levels.Count + 2 is written out as -1. Any other
+                        // A level index equal to Floors.Count + 2 is written out as -1. Any other
                         // value is passed through as computed.
-                        int num2 = member.Ends[0].AxisIndices.Item3 - 1;
-                        if (num2 == DiffBuilder.CurrentGrid.Floors.Count + 2)
+                        int levelNumber = member.Ends[0].AxisIndices.Item3 - 1;
+                        if (levelNumber == DiffBuilder.CurrentGrid.Floors.Count + 2)
                         {
-                            num2 = -1;
+                            levelNumber = -1;
                         }
-                        member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_LevelNumber", num2, EnumIfcKind.intKind, paramType, kind, modify: false, _IfcSort: false, editable: true));
+                        member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_LevelNumber", levelNumber, EnumIfcKind.intKind, paramType, kind, modify: false, _IfcSort: false, editable: true));
                         // This is the start height relative to the elevation of end 0's level. It
                         // uses the start point after any snapping and pin shift.
                         member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_Top", start.Z - DiffBuilder.CurrentGrid.Floors[member.Ends[0].AxisIndices.Item3 - 1].Item2, EnumIfcKind.doubleKind, paramType, kind, modify: false, _IfcSort: false, editable: true));
@@ -276,49 +276,49 @@ namespace BeamExport
             }
             // The splice-joint record is the first one, after Remove0, that the matcher accepts
             // for this beam's record. When none matches, no joint parameters are added at all.
-            GJTSTAxStructure gJTSTAxStructure = GarroLor.JobData.GirderJointStarts.Remove0().ToList().Find(matcher.MatchesGjtstFugo);
-            EnumParamType k3;
+            GJTSTAxStructure gJTSTAxStructure = GarroLor.JobData.GJTSTA.Remove0().ToList().Find(matcher.MatchesGjtstFugo);
+            EnumParamType paramGroup;
             if (gJTSTAxStructure != null)
             {
-                k3 = EnumParamType.部材の継手;
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_TakabugawaKey", gJTSTAxStructure.Fugo, EnumIfcKind.stringKind, k3, kind, modify: false, _IfcSort: false, editable: true));
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointBoltKei", gJTSTAxStructure.BoltKEI, EnumIfcKind.stringKind, k3, kind, modify: false, _IfcSort: false, editable: true));
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointBoltMate", gJTSTAxStructure.BoltMate, EnumIfcKind.stringKind, k3, kind, modify: false, _IfcSort: false, editable: true));
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_KutiSuuryou", gJTSTAxStructure.ShapeClearance, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeIsZig", gJTSTAxStructure.Flange.isZigzag, EnumIfcKind.intKind, k3, kind, modify: false, _IfcSort: false, editable: true));
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeN_L", gJTSTAxStructure.Flange.nf, EnumIfcKind.intKind, k3, kind, modify: false, _IfcSort: false, editable: true));
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeN_C", gJTSTAxStructure.Flange.mf, EnumIfcKind.intKind, k3, kind, modify: false, _IfcSort: false, editable: true));
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeKubiLength", gJTSTAxStructure.Flange.KubiL, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeG1", gJTSTAxStructure.Flange.g1, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeG2", gJTSTAxStructure.Flange.g2, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePitch", gJTSTAxStructure.Flange.pitch, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeE", gJTSTAxStructure.Flange.e1, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_L_BTK", gJTSTAxStructure.Flange.OutsideThickness, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_L_BW", gJTSTAxStructure.Flange.OutsideWidth, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_L_BL", gJTSTAxStructure.Flange.OutsideLength, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_C_BTK", gJTSTAxStructure.Flange.InsideThickness, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_C_BW", gJTSTAxStructure.Flange.InsideWidth, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_C_BL", gJTSTAxStructure.Flange.InsideLength, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebN_L", gJTSTAxStructure.Web.mw, EnumIfcKind.intKind, k3, kind, modify: false, _IfcSort: false, editable: true));
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebN_C", gJTSTAxStructure.Web.nw, EnumIfcKind.intKind, k3, kind, modify: false, _IfcSort: false, editable: true));
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebKubiLength", gJTSTAxStructure.Web.KubiL, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebPC", gJTSTAxStructure.Web.pC, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebPL", gJTSTAxStructure.Web.pL, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebE", gJTSTAxStructure.Web.e1, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebPlateBTK", gJTSTAxStructure.Web.PlateThickness, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebPlateBW", gJTSTAxStructure.Web.PlateWidth, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
-                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebPlateBL", gJTSTAxStructure.Web.PlateLength, EnumIfcKind.doubleKind, k3, kind, modify: false, _IfcSort: false, editable: true));
+                paramGroup = EnumParamType.部材の継手;
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_TakabugawaKey", gJTSTAxStructure.Fugo, EnumIfcKind.stringKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointBoltKei", gJTSTAxStructure.BoltKEI, EnumIfcKind.stringKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointBoltMate", gJTSTAxStructure.BoltMate, EnumIfcKind.stringKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_KutiSuuryou", gJTSTAxStructure.ShapeClearance, EnumIfcKind.doubleKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeIsZig", gJTSTAxStructure.Flange.isZigzag, EnumIfcKind.intKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeN_L", gJTSTAxStructure.Flange.nf, EnumIfcKind.intKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeN_C", gJTSTAxStructure.Flange.mf, EnumIfcKind.intKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeKubiLength", gJTSTAxStructure.Flange.KubiL, EnumIfcKind.doubleKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeG1", gJTSTAxStructure.Flange.g1, EnumIfcKind.doubleKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeG2", gJTSTAxStructure.Flange.g2, EnumIfcKind.doubleKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePitch", gJTSTAxStructure.Flange.pitch, EnumIfcKind.doubleKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangeE", gJTSTAxStructure.Flange.e1, EnumIfcKind.doubleKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_L_BTK", gJTSTAxStructure.Flange.OutsideThickness, EnumIfcKind.doubleKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_L_BW", gJTSTAxStructure.Flange.OutsideWidth, EnumIfcKind.doubleKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_L_BL", gJTSTAxStructure.Flange.OutsideLength, EnumIfcKind.doubleKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_C_BTK", gJTSTAxStructure.Flange.InsideThickness, EnumIfcKind.doubleKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_C_BW", gJTSTAxStructure.Flange.InsideWidth, EnumIfcKind.doubleKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointFlangePlate_C_BL", gJTSTAxStructure.Flange.InsideLength, EnumIfcKind.doubleKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebN_L", gJTSTAxStructure.Web.mw, EnumIfcKind.intKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebN_C", gJTSTAxStructure.Web.nw, EnumIfcKind.intKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebKubiLength", gJTSTAxStructure.Web.KubiL, EnumIfcKind.doubleKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebPC", gJTSTAxStructure.Web.pC, EnumIfcKind.doubleKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebPL", gJTSTAxStructure.Web.pL, EnumIfcKind.doubleKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebE", gJTSTAxStructure.Web.e1, EnumIfcKind.doubleKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebPlateBTK", gJTSTAxStructure.Web.PlateThickness, EnumIfcKind.doubleKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebPlateBW", gJTSTAxStructure.Web.PlateWidth, EnumIfcKind.doubleKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
+                member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_JointWebPlateBL", gJTSTAxStructure.Web.PlateLength, EnumIfcKind.doubleKind, paramGroup, kind, modify: false, _IfcSort: false, editable: true));
             }
             // The display and layer parameters below are added for every member that reaches this
             // point, whether or not a joint record was found.
-            k3 = EnumParamType.部材その他;
-            member.ParameterList.Add(new BeamParamBuilder.ParamEntry("B_ShapeLayer", StringTable.LoadText_26_2(), EnumIfcKind.stringKind, k3, kind, modify: true, _IfcSort: false, editable: false));
-            member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_黒丸", isBeam ? "大梁" : StringTable.LoadText_4692_4(), EnumIfcKind.stringKind, k3, kind, modify: true, _IfcSort: false, editable: false));
-            member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_KEY", member.Guid, EnumIfcKind.stringKind, k3, kind, modify: true, _IfcSort: false, editable: false));
-            // Both display flags depend only on o, the start-side pin setting. They use
-            // EnumKind.no rather than da.
-            member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_DiagZaiDisp", pinStart == 0 ? StringTable.DispOffText() : StringTable.DispOnText(), EnumIfcKind.stringKind, k3, EnumKind.no, modify: true, _IfcSort: false, editable: false));
-            member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_DiagZaiDisp2", pinStart == 0 ? StringTable.DispOffText() : StringTable.DispOnText(), EnumIfcKind.stringKind, k3, EnumKind.no, modify: true, _IfcSort: false, editable: false));
+            paramGroup = EnumParamType.部材その他;
+            member.ParameterList.Add(new BeamParamBuilder.ParamEntry("B_ShapeLayer", StringTable.LoadText_26_2(), EnumIfcKind.stringKind, paramGroup, kind, modify: true, _IfcSort: false, editable: false));
+            member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_黒丸", isBeam ? "大梁" : StringTable.LoadText_4692_4(), EnumIfcKind.stringKind, paramGroup, kind, modify: true, _IfcSort: false, editable: false));
+            member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_KEY", member.Guid, EnumIfcKind.stringKind, paramGroup, kind, modify: true, _IfcSort: false, editable: false));
+            // Both display flags depend only on pinStart, the start-side pin setting. They use
+            // EnumKind.no rather than kind.
+            member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_DiagZaiDisp", pinStart == 0 ? StringTable.DispOffText() : StringTable.DispOnText(), EnumIfcKind.stringKind, paramGroup, EnumKind.no, modify: true, _IfcSort: false, editable: false));
+            member.ParameterList.Add(new BeamParamBuilder.ParamEntry("S_DiagZaiDisp2", pinStart == 0 ? StringTable.DispOffText() : StringTable.DispOnText(), EnumIfcKind.stringKind, paramGroup, EnumKind.no, modify: true, _IfcSort: false, editable: false));
             return true;
         }
 
@@ -409,13 +409,13 @@ namespace BeamExport
         internal static void ScanSolidFlags(Polygon3DArrayxStructure polygon, int solid, ref bool isLeft, ref bool isRight, ref int leftIndex, ref int rightIndex)
         {
             string obje = polygon.Solids[solid].PointFlag.ToString();
-            int num = obje.Length - 1;
-            if (num == obje.LastIndexOf("左"))
+            int lastIndex = obje.Length - 1;
+            if (lastIndex == obje.LastIndexOf("左"))
             {
                 isLeft = true;
                 leftIndex = solid;
             }
-            else if (num != obje.LastIndexOf("中") && num == obje.LastIndexOf("右"))
+            else if (lastIndex != obje.LastIndexOf("中") && lastIndex == obje.LastIndexOf("右"))
             {
                 isRight = true;
                 rightIndex = solid;
@@ -444,18 +444,18 @@ namespace BeamExport
         {
             // The best distances are shared by both loops, so a centroid from the second pass
             // replaces one from the first pass only when it is strictly nearer.
-            double num = double.MaxValue;
-            double num2 = double.MaxValue;
-            Vector3 xYZ = a.Clone();
-            Vector3 xYZ2 = b.Clone();
+            double bestA = double.MaxValue;
+            double bestB = double.MaxValue;
+            Vector3 nearestA = a.Clone();
+            Vector3 nearestB = b.Clone();
             for (int i = 1; i <= polygon.SolidNum; i++)
             {
-                Vector3 xYZ3 = new Vector3(0.0, 0.0, 0.0);
-                int num3 = 0;
+                Vector3 centroid = new Vector3(0.0, 0.0, 0.0);
+                int count = 0;
                 for (int j = 1; j <= polygon.Solids[i].PointNum; j++)
                 {
-                    xYZ3 += polygon.Solids[i].Points[j].ToXYZ().ToPlanar();
-                    num3++;
+                    centroid += polygon.Solids[i].Points[j].ToXYZ().ToPlanar();
+                    count++;
                     // Only the first four points form the first face, even if the solid has more
                     // points.
                     if (j == 4)
@@ -463,47 +463,47 @@ namespace BeamExport
                         break;
                     }
                 }
-                xYZ3 /= (double)num3;
-                double num4 = a.ToPlanar().DistanceTo(xYZ3);
-                if (num4 < num)
+                centroid /= count;
+                double distance = a.ToPlanar().DistanceTo(centroid);
+                if (distance < bestA)
                 {
-                    xYZ = xYZ3.Clone();
-                    num = num4;
+                    nearestA = centroid.Clone();
+                    bestA = distance;
                 }
-                num4 = b.ToPlanar().DistanceTo(xYZ3);
-                if (num4 < num2)
+                distance = b.ToPlanar().DistanceTo(centroid);
+                if (distance < bestB)
                 {
-                    xYZ2 = xYZ3.Clone();
-                    num2 = num4;
+                    nearestB = centroid.Clone();
+                    bestB = distance;
                 }
             }
             // outa is fixed from the first pass only. outb takes the result of both passes.
-            outa = xYZ.Clone();
+            outa = nearestA.Clone();
             outa.Z = a.Z;
             for (int k = 1; k <= polygon.SolidNum; k++)
             {
-                Vector3 xYZ4 = new Vector3(0.0, 0.0, 0.0);
-                int num5 = 0;
+                Vector3 centroid = new Vector3(0.0, 0.0, 0.0);
+                int count = 0;
                 for (int l = 5; l <= polygon.Solids[k].PointNum; l++)
                 {
-                    xYZ4 += polygon.Solids[k].Points[l].ToXYZ().ToPlanar();
-                    num5++;
+                    centroid += polygon.Solids[k].Points[l].ToXYZ().ToPlanar();
+                    count++;
                 }
-                xYZ4 /= (double)num5;
-                double num4 = a.ToPlanar().DistanceTo(xYZ4);
-                if (num4 < num)
+                centroid /= count;
+                double distance = a.ToPlanar().DistanceTo(centroid);
+                if (distance < bestA)
                 {
-                    xYZ = xYZ4.Clone();
-                    num = num4;
+                    nearestA = centroid.Clone();
+                    bestA = distance;
                 }
-                num4 = b.ToPlanar().DistanceTo(xYZ4);
-                if (num4 < num2)
+                distance = b.ToPlanar().DistanceTo(centroid);
+                if (distance < bestB)
                 {
-                    xYZ2 = xYZ4.Clone();
-                    num2 = num4;
+                    nearestB = centroid.Clone();
+                    bestB = distance;
                 }
             }
-            outb = xYZ2.Clone();
+            outb = nearestB.Clone();
             outb.Z = b.Z;
         }
     }

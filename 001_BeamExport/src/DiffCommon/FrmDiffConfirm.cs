@@ -88,25 +88,25 @@ namespace DiffCommon
 
             SpreadHelpers.SetupSectionListSheet(headerSheet);
             SpreadHelpers.SetupChangeListSheet(detailSheet);
-            SpreadHelpers.LockHeaderCell(summarySheet);
+            SpreadHelpers.LockParamColumns(summarySheet);
             headerSpread.Dock = DockStyle.Fill;
             summarySpread.Dock = DockStyle.Fill;
             detailSpread.Dock = DockStyle.Fill;
             SpreadHelpers.FillSectionRows(headerSheet);
-            SpreadHelpers.FillEnumRows(detailSheet);
+            SpreadHelpers.FillChangeRows(detailSheet);
 
             SpreadHelpers.ApplyConfirmView(this);
 
             // A new Workspace is created on every load. View, drag and bounds state from an
             // earlier dialog is therefore dropped.
-            ModelViewer.Workspace = new ModelViewer.Workspace2();
+            ModelViewer.Workspace = new ModelViewer.WorkspaceState();
             foreach (ModelViewer.Element element in ModelViewer.Members)
             {
                 // A member pairs with a record only when both ReferenceCode/TypeSuffix and
-                // FloorName2/TypePrefix match. If there is no match, the member gets NotFound
+                // FloorName/TypePrefix match. If there is no match, the member gets NotFound
                 // rather than a default state.
-                DiffRecords.BuzaiRecord record = DiffRecords.BuzaiRecords.Find((DiffRecords.BuzaiRecord k) => k.TypeSuffix == element.ReferenceCode && k.TypePrefix == element.FloorName2);
-                element.ConnectionState = record == null ? EnumState.NotFound : (EnumState)record.State;
+                DiffRecords.BuzaiRecord record = DiffRecords.BuzaiRecords.Find((DiffRecords.BuzaiRecord k) => k.TypeSuffix == element.ReferenceCode && k.TypePrefix == element.FloorName);
+                element.ConnectionState = record == null ? EnumState.NotFound : record.State;
             }
             // The first change with an active parameter becomes the active detail row. When there
             // is none, ActiveRowIndex keeps its default.
@@ -154,18 +154,18 @@ namespace DiffCommon
         }
         /// <summary>
         /// The bool argument tells OnMouseClickSelect which side was clicked (true here).
-        /// linkSelection is read again on every click.
+        /// sectionViewSelected is read again on every click.
         /// </summary>
         void OnSirbimMouseClick(object sender, MouseEventArgs e)
         {
-            bool linkSelection = SpreadHelpers.IsHeaderViewSelected(this);
-            ModelViewer.OnMouseClickSelect(sender, e, sirbimPicture, acPicture, ModelViewer.Workspace.View, ModelViewer.Workspace.Bounds, ModelViewer.Members, ModelViewer.SecondaryMembers, true, linkSelection, this);
+            bool sectionViewSelected = SpreadHelpers.IsHeaderViewSelected(this);
+            ModelViewer.OnMouseClickSelect(sender, e, sirbimPicture, acPicture, ModelViewer.Workspace.View, ModelViewer.Workspace.Bounds, ModelViewer.Members, ModelViewer.SecondaryMembers, true, sectionViewSelected, this);
         }
 
         void OnAcMouseClick(object sender, MouseEventArgs e)
         {
-            bool linkSelection = SpreadHelpers.IsHeaderViewSelected(this);
-            ModelViewer.OnMouseClickSelect(sender, e, sirbimPicture, acPicture, ModelViewer.Workspace.View, ModelViewer.Workspace.Bounds, ModelViewer.Members, ModelViewer.SecondaryMembers, false, linkSelection, this);
+            bool sectionViewSelected = SpreadHelpers.IsHeaderViewSelected(this);
+            ModelViewer.OnMouseClickSelect(sender, e, sirbimPicture, acPicture, ModelViewer.Workspace.View, ModelViewer.Workspace.Bounds, ModelViewer.Members, ModelViewer.SecondaryMembers, false, sectionViewSelected, this);
         }
 
         /// <summary>

@@ -60,7 +60,7 @@ namespace DiffReport
                 StringBuilder sb = new StringBuilder();
                 
                 // The false argument appears to start a row without a leading separator, and later
-                // append calls add a comma before their field. The header carries the count of
+                // AppendField calls add a comma before their field. The header carries the count of
                 // unequal parameters, while the lines after it list every parameter.
                 AppendField(sb, this.BuzaiType.ToText(), false);
                 AppendField(sb, this.TypePrefix);
@@ -207,13 +207,13 @@ namespace DiffReport
                 }
             }
             /// <summary>
-            /// When _index is true the value is compared with the Sb-side index, otherwise with the
+            /// When sbSide is true the value is compared with the Sb-side index, otherwise with the
             /// RvtAc-side index.
             /// </summary>
-            internal bool MatchesIndex(int _val, bool _index)
+            internal bool MatchesIndex(int index, bool sbSide)
             {
-                int tempInt = _index == true ? this.indexSb : this.indexRvtAc;
-                return _val == tempInt;
+                int sideIndex = sbSide == true ? this.indexSb : this.indexRvtAc;
+                return index == sideIndex;
             }
 
             internal string ToDiffText()
@@ -324,10 +324,10 @@ namespace DiffReport
             {
                 get
                 {
-                    // The tolerance for point lists and bounding pairs is the configured aoj plus
-                    // 0.01, so with aoj 0.5 two points count as equal up to 0.51 apart. Single
+                    // The tolerance for point lists and bounding pairs is the configured PointTolerance plus
+                    // 0.01, so with PointTolerance 0.5 two points count as equal up to 0.51 apart. Single
                     // points, single doubles and two-point arrays use a fixed 0.1 instead.
-                    double dValAns = BeamExport.DiffContext.CurrentParams.aoj + 0.01; // 各数値の誤差に0.01を加算
+                    double dValAns = BeamExport.DiffContext.CurrentParams.PointTolerance + 0.01; // 各数値の誤差に0.01を加算
                     // A missing value on either side, or a target list holding only null, always
                     // counts as a mismatch, never as a match.
                     if (this.Value == null) { return false; }
@@ -397,9 +397,9 @@ namespace DiffReport
                             }
                             for (int i = 0; i < valueArray.Length; i++)
                             {
-                                var temp1 = new DiffCommon.Vector3[] { valueArray[i][0], valueArray[i][1] };
-                                var temp2 = new DiffCommon.Vector3[] { targetArray[i][0], targetArray[i][1] };
-                                if (!MatchesPointSet(temp1, temp2, dValAns))
+                                var valueBox = new DiffCommon.Vector3[] { valueArray[i][0], valueArray[i][1] };
+                                var targetBox = new DiffCommon.Vector3[] { targetArray[i][0], targetArray[i][1] };
+                                if (!MatchesPointSet(valueBox, targetBox, dValAns))
                                 {
                                     return false;
                                 }

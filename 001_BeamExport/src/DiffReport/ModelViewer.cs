@@ -74,7 +74,7 @@ namespace DiffReport
 
 
 
-        internal class Workspace2
+        internal class WorkspaceState
         {
             internal ModelViewer.ViewBounds Bounds;
 
@@ -82,7 +82,7 @@ namespace DiffReport
 
             internal ModelViewer.DragState Drag;
 
-            internal Workspace2()
+            internal WorkspaceState()
             {
                 this.View = new ModelViewer.ViewState();
                 this.Drag = new ModelViewer.DragState();
@@ -102,7 +102,7 @@ namespace DiffReport
         {
             internal List<Vector3> Points;
 
-            internal string FloorName2;
+            internal string FloorName;
 
             internal List<string> FramesX;
 
@@ -125,7 +125,7 @@ namespace DiffReport
             internal Element(List<Vector3> points, EnumBuzaiType type, string referenceId, string referenceCode, string floorName = "", List<string> framesX = null, List<string> framesY = null)
             {
                 this.Points = points;
-                this.FloorName2 = floorName;
+                this.FloorName = floorName;
                 this.FramesX = ((framesX == null) ? new List<string>() : framesX);
                 this.FramesY = ((framesY == null) ? new List<string>() : framesY);
                 this.Type = type;
@@ -256,7 +256,7 @@ namespace DiffReport
         internal static readonly Color GreenColor = Color.Green;
         internal static readonly Color YellowColor = Color.Yellow;
         internal static readonly Color BrownColor = Color.Brown;
-        internal static ModelViewer.Workspace2 Workspace;
+        internal static ModelViewer.WorkspaceState Workspace;
         internal static System.Collections.Generic.List<Element> Members;
         internal static System.Collections.Generic.List<Element> SecondaryMembers;
         internal static System.Collections.Generic.List<string> FrameXNames;
@@ -455,7 +455,7 @@ namespace DiffReport
         {
             ModelViewer.ElementFilter filter = new ModelViewer.ElementFilter();
             filter.SelFrmXYZ = viewAxis;
-            filter.Name2 = selectedName;
+            filter.SelectedName = selectedName;
             List<ModelViewer.Element> shown = (from v in members
                                               where filter.MatchesFilter(v)
                                               select v).ToList<ModelViewer.Element>();
@@ -482,7 +482,7 @@ namespace DiffReport
                 case ModelViewer.DrawEnum.全体:
                     return true;
                 case ModelViewer.DrawEnum.Z:
-                    return element.FloorName2 == name;
+                    return element.FloorName == name;
                 case ModelViewer.DrawEnum.X:
                     return element.FramesX.Contains(name);
                 case ModelViewer.DrawEnum.Y:
@@ -570,7 +570,7 @@ namespace DiffReport
                 // Up to 45 degrees the eye is raised by horizontal length times tan(elevation) and
                 // world Z is kept as the up hint; e.g. 30 degrees over a horizontal length of
                 // 115.5 gives Z of about 66.7.
-                eye.Z = Math.Sqrt(eye.X * eye.X + eye.Y * eye.Y) * Math.Tan((double)elevation * Math.Atan(1.0) / 45.0);
+                eye.Z = Math.Sqrt(eye.X * eye.X + eye.Y * eye.Y) * Math.Tan(elevation * Math.Atan(1.0) / 45.0);
                 up = new Vector3(0.0, 0.0, 1000.0);
             }
             else if (Math.Abs(elevationDegrees) > 45 & Math.Abs(elevationDegrees) <= 90)
@@ -657,12 +657,12 @@ namespace DiffReport
             {
                 spanY = spanX;
             }
-            viewWidth = spanX / (double)width;
-            viewHeight = spanY / (double)height;
+            viewWidth = spanX / width;
+            viewHeight = spanY / height;
             bounds.Scale = Math.Max(viewWidth, viewHeight);
             bounds.Scale += bounds.Scale / 10.0;
-            viewWidth = bounds.Scale * (double)width;
-            viewHeight = bounds.Scale * (double)height;
+            viewWidth = bounds.Scale * width;
+            viewHeight = bounds.Scale * height;
             bounds.MinX = centerX - viewWidth / 2.0;
             bounds.MaxX = centerX + viewWidth / 2.0;
             bounds.MinY = centerY - viewHeight / 2.0;
@@ -738,7 +738,7 @@ namespace DiffReport
                               select ModelViewer.Accessors.Instance.ToPointF(v)).ToArray<PointF>();
             graphics.FillPolygon(solidBrush, corners, FillMode.Alternate);
             double shade = 0.75;
-            Color color = Color.FromArgb((int)solidBrush.Color.A, (int)(solidBrush.Color.R * shade), (int)(solidBrush.Color.G * shade), (int)(solidBrush.Color.B * shade));
+            Color color = Color.FromArgb(solidBrush.Color.A, (int)(solidBrush.Color.R * shade), (int)(solidBrush.Color.G * shade), (int)(solidBrush.Color.B * shade));
             Pen pen = element.IsHighlighted ? new Pen(Color.Red, 10f) : new Pen(color, 1f);
             int lastIndex = corners.Count<PointF>() - 1;
             for (int i = 0; i <= lastIndex; i++)
@@ -779,7 +779,7 @@ namespace DiffReport
         {
             ModelViewer.SelectionFilters filters = new ModelViewer.SelectionFilters();
             filters.SelFrmXYZ = axis;
-            filters.Name2 = name;
+            filters.SelectedName = name;
             hit = null;
             List<ModelViewer.Element> points = (from v in members
                                               where filters.IsPointInSelection(v)
@@ -1004,10 +1004,10 @@ namespace DiffReport
         /// <summary>
         /// A left click without Ctrl selects a member (Ctrl with the left button is rotation).
         /// clickedSirbim chooses between sirbimMembers and acMembers. The member index is found by geometry, so the first
-        /// geometrically equal member is used. linkSelection decides whether to jump to the summary row,
+        /// geometrically equal member is used. sectionViewSelected decides whether to jump to the summary row,
         /// matched by code and floor, or to the detail change row, which must be visible.
         /// </summary>
-        internal static void OnMouseClickSelect(object sender, MouseEventArgs e, PictureBox sirbimPicture, PictureBox acPicture, ModelViewer.ViewState view, ModelViewer.ViewBounds bounds, System.Collections.Generic.List<ModelViewer.Element> sirbimMembers, System.Collections.Generic.List<ModelViewer.Element> acMembers, bool clickedSirbim, bool linkSelection, FrmDiffConfirm form)
+        internal static void OnMouseClickSelect(object sender, MouseEventArgs e, PictureBox sirbimPicture, PictureBox acPicture, ModelViewer.ViewState view, ModelViewer.ViewBounds bounds, System.Collections.Generic.List<ModelViewer.Element> sirbimMembers, System.Collections.Generic.List<ModelViewer.Element> acMembers, bool clickedSirbim, bool sectionViewSelected, FrmDiffConfirm form)
         {
             ModelViewer.ClickContext context = new ModelViewer.ClickContext();
             context.clickSirFlg = clickedSirbim;
@@ -1020,22 +1020,22 @@ namespace DiffReport
             if (ModelViewer.HitTestElement(clickPoint, clickedMembers, out context.ClickedElement, view.ViewAxis, view.SelectedName, view.ViewMatrix, bounds))
             {
                 context.ClickPtIndex = clickedMembers.FindIndex(context.MatchesClickedElement);
-                if (linkSelection)
+                if (sectionViewSelected)
                 {
-                    int richRow_Pre = DiffRecords.BuzaiRecords.FindIndex(context.MatchesSelectedPoint);
-                    if (richRow_Pre != -1)
+                    int sectionRow = DiffRecords.BuzaiRecords.FindIndex(context.MatchesSelectedPoint);
+                    if (sectionRow != -1)
                     {
-                        SpreadHelpers.ShowSectionDetail(richRow_Pre, form.summarySheet, form.headerSheet);
-                        form.headerSpread.ActiveSheet.SetActiveCell(richRow_Pre, 0);
+                        SpreadHelpers.ShowSectionDetail(sectionRow, form.summarySheet, form.headerSheet);
+                        form.headerSpread.ActiveSheet.SetActiveCell(sectionRow, 0);
                     }
                 }
                 else
                 {
-                    int richRow_Fin = DiffRecords.ChangeRecords.FindIndex(context.MatchesSelectedRow);
-                    if (richRow_Fin > -1 && form.detailSheet.Rows[richRow_Fin].Visible)
+                    int changeRow = DiffRecords.ChangeRecords.FindIndex(context.MatchesSelectedRow);
+                    if (changeRow > -1 && form.detailSheet.Rows[changeRow].Visible)
                     {
-                        SpreadHelpers.ShowChangeDetail(richRow_Fin, form.summarySheet, form.detailSheet);
-                        form.detailSheet.SetActiveCell(richRow_Fin, 0);
+                        SpreadHelpers.ShowChangeDetail(changeRow, form.summarySheet, form.detailSheet);
+                        form.detailSheet.SetActiveCell(changeRow, 0);
                     }
                 }
                 sirbimPicture.Refresh();
@@ -1065,8 +1065,8 @@ namespace DiffReport
             {
                 bounds.Scale -= bounds.Scale / 10.0;
             }
-            view.ViewWidth = bounds.Scale * (double)picture.ClientSize.Width;
-            view.ViewHeight = bounds.Scale * (double)picture.ClientSize.Height;
+            view.ViewWidth = bounds.Scale * picture.ClientSize.Width;
+            view.ViewHeight = bounds.Scale * picture.ClientSize.Height;
             double midX = (bounds.MinX + bounds.MaxX) / 2.0;
             double midY = (bounds.MinY + bounds.MaxY) / 2.0;
             bounds.MinX = midX - view.ViewWidth / 2.0;
@@ -1096,13 +1096,13 @@ namespace DiffReport
         {
             if (e.Button == MouseButtons.Middle)
             {
-                drag.DragStartX = (double)e.X;
-                drag.DragStartY = (double)e.Y;
+                drag.DragStartX = e.X;
+                drag.DragStartY = e.Y;
             }
             else if (e.Button == MouseButtons.Right || (e.Button == MouseButtons.Left && Control.ModifierKeys == Keys.Control))
             {
-                drag.DragStartX = (double)e.X;
-                drag.DragStartY = (double)e.Y;
+                drag.DragStartX = e.X;
+                drag.DragStartY = e.Y;
                 view.LastRotation = view.RotationDegrees;
                 view.LastElevation = view.ElevationDegrees;
             }
@@ -1111,17 +1111,17 @@ namespace DiffReport
         }
         internal static void OnMouseMovePan(object sender, MouseEventArgs e, ModelViewer.ViewState view, ModelViewer.DragState drag, PictureBox picture, ref ModelViewer.ViewBounds bounds)
         {
-            drag.CursorX = (double)e.X;
-            drag.CursorY = (double)e.Y;
+            drag.CursorX = e.X;
+            drag.CursorY = e.Y;
             if (e.Button == MouseButtons.Middle)
             {
                 // The threshold is far below one pixel, so any integer move passes; the offset in
                 // pixels is turned into model units by Scale, and the sign of X is negated so the
                 // model follows the mouse.
-                if (Math.Abs(drag.DragStartX - (double)e.X) >= 0.003937007874015748 || Math.Abs(drag.DragStartY - (double)e.Y) >= 0.003937007874015748)
+                if (Math.Abs(drag.DragStartX - e.X) >= 0.003937007874015748 || Math.Abs(drag.DragStartY - e.Y) >= 0.003937007874015748)
                 {
-                    double deltaX = -((double)e.X - drag.DragStartX);
-                    double deltaY = (double)e.Y - drag.DragStartY;
+                    double deltaX = -(e.X - drag.DragStartX);
+                    double deltaY = e.Y - drag.DragStartY;
                     double shiftX = deltaX * bounds.Scale;
                     double shiftY = deltaY * bounds.Scale;
                     bounds.MinX += shiftX;
@@ -1133,8 +1133,8 @@ namespace DiffReport
                     view.NeedsRedraw = false;
                     picture.Invalidate();
                     // The drag start is reset after each step so the deltas stay incremental.
-                    drag.DragStartX = (double)e.X;
-                    drag.DragStartY = (double)e.Y;
+                    drag.DragStartX = e.X;
+                    drag.DragStartY = e.Y;
                 }
             }
 
@@ -1171,8 +1171,8 @@ namespace DiffReport
                         picture.Invalidate();
                         view.LastRotation = view.RotationDegrees;
                         view.LastElevation = view.ElevationDegrees;
-                        drag.DragStartX = (double)e.X;
-                        drag.DragStartY = (double)e.Y;
+                        drag.DragStartX = e.X;
+                        drag.DragStartY = e.Y;
                     }
                 }
             }
@@ -1252,7 +1252,7 @@ namespace DiffReport
                 case ModelViewer.DrawEnum.全体:
                     return true;
                 case ModelViewer.DrawEnum.Z:
-                    return element.FloorName2 == name;
+                    return element.FloorName == name;
                 case ModelViewer.DrawEnum.X:
                     return element.FramesX.Contains(name);
                 case ModelViewer.DrawEnum.Y:
@@ -1515,7 +1515,7 @@ namespace DiffReport
         }
         /// <summary>
         /// Floor node labels wrap the floor name in a prefix and suffix; these are stripped so the
-        /// name matches FloorName2. Text without both is passed through unchanged, which means a
+        /// name matches FloorName. Text without both is passed through unchanged, which means a
         /// root label matches no floor.
         /// </summary>
         internal static void ApplyCheckForNodeText(string floorText, string buzaiName, bool isChecked, System.Collections.Generic.List<ModelViewer.Element> sirbimMembers, System.Collections.Generic.List<ModelViewer.Element> acMembers)
@@ -1626,11 +1626,11 @@ namespace DiffReport
         {
             public ModelViewer.DrawEnum SelFrmXYZ;
 
-            public string Name2;
+            public string SelectedName;
 
             internal bool MatchesFilter(ModelViewer.Element c)
             {
-                return ModelViewer.MatchesViewFilter(c, this.SelFrmXYZ, this.Name2);
+                return ModelViewer.MatchesViewFilter(c, this.SelFrmXYZ, this.SelectedName);
             }
         }
         private sealed class Accessors
@@ -1730,24 +1730,24 @@ namespace DiffReport
             public ModelViewer.DrawEnum SelFrmXYZ;
 
 
-            public string Name2;
+            public string SelectedName;
 
 
             internal bool IsPointInSelection(ModelViewer.Element c)
             {
-                return c.IsTen && ModelViewer.IsVisibleInView(c, this.SelFrmXYZ, this.Name2);
+                return c.IsTen && ModelViewer.IsVisibleInView(c, this.SelFrmXYZ, this.SelectedName);
             }
 
 
             internal bool IsLineInSelection(ModelViewer.Element c)
             {
-                return c.IsSen && ModelViewer.IsVisibleInView(c, this.SelFrmXYZ, this.Name2);
+                return c.IsSen && ModelViewer.IsVisibleInView(c, this.SelFrmXYZ, this.SelectedName);
             }
 
 
             internal bool IsPlaneInSelection(ModelViewer.Element c)
             {
-                return c.IsMen && ModelViewer.IsVisibleInView(c, this.SelFrmXYZ, this.Name2);
+                return c.IsMen && ModelViewer.IsVisibleInView(c, this.SelFrmXYZ, this.SelectedName);
             }
         }
         private sealed class ClickContext
@@ -1770,7 +1770,7 @@ namespace DiffReport
 
             internal bool MatchesSelectedPoint(DiffRecords.BuzaiRecord c)
             {
-                return c.TypeSuffix == this.ClickedElement.ReferenceCode && c.TypePrefix == this.ClickedElement.FloorName2;
+                return c.TypeSuffix == this.ClickedElement.ReferenceCode && c.TypePrefix == this.ClickedElement.FloorName;
             }
 
 
@@ -1822,43 +1822,43 @@ namespace DiffReport
 
             internal bool IsColumnOnFloor(ModelViewer.Element f)
             {
-                return f.Type == EnumBuzaiType.柱 && this.MatchesFloor(f.FloorName2);
+                return f.Type == EnumBuzaiType.柱 && this.MatchesFloor(f.FloorName);
             }
 
 
             internal bool IsBeamOnFloor(ModelViewer.Element f)
             {
-                return f.Type == EnumBuzaiType.梁 && this.MatchesFloor(f.FloorName2);
+                return f.Type == EnumBuzaiType.梁 && this.MatchesFloor(f.FloorName);
             }
 
 
             internal bool IsSubBeamOnFloor(ModelViewer.Element f)
             {
-                return f.Type == EnumBuzaiType.小梁 && this.MatchesFloor(f.FloorName2);
+                return f.Type == EnumBuzaiType.小梁 && this.MatchesFloor(f.FloorName);
             }
 
 
             internal bool IsBraceOnFloor(ModelViewer.Element f)
             {
-                return f.Type == EnumBuzaiType.ブレース && this.MatchesFloor(f.FloorName2);
+                return f.Type == EnumBuzaiType.ブレース && this.MatchesFloor(f.FloorName);
             }
 
 
             internal bool IsWallOnFloor(ModelViewer.Element f)
             {
-                return f.Type == EnumBuzaiType.壁 && this.MatchesFloor(f.FloorName2);
+                return f.Type == EnumBuzaiType.壁 && this.MatchesFloor(f.FloorName);
             }
 
 
             internal bool IsSlabOnFloor(ModelViewer.Element f)
             {
-                return f.Type == EnumBuzaiType.スラブ && this.MatchesFloor(f.FloorName2);
+                return f.Type == EnumBuzaiType.スラブ && this.MatchesFloor(f.FloorName);
             }
 
 
             internal bool IsFoundationOnFloor(ModelViewer.Element f)
             {
-                return f.Type == EnumBuzaiType.基礎 && this.MatchesFloor(f.FloorName2);
+                return f.Type == EnumBuzaiType.基礎 && this.MatchesFloor(f.FloorName);
             }
         }
         private sealed class CheckFilter
@@ -1875,7 +1875,7 @@ namespace DiffReport
 
             internal bool MatchesTypeAndFloor(ModelViewer.Element c)
             {
-                return this.buzai == ExtEnumText.ToText(c.Type) && c.FloorName2 == this.FloorName;
+                return this.buzai == ExtEnumText.ToText(c.Type) && c.FloorName == this.FloorName;
             }
 
 

@@ -25,7 +25,7 @@ namespace DiffTool {
 
         #region 画面イベント
         /// <summary>画面読み込みイベント</summary>
-        private void Form1_Load(object sender, EventArgs e) {
+        private void FrmConfInitial_Load(object sender, EventArgs e) {
             // Each load starts from fresh parameters, so nothing carries over from an earlier
             // opening of the dialog.
             BeamExport.DiffContext.CurrentParams = new BeamExport.DiffContext.DiffParameters();
@@ -42,8 +42,8 @@ namespace DiffTool {
             #endregion
             // The registry is replaced on every load and the project is read before the user can
             // act.
-            BeamExport.DataRegistry.storyIndexRegistry = new BeamExport.ModelLoader();
-            BeamExport.DataRegistry.storyIndexRegistry.LoadProject();
+            BeamExport.DataRegistry.modelLoader = new BeamExport.ModelLoader();
+            BeamExport.DataRegistry.modelLoader.LoadProject();
         }
 
         /// <summary>「フォルダ選択」ボタンクリックイベント</summary>
@@ -91,7 +91,7 @@ namespace DiffTool {
         }
         #endregion
 
-        private void label7_Click(object sender, EventArgs e) {
+        private void RangeLabel_Click(object sender, EventArgs e) {
 
         }
     }

@@ -647,8 +647,8 @@ Public Class BasicTool
         ''' Example: 20 labels with Row 15 give 2 columns, a height of 38*15 + 2*14 = 598 and a
         ''' width of 300*2 + 5 = 605, plus 10 px each way.
         ''' </summary>
-        Public Shared Sub GaugeShow_old(ByVal txt() As String, Optional ByVal OwnerForm As Form = Nothing, Optional Row As Integer = 15)
-            Dim GaugeMargineH As Integer = 2
+        Public Shared Sub GaugeShow_old(ByVal txt() As String, Optional ByVal OwnerForm As Form = Nothing, Optional Row As Integer = cGaugeRowCount)
+            Dim GaugeMargineH As Integer = cGaugeMargin
             Dim Gauges() As PictureBox
             Dim Col As Integer
             Dim intNum As Integer = Row
@@ -824,8 +824,8 @@ Public Class BasicTool
                             End If
                         Case Is < 0
                             per = 0
-                        Case Is > 100
-                            per = 100
+                        Case Is > MaxPercent
+                            per = MaxPercent
                         Case Else
                             per = HaderStr(iBox)
                     End Select
@@ -918,7 +918,7 @@ Public Class BasicTool
             ' Room for the dot row drawn by GaugePercent: 6 px per dot plus 2 px gaps. For
             ' example, 5 labels need 6*5 + 2*6 = 42 px. The form only widens past 300 px from 38
             ' labels on (6*38 + 2*39 = 306).
-            TxtLength = 6 * Usize + 2 * (Usize + 1)
+            TxtLength = cGaugeDotSize * Usize + cGaugeMargin * (Usize + 1)
 
             If GaugeWidth < TxtLength Then
                 msgWidth = TxtLength
@@ -1018,8 +1018,8 @@ Public Class BasicTool
                     End If
                 Case Is < 0
                     per2 = 0
-                Case Is > 100
-                    per2 = 100
+                Case Is > MaxPercent
+                    per2 = MaxPercent
                 Case Else
                     per2 = Per
             End Select
@@ -1092,7 +1092,7 @@ Public Class BasicTool
                 End If
                 If blnMultiMsg Then
                     Dim DotPen As Pen = New Pen(Brushfill)
-                    Dim Brishesing As Brush = New SolidBrush(Color.LawnGreen)
+                    Dim brushCurrent As Brush = New SolidBrush(Color.LawnGreen)
 
                     Dim DotSize As Single = cGaugeDotSize
                     ' Dots are 6 px wide at an 8 px pitch and end 2 px before the right edge. With
@@ -1108,14 +1108,14 @@ Public Class BasicTool
                         If ValueList(i) = 100 Then
                             G.FillEllipse(Brushfill, Width, Height, DotSize, DotSize)
                         ElseIf i = Index Then
-                            G.FillEllipse(Brishesing, Width, Height, DotSize, DotSize)
+                            G.FillEllipse(brushCurrent, Width, Height, DotSize, DotSize)
                         End If
 
                         G.DrawEllipse(DotPen, Width, Height, DotSize, DotSize)
                         Width = Width + 8
                     Next
                     DotPen.Dispose()
-                    Brishesing.Dispose()
+                    brushCurrent.Dispose()
                 End If
 
                 brushBackGroudColor.Dispose()
@@ -1387,8 +1387,7 @@ Public Class BasicTool
 
         Public Shared ReadOnly Property BeamConSpecSTA As Boolean
             Get
-                Dim flag As Boolean = SoftwareCenterFlag
-                Return flag
+                Return SoftwareCenterFlag
             End Get
         End Property
 

@@ -594,19 +594,19 @@ Partial Public Class CalcSub
                                         CoordTool.CalcMartinNewell(xx(jkl, 1), xy(jkl, 1), xz(jkl, 1), xx(jkl, 5), xy(jkl, 5), xz(jkl, 5), xx(jkl, 6), xy(jkl, 6), xz(jkl, 6), nc1, nc2, nc3, nc4)
                                         CoordTool.CalcMartinNewell(xx(jkl, 3), xy(jkl, 3), xz(jkl, 3), xx(jkl, 7), xy(jkl, 7), xz(jkl, 7), xx(jkl, 8), xy(jkl, 8), xz(jkl, 8), nd1, nd2, nd3, nd4)
 
-                                        Dim pxk As Double
-                                        Dim nxj As Double
-                                        Dim txxj As Double
+                                        Dim centroidX As Double
+                                        Dim centroidY As Double
+                                        Dim centroidZ As Double
 
                                         'ジョイント上の1点
-                                        pxk = (xx(jkl, 1) + xx(jkl, 2) + xx(jkl, 3) + xx(jkl, 4) + xx(jkl, 5) + xx(jkl, 6) + xx(jkl, 7) + xx(jkl, 8)) / 8
-                                        nxj = (xy(jkl, 1) + xy(jkl, 2) + xy(jkl, 3) + xy(jkl, 4) + xy(jkl, 5) + xy(jkl, 6) + xy(jkl, 7) + xy(jkl, 8)) / 8
-                                        txxj = (xz(jkl, 1) + xz(jkl, 2) + xz(jkl, 3) + xz(jkl, 4) + xz(jkl, 5) + xz(jkl, 6) + xz(jkl, 7) + xz(jkl, 8)) / 8
+                                        centroidX = (xx(jkl, 1) + xx(jkl, 2) + xx(jkl, 3) + xx(jkl, 4) + xx(jkl, 5) + xx(jkl, 6) + xx(jkl, 7) + xx(jkl, 8)) / 8
+                                        centroidY = (xy(jkl, 1) + xy(jkl, 2) + xy(jkl, 3) + xy(jkl, 4) + xy(jkl, 5) + xy(jkl, 6) + xy(jkl, 7) + xy(jkl, 8)) / 8
+                                        centroidZ = (xz(jkl, 1) + xz(jkl, 2) + xz(jkl, 3) + xz(jkl, 4) + xz(jkl, 5) + xz(jkl, 6) + xz(jkl, 7) + xz(jkl, 8)) / 8
                                         '上記の点が平面にあるか? (FALSE:平面上にない, TRUE:平面上にある)
-                                        If CoordTool.PlanePointDist(nc1, nc2, nc3, nc4, pxk, nxj, txxj) < 1.0E-05 Then
+                                        If CoordTool.PlanePointDist(nc1, nc2, nc3, nc4, centroidX, centroidY, centroidZ) < 1.0E-05 Then
                                             CoordTool.CalcMartinNewell(xx(jkl, 1), xy(jkl, 1), xz(jkl, 1), xx(jkl, 2), xy(jkl, 2), xz(jkl, 2), xx(jkl, 6), xy(jkl, 6), xz(jkl, 6), nc1, nc2, nc3, nc4)
                                         End If
-                                        If CoordTool.PlanePointDist(nd1, nd2, nd3, nd4, pxk, nxj, txxj) < 1.0E-05 Then
+                                        If CoordTool.PlanePointDist(nd1, nd2, nd3, nd4, centroidX, centroidY, centroidZ) < 1.0E-05 Then
                                             CoordTool.CalcMartinNewell(xx(jkl, 3), xy(jkl, 3), xz(jkl, 3), xx(jkl, 4), xy(jkl, 4), xz(jkl, 4), xx(jkl, 8), xy(jkl, 8), xz(jkl, 8), nd1, nd2, nd3, nd4)
                                         End If
 
@@ -643,20 +643,20 @@ Partial Public Class CalcSub
                                                     If Hc >= -1.0E-05 And Tc >= -1.0E-05 Then
                                                         '内点かどうか
                                                         If CoordTool.CalcPointIntoRegion(CrffN, CrffM, Tx, Ty, True) = True Then
-                                                            Dim jjh As Boolean = False
+                                                            Dim cornerAccepted As Boolean = False
 
                                                             ' A crossing counts only if it is within Tolerance
                                                             ' of the corner it came from, or if that corner
                                                             ' itself lies inside the joint outline in plan.
                                                             If CoordTool.PointPointDist3D(rr1(sFrom), ry1(sFrom), rz1(sFrom), Tx, Ty, Tz) <= Tolerance Then
-                                                                jjh = True
+                                                                cornerAccepted = True
                                                             Else
                                                                 If CoordTool.CalcPointIntoRegion(CrffN, CrffM, rr1(sFrom), ry1(sFrom), True) = True Then
-                                                                    jjh = True
+                                                                    cornerAccepted = True
                                                                 End If
                                                             End If
 
-                                                            If jjh = True Then
+                                                            If cornerAccepted = True Then
                                                                 startFound = True
                                                                 If en.Contains(cx) Then
                                                                     ' Exit For leaves the two-plane loop once the start
@@ -704,17 +704,17 @@ Partial Public Class CalcSub
                                                     If Hc >= -1.0E-05 And Tc >= -1.0E-05 Then
                                                         '内点かどうか
                                                         If CoordTool.CalcPointIntoRegion(CrffN, CrffM, Tx, Ty, True) = True Then
-                                                            Dim jjh As Boolean = False
+                                                            Dim cornerAccepted As Boolean = False
 
                                                             If CoordTool.PointPointDist3D(hr1(eFrom), hy1(eFrom), hz1(eFrom), Tx, Ty, Tz) <= Tolerance Then
-                                                                jjh = True
+                                                                cornerAccepted = True
                                                             Else
                                                                 If CoordTool.CalcPointIntoRegion(CrffN, CrffM, hr1(eFrom), hy1(eFrom), True) = True Then
-                                                                    jjh = True
+                                                                    cornerAccepted = True
                                                                 End If
                                                             End If
 
-                                                            If jjh = True Then
+                                                            If cornerAccepted = True Then
                                                                 endFound = True
                                                                 If em.Contains(cx) Then
                                                                     Exit For
@@ -748,10 +748,10 @@ Partial Public Class CalcSub
                                 If startFound = False Then
                                     'P線が角の近距離に存在する
                                     If st = True Then           '開始点が含まれる
-                                        Dim ABC As Double, BCD As Double
-                                        ABC = CoordTool.PointPointDist3D(Sx, Sy, Sz, Usx, Usy, Usz)
-                                        BCD = CoordTool.PointPointDist3D(Sx, Sy, Sz, Uex, Uey, Uez)
-                                        If ABC <= Tolerance Or BCD <= Tolerance Then
+                                        Dim jointStartDist As Double, jointEndDist As Double
+                                        jointStartDist = CoordTool.PointPointDist3D(Sx, Sy, Sz, Usx, Usy, Usz)
+                                        jointEndDist = CoordTool.PointPointDist3D(Sx, Sy, Sz, Uex, Uey, Uez)
+                                        If jointStartDist <= Tolerance Or jointEndDist <= Tolerance Then
                                             startFound = True
                                             If en.Contains(cx) = False Then
                                                 '開始点が含まれている
@@ -764,10 +764,10 @@ Partial Public Class CalcSub
 
                                 If endFound = False Then
                                     If ed = True Then          '終点が含まれる
-                                        Dim ABC As Double, BCD As Double
-                                        ABC = CoordTool.PointPointDist3D(Ex, Ey, Ez, Usx, Usy, Usz)
-                                        BCD = CoordTool.PointPointDist3D(Ex, Ey, Ez, Uex, Uey, Uez)
-                                        If ABC <= Tolerance Or BCD <= Tolerance Then
+                                        Dim jointStartDist As Double, jointEndDist As Double
+                                        jointStartDist = CoordTool.PointPointDist3D(Ex, Ey, Ez, Usx, Usy, Usz)
+                                        jointEndDist = CoordTool.PointPointDist3D(Ex, Ey, Ez, Uex, Uey, Uez)
+                                        If jointStartDist <= Tolerance Or jointEndDist <= Tolerance Then
                                             endFound = True
                                             If em.Contains(cx) = False Then
                                                 '終点が含まれている

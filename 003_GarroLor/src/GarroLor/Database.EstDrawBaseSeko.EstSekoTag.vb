@@ -17,7 +17,7 @@ Partial Public Class Database
         Dim i As Integer
         Dim ret As Integer
         Dim sqlstr As String
-        Dim myOleDbDataReader As SQLiteDataReader
+        Dim reader As SQLiteDataReader
         Dim TableName As String
         Dim TableCount As Integer
         Dim DefEstDrawBaseSeko() As FileFormat.EstDrawBaseSekoCtrlxStructure
@@ -68,32 +68,32 @@ Partial Public Class Database
 
         Try
             _command.CommandText = sqlstr
-            myOleDbDataReader = _command.ExecuteReader
+            reader = _command.ExecuteReader
 
             TableCount = 0
             Do While True
-                If Not myOleDbDataReader.Read() Then
+                If Not reader.Read() Then
                     Exit Do
                 End If
                 TableCount = TableCount + 1
-                For i = 0 To myOleDbDataReader.FieldCount - 1
+                For i = 0 To reader.FieldCount - 1
                     ' Null columns are skipped, so those fields keep the values of the freshly
                     ' created structure. Columns not named below are ignored.
-                    If myOleDbDataReader.IsDBNull(i) = False Then
-                        Select Case myOleDbDataReader.GetName(i)
+                    If reader.IsDBNull(i) = False Then
+                        Select Case reader.GetName(i)
                             Case "TblID"
-                                EstDrawBaseSeko(TableCount).TblID = CType(myOleDbDataReader("TblID"), Integer)
+                                EstDrawBaseSeko(TableCount).TblID = CType(reader("TblID"), Integer)
                             Case "TableName"
-                                EstDrawBaseSeko(TableCount).TableName = CType(myOleDbDataReader("TableName"), String)
+                                EstDrawBaseSeko(TableCount).TableName = CType(reader("TableName"), String)
                             Case "UseFlag"
-                                EstDrawBaseSeko(TableCount).UseFlag = CType(myOleDbDataReader("UseFlag"), String)
+                                EstDrawBaseSeko(TableCount).UseFlag = CType(reader("UseFlag"), String)
                             Case "TableVersion"
-                                EstDrawBaseSeko(TableCount).TableVersion = CType(myOleDbDataReader("TableVersion"), Integer)
+                                EstDrawBaseSeko(TableCount).TableVersion = CType(reader("TableVersion"), Integer)
                         End Select
                     End If
                 Next
             Loop
-            myOleDbDataReader.Close()
+            reader.Close()
 
             ' Reading no rows is a failure even when the earlier count was positive.
             If TableCount = 0 Then
@@ -109,16 +109,16 @@ Partial Public Class Database
                 Next
             End If
 
-        Catch OleDbExcept As SQLiteException
+        Catch sqlEx As SQLiteException
             ' SQLite's own error code is returned as is. Any other exception is reported as 10000,
             ' with its message kept in _lastErrorMessage.
-            ret = OleDbExcept.ErrorCode
+            ret = sqlEx.ErrorCode
         Catch excp As Exception
             _lastErrorMessage = excp.Message
             ret = 10000
         Finally
-            If myOleDbDataReader IsNot Nothing AndAlso Not myOleDbDataReader.IsClosed Then
-                myOleDbDataReader.Close()
+            If reader IsNot Nothing AndAlso Not reader.IsClosed Then
+                reader.Close()
             End If
         End Try
 
@@ -143,7 +143,7 @@ Partial Public Class Database
                                   Optional SystemFlag As Boolean = False) As Integer
         Dim ret As Integer
         Dim sqlstr As String
-        Dim myOleDbDataReader As SQLiteDataReader
+        Dim reader As SQLiteDataReader
         Dim TableName As String
         Dim TableID As Integer = 0
         Dim TableFind As Boolean = False
@@ -171,22 +171,22 @@ Partial Public Class Database
 
         Try
             _command.CommandText = sqlstr
-            myOleDbDataReader = _command.ExecuteReader
+            reader = _command.ExecuteReader
 
-            myOleDbDataReader.Read()
-            If myOleDbDataReader.HasRows Then
-                For i = 0 To myOleDbDataReader.FieldCount - 1
-                    If myOleDbDataReader.IsDBNull(i) = False Then
-                        Select Case myOleDbDataReader.GetName(i)
+            reader.Read()
+            If reader.HasRows Then
+                For i = 0 To reader.FieldCount - 1
+                    If reader.IsDBNull(i) = False Then
+                        Select Case reader.GetName(i)
                             Case "TblID"
-                                TableID = CType(myOleDbDataReader("TblID"), Integer)
+                                TableID = CType(reader("TblID"), Integer)
                         End Select
                     End If
                 Next
                 EstDrawBaseSeko.TblID = TableID
                 TableFind = True
             End If
-            myOleDbDataReader.Close()
+            reader.Close()
 
             ' A missing row and a TblID of 0 or null are both treated as failure. The write
             ' methods number entries from 1, so 0 never names a written entry.
@@ -197,8 +197,8 @@ Partial Public Class Database
                 If ret = 0 Then ret = ReadDrawList(TableID, EstDrawBaseSeko.DrawBaseSekoDanmen, "SekoDanmenzu", SystemFlag)
             End If
 
-        Catch OleDbExcept As SQLiteException
-            ret = OleDbExcept.ErrorCode
+        Catch sqlEx As SQLiteException
+            ret = sqlEx.ErrorCode
         Catch excp As Exception
             _lastErrorMessage = excp.Message
             ret = 10000
@@ -289,8 +289,8 @@ Partial Public Class Database
                 If ret <> 0 Then Exit For
             Next
 
-        Catch OleDbExcept As SQLiteException
-            ret = OleDbExcept.ErrorCode
+        Catch sqlEx As SQLiteException
+            ret = sqlEx.ErrorCode
         Catch excp As Exception
             _lastErrorMessage = excp.Message
             ret = 10000
@@ -321,7 +321,7 @@ Partial Public Class Database
         Dim i As Integer
         Dim ret As Integer
         Dim sqlstr As String
-        Dim myOleDbDataReader As SQLiteDataReader
+        Dim reader As SQLiteDataReader
         Dim TableName As String
         Dim TableCount As Integer
         Dim DefEstSekoTagCtrl() As FileFormat.EstSekoTagCtrlxStructure
@@ -367,28 +367,28 @@ Partial Public Class Database
 
         Try
             _command.CommandText = sqlstr
-            myOleDbDataReader = _command.ExecuteReader
+            reader = _command.ExecuteReader
 
             TableCount = 0
             Do While True
-                If Not myOleDbDataReader.Read() Then
+                If Not reader.Read() Then
                     Exit Do
                 End If
                 TableCount = TableCount + 1
-                For i = 0 To myOleDbDataReader.FieldCount - 1
-                    If myOleDbDataReader.IsDBNull(i) = False Then
-                        Select Case myOleDbDataReader.GetName(i)
+                For i = 0 To reader.FieldCount - 1
+                    If reader.IsDBNull(i) = False Then
+                        Select Case reader.GetName(i)
                             Case "TblID"
-                                EstSekoTagCtrl(TableCount).TblID = CType(myOleDbDataReader("TblID"), Integer)
+                                EstSekoTagCtrl(TableCount).TblID = CType(reader("TblID"), Integer)
                             Case "TableName"
-                                EstSekoTagCtrl(TableCount).TableName = CType(myOleDbDataReader("TableName"), String)
+                                EstSekoTagCtrl(TableCount).TableName = CType(reader("TableName"), String)
                             Case "UseFlag"
-                                EstSekoTagCtrl(TableCount).UseFlag = CType(myOleDbDataReader("UseFlag"), String)
+                                EstSekoTagCtrl(TableCount).UseFlag = CType(reader("UseFlag"), String)
                         End Select
                     End If
                 Next
             Loop
-            myOleDbDataReader.Close()
+            reader.Close()
 
             If TableCount = 0 Then
                 ret = 10000
@@ -405,14 +405,14 @@ Partial Public Class Database
                 Next
             End If
 
-        Catch OleDbExcept As SQLiteException
-            ret = OleDbExcept.ErrorCode
+        Catch sqlEx As SQLiteException
+            ret = sqlEx.ErrorCode
         Catch excp As Exception
             _lastErrorMessage = excp.Message
             ret = 10000
         Finally
-            If myOleDbDataReader IsNot Nothing AndAlso Not myOleDbDataReader.IsClosed Then
-                myOleDbDataReader.Close()
+            If reader IsNot Nothing AndAlso Not reader.IsClosed Then
+                reader.Close()
             End If
         End Try
 
@@ -434,7 +434,7 @@ Partial Public Class Database
                                Optional SystemFlag As Boolean = False) As Integer
         Dim ret As Integer
         Dim sqlstr As String
-        Dim myOleDbDataReader As SQLiteDataReader
+        Dim reader As SQLiteDataReader
         Dim TableName As String
         Dim TableID As Integer = 0
         Dim TableFind As Boolean = False
@@ -462,22 +462,22 @@ Partial Public Class Database
 
         Try
             _command.CommandText = sqlstr
-            myOleDbDataReader = _command.ExecuteReader
+            reader = _command.ExecuteReader
 
-            myOleDbDataReader.Read()
-            If myOleDbDataReader.HasRows Then
-                For i = 0 To myOleDbDataReader.FieldCount - 1
-                    If myOleDbDataReader.IsDBNull(i) = False Then
-                        Select Case myOleDbDataReader.GetName(i)
+            reader.Read()
+            If reader.HasRows Then
+                For i = 0 To reader.FieldCount - 1
+                    If reader.IsDBNull(i) = False Then
+                        Select Case reader.GetName(i)
                             Case "TblID"
-                                TableID = CType(myOleDbDataReader("TblID"), Integer)
+                                TableID = CType(reader("TblID"), Integer)
                         End Select
                     End If
                 Next
                 EstSekoTag.TblID = TableID
                 TableFind = True
             End If
-            myOleDbDataReader.Close()
+            reader.Close()
 
             If TableFind = False Or TableID = 0 Then
                 ret = 10000
@@ -490,8 +490,8 @@ Partial Public Class Database
                 If ret = 0 Then ret = LoadRecord(TableID, EstSekoTag.TagKaiko, 6, SystemFlag)
             End If
 
-        Catch OleDbExcept As SQLiteException
-            ret = OleDbExcept.ErrorCode
+        Catch sqlEx As SQLiteException
+            ret = sqlEx.ErrorCode
         Catch excp As Exception
             _lastErrorMessage = excp.Message
             ret = 10000
@@ -531,7 +531,7 @@ Partial Public Class Database
         'Accessオープン
         If Me.AutoAccess Then Open()
 
-        CreateTables4(SystemFlag)
+        CreateEstSekoTagTables(SystemFlag)
 
         If EstSekoTagCtrl Is Nothing OrElse UBound(EstSekoTagCtrl) < 1 Then
             '書き込むデータがなかった場合
@@ -574,8 +574,8 @@ Partial Public Class Database
                 If ret <> 0 Then Exit For
             Next
 
-        Catch OleDbExcept As SQLiteException
-            ret = OleDbExcept.ErrorCode
+        Catch sqlEx As SQLiteException
+            ret = sqlEx.ErrorCode
         Catch excp As Exception
             _lastErrorMessage = excp.Message
             ret = 10000
@@ -595,7 +595,7 @@ Partial Public Class Database
     End Function
 
     'テーブル作成（範囲関連）
-    Private Function CreateTables4(SystemFlag As Boolean) As Boolean
+    Private Function CreateEstSekoTagTables(SystemFlag As Boolean) As Boolean
         ' The arrays run 0 to 7. Index 0 is unused, 1 is the control table and 2 to 7 are the six
         ' tag tables in the order Kiso, RCHari, SHari, Slab, Teiban, Kaiko.
         Dim NumTable As Integer = 7

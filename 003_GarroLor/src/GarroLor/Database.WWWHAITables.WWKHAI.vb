@@ -206,7 +206,7 @@ Partial Public Class Database
     ''' Writes records from slot 1 upward into WWKHAI. The result is 0 on success, 10000 when the
     ''' last row changed nothing or on a non-SQLite error, or otherwise the SQLite error code.
     ''' </summary>
-    Private Function SaveWallRecords(ByVal aryData() As FileFormat.WWKHAIxStructure) As Integer
+    Private Function SaveWwkHaiRecords(ByVal aryData() As FileFormat.WWKHAIxStructure) As Integer
         Dim numResult As Integer = 0
 
         ' With AutoAccess set, this method opens the connection itself and closes it on both
@@ -280,33 +280,33 @@ Partial Public Class Database
 
         Try
             For i As Integer = 1 To UBound(aryData)
-                ' Slot 0 is never written, and rows whose GroupId10 is 0 are skipped. If every row
+                ' Slot 0 is never written, and rows whose GroupId is 0 are skipped. If every row
                 ' is skipped, numResult stays 0 and UpdateJobInfo still runs.
-                If aryData(i).GroupId10 <> 0 Then
+                If aryData(i).GroupId <> 0 Then
                     ' The command object is shared with the other methods of this class, so
                     ' parameters from the previous row or call are cleared first.
                     _command.Parameters.Clear()
-                    _command.Parameters.Add("@GID", DbType.Int32).Value = aryData(i).GroupId10
+                    _command.Parameters.Add("@GID", DbType.Int32).Value = aryData(i).GroupId
                     _command.Parameters.Add("@WallID", DbType.Int32).Value = aryData(i).WallID
                     _command.Parameters.Add("@Fugo", DbType.String).Value = aryData(i).Fugo
-                    _command.Parameters.Add("@SYU", DbType.String).Value = aryData(i).Type4
+                    _command.Parameters.Add("@SYU", DbType.String).Value = aryData(i).Type
                     _command.Parameters.Add("@KTYP", DbType.Int16).Value = aryData(i).Category
-                    _command.Parameters.Add("@XLL", DbType.Double).Value = CDbl(aryData(i).StartX)
-                    _command.Parameters.Add("@YLL", DbType.Double).Value = CDbl(aryData(i).StartY)
+                    _command.Parameters.Add("@XLL", DbType.Double).Value = aryData(i).StartX
+                    _command.Parameters.Add("@YLL", DbType.Double).Value = aryData(i).StartY
                     _command.Parameters.Add("@XIT", DbType.String).Value = aryData(i).StartXMode
                     _command.Parameters.Add("@YIT", DbType.String).Value = aryData(i).StartYMode
-                    _command.Parameters.Add("@WWW", DbType.Double).Value = CDbl(aryData(i).Width9)
-                    _command.Parameters.Add("@HHH", DbType.Double).Value = CDbl(aryData(i).Height11)
+                    _command.Parameters.Add("@WWW", DbType.Double).Value = aryData(i).Width
+                    _command.Parameters.Add("@HHH", DbType.Double).Value = aryData(i).Height
                     _command.Parameters.Add("@GUID", DbType.String).Value = aryData(i).GUID
                     _command.Parameters.Add("@OpenTTEK_NUM", DbType.Int16).Value = aryData(i).OpenTTEK.NUM
                     _command.Parameters.Add("@OpenTTEK_KEI", DbType.String).Value = aryData(i).OpenTTEK.KEI
-                    _command.Parameters.Add("@OpenTTEK_Length", DbType.Double).Value = CDbl(aryData(i).OpenTTEK.Length)
+                    _command.Parameters.Add("@OpenTTEK_Length", DbType.Double).Value = aryData(i).OpenTTEK.Length
                     _command.Parameters.Add("@OpenYTEK_NUM", DbType.Int16).Value = aryData(i).OpenYTEK.NUM
                     _command.Parameters.Add("@OpenYTEK_KEI", DbType.String).Value = aryData(i).OpenYTEK.KEI
-                    _command.Parameters.Add("@OpenYTEK_Length", DbType.Double).Value = CDbl(aryData(i).OpenYTEK.Length)
+                    _command.Parameters.Add("@OpenYTEK_Length", DbType.Double).Value = aryData(i).OpenYTEK.Length
                     _command.Parameters.Add("@OpenNTEK_NUM", DbType.Int16).Value = aryData(i).OpenNTEK.NUM
                     _command.Parameters.Add("@OpenNTEK_KEI", DbType.String).Value = aryData(i).OpenNTEK.KEI
-                    _command.Parameters.Add("@OpenNTEK_Length", DbType.Double).Value = CDbl(aryData(i).OpenNTEK.Length)
+                    _command.Parameters.Add("@OpenNTEK_Length", DbType.Double).Value = aryData(i).OpenNTEK.Length
 
                     _command.CommandText = treeview_str
                     ' numResult is overwritten for each row, so after the loop it holds the
@@ -346,7 +346,7 @@ Partial Public Class Database
     ''' <summary>
     ''' strSelect is run exactly as passed and reads the whole table by default.
     ''' </summary>
-    Private Function LoadWallRecords(ByRef aryData() As FileFormat.WWKHAIxStructure, Optional ByVal strSelect As String = "Select * FROM WWKHAI") As Integer
+    Private Function LoadWwkHaiRecords(ByRef aryData() As FileFormat.WWKHAIxStructure, Optional ByVal strSelect As String = "Select * FROM WWKHAI") As Integer
         Dim rdData As SQLiteDataReader
         Dim numResult As Integer = 0
         '   配列の初期化
@@ -383,13 +383,13 @@ Partial Public Class Database
                         '   各レコードからデータを取得
                         Select Case rdData.GetName(i)
                             Case "GID"
-                                aryData(intDataNum).GroupId10 = CInt(rdData.Item("GID"))
+                                aryData(intDataNum).GroupId = CInt(rdData.Item("GID"))
                             Case "WallID"
                                 aryData(intDataNum).WallID = CInt(rdData.Item("WallID"))
                             Case "Fugo"
                                 aryData(intDataNum).Fugo = CStr(rdData.Item("Fugo"))
                             Case "SYU"
-                                aryData(intDataNum).Type4 = CStr(rdData.Item("SYU"))
+                                aryData(intDataNum).Type = CStr(rdData.Item("SYU"))
                             Case "KTYP"
                                 aryData(intDataNum).Category = CInt(rdData.Item("KTYP"))
                             Case "XLL"
@@ -401,9 +401,9 @@ Partial Public Class Database
                             Case "YIT"
                                 aryData(intDataNum).StartYMode = CStr(rdData.Item("YIT"))
                             Case "WWW"
-                                aryData(intDataNum).Width9 = CDbl(rdData.Item("WWW"))
+                                aryData(intDataNum).Width = CDbl(rdData.Item("WWW"))
                             Case "HHH"
-                                aryData(intDataNum).Height11 = CDbl(rdData.Item("HHH"))
+                                aryData(intDataNum).Height = CDbl(rdData.Item("HHH"))
                             Case "GUID"
                                 aryData(intDataNum).GUID = CStr(rdData.Item("GUID"))
                             Case "OpenTTEK_NUM"
@@ -454,8 +454,8 @@ Partial Public Class Database
     End Function
 
     ''' <summary>
-    ''' Column names here must match the INSERT in SaveWallRecords and the Case names in
-    ''' LoadWallRecords.
+    ''' Column names here must match the INSERT in SaveWwkHaiRecords and the Case names in
+    ''' LoadWwkHaiRecords.
     ''' </summary>
     Private Function CreateWwkHaiTable() As Boolean
         Dim treeview_str As String

@@ -31,7 +31,7 @@ Partial Public Class Database
             ' Arrays are 1-based and slot 0 is unused, so a bound below 1 means no records. The
             ' table is still created, but no changes or removals are logged and 0 is returned.
             If AutoAccess Then Open()
-            EnsureTable2()
+            EnsureGgghaiTable()
             If AutoAccess Then Close()
             Return RtnCode
         End If
@@ -71,15 +71,15 @@ Partial Public Class Database
                     GGhaiO(1) = Nothing
                 Else
                     ' WHERE
-                    Sql = "SELECT * FROM GGGHAI WHERE GID=" & CStr(wdata(x).GroupId6)
+                    Sql = "SELECT * FROM GGGHAI WHERE GID=" & wdata(x).GroupId
                     '   GID=@GID または
-                    Sql &= " OR (SNodeID=" & CStr(wdata(x).SNodeID)
+                    Sql &= " OR (SNodeID=" & wdata(x).SNodeID
                     '   (@SNodeID=SNodeID AND @ENodeID=ENodeID) または
-                    Sql &= " AND ENodeID=" & CStr(wdata(x).ENodeID) & ")"
+                    Sql &= " AND ENodeID=" & wdata(x).ENodeID & ")"
                     '   (@SNodeID=ENodeID AND @ENodeID=SNodeID)する。
-                    Sql &= " OR (SNodeID=" & CStr(wdata(x).ENodeID)
+                    Sql &= " OR (SNodeID=" & wdata(x).ENodeID
                     '   WHEREに該当するGGGHAIレコードがない場合はGGHAI()はNullにする
-                    Sql &= " And ENodeID=" & CStr(wdata(x).SNodeID) & ")"
+                    Sql &= " And ENodeID=" & wdata(x).SNodeID & ")"
                     RtnCode = ReadGGGHAI(GGhaiO, Sql)
                 End If
 
@@ -116,7 +116,7 @@ Partial Public Class Database
                             ' A stored beam counts as kept when its GID matches, or when its node
                             ' pair matches in either direction. As in the lookup query, a
                             ' reversed pair is treated as a match here.
-                            If JobData.GGhai(x).GroupId6 = wdata(j2).GroupId6 Or _
+                            If JobData.GGhai(x).GroupId = wdata(j2).GroupId Or _
                                ((JobData.GGhai(x).SNodeID = wdata(j2).SNodeID) And _
                                (JobData.GGhai(x).ENodeID = wdata(j2).ENodeID)) Or _
                                ((JobData.GGhai(x).SNodeID = wdata(j2).ENodeID) And _
@@ -148,7 +148,7 @@ Partial Public Class Database
         If AutoAccess Then Open()
 
         ' This runs before the insert so the table exists. It also runs on the empty-input path.
-        EnsureTable2()
+        EnsureGgghaiTable()
 
         ' The column list and the VALUES list must keep the same order and length, and each @name
         ' must match a Parameters.Add below. Adding a column means editing all three places.
@@ -379,10 +379,10 @@ Partial Public Class Database
 
                 ' One command is reused for every record, so its parameters are cleared first.
                 ' Without that, each record would add a second parameter with the same name.
-                _command.Parameters.Add("@GID", DbType.Int32).Value = wdata(i).GroupId6
+                _command.Parameters.Add("@GID", DbType.Int32).Value = wdata(i).GroupId
                 _command.Parameters.Add("@SNodeID", DbType.Int32).Value = wdata(i).SNodeID
                 _command.Parameters.Add("@ENodeID", DbType.Int32).Value = wdata(i).ENodeID
-                ' Column and field names differ here. Ho takes Correction, GID takes GroupId6, and
+                ' Column and field names differ here. Ho takes Correction, GID takes GroupId, and
                 ' OsaeS takes SideHold.
                 _command.Parameters.Add("@Ho", DbType.Int16).Value = wdata(i).Correction
                 _command.Parameters.Add("@Fugo", DbType.String).Value = wdata(i).Fugo

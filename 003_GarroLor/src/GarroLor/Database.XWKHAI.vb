@@ -9,7 +9,7 @@ Partial Public Class Database
     ''' 構造躯体(線情報)テーブル作成
     ''' </summary>
     ''' <returns></returns>
-    Private Function CreateFugoTable() As Boolean
+    Private Function CreateXwwHaiTable() As Boolean
 
         Dim xSQL As String
         Dim xRtn As Boolean
@@ -50,7 +50,7 @@ Partial Public Class Database
             ' The upgrade branch runs only when ExecuteNonQuery returns a negative value. Each
             ' AddColumn failure is swallowed, so a column that already exists does not stop the
             ' rest.
-            If CType(_command.ExecuteNonQuery(), Integer) < 0 Then
+            If _command.ExecuteNonQuery() < 0 Then
                 'テーブル作成失敗？
                 Dim xTName As String
                 xTName = "XWWHAI"
@@ -86,7 +86,7 @@ Partial Public Class Database
     ''' 構造躯体(point情報)テーブル作成
     ''' </summary>
     ''' <returns></returns>
-    Private Function CreatePointTable3() As Boolean
+    Private Function CreateXwwPointTable() As Boolean
 
         Dim xSQL As String
         Dim xRtn As Boolean
@@ -108,7 +108,7 @@ Partial Public Class Database
         '「XWWPOINT」テーブルが存在しない場合は作成する
         Try
             _command.CommandText = xSQL
-            If CType(_command.ExecuteNonQuery(), Integer) < 0 Then
+            If _command.ExecuteNonQuery() < 0 Then
                 'テーブル作成失敗？
                 ClearTable("XWWPOINT")
             End If
@@ -127,7 +127,7 @@ Partial Public Class Database
     ''' 開口情報をDBに書き込む
     ''' </summary>
     ''' <returns></returns>
-    Private Function SaveWalls(ByVal xKHAI() As FileFormat.XWKHAIxStructure) As Integer
+    Private Function SaveXwkHaiRecords(ByVal xKHAI() As FileFormat.XWKHAIxStructure) As Integer
 
         ' Returns 0 on success, 10000 when a row was not written or on a general error, or the
         ' SQLiteException ErrorCode.
@@ -141,7 +141,7 @@ Partial Public Class Database
             Open()
         End If
         'テーブルなければ作る
-        CreateWallTable()
+        CreateXwkHaiTable()
 
         If xKHAI Is Nothing Then
             If AutoAccess Then
@@ -214,27 +214,27 @@ Partial Public Class Database
                 ' the same names.
                 _command.Parameters.Clear()
                 With _command
-                    .Parameters.Add("@GID", System.Data.DbType.Int32).Value = xKHAI(i).GroupId12
+                    .Parameters.Add("@GID", System.Data.DbType.Int32).Value = xKHAI(i).GroupId
                     .Parameters.Add("@WallID", System.Data.DbType.Int32).Value = xKHAI(i).WallID
                     .Parameters.Add("@Fugo", System.Data.DbType.String).Value = xKHAI(i).Fugo
-                    .Parameters.Add("@SYU", System.Data.DbType.String).Value = xKHAI(i).Type5
+                    .Parameters.Add("@SYU", System.Data.DbType.String).Value = xKHAI(i).Type
                     .Parameters.Add("@KTYP", System.Data.DbType.Int16).Value = xKHAI(i).Category
-                    .Parameters.Add("@XLL", System.Data.DbType.Double).Value = CDbl(xKHAI(i).StartX)
-                    .Parameters.Add("@YLL", System.Data.DbType.Double).Value = CDbl(xKHAI(i).StartY)
+                    .Parameters.Add("@XLL", System.Data.DbType.Double).Value = xKHAI(i).StartX
+                    .Parameters.Add("@YLL", System.Data.DbType.Double).Value = xKHAI(i).StartY
                     .Parameters.Add("@XIT", System.Data.DbType.String).Value = xKHAI(i).StartXMode
                     .Parameters.Add("@YIT", System.Data.DbType.String).Value = xKHAI(i).StartYMode
-                    .Parameters.Add("@WWW", System.Data.DbType.Double).Value = CDbl(xKHAI(i).Width10)
-                    .Parameters.Add("@HHH", System.Data.DbType.Double).Value = CDbl(xKHAI(i).Height12)
+                    .Parameters.Add("@WWW", System.Data.DbType.Double).Value = xKHAI(i).Width
+                    .Parameters.Add("@HHH", System.Data.DbType.Double).Value = xKHAI(i).Height
                     .Parameters.Add("@GUID", System.Data.DbType.String).Value = xKHAI(i).GUID
                     .Parameters.Add("@OpenTTEK_NUM", System.Data.DbType.Int16).Value = xKHAI(i).OpenTTEK.NUM
                     .Parameters.Add("@OpenTTEK_KEI", System.Data.DbType.String).Value = xKHAI(i).OpenTTEK.KEI
-                    .Parameters.Add("@OpenTTEK_Length", System.Data.DbType.Double).Value = CDbl(xKHAI(i).OpenTTEK.Length)
+                    .Parameters.Add("@OpenTTEK_Length", System.Data.DbType.Double).Value = xKHAI(i).OpenTTEK.Length
                     .Parameters.Add("@OpenYTEK_NUM", System.Data.DbType.Int16).Value = xKHAI(i).OpenYTEK.NUM
                     .Parameters.Add("@OpenYTEK_KEI", System.Data.DbType.String).Value = xKHAI(i).OpenYTEK.KEI
-                    .Parameters.Add("@OpenYTEK_Length", System.Data.DbType.Double).Value = CDbl(xKHAI(i).OpenYTEK.Length)
+                    .Parameters.Add("@OpenYTEK_Length", System.Data.DbType.Double).Value = xKHAI(i).OpenYTEK.Length
                     .Parameters.Add("@OpenNTEK_NUM", System.Data.DbType.Int16).Value = xKHAI(i).OpenNTEK.NUM
                     .Parameters.Add("@OpenNTEK_KEI", System.Data.DbType.String).Value = xKHAI(i).OpenNTEK.KEI
-                    .Parameters.Add("@OpenNTEK_Length", System.Data.DbType.Double).Value = CDbl(xKHAI(i).OpenNTEK.Length)
+                    .Parameters.Add("@OpenNTEK_Length", System.Data.DbType.Double).Value = xKHAI(i).OpenNTEK.Length
 
                     .CommandText = xSQL
                     'SQL実行
@@ -281,7 +281,7 @@ Partial Public Class Database
     ''' <param name="xKHAI"></param>
     ''' <param name="xSQL"></param>
     ''' <returns></returns>
-    Private Function LoadWalls(ByRef xKHAI() As FileFormat.XWKHAIxStructure, Optional ByVal xSQL As String = "Select * FROM XWKHAI") As Integer
+    Private Function LoadXwkHaiRecords(ByRef xKHAI() As FileFormat.XWKHAIxStructure, Optional ByVal xSQL As String = "Select * FROM XWKHAI") As Integer
 
         Dim rd As SQLiteDataReader = Nothing
         Dim xErrCode As Integer
@@ -330,13 +330,13 @@ Partial Public Class Database
                         Dim xCol As String = rd.GetName(i)
                         Select Case xCol
                             Case "GID"
-                                xKHAI(xCnt).GroupId12 = CType(rd.Item("GID"), Integer)
+                                xKHAI(xCnt).GroupId = CType(rd.Item("GID"), Integer)
                             Case "WallID"
                                 xKHAI(xCnt).WallID = CType(rd.Item("WallID"), Integer)
                             Case "Fugo"
                                 xKHAI(xCnt).Fugo = CType(rd.Item("Fugo"), String)
                             Case "SYU"
-                                xKHAI(xCnt).Type5 = CType(rd.Item("SYU"), String)
+                                xKHAI(xCnt).Type = CType(rd.Item("SYU"), String)
                             Case "KTYP"
                                 xKHAI(xCnt).Category = CType(rd.Item("KTYP"), Integer)
                             Case "XLL"
@@ -348,9 +348,9 @@ Partial Public Class Database
                             Case "YIT"
                                 xKHAI(xCnt).StartYMode = CType(rd.Item("YIT"), String)
                             Case "WWW"
-                                xKHAI(xCnt).Width10 = CType(rd.Item("WWW"), Double)
+                                xKHAI(xCnt).Width = CType(rd.Item("WWW"), Double)
                             Case "HHH"
-                                xKHAI(xCnt).Height12 = CType(rd.Item("HHH"), Double)
+                                xKHAI(xCnt).Height = CType(rd.Item("HHH"), Double)
                             Case "GUID"
                                 xKHAI(xCnt).GUID = CType(rd.Item("GUID"), String)
                             Case "OpenTTEK_NUM"
@@ -402,7 +402,7 @@ Partial Public Class Database
         End Try
 
         '戻り値の設定
-        LoadWalls = xErrCode
+        LoadXwkHaiRecords = xErrCode
 
     End Function
 
@@ -410,15 +410,15 @@ Partial Public Class Database
     ''' 開口情報テーブル作成
     ''' </summary>
     ''' <returns></returns>
-    Private Function CreateWallTable() As Boolean
+    Private Function CreateXwkHaiTable() As Boolean
 
         Dim xSQL As String
         Dim xRtn As Boolean
 
         'コマンドを設定する文字列を作成
         xRtn = True
-        ' These column names must match the INSERT in SaveWalls and the Select Case names in
-        ' LoadWalls.
+        ' These column names must match the INSERT in SaveXwkHaiRecords and the Select Case names in
+        ' LoadXwkHaiRecords.
         xSQL = "CREATE TABLE  IF NOT EXISTS XWKHAI( "
         xSQL = xSQL & "GID INTEGER(8) Primary Key,"
         xSQL = xSQL & "WallID INTEGER(8) ,"
@@ -445,7 +445,7 @@ Partial Public Class Database
         '「XWKHAI」テーブルが存在しない場合は作成する
         Try
             _command.CommandText = xSQL
-            If CType(_command.ExecuteNonQuery(), Integer) < 0 Then
+            If _command.ExecuteNonQuery() < 0 Then
                 'テーブル作成失敗？
                 ClearTable("XWKHAI")
             End If

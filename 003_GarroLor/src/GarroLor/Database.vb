@@ -248,10 +248,8 @@ Partial Public Class Database
 #Region "VACUUM"
     ''' <summary>データベースを最適化する</summary>
     Public Function VACUUM() As Integer
-        Dim tmpQuerySQL As String
         Dim result As Integer = 0
-        tmpQuerySQL = "VACUUM"
-        _command.CommandText = tmpQuerySQL
+        _command.CommandText = "VACUUM"
         Try
             _command.Transaction.Commit()
             _command.Transaction = Nothing
@@ -548,10 +546,8 @@ Partial Public Class Database
     ''' </summary>
     Private Function ExecuteReader(ByVal tmpQuerySQL As String) As SQLiteDataReader
         Try
-            Dim rr2 As SQLiteDataReader
             _command.CommandText = tmpQuerySQL
-            rr2 = _command.ExecuteReader()
-            ExecuteReader = rr2
+            ExecuteReader = _command.ExecuteReader()
         Catch ex As Exception
             ExecuteReader = Nothing
         End Try

@@ -212,11 +212,11 @@ Public Class Detail3D
                         ' below must already have an entry in PolyNodes.
                         ReDim Poly3D.NodeGrid(JobData.Nspx + 2, JobData.Nspy + 2, JobData.Nspz + 1)
 
-                        For wi As Integer = 1 To UBound(JobData.WallHais, 1)
-                            Dim wx As Integer = Poly3D.PolyNodes(JobData.WallHais(wi).NodeID).X
-                            Dim wy As Integer = Poly3D.PolyNodes(JobData.WallHais(wi).NodeID).Y
-                            Dim wz As Integer = Poly3D.PolyNodes(JobData.WallHais(wi).NodeID).Z
-                            Poly3D.NodeGrid(wx, wy, wz) = New Poly3D.NodeHaiRef With {.NodeID = JobData.WallHais(wi).NodeID, .HaiIndex = wi, .HaiFile = "NNNHAI", .HaiRec = JobData.WallHais(wi).GID, .Fugo = JobData.WallHais(wi).Fugo, .Xpos = Poly3D.PolyNodes(JobData.WallHais(wi).NodeID).Node.PosiX, .Ypos = Poly3D.PolyNodes(JobData.WallHais(wi).NodeID).Node.PosiY, .Zpos = Poly3D.PolyNodes(JobData.WallHais(wi).NodeID).Node.PosiZ, .NeighborX = 0, .NeighborY = 0, .NeighborZ = 0}
+                        For wi As Integer = 1 To UBound(JobData.NNhai, 1)
+                            Dim wx As Integer = Poly3D.PolyNodes(JobData.NNhai(wi).NodeID).X
+                            Dim wy As Integer = Poly3D.PolyNodes(JobData.NNhai(wi).NodeID).Y
+                            Dim wz As Integer = Poly3D.PolyNodes(JobData.NNhai(wi).NodeID).Z
+                            Poly3D.NodeGrid(wx, wy, wz) = New Poly3D.NodeHaiRef With {.NodeID = JobData.NNhai(wi).NodeID, .HaiIndex = wi, .HaiFile = "NNNHAI", .HaiRec = JobData.NNhai(wi).GID, .Fugo = JobData.NNhai(wi).Fugo, .Xpos = Poly3D.PolyNodes(JobData.NNhai(wi).NodeID).Node.PosiX, .Ypos = Poly3D.PolyNodes(JobData.NNhai(wi).NodeID).Node.PosiY, .Zpos = Poly3D.PolyNodes(JobData.NNhai(wi).NodeID).Node.PosiZ, .NeighborX = 0, .NeighborY = 0, .NeighborZ = 0}
                         Next wi
 
                         For fi As Integer = 1 To UBound(JobData.FChai, 1)
@@ -236,14 +236,14 @@ Public Class Detail3D
                             ' A column that moves in plan registers both ends, each pointing to
                             ' the other through the Neighbor fields.
                             If baseX <> topX Or baseY <> topY Then
-                                Poly3D.NodeGrid(baseX, baseY, baseZ) = New Poly3D.NodeHaiRef With {.NodeID = JobData.CChai(ci).BNodeID, .HaiIndex = ci, .HaiFile = "CCCHAI", .HaiRec = JobData.CChai(ci).GroupId3, .Fugo = JobData.CChai(ci).Fugo, .Xpos = Poly3D.PolyNodes(JobData.CChai(ci).BNodeID).Node.PosiX, .Ypos = Poly3D.PolyNodes(JobData.CChai(ci).BNodeID).Node.PosiY, .Zpos = Poly3D.PolyNodes(JobData.CChai(ci).BNodeID).Node.PosiZ, .NeighborX = topX, .NeighborY = topY, .NeighborZ = topZ}
+                                Poly3D.NodeGrid(baseX, baseY, baseZ) = New Poly3D.NodeHaiRef With {.NodeID = JobData.CChai(ci).BNodeID, .HaiIndex = ci, .HaiFile = "CCCHAI", .HaiRec = JobData.CChai(ci).GroupId, .Fugo = JobData.CChai(ci).Fugo, .Xpos = Poly3D.PolyNodes(JobData.CChai(ci).BNodeID).Node.PosiX, .Ypos = Poly3D.PolyNodes(JobData.CChai(ci).BNodeID).Node.PosiY, .Zpos = Poly3D.PolyNodes(JobData.CChai(ci).BNodeID).Node.PosiZ, .NeighborX = topX, .NeighborY = topY, .NeighborZ = topZ}
                                 ' When both ends lie on one floor, the top is placed one floor up,
                                 ' capped at Nspz+1. With baseZ = topZ = 3 and Nspz = 6, the top
                                 ' goes to cell Z 4.
                                 If baseZ = topZ AndAlso topZ < JobData.Nspz + 1 Then
                                     topZ += 1
                                 End If
-                                Poly3D.NodeGrid(topX, topY, topZ) = New Poly3D.NodeHaiRef With {.NodeID = JobData.CChai(ci).TNodeID, .HaiIndex = ci, .HaiFile = "CCCHAI", .HaiRec = JobData.CChai(ci).GroupId3, .Fugo = JobData.CChai(ci).Fugo, .Xpos = Poly3D.PolyNodes(JobData.CChai(ci).TNodeID).Node.PosiX, .Ypos = Poly3D.PolyNodes(JobData.CChai(ci).TNodeID).Node.PosiY, .Zpos = Poly3D.PolyNodes(JobData.CChai(ci).TNodeID).Node.PosiZ, .NeighborX = baseX, .NeighborY = baseY, .NeighborZ = baseZ}
+                                Poly3D.NodeGrid(topX, topY, topZ) = New Poly3D.NodeHaiRef With {.NodeID = JobData.CChai(ci).TNodeID, .HaiIndex = ci, .HaiFile = "CCCHAI", .HaiRec = JobData.CChai(ci).GroupId, .Fugo = JobData.CChai(ci).Fugo, .Xpos = Poly3D.PolyNodes(JobData.CChai(ci).TNodeID).Node.PosiX, .Ypos = Poly3D.PolyNodes(JobData.CChai(ci).TNodeID).Node.PosiY, .Zpos = Poly3D.PolyNodes(JobData.CChai(ci).TNodeID).Node.PosiZ, .NeighborX = baseX, .NeighborY = baseY, .NeighborZ = baseZ}
                             Else
                                 If baseZ = topZ AndAlso topZ < JobData.Nspz + 1 Then
                                     topZ += 1
@@ -255,7 +255,7 @@ Public Class Detail3D
                                 ' wall or FChai record already there is kept.
                                 For colZ As Integer = baseZ To topZ
                                     If colZ <> baseZ OrElse Poly3D.NodeGrid(colX, colY, colZ) Is Nothing Then
-                                        Poly3D.NodeGrid(colX, colY, colZ) = New Poly3D.NodeHaiRef With {.NodeID = JobData.CChai(ci).BNodeID, .HaiIndex = ci, .HaiFile = "CCCHAI", .HaiRec = JobData.CChai(ci).GroupId3, .Fugo = JobData.CChai(ci).Fugo, .Xpos = Poly3D.PolyNodes(JobData.CChai(ci).BNodeID).Node.PosiX, .Ypos = Poly3D.PolyNodes(JobData.CChai(ci).BNodeID).Node.PosiY, .Zpos = Poly3D.PolyNodes(JobData.CChai(ci).BNodeID).Node.PosiZ, .NeighborX = 0, .NeighborY = 0, .NeighborZ = 0}
+                                        Poly3D.NodeGrid(colX, colY, colZ) = New Poly3D.NodeHaiRef With {.NodeID = JobData.CChai(ci).BNodeID, .HaiIndex = ci, .HaiFile = "CCCHAI", .HaiRec = JobData.CChai(ci).GroupId, .Fugo = JobData.CChai(ci).Fugo, .Xpos = Poly3D.PolyNodes(JobData.CChai(ci).BNodeID).Node.PosiX, .Ypos = Poly3D.PolyNodes(JobData.CChai(ci).BNodeID).Node.PosiY, .Zpos = Poly3D.PolyNodes(JobData.CChai(ci).BNodeID).Node.PosiZ, .NeighborX = 0, .NeighborY = 0, .NeighborZ = 0}
                                     End If
                                 Next colZ
                             End If
@@ -300,7 +300,7 @@ Public Class Detail3D
                                             Poly3D.GirderGrid(gridX, gridY, gridZ, direction).NodeID = gridNode.Node.ID
                                             Poly3D.GirderGrid(gridX, gridY, gridZ, direction).HaiIndex = gi
                                             Poly3D.GirderGrid(gridX, gridY, gridZ, direction).HaiFile = "GGGHAI"
-                                            Poly3D.GirderGrid(gridX, gridY, gridZ, direction).HaiRec = JobData.GGhai(gi).GroupId6
+                                            Poly3D.GirderGrid(gridX, gridY, gridZ, direction).HaiRec = JobData.GGhai(gi).GroupId
                                             Poly3D.GirderGrid(gridX, gridY, gridZ, direction).Fugo = JobData.GGhai(gi).Fugo
                                             Poly3D.GirderGrid(gridX, gridY, gridZ, direction).Xpos = gridNode.Node.PosiX
                                             Poly3D.GirderGrid(gridX, gridY, gridZ, direction).Ypos = gridNode.Node.PosiY
@@ -327,7 +327,7 @@ Public Class Detail3D
                                             Poly3D.GirderGrid(gridX, gridY, gridZ, direction).NodeID = gridNode.Node.ID
                                             Poly3D.GirderGrid(gridX, gridY, gridZ, direction).HaiIndex = gi
                                             Poly3D.GirderGrid(gridX, gridY, gridZ, direction).HaiFile = "GGGHAI"
-                                            Poly3D.GirderGrid(gridX, gridY, gridZ, direction).HaiRec = JobData.GGhai(gi).GroupId6
+                                            Poly3D.GirderGrid(gridX, gridY, gridZ, direction).HaiRec = JobData.GGhai(gi).GroupId
                                             Poly3D.GirderGrid(gridX, gridY, gridZ, direction).Fugo = JobData.GGhai(gi).Fugo
                                             Poly3D.GirderGrid(gridX, gridY, gridZ, direction).Xpos = gridNode.Node.PosiX
                                             Poly3D.GirderGrid(gridX, gridY, gridZ, direction).Ypos = gridNode.Node.PosiY
@@ -879,7 +879,7 @@ Public Class Detail3D
             For floor = 0 To JobData.Nspz + 1
                 For kind = 0 To 1
                     For side As Integer = 0 To 1
-                        ConcreteFcGrid(mt, floor, kind, side) = New ConcreteFcEntry With {.ConcType = "", .ConcFc = 24}
+                        ConcreteFcGrid(mt, floor, kind, side) = New ConcreteFcEntry With {.ConcType = "", .ConcFc = DefaultFc}
                     Next side
                 Next kind
             Next floor
@@ -1061,9 +1061,9 @@ Public Class Detail3D
                 For kind = 0 To 2
                     For dir As Integer = 0 To 1
                         For size As Integer = 1 To 12
-                            RebarDetailGrid(mt, floor, kind, dir, size) = New RebarDetailEntry With {.RebarGrade = "SD295"}
+                            RebarDetailGrid(mt, floor, kind, dir, size) = New RebarDetailEntry With {.RebarGrade = DefaultRebarGrade}
                             RebarDetailByFloor(mt, floor) = New RebarDetailEntry With {.RebarGrade = "L"}
-                            ReBarMateGrid(mt, floor, kind, dir, size) = New REMateMateStructure With {.ReBarMate = "SD295"}
+                            ReBarMateGrid(mt, floor, kind, dir, size) = New REMateMateStructure With {.ReBarMate = DefaultRebarGrade}
                             If mt = 17 Then
                                 RebarDetailGrid(mt, floor, kind, dir, size).BarDiameters(0) = 40
                                 RebarDetailGrid(mt, floor, kind, dir, size).BarDiameters(1) = 40
@@ -1463,7 +1463,7 @@ NextBarSize:
     Private Shared Sub GetConcreteFc(floor As Integer, buzai As String, kind As Integer, direction As Integer, lenIndex As Integer, ByRef concType As String, ByRef concFc As Double)
 
         concType = ""
-        concFc = 24
+        concFc = DefaultFc
         Dim typeIndex As Integer
         Dim floorIndex As Integer
         Select Case buzai
@@ -1529,8 +1529,8 @@ NextBarSize:
         Dim sizeIndex As Integer
         Dim isStud As Boolean = False
         concType = ""
-        concFc = 24
-        barMate = "SD295"
+        concFc = DefaultFc
+        barMate = DefaultRebarGrade
         l1 = 40
         l2 = 35
         l3b = 25
@@ -2011,7 +2011,7 @@ StoreDetail:
 
         Dim sizeIndex As Integer
         Dim isStud As Boolean = False
-        barMate = "SD295"
+        barMate = DefaultRebarGrade
         Dim typeIndex As Integer
         Dim floorIndex As Integer
         Dim prefix As String
@@ -2255,7 +2255,7 @@ StoreDetail:
         For o As Integer = 1 To UBound(PlateTexts, 1)
             If PlateTexts(o).Designation = kei Then
                 r1 = PlateTexts(o).R1
-                width = PlateTexts(o).Width8
+                width = PlateTexts(o).Width
                 c = PlateTexts(o).C
                 thickness = PlateTexts(o).Thickness
                 If teichakuType = 0 Then

@@ -276,36 +276,36 @@ Partial Public Class DetailColumn
             ' skips the hoops at that end.
             Call FindExtremeConnection(column, Pnt, zpmax, zpmin, TopConnect, BottomConnect)
 
-            Dim xpmax As Double = Double.MinValue
-            Dim xpmin As Double = Double.MaxValue
+            Dim solidMaxZ As Double = Double.MinValue
+            Dim solidMinZ As Double = Double.MaxValue
 
             Dim j16 As Integer
 
             For j16 = 1 To SolidNum
                 ' Axis-type solids add only the z of their two end points.
                 If column.Solids(j16).PointNum = -1 Then
-                    If xpmax < column.Solids(j16).Points(1).z Then
-                        xpmax = column.Solids(j16).Points(1).z
+                    If solidMaxZ < column.Solids(j16).Points(1).z Then
+                        solidMaxZ = column.Solids(j16).Points(1).z
                     End If
-                    If xpmin > column.Solids(j16).Points(1).z Then
-                        xpmin = column.Solids(j16).Points(1).z
+                    If solidMinZ > column.Solids(j16).Points(1).z Then
+                        solidMinZ = column.Solids(j16).Points(1).z
                     End If
-                    If xpmax < column.Solids(j16).Points(2).z Then
-                        xpmax = column.Solids(j16).Points(2).z
+                    If solidMaxZ < column.Solids(j16).Points(2).z Then
+                        solidMaxZ = column.Solids(j16).Points(2).z
                     End If
-                    If xpmin > column.Solids(j16).Points(2).z Then
-                        xpmin = column.Solids(j16).Points(2).z
+                    If solidMinZ > column.Solids(j16).Points(2).z Then
+                        solidMinZ = column.Solids(j16).Points(2).z
                     End If
                 Else
                     Dim De As Integer
                     ' Solids other than the axis type are read as eight points each, so each must
                     ' hold at least eight points.
                     For De = 1 To 8
-                        If xpmax < column.Solids(j16).Points(De).z Then
-                            xpmax = column.Solids(j16).Points(De).z
+                        If solidMaxZ < column.Solids(j16).Points(De).z Then
+                            solidMaxZ = column.Solids(j16).Points(De).z
                         End If
-                        If xpmin > column.Solids(j16).Points(De).z Then
-                            xpmin = column.Solids(j16).Points(De).z
+                        If solidMinZ > column.Solids(j16).Points(De).z Then
+                            solidMinZ = column.Solids(j16).Points(De).z
                         End If
                     Next De
                 End If
@@ -370,7 +370,7 @@ Partial Public Class DetailColumn
                         ' bzpos stays 0 unless the footing record is found.
                         Dim Det As Integer = SetDataClass.SearchFFFhaiIndex(JobData.PolygonArray(bCrn).GUID)
                         If Det > 0 Then
-                            FileFormat.FrameFormHatch = SetDataClass.SetFFFhai(JobData.FootingHais(Det))
+                            FileFormat.FrameFormHatch = SetDataClass.SetFFFhai(JobData.FFhai(Det))
                             Det = SetDataClass.SetFFFstaData(JobData.PolygonArray(bCrn).FgoName)
                             bzpos = FindConnectedPolygon(2052, column, 2, "")
                         End If
@@ -391,8 +391,8 @@ Partial Public Class DetailColumn
                                            bzpos,
                                            bCrn,
                                            0,
-                                           xpmin,
-                                           xpmax,
+                                           solidMinZ,
+                                           solidMaxZ,
                                            Hi,
                                            SinSz,
                                            _detailStructure.Shukins(j7).Kei,
@@ -446,14 +446,14 @@ Partial Public Class DetailColumn
                     TblDetCrnSide(Cnt).HNum = CountSegments(Math.Abs(TblDetCrnSide(Cnt).Points(1).z - TblDetCrnSide(Cnt).Points(3).z), CInt(BPit)) - 1
                 Else
                     Dim TblPolygon(4) As Detail3D.Polygon3DStructure_Dbl
-                    Dim Cn8 As Integer
+                    Dim shukinIndex As Integer
 
-                    For Cn8 = 1 To _detailStructure.ShukinN
+                    For shukinIndex = 1 To _detailStructure.ShukinN
                         ' Only bars whose MainOrgDataBui is other than -1 and whose MainPointNot
                         ' is a multiple of 100 (0, 100, 200, ...) shape the rectangular bottom
                         ' hoop.
-                        If _detailStructure.Shukins(Cn8).MainOrgDataBui <> -1 And _detailStructure.Shukins(Cn8).MainPointNot Mod 100 = 0 Then
-                            Kei = RemoveSpaces(_detailStructure.Shukins(Cn8).Kei)
+                        If _detailStructure.Shukins(shukinIndex).MainOrgDataBui <> -1 And _detailStructure.Shukins(shukinIndex).MainPointNot Mod 100 = 0 Then
+                            Kei = RemoveSpaces(_detailStructure.Shukins(shukinIndex).Kei)
                             ' w and Vz are the signed distances of the bar start from two planes
                             ' through the column start point, with normals XVec and YVec. Their
                             ' signs pick the quadrant: 1 for (-,-), 2 for (+,-), 3 for (+,+) and 4
@@ -464,9 +464,9 @@ Partial Public Class DetailColumn
                                                          _detailStructure.XVec.Y,
                                                          _detailStructure.XVec.Z,
                                                          Vx,
-                                                         _detailStructure.Shukins(Cn8).MainPoints(1).x,
-                                                         _detailStructure.Shukins(Cn8).MainPoints(1).y,
-                                                         _detailStructure.Shukins(Cn8).MainPoints(1).z)
+                                                         _detailStructure.Shukins(shukinIndex).MainPoints(1).x,
+                                                         _detailStructure.Shukins(shukinIndex).MainPoints(1).y,
+                                                         _detailStructure.Shukins(shukinIndex).MainPoints(1).z)
 
                             Uz = -(_detailStructure.YVec.X * SinSx + _detailStructure.YVec.Y * SinSy + _detailStructure.YVec.Z * SinSz)
 
@@ -474,9 +474,9 @@ Partial Public Class DetailColumn
                                                           _detailStructure.YVec.Y,
                                                           _detailStructure.YVec.Z,
                                                           Uz,
-                                                          _detailStructure.Shukins(Cn8).MainPoints(1).x,
-                                                          _detailStructure.Shukins(Cn8).MainPoints(1).y,
-                                                          _detailStructure.Shukins(Cn8).MainPoints(1).z)
+                                                          _detailStructure.Shukins(shukinIndex).MainPoints(1).x,
+                                                          _detailStructure.Shukins(shukinIndex).MainPoints(1).y,
+                                                          _detailStructure.Shukins(shukinIndex).MainPoints(1).z)
 
                             Cnt8 = 0
 
@@ -529,11 +529,11 @@ Partial Public Class DetailColumn
 
                             ' The start point moves by w along XVec and then by Vz along YVec. The
                             ' end point gets the same two moves below.
-                            Call CoordTool.CalcMove3D(_detailStructure.Shukins(Cn8).MainPoints(1).x, _detailStructure.Shukins(Cn8).MainPoints(1).y, _detailStructure.Shukins(Cn8).MainPoints(1).z, 0, 0, 0, _detailStructure.XVec.X, _detailStructure.XVec.Y, _detailStructure.XVec.Z, w, MovX, MovY, MovZ)
+                            Call CoordTool.CalcMove3D(_detailStructure.Shukins(shukinIndex).MainPoints(1).x, _detailStructure.Shukins(shukinIndex).MainPoints(1).y, _detailStructure.Shukins(shukinIndex).MainPoints(1).z, 0, 0, 0, _detailStructure.XVec.X, _detailStructure.XVec.Y, _detailStructure.XVec.Z, w, MovX, MovY, MovZ)
 
                             Call CoordTool.CalcMove3D(MovX, MovY, MovZ, 0, 0, 0, _detailStructure.YVec.X, _detailStructure.YVec.Y, _detailStructure.YVec.Z, Vz, StaX, StaY, StaZ)
 
-                            Call CoordTool.CalcMove3D(_detailStructure.Shukins(Cn8).MainPoints(2).x, _detailStructure.Shukins(Cn8).MainPoints(2).y, _detailStructure.Shukins(Cn8).MainPoints(2).z, 0, 0, 0, _detailStructure.XVec.X, _detailStructure.XVec.Y, _detailStructure.XVec.Z, w, MovX, MovY, MovZ)
+                            Call CoordTool.CalcMove3D(_detailStructure.Shukins(shukinIndex).MainPoints(2).x, _detailStructure.Shukins(shukinIndex).MainPoints(2).y, _detailStructure.Shukins(shukinIndex).MainPoints(2).z, 0, 0, 0, _detailStructure.XVec.X, _detailStructure.XVec.Y, _detailStructure.XVec.Z, w, MovX, MovY, MovZ)
 
                             Call CoordTool.CalcMove3D(MovX, MovY, MovZ, 0, 0, 0, _detailStructure.YVec.X, _detailStructure.YVec.Y, _detailStructure.YVec.Z, Vz, EndX, EndY, EndZ)
 
@@ -541,7 +541,7 @@ Partial Public Class DetailColumn
                             ' at the column start height.
                             Call CoordTool.CalcCrossLinePlane(StaX, StaY, StaZ, EndX, EndY, EndZ, 0, 0, 1, -SinSz, TblPolygon(Cnt8).X, TblPolygon(Cnt8).Y, TblPolygon(Cnt8).Z)
                         End If
-                    Next Cn8
+                    Next shukinIndex
 
                     ' Unless all four quadrants are found, no rectangular bottom hoop is produced.
                     If CInt(TblPolygon(0).X) = 15 Then
@@ -643,26 +643,26 @@ Partial Public Class DetailColumn
                     ' Second index 0 holds the lower end of the offset segment, and index 1 holds
                     ' its cut with the top plane. TblPolygon(0, 0).X is the quadrant mask.
                     Dim TblPolygon(4, 1) As Detail3D.Polygon3DStructure_Dbl
-                    Dim Cn8 As Integer
+                    Dim shukinIndex As Integer
 
-                    For Cn8 = 1 To _detailStructure.ShukinN
-                        Kei = RemoveSpaces(_detailStructure.Shukins(Cn8).Kei)
+                    For shukinIndex = 1 To _detailStructure.ShukinN
+                        Kei = RemoveSpaces(_detailStructure.Shukins(shukinIndex).Kei)
 
                         ' The top hoop takes bars whose MainOrgDataBui is other than 1, with the
                         ' same multiple-of-100 test on MainPointNot.
-                        If _detailStructure.Shukins(Cn8).MainOrgDataBui <> 1 And _detailStructure.Shukins(Cn8).MainPointNot Mod 100 = 0 Then
+                        If _detailStructure.Shukins(shukinIndex).MainOrgDataBui <> 1 And _detailStructure.Shukins(shukinIndex).MainPointNot Mod 100 = 0 Then
                             ' Every consecutive pair of main points is tried. A later pair in the
                             ' same quadrant overwrites the corner, so the last segment found wins.
-                            For j7 = 1 To _detailStructure.Shukins(Cn8).MainPointNum - 1
+                            For j7 = 1 To _detailStructure.Shukins(shukinIndex).MainPointNum - 1
                                 Vx = -(_detailStructure.XVec.X * SinSx + _detailStructure.XVec.Y * SinSy + _detailStructure.XVec.Z * SinSz)
 
                                 w = CoordTool.PlanePointDist(_detailStructure.XVec.X,
                                                              _detailStructure.XVec.Y,
                                                              _detailStructure.XVec.Z,
                                                              Vx,
-                                                             _detailStructure.Shukins(Cn8).MainPoints(j7).x,
-                                                             _detailStructure.Shukins(Cn8).MainPoints(j7).y,
-                                                             _detailStructure.Shukins(Cn8).MainPoints(j7).z)
+                                                             _detailStructure.Shukins(shukinIndex).MainPoints(j7).x,
+                                                             _detailStructure.Shukins(shukinIndex).MainPoints(j7).y,
+                                                             _detailStructure.Shukins(shukinIndex).MainPoints(j7).z)
 
                                 Uz = -(_detailStructure.YVec.X * SinSx + _detailStructure.YVec.Y * SinSy + _detailStructure.YVec.Z * SinSz)
 
@@ -670,9 +670,9 @@ Partial Public Class DetailColumn
                                                               _detailStructure.YVec.Y,
                                                               _detailStructure.YVec.Z,
                                                               Uz,
-                                                              _detailStructure.Shukins(Cn8).MainPoints(j7).x,
-                                                              _detailStructure.Shukins(Cn8).MainPoints(j7).y,
-                                                              _detailStructure.Shukins(Cn8).MainPoints(j7).z)
+                                                              _detailStructure.Shukins(shukinIndex).MainPoints(j7).x,
+                                                              _detailStructure.Shukins(shukinIndex).MainPoints(j7).y,
+                                                              _detailStructure.Shukins(shukinIndex).MainPoints(j7).z)
 
                                 Cnt8 = 0
 
@@ -717,17 +717,17 @@ Partial Public Class DetailColumn
                                         TblPolygon(0, 0).X = CInt(TblPolygon(0, 0).X) Or 8
                                 End Select
 
-                                Dim uiu As Integer
+                                Dim orgBui As Integer
 
-                                uiu = _detailStructure.Shukins(Cn8).MainOrgDataBui
+                                orgBui = _detailStructure.Shukins(shukinIndex).MainOrgDataBui
 
                                 ' For MainOrgDataBui -1 the segment runs from point j7 to point
                                 ' j7+1; otherwise the two ends are taken in reverse order. Either
                                 ' way both ends get the same w and Vz offset.
-                                If uiu = -1 Then
-                                    Call CoordTool.CalcMove3D(_detailStructure.Shukins(Cn8).MainPoints(j7).x,
-                                                              _detailStructure.Shukins(Cn8).MainPoints(j7).y,
-                                                              _detailStructure.Shukins(Cn8).MainPoints(j7).z,
+                                If orgBui = -1 Then
+                                    Call CoordTool.CalcMove3D(_detailStructure.Shukins(shukinIndex).MainPoints(j7).x,
+                                                              _detailStructure.Shukins(shukinIndex).MainPoints(j7).y,
+                                                              _detailStructure.Shukins(shukinIndex).MainPoints(j7).z,
                                                               0, 0, 0,
                                                               _detailStructure.XVec.X,
                                                               _detailStructure.XVec.Y,
@@ -743,9 +743,9 @@ Partial Public Class DetailColumn
                                                               _detailStructure.YVec.Z,
                                                               Vz, StaX, StaY, StaZ)
 
-                                    Call CoordTool.CalcMove3D(_detailStructure.Shukins(Cn8).MainPoints(j7 + 1).x,
-                                                              _detailStructure.Shukins(Cn8).MainPoints(j7 + 1).y,
-                                                              _detailStructure.Shukins(Cn8).MainPoints(j7 + 1).z,
+                                    Call CoordTool.CalcMove3D(_detailStructure.Shukins(shukinIndex).MainPoints(j7 + 1).x,
+                                                              _detailStructure.Shukins(shukinIndex).MainPoints(j7 + 1).y,
+                                                              _detailStructure.Shukins(shukinIndex).MainPoints(j7 + 1).z,
                                                               0, 0, 0,
                                                               _detailStructure.XVec.X,
                                                               _detailStructure.XVec.Y,
@@ -761,9 +761,9 @@ Partial Public Class DetailColumn
                                                               _detailStructure.YVec.Z,
                                                               Vz, NxtX, NxtY, NxtZ)
                                 Else
-                                    Call CoordTool.CalcMove3D(_detailStructure.Shukins(Cn8).MainPoints(j7 + 1).x,
-                                                              _detailStructure.Shukins(Cn8).MainPoints(j7 + 1).y,
-                                                              _detailStructure.Shukins(Cn8).MainPoints(j7 + 1).z,
+                                    Call CoordTool.CalcMove3D(_detailStructure.Shukins(shukinIndex).MainPoints(j7 + 1).x,
+                                                              _detailStructure.Shukins(shukinIndex).MainPoints(j7 + 1).y,
+                                                              _detailStructure.Shukins(shukinIndex).MainPoints(j7 + 1).z,
                                                               0, 0, 0,
                                                               _detailStructure.XVec.X,
                                                               _detailStructure.XVec.Y,
@@ -779,9 +779,9 @@ Partial Public Class DetailColumn
                                                               _detailStructure.YVec.Z,
                                                               Vz, StaX, StaY, StaZ)
 
-                                    Call CoordTool.CalcMove3D(_detailStructure.Shukins(Cn8).MainPoints(j7).x,
-                                                              _detailStructure.Shukins(Cn8).MainPoints(j7).y,
-                                                              _detailStructure.Shukins(Cn8).MainPoints(j7).z,
+                                    Call CoordTool.CalcMove3D(_detailStructure.Shukins(shukinIndex).MainPoints(j7).x,
+                                                              _detailStructure.Shukins(shukinIndex).MainPoints(j7).y,
+                                                              _detailStructure.Shukins(shukinIndex).MainPoints(j7).z,
                                                               0, 0, 0,
                                                               _detailStructure.XVec.X,
                                                               _detailStructure.XVec.Y,
@@ -816,7 +816,7 @@ Partial Public Class DetailColumn
                                 TblPolygon(Cnt8, 1).Z = EndZ
                             Next j7
                         End If
-                    Next Cn8
+                    Next shukinIndex
 
                     If CInt(TblPolygon(0, 0).X) = 15 Then
                         Cnt = Cnt + 1

@@ -670,15 +670,15 @@ Partial Public Class DetailGirder
 			ReDim DetailTemplate.Danm(3)
 
 			DetailTemplate.Danm(1) = New Detail3DArrayxStructure.Detail3DArrayxDanm
-			DetailTemplate.Danm(1).Width3 = GirderGroupSettings.LeftBottomWidth
+			DetailTemplate.Danm(1).Width = GirderGroupSettings.LeftBottomWidth
 			DetailTemplate.Danm(1).Depth = GirderGroupSettings.LeftDeckDepth
 
 			DetailTemplate.Danm(2) = New Detail3DArrayxStructure.Detail3DArrayxDanm
-			DetailTemplate.Danm(2).Width3 = GirderGroupSettings.CenterBottomWidth
+			DetailTemplate.Danm(2).Width = GirderGroupSettings.CenterBottomWidth
 			DetailTemplate.Danm(2).Depth = GirderGroupSettings.CenterDeckDepth
 
 			DetailTemplate.Danm(3) = New Detail3DArrayxStructure.Detail3DArrayxDanm
-			DetailTemplate.Danm(3).Width3 = GirderGroupSettings.RightBottomWidth
+			DetailTemplate.Danm(3).Width = GirderGroupSettings.RightBottomWidth
 			DetailTemplate.Danm(3).Depth = GirderGroupSettings.RightDeckDepth
 
 
@@ -741,17 +741,17 @@ Partial Public Class DetailGirder
 							' With several solids (j not 1), a match on the end node builds only
 							' solid 3 and a match on the start node builds only solid 2. A single
 							' solid is built on either match. In VB, And binds tighter than Or.
-							If Detail3D.ProgressCountA = YB_ENX And Detail3D.ProgressCountB = YB_ENY And Detail3D.ProgressCountC = TMP_Z AndAlso (CBool(j = 1) = False And JCnt = 3 Or CBool(j = 1) = True) Then
+							If Detail3D.ProgressCountA = YB_ENX And Detail3D.ProgressCountB = YB_ENY And Detail3D.ProgressCountC = TMP_Z AndAlso ((j = 1) = False And JCnt = 3 Or (j = 1) = True) Then
 								Err = True
 							End If
-							If Detail3D.ProgressCountA = YB_STX And Detail3D.ProgressCountB = YB_STY And Detail3D.ProgressCountC = TMP_Z AndAlso (CBool(j = 1) = False And JCnt = 2 Or CBool(j = 1) = True) Then
+							If Detail3D.ProgressCountA = YB_STX And Detail3D.ProgressCountB = YB_STY And Detail3D.ProgressCountC = TMP_Z AndAlso ((j = 1) = False And JCnt = 2 Or (j = 1) = True) Then
 								Err = True
 							End If
 						ElseIf TMP_HO = 1 Then
-							If Detail3D.ProgressCountA = YB_ENX And Detail3D.ProgressCountB = YB_ENY And Detail3D.ProgressCountC = TMP_Z AndAlso (CBool(j = 1) = False And JCnt = 3 Or CBool(j = 1) = True) Then
+							If Detail3D.ProgressCountA = YB_ENX And Detail3D.ProgressCountB = YB_ENY And Detail3D.ProgressCountC = TMP_Z AndAlso ((j = 1) = False And JCnt = 3 Or (j = 1) = True) Then
 								Err = True
 							End If
-							If Detail3D.ProgressCountA = YB_STX And Detail3D.ProgressCountB = YB_STY And Detail3D.ProgressCountC = TMP_Z AndAlso (CBool(j = 1) = False And JCnt = 2 Or CBool(j = 1) = True) Then
+							If Detail3D.ProgressCountA = YB_STX And Detail3D.ProgressCountB = YB_STY And Detail3D.ProgressCountC = TMP_Z AndAlso ((j = 1) = False And JCnt = 2 Or (j = 1) = True) Then
 								Err = True
 							End If
 						End If
@@ -1251,11 +1251,11 @@ Partial Public Class DetailGirder
 								DetailTemplate.HoopStps(NoOfHoopStp).TekMark = SubB
 								DetailTemplate.HoopStps(NoOfHoopStp).Kei = TekMrk
 
-								DetailTemplate.HoopStps(NoOfHoopStp).Type2 = CurHoTypNum
+								DetailTemplate.HoopStps(NoOfHoopStp).Type = CurHoTypNum
 
 								' SpFlag is 1 only when TYPS, with spaces removed, is exactly "S".
 								DetailTemplate.HoopStps(NoOfHoopStp).SpFlag = IIf(CurHoTyp = "S", 1, 0)
-								DetailTemplate.HoopStps(NoOfHoopStp).Pitch4 = CurHoCPit
+								DetailTemplate.HoopStps(NoOfHoopStp).Pitch = CurHoCPit
 								DetailTemplate.HoopStps(NoOfHoopStp).BzType = SBZ
 								DetailTemplate.HoopStps(NoOfHoopStp).Num = SBZNUM
 
@@ -1392,7 +1392,7 @@ Partial Public Class DetailGirder
 									DetailTemplate.HoopStps(NoOfHoopStp).Points(ii).z = EE(ii - 1).Z
 								Next
 
-								Dim Tmp_2_1a(8 - 1) As Detail3D.Polygon3DStructure_Dbl
+								Dim EEOrg(8 - 1) As Detail3D.Polygon3DStructure_Dbl
 								' Hook ends are built only for CurHoTypNum 1 when every upper and
 								' lower layer holds at most one bar. Otherwise the eight corner
 								' points written above stand.
@@ -1416,9 +1416,9 @@ Partial Public Class DetailGirder
 									' positions are still needed. This copy keeps the first
 									' positions for the midpoints and the directions.
 									For ii As Integer = 0 To 8 - 1
-										Tmp_2_1a(ii).X = EE(ii).X
-										Tmp_2_1a(ii).Y = EE(ii).Y
-										Tmp_2_1a(ii).Z = EE(ii).Z
+										EEOrg(ii).X = EE(ii).X
+										EEOrg(ii).Y = EE(ii).Y
+										EEOrg(ii).Z = EE(ii).Z
 									Next
 
 									Dim KOM_X1, KOM_Y1, KOM_Z1 As Double
@@ -1426,21 +1426,21 @@ Partial Public Class DetailGirder
 									Dim KOM_X3, KOM_Y3, KOM_Z3 As Double
 									Dim KOM_X4, KOM_Y4, KOM_Z4 As Double
 
-									KOM_X1 = (Tmp_2_1a(0).X + Tmp_2_1a(1).X) / 2
-									KOM_Y1 = (Tmp_2_1a(0).Y + Tmp_2_1a(1).Y) / 2
-									KOM_Z1 = (Tmp_2_1a(0).Z + Tmp_2_1a(1).Z) / 2
+									KOM_X1 = (EEOrg(0).X + EEOrg(1).X) / 2
+									KOM_Y1 = (EEOrg(0).Y + EEOrg(1).Y) / 2
+									KOM_Z1 = (EEOrg(0).Z + EEOrg(1).Z) / 2
 
-									KOM_X2 = (Tmp_2_1a(2).X + Tmp_2_1a(3).X) / 2
-									KOM_Y2 = (Tmp_2_1a(2).Y + Tmp_2_1a(3).Y) / 2
-									KOM_Z2 = (Tmp_2_1a(2).Z + Tmp_2_1a(3).Z) / 2
+									KOM_X2 = (EEOrg(2).X + EEOrg(3).X) / 2
+									KOM_Y2 = (EEOrg(2).Y + EEOrg(3).Y) / 2
+									KOM_Z2 = (EEOrg(2).Z + EEOrg(3).Z) / 2
 
-									KOM_X3 = (Tmp_2_1a(4).X + Tmp_2_1a(5).X) / 2
-									KOM_Y3 = (Tmp_2_1a(4).Y + Tmp_2_1a(5).Y) / 2
-									KOM_Z3 = (Tmp_2_1a(4).Z + Tmp_2_1a(5).Z) / 2
+									KOM_X3 = (EEOrg(4).X + EEOrg(5).X) / 2
+									KOM_Y3 = (EEOrg(4).Y + EEOrg(5).Y) / 2
+									KOM_Z3 = (EEOrg(4).Z + EEOrg(5).Z) / 2
 
-									KOM_X4 = (Tmp_2_1a(6).X + Tmp_2_1a(7).X) / 2
-									KOM_Y4 = (Tmp_2_1a(6).Y + Tmp_2_1a(7).Y) / 2
-									KOM_Z4 = (Tmp_2_1a(6).Z + Tmp_2_1a(7).Z) / 2
+									KOM_X4 = (EEOrg(6).X + EEOrg(7).X) / 2
+									KOM_Y4 = (EEOrg(6).Y + EEOrg(7).Y) / 2
+									KOM_Z4 = (EEOrg(6).Z + EEOrg(7).Z) / 2
 
 									Dim CHK_1 As Integer
 									Dim CHK_2 As Integer
@@ -1452,7 +1452,7 @@ Partial Public Class DetailGirder
 									' Each corner of the pairs (0,1), (2,3), (4,5) and (6,7) is
 									' replaced by a point HookLen2 from the pair's midpoint,
 									' toward that corner.
-									Call CoordTool.CalcMove3D(KOM_X1, KOM_Y1, KOM_Z1, Tmp_2_1a(CHK_2).X, Tmp_2_1a(CHK_2).Y, Tmp_2_1a(CHK_2).Z, Tmp_2_1a(CHK_3).X, Tmp_2_1a(CHK_3).Y, Tmp_2_1a(CHK_3).Z, HookLen2, SPX, SPY, SPZ)
+									Call CoordTool.CalcMove3D(KOM_X1, KOM_Y1, KOM_Z1, EEOrg(CHK_2).X, EEOrg(CHK_2).Y, EEOrg(CHK_2).Z, EEOrg(CHK_3).X, EEOrg(CHK_3).Y, EEOrg(CHK_3).Z, HookLen2, SPX, SPY, SPZ)
 									EE(CHK_1).X = SPX
 									EE(CHK_1).Y = SPY
 									EE(CHK_1).Z = SPZ
@@ -1460,7 +1460,7 @@ Partial Public Class DetailGirder
 									CHK_1 = 1
 									CHK_2 = 0
 									CHK_3 = 1
-									Call CoordTool.CalcMove3D(KOM_X1, KOM_Y1, KOM_Z1, Tmp_2_1a(CHK_2).X, Tmp_2_1a(CHK_2).Y, Tmp_2_1a(CHK_2).Z, Tmp_2_1a(CHK_3).X, Tmp_2_1a(CHK_3).Y, Tmp_2_1a(CHK_3).Z, HookLen2, SPX, SPY, SPZ)
+									Call CoordTool.CalcMove3D(KOM_X1, KOM_Y1, KOM_Z1, EEOrg(CHK_2).X, EEOrg(CHK_2).Y, EEOrg(CHK_2).Z, EEOrg(CHK_3).X, EEOrg(CHK_3).Y, EEOrg(CHK_3).Z, HookLen2, SPX, SPY, SPZ)
 									EE(CHK_1).X = SPX
 									EE(CHK_1).Y = SPY
 									EE(CHK_1).Z = SPZ
@@ -1468,7 +1468,7 @@ Partial Public Class DetailGirder
 									CHK_1 = 2
 									CHK_2 = 3
 									CHK_3 = 2
-									Call CoordTool.CalcMove3D(KOM_X2, KOM_Y2, KOM_Z2, Tmp_2_1a(CHK_2).X, Tmp_2_1a(CHK_2).Y, Tmp_2_1a(CHK_2).Z, Tmp_2_1a(CHK_3).X, Tmp_2_1a(CHK_3).Y, Tmp_2_1a(CHK_3).Z, HookLen2, SPX, SPY, SPZ)
+									Call CoordTool.CalcMove3D(KOM_X2, KOM_Y2, KOM_Z2, EEOrg(CHK_2).X, EEOrg(CHK_2).Y, EEOrg(CHK_2).Z, EEOrg(CHK_3).X, EEOrg(CHK_3).Y, EEOrg(CHK_3).Z, HookLen2, SPX, SPY, SPZ)
 									EE(CHK_1).X = SPX
 									EE(CHK_1).Y = SPY
 									EE(CHK_1).Z = SPZ
@@ -1476,7 +1476,7 @@ Partial Public Class DetailGirder
 									CHK_1 = 3
 									CHK_2 = 2
 									CHK_3 = 3
-									Call CoordTool.CalcMove3D(KOM_X2, KOM_Y2, KOM_Z2, Tmp_2_1a(CHK_2).X, Tmp_2_1a(CHK_2).Y, Tmp_2_1a(CHK_2).Z, Tmp_2_1a(CHK_3).X, Tmp_2_1a(CHK_3).Y, Tmp_2_1a(CHK_3).Z, HookLen2, SPX, SPY, SPZ)
+									Call CoordTool.CalcMove3D(KOM_X2, KOM_Y2, KOM_Z2, EEOrg(CHK_2).X, EEOrg(CHK_2).Y, EEOrg(CHK_2).Z, EEOrg(CHK_3).X, EEOrg(CHK_3).Y, EEOrg(CHK_3).Z, HookLen2, SPX, SPY, SPZ)
 									EE(CHK_1).X = SPX
 									EE(CHK_1).Y = SPY
 									EE(CHK_1).Z = SPZ
@@ -1485,7 +1485,7 @@ Partial Public Class DetailGirder
 									CHK_1 = 4
 									CHK_2 = 5
 									CHK_3 = 4
-									Call CoordTool.CalcMove3D(KOM_X3, KOM_Y3, KOM_Z3, Tmp_2_1a(CHK_2).X, Tmp_2_1a(CHK_2).Y, Tmp_2_1a(CHK_2).Z, Tmp_2_1a(CHK_3).X, Tmp_2_1a(CHK_3).Y, Tmp_2_1a(CHK_3).Z, HookLen2, SPX, SPY, SPZ)
+									Call CoordTool.CalcMove3D(KOM_X3, KOM_Y3, KOM_Z3, EEOrg(CHK_2).X, EEOrg(CHK_2).Y, EEOrg(CHK_2).Z, EEOrg(CHK_3).X, EEOrg(CHK_3).Y, EEOrg(CHK_3).Z, HookLen2, SPX, SPY, SPZ)
 									EE(CHK_1).X = SPX
 									EE(CHK_1).Y = SPY
 									EE(CHK_1).Z = SPZ
@@ -1493,7 +1493,7 @@ Partial Public Class DetailGirder
 									CHK_1 = 5
 									CHK_2 = 4
 									CHK_3 = 5
-									Call CoordTool.CalcMove3D(KOM_X3, KOM_Y3, KOM_Z3, Tmp_2_1a(CHK_2).X, Tmp_2_1a(CHK_2).Y, Tmp_2_1a(CHK_2).Z, Tmp_2_1a(CHK_3).X, Tmp_2_1a(CHK_3).Y, Tmp_2_1a(CHK_3).Z, HookLen2, SPX, SPY, SPZ)
+									Call CoordTool.CalcMove3D(KOM_X3, KOM_Y3, KOM_Z3, EEOrg(CHK_2).X, EEOrg(CHK_2).Y, EEOrg(CHK_2).Z, EEOrg(CHK_3).X, EEOrg(CHK_3).Y, EEOrg(CHK_3).Z, HookLen2, SPX, SPY, SPZ)
 									EE(CHK_1).X = SPX
 									EE(CHK_1).Y = SPY
 									EE(CHK_1).Z = SPZ
@@ -1501,7 +1501,7 @@ Partial Public Class DetailGirder
 									CHK_1 = 6
 									CHK_2 = 7
 									CHK_3 = 6
-									Call CoordTool.CalcMove3D(KOM_X4, KOM_Y4, KOM_Z4, Tmp_2_1a(CHK_2).X, Tmp_2_1a(CHK_2).Y, Tmp_2_1a(CHK_2).Z, Tmp_2_1a(CHK_3).X, Tmp_2_1a(CHK_3).Y, Tmp_2_1a(CHK_3).Z, HookLen2, SPX, SPY, SPZ)
+									Call CoordTool.CalcMove3D(KOM_X4, KOM_Y4, KOM_Z4, EEOrg(CHK_2).X, EEOrg(CHK_2).Y, EEOrg(CHK_2).Z, EEOrg(CHK_3).X, EEOrg(CHK_3).Y, EEOrg(CHK_3).Z, HookLen2, SPX, SPY, SPZ)
 									EE(CHK_1).X = SPX
 									EE(CHK_1).Y = SPY
 									EE(CHK_1).Z = SPZ
@@ -1509,7 +1509,7 @@ Partial Public Class DetailGirder
 									CHK_1 = 7
 									CHK_2 = 6
 									CHK_3 = 7
-									Call CoordTool.CalcMove3D(KOM_X4, KOM_Y4, KOM_Z4, Tmp_2_1a(CHK_2).X, Tmp_2_1a(CHK_2).Y, Tmp_2_1a(CHK_2).Z, Tmp_2_1a(CHK_3).X, Tmp_2_1a(CHK_3).Y, Tmp_2_1a(CHK_3).Z, HookLen2, SPX, SPY, SPZ)
+									Call CoordTool.CalcMove3D(KOM_X4, KOM_Y4, KOM_Z4, EEOrg(CHK_2).X, EEOrg(CHK_2).Y, EEOrg(CHK_2).Z, EEOrg(CHK_3).X, EEOrg(CHK_3).Y, EEOrg(CHK_3).Z, HookLen2, SPX, SPY, SPZ)
 									EE(CHK_1).X = SPX
 									EE(CHK_1).Y = SPY
 									EE(CHK_1).Z = SPZ

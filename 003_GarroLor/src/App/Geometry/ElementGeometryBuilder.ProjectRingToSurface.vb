@@ -107,13 +107,13 @@ Partial Friend Class ElementGeometryBuilder
                     ' follower.
                     If HaiPofcount + 1 <= UBound(AllData.PolygonArray) Then
                         Select Case (AllData.PolygonArray(HaiPofcount).LineID)
-                            Case 2402
-                                If AllData.PolygonArray(HaiPofcount + 1).LineID = 2405 _
+                            Case CadLineID.RharID
+                                If AllData.PolygonArray(HaiPofcount + 1).LineID = CadLineID.RharFs _
                                 AndAlso AllData.PolygonArray(HaiPofcount + 1).HaiRec = AllData.PolygonArray(HaiPofcount).HaiRec Then
                                     HaiPofcount = HaiPofcount + 1
                                 End If
-                            Case 2502
-                                If AllData.PolygonArray(HaiPofcount + 1).LineID = 2505 _
+                            Case CadLineID.RkobID
+                                If AllData.PolygonArray(HaiPofcount + 1).LineID = CadLineID.RkobFs _
                                 AndAlso AllData.PolygonArray(HaiPofcount + 1).HaiRec = AllData.PolygonArray(HaiPofcount).HaiRec Then
                                     HaiPofcount = HaiPofcount + 1
                                 End If
@@ -124,7 +124,7 @@ Partial Friend Class ElementGeometryBuilder
                     For Sd As Integer = 1 To AllData.PolygonArray(HaiPofcount).SolidNum
                         If AllData.PolygonArray(HaiPofcount).Solids(Sd).PointNot = False Then
                             Select Case (AllData.PolygonArray(HaiPofcount).LineID)
-                                Case 2302
+                                Case CadLineID.RhasID
                                     'ソリッド１出力
                                     Dim SolidPoint(8) As Point3D
 
@@ -272,7 +272,7 @@ Partial Friend Class ElementGeometryBuilder
                                     Next
 
 
-                                Case 2402, 2405, 2502, 2505
+                                Case CadLineID.RharID, CadLineID.RharFs, CadLineID.RkobID, CadLineID.RkobFs
                                     'ソリッド２出力
                                     Dim savemini As Double = 0
                                     Dim savemaxi As Double = 0
@@ -336,10 +336,10 @@ Partial Friend Class ElementGeometryBuilder
                                     ' Only two opposite faces are built here, 1-2-6-5 and 4-3-7-8,
                                     ' and each is paired with the other to find the depth. The
                                     ' solid therefore needs at least 8 points.
-                                    For aaajj As Integer = 1 To 2
+                                    For side As Integer = 1 To 2
                                         Dim BOOOK(4) As Integer
                                         Dim BOOOKK(4) As Integer
-                                        If aaajj = 1 Then
+                                        If side = 1 Then
                                             BOOOK(1) = 1
                                             BOOOK(2) = 2
                                             BOOOK(3) = 6
@@ -387,7 +387,7 @@ Partial Friend Class ElementGeometryBuilder
 
                                     Next
 
-                                Case 2602, 2702
+                                Case CadLineID.RkabID, CadLineID.SlabID
                                     '円柱
                                     Dim SolidPoint(AllData.PolygonArray(HaiPofcount).Solids(Sd).PointNum) As Point3D
 
@@ -397,7 +397,7 @@ Partial Friend Class ElementGeometryBuilder
                         AllData.PolygonArray(HaiPofcount).Solids(Sd).Points(soind).y, _
                         AllData.PolygonArray(HaiPofcount).Solids(Sd).Points(soind).z)
                                     Next
-                                    For asd As Integer = 1 To 2
+                                    For side As Integer = 1 To 2
                                         ' This is integer division. PointNum = 24 gives two halves
                                         ' of 12, each half serving as the face with the other as
                                         ' its pairing. An odd last point is left out, and each
@@ -406,7 +406,7 @@ Partial Friend Class ElementGeometryBuilder
                                         Dim BOOOK(HalfNum) As Integer
                                         Dim BOOOKK(HalfNum) As Integer
 
-                                        If asd = 1 Then
+                                        If side = 1 Then
                                             For as2 As Integer = 1 To HalfNum
                                                 BOOOK(as2) = as2
                                                 BOOOKK(as2) = as2 + HalfNum

@@ -109,7 +109,7 @@ Namespace App.Geometry
                             ' The reset lets an empty Fugo mark a failed search.
                             FileFormat.ColumnCoreHatch = New FileFormat.CCCHAIxStructure()
                             For idx As Integer = 1 To UBound(JobData.CChai)
-                                If JobData.CChai(idx).GroupId3 = Poly3D.ColumnLinkGrid(col, row, upperFloor).CCCHaiGID Then
+                                If JobData.CChai(idx).GroupId = Poly3D.ColumnLinkGrid(col, row, upperFloor).CCCHaiGID Then
                                     FileFormat.ColumnCoreHatch = JobData.CChai(idx)
                                     Exit For
                                 End If
@@ -119,7 +119,7 @@ Namespace App.Geometry
                                 FileFormat.ColumnCoreSettings = JobData.CCCSTA(Poly3D.ColumnLinkGrid(col, row, upperFloor).CCCStaIndex).Clone()
                                 FileFormat.SignPlusGroup = Poly3D.SectionGrid(col, row, upperFloor).Clone()
                                 If Poly3D.ColumnLinkGrid(col, row, upperFloor).CCJStaIndex > 0 Then
-                                    FileFormat.ColumnJointT = JobData.JointStarts(Poly3D.ColumnLinkGrid(col, row, upperFloor).CCJStaIndex).Clone()
+                                    FileFormat.ColumnJointT = JobData.CJTSTA(Poly3D.ColumnLinkGrid(col, row, upperFloor).CCJStaIndex).Clone()
                                 Else
                                     FileFormat.ColumnJointT = New FileFormat.CJTSTAxStructure
                                 End If
@@ -130,7 +130,7 @@ Namespace App.Geometry
                                 End If
                                 ' connectMode 1 is set only when the upper column has a polygon
                                 ' record.
-                                upperRec = FindPolygonRecord("CCCHAI", FileFormat.ColumnCoreHatch.GroupId3, 3002)
+                                upperRec = FindPolygonRecord("CCCHAI", FileFormat.ColumnCoreHatch.GroupId, 3002)
                                 If upperRec <> 0 Then
                                     GetPolygonCoords(upperRec, upperX, upperY, upperZ)
                                     connectMode = 1
@@ -148,7 +148,7 @@ Namespace App.Geometry
                             FileFormat.ColumnCoreHatch = New FileFormat.CCCHAIxStructure()
                             Dim signFloor As Integer
                             For idx As Integer = 1 To UBound(JobData.CChai)
-                                If JobData.CChai(idx).GroupId3 = Poly3D.ColumnLinkGrid(col, row, lowerFloor).CCCHaiGID Then
+                                If JobData.CChai(idx).GroupId = Poly3D.ColumnLinkGrid(col, row, lowerFloor).CCCHaiGID Then
                                     FileFormat.ColumnCoreHatch = JobData.CChai(idx)
                                     Exit For
                                 End If
@@ -162,7 +162,7 @@ Namespace App.Geometry
                                 If signFloor < JobData.Nspz + 1 Then signFloor += 1
                                 FileFormat.SignPlusGroup = Poly3D.SectionGrid(col, row, signFloor).Clone()
                                 If Poly3D.ColumnLinkGrid(col, row, lowerFloor).CCJStaIndex > 0 Then
-                                    FileFormat.ColumnJointT = JobData.JointStarts(Poly3D.ColumnLinkGrid(col, row, lowerFloor).CCJStaIndex).Clone()
+                                    FileFormat.ColumnJointT = JobData.CJTSTA(Poly3D.ColumnLinkGrid(col, row, lowerFloor).CCJStaIndex).Clone()
                                 Else
                                     FileFormat.ColumnJointT = New FileFormat.CJTSTAxStructure
                                 End If
@@ -171,7 +171,7 @@ Namespace App.Geometry
                                 Else
                                     FileFormat.BasePlateSettings = New FileFormat.BPLSTAxStructure
                                 End If
-                                lowerRec = FindPolygonRecord("CCCHAI", FileFormat.ColumnCoreHatch.GroupId3, 3002)
+                                lowerRec = FindPolygonRecord("CCCHAI", FileFormat.ColumnCoreHatch.GroupId, 3002)
                                 If lowerRec <> 0 Then
                                     GetPolygonCoords(lowerRec, lowerX, lowerY, lowerZ)
                                     lowHai = FileFormat.ColumnCoreHatch.Clone()
@@ -247,16 +247,16 @@ Namespace App.Geometry
                                 If UBound(solidX, 1) <> 0 Then
                                     staRec = 0
                                     ' staRec stays 0 when no sign point has this pattern.
-                                    For idx As Integer = 1 To UBound(JobData.SignPoints)
-                                        If FileFormat.SignPlusGroup.Pat = JobData.SignPoints(idx).Pat Then
+                                    For idx As Integer = 1 To UBound(JobData.SCSIGP)
+                                        If FileFormat.SignPlusGroup.Pat = JobData.SCSIGP(idx).Pat Then
                                             staRec = idx
                                             Exit For
                                         End If
                                     Next idx
                                     polygon = New FileFormat.Polygon3DArrayxStructure With {
-                                        .LineID = 3601,
+                                        .LineID = CadLineID.SiguID,
                                         .HaiFile = "CCCHAI",
-                                        .HaiRec = FileFormat.ColumnCoreHatch.GroupId3,
+                                        .HaiRec = FileFormat.ColumnCoreHatch.GroupId,
                                         .StaFile = "SCSGD",
                                         .StaRec = staRec,
                                         .JointId = 3603,
@@ -405,7 +405,7 @@ Namespace App.Geometry
                     '桁用ハイファイル情報取得
                     FileFormat.GirderGroupHatch = New FileFormat.GGGHAIxStructure()
                     For idx As Integer = 1 To UBound(JobData.GGhai)
-                        If Poly3D.ColumnLinkGrid(col, row, floor).GirderInfo(girderIdx).GGGHaiGID = JobData.GGhai(idx).GroupId6 Then
+                        If Poly3D.ColumnLinkGrid(col, row, floor).GirderInfo(girderIdx).GGGHaiGID = JobData.GGhai(idx).GroupId Then
                             FileFormat.GirderGroupHatch = JobData.GGhai(idx).Clone()
                             Exit For
                         End If
@@ -627,7 +627,7 @@ Namespace App.Geometry
                         If maxWeb < web Then maxWeb = web
 
                         ReDim partX(0, 0), partY(0, 0), partZ(0, 0)
-                        recIndex = FindPolygonRecord("GGGHAI", FileFormat.GirderGroupHatch.GroupId6, 3102)
+                        recIndex = FindPolygonRecord("GGGHAI", FileFormat.GirderGroupHatch.GroupId, 3102)
                         If recIndex <> 0 Then
                             GetPolygonCoords(recIndex, partX, partY, partZ)
                             offsetStart = 0.0

@@ -45,7 +45,7 @@ Partial Friend Class PolygonSplitter
         result = Nothing
         count = 0
 
-        ' Without adj(5) nothing is changed or merged, and the function returns Nothing.
+        ' Without ConnectFlags(5) nothing is changed or merged, and the function returns Nothing.
         If Poly3D.MemberFlags.ConnectFlags(5) Then
             'オフセットした場合
 
@@ -113,14 +113,14 @@ Partial Friend Class PolygonSplitter
                     ' When no GID matches, that field keeps whatever it held before, and every
                     ' later step reads from it.
                     For gh As Integer = 1 To UBound(Poly3D.AllData.GGhai, 1) Step 1
-                        If Poly3D.AllData.GGhai(gh).GroupId6 = polygon.HaiRec Then
+                        If Poly3D.AllData.GGhai(gh).GroupId = polygon.HaiRec Then
                             FileFormat.GirderGroupHatch = SetDataClass.SetGGGhai(Poly3D.AllData.GGhai(gh))
                             Exit For
                         End If
                     Next gh
 
                     '相手部材のポインタをセット
-                    partnerIndex = SetDataClass.SearchPolyData(New Integer() {0, 2405}, FileFormat.GirderGroupHatch.GroupId6, Poly3D.AllData.PolygonArray)
+                    partnerIndex = SetDataClass.SearchPolyData(New Integer() {0, 2405}, FileFormat.GirderGroupHatch.GroupId, Poly3D.AllData.PolygonArray)
 
                     partner = Nothing
 
@@ -211,7 +211,7 @@ Partial Friend Class PolygonSplitter
                                             connectEnd = polygon.Connect(i).BUI
                                             lineId = Poly3D.AllData.PolygonArray(connectRec).LineID
 
-                                            If lineId = 2402 Then
+                                            If lineId = CadLineID.RharID Then
                                                 If connectEnd = 1 Then 'i端に接続するとき
                                                     ReDim Preserve startConnects(UBound(startConnects, 1) + 1)
                                                     startConnects(UBound(startConnects, 1)) = connectRec

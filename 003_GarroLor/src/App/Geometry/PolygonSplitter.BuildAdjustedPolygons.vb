@@ -16,7 +16,7 @@ Partial Friend Class PolygonSplitter
         ' crossing the opening's centre line, after merging them into the model. Slot 0 of the
         ' result is always empty.
         Dim adjusted() As GarroLor.FileFormat.Polygon3DArrayxStructure = Nothing
-        ' When adj(10) is not set, nothing is computed or merged, and the function returns
+        ' When ConnectFlags(10) is not set, nothing is computed or merged, and the function returns
         ' Nothing.
         If GarroLor.Poly3D.MemberFlags.ConnectFlags(10) = True Then
             ' The array has PolygonCount + 1 slots and is filled from index 1, so index 0 always
@@ -40,7 +40,7 @@ Partial Friend Class PolygonSplitter
             If hit = True Then
                 Dim fittingIndex As Integer
                 For k As Integer = 1 To UBound(GarroLor.Poly3D.AllData.XWhai)
-                    If GarroLor.Poly3D.AllData.XWhai(k).GroupId13 = poly.HaiRec Then
+                    If GarroLor.Poly3D.AllData.XWhai(k).GroupId = poly.HaiRec Then
                         ' CrossWallHatch is shared state. The first XWhai record whose GID equals
                         ' poly.HaiRec is copied into it, and everything below reads the hatch from
                         ' there.
@@ -50,7 +50,7 @@ Partial Friend Class PolygonSplitter
                 Next k
                 ' A result above zero means a fitting record exists for the hatch's GID. fitting
                 ' is filled only in that case.
-                fittingIndex = GarroLor.SetDataClass.SearchPolyData(New Integer() {0, 2605}, GarroLor.FileFormat.CrossWallHatch.GroupId13, GarroLor.Poly3D.AllData.PolygonArray)
+                fittingIndex = GarroLor.SetDataClass.SearchPolyData(New Integer() {0, 2605}, GarroLor.FileFormat.CrossWallHatch.GroupId, GarroLor.Poly3D.AllData.PolygonArray)
                 Dim fitting As GarroLor.FileFormat.Polygon3DArrayxStructure
                 fitting = Nothing
                 '   符号情報を取得
@@ -115,7 +115,7 @@ Partial Friend Class PolygonSplitter
                                                     Dim BUIh As Integer = poly.Connect(i).BUI
                                                     Dim AXz As Integer = GarroLor.Poly3D.AllData.PolygonArray(AIh).LineID
                                                     Select Case AXz
-                                                        Case 2402, 2502
+                                                        Case GarroLor.CadLineID.RharID, GarroLor.CadLineID.RkobID
                                                             If BUIh = 3 Then
                                                                 ReDim Preserve Ai_Lineh2(UBound(Ai_Lineh2) + 1)
                                                                 Ai_Lineh2(UBound(Ai_Lineh2)) = AIh
@@ -124,7 +124,7 @@ Partial Friend Class PolygonSplitter
                                                                 ReDim Preserve Ai_Lineh(UBound(Ai_Lineh) + 1)
                                                                 Ai_Lineh(UBound(Ai_Lineh)) = AIh
                                                             End If
-                                                        Case 2702
+                                                        Case GarroLor.CadLineID.SlabID
                                                             If BUIh = 3 Then
                                                                 ReDim Preserve Aj_Lineh2(UBound(Aj_Lineh2) + 1)
                                                                 Aj_Lineh2(UBound(Aj_Lineh2)) = AIh
@@ -191,13 +191,13 @@ Partial Friend Class PolygonSplitter
                                                             ' record.
                                                             If Ai_Lineh(r) + 1 <= UBound(GarroLor.Poly3D.AllData.PolygonArray) Then
                                                                 Select Case GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh(r)).LineID
-                                                                    Case 2402
-                                                                        If GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh(r) + 1).LineID = 2405 AndAlso _
+                                                                    Case GarroLor.CadLineID.RharID
+                                                                        If GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh(r) + 1).LineID = GarroLor.CadLineID.RharFs AndAlso _
                                                                             GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh(r) + 1).HaiRec = GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh(r)).HaiRec Then
                                                                             Call GarroLor.SetDataClass.SetPolygonPoint(GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh(r) + 1), Xs, Ys, Zs)
                                                                         End If
-                                                                    Case 2502
-                                                                        If GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh(r) + 1).LineID = 2505 AndAlso _
+                                                                    Case GarroLor.CadLineID.RkobID
+                                                                        If GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh(r) + 1).LineID = GarroLor.CadLineID.RkobFs AndAlso _
                                                                             GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh(r) + 1).HaiRec = GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh(r)).HaiRec Then
                                                                             Call GarroLor.SetDataClass.SetPolygonPoint(GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh(r) + 1), Xs, Ys, Zs)
                                                                         End If
@@ -448,13 +448,13 @@ Partial Friend Class PolygonSplitter
                                                             Call GarroLor.SetDataClass.SetPolygonPoint(GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh2(r)), Xs, Ys, Zs)
                                                             If Ai_Lineh2(r) + 1 <= UBound(GarroLor.Poly3D.AllData.PolygonArray) Then
                                                                 Select Case GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh2(r)).LineID
-                                                                    Case 2402
-                                                                        If GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh2(r) + 1).LineID = 2405 AndAlso _
+                                                                    Case GarroLor.CadLineID.RharID
+                                                                        If GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh2(r) + 1).LineID = GarroLor.CadLineID.RharFs AndAlso _
                                                                             GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh2(r) + 1).HaiRec = GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh2(r)).HaiRec Then
                                                                             Call GarroLor.SetDataClass.SetPolygonPoint(GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh2(r) + 1), Xs, Ys, Zs)
                                                                         End If
-                                                                    Case 2502
-                                                                        If GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh2(r) + 1).LineID = 2505 AndAlso _
+                                                                    Case GarroLor.CadLineID.RkobID
+                                                                        If GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh2(r) + 1).LineID = GarroLor.CadLineID.RkobFs AndAlso _
                                                                             GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh2(r) + 1).HaiRec = GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh2(r)).HaiRec Then
                                                                             Call GarroLor.SetDataClass.SetPolygonPoint(GarroLor.Poly3D.AllData.PolygonArray(Ai_Lineh2(r) + 1), Xs, Ys, Zs)
                                                                         End If

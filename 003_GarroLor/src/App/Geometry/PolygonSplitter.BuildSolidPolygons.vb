@@ -91,11 +91,11 @@ Partial Friend Class PolygonSplitter
                 ReDim boxX(0, 0)
                 ReDim boxY(0, 0)
                 ReDim boxZ(0, 0)
-                ' This takes the first GGhai entry whose GroupId6 equals polygon.HaiRec, skipping
+                ' This takes the first GGhai entry whose GroupId equals polygon.HaiRec, skipping
                 ' slot 0. GirderGroupHatch then carries the panel's data through the rest of the
                 ' function.
                 For hatchNo As Integer = 1 To UBound(Poly3D.AllData.GGhai)
-                    If Poly3D.AllData.GGhai(hatchNo).GroupId6 = polygon.HaiRec Then
+                    If Poly3D.AllData.GGhai(hatchNo).GroupId = polygon.HaiRec Then
                         GirderGroupHatch = SetDataClass.SetGGGhai(Poly3D.AllData.GGhai(hatchNo))
                         Exit For
                     End If
@@ -173,7 +173,7 @@ Partial Friend Class PolygonSplitter
                                         connectIndex = polygon.Connect(connectNo).ConnectHaiRec
                                         connectPart = polygon.Connect(connectNo).BUI
                                         lineId = Poly3D.AllData.PolygonArray(connectIndex).LineID
-                                        If lineId = 3102 Then
+                                        If lineId = CadLineID.SharID Then
                                             If connectPart = 1 Then
                                                 '始点にある
                                                 ReDim Preserve startColumns(UBound(startColumns) + 1)
@@ -739,7 +739,7 @@ Partial Friend Class PolygonSplitter
             ' result holds only the empty slot 0.
             Poly3D.MergePolygonsIntoModel(result)
         End If
-        ' With adj(6) off, result is still Nothing here and MergePolygonsIntoModel has not been
+        ' With ConnectFlags(6) off, result is still Nothing here and MergePolygonsIntoModel has not been
         ' called.
         Return result
     End Function

@@ -9,7 +9,7 @@ Partial Friend Class PolygonSplitter
     ''' <summary>
     ''' Clips the solids of poly and of its 2305 pair to the heights of the polygons it connects to,
     ''' first at the bottom end and then at the top end. The changed polygons are collected, merged
-    ''' into the model and returned. Returns Nothing when MemberFlags.adj(2) is off, and also when
+    ''' into the model and returned. Returns Nothing when MemberFlags.ConnectFlags(2) is off, and also when
     ''' no usable ColumnCoreHatch is found; in that second case nothing is merged. Because poly is
     ''' ByRef, the caller's copy is clipped as well.
     ''' </summary>
@@ -78,7 +78,7 @@ Partial Friend Class PolygonSplitter
                 pairZ = New Double(0, 0) {}
 
                 For cn As Integer = 1 To UBound(Poly3D.AllData.CChai, 1)
-                    If Poly3D.AllData.CChai(cn).GroupId3 = poly.HaiRec Then
+                    If Poly3D.AllData.CChai(cn).GroupId = poly.HaiRec Then
                         FileFormat.ColumnCoreHatch = SetDataClass.SetCCChai(Poly3D.AllData.CChai(cn))
                         Exit For
                     End If
@@ -86,13 +86,13 @@ Partial Friend Class PolygonSplitter
                 If FileFormat.ColumnCoreHatch Is Nothing Then
                     Return Nothing
                 End If
-                If FileFormat.ColumnCoreHatch.GroupId3 = 0 Then
+                If FileFormat.ColumnCoreHatch.GroupId = 0 Then
                     Return Nothing
                 End If
 
                 ' pairNo is 0 when no 2305 polygon has this GID. Every later pairPoly step is
                 ' guarded by pairNo > 0.
-                pairNo = SetDataClass.SearchPolyData(New Integer() {0, 2305}, FileFormat.ColumnCoreHatch.GroupId3, Poly3D.AllData.PolygonArray)
+                pairNo = SetDataClass.SearchPolyData(New Integer() {0, 2305}, FileFormat.ColumnCoreHatch.GroupId, Poly3D.AllData.PolygonArray)
                 pairPoly = Nothing
                 ' Spaces are removed from the symbol before it is passed to SetCCCstaData.
                 fugo = SCLib4.RemoveSpaces(FileFormat.ColumnCoreHatch.Fugo)
@@ -129,15 +129,15 @@ Partial Friend Class PolygonSplitter
                                     ' connRec is used directly as an index into PolygonArray, so
                                     ' each ConnectHaiRec must be a valid index.
                                     Select Case Poly3D.AllData.PolygonArray(connRec).LineID
-                                        Case 2002
+                                        Case CadLineID.KisoID
                                             idx2002 = connRec
-                                        Case 2102
+                                        Case CadLineID.FhasID
                                             idx2102 = connRec
-                                        Case 2302
+                                        Case CadLineID.RhasID
                                             If connBui = 2 Then
                                                 idx2302 = connRec
                                             End If
-                                        Case 2402
+                                        Case CadLineID.RharID
                                             If connBui = 1 Then
                                                 ReDim Preserve topNos(UBound(topNos, 1) + 1)
                                                 topNos(UBound(topNos, 1)) = connRec
@@ -167,7 +167,7 @@ Partial Friend Class PolygonSplitter
                                         ' If the next entry is a 2405 with the same HaiRec, its
                                         ' points are also loaded into the same gx/gy/gz arrays
                                         ' before the search.
-                                        If bottomNos(bn) + 1 <= UBound(Poly3D.AllData.PolygonArray, 1) AndAlso Poly3D.AllData.PolygonArray(bottomNos(bn) + 1).LineID = 2405 AndAlso Poly3D.AllData.PolygonArray(bottomNos(bn)).HaiRec = Poly3D.AllData.PolygonArray(bottomNos(bn) + 1).HaiRec Then
+                                        If bottomNos(bn) + 1 <= UBound(Poly3D.AllData.PolygonArray, 1) AndAlso Poly3D.AllData.PolygonArray(bottomNos(bn) + 1).LineID = CadLineID.RharFs AndAlso Poly3D.AllData.PolygonArray(bottomNos(bn)).HaiRec = Poly3D.AllData.PolygonArray(bottomNos(bn) + 1).HaiRec Then
                                             SetDataClass.SetPolygonPoint(Poly3D.AllData.PolygonArray(bottomNos(bn) + 1), gx, gy, gz)
                                         End If
                                         Dim minDist As Double = Double.MaxValue
@@ -425,7 +425,7 @@ BottomFound:
                                         Dim gy(,) As Double = New Double(0, 0) {}
                                         Dim gz(,) As Double = New Double(0, 0) {}
                                         SetDataClass.SetPolygonPoint(Poly3D.AllData.PolygonArray(bottomNos(bn)), gx, gy, gz)
-                                        If bottomNos(bn) + 1 <= UBound(Poly3D.AllData.PolygonArray, 1) AndAlso Poly3D.AllData.PolygonArray(bottomNos(bn) + 1).LineID = 2405 AndAlso Poly3D.AllData.PolygonArray(bottomNos(bn)).HaiRec = Poly3D.AllData.PolygonArray(bottomNos(bn) + 1).HaiRec Then
+                                        If bottomNos(bn) + 1 <= UBound(Poly3D.AllData.PolygonArray, 1) AndAlso Poly3D.AllData.PolygonArray(bottomNos(bn) + 1).LineID = CadLineID.RharFs AndAlso Poly3D.AllData.PolygonArray(bottomNos(bn)).HaiRec = Poly3D.AllData.PolygonArray(bottomNos(bn) + 1).HaiRec Then
                                             SetDataClass.SetPolygonPoint(Poly3D.AllData.PolygonArray(bottomNos(bn) + 1), gx, gy, gz)
                                         End If
                                         Dim minDist As Double = Double.MaxValue
@@ -563,7 +563,7 @@ TopCheck:
                                         Dim gy(,) As Double = New Double(0, 0) {}
                                         Dim gz(,) As Double = New Double(0, 0) {}
                                         SetDataClass.SetPolygonPoint(Poly3D.AllData.PolygonArray(topNos(tb)), gx, gy, gz)
-                                        If topNos(tb) + 1 <= UBound(Poly3D.AllData.PolygonArray, 1) AndAlso Poly3D.AllData.PolygonArray(topNos(tb) + 1).LineID = 2405 AndAlso Poly3D.AllData.PolygonArray(topNos(tb)).HaiRec = Poly3D.AllData.PolygonArray(topNos(tb) + 1).HaiRec Then
+                                        If topNos(tb) + 1 <= UBound(Poly3D.AllData.PolygonArray, 1) AndAlso Poly3D.AllData.PolygonArray(topNos(tb) + 1).LineID = CadLineID.RharFs AndAlso Poly3D.AllData.PolygonArray(topNos(tb)).HaiRec = Poly3D.AllData.PolygonArray(topNos(tb) + 1).HaiRec Then
                                             SetDataClass.SetPolygonPoint(Poly3D.AllData.PolygonArray(topNos(tb) + 1), gx, gy, gz)
                                         End If
                                         Dim minDist, nearZ As Double
@@ -571,7 +571,7 @@ TopCheck:
                                         ' polygon. Its start and end nodes are compared with the
                                         ' column's top node below.
                                         For gn As Integer = 1 To UBound(Poly3D.AllData.GGhai, 1)
-                                            If Poly3D.AllData.GGhai(gn).GroupId6 = Poly3D.AllData.PolygonArray(topNos(tb)).HaiRec Then
+                                            If Poly3D.AllData.GGhai(gn).GroupId = Poly3D.AllData.PolygonArray(topNos(tb)).HaiRec Then
                                                 FileFormat.GirderGroupHatch = SetDataClass.SetGGGhai(Poly3D.AllData.GGhai(gn))
                                                 Exit For
                                             End If
@@ -723,7 +723,7 @@ TopCheck:
             ' Trims result to the filled slots. When nothing was clipped, it keeps only the unused
             ' slot 0.
             ReDim Preserve result(resultCount)
-            ' The merge runs for every call that passes the adj(2) check, except the early returns
+            ' The merge runs for every call that passes the ConnectFlags(2) check, except the early returns
             ' above, even when result holds no clipped polygon.
             Poly3D.MergePolygonsIntoModel(result)
         End If

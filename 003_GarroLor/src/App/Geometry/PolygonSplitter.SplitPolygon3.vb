@@ -6,7 +6,7 @@ Partial Friend Class PolygonSplitter
     ''' <summary>
     ''' Cuts the solids of polygon act at the nearest connected wall face at its start, its end, or
     ''' both. BaseHaiPoly is ByRef and its Solids points are overwritten in place. Returns Nothing
-    ''' when MemberFlags.adj(12) is off. Otherwise it returns a 1-based array holding the cut
+    ''' when MemberFlags.ConnectFlags(12) is off. Otherwise it returns a 1-based array holding the cut
     ''' polygon in slot 1, or only slot 0 when nothing was cut. flist and glist are indexed by
     ''' polygon record number.
     ''' </summary>
@@ -47,7 +47,7 @@ Partial Friend Class PolygonSplitter
                     Dim Py As Double(,) = New Double(0, 0) {}
                     Dim Pz As Double(,) = New Double(0, 0) {}
 
-                    ' Loads the record whose GroupId7 matches this polygon's HaiRec into the
+                    ' Loads the record whose GID matches this polygon's HaiRec into the
                     ' shared FileFormat.KobanHatch. The node IDs, Fugo, AutoFlags and Sigu used
                     ' below all come from it.
                     For i As Integer = 1 To UBound(Poly3D.AllData.KOBAhai)
@@ -149,7 +149,7 @@ Partial Friend Class PolygonSplitter
                                             TaiHaiRec = BaseHaiPoly.Connect(i).ConnectHaiRec
                                             TaiHaiBUI = BaseHaiPoly.Connect(i).BUI
                                             TaiHaiLineID = Poly3D.AllData.PolygonArray(TaiHaiRec).LineID
-                                            If TaiHaiLineID = 3102 Then
+                                            If TaiHaiLineID = CadLineID.SharID Then
                                                 If TaiHaiBUI = 1 Then
                                                     ReDim Preserve TaiHaiListS(UBound(TaiHaiListS) + 1)
                                                     TaiHaiListS(UBound(TaiHaiListS)) = TaiHaiRec
@@ -656,7 +656,7 @@ Partial Friend Class PolygonSplitter
             Poly3D.MergePolygonsIntoModel(CopyPoly3DData)
         End If
 
-        ' Still Nothing when adj(12) is off.
+        ' Still Nothing when ConnectFlags(12) is off.
         Return CopyPoly3DData
 
     End Function

@@ -59,7 +59,7 @@ Namespace App.Geometry
                             ' FileFormat.GirderGroupHatch is shared state, and every step below
                             ' reads it. It has to be set before the structural lookup and the node
                             ' reads.
-                            If Poly3D.AllData.GGhai(aa).GroupId6 = polygon.HaiRec Then
+                            If Poly3D.AllData.GGhai(aa).GroupId = polygon.HaiRec Then
                                 FileFormat.GirderGroupHatch = SetDataClass.SetGGGhai(Poly3D.AllData.GGhai(aa))
                                 Exit For
                             End If
@@ -68,7 +68,7 @@ Namespace App.Geometry
                         '構造部材のデータ取得（登録されている場合）
                         Dim SearchLineID() As Integer = {0, 2405}
                         Dim structIndex As Integer = 0
-                        structIndex = SetDataClass.SearchPolyData(SearchLineID, FileFormat.GirderGroupHatch.GroupId6, Poly3D.AllData.PolygonArray)
+                        structIndex = SetDataClass.SearchPolyData(SearchLineID, FileFormat.GirderGroupHatch.GroupId, Poly3D.AllData.PolygonArray)
 
                         '申請部材データ
                         Dim Kouzou_DATA As FileFormat.Polygon3DArrayxStructure = Nothing
@@ -147,13 +147,13 @@ Namespace App.Geometry
                             Dim connectHaiRec As Integer = polygon.Connect(aa).ConnectHaiRec
                             Dim bui As Integer = polygon.Connect(aa).BUI
                             Select Case Poly3D.AllData.PolygonArray(connectHaiRec).LineID
-                                Case 2102
+                                Case CadLineID.FhasID
                                     edS(bui) = connectHaiRec
-                                Case 2202
+                                Case CadLineID.NemaID
                                     edE(bui) = connectHaiRec
-                                Case 2302
+                                Case CadLineID.RhasID
                                     SinS(bui) = connectHaiRec
-                                Case 2402
+                                Case CadLineID.RharID
                                     If bui = 1 Then
                                         ' Slot 0 of SinE and hSinE is never filled, so UBound
                                         ' greater than 0 means at least one candidate was found on
@@ -1264,7 +1264,7 @@ JumpTo:
 
             End If
 
-            ' The result is Nothing when adj(5) is not set, and polygon is then left untouched.
+            ' The result is Nothing when ConnectFlags(5) is not set, and polygon is then left untouched.
             Return result
 
         End Function

@@ -17,7 +17,7 @@ Partial Friend Class PolygonSplitter
 
     ''' <summary>
     ''' Extends the solid edges of one wall opening to the nearest beam or member face and merges
-    ''' the changed polygons into the model. Nothing is done unless MemberFlags.adj(8) is set and polygonIndex
+    ''' the changed polygons into the model. Nothing is done unless MemberFlags.ConnectFlags(8) is set and polygonIndex
     ''' appears in targetIndices from index 1 on. polygon is ByRef, so the moved points also reach the caller's
     ''' polygon. Returns Nothing when the flag is off. Otherwise it returns the changed polygons
     ''' from index 1, with index 0 never filled.
@@ -50,7 +50,7 @@ Partial Friend Class PolygonSplitter
                 ' Takes the first hatch record whose GID equals polygon.HaiRec. If none matches,
                 ' WebWallHatch keeps whatever value it held before this call.
                 For ik = 1 To UBound(AllData.WWhai)
-                    If AllData.WWhai(ik).GroupId11 = polygon.HaiRec Then
+                    If AllData.WWhai(ik).GroupId = polygon.HaiRec Then
                         WebWallHatch = SetWWWhai(AllData.WWhai(ik))
                         Exit For
                     End If
@@ -58,7 +58,7 @@ Partial Friend Class PolygonSplitter
 
                 ' A result above 0 means a matching hatch polygon was found. wpoly is then read
                 ' and edited in step with polygon; at 0 only polygon is changed.
-                howai = SearchPolyData({0, 2605}, WebWallHatch.GroupId11, AllData.PolygonArray)
+                howai = SearchPolyData({0, 2605}, WebWallHatch.GroupId, AllData.PolygonArray)
                 wpoly = Nothing
                 datas = RemoveSpaces(WebWallHatch.WFugo)
                 Dim knNode As KEINODExStructure
@@ -112,13 +112,13 @@ Partial Friend Class PolygonSplitter
                                                     Dim oyasu As Integer = polygon.Connect(j).ConnectHaiRec
                                                     Dim boatui As Integer = polygon.Connect(j).BUI
                                                     Select Case AllData.PolygonArray(oyasu).LineID
-                                                        Case 2402, 2502
+                                                        Case GarroLor.CadLineID.RharID, GarroLor.CadLineID.RkobID
                                                             ' ConnectHaiRec is used directly as an index into
                                                             ' AllData.PolygonArray, so it must be a valid index
                                                             ' there.
                                                             If boatui = 3 Then ReDim Preserve r3(UBound(r3) + 1) : r3(UBound(r3)) = oyasu
                                                             If boatui = 1 Then ReDim Preserve r1(UBound(r1) + 1) : r1(UBound(r1)) = oyasu
-                                                        Case 2702
+                                                        Case GarroLor.CadLineID.SlabID
                                                             If boatui = 3 Then ReDim Preserve r4(UBound(r4) + 1) : r4(UBound(r4)) = oyasu
                                                             If boatui = 1 Then ReDim Preserve r2(UBound(r2) + 1) : r2(UBound(r2)) = oyasu
                                                     End Select
@@ -180,14 +180,14 @@ Partial Friend Class PolygonSplitter
                                                                 ' of the array.
                                                                 If r1(ib) + 1 <= UBound(AllData.PolygonArray) Then
                                                                     Select Case AllData.PolygonArray(r1(ib)).LineID
-                                                                        Case 2402
-                                                                            If AllData.PolygonArray(r1(ib) + 1).LineID = 2405 Then
+                                                                        Case GarroLor.CadLineID.RharID
+                                                                            If AllData.PolygonArray(r1(ib) + 1).LineID = GarroLor.CadLineID.RharFs Then
                                                                                 If AllData.PolygonArray(r1(ib) + 1).HaiRec = AllData.PolygonArray(r1(ib)).HaiRec Then
                                                                                     SetPolygonPoint(AllData.PolygonArray(r1(ib) + 1), bbx3, bby3, bbz3)
                                                                                 End If
                                                                             End If
-                                                                        Case 2502
-                                                                            If AllData.PolygonArray(r1(ib) + 1).LineID = 2505 Then
+                                                                        Case GarroLor.CadLineID.RkobID
+                                                                            If AllData.PolygonArray(r1(ib) + 1).LineID = GarroLor.CadLineID.RkobFs Then
                                                                                 If AllData.PolygonArray(r1(ib) + 1).HaiRec = AllData.PolygonArray(r1(ib)).HaiRec Then
                                                                                     SetPolygonPoint(AllData.PolygonArray(r1(ib) + 1), bbx3, bby3, bbz3)
                                                                                 End If
@@ -418,14 +418,14 @@ Partial Friend Class PolygonSplitter
                                                                 SetPolygonPoint(AllData.PolygonArray(r3(ib)), bbx3, bby3, bbz3)
                                                                 If r3(ib) + 1 <= UBound(AllData.PolygonArray) Then
                                                                     Select Case AllData.PolygonArray(r3(ib)).LineID
-                                                                        Case 2402
-                                                                            If AllData.PolygonArray(r3(ib) + 1).LineID = 2405 Then
+                                                                        Case GarroLor.CadLineID.RharID
+                                                                            If AllData.PolygonArray(r3(ib) + 1).LineID = GarroLor.CadLineID.RharFs Then
                                                                                 If AllData.PolygonArray(r3(ib) + 1).HaiRec = AllData.PolygonArray(r3(ib)).HaiRec Then
                                                                                     SetPolygonPoint(AllData.PolygonArray(r3(ib) + 1), bbx3, bby3, bbz3)
                                                                                 End If
                                                                             End If
-                                                                        Case 2502
-                                                                            If AllData.PolygonArray(r3(ib) + 1).LineID = 2505 Then
+                                                                        Case GarroLor.CadLineID.RkobID
+                                                                            If AllData.PolygonArray(r3(ib) + 1).LineID = GarroLor.CadLineID.RkobFs Then
                                                                                 If AllData.PolygonArray(r3(ib) + 1).HaiRec = AllData.PolygonArray(r3(ib)).HaiRec Then
                                                                                     SetPolygonPoint(AllData.PolygonArray(r3(ib) + 1), bbx3, bby3, bbz3)
                                                                                 End If

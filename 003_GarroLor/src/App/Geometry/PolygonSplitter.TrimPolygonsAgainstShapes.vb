@@ -6,7 +6,7 @@ Namespace App.Geometry
 		Private Shared Function TrimPolygonsAgainstShapes(ByVal index As Integer, ByRef poly As GarroLor.FileFormat.Polygon3DArrayxStructure, ByVal targets As Integer(), ByRef startLinks As Integer(), ByRef endLinks As Integer()) As GarroLor.FileFormat.Polygon3DArrayxStructure()
 			Dim result As GarroLor.FileFormat.Polygon3DArrayxStructure() = Nothing
 			Dim count As Integer = 0
-			' When adj(6) is off, nothing is merged and Nothing is returned.
+			' When ConnectFlags(6) is off, nothing is merged and Nothing is returned.
 			If GarroLor.Poly3D.MemberFlags.ConnectFlags(6) Then
 				' result is sized for the whole polygon count, filled from slot 1 and shrunk at
 				' the end, and slot 0 is never written. At most one entry is added, since only
@@ -32,7 +32,7 @@ Namespace App.Geometry
 							' The matching group record is copied into the shared
 							' GirderGroupHatch. Later steps read this beam's nodes, pin flags,
 							' AutoFlag and DeLengS from it.
-							If GarroLor.Poly3D.AllData.GGhai(gi).GroupId6 = poly.HaiRec Then
+							If GarroLor.Poly3D.AllData.GGhai(gi).GroupId = poly.HaiRec Then
 								GarroLor.FileFormat.GirderGroupHatch = GarroLor.SetDataClass.SetGGGhai(GarroLor.Poly3D.AllData.GGhai(gi))
 								Exit For
 							End If
@@ -115,9 +115,9 @@ Namespace App.Geometry
 												' means at least one girder. BUI must be 0 to 2, or
 												' the columnIds write fails.
 												Select Case GarroLor.Poly3D.AllData.PolygonArray(connectRec).LineID
-													Case 3002
+													Case GarroLor.CadLineID.ShasID
 														columnIds(connectSide) = connectRec
-													Case 3102
+													Case GarroLor.CadLineID.SharID
 														If connectSide = 1 Then
 															ReDim Preserve startGirders(UBound(startGirders, 1) + 1)
 															startGirders(UBound(startGirders, 1)) = connectRec
@@ -162,7 +162,7 @@ Namespace App.Geometry
 														' to the column polygon's HaiRec and copied into the
 														' shared ColumnCoreHatch. Its node IDs and Fugo are
 														' read from there.
-														If GarroLor.Poly3D.AllData.CChai(cc).GroupId3 = GarroLor.Poly3D.AllData.PolygonArray(columnId).HaiRec Then
+														If GarroLor.Poly3D.AllData.CChai(cc).GroupId = GarroLor.Poly3D.AllData.PolygonArray(columnId).HaiRec Then
 															GarroLor.FileFormat.ColumnCoreHatch = GarroLor.SetDataClass.SetCCChai(GarroLor.Poly3D.AllData.CChai(cc))
 															Exit For
 														End If

@@ -76,7 +76,7 @@ Namespace App.Geometry
                                     ' A return of 0 means no section record for this Fugo, and the
                                     ' member is skipped. bbbFile is filled through the ByRef
                                     ' argument.
-                                    iStaRec = SetBBBstaData(CStr(sFgoName), bbbFile)
+                                    iStaRec = SetBBBstaData(sFgoName, bbbFile)
 
                                     If iStaRec <> 0 Then
 
@@ -87,7 +87,7 @@ Namespace App.Geometry
                                             Dim P3DArraySrc2 As New Polygon3DArrayxStructure
 
                                             With P3DArraySrc
-                                                .LineID = 2502
+                                                .LineID = GarroLor.CadLineID.RkobID
                                                 .HaiFile = "KOBAHAI"
                                                 .HaiRec = KobanHatch.GID
                                                 .StaFile = bbbFile
@@ -102,7 +102,7 @@ Namespace App.Geometry
                                                 .FloorTo = strKaiso2
                                             End With
                                             With P3DArraySrc2
-                                                .LineID = 2505
+                                                .LineID = GarroLor.CadLineID.RkobFs
                                                 .HaiFile = "KOBAHAI"
                                                 .HaiRec = KobanHatch.GID
                                                 .StaFile = bbbFile
@@ -145,7 +145,7 @@ Namespace App.Geometry
                                             Dim P3DArray As New Polygon3DArrayxStructure
 
                                             With P3DArray
-                                                .LineID = 3202
+                                                .LineID = GarroLor.CadLineID.SkobID
                                                 .HaiFile = "KOBAHAI"
                                                 .HaiRec = KobanHatch.GID
                                                 .StaFile = bbbFile
@@ -424,7 +424,7 @@ Namespace App.Geometry
                                 Dim RecEndPoint As New Point3D(AllData.PolygonArray(ConnectHaiRecNum).SinEx, AllData.PolygonArray(ConnectHaiRecNum).SinEy, AllData.PolygonArray(ConnectHaiRecNum).SinEz)
 
                                 '斜めの場合は同じ梁
-                                If (AllData.PolygonArray(ConnectHaiRecNum).HaiFile = "KOBAHAI" And AllData.PolygonArray(ConnectHaiRecNum).LineID = 2502) AndAlso
+                                If (AllData.PolygonArray(ConnectHaiRecNum).HaiFile = "KOBAHAI" And AllData.PolygonArray(ConnectHaiRecNum).LineID = GarroLor.CadLineID.RkobID) AndAlso
                                    IsNearEndpoint(sp, RecStartPoint.x, RecStartPoint.y, RecStartPoint.z, RecEndPoint.x, RecEndPoint.y, RecEndPoint.z) Then
                                     Continue For
                                 End If
@@ -513,10 +513,10 @@ Namespace App.Geometry
                                         ' and 3 are skipped and only faces 2 and 4 are tested.
                                         If BBB = 1 OrElse BBB = 3 Then
                                             Select Case AllData.PolygonArray(ConnectHaiRecNum).LineID
-                                                Case Is = 2402
+                                                Case Is = GarroLor.CadLineID.RharID
                                                     Continue For
 
-                                                Case Is = 2502
+                                                Case Is = GarroLor.CadLineID.RkobID
                                                     Continue For
                                             End Select
 

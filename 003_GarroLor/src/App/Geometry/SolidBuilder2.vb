@@ -62,9 +62,9 @@ Partial Friend Class SolidBuilder2
                             If FileFormat.GirderGroupSettings.StageNumber <> 2 Then
                                 Dim girderPoly As New FileFormat.Polygon3DArrayxStructure
 
-                                girderPoly.LineID = 2402
+                                girderPoly.LineID = CadLineID.RharID
                                 girderPoly.HaiFile = "GGGHAI"
-                                girderPoly.HaiRec = FileFormat.GirderGroupHatch.GroupId6
+                                girderPoly.HaiRec = FileFormat.GirderGroupHatch.GroupId
                                 girderPoly.StaFile = staFile
                                 girderPoly.StaRec = staRec
                                 girderPoly.JointId = 2401
@@ -79,9 +79,9 @@ Partial Friend Class SolidBuilder2
 
                                 Dim sleevePoly As New FileFormat.Polygon3DArrayxStructure
 
-                                sleevePoly.LineID = 2405
+                                sleevePoly.LineID = CadLineID.RharFs
                                 sleevePoly.HaiFile = "GGGHAI"
-                                sleevePoly.HaiRec = FileFormat.GirderGroupHatch.GroupId6
+                                sleevePoly.HaiRec = FileFormat.GirderGroupHatch.GroupId
                                 sleevePoly.StaFile = staFile
                                 sleevePoly.StaRec = staRec
                                 sleevePoly.JointId = 2401
@@ -127,9 +127,9 @@ Partial Friend Class SolidBuilder2
                             If FileFormat.GirderGroupSettings.StageNumber <> 1 Then
                                 Dim finishPoly As New FileFormat.Polygon3DArrayxStructure
 
-                                finishPoly.LineID = 3102
+                                finishPoly.LineID = CadLineID.SharID
                                 finishPoly.HaiFile = "GGGHAI"
-                                finishPoly.HaiRec = FileFormat.GirderGroupHatch.GroupId6
+                                finishPoly.HaiRec = FileFormat.GirderGroupHatch.GroupId
                                 finishPoly.StaFile = staFile
                                 finishPoly.StaRec = staRec
                                 finishPoly.JointId = 3101
@@ -142,9 +142,9 @@ Partial Friend Class SolidBuilder2
 
                                 Dim frameFirstPoly As New FileFormat.Polygon3DArrayxStructure
 
-                                frameFirstPoly.LineID = 3501
+                                frameFirstPoly.LineID = CadLineID.TugPID
                                 frameFirstPoly.HaiFile = "GGGHAI"
-                                frameFirstPoly.HaiRec = FileFormat.GirderGroupHatch.GroupId6
+                                frameFirstPoly.HaiRec = FileFormat.GirderGroupHatch.GroupId
                                 ' Frame polygons point at the fixed GJJSTA file with no record
                                 ' number, and their ShapeType keeps its default.
                                 frameFirstPoly.StaFile = "GJJSTA"
@@ -158,9 +158,9 @@ Partial Friend Class SolidBuilder2
 
                                 Dim frameSecondPoly As New FileFormat.Polygon3DArrayxStructure
 
-                                frameSecondPoly.LineID = 3551
+                                frameSecondPoly.LineID = CadLineID.TugBID
                                 frameSecondPoly.HaiFile = "GGGHAI"
-                                frameSecondPoly.HaiRec = FileFormat.GirderGroupHatch.GroupId6
+                                frameSecondPoly.HaiRec = FileFormat.GirderGroupHatch.GroupId
                                 frameSecondPoly.StaFile = "GJJSTA"
                                 frameSecondPoly.JointId = 3101
                                 frameSecondPoly.FgoName = memberCode
@@ -219,7 +219,7 @@ Partial Friend Class SolidBuilder2
     End Function
 
     ''' <summary>
-    ''' Same output as CreatePolygons, but the records are split into contiguous ranges that run in
+    ''' Same output as BuildPolygonArray, but the records are split into contiguous ranges that run in
     ''' parallel. Each range works on its own copy of the record and model data.
     ''' </summary>
     Friend Shared Function CreatePolygonsParallel() As FileFormat.Polygon3DArrayxStructure()
