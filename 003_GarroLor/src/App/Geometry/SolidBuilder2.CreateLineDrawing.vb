@@ -282,13 +282,13 @@ Partial Friend Class SolidBuilder2
 
                             xu(1) = New Point3D(polygon.Solids(ya + 1).Points(1).x, polygon.Solids(ya + 1).Points(1).y, polygon.Solids(ya + 1).Points(1).z)
                             xu(2) = New Point3D(yd.x, yd.y, yd.z)
-                            xu(3) = New Point3D(polygon.Solids(1).Points(3).x, polygon.Solids(1).Points(3).y, polygon.Solids(1).Points(3).z)
-                            xu(4) = New Point3D(polygon.Solids(1).Points(4).x, polygon.Solids(1).Points(4).y, polygon.Solids(1).Points(4).z)
+                            xu(3) = New Point3D(polygon.Solids(ya + 0).Points(3).x, polygon.Solids(ya + 0).Points(3).y, polygon.Solids(ya + 0).Points(3).z)
+                            xu(4) = New Point3D(polygon.Solids(ya + 0).Points(4).x, polygon.Solids(ya + 0).Points(4).y, polygon.Solids(ya + 0).Points(4).z)
 
                             xu(5) = New Point3D(polygon.Solids(ya + 1).Points(5).x, polygon.Solids(ya + 1).Points(5).y, polygon.Solids(ya + 1).Points(5).z)
                             xu(6) = New Point3D(yt.x, yt.y, yt.z)
-                            xu(7) = New Point3D(polygon.Solids(1).Points(7).x, polygon.Solids(1).Points(7).y, polygon.Solids(1).Points(7).z)
-                            xu(8) = New Point3D(polygon.Solids(1).Points(8).x, polygon.Solids(1).Points(8).y, polygon.Solids(1).Points(8).z)
+                            xu(7) = New Point3D(polygon.Solids(ya + 0).Points(7).x, polygon.Solids(ya + 0).Points(7).y, polygon.Solids(ya + 0).Points(7).z)
+                            xu(8) = New Point3D(polygon.Solids(ya + 0).Points(8).x, polygon.Solids(ya + 0).Points(8).y, polygon.Solids(ya + 0).Points(8).z)
 
                             Dim xs As New Polygon3DArrayxStructure.Polygon3DSolid(8)
                             For xi = 1 To 8
