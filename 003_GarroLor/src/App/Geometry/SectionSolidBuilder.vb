@@ -441,7 +441,8 @@ Namespace App.Geometry
                                     ' A PointNum of -1 marks a solid stored as two axis points,
                                     ' Points(1) and Points(2), with a half-width in PointFlag.
                                     ' Corners 1-4 are set ±ir in X and Y around Points(1) and 5-8
-                                    ' around Points(2), each at its own point's Z.
+                                    ' around Points(2), each at its own point's Z, then turned about
+                                    ' that axis by AngleBase.
                                     If AllData.PolygonArray(ConnectHaiRecNum).Solids(ij).PointNum = -1 Then
 
                                         ir = AllData.PolygonArray(ConnectHaiRecNum).Solids(ij).PointFlag
@@ -466,6 +467,7 @@ Namespace App.Geometry
                                         For AAA = 1 To 8
                                             S2Point = New Point3D(SearchPoint(AAA))
                                             Call AxisRotate(SearchPoint(AAA), SearchPoint5, SearchPoint7, AngleBase, S2Point)
+                                            SearchPoint(AAA) = New Point3D(S2Point)
                                         Next AAA
                                     Else
                                         ' Other solids carry their eight corners in Points(1) to
