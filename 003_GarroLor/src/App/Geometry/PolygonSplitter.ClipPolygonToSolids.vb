@@ -77,6 +77,8 @@ Partial Friend Class PolygonSplitter
                 pairY = New Double(0, 0) {}
                 pairZ = New Double(0, 0) {}
 
+                ' The hatch starts empty, so a polygon with no CChai record returns Nothing below.
+                FileFormat.ColumnCoreHatch = New FileFormat.CCCHAIxStructure
                 For cn As Integer = 1 To UBound(Poly3D.AllData.CChai, 1)
                     If Poly3D.AllData.CChai(cn).GroupId = poly.HaiRec Then
                         FileFormat.ColumnCoreHatch = SetDataClass.SetCCChai(Poly3D.AllData.CChai(cn))
