@@ -47,11 +47,13 @@ Partial Friend Class PolygonSplitter
                 Dim howai As Integer
                 Dim wpoly As Polygon3DArrayxStructure
                 Dim datas As String
+                Dim hatchFound As Boolean = False
                 ' Takes the first hatch record whose GID equals polygon.HaiRec. If none matches,
-                ' WebWallHatch keeps whatever value it held before this call.
+                ' WebWallHatch keeps whatever value it held before this call, and no edit is made.
                 For ik = 1 To UBound(AllData.WWhai)
                     If AllData.WWhai(ik).GroupId = polygon.HaiRec Then
                         WebWallHatch = SetWWWhai(AllData.WWhai(ik))
+                        hatchFound = True
                         Exit For
                     End If
                 Next
@@ -66,7 +68,7 @@ Partial Friend Class PolygonSplitter
                 ' All four hatch nodes must resolve to a nonzero ID, or polygon is left as it is and
                 ' nothing is collected.
                 knNode = GetPolyNode(WebWallHatch.Point(1).NodeID)
-                If knNode.ID <> 0 Then
+                If hatchFound AndAlso knNode.ID <> 0 Then
                     knNode1 = GetPolyNode(WebWallHatch.Point(2).NodeID)
                     If knNode1.ID <> 0 Then
                         knNodec = GetPolyNode(WebWallHatch.Point(WebWallHatch.Corner).NodeID)
