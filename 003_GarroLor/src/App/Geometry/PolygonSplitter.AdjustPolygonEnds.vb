@@ -109,12 +109,14 @@ Partial Friend Class PolygonSplitter
                     Dim leftSolid As Integer
                     Dim rightSolid As Integer
 
+                    Dim hatchFound As Boolean = False
                     ' The matching record is copied into the shared FileFormat.GirderGroupHatch.
-                    ' When no GID matches, that field keeps whatever it held before, and every
-                    ' later step reads from it.
+                    ' When no GID matches, that field keeps whatever it held before, and the
+                    ' member is left unchanged.
                     For gh As Integer = 1 To UBound(Poly3D.AllData.GGhai, 1) Step 1
                         If Poly3D.AllData.GGhai(gh).GroupId = polygon.HaiRec Then
                             FileFormat.GirderGroupHatch = SetDataClass.SetGGGhai(Poly3D.AllData.GGhai(gh))
+                            hatchFound = True
                             Exit For
                         End If
                     Next gh
@@ -132,7 +134,7 @@ Partial Friend Class PolygonSplitter
                     iNode = CalcSub.GetPolyNode(FileFormat.GirderGroupHatch.SNodeID)
                     ' A node ID of 0 means the node is missing. In that case the member is left
                     ' unchanged and nothing is added to the result.
-                    If iNode.ID <> 0 Then
+                    If hatchFound AndAlso iNode.ID <> 0 Then
                         '存在確認
                         '***j端節点
                         jNode = CalcSub.GetPolyNode(FileFormat.GirderGroupHatch.ENodeID)
