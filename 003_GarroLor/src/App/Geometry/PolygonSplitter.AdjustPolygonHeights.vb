@@ -37,13 +37,15 @@ Partial Friend Class PolygonSplitter
 			ReDim p2K2(0, 0)
 			ReDim p2K3(0, 0)
 			ReDim p2K4(0, 0)
+			Dim hatchFound As Boolean = False
 			For i As Integer = 1 To UBound(Poly3D.AllData.FChai)
 				If Poly3D.AllData.FChai(i).GID = poly.HaiRec Then
 					FileFormat.FoundationCoreHatch = SetDataClass.SetFCChai(Poly3D.AllData.FChai(i))
+					hatchFound = True
 					Exit For
 				End If
 			Next i
-			If FileFormat.FoundationCoreHatch.Level.KLVL2 = 0 AndAlso FileFormat.FoundationCoreHatch.AutoFlagB <> 0 Then
+			If hatchFound AndAlso FileFormat.FoundationCoreHatch.Level.KLVL2 = 0 AndAlso FileFormat.FoundationCoreHatch.AutoFlagB <> 0 Then
 				' ----- 図面本体の2105ポリゴンデータを探す
 				Dim idx2 As Integer = SetDataClass.SearchPolyData({0, 2105}, FileFormat.FoundationCoreHatch.GID, Poly3D.AllData.PolygonArray)
 				' p0K stays Nothing when idx2 is not positive, so every later use of it is guarded
