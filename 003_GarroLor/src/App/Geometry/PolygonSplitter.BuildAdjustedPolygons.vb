@@ -39,12 +39,14 @@ Partial Friend Class PolygonSplitter
             Next
             If hit = True Then
                 Dim fittingIndex As Integer
+                Dim hatchFound As Boolean = False
                 For k As Integer = 1 To UBound(GarroLor.Poly3D.AllData.XWhai)
                     If GarroLor.Poly3D.AllData.XWhai(k).GroupId = poly.HaiRec Then
                         ' CrossWallHatch is shared state. The first XWhai record whose GID equals
                         ' poly.HaiRec is copied into it, and everything below reads the hatch from
                         ' there.
                         GarroLor.FileFormat.CrossWallHatch = GarroLor.SetDataClass.SetXWWhai(GarroLor.Poly3D.AllData.XWhai(k))
+                        hatchFound = True
                         Exit For
                     End If
                 Next k
@@ -61,7 +63,7 @@ Partial Friend Class PolygonSplitter
                 ' The nodes of hatch points 1, 2, 4 and 3 must all resolve to a nonzero ID.
                 ' Otherwise nothing is adjusted for this polygon.
                 airake = GarroLor.CalcSub.GetPolyNode(GarroLor.FileFormat.CrossWallHatch.Point(1).NodeID)
-                If airake.ID <> 0 Then
+                If hatchFound AndAlso airake.ID <> 0 Then
                     aiwall = GarroLor.CalcSub.GetPolyNode(GarroLor.FileFormat.CrossWallHatch.Point(2).NodeID)
                     If aiwall.ID <> 0 Then
                         Dim airake2 As GarroLor.FileFormat.KEINODExStructure
