@@ -91,12 +91,14 @@ Partial Friend Class PolygonSplitter
                 ReDim boxX(0, 0)
                 ReDim boxY(0, 0)
                 ReDim boxZ(0, 0)
+                Dim hatchFound As Boolean = False
                 ' This takes the first GGhai entry whose GroupId equals polygon.HaiRec, skipping
                 ' slot 0. GirderGroupHatch then carries the panel's data through the rest of the
                 ' function.
                 For hatchNo As Integer = 1 To UBound(Poly3D.AllData.GGhai)
                     If Poly3D.AllData.GGhai(hatchNo).GroupId = polygon.HaiRec Then
                         GirderGroupHatch = SetDataClass.SetGGGhai(Poly3D.AllData.GGhai(hatchNo))
+                        hatchFound = True
                         Exit For
                     End If
                 Next
@@ -104,7 +106,7 @@ Partial Friend Class PolygonSplitter
                 startNode = CalcSub.GetPolyNode(GirderGroupHatch.SNodeID)
                 ' A node ID of 0 means the lookup found nothing. Any failed step from here down to
                 ' SetGGGstaData leaves count at 0.
-                If startNode.ID <> 0 Then
+                If hatchFound AndAlso startNode.ID <> 0 Then
                     endNode = CalcSub.GetPolyNode(GirderGroupHatch.ENodeID)
                     If endNode.ID <> 0 Then
                         If CalcSub.GetNodeCoordinates(startNode, startIx, startIy, startIz, "", "", "") = True Then
