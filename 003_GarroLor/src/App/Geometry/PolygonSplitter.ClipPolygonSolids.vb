@@ -33,16 +33,18 @@ Namespace App.Geometry
                     Dim pairY As Double(,) = New Double(0, 0) {}
                     Dim pairZ As Double(,) = New Double(0, 0) {}
 
+                    Dim hatchFound As Boolean = False
                     ' Loads the hatch record whose GID matches this polygon into the shared
                     ' FileFormat.NodeNameHatch, which the steps below read.
                     For hatchNo As Integer = 1 To UBound(Poly3D.AllData.NNhai)
                         If Poly3D.AllData.NNhai(hatchNo).GID = polygon.HaiRec Then
                             FileFormat.NodeNameHatch = SetDataClass.SetNNNhai(Poly3D.AllData.NNhai(hatchNo))
+                            hatchFound = True
                             Exit For
                         End If
                     Next
                     ' Only records with AutoFlagB set are cut.
-                    If FileFormat.NodeNameHatch.AutoFlagB <> 0 Then
+                    If hatchFound AndAlso FileFormat.NodeNameHatch.AutoFlagB <> 0 Then
                         ' A pairIndex above 0 means a paired polygon was found in the model. Every
                         ' pair step below is skipped otherwise.
                         Dim pairIndex As Integer = SetDataClass.SearchPolyData({0, 2205}, FileFormat.NodeNameHatch.GID, Poly3D.AllData.PolygonArray)
