@@ -42,10 +42,12 @@ Namespace App.Geometry
                     Dim balkaiHaihvnList(0, 0) As Double
                     Dim balkaiHaihwnList(0, 0) As Double
 
+                    Dim hatchFound As Boolean = False
                     '接続している火打梁のレコード番号を取得
                     For i As Integer = 1 To UBound(Poly3D.AllData.KOBAhai)
                         If Poly3D.AllData.KOBAhai(i).GID = polygon3d.HaiRec Then
                             FileFormat.KobanHatch = SetDataClass.SetKOBAhai(Poly3D.AllData.KOBAhai(i))
+                            hatchFound = True
                             Exit For
                         End If
                     Next
@@ -55,7 +57,7 @@ Namespace App.Geometry
                     Dim node1 As FileFormat.KEINODExStructure = CalcSub.GetPolyNode(FileFormat.KobanHatch.SNodeID)
                     ' GetPolyNode gives ID 0 when there is no node. Jumping to Exit_Function still
                     ' resizes and merges ret, here with polyCount 0.
-                    If node1.ID = 0 Then GoTo Exit_Function
+                    If Not hatchFound OrElse node1.ID = 0 Then GoTo Exit_Function
                     Dim node2 As FileFormat.KEINODExStructure = CalcSub.GetPolyNode(FileFormat.KobanHatch.ENodeID)
                     If node2.ID = 0 Then GoTo Exit_Function
 
