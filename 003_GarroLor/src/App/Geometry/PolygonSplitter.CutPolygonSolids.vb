@@ -45,12 +45,14 @@ Partial Class PolygonSplitter
         Daix = New Double(0, 0) {}
         Daiy = New Double(0, 0) {}
         Daiz = New Double(0, 0) {}
+        Dim hatchFound As Boolean = False
         '部材情報の取得
         For i = 1 To UBound(Poly3D.AllData.CChai)
             ' A match sets the shared ColumnCoreHatch that every later step reads. If nothing
-            ' matches, it keeps its previous value.
+            ' matches, it keeps its previous value, and the member is not cut.
             If Poly3D.AllData.CChai(i).GroupId = H3DPoly.HaiRec Then
                 FileFormat.ColumnCoreHatch = SetDataClass.SetCCChai(Poly3D.AllData.CChai(i))
+                hatchFound = True
                 Exit For
             End If
         Next i
@@ -63,7 +65,7 @@ Partial Class PolygonSplitter
         Dim KeiSNode As KEINODExStructure = CalcSub.GetPolyNode(FileFormat.ColumnCoreHatch.BNodeID)     '構造体に経路節点XYZを取得:基点
         ' A node ID of 0 means the lookup failed. The member is then left uncut, but the exit path
         ' still runs.
-        If KeiSNode.ID = 0 Then GoTo ExitLabel
+        If Not hatchFound OrElse KeiSNode.ID = 0 Then GoTo ExitLabel
         Dim KeiENode As KEINODExStructure = CalcSub.GetPolyNode(FileFormat.ColumnCoreHatch.TNodeID)     '     〃          :終点
         If KeiENode.ID = 0 Then GoTo ExitLabel
         Dim MKbn As Integer, MYobi As Integer, MHaba As Integer
