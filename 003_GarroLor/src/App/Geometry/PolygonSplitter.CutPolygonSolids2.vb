@@ -41,10 +41,12 @@ Partial Class PolygonSplitter
             Next
             If Pass Then
                 ReDim IX2(0, 0), IY2(0, 0), Z22(0, 0)
+                Dim hatchFound As Boolean = False
                 '杭ハイレコード
                 For SCN = 1 To UBound(AllData.PPhai, 1)
                     If AllData.PPhai(SCN).GID = polygon.HaiRec Then
                         PilePlanHatch = SetPPPhai(AllData.PPhai(SCN))
+                        hatchFound = True
                         Exit For
                     End If
                 Next
@@ -52,7 +54,7 @@ Partial Class PolygonSplitter
                 杭1 = RemoveSpaces(PilePlanHatch.Fugo) '0206
                 ' A zero node ID means the lookup failed. The jump skips all cutting, but oc is
                 ' still trimmed and merged.
-                SCN1 = GetPolyNode(PilePlanHatch.BNodeID) : If SCN1.ID = 0 Then GoTo LN_EXIT
+                SCN1 = GetPolyNode(PilePlanHatch.BNodeID) : If Not hatchFound OrElse SCN1.ID = 0 Then GoTo LN_EXIT
                 SCN2 = GetPolyNode(PilePlanHatch.TNodeID) : If SCN2.ID = 0 Then GoTo LN_EXIT
                 If GetNodeCoordinates(SCN1, jip, jir, jix, "", "", "") Then
                     If GetNodeCoordinates(SCN2, kip, kir, kix, "", "", "") Then
