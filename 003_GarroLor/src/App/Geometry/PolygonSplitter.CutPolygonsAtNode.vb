@@ -53,11 +53,14 @@ Partial Friend Class PolygonSplitter
                     Dim polyY(0, 0) As Double
                     Dim polyZ(0, 0) As Double
 
+                    Dim hatchFound As Boolean = False
                     ' This finds the KOBAhai record whose GID matches poly.HaiRec. If none
-                    ' matches, FileFormat.KobanHatch keeps the value it held before this call.
+                    ' matches, FileFormat.KobanHatch keeps the value it held before this call,
+                    ' and the member is not cut.
                     For k As Integer = 1 To UBound(Poly3D.AllData.KOBAhai)
                         If Poly3D.AllData.KOBAhai(k).GID = poly.HaiRec Then
                             FileFormat.KobanHatch = SetDataClass.SetKOBAhai(Poly3D.AllData.KOBAhai(k))
+                            hatchFound = True
                             Exit For
                         End If
                     Next
@@ -66,7 +69,7 @@ Partial Friend Class PolygonSplitter
                     ' Each guard below that fails leaves the member uncut and out of the result,
                     ' with no error raised.
                     Dim startNode As KEINODExStructure = CalcSub.GetPolyNode(FileFormat.KobanHatch.SNodeID)
-                    If startNode.ID <> 0 Then
+                    If hatchFound AndAlso startNode.ID <> 0 Then
                         Dim endNode As KEINODExStructure = CalcSub.GetPolyNode(FileFormat.KobanHatch.ENodeID)
                         If endNode.ID <> 0 Then
                             If CalcSub.GetNodeCoordinates(startNode, startNodeX, startNodeY, startNodeZ, "", "", "") Then
