@@ -47,12 +47,14 @@ Partial Friend Class PolygonSplitter
                     Dim Py As Double(,) = New Double(0, 0) {}
                     Dim Pz As Double(,) = New Double(0, 0) {}
 
+                    Dim hatchFound As Boolean = False
                     ' Loads the record whose GID matches this polygon's HaiRec into the
                     ' shared FileFormat.KobanHatch. The node IDs, Fugo, AutoFlags and Sigu used
                     ' below all come from it.
                     For i As Integer = 1 To UBound(Poly3D.AllData.KOBAhai)
                         If Poly3D.AllData.KOBAhai(i).GID = BaseHaiPoly.HaiRec Then
                             FileFormat.KobanHatch = SetDataClass.SetKOBAhai(Poly3D.AllData.KOBAhai(i))
+                            hatchFound = True
                             Exit For
                         End If
                     Next
@@ -65,7 +67,7 @@ Partial Friend Class PolygonSplitter
                     ' A node ID of 0 means the node was not found. The polygon is then left
                     ' unchanged and nothing is stored.
                     HaiOya = CalcSub.GetPolyNode(FileFormat.KobanHatch.SNodeID)
-                    If HaiOya.ID <> 0 Then
+                    If hatchFound AndAlso HaiOya.ID <> 0 Then
                         SNODE = CalcSub.GetPolyNode(FileFormat.KobanHatch.ENodeID)
                         If SNODE.ID <> 0 Then
 
