@@ -97,12 +97,14 @@ Partial Friend Class PolygonSplitter
             If startAdjusted = True Then
                 If endAdjusted = True Then
                     ReDim baseX(0, 0) : ReDim baseY(0, 0) : ReDim baseZ(0, 0) : ReDim pairX(0, 0) : ReDim pairY(0, 0) : ReDim pairZ(0, 0)
+                    Dim hatchFound As Boolean = False
                     ' The hatch record whose GID matches polygon.HaiRec becomes the shared
                     ' FileFormat.KobanHatch. That record supplies the node IDs, the section name
                     ' and the auto flags used below.
                     For hatchIndex = 1 To UBound(Poly3D.AllData.KOBAhai)
                         If Poly3D.AllData.KOBAhai(hatchIndex).GID = polygon.HaiRec Then
                             FileFormat.KobanHatch = SetDataClass.SetKOBAhai(Poly3D.AllData.KOBAhai(hatchIndex))
+                            hatchFound = True
                             Exit For
                         End If
                     Next hatchIndex
@@ -114,7 +116,7 @@ Partial Friend Class PolygonSplitter
                     ' Trimming needs both nodes (ID not 0), their grid coordinates and a section
                     ' entry. If any is missing, the polygon is neither changed nor returned.
                     startNode = CalcSub.GetPolyNode(FileFormat.KobanHatch.SNodeID)
-                    If startNode.ID <> 0 Then
+                    If hatchFound AndAlso startNode.ID <> 0 Then
                         endNode = CalcSub.GetPolyNode(FileFormat.KobanHatch.ENodeID)
                         If endNode.ID <> 0 Then
                             If CalcSub.GetNodeCoordinates(startNode, startGridX, startGridY, startGridZ, "", "", "") = True Then
