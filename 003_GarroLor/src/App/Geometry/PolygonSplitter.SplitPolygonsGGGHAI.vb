@@ -54,6 +54,7 @@ Namespace App.Geometry
                         Dim h2(0, 0) As Double
                         Dim h3(0, 0) As Double
 
+                        Dim hatchFound As Boolean = False
                         'GGHデータセット
                         For aa As Integer = 1 To UBound(Poly3D.AllData.GGhai)
                             ' FileFormat.GirderGroupHatch is shared state, and every step below
@@ -61,6 +62,7 @@ Namespace App.Geometry
                             ' reads.
                             If Poly3D.AllData.GGhai(aa).GroupId = polygon.HaiRec Then
                                 FileFormat.GirderGroupHatch = SetDataClass.SetGGGhai(Poly3D.AllData.GGhai(aa))
+                                hatchFound = True
                                 Exit For
                             End If
                         Next aa
@@ -80,7 +82,7 @@ Namespace App.Geometry
                         Dim KND1 As FileFormat.KEINODExStructure = CalcSub.GetPolyNode(FileFormat.GirderGroupHatch.SNodeID)
                         ' A node ID of 0 means the node was not found, so trimming is abandoned
                         ' and nothing is added to result.
-                        If KND1.ID = 0 Then GoTo JumpTo
+                        If Not hatchFound OrElse KND1.ID = 0 Then GoTo JumpTo
 
                         Dim KND2 As FileFormat.KEINODExStructure = CalcSub.GetPolyNode(FileFormat.GirderGroupHatch.ENodeID)
                         If KND2.ID = 0 Then GoTo JumpTo
