@@ -28,12 +28,14 @@ Namespace App.Geometry
 						Dim solidX As Double(,) = New Double(0, 0) {}
 						Dim solidY As Double(,) = New Double(0, 0) {}
 						Dim solidZ As Double(,) = New Double(0, 0) {}
+						Dim hatchFound As Boolean = False
 						For gi As Integer = 1 To UBound(GarroLor.Poly3D.AllData.GGhai, 1)
 							' The matching group record is copied into the shared
 							' GirderGroupHatch. Later steps read this beam's nodes, pin flags,
 							' AutoFlag and DeLengS from it.
 							If GarroLor.Poly3D.AllData.GGhai(gi).GroupId = poly.HaiRec Then
 								GarroLor.FileFormat.GirderGroupHatch = GarroLor.SetDataClass.SetGGGhai(GarroLor.Poly3D.AllData.GGhai(gi))
+								hatchFound = True
 								Exit For
 							End If
 						Next gi
@@ -41,7 +43,7 @@ Namespace App.Geometry
 						Dim startNode As GarroLor.FileFormat.KEINODExStructure = GarroLor.CalcSub.GetPolyNode(GarroLor.FileFormat.GirderGroupHatch.SNodeID)
 						' A node ID of 0 stops the trim: nothing is cut and poly is not added to
 						' result.
-						If startNode.ID <> 0 Then
+						If hatchFound AndAlso startNode.ID <> 0 Then
 							Dim endNode As GarroLor.FileFormat.KEINODExStructure = GarroLor.CalcSub.GetPolyNode(GarroLor.FileFormat.GirderGroupHatch.ENodeID)
 							If endNode.ID <> 0 Then
 								Dim startX, startY, startZ As Integer
