@@ -61,6 +61,8 @@ Namespace App.Geometry
                     ReDim Uz(0, 0)
 
                     '上がりの法線求める
+                    ' The hatch starts empty, so a polygon with no PPhai record returns Nothing below.
+                    PilePlanHatch = New PPTHAIxStructure
                     For i1 As Integer = 1 To UBound(Poly3D.AllData.PPhai)
                         If Poly3D.AllData.PPhai(i1).GID = SINTATE_Pol.HaiRec Then
                             PilePlanHatch = SetDataClass.SetPPPhai(Poly3D.AllData.PPhai(i1))
