@@ -148,11 +148,10 @@ Partial Public Class CalcSub
                                 End If
                             End If
                         Next
-                        ' A solid that misses jumps to L2, the next polygon, so the remaining
-                        ' solids of this polygon are not examined. The girder branch does the
-                        ' same, and the Exit For in the web wall and slab branch has the same
-                        ' effect.
-                        If Not touches Then GoTo L2
+                        ' A solid that misses is skipped, and the remaining solids of this
+                        ' polygon are still examined. The girder, web wall and slab branches do
+                        ' the same.
+                        If Not touches Then Continue For
                         Dim pS As CoordTool.Point3D()
                         ReDim pS(8)
                         ' PointNum -1 marks a bar given by two axis points, Points(1) and
@@ -374,7 +373,7 @@ Partial Public Class CalcSub
                             End If
 
                         Next
-                        If Not touches Then GoTo L2
+                        If Not touches Then Continue For
 
                         Dim pS() As CoordTool.Point3D
                         If Poly3D.AllData.PolygonArray(L).Solids(i).PointNum = -1 Then
@@ -530,7 +529,7 @@ Partial Public Class CalcSub
                                     End If
                                 End If
                             Next
-                            If Not touches Then Exit For
+                            If Not touches Then Continue For
 
                             Dim pS() As CoordTool.Point3D
                             ReDim pS(Poly3D.AllData.PolygonArray(L).Solids(i).PointNum)

@@ -123,10 +123,10 @@ Partial Public Class CalcSub
                                 Exit For
                             End If
                         Next n
-                        ' Exit For, not Continue For: the first solid that is not near the target
-                        ' also stops the scan of this member's later solids.
+                        ' A solid that is not near the target is skipped; this member's later
+                        ' solids are still scanned.
                         If Kai = False Then
-                            Exit For
+                            Continue For
                         End If
                         ' Corners are 1-based. A non-cylinder solid must have at least 8 points,
                         ' since Points(1..8) are read at 141.
@@ -328,7 +328,7 @@ Partial Public Class CalcSub
                             End If
                         Next n
                         If Kai = False Then
-                            Exit For
+                            Continue For
                         End If
                         Dim G3DPoint() As CoordTool.Point3D
                         If Poly3D.AllData.PolygonArray(i).Solids(j).PointNum = -1 Then
@@ -482,7 +482,7 @@ Partial Public Class CalcSub
                                     End If
                                 Next n
                                 If Kai = False Then
-                                    Exit For
+                                    Continue For
                                 End If
                                 Dim G3DPoint() As CoordTool.Point3D
                                 ReDim G3DPoint(Poly3D.AllData.PolygonArray(i).Solids(j).PointNum)
