@@ -641,7 +641,6 @@ Partial Public Class CalcSub
                     Continue For
 
             End Select
-L2:
         Next
 
         ReDim PTsx(0)
