@@ -55,4 +55,28 @@ Public Class JobReadTests
         Assert.True(JobData.ReadAllJobData(path, "", 0, -1))
         Assert.Equal(0, New Database(path, "").WriteRolLCtrl(DefaultDataSet.SetDefaultRolL(), False))
     End Sub
+
+    ' The column list, the SRC section list and the drawing settings are each saved twice: the
+    ' second save replaces the first. SRC (SBB) and RC (SCB) sections share one table, so saving
+    ' one kind again keeps the other's rows.
+    <Fact>
+    Public Sub TablesSavedAgainReplaceTheirRows()
+        Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "SmallJobSaveAgain.sirDB")
+        SmallJob.Write(path)
+        Dim columns() As CCCSTAxStructure = {Nothing, New CCCSTAxStructure With {.Fugo = "C1"}}
+        Dim settings() As ScadSakuzuCtrlxStructure = {Nothing, New ScadSakuzuCtrlxStructure With {.St3Title = "S1"}}
+        Dim sections() As SBBSGSTAxStructure = {Nothing,
+            New SBBSGSTAxStructure With {.Fugo = "B1", .KIND = "SBB", .Shape = New SBBSGSTAxStructure.SBBSGSTAxSHAPE},
+            New SBBSGSTAxStructure With {.Fugo = "B2", .KIND = "SCB", .Shape = New SBBSGSTAxStructure.SBBSGSTAxSHAPE}}
+        For pass As Integer = 1 To 2
+            Assert.Equal(0, New Database(path, "").WriteCCCSTA(columns))
+            Assert.Equal(0, New Database(path, "").WriteScadSakuzuCtrl(settings))
+            Assert.Equal(0, New Database(path, "").WriteSBBSGSTA(pass, sections))
+        Next
+        sections(1).Fugo = "B3"
+        Assert.Equal(0, New Database(path, "").WriteSBBSGSTA(1, sections))
+        Dim read() As SBBSGSTAxStructure = Nothing
+        Assert.Equal(0, New Database(path, "").ReadSBBSGSTA(0, read))
+        Assert.Equal({"B2", "B3"}, read.Skip(1).Select(Function(r) r.Fugo).OrderBy(Function(f) f))
+    End Sub
 End Class

@@ -71,8 +71,8 @@ Partial Public Class Database
         Try
             _command.CommandText = strSQL
 
-            If _command.ExecuteNonQuery() < 0 Then    'SQL実行
-                ClearTable("")
+            If _command.ExecuteNonQuery() >= 0 Then    'SQL実行
+                ClearTable("FCCSTA")
             End If
         Catch ex As Exception
             'エラー処理
@@ -250,7 +250,7 @@ Partial Public Class Database
         Try
             _command.CommandText = strSQL
 
-            If _command.ExecuteNonQuery() < 0 Then    'SQL実行
+            If _command.ExecuteNonQuery() >= 0 Then    'SQL実行
                 If Fname = "CCCSTA" Then
                     Try
                         AddColumn(Fname, "TSiguHoop_KEI", "Text(10)")
@@ -290,7 +290,7 @@ Partial Public Class Database
     Private Function CreateDefaultTable() As Boolean
         '2014/12/07
 
-        CreateDefaultTable = CreateTable("")
+        CreateDefaultTable = CreateTable("CCCSTA")
 
     End Function
 

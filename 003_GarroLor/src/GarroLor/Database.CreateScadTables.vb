@@ -1003,10 +1003,10 @@ Partial Public Class Database
 				' on _command already being tied to the target database connection; if it is not,
 				' the exception is caught and False is returned.
 				_command.CommandText = sqls(i)
-				' Only a negative return from ExecuteNonQuery leads into ClearTable and the
-				' UseFlag check. A return of zero or more skips both, and the table and its rows
-				' stay as they are.
-				If _command.ExecuteNonQuery() < 0 Then
+				' A CREATE that fails throws. One that succeeds reports the change count of the
+				' statement before it, which is never negative, so every created table goes on
+				' to ClearTable and the UseFlag check.
+				If _command.ExecuteNonQuery() >= 0 Then
 					'これなら「成功」＝0or-1
 					ClearTable(tableNames(i))
 

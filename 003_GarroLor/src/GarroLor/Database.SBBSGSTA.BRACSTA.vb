@@ -25,7 +25,7 @@ Partial Public Class Database
         ElseIf Flag = 2 Then
             KindStr = "SCB"
         End If
-        CreateSbbsgstaTable("", KindStr)
+        CreateSbbsgstaTable("SBBSGSTA", KindStr)
 
         If wdata Is Nothing OrElse UBound(wdata) < 1 Then
             If AutoAccess Then Close()
@@ -270,7 +270,7 @@ Partial Public Class Database
 
         Try
             _command.CommandText = sql
-            If _command.ExecuteNonQuery() < 0 Then
+            If _command.ExecuteNonQuery() >= 0 Then
                 If Kind = "" Then
                     Call ClearTable(TblName)
                 Else
@@ -468,7 +468,7 @@ Partial Public Class Database
 
         Try
             _command.CommandText = sql
-            If _command.ExecuteNonQuery() < 0 Then
+            If _command.ExecuteNonQuery() >= 0 Then
                 Call ClearTable("BRACSTA")
             End If
         Catch ex As Exception
