@@ -79,4 +79,39 @@ Public Class JobReadTests
         Assert.Equal(0, New Database(path, "").ReadSBBSGSTA(0, read))
         Assert.Equal({"B2", "B3"}, read.Skip(1).Select(Function(r) r.Fugo).OrderBy(Function(f) f))
     End Sub
+
+    ' A job saved before the joint symbols, the slab's cantilever edge numbers and the 3D rebar
+    ' view lacks those columns. Saving it twice adds them, and each table holds only the second
+    ' save (one slab with its two corner points).
+    <Fact>
+    Public Sub OldTablesGainTheirNewColumns()
+        Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "SmallJobOldTables.sirDB")
+        SmallJob.Write(path)
+        Dim db As New Database(path, "")
+        db.WriteCJJPLAN(Nothing) : db.WriteGJJPLAN(Nothing) : db.WriteSLBTHAI(Nothing) : db.WriteEDIT3D(Nothing)
+        db.Open()
+        For Each drop In {"CJJPLAN DROP ActiveFlag", "CJJPLAN DROP JCFugo", "GJJPLAN DROP JGFugo",
+                          "SLBTHAI DROP CantiEdgeNo_Base1", "EDIT3D DROP RebarFlag"}
+            GetType(Database).GetMethod("ExecuteCommand", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(db, {"ALTER TABLE " & drop})
+        Next
+        db.Close()
+        Dim slab As New SLBTHAIxStructure(2) With {.GID = 1}
+        slab.CantiEdgeNo.Base1 = 2
+        For pass As Integer = 1 To 2
+            Assert.Equal(0, db.WriteCJJPLAN({Nothing, New CJJPLANxStructure With {.ActiveFlag = 1, .JCFugo = "J1"}}))
+            Assert.Equal(0, db.WriteGJJPLAN({Nothing, New GJJPLANxStructure With {.MemberName = "G1"}}))
+            Assert.Equal(0, db.WriteSLBTHAI({Nothing, slab}))
+            Assert.Equal(0, db.WriteEDIT3D(New EDIT3DxStructure With {.RebarFlag = 1}))
+        Next
+        Dim joints() As CJJPLANxStructure = Nothing, girderJoints() As GJJPLANxStructure = Nothing
+        Dim slabs() As SLBTHAIxStructure = Nothing, view As EDIT3DxStructure = Nothing
+        Assert.Equal(0, db.ReadCJJPLAN(joints))
+        Assert.Equal(0, db.ReadGJJPLAN(girderJoints))
+        Assert.Equal(0, db.ReadSLBTHAI(slabs))
+        Assert.Equal(0, db.ReadEDIT3D(view))
+        Assert.Equal({"1 J1"}, joints.Skip(1).Select(Function(j) j.ActiveFlag & " " & j.JCFugo))
+        Assert.Equal({"G1"}, girderJoints.Skip(1).Select(Function(j) j.MemberName))
+        Assert.Equal({"2 2"}, slabs.Skip(1).Select(Function(s) s.CantiEdgeNo.Base1 & " " & UBound(s.Point)))
+        Assert.Equal(1, view.RebarFlag)
+    End Sub
 End Class

@@ -152,14 +152,15 @@ Partial Public Class Database
 
         Try
             _command.CommandText = Cmd
-            If (_command.ExecuteNonQuery() < 0) Then
+            If (_command.ExecuteNonQuery() >= 0) Then
 
                 ''20200407
                 Try
+                    AddColumn("CJJPLAN", "ActiveFlag", "INTEGER(1)")
                     AddColumn("CJJPLAN", "JCFugo", "Text(32)")
                 Catch ex As Exception
                 End Try
-                ClearTable("")
+                ClearTable("CJJPLAN")
 
 
             End If

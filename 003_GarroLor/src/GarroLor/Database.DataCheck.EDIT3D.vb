@@ -518,7 +518,7 @@ Partial Public Class Database
             ' SQL作成 (ADD SQL文の設定)
             _command.CommandText = SQL
             '追加クエリの実行
-            If _command.ExecuteNonQuery() < 0 Then
+            If _command.ExecuteNonQuery() >= 0 Then
                 ' The AddColumn calls run in this order and stop at the first one that throws.
                 ' That exception is dropped, so the columns after it are not attempted on this
                 ' call.

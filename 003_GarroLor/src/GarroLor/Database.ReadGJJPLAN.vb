@@ -212,12 +212,12 @@ Partial Public Class Database
         sqlstr = sqlstr & "JGFugo TEXT(32) )"
         Try
             _command.CommandText = sqlstr
-            If _command.ExecuteNonQuery() < 0 Then
+            If _command.ExecuteNonQuery() >= 0 Then
                 Try
                     Call AddColumn("GJJPLAN", "JGFugo", "Text(32)")
                 Catch ex As Exception
                 End Try
-                Call ClearTable("")
+                Call ClearTable("GJJPLAN")
             End If
         Catch ex As Exception
             sts = False

@@ -53,7 +53,7 @@ Partial Public Class Database
 
         Try
             _command.CommandText = SQL
-            If _command.ExecuteNonQuery() < 0 Then
+            If _command.ExecuteNonQuery() >= 0 Then
                 Dim TableName As String
                 TableName = "SLBTHAI"
 
@@ -101,8 +101,8 @@ Partial Public Class Database
 
         Try
             _command.CommandText = SQL
-            If _command.ExecuteNonQuery() < 0 Then
-                Call ClearTable("")
+            If _command.ExecuteNonQuery() >= 0 Then
+                Call ClearTable("SLBTPOINT")
             End If
         Catch ex As Exception
             rc = False
