@@ -114,4 +114,30 @@ Public Class JobReadTests
         Assert.Equal({"2 2"}, slabs.Skip(1).Select(Function(s) s.CantiEdgeNo.Base1 & " " & UBound(s.Point)))
         Assert.Equal(1, view.RebarFlag)
     End Sub
+
+    ' Rebar table 1 lists D10 twice, so its second row breaks the table's key, and table 2 saves
+    ' after it: the save, to the job or to the system tables, still reports table 1's failure.
+    <Fact>
+    Public Sub RebarTableFailureKept()
+        Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "SmallJobMateTk.sirDB")
+        SmallJob.Write(path)
+        Dim tables() As MateTkCtrlxStructure = {Nothing,
+            New MateTkCtrlxStructure With {.MateTKStd = {Nothing, New MATETKSTDxStructure, New MATETKSTDxStructure}},
+            New MateTkCtrlxStructure With {.MateTKStd = {Nothing, New MATETKSTDxStructure}}}
+        Assert.Equal(19, New Database(path, "").WriteMateTkAll(tables))
+        Dim system As String = IO.Path.Combine(IO.Path.GetTempPath(), "MateTk.sirSys")
+        If IO.File.Exists(system) Then IO.File.Delete(system)
+        Assert.Equal(19, New Database(system, "").WriteTblMateTkAll(tables))
+    End Sub
+
+    ' A job with no foundation tag tables reads the default set, where each member's tag holds
+    ' its own settings (kind, T1, tag style).
+    <Fact>
+    Public Sub DefaultFoundationTags()
+        Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "SmallJobTags.sirDB")
+        SmallJob.Write(path)
+        Dim tags() As EstSekoTagCtrlxStructure = Nothing
+        Call New Database(path, "").ReadEstSekoTagAll(tags)
+        Assert.Equal({"1 5 1", "4 5 1", "6 13 0"}, {tags(1).TagKiso, tags(1).TagSlab, tags(1).TagKaiko}.Select(Function(t) t.Kind & " " & t.T1 & " " & t.TagStyle))
+    End Sub
 End Class

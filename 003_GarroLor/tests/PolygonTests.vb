@@ -48,6 +48,13 @@ Public Class PolygonTests
         For Each column In columns
             Assert.Equal(3450.0, column.Panels(column.PanelN).Points.Skip(1).Max(Function(q) q.z), 3)
         Next
+
+        ' Opened again after a new start, with no count in memory, the job keeps its details.
+        Detail3D.DetailCount = 0
+        Detail3D.MakeDetail3D(path, False, 0)
+        Assert.Equal(4, JobData.DetailArray.Skip(1).Count(Function(d) d.Fugo = "C0"))
+        Assert.True(JobData.ReadAllJobData(path, "", 0, -1))
+        Assert.Equal(4, JobData.DetailArray.Skip(1).Count(Function(d) d.Fugo = "C0"))
     End Sub
 
     ''' <summary>Checks the box (x from, x to, y from, y to, z from, z to) round all the solids' points.</summary>

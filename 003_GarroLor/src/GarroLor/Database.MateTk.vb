@@ -208,6 +208,7 @@ Partial Public Class Database
                 End If
 
                 result = InsertTableRecords(counter, TblMateTkCtrlData(counter).MateTKStd)
+                If result <> 0 Then Exit For
             Next
 
             'エラー処理
@@ -447,6 +448,7 @@ Partial Public Class Database
                 End If
 
                 result = InsertRecords(counter, MateTkCtrlData(counter).MateTKStd)
+                If result <> 0 Then Exit For
             Next
 
             'エラー処理

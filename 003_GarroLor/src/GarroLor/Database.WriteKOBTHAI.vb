@@ -299,6 +299,7 @@ Partial Public Class Database
                     Else
                         result = 10000
                     End If
+                    If result <> 0 Then Exit For
 
                     If BasicTool.DevelopmentFlag.SecondaryMemberCalculationFlag = True Then
                         'Ver1.4.2_Plus(89)

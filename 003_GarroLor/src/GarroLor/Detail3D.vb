@@ -477,6 +477,8 @@ Public Class Detail3D
                     ' Girder polygons return to their untrimmed form and keep the Det3DRec set
                     ' during the build.
                     KyoJyouReturn(savedPolygons)
+                Else
+                    DetailCount = UBound(JobData.DetailArray, 1)
                 End If
             End If
         End If

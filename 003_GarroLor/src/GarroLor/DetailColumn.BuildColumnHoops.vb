@@ -925,7 +925,9 @@ Partial Public Class DetailColumn
                     Else
                         ' nbdou splits into hundreds, tens and ones, for example 1321 gives 1300,
                         ' 20 and 1, and 320 gives 300, 20 and 0. Only exact hundreds values
-                        ' matched below select a side; any other value uses Top.EN.
+                        ' matched below select a side; any other value uses Top.EN. A side whose
+                        ' ones and tens pick no setting gets a bent hook.
+                        teichakuKind = 0
                         hundreds = nbdou(k) \ 100 * 100
                         tens = (nbdou(k) - hundreds) \ 10 * 10
                         ones = nbdou(k) - hundreds - tens
